@@ -1,0 +1,252 @@
+Namespace Scripts_ERP
+Partial Class SQLsNewDataBase
+
+    ''' <summary>
+    ''' The table script is added first and the functions last, so views and functions are created
+    ''' only after the tables they read.
+    ''' </summary>
+    Public Function CarregaSQLNewDataBase() As List(Of Entidades.QuerySQL)
+        Dim list As New List(Of Entidades.QuerySQL)
+        Dim liTemp As New List(Of Entidades.QuerySQL)
+        Dim query As Entidades.QuerySQL
+
+        query = New Entidades.QuerySQL
+        query.Query = CarregaSQLNewDataBaseTable().ToString
+        list.Add(query)
+
+        liTemp = CarregaSQLNewDataBaseView()
+        For Each it In liTemp
+            list.Add(it)
+        Next
+
+        liTemp = CarregaSQLNewDataBaseFunction()
+        For Each it In liTemp
+            list.Add(it)
+        Next
+
+        Return list
+    End Function
+
+    Private Function CarregaSQLNewDataBaseView() As List(Of Entidades.QuerySQL)
+        Dim list As New List(Of Entidades.QuerySQL)
+        Dim query As Entidades.QuerySQL
+
+        Dim strSQL As String
+
+        strSQL = " Create VIEW [dbo].[V_NotasPrazoMedio] as "
+        ' Value-weighted average of days from issue to due date. For example, titles of 100 at 30
+        ' days and 100 at 60 days on a 200 invoice give (3000+6000)/200 = 45.
+        strSQL &= " select nt.cod, sum(tit.valor * DATEDIFF(D,tit.dataemissao, tit.DataVencimento)) / nt.valorcontabil as PrazoMedio  "
+        strSQL &= " from TAB_Notas nt "
+        strSQL &= " inner join TAB_FinanceiroTitulos tit on tit.CodNotas = nt.Cod "
+        ' Filtering out zero values keeps the division defined. The inner join leaves out invoices
+        ' with no financial titles.
+        strSQL &= " where nt.ValorContabil > 0 "
+        strSQL &= " group by nt.Cod,nt.ValorContabil "
+
+        query = New Entidades.QuerySQL
+        query.Query = strSQL
+        list.Add(query)
+
+        ' SCHEMABINDING requires the dbo. two-part names used below. It also blocks changes to the
+        ' referenced columns while the view exists.
+        strSQL = " Create VIEW V_Notas WITH SCHEMABINDING as "
+        strSQL &= " Select "
+        strSQL &= " nt.Tipo, "
+        strSQL &= " nt.Cod as CodNotas, "
+        strSQL &= " it.Cod as CodNotasItens, "
+        strSQL &= " nt.codEmpresas,"
+        strSQL &= " emp.descricao as Empresa,"
+        strSQL &= " nt.dataemissao,"
+        strSQL &= " nt.NumeroNota,"
+        strSQL &= " nt.CodClientes,"
+        strSQL &= " cli.Descricao as Cliente,"
+        strSQL &= " nt.CodCidades,"
+        strSQL &= " cid.Descricao as Cidade,"
+        strSQL &= " cid.Estado as Estado,"
+        strSQL &= " nt.CodVendedor,"
+        strSQL &= " fun.Descricao as Vendedor,"
+        strSQL &= " it.CodProdutos,"
+        strSQL &= " prod.Descricao as Produto,"
+        strSQL &= " prod.CodProdutosGrupos,"
+        strSQL &= " gr.Nivel as NivelGrupo,"
+        strSQL &= " nt.CodNaturezaOperacao,"
+        strSQL &= " nat.Descricao as Natureza,"
+        strSQL &= " nat.VendaMercadorias,"
+        strSQL &= " nat.CompraMercadorias,"
+        strSQL &= " nat.DevolucaoNotaOrigem,"
+        strSQL &= " nat.PrestacaoServicos,"
+        ' A line counts in Valor or in ValorDevolucao, never both, according to
+        ' DevolucaoNotaOrigem.
+        strSQL &= " case nat.DevolucaoNotaOrigem when 0 then"
+        ' Spreads the line's extras over its net quantity, adds that to the unit price, then
+        ' multiplies back. For example, unit 10, quantity 4, freight 8 and discount 4 give
+        ' ((8-4)/4+10)*4 = 44.
+        strSQL &= " (((ISNULL(it.ValorDespesas,0) + isnull(it.ValorFrete,0) + isnull(it.ValorSubstituicaoTributaria,0) + isnull(it.ValorIPI,0) + isnull(it.ValorAcrescimo,0) - isnull(it.ValorDesconto,0)) / isnull(it.QuantidadeLiquida, 0)) + isnull(it.ValorUnitario,0)) * isnull(it.QuantidadeLiquida, 0) "
+        strSQL &= " else"
+        strSQL &= " 0"
+        strSQL &= " end Valor,"
+        strSQL &= " case nat.DevolucaoNotaOrigem when 1 then"
+        strSQL &= "   (((ISNULL(it.ValorDespesas,0) + isnull(it.ValorFrete,0) + isnull(it.ValorSubstituicaoTributaria,0) + isnull(it.ValorIPI,0) + isnull(it.ValorAcrescimo,0) - isnull(it.ValorDesconto,0)) / isnull(it.QuantidadeLiquida, 0)) + isnull(it.ValorUnitario,0)) * isnull(it.QuantidadeLiquida, 0)"
+        strSQL &= " else"
+        strSQL &= "   0"
+        strSQL &= " end ValorDevolucao,"
+        ' Average cost is counted only for sales lines.
+        strSQL &= " case nat.VendaMercadorias when 1 then "
+        strSQL &= "   ISNULL(it.QuantidadeLiquida,0) * ISNULL(it.ValorCustoMedio,0)"
+        strSQL &= " else"
+        strSQL &= "   0"
+        strSQL &= " end CustoMedio"
+        ' Every join is inner, so a line whose invoice lacks a salesperson, client, city or other
+        ' lookup row is left out.
+        strSQL &= " FROM dbo.TAB_Notas nt "
+        strSQL &= " INNER JOIN dbo.TAB_NotasItens it on it.codNotas = nt.cod "
+        strSQL &= " INNER JOIN dbo.TAB_NaturezaOperacao nat on nat.Cod = nt.CodNaturezaOperacao"
+        strSQL &= " INNER JOIN dbo.TAB_Produtos prod on prod.Cod = it.CodProdutos"
+        strSQL &= " INNER JOIN dbo.TAB_ProdutosGrupos gr on gr.Cod = prod.CodProdutosGrupos"
+        strSQL &= " INNER JOIN dbo.TAB_Empresas emp on emp.Cod = nt.CodEmpresas"
+        strSQL &= " INNER JOIN dbo.TAB_Funcionarios fun on fun.cod = nt.codVendedor"
+        strSQL &= " INNER JOIN dbo.TAB_Clientes cli on cli.cod = nt.CodClientes"
+        strSQL &= " INNER JOIN dbo.TAB_Cidades cid on cid.Cod = nt.CodCidades"
+        strSQL &= " where (nat.VendaMercadorias = 1 or nat.PrestacaoServicos = 1 or nat.CompraMercadorias =1 or nat.DevolucaoNotaOrigem = 1) "
+        strSQL &= " and nt.situacao = 'N' "
+
+        query = New Entidades.QuerySQL
+        query.Query = strSQL
+        list.Add(query)
+
+        Return list
+    End Function
+
+    Private Function CarregaSQLNewDataBaseFunction() As List(Of Entidades.QuerySQL)
+        Dim list As New List(Of Entidades.QuerySQL)
+        Dim query As Entidades.QuerySQL
+
+        Dim strSQL As String
+        strSQL = " CREATE function [dbo].[FUN_PegaContaTitulo](@CodFinanceiroTitulo int) "
+        strSQL &= " returns int "
+        strSQL &= " as "
+        strSQL &= " begin "
+        strSQL &= " declare @CodPlanoContas int "
+        strSQL &= " declare @CodTipoDocumento int "
+        strSQL &= " declare @TipoLancamento varchar(1) "
+        strSQL &= " declare @Tipo1 varchar(1) "
+        strSQL &= " declare @CodPlanoContas1 int "
+        strSQL &= " declare @CodPlanoContas1CP int "
+        strSQL &= " declare @TipoLanc varchar(1) "
+        strSQL &= "  "
+        strSQL &= " 	select @CodPlanoContas = ISNULL(tit.codPlanoContas,0), "
+        strSQL &= " 		   @CodTipoDocumento = tit.CodFinanceiroTipoDocumentos, "
+        strSQL &= " 		   @TipoLancamento = tp.TipoLancamento, "
+        strSQL &= " 		   @Tipo1 = tp.Tipo1, "
+        strSQL &= " 		   @CodPlanoContas1 = tp.CodPlanoContas1, "
+        strSQL &= " 		   @CodPlanoContas1CP = tp.CodPlanoContas1CP "
+        strSQL &= " 		   		    "
+        strSQL &= " 	from TAB_FinanceiroTitulos tit "
+        strSQL &= " 	INNER join TAB_FinanceiroTipoDocumentos tp on tp.Cod = tit.CodFinanceiroTipoDocumentos   "
+        strSQL &= " 	where tit.Cod = @CodFinanceiroTitulo "
+        strSQL &= " 	 "
+        ' An account set on the title itself wins. ISNULL makes a missing account fall through to
+        ' the document type's accounts.
+        strSQL &= " 	if (@CodPlanoContas > 0) return @codPlanoContas "
+        strSQL &= " 	 "
+        ' Only 'P' maps to 'D'. Anything else, including NULL when no row matched, maps to 'C'.
+        strSQL &= " 	if (@TipoLancamento='P')  "
+        strSQL &= " 		Set @TipoLanc = 'D' "
+        strSQL &= " 	else "
+        strSQL &= " 		Set @TipoLanc = 'C' "
+        strSQL &= " 	 "
+        ' When no row matched, @Tipo1 is NULL and the comparison is false, so the CP account, also
+        ' NULL, is returned.
+        strSQL &= " 	if(@TipoLanc = @Tipo1) "
+        strSQL &= " 		return @CodPlanoContas1 "
+        strSQL &= " 	else "
+        strSQL &= " 		return @CodPlanoContas1CP "
+        strSQL &= " 		 "
+        strSQL &= " 	return 0 "
+        strSQL &= " 	 "
+        strSQL &= " end "
+
+        query = New Entidades.QuerySQL
+        query.Query = strSQL
+        list.Add(query)
+
+        strSQL = " CREATE function [dbo].[FUN_PegaContaTipoDoc](@CodTipoDocumento int) "
+        strSQL &= " returns int "
+        strSQL &= " as "
+        strSQL &= " begin "
+        strSQL &= " declare @CodPlanoContas int "
+        strSQL &= " declare @TipoLancamento varchar(1) "
+        strSQL &= " declare @Tipo1 varchar(1) "
+        strSQL &= " declare @CodPlanoContas1 int "
+        strSQL &= " declare @CodPlanoContas1CP int "
+        strSQL &= " declare @TipoLanc varchar(1) "
+        strSQL &= "  "
+        strSQL &= " 	select @TipoLancamento = tp.TipoLancamento, "
+        strSQL &= " 		   @Tipo1 = tp.Tipo1, "
+        strSQL &= " 		   @CodPlanoContas1 = tp.CodPlanoContas1, "
+        strSQL &= " 		   @CodPlanoContas1CP = tp.CodPlanoContas1CP "
+        strSQL &= " 		   		    "
+        strSQL &= " 	from TAB_FinanceiroTipoDocumentos tp  "
+        strSQL &= " 	where tp.Cod = @CodTipoDocumento "
+        strSQL &= " 	 "
+        ' When @CodTipoDocumento matches no row, this ends with 'C' and returns a NULL
+        ' @CodPlanoContas1CP.
+        strSQL &= " 	if (@TipoLancamento='P')  "
+        strSQL &= " 		Set @TipoLanc = 'D' "
+        strSQL &= " 	else "
+        strSQL &= " 		Set @TipoLanc = 'C' "
+        strSQL &= " 	 "
+        strSQL &= " 	if(@TipoLanc = @Tipo1) "
+        strSQL &= " 		return @CodPlanoContas1 "
+        strSQL &= " 	else "
+        strSQL &= " 		return @CodPlanoContas1CP "
+        strSQL &= " 	return 0 "
+        strSQL &= " 	 "
+        strSQL &= " end "
+
+        query = New Entidades.QuerySQL
+        query.Query = strSQL
+        list.Add(query)
+
+        strSQL = " CREATE function [dbo].[FUN_GruposFilhos](@CodProdutosGrupos int) "
+        strSQL &= " returns @Retorno table (cod int, codGrupoPai int) "
+        strSQL &= " as "
+        strSQL &= " BEGIN "
+        strSQL &= "  "
+        ' Recursively collects every descendant group. Each row is tagged with the requested
+        ' group, not its direct parent. A cycle in CodGrupoPai stops with an error at the default
+        ' recursion limit of 100.
+        strSQL &= " 	WITH GruposFilhos(cod, codGrupoPai) AS  "
+        strSQL &= " 	(  "
+        strSQL &= " 		SELECT cod, @CodProdutosGrupos "
+        strSQL &= " 		FROM TAB_ProdutosGrupos  "
+        ' Because of ISNULL, passing 0 starts from the top-level groups, those whose parent is
+        ' NULL.
+        strSQL &= " 		WHERE isnull(CodGrupoPai,0) = @CodProdutosGrupos "
+        strSQL &= " 		UNION ALL  "
+        strSQL &= " 		SELECT e.cod, @CodProdutosGrupos "
+        strSQL &= " 		FROM TAB_produtosGrupos e INNER JOIN GruposFilhos m   "
+        strSQL &= " 		ON e.CodGrupoPai = m.cod "
+        strSQL &= " 	) "
+        strSQL &= " 		 "
+        strSQL &= " 	insert into @Retorno "
+        strSQL &= " 	select cod, codGrupoPai from GruposFilhos "
+        ' The requested group is always returned, even with no children. UNION removes duplicate
+        ' rows.
+        strSQL &= " 	union "
+        strSQL &= " 	select @CodProdutosGrupos, @CodProdutosGrupos "
+        strSQL &= " 	 "
+        strSQL &= " 	return "
+        strSQL &= " 	 "
+        strSQL &= " 	END "
+
+        query = New Entidades.QuerySQL
+        query.Query = strSQL
+        list.Add(query)
+
+        Return list
+    End Function
+
+End Class
+End Namespace

@@ -1,0 +1,11 @@
+namespace Evvavex.RegrasPromocoes.Entidades
+{
+    /// <summary>
+    /// Byte fields, so each code is limited to 0–255.
+    /// </summary>
+    public class MV_RegrasCombinacoesProdutos
+    {
+        public byte CodProdutos { get; set; }
+        public byte CodProdutosPrecosTipos { get; set; }
+    }
+}

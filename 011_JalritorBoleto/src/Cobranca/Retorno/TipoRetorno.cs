@@ -1,0 +1,14 @@
+namespace Jalritor.Boleto.Cobranca.Retorno
+{
+    /// <summary>
+    /// Where returned payment data comes from.
+    /// </summary>
+    public enum TipoRetorno
+    {
+        Arquivo,
+
+        IntermediadorPagamentos,
+
+        API
+    }
+}

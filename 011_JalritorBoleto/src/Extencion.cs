@@ -1,0 +1,12 @@
+namespace Jalritor.Boleto
+{
+    /// <summary>
+    /// Extension given to a generated file.
+    /// </summary>
+    public enum Extencion
+    {
+        CRM,
+        REM,
+        TXT
+    }
+}

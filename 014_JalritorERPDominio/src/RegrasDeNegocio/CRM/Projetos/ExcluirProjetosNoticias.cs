@@ -1,0 +1,66 @@
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.Util;
+using Jalritor.Util.UI.Mensagens.Exception;
+using System.Collections.Generic;
+
+namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos
+{
+    /// <summary>
+    /// Deletes project news items by key, validating each one before it is removed.
+    /// </summary>
+    public class ExcluirProjetosNoticias
+    {
+        private DataBaseEntities _db;
+        /// <summary>
+        /// A passed context lets the deletion join the caller's unit of work; without one a private
+        /// context is created.
+        /// </summary>
+        public ExcluirProjetosNoticias(DataBaseEntities db = null)
+
+        {
+            if (db != null)
+                _db = db;
+
+            else
+                _db = new DataBaseEntities();
+
+        }
+
+        public void Excluir(int codProjetosNoticias, bool persisteEntidade = true)
+        {
+
+            Repositorio.ModelCRM.crm_TAB_ProjetosNoticias noticia = _db.crm_TAB_ProjetosNoticias.Find(codProjetosNoticias);
+
+            if (noticia == null)
+                throw new RegraDeNegocioException("Notícia não foi encontrada para realizar a exclusão.");
+
+            // Validation runs before Remove, so a refused deletion throws while nothing is marked
+            // deleted.
+            noticia.Validar(TipoDeValidacao.Excluir, _db);
+
+            _db.crm_TAB_ProjetosNoticias.Remove(noticia);
+
+            if (persisteEntidade)
+                _db.SaveChanges();
+
+        }
+
+        /// <summary>
+        /// Single removals are deferred, and one SaveChanges commits the whole list. A missing key
+        /// throws mid-loop, and nothing is saved here.
+        /// </summary>
+        public void Excluir(List<int> codProjetosNoticias, bool persisteEntidade = true)
+        {
+
+            foreach (var d in codProjetosNoticias)
+            {
+                Excluir(d, false);
+            }
+
+            if (persisteEntidade)
+                _db.SaveChanges();
+
+        }
+
+    }
+}

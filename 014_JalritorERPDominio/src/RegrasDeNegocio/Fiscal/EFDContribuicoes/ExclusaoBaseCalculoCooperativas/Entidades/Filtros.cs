@@ -1,0 +1,36 @@
+using System.Web.UI.WebControls;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Evvavex.Util;
+
+namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ExclusaoBaseCalculoCooperativas.Entidades
+{
+    public class Filtros
+    {
+        /// <summary>
+        /// Zero or lower leaves the tax type unfiltered.
+        /// </summary>
+        public TipoPISCOFINS Tipo { get; set; }
+        public int CodEmpresasMatriz { get; set; }
+        public string MesAno { get; set; }
+
+        /// <summary>
+        /// Six characters are read as MMYYYY: "112023" becomes 202311. Any other length is
+        /// converted as it stands.
+        /// </summary>
+        public int AnoMes
+        {
+            get
+            {
+                int AnoMes = ConversorHelper.Int(MesAno);
+                if (MesAno.Length == 6)
+                    AnoMes = ConversorHelper.Int(MesAno.Substring(2, 4) + MesAno.Substring(0, 2));
+
+                return AnoMes;
+            }
+        }
+
+        public string Ordem { get; set; }
+        public SortDirection? DirecaoOrdem { get; set; }
+
+    }
+}

@@ -1,0 +1,62 @@
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ExclusaoBaseCalculoCooperativas.Entidades;
+using Evvavex.Util;
+
+namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.FolhaSalario.Entidades
+{
+    public class MV_FolhaSalario
+    {
+        private int anoMes;
+        public bool Edit { get; set; }
+        public int Cod { get; set; }
+
+        /// <summary>
+        /// Nullable; copied to the entity as is.
+        /// </summary>
+        public int? CodEmpresasMatriz { get; set; }
+
+        public string AnoMesTela { get; set; }
+
+        /// <summary>
+        /// A six-character AnoMesTela (MMYYYY) overrides the set value: "032024" gives 202403.
+        /// Otherwise the last value assigned is returned.
+        /// </summary>
+        public int AnoMes
+        {
+            get
+            {
+                if (!string.IsNullOrEmpty(AnoMesTela) && AnoMesTela.Length == 6)
+                    return ConversorHelper.Int(AnoMesTela.Substring(2, 4) + AnoMesTela.Substring(0, 2));
+                else
+                    return anoMes;
+            }
+            set
+            {
+                anoMes = value;
+            }
+        }
+
+        public decimal? ValorTotalFolhaSalario { get; set; }
+
+        public decimal? ValorTotalExclusaoBaseCalculo { get; set; }
+
+        public decimal? ValorTotalBaseCalculo { get; set; }
+
+        public decimal? AliquotaPIS { get; set; }
+
+        public decimal? ValorTotalContribuicaoFolhaSalario { get; set; }
+
+        /// <summary>
+        /// Expects AnoMes as six digits YYYYMM; 202403 gives "03/2024".
+        /// </summary>
+        public string Periodo
+        {
+            get
+            {
+                string periodoFormatado = string.Format("{0}/{1}", AnoMes.ToString().Substring(4, 2), AnoMes.ToString().Substring(0, 4));
+
+                return periodoFormatado;
+            }
+        }
+    }
+}

@@ -1,0 +1,9 @@
+namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
+{
+    public enum TipoDashboard
+    {
+        Todos,
+        Favoritos,
+        NaoFavoritos
+    }
+}

@@ -1,0 +1,6 @@
+namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes
+{
+    public partial class Movimentacoes
+    {
+    }
+}

@@ -1,0 +1,14 @@
+namespace Jalritor.ERP.Dominio.Relatorios.Graos.RentabilidadeDiaria
+{
+    /// <summary>
+    /// Enumerador de escolha do tipo de relatorio
+    /// </summary>
+    public enum TipoRelatorio
+    {
+        /// <summary>
+        /// The member names carry accents; zero is Sintético.
+        /// </summary>
+        Sintético = 0,
+        Analítico = 1
+    }
+}

@@ -1,0 +1,21 @@
+using System.ComponentModel.DataAnnotations.Schema;
+using System.Data.Entity.ModelConfiguration;
+using Jalritor.ERP.Dominio.DbEnums;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP.Functions;
+using Jalritor.Util.Entity;
+using Jalritor.Util.General;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    /// <summary>
+    /// Maps tax benefit codes with only a key and table name configured here.
+    /// </summary>
+    class TAB_ProdutosCodigosBeneficioFiscalMap : EntityTypeConfiguration<TAB_ProdutosCodigosBeneficioFiscal>
+    {
+        public TAB_ProdutosCodigosBeneficioFiscalMap()
+        {
+            ToTable("TAB_ProdutosCodigosBeneficioFiscal");
+            HasKey(s => s.Cod);
+        }
+    }
+}

@@ -1,0 +1,17 @@
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    using System.ComponentModel;
+    using Jalritor.ERP.Dominio.Util;
+    using AtualizacaoDataBase.Enumerados;
+    using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
+
+    /// <summary>
+    /// The only document type here is PreVenda, tied to the PreVendas menu module.
+    /// </summary>
+    public enum TipoDocumento
+    {
+        [Description("Pré-Venda")]
+        [ModulosHelper(ModuloMenuEnum.ModuloMenu.PreVendas)]
+        PreVenda = 1,
+    }
+}

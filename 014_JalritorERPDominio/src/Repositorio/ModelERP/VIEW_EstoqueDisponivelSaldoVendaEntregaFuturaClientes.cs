@@ -1,0 +1,35 @@
+using Jalritor.ERP.Dominio.Entidades.ControleEstoque;
+using Jalritor.ERP.Dominio.Entidades.ControleEstoque.AcompanhamentoEntregaMateriasPrimas;
+using Jalritor.ERP.Dominio.Entidades.ControleEstoque.AcompanhamentoEntregaMateriasPrimas.Lanbelor;
+using Jalritor.ERP.Dominio.Entidades.ControleEstoque.ColetaPolimeros;
+using Jalritor.ERP.Dominio.Entidades.ManutencaoIndustrial;
+using Jalritor.ERP.Dominio.Entidades.Vendas;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    /// <summary>
+    /// Every property is non-nullable, so a NULL in any view column makes Entity Framework throw
+    /// when it reads the row.
+    /// </summary>
+    public class VIEW_EstoqueDisponivelSaldoVendaEntregaFuturaClientes
+    {
+        /// <summary>
+        /// Entity Framework needs a parameterless constructor; keep this one if other constructors
+        /// are added.
+        /// </summary>
+        public VIEW_EstoqueDisponivelSaldoVendaEntregaFuturaClientes()
+        {
+
+        }
+
+        public int CodEmpresas { get; set; }
+
+        public int CodProdutos { get; set; }
+
+        public int CodClientes { get; set; }
+
+        public decimal Quantidade { get; set; }
+
+        public System.DateTime DataEmissao { get; set; }
+    }
+}

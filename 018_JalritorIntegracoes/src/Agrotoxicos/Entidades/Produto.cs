@@ -1,0 +1,11 @@
+namespace Jalritor.Integracoes.Agrotoxicos.Entidades
+{
+    /// <summary>
+    /// Code and description pair.
+    /// </summary>
+    public class Produto
+    {
+        public int Cod { get; set; }
+        public string Descricao { get; set; }
+    }
+}

@@ -1,0 +1,11 @@
+namespace Jalritor.Integracoes.Agrotoxicos.Entidades
+{
+    /// <summary>
+    /// Lookup pair of code and description.
+    /// </summary>
+    public class TipoAplicacao
+    {
+        public int Cod { get; set; }
+        public string Descricao { get; set; }
+    }
+}

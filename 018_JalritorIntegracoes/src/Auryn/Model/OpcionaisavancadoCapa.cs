@@ -1,0 +1,12 @@
+namespace Jalritor.Integracoes.Auryn.Model
+{
+    /// <summary>
+    /// One priced extra on the cover. valor stays text as received.
+    /// </summary>
+    class OpcionaisavancadoCapa
+    {
+        public int id { get; set; }
+        public string valor { get; set; }
+        public string nome { get; set; }
+    }
+}

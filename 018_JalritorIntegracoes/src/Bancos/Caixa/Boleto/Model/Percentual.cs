@@ -1,0 +1,16 @@
+using Newtonsoft.Json;
+
+namespace Jalritor.Integracoes.Bancos.Caixa.Boleto.Model
+{
+    /// <summary>
+    /// Percentage bounds, minimum and maximum, serialized as doubles.
+    /// </summary>
+    internal sealed class Percentual
+    {
+        [JsonProperty]
+        internal double minimo { get; set; }
+
+        [JsonProperty]
+        internal double maximo { get; set; }
+    }
+}

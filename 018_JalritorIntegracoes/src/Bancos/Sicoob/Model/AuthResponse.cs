@@ -1,0 +1,13 @@
+namespace Jalritor.Integracoes.Bancos.Sicoob.Model
+{
+    /// <summary>
+    /// OAuth token reply; expires_in is given in seconds.
+    /// </summary>
+    class AuthResponse
+    {
+        public string access_token { get; set; }
+        public string scope { get; set; }        
+        public string token_type { get; set; }
+        public int expires_in { get; set; }
+    }
+}

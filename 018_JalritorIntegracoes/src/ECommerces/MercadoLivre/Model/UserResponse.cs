@@ -1,0 +1,7 @@
+namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Model
+{
+    internal class UserResponse
+    {
+        public string id { get; set; }
+    }
+}

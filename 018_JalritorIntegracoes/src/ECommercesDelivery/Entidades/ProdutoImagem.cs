@@ -1,0 +1,10 @@
+namespace  Jalritor.Integracoes.ECommercesDelivery.Entidades
+{
+    /// <summary>
+    /// Path of a product or option image.
+    /// </summary>
+    public class ProdutoImagem
+    {
+        public string CaminhoImagem { get; set; }
+    }
+}

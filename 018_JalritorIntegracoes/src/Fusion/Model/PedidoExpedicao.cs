@@ -1,0 +1,23 @@
+using Jalritor.Integracoes.Integra.Models.Views;
+using System.Collections.Generic;
+
+namespace Jalritor.Integracoes.Fusion.Model
+{
+    /// <summary>
+    /// The envelope holding both deliveries and loads. The constructor gives both lists non-null
+    /// empty values.
+    /// </summary>
+    class PedidoExpedicao
+    {
+        public PedidoExpedicao()
+        {
+            entrega = new List<Entrega>();
+            cargas = new List<Carga>();
+        }
+
+        public List<Entrega> entrega { get; set; }
+        public List<Carga> cargas { get; set; }
+    }
+
+    
+}

@@ -1,0 +1,14 @@
+namespace Jalritor.Integracoes.MensagemInstantanea.Zenvia.Model
+{
+    /// <summary>
+    /// Pre-created so it is never null when the envelope is absent.
+    /// </summary>
+    public class SendSmsResponses
+    {
+        public SendSmsResponses()
+        {
+            sendSmsResponse = new SMSResponse();
+        }
+        public SMSResponse sendSmsResponse { get; set; }
+    }
+}

@@ -1,0 +1,140 @@
+namespace Jalritor.NF_e
+{
+    /// <summary>
+    /// Zero is SemImpressora, so a default or unset value means no printer. Each of the three
+    /// brands has a 32 and a 64 variant.
+    /// </summary>
+    public enum ModeloImpressora_NFCE
+    {
+        SemImpressora = 0,
+        /// <summary>
+        /// Bematechs_MP20CH32
+        /// </summary>
+        Bematech_32 = 1,
+        /// <summary>
+        /// Bematechs_MP20CH64
+        /// </summary>
+        Bematech_64 = 2,
+        /// <summary>
+        /// EpsonTMT20_32
+        /// </summary>
+        Epson_32 = 3,
+        /// <summary>
+        /// EpsonTMT20_64
+        /// </summary>
+        Epson_64 = 4,
+        PDF = 5,
+        /// <summary>
+        /// Darumas DR800_32
+        /// </summary>
+        Daruma_32 = 6,
+        /// <summary>
+        /// Darumas DR800_64
+        /// </summary>
+        Daruma_64 = 7,
+        /// <summary>
+        /// Imprimir para a impressora setada no Windows
+        /// </summary>
+        ImpressoraWindows = 8
+    }
+    /// <summary>
+    /// The values go up from zero in steps of one, so Padrao is the default.
+    /// </summary>
+    public enum LayoutDanfe
+    {
+        Padrao = 0,
+        LogoMaior = 1,
+        Padrao_EmbalagemVolumeProdutos = 2,
+        LogoMaior_EmbalagemVolumeProdutos = 3,
+        DanfeSimplificado80mm = 4
+    }
+    /// <summary>
+    /// The values are not contiguous (1, 6, 7). Casting any other integer gives a value with no
+    /// name.
+    /// </summary>
+    public enum Tipo_Emissao_NFE
+    {
+        Normal = 1,
+        SVC_AN = 6,
+        SVC_RS = 7
+    }
+
+    /// <summary>
+    /// No member is zero, so a default instance holds an unnamed value.
+    /// </summary>
+    public enum Situacao_NFE
+    {
+        Uso_Autorizado = 1,
+        Uso_Cancelado = 2,
+        Uso_Denegado = 3
+    }
+
+    public enum Tipo_Manifestacao_NFE
+    {
+        //As tags do evento devem ser formadas pela literal manif seguida dos 6 dígitos do tpEvento do evento relacionado. Segue a lista de eventos de Manifestação do Destinatário:
+        ConfirmacaoDaOperacao               = 210200,
+        /// <summary>
+        /// Each value is the six-digit event code that the tag name is built from, as the comment
+        /// above says.
+        /// </summary>
+        CienciaDaEmissao                    = 210210,
+        DesconhecimentoDaOperacao           = 210220,
+        OperacaoNaoRealizada                = 210240
+    }
+    /// <summary>
+    /// No values are given, so the declaration order sets the numbers. Inserting or reordering
+    /// members shifts every value after that point. Only some members carry a Description text, and
+    /// the rest have none.
+    /// </summary>
+    public enum Tipo_Prefixo_Arquivo_NFE
+    {
+        env_,
+        env_ret_,
+        [System.ComponentModel.Description("-procCancNFe")]
+        can_,
+        can_ret_,
+        [System.ComponentModel.Description("-ped-inut")]
+        inut_,
+        [System.ComponentModel.Description("-inu")]
+        inut_ret,
+        con_,
+        con_ret_,
+        status_,
+        status_ret_,
+        [System.ComponentModel.Description("-procNFe")]
+        dist_,
+        dist_ret_,
+        [System.ComponentModel.Description("-ped-CCe")]
+        cart_,
+        [System.ComponentModel.Description("-cart")]
+        cart_ret_,
+        con_rec,
+        con_rec_ret_,
+        cfe_ret,
+        cfe_can_ret
+    }
+
+    /// <summary>
+    /// The numbering starts at 1, so the default of 0 matches no service.
+    /// </summary>
+    public enum Tipo_Servico_NFE
+    {
+        Solic_Auto_Uso_NFE = 1,
+        Solic_Cancelamento = 2,
+        Solic_Inutilizacao = 3,
+        Con_Situacao_NFE = 4,
+        Con_Status_Servico = 5,
+        Distribuicao = 6
+    }
+
+    /// <summary>
+    /// The numbering starts at 1, so zero is not a valid state.
+    /// </summary>
+    public enum Tipo_Situacao_NFE
+    {
+        Nao_processado_Sefaz = 1,
+        Processado_Sefaz = 2,
+        Retorno_Atualizado = 3,
+        Contigencia = 4
+    }
+}

@@ -1,0 +1,17 @@
+#pragma warning disable 1591
+
+namespace Jalritor.NFS_e.NFSe_Services_IssOnline_4R_2_0_CancelarNfse_Hom {
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
+    [System.ServiceModel.ServiceContractAttribute(Namespace="Abrasf2", ConfigurationName="NFSe_Services_IssOnline_4R_2_0_CancelarNfse_Hom.hCancelarNfseSoapPort")]
+    public interface hCancelarNfseSoapPort {
+        
+        [System.ServiceModel.OperationContractAttribute(Action="Abrasf2action/AHCANCELARNFSE.Execute", ReplyAction="*")]
+        Jalritor.NFS_e.NFSe_Services_IssOnline_4R_2_0_CancelarNfse_Hom.ExecuteResponse Execute(Jalritor.NFS_e.NFSe_Services_IssOnline_4R_2_0_CancelarNfse_Hom.ExecuteRequest request);
+        
+        // CODEGEN: Generating message contract since the operation Execute is neither RPC nor document wrapped.
+        [System.ServiceModel.OperationContractAttribute(Action="Abrasf2action/AHCANCELARNFSE.Execute", ReplyAction="*")]
+        System.Threading.Tasks.Task<Jalritor.NFS_e.NFSe_Services_IssOnline_4R_2_0_CancelarNfse_Hom.ExecuteResponse> ExecuteAsync(Jalritor.NFS_e.NFSe_Services_IssOnline_4R_2_0_CancelarNfse_Hom.ExecuteRequest request);
+    }
+}
+
+#pragma warning restore 1591

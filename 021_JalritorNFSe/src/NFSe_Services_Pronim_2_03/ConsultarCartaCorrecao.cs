@@ -1,0 +1,22 @@
+namespace Jalritor.NFS_e.NFSe_Services_Pronim_2_03 {
+    [System.Diagnostics.DebuggerStepThrough()]
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
+    [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
+    [System.ServiceModel.MessageContractAttribute(WrapperName="ConsultarCartaCorrecao", WrapperNamespace="http://tempuri.org/", IsWrapped=true)]
+    public partial class ConsultarCartaCorrecao {
+        
+        [System.ServiceModel.MessageHeaderAttribute(Namespace="http://tempuri.org/")]
+        public Cabecalho cabecalho;
+
+        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="http://tempuri.org/", Order=0)]
+        public string xmlEnvio;
+
+        public ConsultarCartaCorrecao() {
+        }
+        
+        public ConsultarCartaCorrecao(Cabecalho cabecalho, string xmlEnvio) {
+            this.cabecalho = cabecalho;
+            this.xmlEnvio = xmlEnvio;
+        }
+    }
+}

@@ -1,0 +1,28 @@
+namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse {
+    
+    
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    [System.ServiceModel.MessageContractAttribute(WrapperName="GerarNotaResponse", WrapperNamespace="http://iss.londrina.pr.gov.br/ws/v1_03", IsWrapped=true)]
+    [System.Xml.Serialization.XmlRootAttribute(ElementName="GerarNotaResponse", Namespace="http://iss.londrina.pr.gov.br/ws/v1_03")]
+    public class GerarNotaResponse {
+        
+        [System.Xml.Serialization.XmlElementAttribute(ElementName="RetornoNota", Namespace="")]
+        public tcRetornoNota RetornoNota {
+            get;
+            set;
+        }
+        
+        [System.Xml.Serialization.XmlArrayAttribute(ElementName="Mensagens", Namespace="")]
+        [System.Xml.Serialization.XmlArrayItemAttribute("item", Namespace="")]
+        public tcEstruturaDescricaoErros[] Mensagens;
+        
+        public GerarNotaResponse() {
+        }
+        
+        public GerarNotaResponse(tcRetornoNota RetornoNota, tcEstruturaDescricaoErros[] Mensagens) {
+            this.RetornoNota = RetornoNota;
+            this.Mensagens = Mensagens;
+        }
+    }
+}

@@ -1,0 +1,17 @@
+using Jalritor.SAT.ConcreteProduct;
+using Jalritor.SAT.Creator;
+using Jalritor.SAT.Product;
+
+namespace Jalritor.SAT.ConcreteCreator
+{
+    /// <summary>
+    /// Factory that creates a new Sweda adapter on every call.
+    /// </summary>
+    public class SwedaFactory : SatFactory
+    {
+        public override Product.Sat PegarSat()
+        {
+            return new Sweda();
+        }
+    }
+}

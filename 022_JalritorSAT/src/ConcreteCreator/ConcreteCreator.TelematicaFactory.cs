@@ -1,0 +1,17 @@
+using Jalritor.SAT.ConcreteProduct;
+using Jalritor.SAT.Creator;
+using Jalritor.SAT.Product;
+
+namespace Jalritor.SAT.ConcreteCreator
+{
+    /// <summary>
+    /// Factory that creates a new Telematica adapter on every call.
+    /// </summary>
+    public class TelematicaFactory : SatFactory
+    {
+        public override Product.Sat PegarSat()
+        {
+            return new Telematica();
+        }
+    }
+}

@@ -1,0 +1,22 @@
+namespace Jalritor.SCPC.Entidade
+{
+    public class DadosConsultaSCPC
+    {
+        public string CodigoCDL { get; set; }
+        public int CodigoAssociado { get; set; }
+        public int CodigoFilial { get; set; }
+        public string Senha { get; set; }
+        public Ocorrencia Ocorrencia { get; set; }
+        public long CPFCNPJ { get; set; }
+        public TipoAmbiente TipoAmbiente { get; set; }
+        public OperacaoManutencao Operacao { get; set; }
+        public OcorrenciaManutencao OcorrenciaManutencao { get; set; }
+
+        /// <summary>
+        /// Decided by digit count of the number as a long, so leading zeros are lost: more than 11
+        /// digits gives 2, otherwise 1.
+        /// </summary>
+        internal int TipoPessoa => CPFCNPJ.ToString().Length > 11 ? 2 : 1;
+    }
+
+}

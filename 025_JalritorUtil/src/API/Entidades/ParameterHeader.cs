@@ -1,0 +1,8 @@
+namespace Jalritor.Util.API.Entidades
+{
+    public class ParameterHeader
+    {
+        public string Name { get; set; }
+        public string Value { get; set; }
+    }
+}

@@ -1,0 +1,209 @@
+using System.ComponentModel;
+
+namespace Jalritor.Util
+{
+    /// <summary>
+    /// The underlying ints are the character codes, so (char)value gives 'T' or 'P'. For example,
+    /// Total is 84, not 0.
+    /// </summary>
+    public enum TituloFormaPagamento
+    {
+        Total = 'T',
+        Parcial = 'P'
+    }
+
+    public enum EstadoCivil
+    {
+        /// <summary>
+        /// Não Informado
+        /// </summary>
+        [Description("Não Informado")]
+        NaoInformado = 0,
+        /// <summary>
+        /// Solteiro(a)
+        /// </summary>
+        [Description("Solteiro (a)")]
+        Solteiro = 1,
+        /// <summary>
+        /// Casado(a)
+        /// </summary>
+        [Description("Casado (a)")]
+        Casado = 2,
+        /// <summary>
+        /// Divorciado(a)
+        /// </summary>
+        [Description("Divorciado (a)")]
+        Divorciado = 3,
+        /// <summary>
+        /// Viúvo(a)
+        /// </summary>
+        [Description("Viúvo (a)")]
+        Viuvo = 4
+    }
+
+    public enum TipoDeValidacao
+    {
+        AoIncluir = 0,
+        AoAtualizar = 1,
+        AoCancelar = 2,
+        AoExcluir = 3
+    }
+
+    /// <summary>
+    /// original is implicitly 0. The other members hold their own number as their value, e.g. _300
+    /// is 300.
+    /// </summary>
+    public enum TamanhoLogoProduto
+    {
+        original,
+        _100 = 100,
+        _300 = 300
+    }
+
+    public enum TipoDeMensagem
+    {
+        Aviso,
+        Erro,
+        Sucesso,
+        Confirmacao,
+        ConfirmacaoPromptBox,
+        SimNao
+    }
+
+    public enum TipoDeRetornoMensagem
+    {
+        Cancelar,
+        Confirmar,
+        OK,
+        Sim,
+        Nao
+    }
+
+    /// <summary>
+    /// The descriptions are lowercase tokens rather than display text, so they must stay lowercase.
+    /// </summary>
+    public enum TypeNotificator
+    {
+        [Description("error")]
+        Error,
+        [Description("success")]
+        Success,
+        [Description("warning")]
+        Warning,
+        [Description("info")]
+        Info,
+        [Description("default")]
+        Default
+
+    }
+
+    /// <summary>
+    /// Declared order differs from value order: Nenhum is 2 and Receita is 3. Code must rely on the
+    /// stored number, not the position.
+    /// </summary>
+    public enum TipoDeDespesaContabilidade
+    {
+
+        [Description("Custo Variável")]
+        CustoVariavel = 0,
+        [Description("Custo Fixo")]
+        CustoFixo = 1,
+        [Description("Receita")]
+        Receita = 3,
+        [Description("Nenhum")]
+        Nenhum = 2
+        
+    }
+    
+    public enum TipoDeSaldo
+    {
+        [Description("Geral")]
+        Geral,
+        [Description("Positivo")]
+        Positivo,
+        [Description("Negativo")]
+        Negativo
+    }
+
+    /// <summary>
+    /// Values are implicit, 0 through 9 in declared order, so adding or reordering members changes
+    /// every later value.
+    /// </summary>
+    public enum DateInterval
+    {
+        Day,
+        DayOfYear,
+        Hour,
+        Minute,
+        Month,
+        Quarter,
+        Second,
+        Weekday,
+        WeekOfYear,
+        Year
+    }
+
+    /// <summary>
+    /// original is implicitly 0. The other members hold their own number as their value.
+    /// </summary>
+    public enum TamanhoLogoEmpresa
+    {
+        original,
+        _100 = 100,
+        _150 = 150,
+        _300 = 300
+    }
+
+    /// <summary>
+    /// ApenasValor_N has the value N, so N can be read straight from the cast, e.g. ApenasValor_2
+    /// is 2. Geral (-2), ApenasNumero (-1) and ApenasData (11) fall outside 0 to 10.
+    /// </summary>
+    public enum TipoDeCampo
+    {
+        Geral = -2,
+        ApenasNumero = -1,
+        ApenasValor_0 = 0,
+        ApenasValor_1 = 1,
+        ApenasValor_2 = 2,
+        ApenasValor_3 = 3,
+        ApenasValor_4 = 4,
+        ApenasValor_5 = 5,
+        ApenasValor_6 = 6,
+        ApenasValor_7 = 7,
+        ApenasValor_8 = 8,
+        ApenasValor_9 = 9,
+        ApenasValor_10 = 10,
+        ApenasData = 11
+    }
+
+    public enum TipoDeIntervaloData
+    {
+        [Description("Não repetir")]
+        NaoRepetir = 0,
+        [Description("Todos os dias")]
+        TodosOsDias = 1,
+        [Description("Semanal")]
+        Semanal = 2,
+        [Description("Mensal")]
+        Mensal = 3
+    }
+
+    public enum TipoDeIntervaloDictionaryIntervaloData : int
+    {
+        [Description("Mês/An0")]
+        MesAno = 0
+    }
+
+    /// <summary>
+    /// Values are fixed at 0 to 5, so stored numbers do not depend on declared order.
+    /// </summary>
+    public enum VisibilidadeGridView
+    {
+        Oculta = 0,
+        OcultaSmartphone = 1,
+        OcultaTablet = 2,
+        OcultaTabletSmartphone = 3,
+        OcultaDescktopTabletSmartphone = 4, 
+        RenderizarComoHTML = 5
+    }
+}

@@ -1,0 +1,28 @@
+using System.ComponentModel;
+
+namespace Jalritor.Util
+{
+    public enum TipoIntegrador
+    {
+        [Description("Pix")]
+        Pix = 1,
+    }
+
+    /// <summary>
+    /// Descriptions are upper-case tokens with underscores, different from the member names.
+    /// Nenhuma is 0, the default.
+    /// </summary>
+    public enum StatusPix
+    {
+        [Description("NENHUMA")]
+        Nenhuma = 0,
+        [Description("ATIVA")]
+        Ativa = 1,
+        [Description("CONCLUIDA")]
+        Concluida = 2,
+        [Description("REMOVIDA_PELO_USUARIO_RECEBEDOR")]
+        RemovidaPeloUsuarioRecebedor = 3,
+        [Description("REMOVIDA_PELO_PSP")]
+        RemovidaPeloPSP = 4
+    }
+}

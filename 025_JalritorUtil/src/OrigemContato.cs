@@ -1,0 +1,14 @@
+namespace Jalritor.Util
+{
+    /// <summary>
+    /// Stored as a byte. Values start at 1.
+    /// </summary>
+    public enum OrigemContato : byte
+    {
+        Cliente = 1,
+        Funcionario = 2,
+        Telefone = 3,
+        Usuario = 4,
+        Avulso = 5,
+    }
+}

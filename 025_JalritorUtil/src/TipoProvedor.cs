@@ -1,0 +1,19 @@
+using System.ComponentModel;
+
+namespace Jalritor.Util
+{
+    /// <summary>
+    /// Messaging provider; the descriptions are the provider names.
+    /// </summary>
+    public enum TipoProvedor
+    {
+        [Description("Zenvia")]
+        Zenvia = 1,
+
+        [Description("KingSMS")]
+        KingSMS = 2,
+
+        [Description("Whatsapp")]
+        Whatsapp = 3,
+    }
+}

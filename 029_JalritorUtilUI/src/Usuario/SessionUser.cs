@@ -1,0 +1,180 @@
+using Evvavex.Serialization.Json;
+using Jalritor.Util.AppPortal;
+using Jalritor.Util.UI.Mensagens.Exception;
+using System;
+using System.ComponentModel;
+using System.Web;
+
+namespace Jalritor.Util.UI.Usuario
+{
+    /// <summary>
+    /// Classe com dados do Usuário
+    /// </summary>
+    public class SessionUser<T> where T : IEntidade, new()
+    {
+        private readonly HttpContext _context;
+
+        #region Propriedades
+        /// <summary>
+        /// Nome da Sessão do Usuário
+        /// </summary>
+        private string SessionName { get; set; }
+
+        /// <summary>
+        /// Nome da Página de Login
+        /// </summary>
+        private string PageLogin { get; set; }
+
+        private string LoginPadrao { get; set; }
+        #endregion
+
+        /// <summary>
+        /// Construtor
+        /// </summary>
+        public SessionUser(HttpContext context)
+        {
+            if (context == null)
+                _context = HttpContext.Current;
+            else 
+                _context = context;
+        }
+
+        /// <summary>
+        /// Criar Sessão para o Usuário
+        /// </summary>
+        /// <param name="aplicativo">Aplicativo</param>
+        public T CreateSession(Aplicativo aplicativo, T session)
+        {
+            switch (aplicativo)
+            {
+                case Aplicativo.EvvavexExpresso:
+                    this.SessionName = "h305m/vBliMA";
+                    this.LoginPadrao = "5W7skog1Pp8A";
+                    this.PageLogin = "~/Login.aspx";
+                    break;
+                case Aplicativo.GestaoPonto:
+                    this.SessionName = "I57dUnSFRf8A";
+                    this.LoginPadrao = "Iu0Z7pcGZIEA";
+                    this.PageLogin = "~/Login.aspx";
+                    break;
+                case Aplicativo.PortalPrestador:
+                    this.SessionName = "NSr7Rt+Eh6AA";
+                    this.LoginPadrao = "/qBZlulSbQAA";
+                    this.PageLogin = "~/Login.aspx";
+                    break;
+                case Aplicativo.SaudeOcupacionalNotifica:
+                    this.SessionName = "lnBoDtIqaosA";
+                    this.LoginPadrao = "ylIcQIbjRU8A";
+                    this.PageLogin = "~/Login.aspx";
+                    break;
+                case Aplicativo.SaudeOcupacionalPortalAcesso:
+                    this.SessionName = "Nj1CHgS7FqQxbFbhtTA5yAA=";
+                    this.LoginPadrao = "EtXbRuLNCSIA";
+                    this.PageLogin = "~/Login.aspx";
+                    break;
+                default:
+                    throw new RegraDeNegocioException("Aplicativo não informado para criar a sessão do usuário! Entre em contato com o suporte.");
+            }
+
+            if (session != null)
+            {
+                CreateSession(session);
+                return session;
+            }
+
+            #region session == null
+            if (_context.Session != null) if (_context.Session[this.SessionName] != null) session = (T)_context.Session[this.SessionName];
+
+            if (session == null)
+            {
+                HttpCookie _httpCookie = _context.Request.Cookies[this.SessionName];
+                if (_httpCookie != null)
+                {
+                    PropertyDescriptorCollection y = TypeDescriptor.GetProperties(typeof(T));
+                    session = new T();
+                    foreach (PropertyDescriptor yy in y)
+                    {
+                        if (_httpCookie[yy.Description] != null)
+                        {
+                            dynamic valorDynamic = HttpUtility.UrlDecode(_httpCookie[yy.Description]);
+
+                            if (yy.PropertyType.IsEnum)
+                            {
+                                yy.SetValue(session, Enum.Parse(yy.PropertyType, valorDynamic));
+                            }
+                            else if (yy.PropertyType == typeof(DateTime?) || yy.PropertyType == typeof(DateTime))
+                            {
+                                if (String.IsNullOrEmpty(valorDynamic))
+                                {
+                                    if (yy.PropertyType != typeof(DateTime?))
+                                        yy.SetValue(session, DateTime.MinValue);
+                                }
+                                else
+                                {
+                                    yy.SetValue(session, Convert.ChangeType(valorDynamic, yy.PropertyType));
+                                }
+                            }
+                            else
+                            {
+                                yy.SetValue(session, Convert.ChangeType(valorDynamic, yy.PropertyType));
+                            }
+                        }
+                    }
+
+                    CreateSession(session);
+                }
+            }
+            #endregion
+
+            return session;
+        }
+
+        internal void CreateSession(T session)
+        {
+            var y = TypeDescriptor.GetProperties(typeof(T));
+            var httpCookie = new HttpCookie(this.SessionName);
+            foreach (PropertyDescriptor yy in y)
+            {
+                var valor = HttpUtility.UrlEncode((yy.GetValue(session) ?? DBNull.Value).ToString());
+                httpCookie.Values.Add(yy.Description, valor);
+            }
+
+            _context.Response.Cookies.Add(httpCookie);
+
+            if (_context.Session != null)
+            {
+                _context.Session[this.SessionName] = session;
+            }
+
+        }
+
+        ///<summary>
+        ///Limpar o cookie e a sessão do usuário mantendo o <see cref="HttpContext"/> inalterado.
+        ///</summary>
+        public void ClearSession()
+        {
+            CookieHelper.MatarCookie(this.SessionName);
+            _context.Session.Clear();
+        }
+
+        ///<summary>
+        ///Faz Logout("Sai") do sistema e da Sessão
+        ///</summary>
+        ///<param name="RedirecionaLogin">Variável para avaliar se é para redirecionar para página de login</param>
+        ///<param name="MemorizarUrl">Variável para avaliar se é para gravar a url que estava antes do login</param>
+        public void AbandonSession(bool RedirecionaLogin = true, bool MemorizarUrl = false)
+        {
+            _context.Session.Abandon();
+            CookieHelper.MatarCookie(this.SessionName);
+
+            if (MemorizarUrl)
+            {
+                string urlLogin = _context.Request.Url.OriginalString;
+                CookieHelper.CriarCookie("Ljoz8RKq4GkA", urlLogin, -1);
+            }
+
+            if (RedirecionaLogin)
+                _context.Response.Redirect(this.PageLogin);
+        }
+    }
+}
