@@ -235,7 +235,7 @@ Public Class RealizaAtualizacao
                         Return Retorno
                     End If
 
-                    _StringBuilder = New Text.StringBuilder()
+                    _StringBuilder = New System.Text.StringBuilder()
                     Dim SQLsMenus = New Scripts_ERP.SQLsMenus()
                     Dim ListaSQLs = SQLsMenus.CarregaQuerySQL()
 
@@ -261,7 +261,7 @@ Public Class RealizaAtualizacao
                     Dim ListaSQLsMobile = SQLsMenusMobile.CarregaQuerySQL()
 
                     'Aproveitando a variavel _StringBuilder para reutilizacao.
-                    _StringBuilder = New Text.StringBuilder()
+                    _StringBuilder = New System.Text.StringBuilder()
 
                     ListaSQLsMobile.ForEach(Sub(_strsql) _StringBuilder.AppendLine(_strsql))
 
@@ -277,7 +277,7 @@ Public Class RealizaAtualizacao
                         Return String.Format("Erro: {0}", Retorno)
                     End If
 
-                    _StringBuilder = New Text.StringBuilder()
+                    _StringBuilder = New System.Text.StringBuilder()
 
                     ' VersaoAtual is only stamped after every step above succeeded. Without an
                     ' ApplicationVersion setting it is not written.

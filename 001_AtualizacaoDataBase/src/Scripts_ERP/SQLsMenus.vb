@@ -117,6 +117,17 @@ Namespace Scripts_ERP
         End Function
 
         ''' <summary>
+        ''' The code-defined ERP menus (codes below 1000000), each with its type, subtype and the
+        ''' plan modules (AdicionarModulos) that open it. The vendor's menu list is not part of this
+        ''' source, so the list holds no menu and the menu batch built from it fails with the
+        ''' server's error.
+        ''' </summary>
+        Private Function CarregaMenu() As List(Of Entidades.Menu)
+            Dim Menus As New List(Of Entidades.Menu)
+            Return Menus
+        End Function
+
+        ''' <summary>
         ''' Each list passed in becomes one ModuloMenus entry, in argument order. An empty list
         ''' still yields an entry, with no modules.
         ''' </summary>

@@ -27,7 +27,22 @@ Partial Class SQLsNewDataBase
         Return list
     End Function
 
-    Private Function CarregaSQLNewDataBaseView() As List(Of Entidades.QuerySQL)
+    ''' <summary>
+    ''' The base table of a new ERP database: the configuration row's table, on which the seed data
+    ''' and the numbered scripts (SQLsTabelas) build.
+    ''' </summary>
+    Private Function CarregaSQLNewDataBaseTable() As System.Text.StringBuilder
+        Dim Sql As New System.Text.StringBuilder
+
+        Sql.AppendLine(" CREATE TABLE [dbo].[TAB_ConfiguradorGeral]( ")
+        Sql.AppendLine("   [Cod] [int] NOT NULL, ")
+        Sql.AppendLine("   [CodigoAtualizacaoDB] [int] NULL, ")
+        Sql.AppendLine("  CONSTRAINT [PK_TAB_ConfiguradorGeral] PRIMARY KEY CLUSTERED ([Cod] ASC)) ON [PRIMARY]; ")
+
+        Return Sql
+    End Function
+
+    Friend Function CarregaSQLNewDataBaseView() As List(Of Entidades.QuerySQL)
         Dim list As New List(Of Entidades.QuerySQL)
         Dim query As Entidades.QuerySQL
 

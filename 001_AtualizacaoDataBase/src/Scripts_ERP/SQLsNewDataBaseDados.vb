@@ -22,6 +22,22 @@ Friend Partial Class SQLsNewDataBaseDados
     End Function
 
     ''' <summary>
+    ''' The base of the seed script. The city table's rows (the national list of municipalities) are
+    ''' not part of this source, so it starts empty.
+    ''' </summary>
+    Private Function CarregaSQLCidades() As System.Text.StringBuilder
+        Return New System.Text.StringBuilder
+    End Function
+
+    ''' <summary>
+    ''' Other seed rows: the configuration row (Cod 1) that PegaConfiguracao reads and the
+    ''' counters and default values update.
+    ''' </summary>
+    Private Function CarregaSQLDiversos() As String
+        Return " IF NOT EXISTS (SELECT 1 FROM TAB_ConfiguradorGeral WHERE Cod = 1) Insert Into TAB_ConfiguradorGeral (Cod, CodigoAtualizacaoDB) values (1, 0); "
+    End Function
+
+    ''' <summary>
     ''' Every Update has no Where clause, so each option is set on all rows of
     ''' TAB_ConfiguradorGeral. If the table has no rows yet, the script changes nothing.
     ''' </summary>

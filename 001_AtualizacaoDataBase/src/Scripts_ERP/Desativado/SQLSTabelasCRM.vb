@@ -17,6 +17,13 @@ Friend Partial Class SQLSTabelasCRM
         Return _query
     End Function
 
+    ''' <summary>
+    ''' The legacy CRM scripts were retired with this namespace: the list holds no script.
+    ''' </summary>
+    Private Function RetornaQuerySQL() As ArrayList
+        Return New ArrayList
+    End Function
+
 #Region "Métodos"
     Private Function AdicionaQuerySQL(_Cod As Integer, _Query As String) As QuerySQL
         Dim _result As New QuerySQL

@@ -9,6 +9,15 @@ Partial Friend Class SQLsTabelas
     End Sub
 
 #Region "Create Tables"
+
+    ''' <summary>
+    ''' The legacy structure scripts were retired with this namespace: the list holds no script,
+    ''' so Atualizar_Old runs none.
+    ''' </summary>
+    Private Function RetornaQuerySQL() As ArrayList
+        Return New ArrayList
+    End Function
+
 #End Region
 End Class
 End Namespace
