@@ -46,17 +46,27 @@ Namespace Scripts_ERP
                    " CONSTRAINT [PK_TAB_MenuSubTipo] PRIMARY KEY CLUSTERED ([Cod] ASC)) ON [PRIMARY]; ")
 
             SQLAdd(" IF NOT EXISTS (SELECT 1 FROM sys.tables WHERE name = 'TAB_Menu') " &
-                   " CREATE TABLE [dbo].[TAB_Menu]( [Cod] [int] NOT NULL, [CodMenuSelecionar] [int] NULL, [CodMenuTipo] [int] NULL, " &
+                   " CREATE TABLE [dbo].[TAB_Menu]( [Cod] [int] NOT NULL, [CodMenuSelecionar] [int] NOT NULL, [CodMenuTipo] [int] NOT NULL, " &
                    " [CodMenuSubTipo] [int] NULL, [Descricao] [varchar](100) NULL, [PaginaChamar] [varchar](300) NULL, " &
-                   " [ToolTipTop] [varchar](300) NULL, [Ativo] [bit] NULL, [Visivel] [bit] NULL, [Ordem] [int] NULL, " &
-                   " [Icone] [varchar](100) NULL, [Imagem] [varchar](300) NULL, [Mosaico] [bit] NULL, " &
+                   " [ToolTipTop] [varchar](300) NULL, [Ativo] [bit] NOT NULL, [Visivel] [bit] NOT NULL, [Ordem] [int] NOT NULL, " &
+                   " [Icone] [varchar](100) NULL, [Imagem] [varchar](300) NULL, [Mosaico] [bit] NOT NULL, " &
                    " CONSTRAINT [PK_TAB_Menu] PRIMARY KEY CLUSTERED ([Cod] ASC)) ON [PRIMARY]; ")
 
-            For Each Tabela In {"TAB_UsuariosMenu", "TAB_UsuariosAcessos", "TAB_Acessos"}
-                SQLAdd(" IF NOT EXISTS (SELECT 1 FROM sys.tables WHERE name = '" & Tabela & "') " &
-                       " CREATE TABLE [dbo].[" & Tabela & "]( [Cod] [int] IDENTITY(1,1) NOT NULL, [CodUsuarios] [int] NULL, [CodMenu] [int] NOT NULL, " &
-                       " CONSTRAINT [PK_" & Tabela & "] PRIMARY KEY CLUSTERED ([Cod] ASC)) ON [PRIMARY]; ")
-            Next
+            ' User links to menus; SQLDesativarFKs names the constraint of TAB_UsuariosAcessos.
+            SQLAdd(" IF NOT EXISTS (SELECT 1 FROM sys.tables WHERE name = 'TAB_UsuariosMenu') " &
+                   " CREATE TABLE [dbo].[TAB_UsuariosMenu]( [Cod] [int] IDENTITY(1,1) NOT NULL, [CodUsuarios] [int] NULL, [CodMenu] [int] NOT NULL, " &
+                   " CONSTRAINT [PK_TAB_UsuariosMenu] PRIMARY KEY CLUSTERED ([Cod] ASC)) ON [PRIMARY]; ")
+
+            SQLAdd(" IF NOT EXISTS (SELECT 1 FROM sys.tables WHERE name = 'TAB_UsuariosAcessos') " &
+                   " CREATE TABLE [dbo].[TAB_UsuariosAcessos]( [Cod] [int] IDENTITY(1,1) NOT NULL, [CodMenu] [int] NOT NULL, " &
+                   " [CodUsuariosGrupos] [int] NULL, [CodUsuarios] [int] NULL, " &
+                   " CONSTRAINT [PK_TAB_UsuariosAcessos] PRIMARY KEY CLUSTERED ([Cod] ASC), " &
+                   " CONSTRAINT [FK_TAB_UsuariosAcessos_TAB_Menu_CodMenu] FOREIGN KEY ([CodMenu]) REFERENCES [dbo].[TAB_Menu] ([Cod])) ON [PRIMARY]; ")
+
+            SQLAdd(" IF NOT EXISTS (SELECT 1 FROM sys.tables WHERE name = 'TAB_Acessos') " &
+                   " CREATE TABLE [dbo].[TAB_Acessos]( [Cod] [int] IDENTITY(1,1) NOT NULL, [CodUsuarios] [int] NOT NULL, [CodMenu] [int] NOT NULL, " &
+                   " [QuantidadeAcessos] [int] NOT NULL, " &
+                   " CONSTRAINT [PK_TAB_Acessos] PRIMARY KEY CLUSTERED ([Cod] ASC)) ON [PRIMARY]; ")
 
             SQLAdd(" IF NOT EXISTS (SELECT 1 FROM sys.tables WHERE name = 'TAB_MenuMobileTipo') " &
                    " CREATE TABLE [dbo].[TAB_MenuMobileTipo]( [Cod] [int] NOT NULL, [Descricao] [varchar](100) NULL, [Ordem] [int] NULL, " &
@@ -73,7 +83,7 @@ Namespace Scripts_ERP
                    " CONSTRAINT [PK_TAB_MenuMobile] PRIMARY KEY CLUSTERED ([Cod] ASC)) ON [PRIMARY]; ")
 
             SQLAdd(" IF NOT EXISTS (SELECT 1 FROM sys.tables WHERE name = 'TAB_UsuariosAcessosMobile') " &
-                   " CREATE TABLE [dbo].[TAB_UsuariosAcessosMobile]( [Cod] [int] IDENTITY(1,1) NOT NULL, [CodUsuarios] [int] NULL, [CodMenuMobile] [int] NOT NULL, " &
+                   " CREATE TABLE [dbo].[TAB_UsuariosAcessosMobile]( [Cod] [int] IDENTITY(1,1) NOT NULL, [CodMenuMobile] [int] NULL, [CodUsuarios] [int] NULL, " &
                    " CONSTRAINT [PK_TAB_UsuariosAcessosMobile] PRIMARY KEY CLUSTERED ([Cod] ASC)) ON [PRIMARY]; ")
 
             Return QuerySQL
