@@ -60,7 +60,7 @@ Public Class RealizaAtualizacaoPDVTests
     Private Function CriaBanco() As String
         Dim Nome As String = NovoNome()
         Dim Retorno As String = New RealizaAtualizacao().CriarDataBasePDV(Servidor.StrSQL(Nome), Nome)
-        Assert.Equal(String.Empty, Retorno)
+        Assert.True(Retorno = String.Empty, Retorno)
         Return Nome
     End Function
 
@@ -94,7 +94,8 @@ Public Class RealizaAtualizacaoPDVTests
         Dim Antes = Esquema(Nome)
         Dim NumeroAntes = NumeroAtualizacao(Nome)
 
-        Assert.Equal(String.Empty, New RealizaAtualizacao().AtualizarPDV(Servidor.StrSQL(Nome)))
+        Dim Retorno As String = New RealizaAtualizacao().AtualizarPDV(Servidor.StrSQL(Nome))
+        Assert.True(Retorno = String.Empty, Retorno)
 
         Assert.Equal(NumeroAntes, NumeroAtualizacao(Nome))
         Assert.Equal(Antes, Esquema(Nome))
