@@ -4,7 +4,7 @@ Imports AtualizacaoDataBase
 
 ''' <summary>
 ''' The PDV's database jobs (formStart: CriarDataBasePDV when the database is missing, AtualizarPDV
-''' otherwise) against the SQL Server stand-in.
+''' otherwise) against the SQL Server stand-in, called as formStart calls them (on master to create).
 ''' </summary>
 Public Class RealizaAtualizacaoPDVTests
     Implements IClassFixture(Of SqlServerStub)
@@ -59,7 +59,7 @@ Public Class RealizaAtualizacaoPDVTests
 
     Private Function CriaBanco() As String
         Dim Nome As String = NovoNome()
-        Dim Retorno As String = New RealizaAtualizacao().CriarDataBasePDV(Servidor.StrSQL(Nome), Nome)
+        Dim Retorno As String = New RealizaAtualizacao().CriarDataBasePDV(Servidor.StrSQL("master"), Nome)
         Assert.True(Retorno = String.Empty, Retorno)
         Return Nome
     End Function
@@ -118,7 +118,7 @@ Public Class RealizaAtualizacaoPDVTests
         Dim Nome As String = CriaBanco()
         Dim NumeroAntes = NumeroAtualizacao(Nome)
 
-        Dim Retorno As String = New RealizaAtualizacao().CriarDataBasePDV(Servidor.StrSQL(Nome), Nome)
+        Dim Retorno As String = New RealizaAtualizacao().CriarDataBasePDV(Servidor.StrSQL("master"), Nome)
 
         Assert.StartsWith("Erro: ", Retorno)
         Assert.Equal(NumeroAntes, NumeroAtualizacao(Nome))
