@@ -89,6 +89,11 @@ namespace Evvavex.Util
             return stringBuilder;
         }
 
+        public static string RetirarAcentos(string texto)
+        {
+            return RemoveAcentos(texto);
+        }
+
         public static string RemoveAcentos(string texto)
         {
             if (string.IsNullOrEmpty(texto))
@@ -178,7 +183,7 @@ namespace Evvavex.Util
             return texto.Trim();
         }
 
-        public static void SubstituiCaracteresHTML(XmlNodeList xmlNodeList)
+        public static void SubstituiCaracteresHTML(this XmlNodeList xmlNodeList)
         {
             foreach (XmlNode node in xmlNodeList)
             {

@@ -1,0 +1,35 @@
+using System;
+
+namespace Evvavex.Util
+{
+    /// <summary>
+    /// The ConversorHelper, FormatHelper and TextoHelper jobs as extension methods, so that
+    /// value.Int(), texto.Date() or valor.Valor(2, 2) read like the helpers they call.
+    /// </summary>
+    public static class ConversorExtensions
+    {
+        public static string String(this object valor) => ConversorHelper.String(valor);
+        public static int Int(this object valor) => ConversorHelper.Int(valor);
+        public static long Long(this object valor) => ConversorHelper.Long(valor);
+        public static short Short(this object valor) => ConversorHelper.Short(valor);
+        public static byte Byte(this object valor) => ConversorHelper.Byte(valor);
+        public static decimal Decimal(this object valor) => ConversorHelper.Decimal(valor);
+        public static double Double(this object valor) => ConversorHelper.Double(valor);
+        public static bool Bool(this object valor) => ConversorHelper.Bool(valor);
+        public static DateTime Date(this object valor) => ConversorHelper.Date(valor);
+        public static DateTime? DateNull(this object valor) => ConversorHelper.DateNull(valor);
+        public static bool IsNumeric(this object valor) => ConversorHelper.IsNumeric(valor);
+
+        public static decimal Round(this decimal valor, int casasDecimais = 2) => ConversorHelper.Round(valor, casasDecimais);
+        public static decimal Round(this decimal? valor, int casasDecimais = 2) => ConversorHelper.Round(valor.GetValueOrDefault(), casasDecimais);
+        public static decimal Round(this double valor, int casasDecimais = 2) => ConversorHelper.Round((object)valor, casasDecimais);
+
+        public static string Valor(this object valor, int casasMinimas = 2, int casasMaximas = 2) => FormatHelper.Valor(valor, casasMinimas, casasMaximas);
+        public static string ValorDecimalToString(this decimal valor, int casasDecimais = 2, char separador = ',') => FormatHelper.ValorDecimalToString(valor, casasDecimais, separador);
+        public static string Data(this object data, FormatHelper.FormatData formato = FormatHelper.FormatData.DiaMesAno) => FormatHelper.Data(data, formato);
+        public static string DataHora(this object data, FormatHelper.FormatHoraMinuto formato = FormatHelper.FormatHoraMinuto.Normal) => FormatHelper.DataHora(data, formato);
+
+        public static string SomenteNumeros(this string texto) => TextoHelper.SomenteNumeros(texto);
+        public static string RemoveAcentos(this string texto) => TextoHelper.RemoveAcentos(texto);
+    }
+}
