@@ -14,7 +14,6 @@ using System.Text;
 using Org.BouncyCastle.Crypto.Operators;
 using Org.BouncyCastle.Crypto.Parameters;
 using Org.BouncyCastle.X509;
-using Org.BouncyCastle.Pkcs12;
 
 namespace Evvavex.Cryptography.BouncyCastle
 {
@@ -58,10 +57,11 @@ namespace Evvavex.Cryptography.BouncyCastle
             // last added attribute back to the first. Only non-empty arguments appear in it.
             X509Name subject = new X509Name(attrs.Keys.Reverse().ToList(), attrs);
 
-            // The null argument means the request carries no extra attributes.
+            // The null argument means the request carries no extra attributes. The signature
+            // factory holds the private key that signs the request.
             Pkcs10CertificationRequest kpGen = new Pkcs10CertificationRequest(
                 new Asn1SignatureFactory("SHA256withRSA", keyPair.Private),
-                subject, keyPair.Public, null, keyPair.Private);
+                subject, keyPair.Public, null);
 
             StringBuilder csr = new StringBuilder();
             PemWriter pw = new PemWriter(new StringWriter(csr));

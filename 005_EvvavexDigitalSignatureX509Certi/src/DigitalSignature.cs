@@ -7,6 +7,7 @@ using System.IO;
 using System.Linq;
 using System.Security.Cryptography.X509Certificates;
 using DotNetUtilities = Org.BouncyCastle.Security.DotNetUtilities;
+using X509Certificate = Org.BouncyCastle.X509.X509Certificate;
 
 namespace Evvavex.DigitalSignature.X509Certificates
 {
@@ -46,7 +47,7 @@ namespace Evvavex.DigitalSignature.X509Certificates
                             X509Certificate2Signature februarySignature = new X509Certificate2Signature(certificado, "SHA-256");
                             // No CRL, OCSP or timestamp client is passed. Size 0 lets iText
                             // estimate the space reserved for the CMS container.
-                            MakeSignature.SignDetached(pdfSignatureAppearance, februarySignature, chain, null, null, null, 0, CryptoStandard.CMS);
+                            MakeSignature.SignDetached(pdfSignatureAppearance, februarySignature, chain, null, null, null, 0, CryptoStandard.Cms);
                         }
                     }
                     return output;

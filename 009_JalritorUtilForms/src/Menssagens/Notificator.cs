@@ -16,22 +16,22 @@ namespace Jalritor.Util.Forms.Menssagens
 
         public Notificator asError()
         {
-            type = TypeNotificator.ERROR;
+            type = TypeNotificator.Error;
             return this;
         }
         public Notificator asSuccess()
         {
-            type = TypeNotificator.SUCCESS;
+            type = TypeNotificator.Success;
             return this;
         }
         public Notificator asWarning()
         {
-            type = TypeNotificator.WARNING;
+            type = TypeNotificator.Warning;
             return this;
         }
         public Notificator asInfo()
         {
-            type = TypeNotificator.INFO;
+            type = TypeNotificator.Info;
             return this;
         }
         public Notificator asButtonAbortRetryIgnore()
@@ -90,26 +90,26 @@ namespace Jalritor.Util.Forms.Menssagens
             {
                 // A null message throws here.
                 if (message.Contains("Erro:") || message.Contains("Atenção:"))
-                    type = TypeNotificator.ERROR;
+                    type = TypeNotificator.Error;
                 else
-                    type = TypeNotificator.SUCCESS;
+                    type = TypeNotificator.Success;
             }
             // Runs after detection, so the markers above are searched in the raw message.
             message = Evvavex.Util.TextoHelper.RetirarTagHtml(message);
             switch (type)
             {
-                case TypeNotificator.ERROR:
+                case TypeNotificator.Error:
                     // Both null and empty titles get the default for the type.
                     if (string.IsNullOrEmpty(title)) title = "Erro!";
                     return MessageBox.Show(message, title, buttons, MessageBoxIcon.Error);
-                case TypeNotificator.INFO:
+                case TypeNotificator.Info:
                     if (string.IsNullOrEmpty(title)) title = "Informação!";
                     return MessageBox.Show(message, title, buttons, MessageBoxIcon.Information);
-                case TypeNotificator.SUCCESS:
+                case TypeNotificator.Success:
                     if (string.IsNullOrEmpty(title)) title = "Sucesso!";
                     // Success shows no icon.
                     return MessageBox.Show(message, title, buttons, MessageBoxIcon.None);
-                case TypeNotificator.WARNING:
+                case TypeNotificator.Warning:
                     if (string.IsNullOrEmpty(title)) title = "Atenção!";
                     return MessageBox.Show(message, title, buttons, MessageBoxIcon.Warning);
                 default:
