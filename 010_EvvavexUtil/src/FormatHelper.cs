@@ -8,7 +8,7 @@ namespace Evvavex.Util
     /// Writes values as text for screens, reports, SQL (style 103, dd/MM/yyyy) and the fiscal and
     /// bank layouts, the Brazilian way: "1.234,56", "31/12/2024", "000.000.000-00".
     /// </summary>
-    public static class FormatHelper
+    public abstract class FormatHelper
     {
         private static CultureInfo Cultura => ConversorHelper.CulturaBrasil;
 
@@ -177,13 +177,13 @@ namespace Evvavex.Util
         /// "1234,50". The separator '\0' leaves it out, so the digits carry implied decimals:
         /// "123450".
         /// </summary>
-        public static string ValorDecimalToString(decimal valor, int casasDecimais = 2, char separador = ',')
+        public static string ValorDecimalToString(object valor, int casasDecimais = 2, char separador = ',')
         {
-            string texto = ConversorHelper.Round(valor, casasDecimais).ToString("F" + casasDecimais, CultureInfo.InvariantCulture);
+            string texto = ConversorHelper.Round(ConversorHelper.Decimal(valor), casasDecimais).ToString("F" + casasDecimais, CultureInfo.InvariantCulture);
             return separador == '.' ? texto : texto.Replace(".", separador == '\0' ? string.Empty : separador.ToString());
         }
 
-        public static string ValorDecimalToString(decimal valor, int casasDecimais, string separador)
+        public static string ValorDecimalToString(object valor, int casasDecimais, string separador)
         {
             return ValorDecimalToString(valor, casasDecimais, string.IsNullOrEmpty(separador) ? '\0' : separador[0]);
         }
