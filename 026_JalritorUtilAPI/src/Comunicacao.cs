@@ -105,6 +105,14 @@ namespace Jalritor.Util.API
             return this;
         }
 
+        /// <summary>
+        /// Older spelling of asAuthenticationHeaderValue, still called by the PDV synchroniser.
+        /// </summary>
+        public Comunicacao asAuthenticarionHeaderValue(string scheme, string parameter)
+        {
+            return asAuthenticationHeaderValue(scheme, parameter);
+        }
+
         public Comunicacao asAuthenticationHeaderBasic(string token)
         {
             authenticationHeaderValue = new AuthenticationHeader().AuthenticationBasic(token);
@@ -180,6 +188,17 @@ namespace Jalritor.Util.API
             // Adds TLS 1.1 and 1.2 to the process-wide protocol set with OR, so protocols already
             // enabled elsewhere stay enabled; this affects every connection in the process.
             ServicePointManager.SecurityProtocol |= SecurityProtocolType.Tls11 | SecurityProtocolType.Tls12;
+        }
+
+        /// <summary>
+        /// Older form of the constructor: a token, when given, is sent with the Basic scheme and a
+        /// session user as the "session" header.
+        /// </summary>
+        public Comunicacao(string baseUrl, string apiUrl, string token, string sessionUser, string baseUrl_Alternativa)
+            : this(baseUrl, apiUrl, baseUrl_Alternativa)
+        {
+            if (!string.IsNullOrEmpty(token)) asAuthenticationHeaderBasic(token);
+            if (!string.IsNullOrEmpty(sessionUser)) asSesseionUser(sessionUser);
         }
 
         public string PostJsonAsync(string messageBody, Dictionary<string, object> parameters = null)
