@@ -57,7 +57,10 @@ namespace Jalritor.Util
     {
         original,
         _100 = 100,
-        _300 = 300
+        _300 = 300,
+
+        // names the callers use
+        Normal = original
     }
 
     public enum TipoDeMensagem
@@ -93,8 +96,19 @@ namespace Jalritor.Util
         [Description("info")]
         Info,
         [Description("default")]
-        Default
+        Default,
 
+        // names the callers use
+        [Description("error")]
+        ERROR = Error,
+        [Description("success")]
+        SUCCESS = Success,
+        [Description("warning")]
+        WARNING = Warning,
+        [Description("info")]
+        INFO = Info,
+        UiFeedbackTradicional = 5,
+        Requerido = 6
     }
 
     /// <summary>
@@ -151,7 +165,10 @@ namespace Jalritor.Util
         original,
         _100 = 100,
         _150 = 150,
-        _300 = 300
+        _300 = 300,
+
+        // names the callers use
+        Normal = original
     }
 
     /// <summary>
@@ -173,7 +190,34 @@ namespace Jalritor.Util
         ApenasValor_8 = 8,
         ApenasValor_9 = 9,
         ApenasValor_10 = 10,
-        ApenasData = 11
+        ApenasData = 11,
+
+        // names the callers use
+        Automatico = Geral,
+        Vazio = Geral,
+        Inteiro = ApenasNumero,
+        Decimal0 = ApenasValor_0,
+        Decimal1 = ApenasValor_1,
+        Decimal2 = ApenasValor_2,
+        Decimal3 = ApenasValor_3,
+        Decimal4 = ApenasValor_4,
+        Decimal5 = ApenasValor_5,
+        Decimal6 = ApenasValor_6,
+        Decimal7 = ApenasValor_7,
+        Decimal8 = ApenasValor_8,
+        Decimal9 = ApenasValor_9,
+        Decimal10 = ApenasValor_10,
+        Valor2Casas = ApenasValor_2,
+        Valor5Casas = ApenasValor_5,
+        Decimal = 12,
+        Hora = 13,
+        Cambio = 14,
+        DecimalComAltaPrecisaoDeVenda = 15,
+        DecimalComAltaPrecisaoDeCustoMedio = 16,
+        DecimalComAltaPrecisaoDeQuantidade = 17,
+        DecimalComAltaPrecisaoDeMoeda = 18,
+        DecimalComAltaPrecisaoDeCusto = 19,
+        DecimalComAltaPrecisaoDeFrete = 20
     }
 
     public enum TipoDeIntervaloData
@@ -204,6 +248,24 @@ namespace Jalritor.Util
         OcultaTablet = 2,
         OcultaTabletSmartphone = 3,
         OcultaDescktopTabletSmartphone = 4, 
-        RenderizarComoHTML = 5
+        RenderizarComoHTML = 5,
+
+        // names the callers use
+        NuncaVisivel = Oculta,
+        OcultaSempre = Oculta,
+        Invisivel = Oculta,
+        SomenteEmXs = OcultaSmartphone,
+        VisivelEmTodos = OcultaSmartphone,
+        SomenteEmSm = OcultaTablet,
+        VisivelEmTabletsPadraoEDesktops = OcultaTablet,
+        SomenteEmMd = OcultaTabletSmartphone,
+        VisivelEmDesktops = OcultaTabletSmartphone,
+        ApenasPC = OcultaTabletSmartphone,
+        SomenteEmLg = OcultaDescktopTabletSmartphone,
+        VisivelApenasEmMobile = OcultaDescktopTabletSmartphone,
+        SempreVisivelEmCelulas = RenderizarComoHTML,
+        OcultaVisibilyShort = RenderizarComoHTML,
+        VisibilidadeGeral = 6,
+        SomenteNaEdicao = 7
     }
 }

@@ -104,7 +104,11 @@ namespace Jalritor.Util
         /// NF-e de Devolução/Retorno
         /// </summary>
         [Description("NFe de Devolução/Retorno")]
-        NFedeDevolucaoRetorno = 4
+        NFedeDevolucaoRetorno = 4,
+
+        // names the callers use
+        [Description("NFe de Devolução/Retorno")]
+        DevolucaoRetorno = NFedeDevolucaoRetorno
     }
 
     /// <summary>

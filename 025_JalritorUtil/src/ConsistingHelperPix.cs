@@ -23,6 +23,14 @@ namespace Jalritor.Util
         [Description("REMOVIDA_PELO_USUARIO_RECEBEDOR")]
         RemovidaPeloUsuarioRecebedor = 3,
         [Description("REMOVIDA_PELO_PSP")]
-        RemovidaPeloPSP = 4
+        RemovidaPeloPSP = 4,
+
+        // names the callers use
+        [Description("NENHUMA")]
+        Nenhum = Nenhuma,
+        [Description("ATIVA")]
+        ATIVA = Ativa,
+        [Description("CONCLUIDA")]
+        Pago = Concluida
     }
 }

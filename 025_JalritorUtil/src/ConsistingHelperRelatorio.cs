@@ -19,7 +19,29 @@ namespace Jalritor.Util
         [Description("80mm")]
         _80mm = 4,
         [Description("80mm TXT")]
-        _80mmtxt = 5
+        _80mmtxt = 5,
+
+        // names the callers use
+        [Description("Word")]
+        Word = WORD,
+        [Description("Excel")]
+        Excel = EXCEL,
+        [Description("Image")]
+        IMAGEM = IMAGE,
+        [Description("80mm")]
+        Impressao80mm = _80mm,
+        TXT = 6,
+        Csv = 7,
+        Browser = 8,
+        TIFF = 9,
+        Web = 10,
+        Download = 11,
+        LocalReport = 12,
+        Direta = 13,
+        DefineProvider = 14,
+        UtilizarConfiguracaoPadrao = 15,
+        PaginaBranca = 16,
+        Menu = 17
     }
 
     /// <summary>
@@ -32,6 +54,16 @@ namespace Jalritor.Util
         [Description("Retrato")]
         Retrato = 1,
         [Description("Paisagem")]
-        Paisagem = 2
+        Paisagem = 2,
+
+        // names the callers use
+        [Description("SeguePadraoRelatorio")]
+        PadraoRelatorio = SeguePadraoRelatorio,
+        [Description("SeguePadraoRelatorio")]
+        PADRAO = SeguePadraoRelatorio,
+        [Description("Retrato")]
+        RETRATO = Retrato,
+        [Description("Paisagem")]
+        PAISAGEM = Paisagem
     }
 }

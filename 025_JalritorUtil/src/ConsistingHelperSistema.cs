@@ -33,7 +33,10 @@ namespace Jalritor.Util
     public enum FormaAcesso
     {
         Interno = 'I',
-        Externo = 'E'
+        Externo = 'E',
+
+        // names the callers use
+        Internet = Externo
     }
 
 }

@@ -42,6 +42,40 @@ namespace Jalritor.Util.AppPortal
 
 		_1Clic_ChefFit = 30,
 
-		_ServidorLiberacaoRemota = 31
+		_ServidorLiberacaoRemota = 31,
+
+		/// <summary>
+		/// Names the web ERP, its APIs and mobile apps give the applications; ERP is the ERP above,
+		/// the others take the identifiers after the last one above.
+		/// </summary>
+		ERP = _ERP,
+		AppERP = 32,
+		ERP_JALRITOR_API = 33,
+		Mobile = 34,
+		WebApiMobile = 35,
+		GestaoEmpresarialMobile = 36,
+		CardapioEscolarAPP = 37,
+		AppPortalMobile = 38,
+		PortalMobile = 39,
+		PortalDeVendasAPI = 40,
+		Win7_Mobile = 41,
+		WebFullApi_Principal = 42,
+		RenoveMobile = 43,
+		OsMobile = 44,
+		JalritorMobile = 45,
+		ExecutavelMobile = 46,
+		ErpContabil = 47,
+		Entradas = 48,
+		ERP_Mobile = 49,
+		ERPMobile = 50,
+		BoletoVencimento = 51,
+		APIMobile = 52,
+		ABC = 53,
+		EvvavexExpresso = 54,
+		GestaoPonto = 55,
+		PortalPrestador = 56,
+		SaudeOcupacionalNotifica = 57,
+		SaudeOcupacionalPortalAcesso = 58,
+		Cobranca = 59
 	}
 }
