@@ -1,3 +1,4 @@
+using Jalritor.Util.Mensagens;
 using System.ComponentModel;
 
 namespace Jalritor.Util
