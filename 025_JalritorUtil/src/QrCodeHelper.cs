@@ -13,15 +13,16 @@ namespace Jalritor.Util
     {
         /// <summary>
         /// Returns null when texto is null or empty. The stream is left positioned at its end after
-        /// saving.
+        /// saving. margem is the width of the light border around the code, in cells.
         /// </summary>
-        public static MemoryStream GerarQRCode(string texto, int tamanho = 180)
+        public static MemoryStream GerarQRCode(string texto, int tamanho = 180, int margem = 4)
         {
             if (!string.IsNullOrEmpty(texto))
             {
                 QRCodeWriter escritor = new QRCodeWriter();
                 Dictionary<EncodeHintType, Object> hintMap = new Dictionary<EncodeHintType, Object>();
                 hintMap.Add(EncodeHintType.ERROR_CORRECTION, ErrorCorrectionLevel.M);
+                hintMap.Add(EncodeHintType.MARGIN, margem);
 
                 // Width and height both come from tamanho, giving a square matrix, so the swapped
                 // indexes below stay in range.
