@@ -11,7 +11,7 @@ namespace Jalritor.Util.UI
     /// Typed overloads take the bound property names from lambda expressions, so a property rename
     /// is caught by the compiler rather than failing at bind time.
     /// </summary>
-    public static class DropDownHelper<T> where T : Jalritor.Util.IEntidade
+    public static class DropDownHelper<T> where T : IEntidade
     {
         public static void MontaCombo(System.Web.UI.WebControls.DropDownList Combo, List<T> data, System.Linq.Expressions.Expression<Func<T, object>> dataValueField, System.Linq.Expressions.Expression<Func<T, object>> dataTextField, bool primeiraLinhaEmBranco = false, bool selecionaSeApenasUmItemValido = false, bool selecionaPrimeiroItemValido = false)
         {          

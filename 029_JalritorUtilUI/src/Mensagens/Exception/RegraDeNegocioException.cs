@@ -6,8 +6,12 @@ using System.Runtime.Serialization;
 
 namespace Jalritor.Util.UI.Mensagens.Exception
 {
+    /// <summary>
+    /// The business-rule exception of the web UI. It derives from Jalritor.Util's base of the same
+    /// name, whose notification type it shares, so code that catches that base catches it too.
+    /// </summary>
     [Serializable()]
-    public class RegraDeNegocioException : System.Exception
+    public class RegraDeNegocioException : Jalritor.Util.MensagemException.RegraDeNegocioException
     {
         public AbreModal abreModal { get; private set; }
         public string tituloModal { get; private set; }
@@ -17,8 +21,6 @@ namespace Jalritor.Util.UI.Mensagens.Exception
 
         public object objetoGenerico { get; private set; }
         internal List<AttributeValidation> attributesValidation = new List<AttributeValidation>();
-
-        internal TypeNotificator type = TypeNotificator.Error;
 
         public RegraDeNegocioException asError()
         {
