@@ -12,4 +12,39 @@ Namespace WS_AlvoLin
         
     End Class
     
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.8.9032.0"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://tempuri.org/")>  _
+    Public Enum ModoImpressao
+        
+        '''<remarks/>
+        PDF
+        
+        '''<remarks/>
+        WORD
+        
+        '''<remarks/>
+        EXCEL
+        
+        '''<remarks/>
+        IMAGE
+        
+        '''<remarks/>
+        _80mm
+        
+        '''<remarks/>
+        _80mmtxt
+    End Enum
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.8.9032.0"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://tempuri.org/")>  _
+    Public Enum OrigemProducoes
+        
+        '''<remarks/>
+        PDV
+    End Enum
+    
 End Namespace
