@@ -335,6 +335,22 @@ Public Class MOD_DB
         GeraTabela = DT
     End Function
 
+    ''' <summary>
+    ''' Same as GeraTabela, with the values of the query passed as parameters (@Nome).
+    ''' </summary>
+    Public Function GeraTabela(ByVal sql As String, ByVal tabela As String, ByVal ParamArray parametros() As SqlParameter) As DataTable
+        Dim DT As New DataTable(tabela)
+        Using cnnSQl As New SqlConnection(StrSql1)
+            cnnSQl.Open()
+            Dim cmd2 As New SqlCommand(sql, cnnSQl)
+            cmd2.CommandTimeout = 9999
+            cmd2.Parameters.AddRange(parametros)
+            Dim da As New SqlDataAdapter(cmd2)
+            da.Fill(DT)
+        End Using
+        Return DT
+    End Function
+
     Public Function DigitoVerificador(ByVal Tabela As String) As Integer
 
         Dim Serie As Integer 'Variável Temporária

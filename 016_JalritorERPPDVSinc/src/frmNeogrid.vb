@@ -685,7 +685,7 @@ Public Class frmNeogrid
                                     ' Days from emission to the latest due date, e.g. emitted on
                                     ' day 1 and due on day 31 gives "30". An invoice with no
                                     ' financial title gives "0".
-                                    Notas.DiasPagamento = CStr(DateDiff(DateInterval.Day, CDate(dr.Item("DataEmissao")), CDate(dr.Item("DataVencimento"))))
+                                    Notas.DiasPagamento = CStr(DateDiff(Microsoft.VisualBasic.DateInterval.Day, CDate(dr.Item("DataEmissao")), CDate(dr.Item("DataVencimento"))))
                                 Else
                                     Notas.DiasPagamento = "0"
                                 End If

@@ -32,7 +32,7 @@ Public Class frmPrincipal
             tmrExibicao.Enabled = True
             tmrAjaxLoader.Interval = 500
             tmrAjaxLoader.Enabled = False
-            If modi.Configuracao.TipoSincronizador = ModConfig.TipoSincronizador.Notas Then
+            If modi.Configuracao.TipoSincronizador = Entidades.Enumerados.TipoSincronizador.Vendas_PDV Then
                 Dim toolTip As New ToolTip()
                 toolTip.SetToolTip(btnSincronizarVendasComErro, "Força a sincronização das vendas que estão com erro")
             Else
@@ -58,7 +58,7 @@ Public Class frmPrincipal
 
     End Sub
     Private Sub AjustaLarguraTela()
-        If modi.Configuracao.TipoSincronizador = ModConfig.TipoSincronizador.Notas Then
+        If modi.Configuracao.TipoSincronizador = Entidades.Enumerados.TipoSincronizador.Vendas_PDV Then
             Me.Width = 1042
             dgwVendas.Width = 1028
 
@@ -402,7 +402,7 @@ Public Class frmPrincipal
         If Not threadExecutando Then
             Dim dt = New DataTable
 
-            If modi.Configuracao.TipoSincronizador = ModConfig.TipoSincronizador.Notas Then
+            If modi.Configuracao.TipoSincronizador = Entidades.Enumerados.TipoSincronizador.Vendas_PDV Then
                 dt = CarregaFilaVendasPDV(30, sincronizarVendasComErro)
                 sincronizarVendasComErro = False
             Else
@@ -417,7 +417,7 @@ Public Class frmPrincipal
                     GoTo Final
                 End If
             End If
-            If modi.Configuracao.TipoSincronizador = ModConfig.TipoSincronizador.Notas Then
+            If modi.Configuracao.TipoSincronizador = Entidades.Enumerados.TipoSincronizador.Vendas_PDV Then
                 thread = New Threading.Thread(AddressOf ImportaNotas)
             Else
                 thread = New Threading.Thread(AddressOf ImportaPedidosProjetoQion)
@@ -435,7 +435,7 @@ Final:
         tmrExibicao.Enabled = False
         If status Then
             Try
-                If modi.Configuracao.TipoSincronizador = ModConfig.TipoSincronizador.Notas Then
+                If modi.Configuracao.TipoSincronizador = Entidades.Enumerados.TipoSincronizador.Vendas_PDV Then
                     SQL = " Select Case isnull(Cancelamento, 0) When 0 "
                     SQL += "        Then 'Venda' "
                     SQL += "        Else 'Cancelamento' "
@@ -483,7 +483,7 @@ Final:
                         tmrExibicao.Interval = 120000
                     End If
                 End If
-                lblTotalVenas.Text = String.Format("{0} {1} Pendentes", dgwVendas.RowCount, IIf(modi.Configuracao.TipoSincronizador = ModConfig.TipoSincronizador.Notas, "Vendas", "Pedidos"))
+                lblTotalVenas.Text = String.Format("{0} {1} Pendentes", dgwVendas.RowCount, IIf(modi.Configuracao.TipoSincronizador = Entidades.Enumerados.TipoSincronizador.Vendas_PDV, "Vendas", "Pedidos"))
             Catch ex As Exception
             End Try
         End If

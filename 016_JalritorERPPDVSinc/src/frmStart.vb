@@ -37,10 +37,10 @@ Public Class frmStart
         Dim obj As New MOD_Modulo
 
         'Se Não existir, pergunta as configurações da API pro cara
-        If obj.Configuracao.TipoSincronizador <> Enumerados.enumTipoSincronizador.SigiAuryn AndAlso
-            obj.Configuracao.TipoSincronizador <> Enumerados.enumTipoSincronizador.eCommerces AndAlso
-            obj.Configuracao.TipoSincronizador <> Enumerados.enumTipoSincronizador.RalsarexAccera AndAlso
-            obj.Configuracao.TipoSincronizador <> Enumerados.enumTipoSincronizador.Uniagro AndAlso
+        If obj.Configuracao.TipoSincronizador <> Enumerados.TipoSincronizador.SigiAuryn AndAlso
+            obj.Configuracao.TipoSincronizador <> Enumerados.TipoSincronizador.ECommerces AndAlso
+            obj.Configuracao.TipoSincronizador <> Enumerados.TipoSincronizador.Accera AndAlso
+            obj.Configuracao.TipoSincronizador <> Enumerados.TipoSincronizador.Uniagro AndAlso
             (obj.Configuracao.BancoSQL = String.Empty And
             obj.Configuracao.ServidorSQL = String.Empty And
             obj.Configuracao.SenhaSQL = String.Empty And
@@ -83,9 +83,9 @@ Public Class frmStart
                     Return
                 End If
             End If
-        ElseIf (obj.Configuracao.TipoSincronizador = Enumerados.enumTipoSincronizador.SigiAuryn Or
-            obj.Configuracao.TipoSincronizador = Enumerados.enumTipoSincronizador.eCommerces Or
-            obj.Configuracao.TipoSincronizador = Enumerados.enumTipoSincronizador.Uniagro) AndAlso
+        ElseIf (obj.Configuracao.TipoSincronizador = Enumerados.TipoSincronizador.SigiAuryn Or
+            obj.Configuracao.TipoSincronizador = Enumerados.TipoSincronizador.ECommerces Or
+            obj.Configuracao.TipoSincronizador = Enumerados.TipoSincronizador.Uniagro) AndAlso
             (String.IsNullOrEmpty(obj.Configuracao.TokenApi) Or String.IsNullOrEmpty(obj.Configuracao.UrlSistema)) Then
             ' Only these three types need TokenApi and UrlSistema. The dialog opens when either
             ' one is empty.
@@ -110,43 +110,43 @@ Public Class frmStart
         WindowState = FormWindowState.Minimized
         ShowInTaskbar = False
         Select Case configs.TipoSincronizador
-            Case Entidades.Enumerados.enumTipoSincronizador.DocewareJunior, Entidades.Enumerados.enumTipoSincronizador.DocewareSenior
+            Case Entidades.Enumerados.TipoSincronizador.Vendas_PDV, Entidades.Enumerados.TipoSincronizador.Pedidos_Qion
                 Dim frmPrincipal As New frmPrincipal
                 frmPrincipal.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.Neogrid
+            Case Entidades.Enumerados.TipoSincronizador.Integracao_Neogrid
                 Dim frm As New frmNeogrid
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.RalsarexAccera
+            Case Entidades.Enumerados.TipoSincronizador.Accera
                 Dim frm As New frmRalsarexAccera
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.LorealAccera
+            Case Entidades.Enumerados.TipoSincronizador.Loreal_Accera
                 Dim frm As New frmLorealAccera
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.Syngenta
+            Case Entidades.Enumerados.TipoSincronizador.Syngenta
                 Dim frm As New frmSyngenta
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.RedBull
+            Case Entidades.Enumerados.TipoSincronizador.Red_Bull
                 Dim frm As New frmRedBul
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.Dow
+            Case Entidades.Enumerados.TipoSincronizador.DOW
                 Dim frm As New frmDow
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.Campari
+            Case Entidades.Enumerados.TipoSincronizador.Integracao_Campari
                 Dim frm As New frmCampari
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.DJPDV
+            Case Entidades.Enumerados.TipoSincronizador.DJPDV
                 Dim frm As New frmDJPDV
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.Importacao_PreVenda
+            Case Entidades.Enumerados.TipoSincronizador.Importacao_PreVendas
                 Dim frm As New frmImportacaoPreVenda
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.Importacao_ItensPreVenda
+            Case Entidades.Enumerados.TipoSincronizador.Importacao_ItensPreVenda
                 Dim frm As New frmImportacaoItensPreVenda
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.SigiAuryn
+            Case Entidades.Enumerados.TipoSincronizador.SigiAuryn
                 Dim frm As New frmSigiAuryn()
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.eCommerces
+            Case Entidades.Enumerados.TipoSincronizador.ECommerces
                 ' This only runs when codes are given and no per-store entries exist yet. For
                 ' example, "3,7" gives two entries, with Cod 3 and Cod 7, each set to 15 sync
                 ' days. A code that is not numeric makes Convert.ToInt32 throw.
@@ -161,10 +161,10 @@ Public Class frmStart
 
                 Dim frm As New frmECommerces
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.TELTENIX
+            Case Entidades.Enumerados.TipoSincronizador.TELTENIX
                 Dim frm As New frmTELTENIX
                 frm.Show()
-            Case Entidades.Enumerados.enumTipoSincronizador.Uniagro
+            Case Entidades.Enumerados.TipoSincronizador.Uniagro
                 Dim frm As New frmUniagro
                 frm.Show()
         End Select

@@ -121,6 +121,16 @@ Namespace My.Resources
 		'<summary>
 		'  Consulta um recurso localizado do tipo System.Drawing.Bitmap.
 		'</summary>
+		Friend ReadOnly Property Sinc() As System.Drawing.Bitmap
+			Get
+				Dim obj As Object = ResourceManager.GetObject("Sinc", resourceCulture)
+				Return CType(obj,System.Drawing.Bitmap)
+			End Get
+		End Property
+		
+		'<summary>
+		'  Consulta um recurso localizado do tipo System.Drawing.Bitmap.
+		'</summary>
 		Friend ReadOnly Property times_circle_regular_red() As System.Drawing.Bitmap
 			Get
 				Dim obj As Object = ResourceManager.GetObject("times_circle_regular_red", resourceCulture)
