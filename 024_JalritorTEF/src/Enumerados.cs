@@ -17,7 +17,29 @@ namespace Jalritor.TEF
             [Description("Auttar/Getnet")]
             Auttar_Getnet = 2,
             [Description("Linx")]
-            Linx = 4
+            Linx = 4,
+            [Description("PayGo")]
+            PayGo = 5,
+            [Description("Ppbanrisul")]
+            Ppbanrisul = 6,
+            [Description("Cielo")]
+            Cielo = 7,
+            [Description("Ciotef")]
+            Ciotef = 8,
+            [Description("ZooP")]
+            ZooP = 9,
+            [Description("Shipay")]
+            Shipay = 10,
+            [Description("Getnet")]
+            Getnet = 11,
+            [Description("Stone")]
+            Stone = 12,
+            [Description("TEF Dual")]
+            TEFDual = 13,
+            [Description("Control iD")]
+            ControlID = 14,
+            [Description("Sem TEF")]
+            SemTEF = -1
         }
 
         public enum StatusConfirmacao
