@@ -2,9 +2,6 @@ using System;
 using Jalritor.NF_e.Entidade;
 using Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00;
 using Jalritor.NF_e.UtilNFe;
-using Jalritor.NF_e.Entidade.Interface;
-using Jalritor.NF_e.Exceptions;
-using Jalritor.Generic;
 
 namespace Jalritor.NF_e {
     public partial class EnvioNFCe {

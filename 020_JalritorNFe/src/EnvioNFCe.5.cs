@@ -11,19 +11,10 @@ using Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00;
 using Jalritor.NF_e.Entidade;
 using Jalritor.NF_e.UtilNFe;
 using mVec = Jalritor.NF_e.UtilNFe.ValidarCampo;
-using Jalritor.NF_e.Schemas.cadConsultaCadastro_v2_00.retConsCad;
 
 
-using Jalritor.NF_e.Controller;
 using System.Xml.Serialization;
-using Jalritor.NF_e.Schemas.cadConsultaCadastro_v2_00.consCad;
-using Jalritor.NF_e.Schemas.leiauteeveNFe_v.v2_00;
-using Jalritor.NF_e.Schemas.retConsSitNE400;
-using Jalritor.NF_e.Schemas.Parametros;
 
-using Jalritor.NF_e.Schemas.procevento_1_00;
-using Jalritor.NF_e.Ws;
-using Jalritor.NF_e.Schemas.leiautecteosR_v4_00;
 
 
 

@@ -6,8 +6,6 @@ using System.Security.Cryptography.X509Certificates;
 using Jalritor.NF_e.Entidade;
 using Jalritor.NF_e.UtilNFe;
 using Jalritor.NF_e.Schemas.leiauteNFe_v3_10;
-using Jalritor.NF_e.Schemas._3_10.cabecSoapNFeAutorizacao_v3_10;
-using Jalritor.NF_e.Schemas._3_10.retEnviNFeConsulta_v3_10;
 using Jalritor.Util;
 using System.Xml.Serialization;
 using System.Xml.XPath;

@@ -13,10 +13,8 @@ using System.Net.Security;
 using System.Reflection;
 using Jalritor.NF_e.UtilNFe;
 using Jalritor.NF_e.Entidade;
-using Microsoft.Reporting.WebForms;
 using System.Data.SqlClient;
 using Jalritor.Util;
-using Jalritor.Bd;
 #endregion
 
 namespace Jalritor.NF_e

@@ -1,5 +1,4 @@
 using Jalritor.NF_e.Entidade;
-using Jalritor.NF_e.Util;
 using Jalritor.Util;
 using System;
 using System.IO;
