@@ -66,7 +66,8 @@ namespace Jalritor.NF_e
     {
         Uso_Autorizado = 1,
         Uso_Cancelado = 2,
-        Uso_Denegado = 3
+        Uso_Denegado = 3,
+        Emitida__Aguardando_Protocolo_ou_Denegada = 4
     }
 
     public enum Tipo_Manifestacao_NFE
@@ -136,5 +137,36 @@ namespace Jalritor.NF_e
         Processado_Sefaz = 2,
         Retorno_Atualizado = 3,
         Contigencia = 4
+    }
+
+    /// <summary>
+    /// Situation written to NFe.Situacao by the transmission and event replies.
+    /// </summary>
+    public enum Situacao
+    {
+        Transmitida = 1,
+        Autorizado = 2,
+        DenegadoOuRejeitado = 3,
+        Erro = 4
+    }
+
+    /// <summary>
+    /// Outcome of a SEFAZ reply as the receipt and status queries read it.
+    /// </summary>
+    public enum NotaFiscalSituacao
+    {
+        NaoEnviado = 0,
+        Autorizado = 1,
+        DocumentoInvalido = 2,
+        Contingencia = 3
+    }
+
+    /// <summary>
+    /// Payment indicator (indPag) by its layout code.
+    /// </summary>
+    public enum ItemIndPagFormaPg
+    {
+        Avista = 0,
+        Aprazo = 1
     }
 }

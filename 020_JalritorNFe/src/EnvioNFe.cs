@@ -130,9 +130,9 @@ namespace Jalritor.NF_e
             // Only status 103 counts as transmitted; any other code, or a reply with no cStat,
             // sets Erro.
             if (cStat.Equals("103"))
-                nfe.Situacao = Situacao.Transmitida;
+                nfe.Situacao = (int)Situacao.Transmitida;
             else
-                nfe.Situacao = Situacao.Erro;
+                nfe.Situacao = (int)Situacao.Erro;
             
             //acrescenta o xml de envio no proc - histórico de envio
             string xmlEnvioNFeProcessada = null;

@@ -1,5 +1,4 @@
 using Jalritor.NF_e.Entidade;
-using Jalritor.NF_e.Schemas._3_10.cabecSoapNFeInutilizacao_v3_10;
 using Jalritor.NF_e.Schemas.leiauteInutNFe_v3_10;
 using Jalritor.NF_e.UtilNFe;
 using Jalritor.Util;

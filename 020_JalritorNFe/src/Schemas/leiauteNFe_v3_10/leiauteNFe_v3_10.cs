@@ -8,6 +8,7 @@ namespace Jalritor.NF_e.Schemas.leiauteNFe_v3_10 {
     [System.Xml.Serialization.XmlRootAttribute("NFe", Namespace="http://www.portalfiscal.inf.br/nfe", IsNullable=false)]
     public partial class TNFe {
         public TNFeInfNFe infNFe { get; set; }
+        public TNFeInfNFeSupl infNFeSupl { get; set; }
     }
 
     /// <remarks/>
@@ -463,6 +464,7 @@ namespace Jalritor.NF_e.Schemas.leiauteNFe_v3_10 {
         public TNFeInfNFeDetProdDetExport[] detExport { get; set; }
         public string xPed { get; set; }
         public string nItemPed { get; set; }
+        public string nFCI { get; set; }
         [System.Xml.Serialization.XmlElementAttribute("comb", typeof(TNFeInfNFeDetProdComb))]
         [System.Xml.Serialization.XmlElementAttribute("med", typeof(TNFeInfNFeDetProdMed))]
         [System.Xml.Serialization.XmlElementAttribute("veicProd", typeof(TNFeInfNFeDetProdVeicProd))]

@@ -469,6 +469,7 @@ namespace Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00 {
         public TNFeInfNFeDetProdDetExport[] detExport { get; set; }
         public string xPed { get; set; }
         public string nItemPed { get; set; }
+        public string nFCI { get; set; }
         [System.Xml.Serialization.XmlElementAttribute("rastro")]
         public TNFeInfNFeDetProdRastro[] rastro { get; set; }
         [System.Xml.Serialization.XmlElementAttribute("comb", typeof(TNFeInfNFeDetProdComb))]
@@ -2915,7 +2916,7 @@ namespace Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00 {
         public string email { get; set; }
         public string fone { get; set; }
         public string idCSRT { get; set; }
-        public string hashCSRT { get; set; }
+        public byte[] hashCSRT { get; set; }
     }
 
     /// <remarks/>

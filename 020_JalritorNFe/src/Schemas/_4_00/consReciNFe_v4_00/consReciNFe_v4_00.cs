@@ -1,0 +1,16 @@
+// Layout classes of the official NF-e/NFC-e schemas (only the members the code uses).
+namespace Jalritor.NF_e.Schemas._4_00.consReciNFe_v4_00 {
+
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "4.6.1055.0")]
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.portalfiscal.inf.br/nfe")]
+    [System.Xml.Serialization.XmlRootAttribute("consReciNFe", Namespace="http://www.portalfiscal.inf.br/nfe", IsNullable=false)]
+    public partial class TConsReciNFe {
+        public TAmb tpAmb { get; set; }
+        public string nRec { get; set; }
+        [System.Xml.Serialization.XmlAttributeAttribute()]
+        public string versao { get; set; }
+    }
+}
+

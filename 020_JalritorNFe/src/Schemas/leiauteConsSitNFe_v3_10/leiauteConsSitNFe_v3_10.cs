@@ -1,0 +1,45 @@
+// Layout classes of the official NF-e/NFC-e schemas (only the members the code uses).
+namespace Jalritor.NF_e.Schemas.leiauteConsSitNFe_v3_10 {
+
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "4.6.1055.0")]
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.portalfiscal.inf.br/nfe")]
+    [System.Xml.Serialization.XmlRootAttribute("consSitNFe", Namespace="http://www.portalfiscal.inf.br/nfe", IsNullable=false)]
+    public partial class TConsSitNFe {
+        public TAmb tpAmb { get; set; }
+        public TConsSitNFeXServ xServ { get; set; }
+        public string chNFe { get; set; }
+        [System.Xml.Serialization.XmlAttributeAttribute()]
+        public TVerConsSitNFe versao { get; set; }
+    }
+
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "4.6.1055.0")]
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.portalfiscal.inf.br/nfe")]
+    public enum TConsSitNFeXServ {
+        CONSULTAR,
+    }
+
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "4.6.1055.0")]
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.portalfiscal.inf.br/nfe")]
+    public enum TVerConsSitNFe {
+        [System.Xml.Serialization.XmlEnumAttribute("3.10")]
+        Item310,
+    }
+
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "4.6.1055.0")]
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.portalfiscal.inf.br/nfe")]
+    public enum TAmb {
+        [System.Xml.Serialization.XmlEnumAttribute("1")]
+        Item1,
+        [System.Xml.Serialization.XmlEnumAttribute("2")]
+        Item2,
+    }
+}
+
