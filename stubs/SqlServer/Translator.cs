@@ -1,0 +1,680 @@
+// Stand-in for SQL Server: rewrites ScriptDom's T-SQL syntax trees into SQL that SQLite runs (TOP, ISNULL,
+// CONVERT, string +, sys.* names, @@ROWCOUNT ...) and works out the T-SQL type of each result column.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Text.RegularExpressions;
+using Microsoft.SqlServer.TransactSql.ScriptDom;
+
+namespace SqlServerStandIn
+{
+    public sealed class Prepared
+    {
+        public string Sql;
+        public HashSet<string> Variables = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+        public List<SqlType> ColumnTypes;      // per select element (null when unknown or a * is present)
+        public List<string> ColumnNames;       // per select element: alias, column name or "" for expressions
+        public bool HasStar;
+    }
+
+    public sealed class Translator
+    {
+        readonly Session s;
+        readonly Dictionary<string, TableDef> scope = new Dictionary<string, TableDef>(StringComparer.OrdinalIgnoreCase);
+        readonly List<TableDef> scopeTables = new List<TableDef>();
+        readonly Dictionary<TSqlFragment, SqlType> types = new Dictionary<TSqlFragment, SqlType>();
+        readonly HashSet<string> vars = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+
+        public Translator(Session s) { this.s = s; }
+
+        static readonly HashSet<string> TFunctions = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
+        {
+            "getdate", "getutcdate", "sysdatetime", "len", "datalength", "substring", "charindex", "patindex", "replicate",
+            "space", "str", "stuff", "reverse", "ltrim", "rtrim", "trim", "upper", "lower", "replace", "char", "nchar", "ascii",
+            "unicode", "concat", "newid", "newsequentialid", "isnumeric", "isdate", "dateadd", "datediff", "datepart", "datename", "year",
+            "month", "day", "eomonth", "datefromparts", "round", "floor", "ceiling", "power", "sqrt", "square", "sign", "log", "log10",
+            "exp", "pi", "rand", "db_name", "db_id", "user_name", "suser_sname", "suser_name", "host_name", "app_name",
+            "serverproperty", "databasepropertyex", "sysutcdatetime", "current_timestamp",
+        };
+
+        static readonly HashSet<string> DatePartFirst = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { "dateadd", "datediff", "datediff_big", "datepart", "datename" };
+
+        // ---------- entry points ----------
+
+        public Prepared Prepare(TSqlFragment statement, QueryExpression resultQuery)
+        {
+            CollectScope(statement);
+            var p = new Prepared();
+            if (resultQuery != null) DescribeResult(resultQuery, p);
+            PrepassTypes(statement);
+            var rewritten = Walk(statement);
+            p.Sql = Generate(rewritten);
+            foreach (var v in vars) p.Variables.Add(v);
+            return p;
+        }
+
+        public string TranslateExpression(string tsql)
+        {
+            var parser = new TSql160Parser(true);
+            var e = parser.ParseExpression(new StringReader(tsql), out IList<ParseError> errs);
+            if (errs.Count > 0) return null;
+            PrepassTypes(e);
+            return Generate(Walk(e));
+        }
+
+        public Prepared PrepareExpression(ScalarExpression e)
+        {
+            var q = new QuerySpecification();
+            q.SelectElements.Add(new SelectScalarExpression { Expression = e });
+            return Prepare(q, q);
+        }
+
+        public Prepared PreparePredicate(BooleanExpression b)
+        {
+            var cse = new SearchedCaseExpression { ElseExpression = new IntegerLiteral { Value = "0" } };
+            cse.WhenClauses.Add(new SearchedWhenClause { WhenExpression = b, ThenExpression = new IntegerLiteral { Value = "1" } });
+            var q = new QuerySpecification();
+            q.SelectElements.Add(new SelectScalarExpression { Expression = cse });
+            return Prepare(q, null);
+        }
+
+        // ---------- scope and types ----------
+
+        public static string BaseName(SchemaObjectName n) { return n?.BaseIdentifier?.Value; }
+
+        void CollectScope(TSqlFragment f)
+        {
+            foreach (var t in Descendants(f).OfType<NamedTableReference>())
+            {
+                string name = BaseName(t.SchemaObject);
+                if (name == null) continue;
+                var def = s.TableDef(name);
+                if (def == null) continue;
+                scope[name] = def;
+                if (t.Alias != null) scope[t.Alias.Value] = def;
+                if (!scopeTables.Contains(def)) scopeTables.Add(def);
+            }
+            foreach (var t in Descendants(f).OfType<InsertSpecification>().Select(i => i.Target).Concat(Descendants(f).OfType<UpdateSpecification>().Select(u => u.Target)).OfType<NamedTableReference>())
+            {
+                string name = BaseName(t.SchemaObject);
+                var def = name == null ? null : s.TableDef(name);
+                if (def != null && !scopeTables.Contains(def)) { scopeTables.Add(def); scope[name] = def; }
+            }
+        }
+
+        public SqlType ColumnType(ColumnReferenceExpression c)
+        {
+            var ids = c.MultiPartIdentifier?.Identifiers;
+            if (ids == null || ids.Count == 0) return null;
+            string col = ids[ids.Count - 1].Value;
+            if (ids.Count >= 2)
+            {
+                if (scope.TryGetValue(ids[ids.Count - 2].Value, out var def)) return def.Column(col)?.SqlType;
+                return null;
+            }
+            SqlType found = null;
+            foreach (var def in scopeTables)
+            {
+                var cd = def.Column(col);
+                if (cd == null) continue;
+                if (found == null) found = cd.SqlType;
+                else if (found.ToString() != cd.SqlType.ToString()) return found;
+            }
+            if (found == null && s.TryGetVariableType(col, out var vt)) return vt;
+            return found;
+        }
+
+        void DescribeResult(QueryExpression q, Prepared p)
+        {
+            while (q is BinaryQueryExpression b) q = b.FirstQueryExpression;
+            while (q is QueryParenthesisExpression qp) q = qp.QueryExpression;
+            if (!(q is QuerySpecification spec)) return;
+            p.ColumnTypes = new List<SqlType>();
+            p.ColumnNames = new List<string>();
+            foreach (var el in spec.SelectElements)
+            {
+                if (el is SelectScalarExpression sse)
+                {
+                    p.ColumnTypes.Add(Infer(sse.Expression));
+                    string name = sse.ColumnName?.Value ?? sse.ColumnName?.ValueExpression?.ToString();
+                    if (name == null && sse.Expression is ColumnReferenceExpression cr && cr.MultiPartIdentifier != null)
+                        name = cr.MultiPartIdentifier.Identifiers.Last().Value;
+                    p.ColumnNames.Add(name ?? "");
+                }
+                else if (el is SelectStarExpression) { p.HasStar = true; }
+                else { p.ColumnTypes.Add(null); p.ColumnNames.Add(""); }
+            }
+        }
+
+        static SqlType DataType(DataTypeReference d, bool forConvert)
+        {
+            if (d is SqlDataTypeReference sd)
+            {
+                string name = sd.SqlDataTypeOption.ToString().ToLowerInvariant();
+                if (sd.Parameters.Count == 0 && forConvert && (name == "varchar" || name == "nvarchar" || name == "char" || name == "nchar" || name == "varbinary" || name == "binary"))
+                    return SqlType.Parse(name + "(30)");
+                string args = string.Join(",", sd.Parameters.Select(x => x is MaxLiteral ? "max" : x.Value));
+                return SqlType.Parse(args.Length == 0 ? name : name + "(" + args + ")");
+            }
+            if (d is XmlDataTypeReference) return new SqlType("xml");
+            if (d is UserDataTypeReference ud) return SqlType.Parse(ud.Name.BaseIdentifier.Value);
+            return null;
+        }
+
+        public static string TypeText(DataTypeReference d, bool forConvert = false)
+        {
+            var t = DataType(d, forConvert);
+            if (t != null) return t.ToString();
+            if (d is SqlDataTypeReference sd) return sd.SqlDataTypeOption.ToString().ToLowerInvariant();
+            return d?.Name?.BaseIdentifier?.Value ?? "sql_variant";
+        }
+
+        public SqlType Infer(ScalarExpression e)
+        {
+            switch (e)
+            {
+                case null: return null;
+                case ColumnReferenceExpression c: return ColumnType(c);
+                case IntegerLiteral i: return long.TryParse(i.Value, out var l) && (l > int.MaxValue || l < int.MinValue) ? SqlType.Decimal(19, 0) : SqlType.Int;
+                case NumericLiteral n:
+                {
+                    string v = n.Value.TrimStart('-', '+');
+                    int dot = v.IndexOf('.');
+                    int scale = dot < 0 ? 0 : v.Length - dot - 1;
+                    int prec = Math.Max(1, v.Replace(".", "").TrimStart('0').Length);
+                    return SqlType.Decimal(Math.Max(prec, scale), scale);
+                }
+                case RealLiteral _: return SqlType.Float;
+                case MoneyLiteral _: return SqlType.Money;
+                case StringLiteral sl: return sl.IsNational ? SqlType.NVarChar(Math.Max(1, sl.Value.Length)) : SqlType.VarChar(Math.Max(1, sl.Value.Length));
+                case NullLiteral _: return null;
+                case BinaryLiteral _: return new SqlType("varbinary", 8000);
+                case VariableReference vr: return s.TryGetVariableType(vr.Name, out var vt) ? vt : null;
+                case GlobalVariableExpression g:
+                    switch (g.Name.ToLowerInvariant())
+                    {
+                        case "@@identity": return SqlType.Decimal(38, 0);
+                        case "@@version": case "@@servername": case "@@servicename": case "@@language": return SqlType.NVarChar(300);
+                        case "@@spid": case "@@langid": case "@@procid": return new SqlType("smallint");
+                        default: return SqlType.Int;
+                    }
+                case ParenthesisExpression pe: return Infer(pe.Expression);
+                case UnaryExpression ue: return Infer(ue.Expression);
+                case ScalarSubquery sq:
+                {
+                    var q = sq.QueryExpression;
+                    while (q is BinaryQueryExpression b) q = b.FirstQueryExpression;
+                    while (q is QueryParenthesisExpression qp) q = qp.QueryExpression;
+                    if (q is QuerySpecification spec && spec.SelectElements.FirstOrDefault() is SelectScalarExpression se) return Infer(se.Expression);
+                    return null;
+                }
+                case ConvertCall cc: return DataType(cc.DataType, true);
+                case CastCall ca: return DataType(ca.DataType, true);
+                case TryConvertCall tc: return DataType(tc.DataType, true);
+                case TryCastCall tca: return DataType(tca.DataType, true);
+                case SearchedCaseExpression sc: return Highest(sc.WhenClauses.Select(w => w.ThenExpression).Concat(new[] { sc.ElseExpression }));
+                case SimpleCaseExpression sc2: return Highest(sc2.WhenClauses.Select(w => w.ThenExpression).Concat(new[] { sc2.ElseExpression }));
+                case CoalesceExpression co: return Highest(co.Expressions);
+                case NullIfExpression ni: return Infer(ni.FirstExpression);
+                case IIfCall ii: return Highest(new[] { ii.ThenExpression, ii.ElseExpression });
+                case LeftFunctionCall lf: return Infer(lf.Parameters.FirstOrDefault()) is SqlType lt && lt.IsString ? lt : SqlType.VarChar(8000);
+                case RightFunctionCall rf: return Infer(rf.Parameters.FirstOrDefault()) is SqlType rt && rt.IsString ? rt : SqlType.VarChar(8000);
+                case ParameterlessCall pc: return pc.ParameterlessCallType == ParameterlessCallType.CurrentTimestamp ? SqlType.DateTime : SqlType.NVarChar(128);
+                case BinaryExpression be: return InferBinary(be);
+                case FunctionCall fc: return InferFunction(fc);
+            }
+            return null;
+        }
+
+        SqlType Highest(IEnumerable<ScalarExpression> es)
+        {
+            SqlType best = null;
+            foreach (var e in es)
+            {
+                var t = Infer(e);
+                if (t == null) continue;
+                if (best == null || t.Precedence > best.Precedence) best = t;
+                else if (t.Precedence == best.Precedence && t.IsString && (t.Length < 0 || (best.Length >= 0 && t.Length > best.Length))) best = t;
+            }
+            return best;
+        }
+
+        SqlType InferBinary(BinaryExpression be)
+        {
+            SqlType a = Infer(be.FirstExpression), b = Infer(be.SecondExpression);
+            if (a == null) return b;
+            if (b == null) return a;
+            if (be.BinaryExpressionType == BinaryExpressionType.Add && a.IsString && b.IsString)
+            {
+                bool uni = a.IsUnicode || b.IsUnicode;
+                int len = a.Length < 0 || b.Length < 0 ? -1 : Math.Min(uni ? 4000 : 8000, a.Length + b.Length);
+                return new SqlType(uni ? "nvarchar" : "varchar", len);
+            }
+            var hi = a.Precedence >= b.Precedence ? a : b;
+            var lo = ReferenceEquals(hi, a) ? b : a;
+            if (hi.IsString) return lo.IsString ? hi : lo;
+            if ((hi.Name == "decimal" || hi.Name == "numeric"))
+            {
+                int sa = a.Name == "decimal" || a.Name == "numeric" ? a.Scale : a.Name.EndsWith("money") ? 4 : 0;
+                int sb = b.Name == "decimal" || b.Name == "numeric" ? b.Scale : b.Name.EndsWith("money") ? 4 : 0;
+                int scale;
+                switch (be.BinaryExpressionType)
+                {
+                    case BinaryExpressionType.Multiply: scale = Math.Min(sa + sb, 12); break;
+                    case BinaryExpressionType.Divide: scale = Math.Min(Math.Max(6, sa + 6), 12); break;
+                    default: scale = Math.Max(sa, sb); break;
+                }
+                return SqlType.Decimal(38, scale);
+            }
+            return hi;
+        }
+
+        SqlType InferFunction(FunctionCall fc)
+        {
+            string name = fc.FunctionName.Value.ToLowerInvariant();
+            if (name.StartsWith("t_")) name = name.Substring(2);
+            var a0 = fc.Parameters.Count > 0 ? fc.Parameters[0] : null;
+            switch (name)
+            {
+                case "isnull": case "ifnull": return Infer(a0) ?? (fc.Parameters.Count > 1 ? Infer(fc.Parameters[1]) : null);
+                case "count": return SqlType.Int;
+                case "count_big": return SqlType.BigInt;
+                case "sum":
+                {
+                    var t = Infer(a0);
+                    if (t == null) return null;
+                    if (t.Name == "int" || t.Name == "smallint" || t.Name == "tinyint") return SqlType.Int;
+                    if (t.Name == "decimal" || t.Name == "numeric") return SqlType.Decimal(38, t.Scale);
+                    if (t.Name == "smallmoney") return SqlType.Money;
+                    if (t.IsString) return SqlType.Float;
+                    return t;
+                }
+                case "avg":
+                {
+                    var t = Infer(a0);
+                    if (t == null) return null;
+                    if (t.Name == "decimal" || t.Name == "numeric") return SqlType.Decimal(38, Math.Max(6, t.Scale));
+                    if (t.Name == "smallint" || t.Name == "tinyint") return SqlType.Int;
+                    if (t.Name == "smallmoney") return SqlType.Money;
+                    return t;
+                }
+                case "min": case "max": case "abs": case "round": case "floor": case "ceiling": return Infer(a0);
+                case "len": case "charindex": case "patindex": case "datalength": case "datediff": case "datepart": case "year": case "month":
+                case "day": case "ascii": case "unicode": case "isnumeric": case "isdate": case "db_id": case "object_id": case "sign": case "col_length":
+                    return SqlType.Int;
+                case "dateadd":
+                {
+                    var t = fc.Parameters.Count > 2 ? Infer(fc.Parameters[2]) : null;
+                    return t != null && t.IsDate ? t : SqlType.DateTime;
+                }
+                case "getdate": case "getutcdate": case "current_timestamp": return SqlType.DateTime;
+                case "sysdatetime": case "sysutcdatetime": return new SqlType("datetime2", 0, 0, 7);
+                case "eomonth": case "datefromparts": return new SqlType("date");
+                case "datename": return SqlType.NVarChar(30);
+                case "substring": case "upper": case "lower": case "ltrim": case "rtrim": case "trim": case "replace": case "replicate": case "reverse": case "stuff":
+                {
+                    var t = Infer(a0);
+                    return t != null && t.IsString ? (t.Name == "char" ? SqlType.VarChar(t.Length) : t.Name == "nchar" ? SqlType.NVarChar(t.Length) : t.Name == "text" ? SqlType.VarChar(-1) : t) : SqlType.VarChar(8000);
+                }
+                case "space": return SqlType.VarChar(8000);
+                case "str": return SqlType.VarChar(10);
+                case "char": return new SqlType("char", 1);
+                case "nchar": return new SqlType("nchar", 1);
+                case "concat": return fc.Parameters.Any(p => Infer(p)?.IsUnicode == true) ? SqlType.NVarChar(4000) : SqlType.VarChar(8000);
+                case "power": case "sqrt": case "square": case "log": case "log10": case "exp": case "pi": case "rand": return SqlType.Float;
+                case "newid": case "newsequentialid": return SqlType.UniqueIdentifier;
+                case "scope_identity": case "ident_current": return SqlType.Decimal(38, 0);
+                case "db_name": case "user_name": case "suser_sname": case "suser_name": case "host_name": case "app_name": case "object_name": case "schema_name":
+                    return SqlType.NVarChar(128);
+                case "serverproperty": case "databasepropertyex": return SqlType.NVarChar(128);
+            }
+            return null;
+        }
+
+        void PrepassTypes(TSqlFragment f)
+        {
+            foreach (var n in Descendants(f))
+            {
+                switch (n)
+                {
+                    case ConvertCall cc: types[cc] = Infer(cc.Parameter); break;
+                    case CastCall ca: types[ca] = Infer(ca.Parameter); break;
+                    case TryConvertCall tc: types[tc] = Infer(tc.Parameter); break;
+                    case TryCastCall tca: types[tca] = Infer(tca.Parameter); break;
+                    case BinaryExpression be when be.BinaryExpressionType == BinaryExpressionType.Add || be.BinaryExpressionType == BinaryExpressionType.Subtract:
+                        types[be.FirstExpression] = Infer(be.FirstExpression);
+                        types[be.SecondExpression] = Infer(be.SecondExpression);
+                        break;
+                    case BooleanComparisonExpression bc:
+                        if (bc.FirstExpression is ColumnReferenceExpression c1) types[c1] = ColumnType(c1);
+                        if (bc.SecondExpression is ColumnReferenceExpression c2) types[c2] = ColumnType(c2);
+                        break;
+                    case BooleanTernaryExpression bt:
+                        if (bt.FirstExpression is ColumnReferenceExpression c3) types[c3] = ColumnType(c3);
+                        break;
+                    case InPredicate ip:
+                        if (ip.Expression is ColumnReferenceExpression c4) types[c4] = ColumnType(c4);
+                        break;
+                }
+            }
+        }
+
+        // ---------- tree walking ----------
+
+        static readonly Dictionary<Type, PropertyInfo[]> PropCache = new Dictionary<Type, PropertyInfo[]>();
+
+        static PropertyInfo[] Props(Type t)
+        {
+            lock (PropCache)
+            {
+                if (!PropCache.TryGetValue(t, out var ps))
+                {
+                    ps = t.GetProperties(BindingFlags.Public | BindingFlags.Instance)
+                          .Where(p => p.GetIndexParameters().Length == 0 && p.Name != "ScriptTokenStream" &&
+                                      (typeof(TSqlFragment).IsAssignableFrom(p.PropertyType) ||
+                                       (p.PropertyType.IsGenericType && p.PropertyType.GetGenericArguments().Length == 1 &&
+                                        typeof(TSqlFragment).IsAssignableFrom(p.PropertyType.GetGenericArguments()[0]) &&
+                                        typeof(IEnumerable).IsAssignableFrom(p.PropertyType))))
+                          .ToArray();
+                    PropCache[t] = ps;
+                }
+                return ps;
+            }
+        }
+
+        public static IEnumerable<TSqlFragment> Descendants(TSqlFragment f)
+        {
+            if (f == null) yield break;
+            var stack = new Stack<TSqlFragment>();
+            stack.Push(f);
+            while (stack.Count > 0)
+            {
+                var n = stack.Pop();
+                yield return n;
+                foreach (var p in Props(n.GetType()))
+                {
+                    var v = p.GetValue(n);
+                    if (v is TSqlFragment c) stack.Push(c);
+                    else if (v is IEnumerable list) foreach (var x in list) if (x is TSqlFragment cx) stack.Push(cx);
+                }
+            }
+        }
+
+        TSqlFragment Walk(TSqlFragment node)
+        {
+            if (node == null) return null;
+            foreach (var p in Props(node.GetType()))
+            {
+                var v = p.GetValue(node);
+                if (v is TSqlFragment c)
+                {
+                    var n = Walk(c);
+                    if (!ReferenceEquals(n, c) && p.CanWrite)
+                    {
+                        if (p.PropertyType.IsInstanceOfType(n)) p.SetValue(node, n);
+                        else if (n is ScalarExpression se && p.PropertyType.IsAssignableFrom(typeof(ParenthesisExpression)))
+                            p.SetValue(node, new ParenthesisExpression { Expression = se });
+                    }
+                }
+                else if (v is IList list)
+                {
+                    var et = p.PropertyType.GetGenericArguments()[0];
+                    for (int i = 0; i < list.Count; i++)
+                    {
+                        if (!(list[i] is TSqlFragment cx)) continue;
+                        var n = Walk(cx);
+                        if (!ReferenceEquals(n, cx))
+                        {
+                            if (et.IsInstanceOfType(n)) list[i] = n;
+                            else if (n is ScalarExpression se && et.IsAssignableFrom(typeof(ParenthesisExpression))) list[i] = new ParenthesisExpression { Expression = se };
+                        }
+                    }
+                }
+            }
+            return Transform(node);
+        }
+
+        static Identifier Id(string v) { return new Identifier { Value = v, QuoteType = QuoteType.SquareBracket }; }
+        static StringLiteral Str(string v) { return new StringLiteral { Value = v ?? "" }; }
+
+        static FunctionCall Call(string name, params ScalarExpression[] args)
+        {
+            var f = new FunctionCall { FunctionName = new Identifier { Value = name } };
+            foreach (var a in args) f.Parameters.Add(a ?? new NullLiteral { Value = "NULL" });
+            return f;
+        }
+
+        public static string MapTableName(SchemaObjectName so)
+        {
+            var ids = so.Identifiers;
+            string bas = so.BaseIdentifier.Value;
+            string schema = so.SchemaIdentifier?.Value;
+            if (schema != null && schema.Equals("sys", StringComparison.OrdinalIgnoreCase)) return "sys_" + bas.ToLowerInvariant();
+            if (schema != null && schema.Equals("information_schema", StringComparison.OrdinalIgnoreCase)) return "information_schema_" + bas.ToLowerInvariant();
+            if (schema == null && bas.StartsWith("sys", StringComparison.OrdinalIgnoreCase) && SysLegacy.Contains(bas)) return bas.ToLowerInvariant();
+            return bas;
+        }
+
+        static readonly HashSet<string> SysLegacy = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { "sysobjects", "syscolumns", "sysindexes", "sysusers", "sysfiles", "sysdatabases" };
+
+        static SchemaObjectName OneName(string name)
+        {
+            var so = new SchemaObjectName();
+            so.Identifiers.Add(Id(name));
+            return so;
+        }
+
+        TSqlFragment Transform(TSqlFragment node)
+        {
+            switch (node)
+            {
+                case NamedTableReference nt:
+                {
+                    string mapped = MapTableName(nt.SchemaObject);
+                    if (mapped.Equals("sys_databases", StringComparison.OrdinalIgnoreCase) || mapped.Equals("sysdatabases", StringComparison.OrdinalIgnoreCase)) s.RefreshDatabases();
+                    nt.SchemaObject = OneName(mapped);
+                    nt.TableHints.Clear();
+                    return nt;
+                }
+                case SchemaObjectFunctionTableReference sf:
+                {
+                    var nt = new NamedTableReference { SchemaObject = OneName(MapTableName(sf.SchemaObject)), Alias = sf.Alias };
+                    return nt;
+                }
+                case ColumnReferenceExpression cr:
+                {
+                    var ids = cr.MultiPartIdentifier?.Identifiers;
+                    if (ids != null && ids.Count > 2) while (ids.Count > 2) ids.RemoveAt(0);
+                    
+                    return cr;
+                }
+                case StringLiteral sl:
+                    sl.IsNational = false;
+                    return sl;
+                case GlobalVariableExpression g:
+                {
+                    string n = "@__" + g.Name.Substring(2).ToLowerInvariant();
+                    vars.Add(n);
+                    return new VariableReference { Name = n };
+                }
+                case VariableReference vr:
+                    vars.Add(vr.Name);
+                    return vr;
+                case ParameterlessCall pc:
+                    return pc.ParameterlessCallType == ParameterlessCallType.CurrentTimestamp ? Call("t_getdate") : (ScalarExpression)Str("dbo");
+                case LeftFunctionCall lf: return Call("t_left", lf.Parameters.ToArray());
+                case RightFunctionCall rf: return Call("t_right", rf.Parameters.ToArray());
+                case ConvertCall cc: return Call("t_convert", Str(TypeText(cc.DataType, true)), cc.Parameter, cc.Style, Str(types.TryGetValue(cc, out var t1) ? t1?.ToString() : null), new IntegerLiteral { Value = "0" });
+                case CastCall ca: return Call("t_convert", Str(TypeText(ca.DataType, true)), ca.Parameter, null, Str(types.TryGetValue(ca, out var t2) ? t2?.ToString() : null), new IntegerLiteral { Value = "0" });
+                case TryConvertCall tc: return Call("t_convert", Str(TypeText(tc.DataType, true)), tc.Parameter, tc.Style, Str(types.TryGetValue(tc, out var t3) ? t3?.ToString() : null), new IntegerLiteral { Value = "1" });
+                case TryCastCall tca: return Call("t_convert", Str(TypeText(tca.DataType, true)), tca.Parameter, null, Str(types.TryGetValue(tca, out var t4) ? t4?.ToString() : null), new IntegerLiteral { Value = "1" });
+                case BinaryExpression be when be.BinaryExpressionType == BinaryExpressionType.Add || be.BinaryExpressionType == BinaryExpressionType.Subtract:
+                {
+                    types.TryGetValue(be.FirstExpression, out var ta);
+                    types.TryGetValue(be.SecondExpression, out var tb);
+                    bool numA = ta != null && ta.IsNumeric, numB = tb != null && tb.IsNumeric;
+                    if ((numA && numB) || (numA && be.SecondExpression is Literal && !(be.SecondExpression is StringLiteral)) || (numB && be.FirstExpression is Literal && !(be.FirstExpression is StringLiteral)))
+                        return be;
+                    if (be.FirstExpression is IntegerLiteral && be.SecondExpression is IntegerLiteral) return be;
+                    if (be.BinaryExpressionType == BinaryExpressionType.Add)
+                        return Call("t_add", be.FirstExpression, be.SecondExpression, Str(ta?.ToString()), Str(tb?.ToString()));
+                    return Call("t_sub", be.FirstExpression, be.SecondExpression, Str(ta?.ToString()));
+                }
+                case FunctionCall fc: return TransformFunction(fc);
+                case QuerySpecification qs:
+                {
+                    if (qs.TopRowFilter != null)
+                    {
+                        if (!qs.TopRowFilter.Percent && qs.OffsetClause == null)
+                            qs.OffsetClause = new OffsetClause { OffsetExpression = new IntegerLiteral { Value = "0" }, FetchExpression = qs.TopRowFilter.Expression };
+                        qs.TopRowFilter = null;
+                    }
+                    return qs;
+                }
+                case BooleanComparisonExpression bc:
+                {
+                    bc.SecondExpression = CoerceLiteral(bc.FirstExpression, bc.SecondExpression);
+                    bc.FirstExpression = CoerceLiteral(bc.SecondExpression, bc.FirstExpression);
+                    return bc;
+                }
+                case BooleanTernaryExpression bt:
+                    bt.SecondExpression = CoerceLiteral(bt.FirstExpression, bt.SecondExpression);
+                    bt.ThirdExpression = CoerceLiteral(bt.FirstExpression, bt.ThirdExpression);
+                    return bt;
+                case InPredicate ip:
+                    for (int i = 0; i < ip.Values.Count; i++) ip.Values[i] = CoerceLiteral(ip.Expression, ip.Values[i]);
+                    return ip;
+                case UpdateSpecification us:
+                    foreach (var sc in us.SetClauses.OfType<AssignmentSetClause>())
+                    {
+                        if (sc.Column != null)
+                        {
+                            var ids = sc.Column.MultiPartIdentifier.Identifiers;
+                            while (ids.Count > 1) ids.RemoveAt(0);
+                            if (sc.AssignmentKind != AssignmentKind.Equals)
+                            {
+                                var op = sc.AssignmentKind == AssignmentKind.AddEquals ? BinaryExpressionType.Add : sc.AssignmentKind == AssignmentKind.SubtractEquals ? BinaryExpressionType.Subtract :
+                                         sc.AssignmentKind == AssignmentKind.MultiplyEquals ? BinaryExpressionType.Multiply : sc.AssignmentKind == AssignmentKind.DivideEquals ? BinaryExpressionType.Divide : BinaryExpressionType.Modulo;
+                                var colCopy = new ColumnReferenceExpression { MultiPartIdentifier = new MultiPartIdentifier() };
+                                colCopy.MultiPartIdentifier.Identifiers.Add(Id(ids[0].Value));
+                                sc.NewValue = new BinaryExpression { BinaryExpressionType = op, FirstExpression = colCopy, SecondExpression = sc.NewValue };
+                                sc.AssignmentKind = AssignmentKind.Equals;
+                            }
+                        }
+                    }
+                    return us;
+            }
+            return node;
+        }
+
+        ScalarExpression CoerceLiteral(ScalarExpression column, ScalarExpression value)
+        {
+            if (!(column is ColumnReferenceExpression cr) || !(value is StringLiteral sl)) return value;
+            if (!types.TryGetValue(cr, out var t) || t == null) t = ColumnType(cr);
+            if (t == null || t.IsString) return value;
+            try
+            {
+                if (t.IsDate || t.Name == "bit" || t.Name == "uniqueidentifier")
+                {
+                    var r = Functions.Convert(s, t.ToString(), sl.Value, -1, "varchar", false);
+                    if (r is long l) return new IntegerLiteral { Value = l.ToString(CultureInfo.InvariantCulture) };
+                    if (r is string str) return Str(str);
+                }
+            }
+            catch (TsqlException) { }
+            return value;
+        }
+
+        ScalarExpression Template(string tsql, params ScalarExpression[] args)
+        {
+            var parser = new TSql160Parser(true);
+            var e = parser.ParseExpression(new StringReader(tsql), out IList<ParseError> errs);
+            if (errs.Count > 0) throw new InvalidOperationException("template: " + tsql);
+            if (args.Length > 0)
+            {
+                foreach (var n in Descendants(e).ToList())
+                {
+                    foreach (var p in Props(n.GetType()))
+                    {
+                        var v = p.GetValue(n);
+                        if (v is VariableReference vr && vr.Name.StartsWith("@__a") && p.CanWrite) p.SetValue(n, args[int.Parse(vr.Name.Substring(4))]);
+                        else if (v is IList list)
+                            for (int i = 0; i < list.Count; i++)
+                                if (list[i] is VariableReference lv && lv.Name.StartsWith("@__a")) list[i] = args[int.Parse(lv.Name.Substring(4))];
+                    }
+                }
+            }
+            return e;
+        }
+
+        static string StripSchema(string name)
+        {
+            if (name == null) return null;
+            var parts = name.Split('.');
+            return parts[parts.Length - 1].Trim('[', ']', '"');
+        }
+
+        ScalarExpression TransformFunction(FunctionCall fc)
+        {
+            string name = fc.FunctionName.Value.ToLowerInvariant();
+            if (fc.CallTarget != null) return fc;
+            var ps = fc.Parameters;
+            switch (name)
+            {
+                case "isnull": fc.FunctionName = new Identifier { Value = "ifnull" }; return fc;
+                case "count_big": fc.FunctionName = new Identifier { Value = "count" }; return fc;
+                case "scope_identity": vars.Add("@__identity"); return new VariableReference { Name = "@__identity" };
+                case "object_id":
+                    if (ps.Count > 0 && ps[0] is StringLiteral ol)
+                    {
+                        string n = StripSchema(ol.Value);
+                        if (n.StartsWith("#") || ol.Value.StartsWith("tempdb", StringComparison.OrdinalIgnoreCase))
+                            return Template("(SELECT t_objid(name) FROM sqlite_temp_master WHERE name = @__a0 AND type = 'table')", Str(n));
+                        return Template("(SELECT object_id FROM sys_objects WHERE name = @__a0)", Str(n));
+                    }
+                    return Template("(SELECT object_id FROM sys_objects WHERE name = @__a0)", ps[0]);
+                case "object_name":
+                    return Template("(SELECT name FROM sys_objects WHERE object_id = @__a0)", ps[0]);
+                case "schema_name": return Str("dbo");
+                case "schema_id": return new IntegerLiteral { Value = "1" };
+                case "ident_current":
+                    return Template("(SELECT last FROM __tsql_ident WHERE tbl = @__a0)", ps[0] is StringLiteral il ? Str(StripSchema(il.Value)) : ps[0]);
+                case "col_length":
+                    return Template("(SELECT max_length FROM sys_columns WHERE object_id = (SELECT object_id FROM sys_objects WHERE name = @__a0) AND name = @__a1)",
+                                    ps[0] is StringLiteral cl ? Str(StripSchema(cl.Value)) : ps[0], ps[1]);
+                case "columnproperty": case "objectproperty": case "indexproperty": return new NullLiteral { Value = "NULL" };
+                case "error_message": case "error_number": case "error_severity": case "error_state": case "error_line": case "error_procedure":
+                {
+                    string v = "@__" + name;
+                    vars.Add(v);
+                    return new VariableReference { Name = v };
+                }
+            }
+            if (DatePartFirst.Contains(name) && ps.Count > 0 && ps[0] is ColumnReferenceExpression dp)
+                ps[0] = Str(dp.MultiPartIdentifier.Identifiers.Last().Value);
+            if (TFunctions.Contains(name)) fc.FunctionName = new Identifier { Value = "t_" + name };
+            return fc;
+        }
+
+        // ---------- generation ----------
+
+        static readonly Regex OffsetFetch = new Regex(@"OFFSET\s+(.+?)\s+ROWS\s+FETCH\s+(?:NEXT|FIRST)\s+(.+?)\s+ROWS\s+ONLY", RegexOptions.Singleline | RegexOptions.IgnoreCase);
+        static readonly Regex OffsetOnly = new Regex(@"OFFSET\s+(\S+)\s+ROWS(?!\s+FETCH)", RegexOptions.IgnoreCase);
+
+        public static string Generate(TSqlFragment f)
+        {
+            var gen = new Sql160ScriptGenerator(new SqlScriptGeneratorOptions { IncludeSemicolons = false });
+            gen.GenerateScript(f, out string sql);
+            sql = OffsetFetch.Replace(sql, m => "LIMIT " + m.Groups[2].Value + (m.Groups[1].Value == "0" ? "" : " OFFSET " + m.Groups[1].Value));
+            sql = OffsetOnly.Replace(sql, m => "LIMIT -1 OFFSET " + m.Groups[1].Value);
+            var trimmed = sql.TrimStart();
+            if (trimmed.StartsWith("WITH ", StringComparison.OrdinalIgnoreCase) && !trimmed.StartsWith("WITH RECURSIVE", StringComparison.OrdinalIgnoreCase))
+                sql = "WITH RECURSIVE " + trimmed.Substring(5);
+            return sql;
+        }
+    }
+}

@@ -1,0 +1,79 @@
+// Starts the SQL Server stand-in (stubs/SqlServer) on a free 127.0.0.1 port with a temporary data folder,
+// for tests that reach it through System.Data.SqlClient. Other test projects can copy or link this file.
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading;
+
+namespace SqlServer.Tests
+{
+    public sealed class SqlServerStub : IDisposable
+    {
+        readonly Process process;
+        public int Port { get; }
+        public string DataDir { get; }
+
+        public SqlServerStub()
+        {
+            string dll = FindStubDll();
+            var l = new TcpListener(IPAddress.Loopback, 0);
+            l.Start();
+            Port = ((IPEndPoint)l.LocalEndpoint).Port;
+            l.Stop();
+            DataDir = Path.Combine(Path.GetTempPath(), "sqlstub-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(DataDir);
+            var psi = new ProcessStartInfo("dotnet", "\"" + dll + "\" --port " + Port + " --data \"" + DataDir + "\"")
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true,
+                RedirectStandardError = true,
+            };
+            process = Process.Start(psi);
+            var ready = new ManualResetEventSlim();
+            process.OutputDataReceived += (s, e) => { if (e.Data != null && e.Data.Contains("listening")) ready.Set(); };
+            process.ErrorDataReceived += (s, e) => { };
+            process.BeginOutputReadLine();
+            process.BeginErrorReadLine();
+            if (!ready.Wait(TimeSpan.FromSeconds(60)))
+            {
+                Dispose();
+                throw new InvalidOperationException("the SQL Server stand-in did not start: " + dll);
+            }
+        }
+
+        /// <summary>SQLSERVER_STUB_DLL, else stubs/SqlServer/bin/*/net10.0/SqlServer.dll above the test's folder.</summary>
+        public static string FindStubDll()
+        {
+            string env = Environment.GetEnvironmentVariable("SQLSERVER_STUB_DLL");
+            if (!string.IsNullOrEmpty(env) && File.Exists(env)) return env;
+            var dir = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
+            while (dir != null)
+            {
+                string bin = Path.Combine(dir.FullName, "stubs", "SqlServer", "bin");
+                if (Directory.Exists(bin))
+                {
+                    foreach (var cfg in new[] { "Release", "Debug" })
+                    {
+                        string p = Path.Combine(bin, cfg, "net10.0", "SqlServer.dll");
+                        if (File.Exists(p)) return p;
+                    }
+                }
+                dir = dir.Parent;
+            }
+            throw new FileNotFoundException("SqlServer.dll of stubs/SqlServer not found; build it or set SQLSERVER_STUB_DLL");
+        }
+
+        public string ConnectionString(string database = "master")
+        {
+            return "Persist Security Info=False;User ID=sa;Password=x;Initial Catalog=" + database + ";Data Source=127.0.0.1," + Port + ";Connection TimeOut=200";
+        }
+
+        public void Dispose()
+        {
+            try { if (!process.HasExited) { process.Kill(); process.WaitForExit(5000); } } catch (InvalidOperationException) { }
+            try { Directory.Delete(DataDir, true); } catch (IOException) { } catch (UnauthorizedAccessException) { }
+        }
+    }
+}

@@ -1,0 +1,138 @@
+// Tests of the SQL Server stand-in through the framework's System.Data.SqlClient, as the programs reach it.
+using System;
+using System.Data;
+using System.Data.SqlClient;
+using Xunit;
+
+namespace SqlServer.Tests
+{
+    public sealed class StandInTests : IClassFixture<SqlServerStub>
+    {
+        readonly SqlServerStub stub;
+
+        public StandInTests(SqlServerStub stub)
+        {
+            this.stub = stub;
+            using (var c = new SqlConnection(stub.ConnectionString()))
+            {
+                c.Open();
+                var cmd = new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'PDV') CREATE DATABASE PDV", c);
+                cmd.ExecuteNonQuery();
+            }
+        }
+
+        SqlConnection Open()
+        {
+            var c = new SqlConnection(stub.ConnectionString("PDV"));
+            c.Open();
+            return c;
+        }
+
+        static int Exec(SqlConnection c, string sql, SqlTransaction t = null)
+        {
+            using (var cmd = new SqlCommand(sql, c, t)) return cmd.ExecuteNonQuery();
+        }
+
+        [Fact]
+        public void CreatedTableReadsBackWithItsDeclaredTypes()
+        {
+            using (var c = Open())
+            {
+                Exec(c, "CREATE TABLE [dbo].[TAB_Produtos]([Cod] [int] NOT NULL, [Descricao] [varchar](50) NULL, [Preco] [money] NULL, " +
+                        "[Peso] [decimal](10, 3) NULL, [Ativo] [bit] NULL, [Data] [datetime] NULL, " +
+                        "CONSTRAINT [PK_TAB_Produtos] PRIMARY KEY CLUSTERED ([Cod] ASC) WITH (PAD_INDEX = OFF) ON [PRIMARY]) ON [PRIMARY]");
+                Assert.Equal(1, Exec(c, "Set dateformat dmy; Insert into TAB_Produtos (Cod, Descricao, Preco, Peso, Ativo, Data) values (1, 'Caf\u00e9', 10.10, 0.3, 'True', convert(datetime, '31/01/2024 10:20:30', 103))"));
+                Exec(c, "Insert into TAB_Produtos (Cod, Descricao, Preco, Peso, Ativo, Data) values (2, 'Leite', 0.2, 0.1, 0, NULL)");
+
+                using (var cmd = new SqlCommand("Set dateformat dmy; Select * from TAB_Produtos where 1=0", c))
+                using (var r = cmd.ExecuteReader())
+                {
+                    Assert.Equal(new[] { "int", "varchar", "money", "decimal", "bit", "datetime" },
+                                 new[] { r.GetDataTypeName(0), r.GetDataTypeName(1), r.GetDataTypeName(2), r.GetDataTypeName(3), r.GetDataTypeName(4), r.GetDataTypeName(5) });
+                    Assert.False(r.Read());
+                }
+                using (var cmd = new SqlCommand("select top 1 Descricao, Preco, Peso, Ativo, Data, isnull(Preco, 0) + Peso as Total, convert(varchar(10), Data, 103) as DataBR from TAB_Produtos order by Cod", c))
+                using (var r = cmd.ExecuteReader())
+                {
+                    Assert.True(r.Read());
+                    Assert.Equal("Caf\u00e9", r.GetString(0));
+                    Assert.Equal(10.10m, r.GetDecimal(1));
+                    Assert.Equal(0.300m, r.GetDecimal(2));
+                    Assert.True(r.GetBoolean(3));
+                    Assert.Equal(new DateTime(2024, 1, 31, 10, 20, 30), r.GetDateTime(4));
+                    Assert.Equal(10.4m, r.GetDecimal(5));
+                    Assert.Equal("31/01/2024", r.GetString(6));
+                    Assert.False(r.Read());
+                }
+                using (var cmd = new SqlCommand("select sum(Preco) from TAB_Produtos", c))
+                    Assert.Equal(10.30m, (decimal)cmd.ExecuteScalar());
+            }
+        }
+
+        [Fact]
+        public void ParameterisedQueryBindsTypedParameters()
+        {
+            using (var c = Open())
+            {
+                Exec(c, "CREATE TABLE TAB_Configuracoes (Cod int NOT NULL PRIMARY KEY, Descricao varchar(100), Valor decimal(12,2), Data datetime)");
+                using (var cmd = new SqlCommand("insert into TAB_Configuracoes (Cod, Descricao, Valor, Data) values (@Cod, @Descricao, @Valor, @Data)", c))
+                {
+                    cmd.Parameters.AddWithValue("@Cod", 7);
+                    cmd.Parameters.AddWithValue("@Descricao", new string('x', 5000));
+                    cmd.Parameters.AddWithValue("@Valor", 12.345m);
+                    cmd.Parameters.AddWithValue("@Data", new DateTime(2023, 5, 6, 7, 8, 9));
+                    Assert.Equal(1, cmd.ExecuteNonQuery());
+                }
+                // a string key compared with the int column, as PegaCampo does
+                using (var cmd = new SqlCommand("select Descricao, Valor, Data from TAB_Configuracoes where Cod = @Chave", c))
+                {
+                    cmd.Parameters.AddWithValue("@Chave", "7");
+                    using (var r = cmd.ExecuteReader())
+                    {
+                        Assert.True(r.Read());
+                        Assert.Equal(100, r.GetString(0).Length);
+                        Assert.Equal(12.35m, r.GetDecimal(1));
+                        Assert.Equal(new DateTime(2023, 5, 6, 7, 8, 9), r.GetDateTime(2));
+                    }
+                }
+            }
+        }
+
+        [Fact]
+        public void RolledBackTransactionLeavesNoRows()
+        {
+            using (var c = Open())
+            {
+                Exec(c, "CREATE TABLE TAB_Vendas (Cod int IDENTITY(1,1) NOT NULL, Total money NOT NULL DEFAULT 0, CONSTRAINT PK_TAB_Vendas PRIMARY KEY (Cod))");
+                Exec(c, "INSERT INTO TAB_Vendas (Total) VALUES (5)");
+                using (var t = c.BeginTransaction(IsolationLevel.ReadCommitted))
+                {
+                    Exec(c, "INSERT INTO TAB_Vendas (Total) VALUES (10)", t);
+                    using (var cmd = new SqlCommand("select count(*) from TAB_Vendas", c, t))
+                        Assert.Equal(2, (int)cmd.ExecuteScalar());
+                    t.Rollback();
+                }
+                using (var cmd = new SqlCommand("INSERT INTO TAB_Vendas (Total) VALUES (20); select scope_identity()", c))
+                    Assert.IsType<decimal>(cmd.ExecuteScalar());
+                using (var cmd = new SqlCommand("select count(*) from TAB_Vendas", c))
+                    Assert.Equal(2, (int)cmd.ExecuteScalar());
+            }
+        }
+
+        [Fact]
+        public void ErrorsArriveAsSqlExceptionNumbers()
+        {
+            using (var c = Open())
+            {
+                var missing = Assert.Throws<SqlException>(() => Exec(c, "select * from TAB_NaoExiste"));
+                Assert.Equal(208, missing.Number);
+                Exec(c, "CREATE TABLE TAB_Unica (Cod int NOT NULL, CONSTRAINT PK_TAB_Unica PRIMARY KEY (Cod))");
+                Exec(c, "insert into TAB_Unica values (1)");
+                var dup = Assert.Throws<SqlException>(() => Exec(c, "insert into TAB_Unica values (1)"));
+                Assert.Equal(2627, dup.Number);
+                var exists = Assert.Throws<SqlException>(() => Exec(c, "CREATE TABLE TAB_Unica (Cod int)"));
+                Assert.Equal(2714, exists.Number);
+            }
+        }
+    }
+}
