@@ -166,7 +166,7 @@ namespace SqlServerStandIn
                 if (!first) sb.Append(", ");
                 first = false;
                 var st = col.SqlType;
-                sb.Append(Q(col.Name)).Append(' ').Append(st.ToString());
+                sb.Append(Q(col.Name)).Append(' ').Append(st.ToString().Replace("(max)", "(-1)"));
                 if (st.IsString || st.Name == "uniqueidentifier") sb.Append(" COLLATE TSQLCI");
                 if (!col.Nullable && col.IdentitySeed == null) sb.Append(" NOT NULL");
                 if (col.Default != null)

@@ -88,6 +88,7 @@ namespace SqlServerStandIn
         public TableDef TableDef(string name)
         {
             if (name == null) return null;
+            name = name.TrimEnd(' ');
             if (defCache.TryGetValue(name, out var d)) return d;
             d = Catalog.Get(Conn(), name);
             defCache[name] = d;

@@ -28,7 +28,7 @@ namespace SqlServerStandIn
 
         ColumnDef ColumnFrom(ColumnDefinition cd, TableDef def)
         {
-            var col = new ColumnDef { Name = cd.ColumnIdentifier.Value };
+            var col = new ColumnDef { Name = cd.ColumnIdentifier.Value.TrimEnd(' ') };
             if (cd.DataType != null) col.Type = Translator.TypeText(cd.DataType);
             else { col.Type = "nvarchar(4000)"; col.Computed = Tsql(cd.ComputedColumnExpression); }
             if (SqlType.Parse(col.Type) == null) throw new TsqlException(2715, "Column, parameter, or variable #" + (def.Columns.Count + 1) + ": Cannot find data type " + col.Type + ".");
@@ -129,7 +129,7 @@ namespace SqlServerStandIn
 
         void CreateTable(CreateTableStatement ct)
         {
-            string name = ct.SchemaObjectName.BaseIdentifier.Value;
+            string name = ct.SchemaObjectName.BaseIdentifier.Value.TrimEnd(' ');
             if (Catalog.ObjectExists(Conn(), name)) throw new TsqlException(2714, "There is already an object named '" + name + "' in the database.");
             var def = new TableDef { Name = name };
             foreach (var cd in ct.Definition.ColumnDefinitions)

@@ -451,7 +451,7 @@ namespace SqlServerStandIn
         public static string MapTableName(SchemaObjectName so)
         {
             var ids = so.Identifiers;
-            string bas = so.BaseIdentifier.Value;
+            string bas = so.BaseIdentifier.Value.TrimEnd(' ');
             string schema = so.SchemaIdentifier?.Value;
             if (schema != null && schema.Equals("sys", StringComparison.OrdinalIgnoreCase)) return "sys_" + bas.ToLowerInvariant();
             if (schema != null && schema.Equals("information_schema", StringComparison.OrdinalIgnoreCase)) return "information_schema_" + bas.ToLowerInvariant();
