@@ -28,6 +28,7 @@ namespace SqlServerStandIn
         int lastError;
         string errorMessage;
         int errorNumber;
+        string lastSql;
         readonly Dictionary<string, SqliteConnection> conns = new Dictionary<string, SqliteConnection>(StringComparer.OrdinalIgnoreCase);
         Dictionary<string, Variable> variables = new Dictionary<string, Variable>(StringComparer.OrdinalIgnoreCase);
         readonly HashSet<string> identityInsert = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
@@ -233,6 +234,7 @@ namespace SqlServerStandIn
             }
             catch (SqliteException e) when (!inTry)
             {
+                Log.Write(spid, "sqlite: " + Short(lastSql ?? ""));
                 Fail(MapError(e), st, output);
             }
             catch (BatchAbort) { throw; }
@@ -614,6 +616,7 @@ namespace SqlServerStandIn
         {
             var cmd = Conn().CreateCommand();
             cmd.CommandText = p.Sql;
+            lastSql = p.Sql;
             foreach (var v in p.Variables)
                 cmd.Parameters.AddWithValue(v, VariableValue(v));
             return cmd;

@@ -654,8 +654,8 @@ namespace SqlServerStandIn
                     return new VariableReference { Name = v };
                 }
             }
-            if (DatePartFirst.Contains(name) && ps.Count > 0 && ps[0] is ColumnReferenceExpression dp)
-                ps[0] = Str(dp.MultiPartIdentifier.Identifiers.Last().Value);
+            if (DatePartFirst.Contains(name) && ps.Count > 0 && !(ps[0] is StringLiteral))
+                ps[0] = Str(ps[0] is ColumnReferenceExpression dp ? dp.MultiPartIdentifier.Identifiers.Last().Value : Session.Tsql(ps[0]).Trim().Trim('[', ']'));
             if (TFunctions.Contains(name)) fc.FunctionName = new Identifier { Value = "t_" + name };
             return fc;
         }
@@ -672,6 +672,8 @@ namespace SqlServerStandIn
             sql = OffsetFetch.Replace(sql, m => "LIMIT " + m.Groups[2].Value + (m.Groups[1].Value == "0" ? "" : " OFFSET " + m.Groups[1].Value));
             sql = OffsetOnly.Replace(sql, m => "LIMIT -1 OFFSET " + m.Groups[1].Value);
             var trimmed = sql.TrimStart();
+            if (trimmed.StartsWith("DELETE ", StringComparison.OrdinalIgnoreCase) && !trimmed.StartsWith("DELETE FROM", StringComparison.OrdinalIgnoreCase) && f is DeleteStatement)
+                sql = trimmed = "DELETE FROM " + trimmed.Substring(7);
             if (trimmed.StartsWith("WITH ", StringComparison.OrdinalIgnoreCase) && !trimmed.StartsWith("WITH RECURSIVE", StringComparison.OrdinalIgnoreCase))
                 sql = "WITH RECURSIVE " + trimmed.Substring(5);
             return sql;
