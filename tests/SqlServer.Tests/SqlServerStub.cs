@@ -43,7 +43,7 @@ namespace SqlServer.Tests
             }
         }
 
-        /// <summary>SQLSERVER_STUB_DLL, else stubs/SqlServer/bin/*/net10.0/SqlServer.dll above the test's folder.</summary>
+        /// <summary>SQLSERVER_STUB_DLL, else stubs/SqlServer/bin/*/SqlServer.dll above the test's folder.</summary>
         public static string FindStubDll()
         {
             string env = Environment.GetEnvironmentVariable("SQLSERVER_STUB_DLL");
@@ -56,7 +56,7 @@ namespace SqlServer.Tests
                 {
                     foreach (var cfg in new[] { "Release", "Debug" })
                     {
-                        string p = Path.Combine(bin, cfg, "net10.0", "SqlServer.dll");
+                        string p = Path.Combine(bin, cfg, "SqlServer.dll");
                         if (File.Exists(p)) return p;
                     }
                 }
