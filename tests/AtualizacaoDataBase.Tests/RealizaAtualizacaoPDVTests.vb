@@ -125,6 +125,16 @@ Public Class RealizaAtualizacaoPDVTests
     End Sub
 
     <Fact>
+    Public Sub ModuloMenuAtivo_SemPlanoContratadoNenhumModuloEstaAtivo()
+        Dim Nome As String = CriaBanco()
+        Dim Atualizacao As New RealizaAtualizacao()
+        Assert.Equal(String.Empty, Atualizacao.AtualizarPDV(Servidor.StrSQL(Nome)))
+
+        Assert.False(Atualizacao.ModuloMenuAtivo(Enumerados.ModuloMenuEnum.ModuloMenu.F_NFE_MODELO_65))
+        Assert.Empty(Atualizacao.CodigoPlanoContratado)
+    End Sub
+
+    <Fact>
     Public Sub CriarDataBasePDV_SemNomeNaoCriaNada()
         Dim Retorno As String = New RealizaAtualizacao().CriarDataBasePDV(Servidor.StrSQL("master"), "")
 
