@@ -279,7 +279,7 @@ namespace SqlServerStandIn
             p.Output = (Byte() & 1) != 0;
             byte t = Byte();
             int maxLen = 0; byte prec = 0, scale = 0;
-            bool unicode = false, ansi = false;
+            bool unicode = false;
             switch (t)
             {
                 case 0x1F: p.Value = DBNull.Value; p.Type = SqlType.Int; return p;
@@ -358,7 +358,6 @@ namespace SqlServerStandIn
                 case 0xE7: case 0xEF: unicode = true; goto case 0xA7;
                 case 0xA7: case 0xAF:
                 {
-                    if (!unicode) ansi = true;
                     maxLen = UShort();
                     Bytes(5); // collation
                     bool isVar = t == 0xE7 || t == 0xA7;

@@ -548,6 +548,9 @@ namespace SqlServerStandIn
                 case InPredicate ip:
                     for (int i = 0; i < ip.Values.Count; i++) ip.Values[i] = CoerceLiteral(ip.Expression, ip.Values[i]);
                     return ip;
+                case InsertSpecification isp:
+                    isp.InsertOption = InsertOption.Into;
+                    return isp;
                 case UpdateSpecification us:
                     foreach (var sc in us.SetClauses.OfType<AssignmentSetClause>())
                     {
