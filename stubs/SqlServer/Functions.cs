@@ -14,6 +14,8 @@ namespace SqlServerStandIn
         static readonly CompareInfo Cmp = CultureInfo.InvariantCulture.CompareInfo;
         static readonly string[] Months = { "Jan", "Feb", "Mar", "Apr", "May", "Jun", "Jul", "Aug", "Sep", "Oct", "Nov", "Dec" };
 
+        public const string ErrorTag = "TSQL#";
+
         static bool IsNull(object v) { return v == null || v is DBNull; }
 
         public static void Register(SqliteConnection c, Session s)
@@ -27,6 +29,22 @@ namespace SqlServerStandIn
             F(c, "t_convert", a => Convert(s, Str(a[0]), a[1], a.Length > 2 && !IsNull(a[2]) ? (int)Values.ToInt64(a[2]) : -1, a.Length > 3 ? Str(a[3]) : null, a.Length > 4 && Values.ToBool(a[4])));
             F(c, "t_add", a => Add(a[0], a[1], a.Length > 2 ? Str(a[2]) : null, a.Length > 3 ? Str(a[3]) : null));
             F(c, "t_sub", a => Sub(a[0], a[1], a.Length > 2 ? Str(a[2]) : null));
+            F(c, "t_div", a =>
+            {
+                if (IsNull(a[0]) || IsNull(a[1])) return null;
+                object x = a[0] is string xs ? NumberFromString(xs) : a[0], y = a[1] is string ys ? NumberFromString(ys) : a[1];
+                if (Values.ToDouble(y) == 0) throw new TsqlException(8134, "Divide by zero error encountered.");
+                if (x is long lx && y is long ly) return lx / ly;
+                return Values.ToDouble(x) / Values.ToDouble(y);
+            });
+            F(c, "t_chklen", a =>
+            {
+                if (IsNull(a[0])) return null;
+                string v = Values.ToStringValue(a[0]);
+                if (v.TrimEnd(' ').Length > Values.ToInt64(a[1]))
+                    throw new TsqlException(8152, "String or binary data would be truncated.");
+                return a[0];
+            });
             F(c, "t_len", a => IsNull(a[0]) ? null : (object)(long)Values.ToStringValue(a[0]).TrimEnd(' ').Length);
             F(c, "t_datalength", a => IsNull(a[0]) ? null : (object)(long)(a[0] is byte[] b ? b.Length : Values.ToStringValue(a[0]).Length));
             F(c, "t_left", a => IsNull(a[0]) || IsNull(a[1]) ? null : Left(Values.ToStringValue(a[0]), (int)Values.ToInt64(a[1])));
@@ -130,7 +148,12 @@ namespace SqlServerStandIn
 
         static void F(SqliteConnection c, string name, Func<object[], object> f)
         {
-            c.CreateFunction<object>(name, args => { var r = f(args); return r ?? DBNull.Value; }, false);
+            c.CreateFunction<object>(name, args =>
+            {
+                try { return f(args) ?? DBNull.Value; }
+                // SQLite keeps only the message of an error raised in a function: carry the number in it
+                catch (TsqlException e) { throw new InvalidOperationException(ErrorTag + e.Number + "#" + e.Class + "#" + e.Message); }
+            }, false);
         }
 
         static string Str(object v) { return IsNull(v) ? null : Values.ToStringValue(v); }

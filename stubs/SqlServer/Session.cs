@@ -31,6 +31,7 @@ namespace SqlServerStandIn
         string lastSql;
         readonly Dictionary<string, SqliteConnection> conns = new Dictionary<string, SqliteConnection>(StringComparer.OrdinalIgnoreCase);
         Dictionary<string, Variable> variables = new Dictionary<string, Variable>(StringComparer.OrdinalIgnoreCase);
+        readonly List<(string db, string table)> tempTables = new List<(string, string)>();
         readonly HashSet<string> identityInsert = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
         readonly Dictionary<string, TableDef> defCache = new Dictionary<string, TableDef>(StringComparer.OrdinalIgnoreCase);
 
@@ -72,6 +73,14 @@ namespace SqlServerStandIn
         {
             if (tranCount > 0) { try { Catalog.Exec(tranConn, "ROLLBACK"); } catch (SqliteException) { } }
             tranCount = 0; tranConn = null;
+            // #temp tables live in the database's file here: drop this session's ones
+            foreach (var (db, table) in tempTables)
+            {
+                try { if (conns.TryGetValue(db, out var c) && Catalog.Get(c, table) != null) Catalog.Drop(c, table); }
+                catch (SqliteException) { }
+            }
+            tempTables.Clear();
+            defCache.Clear();
             DateFormat = "mdy";
             noCount = false;
             identityInsert.Clear();
@@ -261,6 +270,12 @@ namespace SqlServerStandIn
             int i = m.IndexOf("SQLite Error", StringComparison.Ordinal);
             string msg = m.Contains("': ") ? m.Substring(m.IndexOf("': ", StringComparison.Ordinal) + 3) : m;
             if (msg.EndsWith("'.")) msg = msg.Substring(0, msg.Length - 2);
+            int tag = msg.IndexOf(Functions.ErrorTag, StringComparison.Ordinal);
+            if (tag >= 0)
+            {
+                var f = msg.Substring(tag + Functions.ErrorTag.Length).Split(new[] { '#' }, 3);
+                return new TsqlException(int.Parse(f[0]), f[2], byte.Parse(f[1]));
+            }
             string after(string key) { int k = msg.IndexOf(key, StringComparison.Ordinal); return k < 0 ? "" : msg.Substring(k + key.Length).Trim().TrimEnd('.'); }
             if (msg.Contains("no such table:"))
             {
@@ -721,6 +736,7 @@ namespace SqlServerStandIn
             var def = new TableDef { Name = name };
             foreach (var c in cols) def.Columns.Add(new ColumnDef { Name = c.Name.Length == 0 ? "col" + def.Columns.Count : c.Name, Type = c.Type.ToString() });
             Catalog.Create(Conn(), def, TranslateExpr);
+            if (name.StartsWith("#")) tempTables.Add((Database, name));
             foreach (var row in rows)
             {
                 using (var cmd = Conn().CreateCommand())
@@ -837,7 +853,15 @@ namespace SqlServerStandIn
 
         static ScalarExpression WrapConvert(Translator tr, ScalarExpression v, SqlType target)
         {
-            if (v == null || v is NullLiteral || v is DefaultLiteral || target == null || target.IsString || target.IsBinary) return v;
+            if (v == null || v is NullLiteral || v is DefaultLiteral || target == null || target.IsBinary) return v;
+            if (target.IsString)
+            {
+                if (target.Length <= 0 || (v is StringLiteral sl && sl.Value.Length <= target.Length)) return v;
+                var chk = new FunctionCall { FunctionName = new Identifier { Value = "t_chklen" } };
+                chk.Parameters.Add(v);
+                chk.Parameters.Add(new IntegerLiteral { Value = target.Length.ToString(CultureInfo.InvariantCulture) });
+                return chk;
+            }
             var src = tr.Infer(v);
             if (src != null && src.Name == target.Name && !target.IsExactNumeric) return v;
             var f = new FunctionCall { FunctionName = new Identifier { Value = "t_convert" } };

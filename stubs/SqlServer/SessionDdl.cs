@@ -144,6 +144,7 @@ namespace SqlServerStandIn
             if (def.Columns.Count(c => c.IdentitySeed != null) > 1)
                 throw new TsqlException(2744, "Multiple identity columns specified for table '" + name + "'. Only one identity column per table is allowed.");
             Catalog.Create(Conn(), def, TranslateExpr);
+            if (name.StartsWith("#")) tempTables.Add((Database, name));
             Log.Write(spid, "created table " + name);
         }
 

@@ -524,6 +524,10 @@ namespace SqlServerStandIn
                         return Call("t_add", be.FirstExpression, be.SecondExpression, Str(ta?.ToString()), Str(tb?.ToString()));
                     return Call("t_sub", be.FirstExpression, be.SecondExpression, Str(ta?.ToString()));
                 }
+                case BinaryExpression bd when bd.BinaryExpressionType == BinaryExpressionType.Divide:
+                    if (bd.SecondExpression is IntegerLiteral il && il.Value != "0") return bd;
+                    if (bd.SecondExpression is NumericLiteral nl && decimal.TryParse(nl.Value, NumberStyles.Float, CultureInfo.InvariantCulture, out var dv) && dv != 0) return bd;
+                    return Call("t_div", bd.FirstExpression, bd.SecondExpression);
                 case FunctionCall fc: return TransformFunction(fc);
                 case QuerySpecification qs:
                 {

@@ -74,7 +74,7 @@ namespace SqlServer.Tests
         {
             using (var c = Open())
             {
-                Exec(c, "CREATE TABLE TAB_Configuracoes (Cod int NOT NULL PRIMARY KEY, Descricao varchar(100), Valor decimal(12,2), Data datetime)");
+                Exec(c, "CREATE TABLE TAB_Configuracoes (Cod int NOT NULL PRIMARY KEY, Descricao varchar(max), Valor decimal(12,2), Data datetime)");
                 using (var cmd = new SqlCommand("insert into TAB_Configuracoes (Cod, Descricao, Valor, Data) values (@Cod, @Descricao, @Valor, @Data)", c))
                 {
                     cmd.Parameters.AddWithValue("@Cod", 7);
@@ -90,7 +90,7 @@ namespace SqlServer.Tests
                     using (var r = cmd.ExecuteReader())
                     {
                         Assert.True(r.Read());
-                        Assert.Equal(100, r.GetString(0).Length);
+                        Assert.Equal(5000, r.GetString(0).Length);
                         Assert.Equal(12.35m, r.GetDecimal(1));
                         Assert.Equal(new DateTime(2023, 5, 6, 7, 8, 9), r.GetDateTime(2));
                     }
