@@ -69,10 +69,14 @@ namespace SqlServerStandIn
             return c;
         }
 
-        public void Reset()
+        /// <summary>The reset-connection flag of a pooled connection's next request: back to the login state.</summary>
+        public void Reset(bool keepTransaction = false)
         {
-            if (tranCount > 0) { try { Catalog.Exec(tranConn, "ROLLBACK"); } catch (SqliteException) { } }
-            tranCount = 0; tranConn = null;
+            if (!keepTransaction)
+            {
+                if (tranCount > 0) { try { Catalog.Exec(tranConn, "ROLLBACK"); } catch (SqliteException) { } }
+                tranCount = 0; tranConn = null;
+            }
             // #temp tables live in the database's file here: drop this session's ones
             foreach (var (db, table) in tempTables)
             {

@@ -31,7 +31,7 @@ namespace SqlServerStandIn
                     byte type, status;
                     byte[] msg = ReadMessage(out type, out status);
                     if (msg == null) return;
-                    if ((status & 0x08) != 0 || (status & 0x10) != 0) session.Reset();
+                    if ((status & 0x08) != 0) session.Reset(); else if ((status & 0x10) != 0) session.Reset(keepTransaction: true);
                     switch (type)
                     {
                         case 0x12: PreLogin(); break;
