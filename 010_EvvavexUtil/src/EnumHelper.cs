@@ -74,6 +74,31 @@ namespace Evvavex.Util
             return Convert.ToInt32(enumValue);        
         }
 
+        /// <summary>
+        /// The member's number, for a value given as an enum, its name or its number.
+        /// </summary>
+        public static int RetornaIdDoEnumeradoInt(object valor, Type tipoEnum)
+        {
+            if (valor is string texto)
+                return Convert.ToInt32(Enum.Parse(tipoEnum, texto, true));
+            return Convert.ToInt32(Enum.ToObject(tipoEnum, valor));
+        }
+
+        /// <summary>
+        /// The text the member is written as in XML (its XmlEnum name, as in the schema classes
+        /// where member item1 is written "1"), or its name when it has none.
+        /// </summary>
+        public static string RetornaXmlAttributeDoEnumerado(object valor, Type tipoEnum)
+        {
+            object membro = valor is string texto ? Enum.Parse(tipoEnum, texto, true) : Enum.ToObject(tipoEnum, valor);
+            string nome = Enum.GetName(tipoEnum, membro);
+            if (nome == null)
+                return membro.ToString();
+            var atributo = tipoEnum.GetField(nome).GetCustomAttributes(typeof(System.Xml.Serialization.XmlEnumAttribute), false)
+                .OfType<System.Xml.Serialization.XmlEnumAttribute>().FirstOrDefault();
+            return atributo?.Name ?? nome;
+        }
+
         public static T RetornaEnum<T>(int valEnum) where T : struct, Enum
         {
             // No range check is done: numbers with no matching member still produce a value of T.
