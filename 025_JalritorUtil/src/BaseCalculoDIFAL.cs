@@ -24,13 +24,5 @@ namespace Jalritor.Util
         [Description("Base Cheia")]
         [InformacaoAdicional("Para o cálculo do DIFAL será utilizada base cheia, independente de ter redução ou não na Base de ICMS")]
         BaseCheia = 3,
-
-        // names the callers use
-        [Description("Base ICMS")]
-        Valor_Produto = BaseICMS,
-        [Description("Base Cheia")]
-        Valor_Operacao = BaseCheia,
-        [Description("Base Reduzida")]
-        Valor_Operacao_Com_Reducao = BaseReduzida
     }
 }

@@ -104,11 +104,7 @@ namespace Jalritor.Util
         /// NF-e de Devolução/Retorno
         /// </summary>
         [Description("NFe de Devolução/Retorno")]
-        NFedeDevolucaoRetorno = 4,
-
-        // names the callers use
-        [Description("NFe de Devolução/Retorno")]
-        DevolucaoRetorno = NFedeDevolucaoRetorno
+        NFedeDevolucaoRetorno = 4
     }
 
     /// <summary>

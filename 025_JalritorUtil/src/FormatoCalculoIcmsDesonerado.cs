@@ -12,12 +12,5 @@ namespace Jalritor.Util
 
         [Description("Base Por Dentro(IN GSE N°1563 - GO)")]
         BasePorDentroINGSE1563GO = 2,
-
-        // names the callers use
-        NaoInformado_AssumeRegraFormato1 = 0,
-        [Description("Base Simples")]
-        EquacaoBasicaOuCalculoPorFora = BaseSimples,
-        [Description("Base Por Dentro(IN GSE N°1563 - GO)")]
-        EquacaoComplexaOuCalculoPorDentro = BasePorDentroINGSE1563GO
     }
 }

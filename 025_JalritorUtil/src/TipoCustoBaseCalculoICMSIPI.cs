@@ -15,11 +15,5 @@ namespace Jalritor.Util
 
         [Description("Custo Reposição")]
         CustoReposicao = 3,
-
-        // names the callers use
-        [Description("Custo")]
-        UltimoCusto = Custo,
-        [Description("Custo Reposição")]
-        CustoUltimaCompra = CustoReposicao
     }
 }

@@ -6,6 +6,7 @@ using System.IO;
 using System.Web.SessionState;
 using System.Web.UI;
 using Evvavex.Util;
+using Jalritor.Util.UI;
 using Microsoft.Reporting.WebForms;
 
 namespace Jalritor.Util.Report

@@ -78,17 +78,17 @@ namespace Jalritor.Util.Report
             return ExecutarScript(script);
         }
 
-        public void Gerar(ReportViewer rptViewer, ModoImpressao ModoImpressao)
+        public void Gerar(Microsoft.Reporting.WebForms.ReportViewer rptViewer, ModoImpressao ModoImpressao)
         {
             Gerar(rptViewer, ModoImpressao, OrientacaoImpressao.PADRAO, 0, 0);
         }
 
-        public void Gerar(ReportViewer rptViewer, ModoImpressao ModoImpressao, OrientacaoImpressao OrientacaoImpressao)
+        public void Gerar(Microsoft.Reporting.WebForms.ReportViewer rptViewer, ModoImpressao ModoImpressao, OrientacaoImpressao OrientacaoImpressao)
         {
             Gerar(rptViewer, ModoImpressao, OrientacaoImpressao, 0, 0);
         }
 
-        public string Gerar(ReportViewer rptViewer, ModoImpressao ModoImpressao, OrientacaoImpressao OrientacaoImpressao, decimal Width, decimal Height)
+        public string Gerar(Microsoft.Reporting.WebForms.ReportViewer rptViewer, ModoImpressao ModoImpressao, OrientacaoImpressao OrientacaoImpressao, decimal Width, decimal Height)
         {
             string formato = "PDF";
             if (ModoImpressao == ModoImpressao.EXCEL)
@@ -212,7 +212,7 @@ namespace Jalritor.Util.Report
             if (!string.IsNullOrEmpty(script))
             {
                 string pagina = HttpContext.Current.Request.AppRelativeCurrentExecutionFilePath.Replace("~/", "");
-                link = UtilReport.UrlHelper.ResolveUrl("~/RL_Visualizacao.aspx?Pagina=" + pagina + "&UtilizarReportDominio=True&" + script);
+                link = Jalritor.Util.UI.UrlHelper.ResolveUrl("~/RL_Visualizacao.aspx?Pagina=" + pagina + "&UtilizarReportDominio=True&" + script);
 
                 if (CodigoCliente > 0)
                     link = string.Format("{0}&Application=1", link);

@@ -58,7 +58,7 @@ namespace Jalritor.Util.Report
                     UpdateChain(tag);
                 }
                 else if (tag.Equals("quebrapagina"))
-                    document.Add(Chunk.NEXTPAGE);
+                    document.Add(Chunk.Nextpage);
                 else if (tag.Equals("hr", StringComparison.OrdinalIgnoreCase))
                 {
                     LineSeparator line = new LineSeparator();

@@ -9,7 +9,7 @@ namespace Jalritor.Util.Report
     /// Representa pares nome/valor que podem ser usados como origens de dados que dão suporte a um relatório
     /// </summary>
     [Serializable()]
-    public abstract class ReportDataSource
+    public class ReportDataSource
     {
 
         public ReportDataSource(String name, IEnumerable<object> dataSourceValue)

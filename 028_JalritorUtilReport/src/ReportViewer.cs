@@ -1,4 +1,3 @@
-using Jalritor.Util.Report.UtilReport;
 using Evvavex.Util.Report;
 using Microsoft.Reporting.WebForms;
 using System;

@@ -3,7 +3,7 @@ using System;
 namespace Jalritor.Util.Report
 {
     [Serializable]
-    public abstract class SubreportDefinition
+    public class SubreportDefinition
     {
         /// <summary>
         /// Pairs a subreport name as the main report refers to it with its definition bytes.

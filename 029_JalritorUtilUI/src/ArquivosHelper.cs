@@ -368,7 +368,7 @@ namespace Jalritor.Util.UI
 
                 if (file.Exists)
                 {
-                    if (Jalritor.Util.ArquivosHelper.ExtensaoRenderizadaPeloNavegador(file.Extension.ToLower()))
+                    if (ExtensaoRenderizadaPeloNavegador(file.Extension.ToLower()))
                     {
                         fileName = UrlHelper.EscapeDataString(fileName);
                         fileName = fileName.Replace("'", @"\'");
@@ -462,6 +462,39 @@ namespace Jalritor.Util.UI
 
             return inspection.Length == 0 ? new Tuple<string, string>("", "") : new Tuple<string, string>(inspection.ByFileExtension()[0].Extension, inspection.ByMimeType()[0].MimeType);
         }
+        /// <summary>
+        /// The file extensions (with the dot) a browser shows by itself, each with the MIME type to
+        /// send it with; other files are offered as downloads.
+        /// </summary>
+        public static Dictionary<string, string> RetornaExtensoesRenderizadasPeloNavegador()
+        {
+            return new Dictionary<string, string>
+            {
+                { ".pdf", "application/pdf" },
+                { ".txt", "text/plain" },
+                { ".htm", "text/html" },
+                { ".html", "text/html" },
+                { ".xml", "text/xml" },
+                { ".jpg", "image/jpeg" },
+                { ".jpeg", "image/jpeg" },
+                { ".png", "image/png" },
+                { ".gif", "image/gif" },
+                { ".bmp", "image/bmp" },
+                { ".svg", "image/svg+xml" },
+                { ".webp", "image/webp" },
+                { ".mp3", "audio/mpeg" },
+                { ".mp4", "video/mp4" }
+            };
+        }
+
+        /// <summary>
+        /// Whether the browser shows a file of this extension (with the dot, in lower case) by itself.
+        /// </summary>
+        public static bool ExtensaoRenderizadaPeloNavegador(string extensao)
+        {
+            return RetornaExtensoesRenderizadasPeloNavegador().ContainsKey(extensao);
+        }
+
         private static Tuple<string, string> RetornaExtensaoXLS(byte[] arquivo)
         {
             var byteFiles = new Dictionary<byte[], string>()

@@ -5,6 +5,7 @@ using System.Web;
 using System.Web.UI;
 using System.Web.UI.WebControls;
 using Jalritor.Util.UI.Controls;
+using Page = System.Web.UI.Page;
 
 namespace Jalritor.Util.UI
 {
