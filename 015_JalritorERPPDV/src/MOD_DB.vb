@@ -28,11 +28,13 @@ Public Class MOD_DB
         Return dt
     End Function
 
-    Public Function ConsultaSQLDataSet(ByVal sql As String) As DataSet
+    Public Function ConsultaSQLDataSet(ByVal sql As String, ParamArray parametros() As SqlParameter) As DataSet
         Dim ds As New DataSet
         Using conexao As New SqlConnection(StrSql)
             conexao.Open()
-            Using da As New SqlDataAdapter(New SqlCommand(sql, conexao) With {.CommandTimeout = 9999})
+            Dim cmd As New SqlCommand(sql, conexao) With {.CommandTimeout = 9999}
+            cmd.Parameters.AddRange(parametros)
+            Using da As New SqlDataAdapter(cmd)
                 da.Fill(ds)
             End Using
         End Using

@@ -98,7 +98,7 @@ Public Class MOD_IntegracaoPOS
         ' In local-network mode the query goes through the web service and links user to
         ' gateway to terminal. Otherwise it reads the gateway-terminal table directly by
         ' CodUsuarios.
-        If modiPDV.Configuracao.Rede = Enumerados.TipoRede.Local Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             sql.AppendLine(" SELECT TipoPOS As TipoPOS, ")
             sql.AppendLine("        imp.TipoParcelamento, ")
             sql.AppendLine("        isnull(imp.NumeroSerial, '') as NumeroSerial, ")
@@ -155,7 +155,7 @@ Public Class MOD_IntegracaoPOS
 
     Public Function RetornaTipoPOSIntegrado(codPOS As Integer) As TipoPOS
         Dim nomeTabela As String
-        If modiPDV.Configuracao.Rede = Enumerados.TipoRede.Local Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             nomeTabela = "TAB_Impressoras"
         Else
             nomeTabela = "TAB_GerenciadoresComunicacaoWebImpressoras"
@@ -177,7 +177,7 @@ Public Class MOD_IntegracaoPOS
 
         Dim sql As New StringBuilder
         Dim ds As DataSet
-        If modiPDV.Configuracao.Rede = Enumerados.TipoRede.Local Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             sql.AppendLine(" SELECT TipoPOS As TipoPOS, ")
             sql.AppendLine("        isnull(imp.NumeroSerial, '') as NumeroSerial, ")
             sql.AppendLine("        isnull(imp.SecretKey, '') as SecretKey, ")
@@ -243,7 +243,7 @@ Public Class MOD_IntegracaoPOS
     Public Function VerificarDispositivoPosUsuario() As Boolean
         Dim sql As New StringBuilder
         Dim ds As DataSet
-        If modiPDV.Configuracao.Rede = Enumerados.TipoRede.Local Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             sql.AppendLine(" SELECT imp.Cod ")
             sql.AppendLine(" FROM TAB_GerenciadoresComunicacaoWeb gen ")
             sql.AppendLine(" INNER JOIN TAB_GerenciadoresComunicacaoWebImpressoras genImp ON genImp.CodGerenciadoresComunicacaoWeb = gen.Cod ")
@@ -273,7 +273,7 @@ Public Class MOD_IntegracaoPOS
         sql.AppendLine(" FROM TAB_BandeirasCartao ban ")
         sql.AppendLine(String.Format(" WHERE ban.Cod = {0} ", codBandeirasCartao))
 
-        If modiPDV.Configuracao.Rede = Enumerados.TipoRede.Local Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             ds = modiPDV.PegaDataSetWS(sql.ToString)
         Else
             ds = modiDB.ConsultaSQLDataSet(sql.ToString)

@@ -1191,4 +1191,23 @@ Partial Public Class MOD_NFCe31
 #End Region
 
 
+    ' This file calls the MOD_PDV helpers unqualified, as on a module; here they run on modiPDV.
+    Private ReadOnly Property Configuracao As Entidades.Configuracoes
+        Get
+            Return modiPDV.Configuracao
+        End Get
+    End Property
+    Private Function RetornaZero(ByVal Valor As Object) As Decimal
+        Return modiPDV.RetornaZero(Valor)
+    End Function
+    Private Function RetornaBranco(ByVal Valor As Object) As String
+        Return modiPDV.RetornaBranco(Valor)
+    End Function
+    Private Function SomenteNumeros(ByVal Str As String) As String
+        Return modiPDV.SomenteNumeros(Str)
+    End Function
+    Private Function PegaCampo(ByVal Tabela As String, ByVal Campo As String, ByVal Chave As Integer, Optional SQL As String = "", Optional campoChave As String = "Cod") As String
+        Return modiPDV.PegaCampo(Tabela, Campo, Chave, SQL, campoChave)
+    End Function
+
 End Class

@@ -385,7 +385,7 @@ Partial Public Class MOD_NFCe31
 
     Public Function RetornaCertificadoDigital(codEmpresas As Integer) As System.Security.Cryptography.X509Certificates.X509Certificate2
 
-        If modiPDV.Configuracao.Rede = eTipoRede.LOCAL Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
 
             Dim obj As Object = WS.RetornaCertificadoDigital(codEmpresas)
             Dim cert As System.Security.Cryptography.X509Certificates.X509Certificate2

@@ -137,7 +137,7 @@ Partial Public Class MOD_PDV
                     For Each lote As ItemVendaLotes In Lotes
 
                         Dim indexItem As Object =
-                            ItemVendaAtual.Lotes.FindLastIndex(Function(ui) ui.Lotes = lote.Lotes _
+                            ItemVendaAtual.Lotes.FindLastIndex(Function(ui) ui.Lote = lote.Lote _
                             And ui.DataFabricacao = lote.DataFabricacao _
                             And ui.DataValidade = lote.DataValidade)
 

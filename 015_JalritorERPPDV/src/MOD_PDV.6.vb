@@ -60,7 +60,7 @@ Partial Public Class MOD_PDV
     ''' </summary>
     Public Function VerificarModuloAtivo(ByVal modulo As AtualizacaoDataBase.Enumerados.ModuloMenuEnum.ModuloMenu) As Boolean
         Dim cod_modulo = CInt(modulo)
-        If Configuracao.Rede = Enumerador.Rede.Standalone Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Return WS.VerificarModuloAtivo(cod_modulo)
         End If
 
@@ -113,7 +113,7 @@ Partial Public Class MOD_PDV
             Return 0
         End If
 
-        If Configuracao.Rede = Enumerador.Rede.Standalone Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
 
             Dim lista As New List(Of Entidades.ItemVenda)
             Entidades.Serializacao(Of Entidades.ItemVenda).Deserialize(lista, Entidades.Enumerados.pathArquivo.ItemVenda)
@@ -218,7 +218,7 @@ Partial Public Class MOD_PDV
         'Rede standalone
         Dim ds As New DataSet
         Dim qtd As String = ""
-        If Configuracao.Rede = Enumerador.Rede.Standalone Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Return WS.VerificaFormaPagamentoPix(CodNotas)
         Else
             ' Outside standalone mode Pix is always reported as not used.
@@ -230,7 +230,7 @@ Partial Public Class MOD_PDV
         'Rede standalone
         Dim ds As New DataSet
         Dim qtd As String = ""
-        If Configuracao.Rede = Enumerador.Rede.Standalone Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Return WS.RealizaDevolucaoPix(CodNotas)
         Else
             ' Outside standalone mode no refund is attempted and an empty string is returned.
@@ -267,7 +267,7 @@ Partial Public Class MOD_PDV
 
         ' Standalone mode lists printers linked to the user's web communication manager through
         ' the web service; otherwise the local table is filtered by the user's code.
-        If Configuracao.Rede = Enumerador.Rede.Standalone Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             sql.AppendLine(" SELECT imp.Cod, ")
             sql.AppendLine("        imp.Descricao ")
             sql.AppendLine(" FROM TAB_GerenciadoresComunicacaoWeb gen ")

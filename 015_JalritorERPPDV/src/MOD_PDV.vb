@@ -328,11 +328,11 @@ Falha:  ' Se ocorrer algum erro
         Dim QtdeItems As Decimal = 0
 
         If Lote = "" Then
-            QtdeItems = (From it In itens Where it.CodProduto = CodProdutos Select it.Quantidade).Sum
+            QtdeItems = (From it In itens Where it.CodProdutos = CodProdutos Select it.Quantidade).Sum
         Else
-            QtdeItems = (From it In itens Where it.CodProduto = CodProdutos Select it.Quantidade).Sum
+            QtdeItems = (From it In itens Where it.CodProdutos = CodProdutos Select it.Quantidade).Sum
 
-            QtdeItems += (From it In itens Where it.CodProduto = CodProdutos).
+            QtdeItems += (From it In itens Where it.CodProdutos = CodProdutos).
                           SelectMany(Function(x) x.Lotes).
                           Where(Function(x) x.Lote = Lote).Sum(Function(x) x.Quantidade)
 

@@ -36,7 +36,7 @@ Public Class MOD_SAT
 
 #Region "Preenchimento da NFe para cancelar"
 
-        If modPDV.Configuracao.Rede = TipoRede.Servidor Then
+        If modPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             nfe = NF_e.UtilNFe.Serializacao.XMLParaClasse(Of NF_e.Entidade.NFe)(modPDV.WS.ReemprimirNFCe(cod))
 
         Else
@@ -125,7 +125,7 @@ Public Class MOD_SAT
             End If
         End If
 
-        If modPDV.Configuracao.Rede = TipoRede.Servidor Then
+        If modPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Dim resAtualizar = modPDV.WS.AtualizarDadosCFe(dadoscfe)
         Else
             Dim lstCampos As New ArrayList

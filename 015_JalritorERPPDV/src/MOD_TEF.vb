@@ -22,7 +22,7 @@ Public Class MOD_TEF
                 Return
             End If
 
-            If modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.SemTEF Then
+            If modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.SemTEF Then
                 Return
             End If
 
@@ -40,14 +40,14 @@ Public Class MOD_TEF
                 ' needs the company CNPJ. Any other type stays SemTEF with an empty CNPJ.
                 Select Case modiPDV.Configuracao.TipoTEF
 
-                    Case Enumerados.TipoTEF.Getnet
+                    Case Jalritor.TEF.Enumerados.TipoTEF.Getnet
                         tipo = Jalritor.TEF.Enumerados.TipoTEF.PayGo
                         cnpj = modiPDV.RetornaBranco(modiPDV.PegaCampo("TAB_Empresas", "CNPJ", modiPDV.Configuracao.CodEmpresas, "", "Cod"))
 
-                    Case Enumerados.TipoTEF.Stone
+                    Case Jalritor.TEF.Enumerados.TipoTEF.Stone
                         tipo = Jalritor.TEF.Enumerados.TipoTEF.Ppbanrisul
 
-                    Case Enumerados.TipoTEF.Cielo
+                    Case Jalritor.TEF.Enumerados.TipoTEF.Cielo
                         tipo = Jalritor.TEF.Enumerados.TipoTEF.Cielo
 
                 End Select
@@ -97,7 +97,7 @@ Public Class MOD_TEF
                 Return msgComprovante
             End If
 
-            If modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.SemTEF Then
+            If modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.SemTEF Then
                 Return msgComprovante
             End If
 
@@ -148,7 +148,7 @@ Public Class MOD_TEF
                 Return msgComprovante
             End If
 
-            If modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.SemTEF Then
+            If modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.SemTEF Then
                 Return msgComprovante
             End If
 
@@ -179,14 +179,14 @@ Public Class MOD_TEF
             Dim cnpj As String = String.Empty
             Select Case modiPDV.Configuracao.TipoTEF
 
-                Case Enumerados.TipoTEF.Getnet
+                Case Jalritor.TEF.Enumerados.TipoTEF.Getnet
                     tipo = Jalritor.TEF.Enumerados.TipoTEF.PayGo
                     cnpj = modiPDV.RetornaBranco(modiPDV.PegaCampo("TAB_Empresas", "CNPJ", modiPDV.Configuracao.CodEmpresas, "", "Cod"))
 
-                Case Enumerados.TipoTEF.Stone
+                Case Jalritor.TEF.Enumerados.TipoTEF.Stone
                     tipo = Jalritor.TEF.Enumerados.TipoTEF.Ppbanrisul
 
-                Case Enumerados.TipoTEF.Cielo
+                Case Jalritor.TEF.Enumerados.TipoTEF.Cielo
                     tipo = Jalritor.TEF.Enumerados.TipoTEF.Cielo
 
             End Select
@@ -303,7 +303,7 @@ Public Class MOD_TEF
                 Return lst_retorno
             End If
 
-            If modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.SemTEF Then
+            If modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.SemTEF Then
                 Return lst_retorno
             End If
 

@@ -158,7 +158,7 @@ Public Class MOD_TEFAccipiens
         Dim CodigoCupom As Integer
         ' In an affiliated network, the coupon number sent to the service is the pre-sale code
         ' linked to the note, not the note code.
-        If modiPDV.Configuracao.Rede = Enumerados.Rede.Afiliada Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             CodigoCupom = modiPDV.RetornaZero(modiPDV.PegaCampo("TAB_PreVenda", "Cod", 0, "Select top 1 Cod From TAB_PreVenda Where CodNotas = " & cod, "Cod"))
         Else
             CodigoCupom = cod

@@ -50,7 +50,7 @@ Public Class frmCaixa
 
         modiPDV.CarregaComboBancos(cmbCodBanco, True, True)
 
-        If modiPDV.Configuracao.Rede = Util.TipoRede.Servidor Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
 
             cmbModoImpressao.Visible = True
         Else

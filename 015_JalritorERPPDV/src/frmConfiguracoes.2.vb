@@ -1,19 +1,18 @@
 Partial Public Class frmConfiguracoes
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' This method has no Handles clause, so it runs on Load only when attached with AddHandler.
-    ''' </summary>
-    Private Sub frmConfiguracoes_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmConfiguracoes_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Activate brings the form to the front and gives it focus before the stored settings are
         ' shown.
         Me.Activate()
+        modiPDV = New MOD_PDV
+        modiDB = New MOD_DB
 
         CarregaConfiguracoes()
 
         ' This runs after CarregaConfiguracoes, so it sees the form in its loaded state. Swapping
         ' the two calls would let it act on controls that have not been filled yet.
-        AjustarMensagemMenuFiscal(Me)
+        modiPDV.AjustarMensagemMenuFiscal(Me)
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click

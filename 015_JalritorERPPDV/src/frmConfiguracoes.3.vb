@@ -369,4 +369,18 @@ Partial Public Class frmConfiguracoes
 
     End Sub
 
+    ' This file calls the MOD_PDV helpers unqualified, as on a module; here they run on modiPDV.
+    Private Function Cor1() As Color
+        Return modiPDV.Cor1()
+    End Function
+    Private Function Cor3() As Color
+        Return modiPDV.Cor3()
+    End Function
+    Private Function MostraCombo(ByVal Combo As ComboBox, ByVal Valor As String, Optional ByVal SelectedValue As Boolean = True) As String
+        Return modiPDV.MostraCombo(Combo, Valor, SelectedValue)
+    End Function
+    Private Sub MontaComboCondicaoPagamento(ByVal cmbCombo As ComboBox, Optional ByVal branco As Boolean = False)
+        modiPDV.MontaComboCondicaoPagamento(cmbCombo, branco)
+    End Sub
+
 End Class

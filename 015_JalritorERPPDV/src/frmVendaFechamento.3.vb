@@ -509,7 +509,7 @@ Partial Public Class frmVendaFechamento
             LinkHTML = modiPDV.RetornaBranco(Split(Mensagem, "#")(1))
 
             'Faz a liberação da Venda Reservada
-            If modiPDV.Configuracao.Rede = Enumerados.TipoRedeComputadores.Cliente Then
+            If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente Then
                 If Venda.VendaReservada = True Then
                     modiDB.ExecutaSQLDBLocal("UPDATE TAB_PreVenda SET VendaReservada = 0 Where Cod = " & CodPreVenda)
                     modiDB.ExecutaSQLDBLocal("UPDATE TAB_PreVenda SET CodTerminalVendaReservada = 0 Where Cod = " & Venda.Cod)
@@ -592,7 +592,7 @@ Partial Public Class frmVendaFechamento
                 End If
 
                 'Valida as formas de pagamento permitidas pela natureza de operação quando não for somente pré-venda
-                If modiPDV.Configuracao.Rede = Enumerados.TipoRedeComputadores.Cliente And GerarApenasPreVenda = False Then
+                If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente And GerarApenasPreVenda = False Then
 
                     'Verifica no Dinheiro
                     If Natureza.Rows(0).Item("FormaPagamentoDinheiro") = 0 Then
@@ -689,7 +689,7 @@ Partial Public Class frmVendaFechamento
                 'verifica os DiasRecebimentoDebito e DiasRecebimentoCredito conforme a bandeira e TipoCartao nas parcelas
                 If modiPDV.Configuracao.UtilizaTef Then
                     ' TipoTEF 4 is the value mapped to Shipay at 629.
-                    If modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.TEFDual Or modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.Ciotef Or modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.ZooP Or modiPDV.Configuracao.TipoTEF = 4 Then
+                    If modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.TEFDual Or modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.Ciotef Or modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.ZooP Or modiPDV.Configuracao.TipoTEF = 4 Then
                         'Verificar existem parcelas com cartão e que elas não tem codigos de finalização do Pagamento por TEF
                         Dim ParcelasTransacaoCartaoNaoRealizadas = ParcelasVenda.Where(Function(b) b.CodFormasPagamento = 3 And b.CodigoFinalizacaoTransacaoCartao = String.Empty And b.UtilizaTef) _
                             .GroupBy(Function(b) New With {Key .CodBandeirasCartao = b.CodBandeirasCartao, Key .DescricaoBandeiraCartao = b.DescricaoBandeiraCartao, Key .UtilizaTEF = b.UtilizaTef, Key .TipoCartao = b.TipoCartao},
@@ -1016,7 +1016,7 @@ Partial Public Class frmVendaFechamento
             End If
 
             'Faz o teste da Rede 
-            If modiPDV.Configuracao.Rede = Enumerados.TipoRedeComputadores.Cliente Then
+            If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente Then
                 If Not GerarApenasPreVenda Then
                     ' BloquearVendaClienteDevedor values are described in the comment on this
                     ' line.
@@ -1163,7 +1163,7 @@ Partial Public Class frmVendaFechamento
             End Try
 
             'Verificação de preço De venda abaixo do preço de custo
-            If modiPDV.Configuracao.Rede = Enumerados.TipoRedeComputadores.Cliente Then
+            If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente Then
                 Dim str As String = String.Empty
                 Dim strProduto As String = String.Empty
                 Dim validarListaDePrecos As Boolean = ConversorHelper.Bool(modiPDV.PegaCampo("TAB_ConfiguradorGeral", "SomentePermitirTabelaPrecosPadraoCliente", 1))
@@ -1464,8 +1464,8 @@ Partial Public Class frmVendaFechamento
                                 MessageBox.Show(NFCe.Motivo, "Erro", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                                 'No caso do Tef, se a nota retornar rejeição, a transação já foi confirmada, então é impresso apenas o comprovante do TEF.
-                                If modiPDV.Configuracao.UtilizaTef And (modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.TEFDual Or modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.Ciotef Or
-                                    modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.ZooP Or modiPDV.Configuracao.TipoTEF = 4) Then
+                                If modiPDV.Configuracao.UtilizaTef And (modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.TEFDual Or modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.Ciotef Or
+                                    modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.ZooP Or modiPDV.Configuracao.TipoTEF = 4) Then
                                     Dim valorParcelas = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 3 And x.UtilizaTef = True).Sum(Function(x) x.Valor))
                                     If valorParcelas > 0 Then
                                         'Mensagem para usuários
@@ -1663,7 +1663,7 @@ Partial Public Class frmVendaFechamento
                 'Verifica se é necessário imprimir o Termo Cliente do TEF
                 If modiPDV.Configuracao.UtilizaTef Then
                     'ControlID
-                    If modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.ControlID Then
+                    If modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.ControlID Then
                         Dim valorParcelas = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 3 And x.UtilizaTef = True).Sum(Function(x) x.Valor))
                         If valorParcelas > 0 Then
                             '<---Impressão VIA TEF TEF --->'
@@ -1768,7 +1768,7 @@ Partial Public Class frmVendaFechamento
                 'Verifica se é necessário imprimir o Termo Cliente do TEF
                 If modiPDV.Configuracao.UtilizaTef Then
                     'ControlID
-                    If modiPDV.Configuracao.TipoTEF = Enumerados.TipoTEF.ControlID Then
+                    If modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.ControlID Then
                         Dim valorParcelas = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 3 And x.UtilizaTef = True).Sum(Function(x) x.Valor))
                         If valorParcelas > 0 Then
                             '<---Impressão VIA TEF TEF --->'
@@ -1884,7 +1884,7 @@ Partial Public Class frmVendaFechamento
         If modiPDV.Configuracao.ImprimirPreVenda = True And GerarApenasPreVenda = True Then
             'Emite o Pedido
             Dim PDVOff As Integer
-            If modiPDV.Configuracao.Rede = Enumerados.TipoRedeComputadores.Cliente Then
+            If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente Then
                 PDVOff = 0
             Else
                 'Layout não precisa montar verificar o que esta gravado no banco

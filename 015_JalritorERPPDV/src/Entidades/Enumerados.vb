@@ -48,5 +48,26 @@ Public Class Enumerados
 
     End Enum
 
+    ''' <summary>
+    ''' Configuracao.Rede: 0 works through the web service, 1 on the terminal's own SQL Server.
+    ''' </summary>
+    Public Enum TipoRede
+        <Description("On-Line")> Servidor = 0
+        <Description("Off-Line")> Cliente = 1
+    End Enum
+
+    ''' <summary>
+    ''' CodFormasPagamento of a sale's parcels.
+    ''' </summary>
+    Public Enum FormasPagto
+        <Description("Dinheiro")> Dinheiro = 1
+        <Description("Cheque")> Cheque = 2
+        <Description("Cartão")> Cartão = 3
+        <Description("Troca")> Troca = 4
+        <Description("A Prazo")> aPrazo = 5
+        <Description("Crédito/Adiantamento")> Credito = 6
+        <Description("Outros")> Outros = 7
+    End Enum
+
 End Class
 End Namespace

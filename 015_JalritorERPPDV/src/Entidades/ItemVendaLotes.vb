@@ -8,6 +8,8 @@ Public Class ItemVendaLotes
 
         Public Property Lote As String
         Public Property Quantidade As Decimal
+        Public Property DataFabricacao As Date
+        Public Property DataValidade As Date
 
 #End Region
 

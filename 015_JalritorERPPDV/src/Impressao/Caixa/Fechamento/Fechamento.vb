@@ -633,7 +633,7 @@ Public Class Fechamento
 
                 ' Cards always get two zero-valued rows, credit and debit, carrying the counted
                 ' card values, whether or not blind counting is on.
-                If FormaPagamento = FormaPagamento.Cartão Then
+                If FormaPagamento = FormaPagamento.Cartao Then
 
                     Dim objFormaPgto As New MV_FormasPagamento
 
