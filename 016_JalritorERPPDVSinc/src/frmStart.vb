@@ -7,7 +7,13 @@ Imports Jalritor.ERP.PDVSinc.Entidades
 
 Public Class frmStart
 
+    ' Mono runs Load again when the window is recreated during Load (ShowInTaskbar in AbreTela);
+    ' the start runs once.
+    Private iniciado As Boolean
+
     Private Sub frmStart_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
+        If iniciado Then Return
+        iniciado = True
         'Se Já estiver aberto um processo, fecha
         Dim x As Process() = Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName)
         ' GetProcessesByName includes this process, so any count above one means another process
@@ -107,8 +113,10 @@ Public Class frmStart
         ' frmConfiguracoes are the ones used here.
         Jalritor.ERP.PDVSinc.Entidades.Serializacao(Of Configuracoes).Deserialize(configs, Enumerados.pathArquivo.Configuracao) 'Chama as funções genéricas de serialize/deserialize      
         'Inicializa a tela principal
-        WindowState = FormWindowState.Minimized
+        ' ShowInTaskbar recreates the window, so it changes before the window is minimized: a
+        ' minimized window recreated without a window manager waits for a map that never comes.
         ShowInTaskbar = False
+        WindowState = FormWindowState.Minimized
         Select Case configs.TipoSincronizador
             Case Entidades.Enumerados.TipoSincronizador.Vendas_PDV, Entidades.Enumerados.TipoSincronizador.Pedidos_Qion
                 Dim frmPrincipal As New frmPrincipal
