@@ -169,4 +169,30 @@ namespace Jalritor.NF_e
         Avista = 0,
         Aprazo = 1
     }
+
+    /// <summary>
+    /// Situation of a queried NF-e as written to NFe.Situacao (same numbers as Situacao).
+    /// </summary>
+    public enum StatusNFe
+    {
+        AUTORIZADA = 2,
+        RECUSADA = 3
+    }
+
+    /// <summary>
+    /// cStatus values set by the program itself, outside the SEFAZ reply codes.
+    /// </summary>
+    public enum StatusEspecial
+    {
+        TRANSMISSAO_INVALIDA = -1
+    }
+
+    /// <summary>
+    /// Fiscal document model by its layout code (mod).
+    /// </summary>
+    public static class ModeloDocumento
+    {
+        public const string NFe = "55";
+        public const string NFCe = "65";
+    }
 }

@@ -63,7 +63,7 @@ namespace Jalritor.NF_e
                 ValidarXml.ValidarXMLConfirmacaoRecebimento_v4_00(soap);
 
                 //Envia o Xml
-                XmlDocument documento = new Transmissao().TransmitirNFE(soap, certificado, url, webProxy: null, 
+                XmlDocument documento = new Transmissao().TransmitirNFE(soap, certificado, url, proxy: null, 
                     TransmitirNFe4_00 : nfe.TransmitirNFe4_00);
 
                 //Trata o retorno do envio da Manifestação para a nfe

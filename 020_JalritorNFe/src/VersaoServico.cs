@@ -6,5 +6,6 @@ namespace Jalritor.NF_e
     public static class VersaoServico
     {
         public const string _200 = "2.00";
+        public const string _310 = "3.10";
     }
 }

@@ -1493,7 +1493,12 @@ namespace Jalritor.NF_e
         /// Método para pegar a URL completa dos Serviços de Distribuição de Documetnos Fiscais
         /// </summary>
         /// <returns>URL Completa do Serviço de Distribuição de Documetnos Fiscais</returns>
-        public static string DefineURLDownloadDFe(DistribuicaoDFe docFisc)
+        public static string DefineURLDownloadDFe(DownloadDocFiscais docFisc)
+        {
+            return DefineURLDownloadDFe(new Entidade.DistribuicaoDFe { Ambiente = docFisc.Ambiente });
+        }
+
+        public static string DefineURLDownloadDFe(Entidade.DistribuicaoDFe docFisc)
         {
             // Valor Padrão para os 2 ambientes
             if (docFisc.Ambiente == 1)
@@ -1505,5 +1510,16 @@ namespace Jalritor.NF_e
                 return "https://hom1.nfe.fazenda.gov.br/NFeDistribuicaoDFe/NFeDistribuicaoDFe.asmx";
             }
         }//fim método DefineURLDownloadDFe
+
+        /// <summary>
+        /// URL of the national NF-e download service (NfeDownloadNF) by environment.
+        /// </summary>
+        public static string DefineURLDownload(NFeDownload nfeDownload)
+        {
+            if (nfeDownload.Ambiente == 1)
+                return "https://www.nfe.fazenda.gov.br/NfeDownloadNF/NfeDownloadNF.asmx";
+
+            return "https://hom.nfe.fazenda.gov.br/NfeDownloadNF/NfeDownloadNF.asmx";
+        }
     }// fim da classe WebServiceURL
 }// fimnamespace Classe WebServiceURL

@@ -304,6 +304,32 @@ namespace Jalritor.NF_e.UtilNFe
         }
 
         /// <summary>
+        /// Schemas of the NF-e download request (Rec_XSD_NFe resources).
+        /// </summary>
+        public static void ValidarXMLDownload(XmlDocument xmlDoc)
+        {
+            var schemasXsd = new List<SchemaXSD>();
+
+            schemasXsd.Add(new SchemaXSD
+            {
+                NameSpace = "http://www.portalfiscal.inf.br/nfe",
+                Xsd = Rec_XSD_NFe.downloadNFe_v1_00
+            });
+            schemasXsd.Add(new SchemaXSD
+            {
+                NameSpace = null,
+                Xsd = Rec_XSD_NFe.leiauteDownloadNFe_v1_00,
+            });
+            schemasXsd.Add(new SchemaXSD
+            {
+                NameSpace = null,
+                Xsd = Rec_XSD_NFe.tiposBasico_v1_03
+            });
+
+            ValidarXml.Validar(xmlDoc, schemasXsd);
+        }
+
+        /// <summary>
         /// A null NameSpace makes XmlSchemaSet take the target namespace declared inside the schema
         /// text itself.
         /// </summary>
