@@ -211,6 +211,14 @@ namespace Jalritor.NF_e
             return listaDet.ToArray();
         }
 
+        /// <summary>
+        /// ICMS group of an item in the 3.10 layout: the 4.00 group (CST/CSOSN rules) in the 3.10 class.
+        /// </summary>
+        private object CriarTag_ICMS(Entidade.NFeItem nfeItem)
+        {
+            return UtilNFe.Leiaute310.Converter(CriarTag_ICMS_4_00(nfeItem, false));
+        }
+
         private TNFeInfNFeDetImposto CriarTag_TNFeInfNFeDetImposto(Entidade.NFeItem nfeItem)
         {
             TNFeInfNFeDetImposto imposto = new TNFeInfNFeDetImposto();

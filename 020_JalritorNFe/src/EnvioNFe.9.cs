@@ -156,6 +156,14 @@ namespace Jalritor.NF_e
         #endregion
         #region TNFeInfNFeDetImposto
 
+        /// <summary>
+        /// ICMS group of an item in the 3.10 layout: the 4.00 group (CST/CSOSN rules) in the 3.10 class.
+        /// </summary>
+        private object CriarTag_ICMS(NFeItem nfeItem)
+        {
+            return Leiaute310.Converter(CriarTag_ICMS_4_00(nfeItem, 0, string.Empty, false));
+        }
+
         private TNFeInfNFeDetImposto CriarTag_TNFeInfNFeDetImposto(NFeItem nfeItem, NFe entNfe)
         {
             TNFeInfNFeDetImposto tagImposto = new TNFeInfNFeDetImposto();
