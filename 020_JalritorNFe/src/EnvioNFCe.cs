@@ -270,7 +270,7 @@ namespace Jalritor.NF_e
             VEnvioNFCe.NFe[0].infNFeSupl = nFeInfNFeSupl;
 
             //Criar o QrCode
-            QRCodeHelper qRCodeHelper = new QRCodeHelper();
+            ImpressaoNFCe.QRCodeHelper qRCodeHelper = new ImpressaoNFCe.QRCodeHelper();
             // The QR code is computed from the invoice after the key and digest exist, so this
             // must stay after signing.
             nfce.InfoSup_QrCode = qRCodeHelper.CalcularValorQRCode(nfce);
