@@ -1,5 +1,3 @@
-using Evvavex.Util.Exception;
-using Evvavex.Util.Util;
 using System;
 
 namespace Jalritor.SAT.Entidades

@@ -2,7 +2,6 @@ using Evvavex.Util;
 using Jalritor.NF_e.Entidade;
 using Jalritor.SAT.Entidades;
 using Jalritor.SAT.Schemas.CFeRecepcao;
-using Jalritor.SAT.Schemas.CFeRecepcao.CfeVenda.CredenciadoraCartaoCredito;
 using System;
 using System.Collections.Generic;
 using System.IO;

@@ -1,4 +1,4 @@
-// Layout classes of the official NF-e/NFC-e schemas (only the members the code uses).
+// Layout classes of the official fiscal document schemas, with only the members the code uses.
 namespace Jalritor.NF_e.Schemas.leiauteConfRecebto_v1_00 {
 
     /// <remarks/>
