@@ -339,7 +339,7 @@ namespace Jalritor.NF_e.UtilNFe
 		/// </summary>
 		public string TrataErroExcecao(string erro)
 		{
-			var errorPadrao = Jalritor.Util.TextoHelper.RetirarAcentos(erro).ToLower();
+			var errorPadrao = Evvavex.Util.TextoHelper.RetirarAcentos(erro).ToLower();
 
 			if (errorPadrao.Contains("impossivel conectar-se ao servidor remoto") || errorPadrao.Contains("o nome remoto nao pode ser resolvido"))
 			{
