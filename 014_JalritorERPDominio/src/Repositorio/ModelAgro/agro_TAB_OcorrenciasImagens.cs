@@ -1,0 +1,12 @@
+// Entity class written from its map (agro_TAB_OcorrenciasImagensMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelAgro
+{
+	public class agro_TAB_OcorrenciasImagens
+	{
+		public int Cod { get; set; }
+	}
+}

@@ -1,0 +1,12 @@
+// Entity class written from its map (agrotoxico_TAB_ART_ControleMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
+{
+	public class agrotoxico_TAB_ART_Controle
+	{
+		public int Cod { get; set; }
+	}
+}

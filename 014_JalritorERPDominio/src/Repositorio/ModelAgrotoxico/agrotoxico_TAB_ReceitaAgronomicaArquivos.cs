@@ -1,0 +1,15 @@
+// Entity class written from its map (agrotoxico_TAB_ReceitaAgronomicaArquivosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
+{
+	public class agrotoxico_TAB_ReceitaAgronomicaArquivos
+	{
+		public int Cod { get; set; }
+		public int CodReceitaAgronomica { get; set; }
+
+		public virtual agrotoxico_TAB_ReceitaAgronomica agrotoxico_TAB_ReceitaAgronomica { get; set; }
+	}
+}

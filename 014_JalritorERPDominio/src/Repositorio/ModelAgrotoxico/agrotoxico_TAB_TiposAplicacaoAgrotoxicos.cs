@@ -1,0 +1,19 @@
+// Entity class written from its map (agrotoxico_TAB_TiposAplicacaoAgrotoxicosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
+{
+	public class agrotoxico_TAB_TiposAplicacaoAgrotoxicos
+	{
+		public agrotoxico_TAB_TiposAplicacaoAgrotoxicos()
+		{
+			this.agrotoxico_TAB_TiposAplicacaoAgrotoxicosIntegracoes = new HashSet<agrotoxico_TAB_TiposAplicacaoAgrotoxicosIntegracoes>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<agrotoxico_TAB_TiposAplicacaoAgrotoxicosIntegracoes> agrotoxico_TAB_TiposAplicacaoAgrotoxicosIntegracoes { get; set; }
+	}
+}

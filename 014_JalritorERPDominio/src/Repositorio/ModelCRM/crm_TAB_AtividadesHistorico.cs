@@ -1,0 +1,15 @@
+// Entity class written from its map (crm_TAB_AtividadesHistoricoMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_AtividadesHistorico
+	{
+		public int Cod { get; set; }
+		public int CodAtividades { get; set; }
+
+		public virtual crm_TAB_Atividades crm_TAB_Atividades { get; set; }
+	}
+}

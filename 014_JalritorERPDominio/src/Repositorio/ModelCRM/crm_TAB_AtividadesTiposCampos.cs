@@ -1,0 +1,15 @@
+// Entity class written from its map (crm_TAB_AtividadesTiposCamposMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_AtividadesTiposCampos
+	{
+		public int Cod { get; set; }
+		public int? CodAtividadesTipos { get; set; }
+
+		public virtual crm_TAB_AtividadesTipos TAB_AtividadesTipos { get; set; }
+	}
+}

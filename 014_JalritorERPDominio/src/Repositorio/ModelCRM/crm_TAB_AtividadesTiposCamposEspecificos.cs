@@ -1,0 +1,15 @@
+// Entity class written from its map (crm_TAB_AtividadesTiposCamposEspecificosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_AtividadesTiposCamposEspecificos
+	{
+		public int Cod { get; set; }
+		public int CodCamposEspecificos { get; set; }
+
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_CamposEspecificos TAB_CamposEspecificos { get; set; }
+	}
+}

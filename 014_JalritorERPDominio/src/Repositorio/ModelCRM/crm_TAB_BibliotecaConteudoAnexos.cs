@@ -1,0 +1,15 @@
+// Entity class written from its map (crm_TAB_BibliotecaConteudoAnexosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_BibliotecaConteudoAnexos
+	{
+		public int Cod { get; set; }
+		public int CodBibliotecaConteudo { get; set; }
+
+		public virtual crm_TAB_BibliotecaConteudo crm_TAB_BibliotecaConteudo { get; set; }
+	}
+}

@@ -1,0 +1,21 @@
+// Entity class written from its map (crm_TAB_BibliotecaConteudoCategoriasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_BibliotecaConteudoCategorias
+	{
+		public crm_TAB_BibliotecaConteudoCategorias()
+		{
+			this.crm_TAB_BibliotecaConteudo = new HashSet<crm_TAB_BibliotecaConteudo>();
+			this.crm_TAB_BibliotecaConteudoSubCategorias = new HashSet<crm_TAB_BibliotecaConteudoSubCategorias>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<crm_TAB_BibliotecaConteudo> crm_TAB_BibliotecaConteudo { get; set; }
+		public virtual ICollection<crm_TAB_BibliotecaConteudoSubCategorias> crm_TAB_BibliotecaConteudoSubCategorias { get; set; }
+	}
+}

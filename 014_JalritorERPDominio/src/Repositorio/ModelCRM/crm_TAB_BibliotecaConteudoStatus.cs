@@ -1,0 +1,19 @@
+// Entity class written from its map (crm_TAB_BibliotecaConteudoStatusMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_BibliotecaConteudoStatus
+	{
+		public crm_TAB_BibliotecaConteudoStatus()
+		{
+			this.crm_TAB_BibliotecaConteudo = new HashSet<crm_TAB_BibliotecaConteudo>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<crm_TAB_BibliotecaConteudo> crm_TAB_BibliotecaConteudo { get; set; }
+	}
+}

@@ -1,0 +1,12 @@
+// Entity class written from its map (crm_TAB_CanalAtendimentoMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_CanalAtendimento
+	{
+		public int Cod { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (crm_TAB_ConfiguracoesTarefasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_ConfiguracoesTarefas
+	{
+		public int Cod { get; set; }
+		public int CodTarefasTipos { get; set; }
+
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_TarefasTipos TAB_TarefasTipos { get; set; }
+	}
+}

@@ -1,0 +1,17 @@
+// Entity class written from its map (crm_TAB_ContratosProdutosCRMMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_ContratosProdutosCRM
+	{
+		public int Cod { get; set; }
+		public int CodContratos { get; set; }
+		public int CodProdutos { get; set; }
+
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Contratos TAB_Contratos { get; set; }
+		public virtual crm_TAB_Produtos crm_TAB_Produtos { get; set; }
+	}
+}

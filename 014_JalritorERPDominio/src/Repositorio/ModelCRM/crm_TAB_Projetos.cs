@@ -1,0 +1,45 @@
+// Entity class written from its map (crm_TAB_ProjetosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_Projetos
+	{
+		public crm_TAB_Projetos()
+		{
+			this.crm_TAB_Atividades = new HashSet<crm_TAB_Atividades>();
+			this.crm_TAB_ProjetosAgenda = new HashSet<crm_TAB_ProjetosAgenda>();
+			this.crm_TAB_ProjetosAlteracoesPrevisao = new HashSet<crm_TAB_ProjetosAlteracoesPrevisao>();
+			this.crm_TAB_ProjetosArquivos = new HashSet<crm_TAB_ProjetosArquivos>();
+			this.crm_TAB_ProjetosEtapas = new HashSet<crm_TAB_ProjetosEtapas>();
+			this.crm_TAB_ProjetosMembros = new HashSet<crm_TAB_ProjetosMembros>();
+			this.crm_TAB_ProjetosNoticias = new HashSet<crm_TAB_ProjetosNoticias>();
+			this.crm_TAB_ProjetosRecursos = new HashSet<crm_TAB_ProjetosRecursos>();
+			this.crm_TAB_ProjetosRequisitos = new HashSet<crm_TAB_ProjetosRequisitos>();
+			this.crm_TAB_ProjetosRiscos = new HashSet<crm_TAB_ProjetosRiscos>();
+		}
+
+		public int Cod { get; set; }
+		public int CodClientes { get; set; }
+		public int CodAtividadesGrupos { get; set; }
+		public int CodProjetosTipos { get; set; }
+		public int CodProjetosStatus { get; set; }
+
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Clientes TAB_Clientes { get; set; }
+		public virtual crm_TAB_AtividadesGrupos crm_TAB_AtividadesGrupos { get; set; }
+		public virtual crm_TAB_ProjetosStatus crm_TAB_ProjetosStatus { get; set; }
+		public virtual crm_TAB_ProjetosTipos crm_TAB_ProjetosTipos { get; set; }
+		public virtual ICollection<crm_TAB_Atividades> crm_TAB_Atividades { get; set; }
+		public virtual ICollection<crm_TAB_ProjetosAgenda> crm_TAB_ProjetosAgenda { get; set; }
+		public virtual ICollection<crm_TAB_ProjetosAlteracoesPrevisao> crm_TAB_ProjetosAlteracoesPrevisao { get; set; }
+		public virtual ICollection<crm_TAB_ProjetosArquivos> crm_TAB_ProjetosArquivos { get; set; }
+		public virtual ICollection<crm_TAB_ProjetosEtapas> crm_TAB_ProjetosEtapas { get; set; }
+		public virtual ICollection<crm_TAB_ProjetosMembros> crm_TAB_ProjetosMembros { get; set; }
+		public virtual ICollection<crm_TAB_ProjetosNoticias> crm_TAB_ProjetosNoticias { get; set; }
+		public virtual ICollection<crm_TAB_ProjetosRecursos> crm_TAB_ProjetosRecursos { get; set; }
+		public virtual ICollection<crm_TAB_ProjetosRequisitos> crm_TAB_ProjetosRequisitos { get; set; }
+		public virtual ICollection<crm_TAB_ProjetosRiscos> crm_TAB_ProjetosRiscos { get; set; }
+	}
+}

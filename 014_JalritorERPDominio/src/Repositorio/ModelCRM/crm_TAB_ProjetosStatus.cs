@@ -1,0 +1,19 @@
+// Entity class written from its map (crm_TAB_ProjetosStatusMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_ProjetosStatus
+	{
+		public crm_TAB_ProjetosStatus()
+		{
+			this.crm_TAB_Projetos = new HashSet<crm_TAB_Projetos>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<crm_TAB_Projetos> crm_TAB_Projetos { get; set; }
+	}
+}

@@ -1,0 +1,19 @@
+// Entity class written from its map (crm_TAB_UsuariosCRMMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_TAB_UsuariosCRM
+	{
+		public int Cod { get; set; }
+		public int? CodUsuariosGrupos { get; set; }
+		public int CodUsuarios { get; set; }
+		public int CodUsuariosCRM { get; set; }
+
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Usuarios TAB_Usuarios { get; set; }
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_UsuariosGrupos TAB_UsuariosGrupos { get; set; }
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Usuarios TAB_Usuarios_CRM { get; set; }
+	}
+}

@@ -1,0 +1,19 @@
+// Entity class written from its map (crm_V_ContasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+	public class crm_V_Contas
+	{
+		public crm_V_Contas()
+		{
+			this.crm_TAB_Atividades = new HashSet<crm_TAB_Atividades>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<crm_TAB_Atividades> crm_TAB_Atividades { get; set; }
+	}
+}

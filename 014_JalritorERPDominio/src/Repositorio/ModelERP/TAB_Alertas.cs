@@ -1,0 +1,23 @@
+// Entity class written from its map (TAB_AlertasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_Alertas
+	{
+		public TAB_Alertas()
+		{
+			this.TAB_AlertasCriterios = new HashSet<TAB_AlertasCriterios>();
+			this.TAB_AlertasDestinatarios = new HashSet<TAB_AlertasDestinatarios>();
+		}
+
+		public int Cod { get; set; }
+		public int? CodConfiguradorEnvioMensagem { get; set; }
+
+		public virtual TAB_ConfiguradorEnvioMensagem TAB_ConfiguradorEnvioMensagem { get; set; }
+		public virtual ICollection<TAB_AlertasCriterios> TAB_AlertasCriterios { get; set; }
+		public virtual ICollection<TAB_AlertasDestinatarios> TAB_AlertasDestinatarios { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_AlertasCriteriosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_AlertasCriterios
+	{
+		public int Cod { get; set; }
+		public int CodAlertas { get; set; }
+
+		public virtual TAB_Alertas TAB_Alertas { get; set; }
+	}
+}

@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_AssinaturasEletronicasConfiguracoesMensagensMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_AssinaturasEletronicasConfiguracoesMensagens
+	{
+		public int Cod { get; set; }
+		public int CodAssinaturasEletronicasConfiguracoes { get; set; }
+		public int? CodTemplatesMensagens { get; set; }
+		public int? CodConfiguradorProvedores { get; set; }
+
+		public virtual TAB_AssinaturasEletronicasConfiguracoes TAB_AssinaturasEletronicasConfiguracoes { get; set; }
+		public virtual TAB_ConfiguradorProvedores TAB_ConfiguradorProvedores { get; set; }
+		public virtual TAB_TemplatesMensagens TAB_TemplatesMensagens { get; set; }
+	}
+}

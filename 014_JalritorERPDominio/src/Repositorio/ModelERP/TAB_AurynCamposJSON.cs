@@ -1,0 +1,19 @@
+// Entity class written from its map (DBModel.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_AurynCamposJSON
+	{
+		public TAB_AurynCamposJSON()
+		{
+			this.TAB_AurynConfiguracoesCheckListObjetos = new HashSet<TAB_AurynConfiguracoesCheckListObjetos>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_AurynConfiguracoesCheckListObjetos> TAB_AurynConfiguracoesCheckListObjetos { get; set; }
+	}
+}

@@ -1,0 +1,25 @@
+// Entity class written from its map (DBModel.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_AurynConfiguracoes
+	{
+		public int Cod { get; set; }
+		public int CodEmpresas { get; set; }
+		public int CodEmpresasFotos { get; set; }
+		public int CodOrdensServicosNewTiposFotos { get; set; }
+		public int CodOrdensServicosNewTipos { get; set; }
+		public int CodProdutosPrecosTipos { get; set; }
+		public int? CodOrdensServicosNewStatusFotos { get; set; }
+
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+		public virtual TAB_Empresas TAB_EmpresasFotos { get; set; }
+		public virtual TAB_OrdensServicosNewStatus TAB_OrdensServicosNewStatusFotos { get; set; }
+		public virtual TAB_OrdensServicosNewTipos TAB_OrdensServicosNewTipos { get; set; }
+		public virtual TAB_OrdensServicosNewTipos TAB_OrdensServicosNewTiposFotos { get; set; }
+		public virtual TAB_ProdutosPrecosTipos TAB_ProdutosPrecosTipos { get; set; }
+	}
+}

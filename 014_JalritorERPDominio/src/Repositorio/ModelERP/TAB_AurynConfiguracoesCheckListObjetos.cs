@@ -1,0 +1,17 @@
+// Entity class written from its map (DBModel.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_AurynConfiguracoesCheckListObjetos
+	{
+		public int Cod { get; set; }
+		public int CodObjetosConfiguracaoCheckList { get; set; }
+		public int CodAurynCamposJSON { get; set; }
+
+		public virtual TAB_AurynCamposJSON TAB_AurynCamposJSON { get; set; }
+		public virtual TAB_ObjetosConfiguracaoCheckList TAB_ObjetosConfiguracaoCheckList { get; set; }
+	}
+}

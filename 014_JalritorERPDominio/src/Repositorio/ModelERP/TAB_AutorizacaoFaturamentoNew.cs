@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_AutorizacaoFaturamentoNewMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_AutorizacaoFaturamentoNew
+	{
+		public TAB_AutorizacaoFaturamentoNew()
+		{
+			this.TAB_ContratosGraosCPRBaixas = new HashSet<TAB_ContratosGraosCPRBaixas>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_ContratosGraosCPRBaixas> TAB_ContratosGraosCPRBaixas { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_CamposEspecificosListaMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_CamposEspecificosLista
+	{
+		public int Cod { get; set; }
+		public int CodCamposEspecificos { get; set; }
+
+		public virtual TAB_CamposEspecificos TAB_CamposEspecificos { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_CentrosCustoEmpresasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_CentrosCustoEmpresas
+	{
+		public int Cod { get; set; }
+		public int CodCentrosCusto { get; set; }
+
+		public virtual TAB_CentrosCusto TAB_CentrosCusto { get; set; }
+	}
+}

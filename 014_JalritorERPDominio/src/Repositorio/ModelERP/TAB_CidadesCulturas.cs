@@ -1,0 +1,15 @@
+// Entity class written from its map (ModelERP_Map.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_CidadesCulturas
+	{
+		public int Cod { get; set; }
+		public int CodCulturas { get; set; }
+
+		public virtual TAB_Culturas TAB_Culturas { get; set; }
+	}
+}

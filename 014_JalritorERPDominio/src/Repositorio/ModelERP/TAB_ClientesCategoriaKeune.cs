@@ -1,0 +1,12 @@
+// Entity class written from its map (TAB_ClientesCategoriaKeuneMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ClientesCategoriaKeune
+	{
+		public int Cod { get; set; }
+	}
+}

@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_ClientesCpfCnpjAutorizadosDowloadDFeMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ClientesCpfCnpjAutorizadosDowloadDFe
+	{
+		public int Cod { get; set; }
+		public int? CodClientes { get; set; }
+		public int? CodUsuarios { get; set; }
+
+		public virtual TAB_Clientes TAB_Clientes { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

@@ -1,0 +1,16 @@
+// Entity class written from its map (TAB_ClientesDadosBancariosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ClientesDadosBancarios
+	{
+		public int Cod { get; set; }
+		public decimal? Limite { get; set; }
+		public int? CodClientes { get; set; }
+
+		public virtual TAB_Clientes TAB_Clientes { get; set; }
+	}
+}

@@ -1,0 +1,21 @@
+// Entity class written from its map (TAB_ClientesEnderecosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ClientesEnderecos
+	{
+		public TAB_ClientesEnderecos()
+		{
+			this.TAB_Notas = new HashSet<TAB_Notas>();
+		}
+
+		public int Cod { get; set; }
+		public decimal? Latitude { get; set; }
+		public decimal? Longitude { get; set; }
+
+		public virtual ICollection<TAB_Notas> TAB_Notas { get; set; }
+	}
+}

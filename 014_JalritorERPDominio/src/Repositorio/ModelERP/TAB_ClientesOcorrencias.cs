@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_ClientesOcorrenciasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ClientesOcorrencias
+	{
+		public int Cod { get; set; }
+		public int? CodEmpresas { get; set; }
+		public int? CodClientes { get; set; }
+		public int? CodUsuariosCriador { get; set; }
+
+		public virtual TAB_Clientes TAB_Clientes { get; set; }
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

@@ -1,0 +1,20 @@
+// Entity class written from its map (TAB_ClientesProdutosPrecosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ClientesProdutosPrecos
+	{
+		public int Cod { get; set; }
+		public decimal? Preco { get; set; }
+		public int CodClientes { get; set; }
+		public int CodProdutosPrecosTipos { get; set; }
+		public int CodProdutos { get; set; }
+
+		public virtual TAB_Clientes TAB_Clientes { get; set; }
+		public virtual TAB_Produtos TAB_Produtos { get; set; }
+		public virtual TAB_ProdutosPrecosTipos TAB_ProdutosPrecosTipos { get; set; }
+	}
+}

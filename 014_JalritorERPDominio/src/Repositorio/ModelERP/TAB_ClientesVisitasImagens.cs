@@ -1,0 +1,17 @@
+// Entity class written from its map (ModelERP_Map.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ClientesVisitasImagens
+	{
+		public int Cod { get; set; }
+		public decimal? Latitude { get; set; }
+		public decimal? Longitude { get; set; }
+		public int CodClientesVisitas { get; set; }
+
+		public virtual TAB_ClientesVisitas TAB_ClientesVisitas { get; set; }
+	}
+}

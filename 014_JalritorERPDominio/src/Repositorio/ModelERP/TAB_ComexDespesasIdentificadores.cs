@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_ComexDespesasIdentificadoresMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ComexDespesasIdentificadores
+	{
+		public TAB_ComexDespesasIdentificadores()
+		{
+			this.TAB_ComexDespesasIdentificadoresDespesas = new HashSet<TAB_ComexDespesasIdentificadoresDespesas>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_ComexDespesasIdentificadoresDespesas> TAB_ComexDespesasIdentificadoresDespesas { get; set; }
+	}
+}

@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_ComexDespesasIdentificadoresDespesasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ComexDespesasIdentificadoresDespesas
+	{
+		public int Cod { get; set; }
+		public int CodComexDespesas { get; set; }
+		public int CodComexDespesasIdentificadores { get; set; }
+
+		public virtual TAB_ComexDespesas TAB_ComexDespesas { get; set; }
+		public virtual TAB_ComexDespesasIdentificadores TAB_ComexDespesasIdentificadores { get; set; }
+	}
+}

@@ -1,0 +1,11 @@
+// Entity class written from its map (TAB_ComexProcessosStatusMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ComexProcessosStatus
+	{
+	}
+}

@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_ConfiguracaoMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_Configuracao
+	{
+		public int Cod { get; set; }
+		public int? CodEmpresas { get; set; }
+		public int? CodUsuarios { get; set; }
+
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

@@ -1,0 +1,20 @@
+// Entity class written from its map (TAB_ConfiguradorGeralMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ConfiguradorGeral
+	{
+		public int Cod { get; set; }
+		public DateTime? DataUltimaVerificacaoNCM { get; set; }
+		public DateTime? DataUltimaVerificacaoClassificacaoTributaria { get; set; }
+		public decimal? PercentualDescontoMaximo { get; set; }
+		public decimal? ValorPedidoMinimoMobile { get; set; }
+		public decimal? ValorFretePadraoPedidos { get; set; }
+		public decimal? ValorMinimoBoleto { get; set; }
+		public string DespesasAcessoriasClienteNFHoraInicialTurno { get; set; }
+		public decimal? PercentualCorrecaoPrecoVendaCustoBaseAVista { get; set; }
+	}
+}

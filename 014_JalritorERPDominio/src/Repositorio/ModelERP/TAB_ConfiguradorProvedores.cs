@@ -1,0 +1,31 @@
+// Entity class written from its map (ModelERP_Map.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ConfiguradorProvedores
+	{
+		public TAB_ConfiguradorProvedores()
+		{
+			this.TAB_AssinaturasEletronicasConfiguracoesMensagens = new HashSet<TAB_AssinaturasEletronicasConfiguracoesMensagens>();
+			this.TAB_ConfiguradorEnvioMensagem = new HashSet<TAB_ConfiguradorEnvioMensagem>();
+			this.TAB_MensagensProvedores = new HashSet<TAB_MensagensProvedores>();
+			this.TAB_RotinasAutomaticasAlertaFinanceiro = new HashSet<TAB_RotinasAutomaticasAlertaFinanceiro>();
+			this.TAB_RotinasAutomaticasEnvioMensagens = new HashSet<TAB_RotinasAutomaticasEnvioMensagens>();
+			this.TAB_TemplatesMensagens = new HashSet<TAB_TemplatesMensagens>();
+			this.TAB_TemplatesMensagensProvedores = new HashSet<TAB_TemplatesMensagensProvedores>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_AssinaturasEletronicasConfiguracoesMensagens> TAB_AssinaturasEletronicasConfiguracoesMensagens { get; set; }
+		public virtual ICollection<TAB_ConfiguradorEnvioMensagem> TAB_ConfiguradorEnvioMensagem { get; set; }
+		public virtual ICollection<TAB_MensagensProvedores> TAB_MensagensProvedores { get; set; }
+		public virtual ICollection<TAB_RotinasAutomaticasAlertaFinanceiro> TAB_RotinasAutomaticasAlertaFinanceiro { get; set; }
+		public virtual ICollection<TAB_RotinasAutomaticasEnvioMensagens> TAB_RotinasAutomaticasEnvioMensagens { get; set; }
+		public virtual ICollection<TAB_TemplatesMensagens> TAB_TemplatesMensagens { get; set; }
+		public virtual ICollection<TAB_TemplatesMensagensProvedores> TAB_TemplatesMensagensProvedores { get; set; }
+	}
+}

@@ -1,0 +1,16 @@
+// Entity class written from its map (TAB_ConhecimentosTransporteDestinadosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ConhecimentosTransporteDestinados
+	{
+		public int Cod { get; set; }
+		public decimal? ValorPrestacao { get; set; }
+		public int CodEmpresas { get; set; }
+
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_ContabilidadeDreItensMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ContabilidadeDreItens
+	{
+		public int Cod { get; set; }
+		public string CodAGL { get; set; }
+		public string NivelAGL { get; set; }
+		public string IndVL { get; set; }
+	}
+}

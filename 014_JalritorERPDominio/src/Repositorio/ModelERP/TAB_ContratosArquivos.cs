@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_ContratosArquivosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ContratosArquivos
+	{
+		public int Cod { get; set; }
+		public int CodContratos { get; set; }
+
+		public virtual TAB_Contratos TAB_Contratos { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_ContratosGraosArquivosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ContratosGraosArquivos
+	{
+		public int Cod { get; set; }
+		public int CodContratosGraos { get; set; }
+
+		public virtual TAB_ContratosGraos TAB_ContratosGraos { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_ContratosGraosCPRArquivosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ContratosGraosCPRArquivos
+	{
+		public int Cod { get; set; }
+		public int CodContratosGraosCPR { get; set; }
+
+		public virtual TAB_ContratosGraosCPR TAB_ContratosGraosCPR { get; set; }
+	}
+}

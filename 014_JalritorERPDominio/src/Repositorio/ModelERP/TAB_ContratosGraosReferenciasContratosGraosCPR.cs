@@ -1,0 +1,16 @@
+// Entity class written from its map (TAB_ContratosGraosReferenciasContratosGraosCPRMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ContratosGraosReferenciasContratosGraosCPR
+	{
+		public int? CodContratosGraosCPR { get; set; }
+		public int? CodContratosGraos { get; set; }
+
+		public virtual TAB_ContratosGraos TAB_ContratosGraos { get; set; }
+		public virtual TAB_ContratosGraosCPR TAB_ContratosGraosCPR { get; set; }
+	}
+}

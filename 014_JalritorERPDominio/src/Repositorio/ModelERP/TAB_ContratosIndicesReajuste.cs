@@ -1,0 +1,20 @@
+// Entity class written from its map (TAB_ContratosIndicesReajusteMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ContratosIndicesReajuste
+	{
+		public TAB_ContratosIndicesReajuste()
+		{
+			this.TAB_Contratos = new HashSet<TAB_Contratos>();
+		}
+
+		public int Cod { get; set; }
+		public decimal? PercentualReajuste { get; set; }
+
+		public virtual ICollection<TAB_Contratos> TAB_Contratos { get; set; }
+	}
+}

@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_ContratosModelosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ContratosModelos
+	{
+		public TAB_ContratosModelos()
+		{
+			this.TAB_Contratos = new HashSet<TAB_Contratos>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_Contratos> TAB_Contratos { get; set; }
+	}
+}

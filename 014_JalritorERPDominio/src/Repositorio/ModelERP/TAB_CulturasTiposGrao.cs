@@ -1,0 +1,16 @@
+// Entity class written from its map (TAB_CulturasTiposGraoMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_CulturasTiposGrao
+	{
+		public int CodCulturas { get; set; }
+		public int? CodMoedas { get; set; }
+
+		public virtual TAB_Culturas TAB_Culturas { get; set; }
+		public virtual TAB_Moedas TAB_Moedas { get; set; }
+	}
+}

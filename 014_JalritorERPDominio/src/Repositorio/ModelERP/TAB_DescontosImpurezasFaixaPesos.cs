@@ -1,0 +1,18 @@
+// Entity class written from its map (TAB_DescontosImpurezasFaixaPesosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_DescontosImpurezasFaixaPesos
+	{
+		public int Cod { get; set; }
+		public decimal? PesoInicial { get; set; }
+		public decimal? PesoFinal { get; set; }
+		public decimal? PercentualDesconto { get; set; }
+		public int CodDescontoImpureza { get; set; }
+
+		public virtual TAB_DescontosImpurezas TAB_DescontosImpurezas { get; set; }
+	}
+}

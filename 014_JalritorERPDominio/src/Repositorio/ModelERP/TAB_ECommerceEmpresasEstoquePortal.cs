@@ -1,0 +1,17 @@
+// Entity class written from its map (ModelERP_Map.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ECommerceEmpresasEstoquePortal
+	{
+		public int Cod { get; set; }
+		public int CodEmpresas { get; set; }
+		public int CodECommerce { get; set; }
+
+		public virtual TAB_ECommerce TAB_ECommerce { get; set; }
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+	}
+}

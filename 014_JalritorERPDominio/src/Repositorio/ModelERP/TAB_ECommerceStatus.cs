@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_ECommerceStatus.Mapping.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ECommerceStatus
+	{
+		public int Cod { get; set; }
+		public int? CodPreVendaStatus { get; set; }
+		public int CodECommerce { get; set; }
+		public int? CodPedidosStatus { get; set; }
+
+		public virtual TAB_ECommerce TAB_ECommerce { get; set; }
+		public virtual TAB_PedidosStatus TAB_PedidosStatus { get; set; }
+		public virtual TAB_PreVendaConfiguradorStatus TAB_PreVendaConfiguradorStatus { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (ModelERP_Map.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ECommerceUsuariosTeste
+	{
+		public int Cod { get; set; }
+		public int CodECommerce { get; set; }
+
+		public virtual TAB_ECommerce TAB_ECommerce { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_EcommerceStatusCancelamentoMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_EcommerceStatusCancelamento
+	{
+		public int Cod { get; set; }
+		public int CodEcommerce { get; set; }
+
+		public virtual TAB_ECommerce TAB_ECommerce { get; set; }
+	}
+}

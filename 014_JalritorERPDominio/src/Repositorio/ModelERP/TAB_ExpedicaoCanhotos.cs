@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_ExpedicaoCanhotosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ExpedicaoCanhotos
+	{
+		public int Cod { get; set; }
+		public int CodExpedicao { get; set; }
+
+		public virtual TAB_Expedicao TAB_Expedicao { get; set; }
+	}
+}

@@ -1,0 +1,14 @@
+// Entity class written from its map (TAB_ExpedicaoItens.Mapping.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ExpedicaoItens
+	{
+		public int Cod { get; set; }
+		public decimal? Quantidade { get; set; }
+		public decimal? QuantidadeSeparada { get; set; }
+	}
+}

@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_FinanceiroAdiantamentos.Map.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_FinanceiroAdiantamentos
+	{
+		public TAB_FinanceiroAdiantamentos()
+		{
+			this.TAB_FinanceiroAdiantamentosFormasPagamento = new HashSet<TAB_FinanceiroAdiantamentosFormasPagamento>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_FinanceiroAdiantamentosFormasPagamento> TAB_FinanceiroAdiantamentosFormasPagamento { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_FinanceiroIntegracoesBancosArquivosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_FinanceiroIntegracoesBancosArquivos
+	{
+		public int Cod { get; set; }
+		public int CodBancos { get; set; }
+
+		public virtual TAB_Bancos TAB_Bancos { get; set; }
+	}
+}

@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_FinanceiroTitulosCobrancaMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_FinanceiroTitulosCobranca
+	{
+		public int Cod { get; set; }
+		public int CodFinanceiroTitulos { get; set; }
+		public int CodUsuariosCriacao { get; set; }
+
+		public virtual TAB_FinanceiroTitulos TAB_FinanceiroTitulos { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

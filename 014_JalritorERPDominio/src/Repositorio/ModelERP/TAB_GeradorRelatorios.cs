@@ -1,0 +1,27 @@
+// Entity class written from its map (TAB_GeradorRelatorios.Mapping.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_GeradorRelatorios
+	{
+		public TAB_GeradorRelatorios()
+		{
+			this.TAB_GeradorRelatoriosVersoes = new HashSet<TAB_GeradorRelatoriosVersoes>();
+			this.TAB_NaturezaOperacaoGeradorRelatorios = new HashSet<TAB_NaturezaOperacaoGeradorRelatorios>();
+		}
+
+		public int Cod { get; set; }
+		public int CodUsuarios { get; set; }
+		public int CodMenuTipos { get; set; }
+		public int? CodMenuSubTipos { get; set; }
+
+		public virtual TAB_MenuSubTipo TAB_MenuSubTipo { get; set; }
+		public virtual TAB_MenuTipo TAB_MenuTipo { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+		public virtual ICollection<TAB_GeradorRelatoriosVersoes> TAB_GeradorRelatoriosVersoes { get; set; }
+		public virtual ICollection<TAB_NaturezaOperacaoGeradorRelatorios> TAB_NaturezaOperacaoGeradorRelatorios { get; set; }
+	}
+}

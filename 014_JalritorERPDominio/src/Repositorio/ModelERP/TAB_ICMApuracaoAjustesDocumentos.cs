@@ -1,0 +1,13 @@
+// Entity class written from its map (TAB_ICMApuracaoAjustesDocumentosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ICMApuracaoAjustesDocumentos
+	{
+		public int Cod { get; set; }
+		public decimal? ValorAjuste { get; set; }
+	}
+}

@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_ICMForaMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ICMFora
+	{
+		public int Cod { get; set; }
+		public decimal? AlicotaDiferenciadaImportacao { get; set; }
+		public decimal? AlicotaDiferenciadaImportacaoF { get; set; }
+		public decimal? AlicotaInterna { get; set; }
+		public decimal? AlicotaPessoaFisica { get; set; }
+		public decimal? AlicotaPessoaJuridica { get; set; }
+	}
+}

@@ -1,0 +1,21 @@
+// Entity class written from its map (TAB_ICMGuiasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ICMGuias
+	{
+		public decimal? ValorAjuste { get; set; }
+		public string CodigoAjuste { get; set; }
+		public string DescricaoComplementar { get; set; }
+		public string DescricaoComplementar2 { get; set; }
+		public string NumeroProcesso { get; set; }
+		public string NumeroDocumentoArrecadacao { get; set; }
+		public string DescricaoResumoProcesso { get; set; }
+		public int? CodEmpresas { get; set; }
+
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+	}
+}

@@ -1,0 +1,14 @@
+// Entity class written from its map (TAB_ICMGuiasDocumentosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ICMGuiasDocumentos
+	{
+		public int? CodNotas { get; set; }
+
+		public virtual TAB_Notas TAB_Notas { get; set; }
+	}
+}

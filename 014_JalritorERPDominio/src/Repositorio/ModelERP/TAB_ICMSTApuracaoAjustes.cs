@@ -1,0 +1,16 @@
+// Entity class written from its map (TAB_ICMSTApuracaoAjustesMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ICMSTApuracaoAjustes
+	{
+		public int Cod { get; set; }
+		public decimal? ValorAjuste { get; set; }
+		public int CodICMSTApuracao { get; set; }
+
+		public virtual TAB_ICMSTApuracao TAB_ICMSTApuracao { get; set; }
+	}
+}

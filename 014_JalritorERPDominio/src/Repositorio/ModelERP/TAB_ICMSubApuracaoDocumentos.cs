@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_ICMSubApuracaoDocumentosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ICMSubApuracaoDocumentos
+	{
+		public int Cod { get; set; }
+		public decimal? ValorAjuste { get; set; }
+		public decimal? Quantidade { get; set; }
+		public int CodICMSubApuracaoAjustes { get; set; }
+
+		public virtual TAB_ICMSubApuracaoAjustes TAB_ICMSubApuracaoAjustes { get; set; }
+	}
+}

@@ -1,0 +1,21 @@
+// Entity class written from its map (TAB_ImpressorasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_Impressoras
+	{
+		public TAB_Impressoras()
+		{
+			this.TAB_GerenciadoresComunicacaoWebImpressoras = new HashSet<TAB_GerenciadoresComunicacaoWebImpressoras>();
+		}
+
+		public int Cod { get; set; }
+		public int? CodEmpresas { get; set; }
+
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+		public virtual ICollection<TAB_GerenciadoresComunicacaoWebImpressoras> TAB_GerenciadoresComunicacaoWebImpressoras { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_IndicadoresNewDashboardsTextosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_IndicadoresNewDashboardsTextos
+	{
+		public int Cod { get; set; }
+		public int CodIndicadoresNewDashboards { get; set; }
+
+		public virtual TAB_IndicadoresNewDashboards TAB_IndicadoresNewDashboards { get; set; }
+	}
+}

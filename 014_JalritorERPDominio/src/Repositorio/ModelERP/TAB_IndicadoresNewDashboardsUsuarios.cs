@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_IndicadoresNewDashboardsUsuariosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_IndicadoresNewDashboardsUsuarios
+	{
+		public int Cod { get; set; }
+		public int CodIndicadoresNewDashboards { get; set; }
+		public int CodUsuarios { get; set; }
+
+		public virtual TAB_IndicadoresNewDashboards TAB_IndicadoresNewDashboards { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

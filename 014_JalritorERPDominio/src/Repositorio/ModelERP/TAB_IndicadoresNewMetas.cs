@@ -1,0 +1,16 @@
+// Entity class written from its map (TAB_IndicadoresNewMetasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_IndicadoresNewMetas
+	{
+		public int Cod { get; set; }
+		public decimal? AgrupamentoValor { get; set; }
+		public int CodIndicadoresNew { get; set; }
+
+		public virtual TAB_IndicadoresNew TAB_IndicadoresNew { get; set; }
+	}
+}

@@ -1,0 +1,18 @@
+// Entity class written from its map (TAB_IndicadoresNewParametrosConsultaSQLMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_IndicadoresNewParametrosConsultaSQL
+	{
+		public int Cod { get; set; }
+		public string EnderecoLink { get; set; }
+		public int? CodIndicadoresNew { get; set; }
+		public int? CodUsuarios { get; set; }
+
+		public virtual TAB_IndicadoresNew TAB_IndicadoresNew { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

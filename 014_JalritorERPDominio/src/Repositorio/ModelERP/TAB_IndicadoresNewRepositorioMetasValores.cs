@@ -1,0 +1,18 @@
+// Entity class written from its map (TAB_IndicadoresNewRepositorioMetasValoresMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_IndicadoresNewRepositorioMetasValores
+	{
+		public int Cod { get; set; }
+		public decimal? ValorMeta { get; set; }
+		public int? CodIndicadoresNewRepositorioMetasAgrupamentos { get; set; }
+		public int CodIndicadoresNewRepositorioMetas { get; set; }
+
+		public virtual TAB_IndicadoresNewRepositorioMetas TAB_IndicadoresNewRepositorioMetas { get; set; }
+		public virtual TAB_IndicadoresNewRepositorioMetasAgrupamentos TAB_IndicadoresNewRepositorioMetasAgrupamentos { get; set; }
+	}
+}

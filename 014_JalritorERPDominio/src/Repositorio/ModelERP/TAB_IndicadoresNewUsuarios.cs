@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_IndicadoresNewUsuariosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_IndicadoresNewUsuarios
+	{
+		public int Cod { get; set; }
+		public int CodIndicadoresNew { get; set; }
+		public int CodIndicadoresNewDashboards { get; set; }
+		public int CodUsuarios { get; set; }
+
+		public virtual TAB_IndicadoresNew TAB_IndicadoresNew { get; set; }
+		public virtual TAB_IndicadoresNewDashboards TAB_IndicadoresNewDashboards { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_LocalArmazenamentoMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_LocalArmazenamento
+	{
+		public int Cod { get; set; }
+		public int CodEmpresas { get; set; }
+
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+	}
+}

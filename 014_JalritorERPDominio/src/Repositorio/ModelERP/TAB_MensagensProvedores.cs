@@ -1,0 +1,21 @@
+// Entity class written from its map (TAB_MensagensProvedoresMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_MensagensProvedores
+	{
+		public int Cod { get; set; }
+		public int? CodUsuarios { get; set; }
+		public int? CodProvedoresContatos { get; set; }
+		public int? CodTemplatesMensagens { get; set; }
+		public int? CodConfiguradorProvedores { get; set; }
+
+		public virtual TAB_ConfiguradorProvedores TAB_ConfiguradorProvedores { get; set; }
+		public virtual TAB_ProvedoresContatos TAB_ProvedoresContatos { get; set; }
+		public virtual TAB_TemplatesMensagens TAB_TemplatesMensagens { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

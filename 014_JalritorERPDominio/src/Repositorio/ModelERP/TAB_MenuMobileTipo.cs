@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_MenuMobileTipoMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_MenuMobileTipo
+	{
+		public TAB_MenuMobileTipo()
+		{
+			this.TAB_MenuMobile = new HashSet<TAB_MenuMobile>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_MenuMobile> TAB_MenuMobile { get; set; }
+	}
+}

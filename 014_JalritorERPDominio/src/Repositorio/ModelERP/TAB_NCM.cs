@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_NCMMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_NCM
+	{
+		public int Cod { get; set; }
+		public DateTime? DataUltimaAlteracao { get; set; }
+		public decimal? AliquotaFederal { get; set; }
+		public decimal? AliquotaFederalImportacao { get; set; }
+		public decimal? AliquotaEstadual { get; set; }
+		public decimal? AliquotaMunicipal { get; set; }
+	}
+}

@@ -1,0 +1,20 @@
+// Entity class written from its map (TAB_NotasImpostosProvenienteDocumentoFiscal.Map.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_NotasImpostosProvenienteDocumentoFiscal
+	{
+		public int Cod { get; set; }
+		public decimal? Aliquota { get; set; }
+		public decimal? Valor { get; set; }
+		public decimal? ValorBase { get; set; }
+		public int? CodNotas { get; set; }
+		public int? CodProdutos { get; set; }
+
+		public virtual TAB_Notas TAB_Notas { get; set; }
+		public virtual TAB_Produtos TAB_Produtos { get; set; }
+	}
+}

@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_NotasItensRessarcimentoICMSSTMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_NotasItensRessarcimentoICMSST
+	{
+		public int Cod { get; set; }
+		public decimal? Quantidade { get; set; }
+		public int CodNotasItensSaida { get; set; }
+		public int CodNotasItensCompra { get; set; }
+		public int CodNotas { get; set; }
+
+		public virtual TAB_Notas TAB_Notas { get; set; }
+		public virtual TAB_NotasItens TAB_NotasItens { get; set; }
+	}
+}

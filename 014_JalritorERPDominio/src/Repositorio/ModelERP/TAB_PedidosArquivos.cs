@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_PedidosArquivosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_PedidosArquivos
+	{
+		public int Cod { get; set; }
+		public int CodPedidos { get; set; }
+
+		public virtual TAB_Pedidos TAB_Pedidos { get; set; }
+	}
+}

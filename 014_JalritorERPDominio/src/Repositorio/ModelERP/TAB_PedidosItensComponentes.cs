@@ -1,0 +1,18 @@
+// Entity class written from its map (TAB_PedidosItensComponentesMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_PedidosItensComponentes
+	{
+		public int Cod { get; set; }
+		public decimal? Quantidade { get; set; }
+		public int CodPedidosItens { get; set; }
+		public int CodProdutos { get; set; }
+
+		public virtual TAB_PedidosItens TAB_PedidosItens { get; set; }
+		public virtual TAB_Produtos TAB_Produtos { get; set; }
+	}
+}

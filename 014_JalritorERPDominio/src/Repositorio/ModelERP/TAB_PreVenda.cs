@@ -1,0 +1,34 @@
+// Entity class written from its map (6_952f4f1bcc28179a38be96aa0fd61cc0dc35cdc49e7dbf517414c7badcff2d36.TAB_PreVendaMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_PreVenda
+	{
+		public TAB_PreVenda()
+		{
+			this.TAB_AgendamentoEntregas = new HashSet<TAB_AgendamentoEntregas>();
+			this.TAB_PedidosPreVenda = new HashSet<TAB_PedidosPreVenda>();
+			this.TAB_PreVendaArquivos = new HashSet<TAB_PreVendaArquivos>();
+			this.TAB_PreVendaDevolucaoItens = new HashSet<TAB_PreVendaDevolucaoItens>();
+			this.TAB_PreVendaItens = new HashSet<TAB_PreVendaItens>();
+		}
+
+		public int Cod { get; set; }
+		public decimal? ValorFrete { get; set; }
+		public decimal? TotalVenda { get; set; }
+		public decimal? ValorDesconto { get; set; }
+		public int CodMotivoCancelamento { get; set; }
+		public int? CodECF { get; set; }
+
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelPAF.paf_TAB_ECF TAB_ECF { get; set; }
+		public virtual TAB_Motivos TAB_Motivos { get; set; }
+		public virtual ICollection<TAB_AgendamentoEntregas> TAB_AgendamentoEntregas { get; set; }
+		public virtual ICollection<TAB_PedidosPreVenda> TAB_PedidosPreVenda { get; set; }
+		public virtual ICollection<TAB_PreVendaArquivos> TAB_PreVendaArquivos { get; set; }
+		public virtual ICollection<TAB_PreVendaDevolucaoItens> TAB_PreVendaDevolucaoItens { get; set; }
+		public virtual ICollection<TAB_PreVendaItens> TAB_PreVendaItens { get; set; }
+	}
+}

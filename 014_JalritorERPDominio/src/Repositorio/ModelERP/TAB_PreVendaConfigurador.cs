@@ -1,0 +1,13 @@
+// Entity class written from its map (TAB_PreVendaConfiguradorMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_PreVendaConfigurador
+	{
+		public int Cod { get; set; }
+		public string FormulaColunaEstoque { get; set; }
+	}
+}

@@ -1,0 +1,16 @@
+// Entity class written from its map (TAB_PreVendaItensLoteMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_PreVendaItensLote
+	{
+		public int Cod { get; set; }
+		public decimal? Quantidade { get; set; }
+		public int? CodPreVendaItens { get; set; }
+
+		public virtual TAB_PreVendaItens TAB_PreVendaItens { get; set; }
+	}
+}

@@ -1,0 +1,27 @@
+// Entity class written from its map (6_f506e5631b067701699c9b4837e5d81cff9e38ac7783ab1152d7b84cbcf3ecaa.TAB_ProducoesComponentesMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProducoesComponentes
+	{
+		public TAB_ProducoesComponentes()
+		{
+			this.TAB_ProducoesComponentesLote = new HashSet<TAB_ProducoesComponentesLote>();
+		}
+
+		public int Cod { get; set; }
+		public decimal? Quantidade { get; set; }
+		public decimal? CustoMedio { get; set; }
+		public int? CodProducoes { get; set; }
+		public int? CodUsuarios { get; set; }
+		public int? CodProdutos { get; set; }
+
+		public virtual TAB_Producoes TAB_Producoes { get; set; }
+		public virtual TAB_Produtos TAB_Produtos { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+		public virtual ICollection<TAB_ProducoesComponentesLote> TAB_ProducoesComponentesLote { get; set; }
+	}
+}

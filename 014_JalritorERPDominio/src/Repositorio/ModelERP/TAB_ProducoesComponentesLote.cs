@@ -1,0 +1,16 @@
+// Entity class written from its map (TAB_ProducoesComponentesLoteMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProducoesComponentesLote
+	{
+		public int Cod { get; set; }
+		public decimal? Quantidade { get; set; }
+		public int? CodProducoesComponentes { get; set; }
+
+		public virtual TAB_ProducoesComponentes TAB_ProducoesComponentes { get; set; }
+	}
+}

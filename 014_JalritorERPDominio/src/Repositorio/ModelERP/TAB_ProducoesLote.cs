@@ -1,0 +1,16 @@
+// Entity class written from its map (TAB_ProducoesLoteMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProducoesLote
+	{
+		public int Cod { get; set; }
+		public decimal? Quantidade { get; set; }
+		public int? CodProducoes { get; set; }
+
+		public virtual TAB_Producoes TAB_Producoes { get; set; }
+	}
+}

@@ -1,0 +1,18 @@
+// Entity class written from its map (TAB_ProducoesSementesInsumosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProducoesSementesInsumos
+	{
+		public int Cod { get; set; }
+		public string Lote { get; set; }
+		public decimal? Quantidade { get; set; }
+		public decimal? QuantidadeDescarte { get; set; }
+		public int? CodProducoesSementes { get; set; }
+
+		public virtual TAB_ProducoesSementes TAB_ProducoesSementes { get; set; }
+	}
+}

@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_ProducoesSementesItensEtapasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProducoesSementesItensEtapas
+	{
+		public int Cod { get; set; }
+		public string Tipo { get; set; }
+		public decimal? Quantidade { get; set; }
+		public int? CodProducoesSementesEtapas { get; set; }
+		public int? CodProducoesSementesItens { get; set; }
+
+		public virtual TAB_ProducoesSementesEtapas TAB_ProducoesSementesEtapas { get; set; }
+		public virtual TAB_ProducoesSementesItens TAB_ProducoesSementesItens { get; set; }
+	}
+}

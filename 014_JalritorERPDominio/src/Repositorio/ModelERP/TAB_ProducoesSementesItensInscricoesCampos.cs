@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_ProducoesSementesItensInscricoesCamposMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProducoesSementesItensInscricoesCampos
+	{
+		public int Cod { get; set; }
+		public int CodProducoesSementesItens { get; set; }
+		public int CodInscricoesCampos { get; set; }
+
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelRastreabilidade.rastreabilidade_TAB_InscricoesCampos TAB_InscricoesCampos { get; set; }
+		public virtual TAB_ProducoesSementesItens TAB_ProducoesSementesItens { get; set; }
+	}
+}

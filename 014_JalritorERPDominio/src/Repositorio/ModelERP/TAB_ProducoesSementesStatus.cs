@@ -1,0 +1,19 @@
+// Entity class written from its map (TAB_ProducoesSementesStatus.Map.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProducoesSementesStatus
+	{
+		public TAB_ProducoesSementesStatus()
+		{
+			this.TAB_ProducoesSementes = new HashSet<TAB_ProducoesSementes>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_ProducoesSementes> TAB_ProducoesSementes { get; set; }
+	}
+}

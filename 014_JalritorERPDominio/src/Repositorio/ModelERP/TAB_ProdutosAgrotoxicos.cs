@@ -1,0 +1,16 @@
+// Entity class written from its map (TAB_ProdutosAgrotoxicosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProdutosAgrotoxicos
+	{
+		public int Cod { get; set; }
+		public int? CodUsuarios { get; set; }
+
+		public virtual TAB_Produtos TAB_Produtos { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_ProdutosAlteracoesMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProdutosAlteracoes
+	{
+		public int Cod { get; set; }
+		public int CodProdutos { get; set; }
+
+		public virtual TAB_Produtos TAB_Produtos { get; set; }
+	}
+}

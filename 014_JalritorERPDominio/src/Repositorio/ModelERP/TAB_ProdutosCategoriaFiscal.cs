@@ -1,0 +1,23 @@
+// Entity class written from its map (TAB_ProdutosCategoriaFiscalMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProdutosCategoriaFiscal
+	{
+		public TAB_ProdutosCategoriaFiscal()
+		{
+			this.TAB_Produtos = new HashSet<TAB_Produtos>();
+			this.TAB_RegrasICMSProdutosCategoriaFiscal = new HashSet<TAB_RegrasICMSProdutosCategoriaFiscal>();
+			this.TAB_RegrasPisCofinsProdutosCategoriaFiscal = new HashSet<TAB_RegrasPisCofinsProdutosCategoriaFiscal>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_Produtos> TAB_Produtos { get; set; }
+		public virtual ICollection<TAB_RegrasICMSProdutosCategoriaFiscal> TAB_RegrasICMSProdutosCategoriaFiscal { get; set; }
+		public virtual ICollection<TAB_RegrasPisCofinsProdutosCategoriaFiscal> TAB_RegrasPisCofinsProdutosCategoriaFiscal { get; set; }
+	}
+}

@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_ProdutosECommerceGradeMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProdutosECommerceGrade
+	{
+		public int Cod { get; set; }
+		public int CodEcommerce { get; set; }
+		public int CodProdutosGrade { get; set; }
+
+		public virtual TAB_ECommerce TAB_ECommerce { get; set; }
+		public virtual TAB_ProdutosGrade TAB_ProdutosGrade { get; set; }
+	}
+}

@@ -1,0 +1,26 @@
+// Entity class written from its map (TAB_ProdutosFormacaoPrecosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProdutosFormacaoPrecos
+	{
+		public int Cod { get; set; }
+		public decimal? ICMS { get; set; }
+		public decimal? PisCofins { get; set; }
+		public decimal? Comissao { get; set; }
+		public decimal? DespesasAdministrativas { get; set; }
+		public decimal? Margem { get; set; }
+		public int? CodEmpresas { get; set; }
+		public int? CodUsuarios { get; set; }
+		public int CodProdutosPrecosTipos { get; set; }
+		public int? CodProdutos { get; set; }
+
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+		public virtual TAB_Produtos TAB_Produtos { get; set; }
+		public virtual TAB_ProdutosPrecosTipos TAB_ProdutosPrecosTipos { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

@@ -1,0 +1,21 @@
+// Entity class written from its map (TAB_ProdutosGradeMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProdutosGrade
+	{
+		public TAB_ProdutosGrade()
+		{
+			this.TAB_ProdutosECommerceGrades = new HashSet<TAB_ProdutosECommerceGrade>();
+			this.TAB_ProdutosGradeTipo = new HashSet<TAB_ProdutosGradeTipo>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_ProdutosECommerceGrade> TAB_ProdutosECommerceGrades { get; set; }
+		public virtual ICollection<TAB_ProdutosGradeTipo> TAB_ProdutosGradeTipo { get; set; }
+	}
+}

@@ -1,0 +1,14 @@
+// Entity class written from its map (TAB_ProdutosGradeTipoCodigosExternoMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProdutosGradeTipoCodigosExterno
+	{
+		public int CodProdutosGradeTipo { get; set; }
+
+		public virtual TAB_ProdutosGradeTipo TAB_ProdutosGradeTipo { get; set; }
+	}
+}

@@ -1,0 +1,18 @@
+// Entity class written from its map (TAB_ProdutosICMSSTPautaFiscalMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProdutosICMSSTPautaFiscal
+	{
+		public int Cod { get; set; }
+		public decimal? PrecoPauta { get; set; }
+		public string UF { get; set; }
+		public decimal? PercentualPrecoPauta { get; set; }
+		public int CodProdutos { get; set; }
+
+		public virtual TAB_Produtos TAB_Produtos { get; set; }
+	}
+}

@@ -1,0 +1,21 @@
+// Entity class written from its map (TAB_ProdutosMarcasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProdutosMarcas
+	{
+		public TAB_ProdutosMarcas()
+		{
+			this.TAB_Produtos = new HashSet<TAB_Produtos>();
+			this.TAB_RegrasPromocoes = new HashSet<TAB_RegrasPromocoes>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_Produtos> TAB_Produtos { get; set; }
+		public virtual ICollection<TAB_RegrasPromocoes> TAB_RegrasPromocoes { get; set; }
+	}
+}

@@ -1,0 +1,25 @@
+// Entity class written from its map (TAB_ProdutosPrecosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_ProdutosPrecos
+	{
+		public int Cod { get; set; }
+		public decimal? Preco { get; set; }
+		public decimal? Custo { get; set; }
+		public decimal? ValorFreteEmbutido { get; set; }
+		public decimal? PercentualDescontoMaximo { get; set; }
+		public int CodEmpresas { get; set; }
+		public int? CodUsuarios { get; set; }
+		public int CodProdutosPrecosTipos { get; set; }
+		public int CodProdutos { get; set; }
+
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+		public virtual TAB_Produtos TAB_Produtos { get; set; }
+		public virtual TAB_ProdutosPrecosTipos TAB_ProdutosPrecosTipos { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

@@ -1,0 +1,29 @@
+// Entity class written from its map (Dominio.ModelERP.partial.RegrasTabelasPreco.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_RegrasAtribuicaoTabelasPreco
+	{
+		public TAB_RegrasAtribuicaoTabelasPreco()
+		{
+			this.TAB_RegrasAtribuicaoTabelasPrecoAtividadeFiscal = new HashSet<TAB_RegrasAtribuicaoTabelasPrecoAtividadeFiscal>();
+			this.TAB_RegrasAtribuicaoTabelasPrecoCategoriaCliente = new HashSet<TAB_RegrasAtribuicaoTabelasPrecoCategoriaCliente>();
+			this.TAB_RegrasAtribuicaoTabelasPrecoClientes = new HashSet<TAB_RegrasAtribuicaoTabelasPrecoClientes>();
+			this.TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos = new HashSet<TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos>();
+			this.TAB_RegrasAtribuicaoTabelasPrecoSituacao = new HashSet<TAB_RegrasAtribuicaoTabelasPrecoSituacao>();
+			this.TAB_RegrasAtribuicaoTabelasPrecoUF = new HashSet<TAB_RegrasAtribuicaoTabelasPrecoUF>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoAtividadeFiscal> TAB_RegrasAtribuicaoTabelasPrecoAtividadeFiscal { get; set; }
+		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoCategoriaCliente> TAB_RegrasAtribuicaoTabelasPrecoCategoriaCliente { get; set; }
+		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoClientes> TAB_RegrasAtribuicaoTabelasPrecoClientes { get; set; }
+		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos> TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos { get; set; }
+		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoSituacao> TAB_RegrasAtribuicaoTabelasPrecoSituacao { get; set; }
+		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoUF> TAB_RegrasAtribuicaoTabelasPrecoUF { get; set; }
+	}
+}

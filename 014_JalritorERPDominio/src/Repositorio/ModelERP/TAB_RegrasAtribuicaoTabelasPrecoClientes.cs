@@ -1,0 +1,17 @@
+// Entity class written from its map (Dominio.ModelERP.partial.RegrasTabelasPreco.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_RegrasAtribuicaoTabelasPrecoClientes
+	{
+		public int Cod { get; set; }
+		public int CodClientes { get; set; }
+		public int CodRegrasAtribuicaoTabelasPreco { get; set; }
+
+		public virtual TAB_Clientes TAB_Clientes { get; set; }
+		public virtual TAB_RegrasAtribuicaoTabelasPreco TAB_RegrasAtribuicaoTabelasPreco { get; set; }
+	}
+}

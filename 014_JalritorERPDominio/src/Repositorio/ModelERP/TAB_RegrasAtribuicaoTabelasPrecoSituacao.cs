@@ -1,0 +1,17 @@
+// Entity class written from its map (Dominio.ModelERP.partial.RegrasTabelasPreco.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_RegrasAtribuicaoTabelasPrecoSituacao
+	{
+		public int Cod { get; set; }
+		public int CodRegrasAtribuicaoTabelasPreco { get; set; }
+		public int CodClientesSituacao { get; set; }
+
+		public virtual TAB_ClientesSituacao TAB_ClientesSituacao { get; set; }
+		public virtual TAB_RegrasAtribuicaoTabelasPreco TAB_RegrasAtribuicaoTabelasPreco { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (Dominio.ModelERP.partial.RegrasTabelasPreco.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_RegrasAtribuicaoTabelasPrecoUF
+	{
+		public int Cod { get; set; }
+		public int CodRegrasAtribuicaoTabelasPreco { get; set; }
+
+		public virtual TAB_RegrasAtribuicaoTabelasPreco TAB_RegrasAtribuicaoTabelasPreco { get; set; }
+	}
+}

@@ -1,0 +1,17 @@
+// Entity class written from its map (Dominio.ModelERP.partial.RegrasTributarias.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_RegrasPisCofinsProdutosCategoriaFiscal
+	{
+		public int Cod { get; set; }
+		public int CodProdutosCategoriaFiscal { get; set; }
+		public int CodRegrasPisCofins { get; set; }
+
+		public virtual TAB_ProdutosCategoriaFiscal TAB_ProdutosCategoriaFiscal { get; set; }
+		public virtual TAB_RegrasPisCofins TAB_RegrasPisCofins { get; set; }
+	}
+}

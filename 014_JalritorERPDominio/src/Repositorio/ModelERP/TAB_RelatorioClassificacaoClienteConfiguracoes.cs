@@ -1,0 +1,14 @@
+// Entity class written from its map (TAB_RelatorioClassificacaoClienteConfiguracoesMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_RelatorioClassificacaoClienteConfiguracoes
+	{
+		public int Cod { get; set; }
+		public decimal? IntervaloInferior { get; set; }
+		public decimal? IntervaloSuperior { get; set; }
+	}
+}

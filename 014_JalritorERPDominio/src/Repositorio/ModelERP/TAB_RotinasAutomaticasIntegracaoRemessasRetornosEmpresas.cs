@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_RotinasAutomaticasIntegracaoRemessasRetornosEmpresasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_RotinasAutomaticasIntegracaoRemessasRetornosEmpresas
+	{
+		public int Cod { get; set; }
+		public int CodEmpresas { get; set; }
+		public int CodRotinasAutomaticasIntegracaoRemessasRetornos { get; set; }
+
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+		public virtual TAB_RotinasAutomaticasIntegracaoRemessasRetornos TAB_RotinasAutomaticasIntegracaoRemessasRetornos { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+// Entity class written from its map (TAB_SementesTermosConformidadeLotesMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_SementesTermosConformidadeLotes
+	{
+		public int Cod { get; set; }
+		public int CodSementesTermosConformidade { get; set; }
+
+		public virtual TAB_SementesTermosConformidade TAB_SementesTermosConformidade { get; set; }
+	}
+}

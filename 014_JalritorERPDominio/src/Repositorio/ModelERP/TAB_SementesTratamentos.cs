@@ -1,0 +1,21 @@
+// Entity class written from its map (TAB_SementesTratamentosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_SementesTratamentos
+	{
+		public TAB_SementesTratamentos()
+		{
+			this.TAB_SementesTermoAditivoLotes = new HashSet<TAB_SementesTermoAditivoLotes>();
+			this.TAB_TratamentosSementes = new HashSet<TAB_TratamentosSementes>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_SementesTermoAditivoLotes> TAB_SementesTermoAditivoLotes { get; set; }
+		public virtual ICollection<TAB_TratamentosSementes> TAB_TratamentosSementes { get; set; }
+	}
+}

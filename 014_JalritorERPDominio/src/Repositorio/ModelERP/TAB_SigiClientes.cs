@@ -1,0 +1,15 @@
+// Entity class written from its map (DAL_Mapping_Custom_ModelERP.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_SigiClientes
+	{
+		public int Cod { get; set; }
+		public int CodClientes { get; set; }
+
+		public virtual TAB_Clientes TAB_Clientes { get; set; }
+	}
+}

@@ -1,0 +1,19 @@
+// Entity class written from its map (DAL_Mapping_Custom_ModelERP.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_SigiConfiguracoes
+	{
+		public int Cod { get; set; }
+		public int CodEmpresas { get; set; }
+		public int CodOrdensServicosNewTipos { get; set; }
+		public int CodProdutosPrecosTipos { get; set; }
+
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
+		public virtual TAB_OrdensServicosNewTipos TAB_OrdensServicosNewTipos { get; set; }
+		public virtual TAB_ProdutosPrecosTipos TAB_ProdutosPrecosTipos { get; set; }
+	}
+}

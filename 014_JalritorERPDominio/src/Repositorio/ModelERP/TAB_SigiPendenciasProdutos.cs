@@ -1,0 +1,15 @@
+// Entity class written from its map (DAL_Mapping_Custom_ModelERP.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_SigiPendenciasProdutos
+	{
+		public int Cod { get; set; }
+		public int CodSigiPendencias { get; set; }
+
+		public virtual TAB_SigiPendencias TAB_SigiPendencias { get; set; }
+	}
+}

@@ -1,0 +1,29 @@
+// Entity class written from its map (DAL_Mapping_Custom_ModelERP3.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_SubCentrosCusto
+	{
+		public TAB_SubCentrosCusto()
+		{
+			this.TAB_CentrosCustoSubCentrosCusto = new HashSet<TAB_CentrosCustoSubCentrosCusto>();
+			this.TAB_ClientesVeiculos = new HashSet<TAB_ClientesVeiculos>();
+			this.TAB_ComexDespesas = new HashSet<TAB_ComexDespesas>();
+			this.TAB_Contratos_SubCentrosCusto = new HashSet<TAB_Contratos>();
+			this.TAB_FinanceiroAdiantamentosConfiguracoes = new HashSet<TAB_FinanceiroAdiantamentosConfiguracoes>();
+			this.TAB_RequisicoesCompras = new HashSet<TAB_RequisicoesCompras>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_CentrosCustoSubCentrosCusto> TAB_CentrosCustoSubCentrosCusto { get; set; }
+		public virtual ICollection<TAB_ClientesVeiculos> TAB_ClientesVeiculos { get; set; }
+		public virtual ICollection<TAB_ComexDespesas> TAB_ComexDespesas { get; set; }
+		public virtual ICollection<TAB_Contratos> TAB_Contratos_SubCentrosCusto { get; set; }
+		public virtual ICollection<TAB_FinanceiroAdiantamentosConfiguracoes> TAB_FinanceiroAdiantamentosConfiguracoes { get; set; }
+		public virtual ICollection<TAB_RequisicoesCompras> TAB_RequisicoesCompras { get; set; }
+	}
+}

@@ -1,0 +1,17 @@
+// Entity class written from its map (DAL_Mapping_Custom_ModelERP3.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_TabelasFonteDadosPermissoes
+	{
+		public int Cod { get; set; }
+		public int CodTabelasFonteDados { get; set; }
+		public int CodUsuarios { get; set; }
+
+		public virtual TAB_TabelasFonteDados TAB_TabelasFonteDados { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

@@ -1,0 +1,19 @@
+// Entity class written from its map (DAL_Mapping_Custom_ModelERP3.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_TelefonesTipos
+	{
+		public TAB_TelefonesTipos()
+		{
+			this.TAB_Telefones = new HashSet<TAB_Telefones>();
+		}
+
+		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_Telefones> TAB_Telefones { get; set; }
+	}
+}

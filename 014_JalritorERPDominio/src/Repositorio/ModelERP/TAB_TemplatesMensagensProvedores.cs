@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_RotinasAutomaticasIntegracaoRemessasRetornosEmpresasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_TemplatesMensagensProvedores
+	{
+		public int Cod { get; set; }
+		public int CodTemplatesMensagens { get; set; }
+		public int CodConfiguradorProvedores { get; set; }
+
+		public virtual TAB_ConfiguradorProvedores TAB_ConfiguradorProvedores { get; set; }
+		public virtual TAB_TemplatesMensagens TAB_TemplatesMensagens { get; set; }
+	}
+}

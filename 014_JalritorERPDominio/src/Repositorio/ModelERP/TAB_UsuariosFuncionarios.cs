@@ -1,0 +1,17 @@
+// Entity class written from its map (TAB_UsuariosFuncionariosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_UsuariosFuncionarios
+	{
+		public int Cod { get; set; }
+		public int? CodUsuariosGrupos { get; set; }
+		public int CodUsuarios { get; set; }
+
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+		public virtual TAB_UsuariosGrupos TAB_UsuariosGrupos { get; set; }
+	}
+}

@@ -1,0 +1,16 @@
+// Entity class written from its map (TAB_UsuariosMenuMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_UsuariosMenu
+	{
+		public int CodUsuarios { get; set; }
+		public int CodMenu { get; set; }
+
+		public virtual TAB_Menu TAB_Menu { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+	}
+}

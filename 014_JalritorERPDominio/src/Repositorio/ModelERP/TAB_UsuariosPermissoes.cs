@@ -1,0 +1,23 @@
+// Entity class written from its map (TAB_UsuariosPermissoesMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_UsuariosPermissoes
+	{
+		public TAB_UsuariosPermissoes()
+		{
+			this.TAB_UsuariosPermissoesSenhaLiberacaoRemotaEmpresas = new HashSet<TAB_UsuariosPermissoesSenhaLiberacaoRemotaEmpresas>();
+		}
+
+		public int Cod { get; set; }
+		public int? CodUsuariosGrupos { get; set; }
+		public int? CodUsuarios { get; set; }
+
+		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+		public virtual TAB_UsuariosGrupos TAB_UsuariosGrupos { get; set; }
+		public virtual ICollection<TAB_UsuariosPermissoesSenhaLiberacaoRemotaEmpresas> TAB_UsuariosPermissoesSenhaLiberacaoRemotaEmpresas { get; set; }
+	}
+}

@@ -1,0 +1,23 @@
+// Entity class written from its map (frota_TAB_Rotas_PontosMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelFrota
+{
+	public class frota_TAB_Rotas_Pontos
+	{
+		public frota_TAB_Rotas_Pontos()
+		{
+			this.frota_TAB_Rotas_PontosClientes = new HashSet<frota_TAB_Rotas_PontosClientes>();
+		}
+
+		public int Cod { get; set; }
+		public decimal? Latitude { get; set; }
+		public decimal? Longitude { get; set; }
+		public int CodRotas { get; set; }
+
+		public virtual frota_TAB_Rotas frota_TAB_Rotas { get; set; }
+		public virtual ICollection<frota_TAB_Rotas_PontosClientes> frota_TAB_Rotas_PontosClientes { get; set; }
+	}
+}

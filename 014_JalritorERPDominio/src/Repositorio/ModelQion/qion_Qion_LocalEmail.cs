@@ -1,0 +1,12 @@
+// Entity class written from its map (qion_Qion_LocalEmailMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelQion
+{
+	public class qion_Qion_LocalEmail
+	{
+		public string IdLocalEmail { get; set; }
+	}
+}

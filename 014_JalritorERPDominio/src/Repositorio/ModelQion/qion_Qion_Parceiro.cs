@@ -1,0 +1,12 @@
+// Entity class written from its map (qion_Qion_ParceiroMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelQion
+{
+	public class qion_Qion_Parceiro
+	{
+		public String IdParceiro { get; set; }
+	}
+}

@@ -1,0 +1,17 @@
+// Entity class written from its map (rastreabilidade_TAB_VisitasTecnicasTrajetoMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelRastreabilidade
+{
+	public class rastreabilidade_TAB_VisitasTecnicasTrajetos
+	{
+		public int Cod { get; set; }
+		public decimal? Latitude { get; set; }
+		public decimal? Longitude { get; set; }
+		public int CodVisitasTecnicas { get; set; }
+
+		public virtual rastreabilidade_TAB_VisitasTecnicas rastreabilidade_TAB_VisitasTecnicas { get; set; }
+	}
+}

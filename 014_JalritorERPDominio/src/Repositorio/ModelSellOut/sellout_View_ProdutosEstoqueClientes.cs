@@ -1,0 +1,15 @@
+// Entity class written from its map (sellout_View_ProdutosEstoqueClientesMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelSellOut
+{
+	public class sellout_View_ProdutosEstoqueClientes
+	{
+		public decimal? Compras { get; set; }
+		public decimal? Devolucoes { get; set; }
+		public decimal? EstoqueInformado { get; set; }
+		public decimal? QuantidadeVendas { get; set; }
+	}
+}
