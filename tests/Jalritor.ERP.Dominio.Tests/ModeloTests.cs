@@ -1,0 +1,44 @@
+using System.Data.Entity.Infrastructure;
+using System.IO;
+using System.Linq;
+using System.Xml;
+using System.Xml.Linq;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    public class ModeloTests
+    {
+        /// <summary>
+        /// The store side of the model the context builds from the assembly's *Map classes.
+        /// </summary>
+        private static XElement TabelaDoBanco(string tabela)
+        {
+            var texto = new StringWriter();
+            using (var db = ContextoSemServidor.Abrir())
+            using (var xml = XmlWriter.Create(texto))
+                EdmxWriter.WriteEdmx(db, xml);
+
+            var ssdl = XDocument.Parse(texto.ToString()).Descendants().Single(e => e.Name.LocalName == "StorageModels");
+            return ssdl.Descendants().Single(e => e.Name.LocalName == "EntityType" && (string)e.Attribute("Name") == tabela);
+        }
+
+        private static XElement Coluna(XElement tabela, string nome)
+        {
+            return tabela.Elements().Single(e => e.Name.LocalName == "Property" && (string)e.Attribute("Name") == nome);
+        }
+
+        [Fact]
+        public void MapasDefinemTabelasEColunasSemPluralizar()
+        {
+            var auditoria = TabelaDoBanco("TAB_Auditoria");
+            Assert.Equal("varchar", (string)Coluna(auditoria, "Acao").Attribute("Type"));
+            Assert.Equal("15", (string)Coluna(auditoria, "Acao").Attribute("MaxLength"));
+
+            var configuracao = TabelaDoBanco("TAB_ConfiguradorGeral");
+            Assert.Equal("money", (string)Coluna(configuracao, "ValorMinimoBoleto").Attribute("Type"));
+            Assert.Equal("date", (string)Coluna(configuracao, "DataUltimaVerificacaoNCM").Attribute("Type"));
+            Assert.Equal("5", (string)Coluna(configuracao, "DespesasAcessoriasClienteNFHoraInicialTurno").Attribute("MaxLength"));
+        }
+    }
+}
