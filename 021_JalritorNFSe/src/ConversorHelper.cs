@@ -3,7 +3,7 @@ using System.Globalization;
 
 namespace Jalritor.NFS_e
 {
-    public abstract class ConversorHelper
+    public abstract class ConversorHelper : Evvavex.Util.ConversorHelper
     {
         /// <summary>
         /// Converte string para decimal, caso o valor seja null ou 0 retorna 0
@@ -119,7 +119,7 @@ namespace Jalritor.NFS_e
         {
             // Rounds by formatting and parsing back in the current culture: with two places,
             // 1234.567 becomes "1,234.57" and then 1234.57.
-            return RetornaDecimal(String.Format("{0:N" + CasasDecimais.ToString() + "}", valor));
+            return RetornaDecimal(System.String.Format("{0:N" + CasasDecimais.ToString() + "}", valor));
         }
 
         public static string FormataMoeda(string valor)

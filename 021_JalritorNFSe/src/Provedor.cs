@@ -1,0 +1,61 @@
+namespace Jalritor.NFS_e
+{
+    /// <summary>
+    /// The municipal NFS-e provider (layout and version) a city's service uses; the factory
+    /// picks the provider classes by it.
+    /// </summary>
+    public enum Provedor
+    {
+        AmbienteNacional,
+        Thema_1_0,
+        Pronim_1_0,
+        SpeedGov_1_0,
+        BHISS_1_0,
+        NotaCarioca_1_0,
+        Digifred_2_2,
+        Abase_2_01,
+        Asten_2_02,
+        Betha_2_02,
+        Pronim_2_02,
+        IssNet_1_0,
+        IssWeb_2_02,
+        Infisc_1_1,
+        Isse_2_01,
+        Publica_1_0,
+        Pronim_2_03,
+        NotaRecife_1_0,
+        DataSmart_2_01,
+        Safeweb_2_0,
+        Abaco_1_0,
+        Tecnos_1_0,
+        Citta_2_03,
+        DBSeller_1_0,
+        IPM_1_0,
+        IPM_2_4,
+        SYSTEMPRO_2_01,
+        ISSONLINE_4R_2_0,
+        GEFISCO_1_0,
+        IssDSF_1_0,
+        Conam_2_0,
+        NotaGoiania_2_0,
+        TcheInfo_2_04,
+        WebISS_1_0,
+        IssCuritiba_1_0,
+        IssSJP_1_0,
+        Megasoft_2_02,
+        Coplan_2_02,
+        WebISS_2_02,
+        SigCorp_2_04,
+        EL_2_04,
+        IssNet_2_04,
+        IssWeb_2_01,
+        DBSeller_2_04,
+        Agile_1_0,
+        Softplan_1_0,
+        Equiplano_1_00,
+        IMA_2_03,
+        Centi_2_0,
+        Ginfes_1_0,
+        SigIss_1_03
+    }
+}
