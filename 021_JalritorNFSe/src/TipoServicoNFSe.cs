@@ -1,4 +1,4 @@
-namespace Jalritor.NFS_e
+namespace Jalritor.NFS_e.UtilNfse
 {
     /// <summary>
     /// Each member names one web service operation of the municipal invoice provider.
