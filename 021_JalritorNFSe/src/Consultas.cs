@@ -11,17 +11,26 @@ namespace Jalritor.NFS_e
     {
         protected SIS_ServicoNFSe _servicoNfse;
 
-        internal abstract void Consultar_SituacaoLote(CAD_NFSe nfse,
+        internal virtual void Consultar_SituacaoLote(CAD_NFSe nfse,
                                                       X509Certificate2 certificado,
-                                                      Path_Arquivos path_Arquivos);
+                                                      Path_Arquivos path_Arquivos)
+        {
+            throw new NFSeCustomException("Serviço para consultar situação lote não configurado");
+        }
 
-        internal abstract void Consultar_NFSePorRPS(CAD_NFSe nfse,
+        internal virtual void Consultar_NFSePorRPS(CAD_NFSe nfse,
                                                     X509Certificate2 certificado,
-                                                    Path_Arquivos path_Arquivos);
+                                                    Path_Arquivos path_Arquivos)
+        {
+            throw new NFSeCustomException("Serviço para consultar NFSe por RPS não configurado");
+        }
 
-        internal abstract void Consultar_LoteRPS(CAD_NFSe nfse,
+        internal virtual void Consultar_LoteRPS(CAD_NFSe nfse,
                                                  X509Certificate2 certificado,
-                                                 Path_Arquivos path_Arquivos);
+                                                 Path_Arquivos path_Arquivos)
+        {
+            throw new NFSeCustomException("Serviço para consultar lote RPS não configurado");
+        }
 
         internal Consultas(SIS_ServicoNFSe servicoNFSe)
         {

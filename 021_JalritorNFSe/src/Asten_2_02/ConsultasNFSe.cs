@@ -8,7 +8,6 @@ using System.IO;
 using System.Xml;
 using System.Web.Services.Protocols;
 using System.Security.Cryptography.X509Certificates;
-using Jalritor.NFS_e.NFS_e_SpecificException;
 using Jalritor.NFS_e.UtilNfse;
 using TextoHelper = Evvavex.Util.TextoHelper;
 

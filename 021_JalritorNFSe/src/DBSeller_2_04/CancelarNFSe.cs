@@ -8,9 +8,8 @@ namespace Jalritor.NFS_e.DBSeller_2_04 {
     using System.Collections.Generic;
     using System.Security.Cryptography.X509Certificates;
 
-    using Services;
     using Jalritor.NFS_e.UtilNfse;
-    using Jalritor.NFS_e.UtilNfse.XMLHelper;
+    using static Jalritor.NFS_e.UtilNfse.XMLHelper;
     using servico_nfse = Serializacao.servico_nfse;
     using Jalritor.NFS_e.Entidade;
 

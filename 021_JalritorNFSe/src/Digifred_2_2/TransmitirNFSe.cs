@@ -1,7 +1,6 @@
 using Evvavex.Cryptography;
 using Evvavex.Util;
 using Jalritor.NFS_e.Entidade;
-using Jalritor.NFS_e.Exceptions;
 using Jalritor.NFS_e.UtilNfse;
 using System;
 using System.Collections.Generic;
