@@ -9,7 +9,6 @@ using System.Xml;
 using System.Xml.Serialization;
 using Jalritor.NFS_e.Abase_2_01.Serializacao.servico_nfse;
 using Evvavex.Util;
-using Jalritor.NFS_e.Entidade.Util;
 
 namespace Jalritor.NFS_e.Abase_2_01
 {

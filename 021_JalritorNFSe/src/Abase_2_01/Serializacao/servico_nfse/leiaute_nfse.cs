@@ -74,6 +74,58 @@ namespace Jalritor.NFS_e.Abase_2_01.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://nfse.abase.com.br/nfse.xsd")]
+    public partial class tcIdentificacaoConsulente
+    {
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.abase.com.br/nfse.xsd")]
+    public partial class tcInfNfse
+    {
+        public string Numero { get; set; }
+        public string CodigoVerificacao { get; set; }
+        public DateTime DataEmissao { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.abase.com.br/nfse.xsd")]
+    public partial class tcNfse
+    {
+        public tcInfNfse InfNfse { get; set; }
+        [XmlAttribute]
+        public string versao { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.abase.com.br/nfse.xsd")]
+    public partial class tcCompNfse
+    {
+        public tcNfse Nfse { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.abase.com.br/nfse.xsd")]
+    public partial class ListaMensagemRetorno
+    {
+        [XmlElement("MensagemRetorno")]
+        public tcMensagemRetorno[] MensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.abase.com.br/nfse.xsd")]
+    public partial class tcMensagemRetornoLote
+    {
+        public tcIdentificacaoRps IdentificacaoRps { get; set; }
+        public string Codigo { get; set; }
+        public string Mensagem { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.abase.com.br/nfse.xsd")]
     public partial class tcDadosIntermediario
     {
         public string RazaoSocial { get; set; }
@@ -239,6 +291,15 @@ namespace Jalritor.NFS_e.Abase_2_01.Serializacao.servico_nfse
     [XmlType(Namespace = "http://nfse.abase.com.br/nfse.xsd")]
     public partial class tcCancelamentoNfse
     {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.abase.com.br/nfse.xsd")]
+    public partial class tcMensagemRetorno
+    {
+        public string Codigo { get; set; }
+        public string Mensagem { get; set; }
+        public string Correcao { get; set; }
     }
 
     [Serializable]

@@ -75,6 +75,26 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
+    public partial class tcIdentificacaoConsulente
+    {
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
+    public partial class ConsultarNfseServicoTomadoEnvioPeriodoEmissao
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
+    public partial class ConsultarNfseServicoTomadoEnvioPeriodoCompetencia
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
     public partial class tcDadosIntermediario
     {
         public string RazaoSocial { get; set; }

@@ -66,6 +66,14 @@ namespace Jalritor.NFS_e.Coplan_2_02.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ListaMensagemRetorno
+    {
+        [XmlElement("MensagemRetorno")]
+        public tcMensagemRetorno[] MensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class tcDadosTomador
     {
         public tcIdentificacaoTomador IdentificacaoTomador { get; set; }
@@ -188,6 +196,15 @@ namespace Jalritor.NFS_e.Coplan_2_02.Serializacao.servico_nfse
         public string Id { get; set; }
         [XmlAttribute]
         public string versao { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcMensagemRetorno
+    {
+        public string Codigo { get; set; }
+        public string Mensagem { get; set; }
+        public string Correcao { get; set; }
     }
 
     [Serializable]

@@ -66,6 +66,14 @@ namespace Jalritor.NFS_e.IssNet_2_04.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcIdentificacaoPessoaEmpresa
+    {
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class tcDadosTomador
     {
         public tcIdentificacaoTomador IdentificacaoTomador { get; set; }

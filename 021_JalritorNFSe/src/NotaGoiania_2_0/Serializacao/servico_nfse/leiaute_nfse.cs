@@ -74,6 +74,50 @@ namespace Jalritor.NFS_e.NotaGoiania_2_0.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://nfse.goiania.go.gov.br/xsd/nfse_gyn_v02.xsd")]
+    public partial class tcIdentificacaoConsulente
+    {
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.goiania.go.gov.br/xsd/nfse_gyn_v02.xsd")]
+    public partial class ListaMensagemRetorno
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.goiania.go.gov.br/xsd/nfse_gyn_v02.xsd")]
+    public partial class ConsultarNfseServicoTomadoEnvioPeriodoEmissao
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.goiania.go.gov.br/xsd/nfse_gyn_v02.xsd")]
+    public partial class ConsultarNfseServicoTomadoEnvioPeriodoCompetencia
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.goiania.go.gov.br/xsd/nfse_gyn_v02.xsd")]
+    public partial class ConsultarNfseFaixaRespostaListaNfse
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.goiania.go.gov.br/xsd/nfse_gyn_v02.xsd")]
+    public partial class ConsultarNfseServicoPrestadoRespostaListaNfse
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.goiania.go.gov.br/xsd/nfse_gyn_v02.xsd")]
+    public partial class ConsultarNfseServicoTomadoRespostaListaNfse
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.goiania.go.gov.br/xsd/nfse_gyn_v02.xsd")]
     public partial class tcDadosIntermediario
     {
         public string RazaoSocial { get; set; }

@@ -74,6 +74,18 @@ namespace Jalritor.NFS_e.Pronim_2_02.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoPrestadoEnvioPeriodoEmissao
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoPrestadoEnvioPeriodoCompetencia
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class tcDadosIntermediario
     {
         public string RazaoSocial { get; set; }
