@@ -1,4 +1,3 @@
-using Evvavex.Util.Report;
 using Microsoft.Reporting.WebForms;
 using System;
 using System.Collections.Generic;

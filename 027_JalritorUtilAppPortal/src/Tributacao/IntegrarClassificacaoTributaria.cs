@@ -39,9 +39,7 @@ namespace Jalritor.Util.AppPortal.Tributacao
                 if (retorno.Objeto == null)
                     return null;
 
-                // Objeto is passed as it is, without ToString as in the other calls, so the list
-                // overload must accept it.
-                return Evvavex.Serialization.Json.JsonHelper.DeserializeObjectList<MV_ClassificacaoTributaria>(retorno.Objeto);
+                return Evvavex.Serialization.Json.JsonHelper.DeserializeObjectList<MV_ClassificacaoTributaria>(retorno.Objeto.ToString());
             }
             catch (Exception ex)
             {
