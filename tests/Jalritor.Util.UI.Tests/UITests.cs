@@ -1,0 +1,70 @@
+using System.Web.UI.WebControls;
+using Jalritor.Util.UI.Mensagens.Exception;
+using Telerik.Web.UI;
+using Xunit;
+using RadGrid = Jalritor.Util.UI.Controls.RadGrid;
+
+namespace Jalritor.Util.UI.Tests
+{
+    public class UITests
+    {
+        [Fact]
+        public void RegraDeNegocioException_IsCaughtAsJalritorUtilsBaseWithItsType()
+        {
+            try
+            {
+                throw new RegraDeNegocioException("Estoque insuficiente").asWarning();
+            }
+            catch (Jalritor.Util.MensagemException.RegraDeNegocioException ex)
+            {
+                Assert.Equal("Estoque insuficiente", ex.Message);
+                Assert.Equal(TypeNotificator.Warning, ex.type);
+            }
+        }
+
+        [Fact]
+        public void DefineVisibilidadeColuna_AddsTheCssClassesOfTheVisibility()
+        {
+            var grid = new RadGrid();
+            grid.Columns.Add(new GridBoundColumn());
+            grid.Columns.Add(new GridBoundColumn());
+
+            RadGridHelper.DefineVisibilidadeColuna(ref grid, 0, VisibilidadeGridView.OcultaSempre);
+            RadGridHelper.DefineVisibilidadeColuna(ref grid, 1, VisibilidadeGridView.VisivelEmDesktops);
+
+            Assert.Equal(" d-none", grid.Columns[0].ItemStyle.CssClass);
+            Assert.Equal(" hide-xs hide-sm", grid.Columns[1].HeaderStyle.CssClass);
+        }
+
+        [Fact]
+        public void JSTabEnter_WritesTheFocusPayloadOfTheFieldKind()
+        {
+            var hora = new TextBox();
+            var valor = new TextBox();
+
+            JavaScriptHelper.JSTabEnter(hora, "txtB", TipoDeCampo.Hora);
+            JavaScriptHelper.JSTabEnter(valor, new[] { "txtB", "txtC" }, TipoDeCampo.Valor2Casas, true);
+
+            Assert.Equal("txtB-0-0-1-0-0", hora.Attributes["data_focus"]);
+            Assert.Equal("txtB|txtC-1-0-0-2-1", valor.Attributes["data_focus"]);
+            Assert.Equal("numberformatter", valor.Attributes["data-formatter"]);
+        }
+
+        [Fact]
+        public void Limpar_ClearsTextSelectionAndChecks()
+        {
+            var texto = new TextBox { Text = "abc" };
+            var marcado = new CheckBox { Checked = true };
+            var combo = new RadComboBox();
+            combo.Items.Add(new RadComboBoxItem("", "0"));
+            combo.Items.Add(new RadComboBoxItem("Soja", "5"));
+            combo.SelectedIndex = 1;
+
+            LimparCamposHelper.Limpar(texto, marcado, combo);
+
+            Assert.Equal(string.Empty, texto.Text);
+            Assert.False(marcado.Checked);
+            Assert.Equal(0, combo.SelectedIndex);
+        }
+    }
+}
