@@ -31,7 +31,7 @@ namespace SqlServerStandIn
                     byte type, status;
                     byte[] msg = ReadMessage(out type, out status);
                     if (msg == null) return;
-                    if ((status & 0x08) != 0 || (status & 0x10) != 0) session.Reset();
+                    if ((status & 0x08) != 0) session.Reset(); else if ((status & 0x10) != 0) session.Reset(keepTransaction: true);
                     switch (type)
                     {
                         case 0x12: PreLogin(); break;
@@ -279,7 +279,7 @@ namespace SqlServerStandIn
             p.Output = (Byte() & 1) != 0;
             byte t = Byte();
             int maxLen = 0; byte prec = 0, scale = 0;
-            bool unicode = false, ansi = false;
+            bool unicode = false;
             switch (t)
             {
                 case 0x1F: p.Value = DBNull.Value; p.Type = SqlType.Int; return p;
@@ -358,7 +358,6 @@ namespace SqlServerStandIn
                 case 0xE7: case 0xEF: unicode = true; goto case 0xA7;
                 case 0xA7: case 0xAF:
                 {
-                    if (!unicode) ansi = true;
                     maxLen = UShort();
                     Bytes(5); // collation
                     bool isVar = t == 0xE7 || t == 0xA7;
