@@ -96,7 +96,7 @@ namespace Jalritor.Util.Financeiro
                 {
                     // A payment after the due date compounds the running balance plus interest
                     // from the last payment date up to this one.
-                    if (ConversorHelper.DateDiff(DateInterval.Day, DataVencimento, tituloPagamento.Data) > 0)
+                    if (DateHelper.DateDiff(DateHelper.DateInterval.Day, DataVencimento, tituloPagamento.Data) > 0)
                     {
                         Juros += CorrigeValorHelper.CorrigeValor(Saldo + Juros, tituloPagamento.Data, DataAtual, TaxaJuros, TaxaDesconto) - (Saldo + Juros);
                         DataAtual = tituloPagamento.Data;
@@ -144,7 +144,7 @@ namespace Jalritor.Util.Financeiro
 
             // After the due date interest runs from DataAtual to DataBase; otherwise the discount
             // is worked back to the due date.
-            if (ConversorHelper.DateDiff(DateInterval.Day, DataVencimento, DataBase) > 0)
+            if (DateHelper.DateDiff(DateHelper.DateInterval.Day, DataVencimento, DataBase) > 0)
             {
                 Juros = CorrigeValorHelper.CorrigeValor(Saldo, DataBase, DataAtual, TaxaJuros, TaxaDesconto) - Saldo;
             }

@@ -24,19 +24,19 @@ namespace Jalritor.Util.Financeiro
 
             // Whole months first, then remaining days; the corrections below keep months and days
             // of the same sign.
-            int intMes = ConversorHelper.DateDiff(DateInterval.Month, DataVencimento, DataBase);
-            int intDia = ConversorHelper.DateDiff(DateInterval.Day, DataVencimento.AddMonths(intMes), DataBase);
+            int intMes = DateHelper.DateDiff(DateHelper.DateInterval.Month, DataVencimento, DataBase);
+            int intDia = DateHelper.DateDiff(DateHelper.DateInterval.Day, DataVencimento.AddMonths(intMes), DataBase);
 
             if (intDia < 0 & intMes > 0)
             {
                 intMes -= 1;
-                intDia = ConversorHelper.DateDiff(DateInterval.Day, DataVencimento.AddMonths(intMes), DataBase);
+                intDia = DateHelper.DateDiff(DateHelper.DateInterval.Day, DataVencimento.AddMonths(intMes), DataBase);
             }
 
             if (intDia > 0 & intMes < 0)
             {
                 intMes += 1;
-                intDia = ConversorHelper.DateDiff(DateInterval.Day, DataVencimento.AddMonths(intMes), DataBase);
+                intDia = DateHelper.DateDiff(DateHelper.DateInterval.Day, DataVencimento.AddMonths(intMes), DataBase);
             }
 
             // A negative span means DataBase is before the due date, so the discount rate is
@@ -55,9 +55,9 @@ namespace Jalritor.Util.Financeiro
             for (int X = 1; X <= intMes; X++)
             {
                 if (TipoMovimento == "J")
-                    ValorJuros += (ValorJuros * (ConversorHelper.DateDiff(DateInterval.Day, DataVencimento.AddMonths(X - 1), DataVencimento.AddMonths(X)) * TaxaJuros / DIVISOR_DIA) / 100M);
+                    ValorJuros += (ValorJuros * (DateHelper.DateDiff(DateHelper.DateInterval.Day, DataVencimento.AddMonths(X - 1), DataVencimento.AddMonths(X)) * TaxaJuros / DIVISOR_DIA) / 100M);
                 else
-                    ValorJuros /= (1M + (ConversorHelper.DateDiff(DateInterval.Day, DataVencimento.AddMonths(0 - X), DataVencimento.AddMonths(1 - X)) * TaxaDesconto / DIVISOR_DIA) / 100M);
+                    ValorJuros /= (1M + (DateHelper.DateDiff(DateHelper.DateInterval.Day, DataVencimento.AddMonths(0 - X), DataVencimento.AddMonths(1 - X)) * TaxaDesconto / DIVISOR_DIA) / 100M);
             }
 
             // Leftover days are simple pro rata on the compounded value.
