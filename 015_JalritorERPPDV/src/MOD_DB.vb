@@ -1,6 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Globalization
-
 ''' <summary>
 ''' Access to the terminal's local SQL Server database (Rede = 1). The connection comes from
 ''' Configuracao.xml (ServidorSQL, BaseDados, UsuarioSQL, SenhaSQL); StrSql can be set to reach
@@ -19,22 +16,22 @@ Public Class MOD_DB
 
     Public Function GeraTabela(ByVal sql As String, Optional ByVal tabela As String = "tab") As DataTable
         Dim dt As New DataTable(tabela)
-        Using conexao As New SqlConnection(StrSql)
+        Using conexao As New SqlClient.SqlConnection(StrSql)
             conexao.Open()
-            Using da As New SqlDataAdapter(New SqlCommand(sql, conexao) With {.CommandTimeout = 9999})
+            Using da As New SqlClient.SqlDataAdapter(New SqlClient.SqlCommand(sql, conexao) With {.CommandTimeout = 9999})
                 da.Fill(dt)
             End Using
         End Using
         Return dt
     End Function
 
-    Public Function ConsultaSQLDataSet(ByVal sql As String, ParamArray parametros() As SqlParameter) As DataSet
+    Public Function ConsultaSQLDataSet(ByVal sql As String, ParamArray parametros() As SqlClient.SqlParameter) As DataSet
         Dim ds As New DataSet
-        Using conexao As New SqlConnection(StrSql)
+        Using conexao As New SqlClient.SqlConnection(StrSql)
             conexao.Open()
-            Dim cmd As New SqlCommand(sql, conexao) With {.CommandTimeout = 9999}
+            Dim cmd As New SqlClient.SqlCommand(sql, conexao) With {.CommandTimeout = 9999}
             cmd.Parameters.AddRange(parametros)
-            Using da As New SqlDataAdapter(cmd)
+            Using da As New SqlClient.SqlDataAdapter(cmd)
                 da.Fill(ds)
             End Using
         End Using
@@ -47,14 +44,14 @@ Public Class MOD_DB
     ''' </summary>
     Public Function PegaCampo(ByVal Tabela As String, ByVal Campo As String, ByVal Chave As String, Optional ByVal FiltroAdicional As String = "", Optional ByVal ConsultaSQL As String = "", Optional ByVal CampoChave As String = "Cod") As String
         Try
-            Using conexao As New SqlConnection(StrSql)
+            Using conexao As New SqlClient.SqlConnection(StrSql)
                 conexao.Open()
-                Dim cmd As New SqlCommand(ConsultaSQL, conexao)
+                Dim cmd As New SqlClient.SqlCommand(ConsultaSQL, conexao)
                 If ConsultaSQL = "" Then
                     cmd.CommandText = "SELECT " & Campo & " FROM " & Tabela & " " & If(FiltroAdicional <> "", FiltroAdicional, "WHERE " & CampoChave & " = @Chave")
                     cmd.Parameters.AddWithValue("@Chave", Chave)
                 End If
-                Using leitor As SqlDataReader = cmd.ExecuteReader()
+                Using leitor As SqlClient.SqlDataReader = cmd.ExecuteReader()
                     If leitor.Read AndAlso Not IsDBNull(leitor(Campo)) Then Return CStr(leitor(Campo))
                 End Using
             End Using
@@ -66,9 +63,9 @@ Public Class MOD_DB
 
     Public Function ExecutaSQLDBLocal(ByVal sql As String) As String
         Try
-            Using conexao As New SqlConnection(StrSql)
+            Using conexao As New SqlClient.SqlConnection(StrSql)
                 conexao.Open()
-                Using cmd As New SqlCommand(sql, conexao) With {.CommandTimeout = 999999}
+                Using cmd As New SqlClient.SqlCommand(sql, conexao) With {.CommandTimeout = 999999}
                     cmd.ExecuteNonQuery()
                 End Using
             End Using
@@ -88,13 +85,13 @@ Public Class MOD_DB
         For Each etapa As Object In SQLs
             If Not IsNothing(etapa) AndAlso Trim(etapa) <> "" Then lote.AppendLine(etapa & ";")
         Next
-        Using conexao As New SqlConnection(StrSql)
+        Using conexao As New SqlClient.SqlConnection(StrSql)
             conexao.Open()
-            Dim transacao As SqlTransaction = conexao.BeginTransaction(IsolationLevel.ReadCommitted)
+            Dim transacao As SqlClient.SqlTransaction = conexao.BeginTransaction(IsolationLevel.ReadCommitted)
             Try
                 Dim retorno As String = ""
-                Using cmd As New SqlCommand(lote.ToString, conexao, transacao) With {.CommandTimeout = 99999}
-                    Using leitor As SqlDataReader = cmd.ExecuteReader()
+                Using cmd As New SqlClient.SqlCommand(lote.ToString, conexao, transacao) With {.CommandTimeout = 99999}
+                    Using leitor As SqlClient.SqlDataReader = cmd.ExecuteReader()
                         Do
                             If leitor.FieldCount > 0 AndAlso leitor.Read Then retorno = Convert.ToString(leitor(0))
                         Loop While leitor.NextResult
@@ -119,7 +116,7 @@ Public Class MOD_DB
     ''' VariavelIdentity when named. RetornaSQL returns the statement instead of running it.
     ''' An update uses SQLFiltro when it holds a WHERE, else CodExterno = ValorAtualiza.
     ''' </summary>
-    Public Function GravaDados(ByVal Tabela As String, ByVal Atualiza As Boolean, ByVal ValorAtualiza As Integer, ByVal SQLFiltro As String, ByVal RetornaSQL As Boolean, ByVal VetorCampos As ArrayList, ByVal VetorValores As ArrayList, Optional ByVal CodExterno As String = "Cod", Optional ByVal CodigoVerificador As Boolean = False, Optional ByVal ChaveAutomatica As Boolean = False, Optional ByVal VariavelIdentity As String = "", Optional ByVal Transacao As SqlTransaction = Nothing) As String
+    Public Function GravaDados(ByVal Tabela As String, ByVal Atualiza As Boolean, ByVal ValorAtualiza As Integer, ByVal SQLFiltro As String, ByVal RetornaSQL As Boolean, ByVal VetorCampos As ArrayList, ByVal VetorValores As ArrayList, Optional ByVal CodExterno As String = "Cod", Optional ByVal CodigoVerificador As Boolean = False, Optional ByVal ChaveAutomatica As Boolean = False, Optional ByVal VariavelIdentity As String = "", Optional ByVal Transacao As SqlClient.SqlTransaction = Nothing) As String
         Dim campos As New List(Of String)
         Dim valores As New List(Of Object)
         Try
@@ -155,10 +152,10 @@ Public Class MOD_DB
         If RetornaSQL Then Return sql
 
         Try
-            Dim conexao As SqlConnection = If(Transacao Is Nothing, New SqlConnection(StrSql), Transacao.Connection)
+            Dim conexao As SqlClient.SqlConnection = If(Transacao Is Nothing, New SqlClient.SqlConnection(StrSql), Transacao.Connection)
             If Transacao Is Nothing Then conexao.Open()
             Try
-                Dim cmd As New SqlCommand(sql, conexao, Transacao)
+                Dim cmd As New SqlClient.SqlCommand(sql, conexao, Transacao)
                 For i = 0 To valores.Count - 1
                     cmd.Parameters.AddWithValue("@p" & i, If(valores(i), DBNull.Value))
                 Next
@@ -181,17 +178,17 @@ Public Class MOD_DB
         If tipo Is GetType(String) Then Return valor.ToString
         If valor.ToString = "" Then Return If(tipo Is GetType(Decimal), CObj(0D), Nothing)
         If tipo Is GetType(Boolean) Then Return valor.ToString = "1" OrElse UCase(valor.ToString) = "TRUE" OrElse UCase(valor.ToString) = "S"
-        If tipo Is GetType(DateTime) Then Return If(TypeOf valor Is DateTime, valor, DateTime.Parse(valor.ToString, New CultureInfo("pt-BR")))
-        If TypeOf valor Is String Then Return Convert.ChangeType(Decimal.Parse(valor, NumberStyles.Number, CultureInfo.CurrentCulture), tipo, CultureInfo.InvariantCulture)
-        Return Convert.ChangeType(valor, tipo, CultureInfo.InvariantCulture)
+        If tipo Is GetType(DateTime) Then Return If(TypeOf valor Is DateTime, valor, DateTime.Parse(valor.ToString, New Globalization.CultureInfo("pt-BR")))
+        If TypeOf valor Is String Then Return Convert.ChangeType(Decimal.Parse(valor, Globalization.NumberStyles.Number, Globalization.CultureInfo.CurrentCulture), tipo, Globalization.CultureInfo.InvariantCulture)
+        Return Convert.ChangeType(valor, tipo, Globalization.CultureInfo.InvariantCulture)
     End Function
 
     Private Function Literal(ByVal valor As Object) As String
         If IsNothing(valor) Then Return "null"
         If TypeOf valor Is String Then Return "'" & Replace(valor, "'", "''") & "'"
         If TypeOf valor Is Boolean Then Return If(valor, "1", "0")
-        If TypeOf valor Is DateTime Then Return "convert(datetime,'" & CDate(valor).ToString("dd/MM/yyyy HH:mm:ss", CultureInfo.InvariantCulture) & "',103)"
-        Return Convert.ToString(valor, CultureInfo.InvariantCulture)
+        If TypeOf valor Is DateTime Then Return "convert(datetime,'" & CDate(valor).ToString("dd/MM/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "',103)"
+        Return Convert.ToString(valor, Globalization.CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>
@@ -209,11 +206,11 @@ Public Class MOD_DB
     ''' </summary>
     Public Sub UsarTabelas(ByVal Tabelas As ArrayList, ByVal CodTerminal As Integer, Optional ByVal TempoEspera As Integer = 300)
         Dim limite = Now.AddSeconds(TempoEspera)
-        Using conexao As New SqlConnection(StrSql)
+        Using conexao As New SqlClient.SqlConnection(StrSql)
             conexao.Open()
             For Each tabela As String In Tabelas
                 Do
-                    Dim cmd As New SqlCommand("DELETE FROM TAB_TabelasEmUso WHERE Tabela = @Tabela AND (CodTerminal = @CodTerminal OR Data < @Vencida); " &
+                    Dim cmd As New SqlClient.SqlCommand("DELETE FROM TAB_TabelasEmUso WHERE Tabela = @Tabela AND (CodTerminal = @CodTerminal OR Data < @Vencida); " &
                                               "INSERT INTO TAB_TabelasEmUso (CodTerminal, Tabela, Data) SELECT @CodTerminal, @Tabela, @Data WHERE NOT EXISTS (SELECT 1 FROM TAB_TabelasEmUso WHERE Tabela = @Tabela)", conexao)
                     cmd.Parameters.AddWithValue("@Tabela", tabela)
                     cmd.Parameters.AddWithValue("@CodTerminal", CodTerminal)
@@ -227,16 +224,16 @@ Public Class MOD_DB
         End Using
     End Sub
 
-    Private Function EmUsoPor(ByVal conexao As SqlConnection, ByVal tabela As String) As Integer
-        Dim cmd As New SqlCommand("SELECT CodTerminal FROM TAB_TabelasEmUso WHERE Tabela = @Tabela", conexao)
+    Private Function EmUsoPor(ByVal conexao As SqlClient.SqlConnection, ByVal tabela As String) As Integer
+        Dim cmd As New SqlClient.SqlCommand("SELECT CodTerminal FROM TAB_TabelasEmUso WHERE Tabela = @Tabela", conexao)
         cmd.Parameters.AddWithValue("@Tabela", tabela)
         Return Convert.ToInt32(cmd.ExecuteScalar)
     End Function
 
     Public Sub LiberarTabelas(ByVal CodTerminal As Integer)
-        Using conexao As New SqlConnection(StrSql)
+        Using conexao As New SqlClient.SqlConnection(StrSql)
             conexao.Open()
-            Dim cmd As New SqlCommand("DELETE FROM TAB_TabelasEmUso WHERE CodTerminal = @CodTerminal", conexao)
+            Dim cmd As New SqlClient.SqlCommand("DELETE FROM TAB_TabelasEmUso WHERE CodTerminal = @CodTerminal", conexao)
             cmd.Parameters.AddWithValue("@CodTerminal", CodTerminal)
             cmd.ExecuteNonQuery()
         End Using

@@ -499,7 +499,7 @@ Partial Public Class MOD_NFCe31
 
                     ' The unit must be non-empty and not numeric, so "UN" passes and "1" is
                     ' rejected.
-                    If String.IsNullOrEmpty(NFCeItem.Prod_UnidadeComercial) Or IsNumeric(NFCeItem.Prod_UnidadeComercial) Then
+                    If String.IsNullOrEmpty(NFCeItem.Prod_UnidadeComercial) Or Microsoft.VisualBasic.IsNumeric(NFCeItem.Prod_UnidadeComercial) Then
                         Return "Erro: Unidade de Venda inválida no produto [" & NFCeItem.Prod_Codigo & "], verifique."
                     End If
 

@@ -1,7 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Globalization
-Imports Jalritor.ERP.PDV.Entidades
-
 ''' <summary>
 ''' Members of MOD_PDV the forms call: users and permissions, customers, payment conditions,
 ''' natures, pre-sales and parcels, and the prints the web service renders. As everywhere in
@@ -13,10 +9,10 @@ Partial Public Class MOD_PDV
     ''' Runs a query on the local database with its parameters, or on the web service, which takes
     ''' SQL text only, with the values written in as literals.
     ''' </summary>
-    Private Function ConsultaSQL(ByVal sql As String, ParamArray parametros() As SqlParameter) As DataSet
+    Private Function ConsultaSQL(ByVal sql As String, ParamArray parametros() As SqlClient.SqlParameter) As DataSet
         If Configuracao.Rede = 0 Then
             For Each parametro In parametros.OrderByDescending(Function(p) p.ParameterName.Length)
-                Dim valor As String = If(TypeOf parametro.Value Is String, "'" & Replace(parametro.Value, "'", "''") & "'", Convert.ToString(parametro.Value, CultureInfo.InvariantCulture))
+                Dim valor As String = If(TypeOf parametro.Value Is String, "'" & Replace(parametro.Value, "'", "''") & "'", Convert.ToString(parametro.Value, Globalization.CultureInfo.InvariantCulture))
                 sql = sql.Replace(parametro.ParameterName, valor)
             Next
             Return WS.ConsultaSQLDataset(sql)
@@ -40,7 +36,7 @@ Partial Public Class MOD_PDV
             For Each prop In GetType(T).GetProperties().Where(Function(p) p.CanWrite AndAlso dt.Columns.Contains(p.Name))
                 If IsDBNull(linha(prop.Name)) Then Continue For
                 Dim tipo = If(Nullable.GetUnderlyingType(prop.PropertyType), prop.PropertyType)
-                prop.SetValue(obj, If(tipo.IsEnum, [Enum].ToObject(tipo, linha(prop.Name)), Convert.ChangeType(linha(prop.Name), tipo, CultureInfo.InvariantCulture)))
+                prop.SetValue(obj, If(tipo.IsEnum, [Enum].ToObject(tipo, linha(prop.Name)), Convert.ChangeType(linha(prop.Name), tipo, Globalization.CultureInfo.InvariantCulture)))
             Next
             lista.Add(obj)
         Next
@@ -56,7 +52,7 @@ Partial Public Class MOD_PDV
     Public Function VerificaUsuario(ByVal Login As String, ByVal Senha As String) As String
         Dim dt As DataTable
         Try
-            dt = Tabela(ConsultaSQL("SELECT Cod, isnull(Senha, '') AS Senha, isnull(Ativo, 1) AS Ativo FROM TAB_Usuarios WHERE Login = @Login", New SqlParameter("@Login", Login)))
+            dt = Tabela(ConsultaSQL("SELECT Cod, isnull(Senha, '') AS Senha, isnull(Ativo, 1) AS Ativo FROM TAB_Usuarios WHERE Login = @Login", New SqlClient.SqlParameter("@Login", Login)))
         Catch ex As Exception
             Return "Erro: Não foi possível verificar o usuário. " & ex.Message
         End Try
@@ -79,7 +75,7 @@ Partial Public Class MOD_PDV
 
         Dim dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT MAX(CAST(" & Campo & " AS INT)) AS Valor FROM TAB_UsuariosPermissoes WHERE CodUsuarios = @CodUsuarios " &
                                                  "OR CodUsuariosGrupos IN (SELECT CodUsuariosGrupos FROM TAB_UsuariosGruposUsuarios WHERE CodUsuarios = @CodUsuarios)",
-                                                 New SqlParameter("@CodUsuarios", Configuracao.CodUsuarioLogado)))
+                                                 New SqlClient.SqlParameter("@CodUsuarios", Configuracao.CodUsuarioLogado)))
         If dt Is Nothing OrElse dt.Rows.Count = 0 OrElse IsDBNull(dt.Rows(0)("Valor")) Then Return If(TipoCampo = "N" Or TipoCampo = "B", "0", "")
         Return CStr(dt.Rows(0)("Valor"))
     End Function
@@ -91,7 +87,7 @@ Partial Public Class MOD_PDV
         If Configuracao.Rede = 0 Then Return WS.VerificaSenhaLiberacao(Login, Senha)
 
         Dim dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT Cod FROM TAB_Usuarios WHERE Login = @Login AND SenhaLiberacao = @Senha AND isnull(SenhaLiberacao, '') <> ''",
-                                                 New SqlParameter("@Login", Login), New SqlParameter("@Senha", Senha)))
+                                                 New SqlClient.SqlParameter("@Login", Login), New SqlClient.SqlParameter("@Senha", Senha)))
         If dt Is Nothing OrElse dt.Rows.Count = 0 Then Return 0
         Return CInt(dt.Rows(0)("Cod"))
     End Function
@@ -102,7 +98,7 @@ Partial Public Class MOD_PDV
 
     Public Function PegaDadosCliente(ByVal CodClientes As Integer) As DataTable
         If Configuracao.Rede = 0 Then Return Tabela(WS.DadosCliente(CodClientes))
-        Return Tabela(modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_Clientes WHERE Cod = @Cod", New SqlParameter("@Cod", CodClientes)))
+        Return Tabela(modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_Clientes WHERE Cod = @Cod", New SqlClient.SqlParameter("@Cod", CodClientes)))
     End Function
 
     ''' <summary>
@@ -117,12 +113,12 @@ Partial Public Class MOD_PDV
         Else
             sql &= " AND (Descricao LIKE @Qualquer OR CPF LIKE @Qualquer OR CNPJ LIKE @Qualquer)"
         End If
-        Return Tabela(modiDB.ConsultaSQLDataSet(sql & " ORDER BY Descricao", New SqlParameter("@Cod", CodClientes), New SqlParameter("@Qualquer", "%" & Descricao & Qualquer & "%")))
+        Return Tabela(modiDB.ConsultaSQLDataSet(sql & " ORDER BY Descricao", New SqlClient.SqlParameter("@Cod", CodClientes), New SqlClient.SqlParameter("@Qualquer", "%" & Descricao & Qualquer & "%")))
     End Function
 
     Public Function RetornaCondicoes(ByVal Cod As Integer) As DataSet
         If Configuracao.Rede = 0 Then Return WS.RetornaCondicoes(Cod)
-        Return modiDB.ConsultaSQLDataSet("SELECT Cod, Descricao, Parcelas, TaxaJuros, IntervaloDias, 0 AS Carencia FROM TAB_Condicoes WHERE Cod = @Cod", New SqlParameter("@Cod", Cod))
+        Return modiDB.ConsultaSQLDataSet("SELECT Cod, Descricao, Parcelas, TaxaJuros, IntervaloDias, 0 AS Carencia FROM TAB_Condicoes WHERE Cod = @Cod", New SqlClient.SqlParameter("@Cod", Cod))
     End Function
 
     ''' <summary>
@@ -134,7 +130,7 @@ Partial Public Class MOD_PDV
         If Configuracao.Rede = 0 Then
             dt = Tabela(WS.RetornaNaturezas(Cod, Configuracao.CodEmpresas, Configuracao.CodUsuarioLogado))
         Else
-            dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_NaturezaOperacao WHERE Cod = @Cod", New SqlParameter("@Cod", Cod)))
+            dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_NaturezaOperacao WHERE Cod = @Cod", New SqlClient.SqlParameter("@Cod", Cod)))
         End If
         If dt Is Nothing Then Return Nothing
         For Each coluna In {"FormaPagamentoCredito", "GerarValePresente", "Especie"}
@@ -164,7 +160,7 @@ Partial Public Class MOD_PDV
     Public Function RetornaLimiteCredito(ByVal CodClientes As Integer, ByVal ValorVenda As Decimal) As Decimal
         If Configuracao.Rede = 0 Then Return WS.RetornaLimiteCredito(CodClientes, ValorVenda)
 
-        Dim dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT isnull(LimiteCredito, 0) AS LimiteCredito FROM TAB_Clientes WHERE Cod = @Cod", New SqlParameter("@Cod", CodClientes)))
+        Dim dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT isnull(LimiteCredito, 0) AS LimiteCredito FROM TAB_Clientes WHERE Cod = @Cod", New SqlClient.SqlParameter("@Cod", CodClientes)))
         If dt Is Nothing OrElse dt.Rows.Count = 0 Then Return -ValorVenda
         Return CDec(dt.Rows(0)("LimiteCredito")) - ValorVenda
     End Function
@@ -179,7 +175,7 @@ Partial Public Class MOD_PDV
 
     Public Function RetornaPromocoesAtivas(ByVal Produto As String) As DataSet
         If Configuracao.Rede = 0 Then Return WS.RetornaPromocoesAtivas(Configuracao.CodEmpresas, Produto)
-        Return modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_RegrasPromocoes WHERE @Produto = '' OR Descricao LIKE @Filtro", New SqlParameter("@Produto", Produto), New SqlParameter("@Filtro", "%" & Produto & "%"))
+        Return modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_RegrasPromocoes WHERE @Produto = '' OR Descricao LIKE @Filtro", New SqlClient.SqlParameter("@Produto", Produto), New SqlClient.SqlParameter("@Filtro", "%" & Produto & "%"))
     End Function
 
     Public Function RetornaNaoImprimirEspacoDataPagamentoIdentificacaoCarne() As Boolean
@@ -209,7 +205,7 @@ Partial Public Class MOD_PDV
                   " FROM TAB_PreVenda pre LEFT JOIN TAB_Clientes cli ON cli.Cod = pre.CodClientes LEFT JOIN TAB_Funcionarios aux ON aux.Cod = pre.CodFuncionariosAuxiliar " &
                   " WHERE isnull(pre.Emitido, 0) = 0 AND isnull(pre.Status, 0) = 0 AND pre.CodEmpresas = @CodEmpresas " &
                   " AND (isnull(pre.VendaReservada, 0) = 0 OR pre.CodTerminalVendaReservada = @CodTerminal) ORDER BY pre.Cod"
-        Return modiDB.ConsultaSQLDataSet(sql, New SqlParameter("@CodEmpresas", Configuracao.CodEmpresas), New SqlParameter("@CodTerminal", Configuracao.CodTerminal))
+        Return modiDB.ConsultaSQLDataSet(sql, New SqlClient.SqlParameter("@CodEmpresas", Configuracao.CodEmpresas), New SqlClient.SqlParameter("@CodTerminal", Configuracao.CodTerminal))
     End Function
 
     ''' <summary>
@@ -222,14 +218,14 @@ Partial Public Class MOD_PDV
         Else
             dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT it.*, it.CodProdutos AS CodProdutos, isnull(pro.Descricao, '') AS Descricao, isnull(pro.Referencia, '') AS Referencia, " &
                                                  " it.Quantidade * it.ValorUnitario AS ValorTotal FROM TAB_PreVendaItens it LEFT JOIN TAB_Produtos pro ON pro.Cod = it.CodProdutos " &
-                                                 " WHERE it.CodPreVenda = @CodPreVenda ORDER BY it.Cod", New SqlParameter("@CodPreVenda", CodPreVenda)))
+                                                 " WHERE it.CodPreVenda = @CodPreVenda ORDER BY it.Cod", New SqlClient.SqlParameter("@CodPreVenda", CodPreVenda)))
         End If
-        Serializacao(Of ItemVenda).Serialize(ListaDe(Of ItemVenda)(dt), Enumerados.pathArquivo.ItemVenda)
+        Entidades.Serializacao(Of Entidades.ItemVenda).Serialize(ListaDe(Of Entidades.ItemVenda)(dt), Entidades.Enumerados.pathArquivo.ItemVenda)
     End Sub
 
-    Public Function RetornaPreVendaParcelas(ByVal CodPreVenda As Integer, ByVal Origem As String) As List(Of ParcelasVenda)
-        If Configuracao.Rede = 0 Then Return ListaDe(Of ParcelasVenda)(Tabela(WS.RetornaPreVendaTitulos(CodPreVenda, Origem)))
-        Return ListaDe(Of ParcelasVenda)(Tabela(modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_PreVendaTitulos WHERE CodPreVenda = @CodPreVenda ORDER BY Data, Cod", New SqlParameter("@CodPreVenda", CodPreVenda))))
+    Public Function RetornaPreVendaParcelas(ByVal CodPreVenda As Integer, ByVal Origem As String) As List(Of Entidades.ParcelasVenda)
+        If Configuracao.Rede = 0 Then Return ListaDe(Of Entidades.ParcelasVenda)(Tabela(WS.RetornaPreVendaTitulos(CodPreVenda, Origem)))
+        Return ListaDe(Of Entidades.ParcelasVenda)(Tabela(modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_PreVendaTitulos WHERE CodPreVenda = @CodPreVenda ORDER BY Data, Cod", New SqlClient.SqlParameter("@CodPreVenda", CodPreVenda))))
     End Function
 
     ''' <summary>
@@ -247,11 +243,11 @@ Partial Public Class MOD_PDV
         If Valor <= 0 Then Return "Erro: Valor da Parcela Inválido! Verifique."
         If Not IsDate(Data) Then Return "Erro: Data da Parcela Inválida! Verifique."
         Try
-            Dim parcelas As New List(Of ParcelasVenda)
-            Serializacao(Of ParcelasVenda).Deserialize(parcelas, Enumerados.pathArquivo.ParcelasVenda)
-            Dim parcela As New ParcelasVenda With {
+            Dim parcelas As New List(Of Entidades.ParcelasVenda)
+            Entidades.Serializacao(Of Entidades.ParcelasVenda).Deserialize(parcelas, Entidades.Enumerados.pathArquivo.ParcelasVenda)
+            Dim parcela As New Entidades.ParcelasVenda With {
                 .Data = CDate(Data), .Valor = Valor, .CodFormasPagamento = CodFormasPagamento, .CodBandeirasCartao = CodBandeirasCartao, .CodBancos = CodBancos,
-                .DescricaoFormaPagamento = If([Enum].IsDefined(GetType(Enumerados.FormasPagto), CodFormasPagamento), [Enum].GetName(GetType(Enumerados.FormasPagto), CodFormasPagamento), ""),
+                .DescricaoFormaPagamento = If([Enum].IsDefined(GetType(Entidades.Enumerados.FormasPagto), CodFormasPagamento), [Enum].GetName(GetType(Entidades.Enumerados.FormasPagto), CodFormasPagamento), ""),
                 .ChequeNumero = ChequeNumero, .DataTransacaoTef = DataTransacaoTef, .HoraTransacaoTef = HoraTransacaoTef, .IDTransacaoCartao = IDTransacaoCartao,
                 .DescricaoBandeiraCartao = DescricaoBandeiraCartao, .RedeAdquirente = RedeAdquirente, .CodigoFinalizacaoTransacaoCartao = CodigoFinalizacaoTransacaoCartao,
                 .ComprovanteCartaoCliente = ComprovanteCartaoCliente, .ComprovanteCartaoEstabelecimento = ComprovanteCartaoEstabelecimento,
@@ -263,7 +259,7 @@ Partial Public Class MOD_PDV
                 parcela.UtilizaPos = True
             End If
             parcelas.Add(parcela)
-            Serializacao(Of ParcelasVenda).Serialize(parcelas, Enumerados.pathArquivo.ParcelasVenda)
+            Entidades.Serializacao(Of Entidades.ParcelasVenda).Serialize(parcelas, Entidades.Enumerados.pathArquivo.ParcelasVenda)
             Return ""
         Catch ex As Exception
             Return "Erro: " & ex.Message
@@ -276,7 +272,7 @@ Partial Public Class MOD_PDV
     Public Function CancelaPreVenda(ByVal CodPreVenda As Integer, ByVal Motivo As String) As String
         Try
             ConsultaSQL("UPDATE TAB_PreVenda SET Status = 2, MotivoCancelamento = @Motivo WHERE Cod = @Cod AND isnull(Emitido, 0) = 0",
-                        New SqlParameter("@Motivo", Motivo), New SqlParameter("@Cod", CodPreVenda))
+                        New SqlClient.SqlParameter("@Motivo", Motivo), New SqlClient.SqlParameter("@Cod", CodPreVenda))
             Return ""
         Catch ex As Exception
             Return "Erro: " & ex.Message
@@ -289,16 +285,16 @@ Partial Public Class MOD_PDV
 
     Public Function RetornaDadosNF(ByVal CodNotas As Integer) As DataSet
         If Configuracao.Rede = 0 Then Return WS.RetornaDadosNF(CodNotas)
-        Return modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_PreVenda WHERE Cod = @Cod", New SqlParameter("@Cod", CodNotas))
+        Return modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_PreVenda WHERE Cod = @Cod", New SqlClient.SqlParameter("@Cod", CodNotas))
     End Function
 
-    Public Function RetornaDadosNFItens(ByVal CodNotas As Integer) As List(Of ItemVenda)
-        If Configuracao.Rede = 0 Then Return ListaDe(Of ItemVenda)(Tabela(WS.RetornaDadosNFItens(CodNotas)))
-        Return ListaDe(Of ItemVenda)(Tabela(modiDB.ConsultaSQLDataSet("SELECT it.*, isnull(pro.Descricao, '') AS Descricao FROM TAB_PreVendaItens it LEFT JOIN TAB_Produtos pro ON pro.Cod = it.CodProdutos WHERE it.CodPreVenda = @Cod ORDER BY it.Cod", New SqlParameter("@Cod", CodNotas))))
+    Public Function RetornaDadosNFItens(ByVal CodNotas As Integer) As List(Of Entidades.ItemVenda)
+        If Configuracao.Rede = 0 Then Return ListaDe(Of Entidades.ItemVenda)(Tabela(WS.RetornaDadosNFItens(CodNotas)))
+        Return ListaDe(Of Entidades.ItemVenda)(Tabela(modiDB.ConsultaSQLDataSet("SELECT it.*, isnull(pro.Descricao, '') AS Descricao FROM TAB_PreVendaItens it LEFT JOIN TAB_Produtos pro ON pro.Cod = it.CodProdutos WHERE it.CodPreVenda = @Cod ORDER BY it.Cod", New SqlClient.SqlParameter("@Cod", CodNotas))))
     End Function
 
-    Public Function RetornaDadosNFPagamentos(ByVal CodNotas As Integer) As List(Of ParcelasVenda)
-        If Configuracao.Rede = 0 Then Return ListaDe(Of ParcelasVenda)(Tabela(WS.RetornaDadosNFPagamentos(CodNotas)))
+    Public Function RetornaDadosNFPagamentos(ByVal CodNotas As Integer) As List(Of Entidades.ParcelasVenda)
+        If Configuracao.Rede = 0 Then Return ListaDe(Of Entidades.ParcelasVenda)(Tabela(WS.RetornaDadosNFPagamentos(CodNotas)))
         Return RetornaPreVendaParcelas(CodNotas, "PV")
     End Function
 

@@ -1,7 +1,3 @@
-Imports Evvavex.RegrasPromocoes
-Imports Evvavex.RegrasPromocoes.Util.Enumerados
-Imports Jalritor.ERP.PDV.Entidades
-
 ''' <summary>
 ''' Promotion rules of the sale: reads the company's rules (web service or local table), runs
 ''' Evvavex.RegrasPromocoes over the items of the sale and writes the discounts back on them.
@@ -54,14 +50,14 @@ Public Class MOD_RegrasPromocoes
     ''' its rules. Takes the origin or the sale itself.
     ''' </summary>
     Public Function ValidaRegraPromocaoFaturamento(ByVal OrigemOuVenda As Object) As Boolean
-        Dim origem As String = If(TypeOf OrigemOuVenda Is Venda, CType(OrigemOuVenda, Venda).Origem, modiPDV.RetornaBranco(OrigemOuVenda))
+        Dim origem As String = If(TypeOf OrigemOuVenda Is Entidades.Venda, CType(OrigemOuVenda, Entidades.Venda).Origem, modiPDV.RetornaBranco(OrigemOuVenda))
         Return origem = "OS" OrElse origem = "PD"
     End Function
 
     ''' <summary>
     ''' Writes on the item the rule the server applied.
     ''' </summary>
-    Public Sub GravaRegraItem(ByVal Item As ItemVenda, ByVal CodRegrasPromocoes As Integer, ByVal CodRegrasPromocoesItemSemSaldo As Integer, ByVal PercentualDescontoRegraPromocao As Decimal, ByVal ValorDescontoUnitarioRegraPromocao As Decimal)
+    Public Sub GravaRegraItem(ByVal Item As Entidades.ItemVenda, ByVal CodRegrasPromocoes As Integer, ByVal CodRegrasPromocoesItemSemSaldo As Integer, ByVal PercentualDescontoRegraPromocao As Decimal, ByVal ValorDescontoUnitarioRegraPromocao As Decimal)
         Item.CodRegrasPromocoes = CodRegrasPromocoes
         Item.CodRegrasPromocoesItemSemSaldo = If(CodRegrasPromocoesItemSemSaldo > 0, CodRegrasPromocoesItemSemSaldo, Nothing)
         Item.PercentualDescontoRegraPromocao = PercentualDescontoRegraPromocao
@@ -73,17 +69,17 @@ Public Class MOD_RegrasPromocoes
     ''' Applies the rules to the items (those of the sale file when none are given) and saves them
     ''' back to the file in that case.
     ''' </summary>
-    Public Sub AplicarRegras(ByVal Validar As ValidarQuantidadeItens, Optional ByVal ItemAtual As ItemVenda = Nothing, Optional ByVal Itens As List(Of ItemVenda) = Nothing)
+    Public Sub AplicarRegras(ByVal Validar As Evvavex.RegrasPromocoes.Util.Enumerados.ValidarQuantidadeItens, Optional ByVal ItemAtual As Entidades.ItemVenda = Nothing, Optional ByVal Itens As List(Of Entidades.ItemVenda) = Nothing)
         Dim doArquivo As Boolean = Itens Is Nothing
         If doArquivo Then
-            Itens = New List(Of ItemVenda)
-            Serializacao(Of ItemVenda).Deserialize(Itens, Enumerados.pathArquivo.ItemVenda)
+            Itens = New List(Of Entidades.ItemVenda)
+            Entidades.Serializacao(Of Entidades.ItemVenda).Deserialize(Itens, Entidades.Enumerados.pathArquivo.ItemVenda)
         End If
 
         Dim entrada = Itens.Where(Function(i) Not i.NaoValidarRegraPromocao).Select(Function(i) New Evvavex.RegrasPromocoes.Entidades.Itens With {
             .ChaveRegistro = i.Item, .CodProdutos = i.CodProdutos, .CodProdutosGrupos = i.CodProdutosGrupos, .CodProdutosMarcas = i.CodProdutosMarcas,
             .CodProdutosPrecosTipos = i.CodProdutosPrecosTipos, .Quantidade = i.Quantidade, .DescricaoProduto = i.Descricao, .ValorUnitario = i.ValorUnitario}).ToList
-        Dim retorno = New RegrasPromocoes().RetornaRegrasPromocoes(entrada, Regras, Now, Validar)
+        Dim retorno = New Evvavex.RegrasPromocoes.RegrasPromocoes().RetornaRegrasPromocoes(entrada, Regras, Now, Validar)
 
         For Each item In Itens.Where(Function(i) Not i.NaoValidarRegraPromocao)
             Dim regra = retorno.FirstOrDefault(Function(r) r.ChaveRegistro = item.Item)
@@ -94,7 +90,7 @@ Public Class MOD_RegrasPromocoes
                 GravaRegraItem(item, regra.CodRegrasPromocoes, If(regra.CodRegrasPromocoesItemSemSaldo, 0), If(regra.PercentualDescontoRegraPromocao, 0D), valorDesconto)
             End If
         Next
-        If doArquivo Then Serializacao(Of ItemVenda).Serialize(Itens, Enumerados.pathArquivo.ItemVenda)
+        If doArquivo Then Entidades.Serializacao(Of Entidades.ItemVenda).Serialize(Itens, Entidades.Enumerados.pathArquivo.ItemVenda)
     End Sub
 
     ''' <summary>
@@ -102,8 +98,8 @@ Public Class MOD_RegrasPromocoes
     ''' most one day, else 0 (no limit).
     ''' </summary>
     Public Function RetornaQuantidadeParcelasRegrasPromocoes() As Integer
-        Dim itens As New List(Of ItemVenda)
-        Serializacao(Of ItemVenda).Deserialize(itens, Enumerados.pathArquivo.ItemVenda)
+        Dim itens As New List(Of Entidades.ItemVenda)
+        Entidades.Serializacao(Of Entidades.ItemVenda).Deserialize(itens, Entidades.Enumerados.pathArquivo.ItemVenda)
         Dim codigos = itens.Where(Function(i) i.CodRegrasPromocoes > 0).Select(Function(i) i.CodRegrasPromocoes).ToList
         If codigos.Count = 0 Then Return 0
         Return If(Regras.Any(Function(r) codigos.Contains(r.Cod) AndAlso r.PrazoMaximo.HasValue AndAlso r.PrazoMaximo <= 1), 1, 0)

@@ -87,7 +87,7 @@ Public Class MOD_TEFAccipiens
         ' There is no time limit. The loop ends only when result.txt appears, and DoEvents keeps
         ' the form responsive meanwhile.
         Do
-            If IO.File.Exists(_fileRerult) Then Exit Do
+            If System.IO.File.Exists(_fileRerult) Then Exit Do
             Application.DoEvents()
         Loop
         Mensagem = ProcessaRetorno(Venda.Cod.ToString, Data, Hora, Valor)
@@ -172,18 +172,18 @@ Public Class MOD_TEFAccipiens
         Next
         ' Only one result.txt is awaited, after all cancellation commands have been sent.
         Do
-            If IO.File.Exists(_fileRerult) Then Exit Do
+            If System.IO.File.Exists(_fileRerult) Then Exit Do
             Application.DoEvents()
         Loop
         Dim Retorno As String = String.Empty
-        Dim Arquio As New IO.StreamReader(_fileRerult)
+        Dim Arquio As New System.IO.StreamReader(_fileRerult)
         Retorno = Arquio.ReadLine
         ' On failure, the text in display.txt becomes the error message when that file exists and
         ' is not empty.
         If Not Retorno.Trim = "0" Then
             Arquio.Close()
-            If IO.File.Exists(_fileDisplay) Then
-                Dim Display As New IO.StreamReader(_fileDisplay)
+            If System.IO.File.Exists(_fileDisplay) Then
+                Dim Display As New System.IO.StreamReader(_fileDisplay)
                 Retorno = Display.ReadToEnd()
                 Display.Close()
             Else
@@ -215,7 +215,7 @@ Public Class MOD_TEFAccipiens
     End Sub
 
     Public Function RetornaArquivosCtef() As ArrayList
-        Dim Arquivos As String() = IO.Directory.GetFiles(_directoryAtef)
+        Dim Arquivos As String() = System.IO.Directory.GetFiles(_directoryAtef)
         ' Sorting by file name fixes the order in which receipts are read and printed.
         Array.Sort(Arquivos)
         Dim ArquivosCtef As New ArrayList
@@ -228,26 +228,26 @@ Public Class MOD_TEFAccipiens
     End Function
 
     Public Sub CopiaArquivos()
-        If Not IO.Directory.Exists(_directoryComprovantes) Then
-            IO.Directory.CreateDirectory(_directoryComprovantes)
+        If Not System.IO.Directory.Exists(_directoryComprovantes) Then
+            System.IO.Directory.CreateDirectory(_directoryComprovantes)
         End If
-        Dim Pasta As New IO.DirectoryInfo(_directoryAtef)
-        Dim Arqs As IO.FileInfo
+        Dim Pasta As New System.IO.DirectoryInfo(_directoryAtef)
+        Dim Arqs As System.IO.FileInfo
         For Each Arqs In Pasta.GetFiles
             ' Any name containing "CT" is kept, which covers both CT and CTEF files. The folder is
             ' emptied afterwards.
             If Arqs.Name.Contains("CT") Then
-                IO.File.Copy(_directoryAtef & Arqs.Name, _directoryComprovantes & Arqs.Name, True)
+                System.IO.File.Copy(_directoryAtef & Arqs.Name, _directoryComprovantes & Arqs.Name, True)
             End If
         Next
         ApagaArquivosAtef()
     End Sub
 
     Public Sub ApagaArquivosAtef()
-        Dim Pasta As New IO.DirectoryInfo(_directoryAtef)
-        Dim Arqs As IO.FileInfo
+        Dim Pasta As New System.IO.DirectoryInfo(_directoryAtef)
+        Dim Arqs As System.IO.FileInfo
         For Each Arqs In Pasta.GetFiles
-            IO.File.Delete(_directoryAtef & Arqs.Name)
+            System.IO.File.Delete(_directoryAtef & Arqs.Name)
         Next
     End Sub
 
@@ -257,7 +257,7 @@ Public Class MOD_TEFAccipiens
     ''' </summary>
     Private Function ProcessaRetorno(NumeroCupom As String, DataTransacao As Date, HoraTransacao As String, ValorTransacao As Decimal)
         Dim Retorno As String = String.Empty
-        Dim Arquio As New IO.StreamReader(_fileRerult)
+        Dim Arquio As New System.IO.StreamReader(_fileRerult)
         Retorno = Arquio.ReadLine
         If Not Retorno.Trim = "0" Then
             Arquio.Close()
@@ -270,10 +270,10 @@ Public Class MOD_TEFAccipiens
         Dim ModalidadeCartao As Integer
         ' Example: coupon "45" gives C:\ATEF\CT000045.txt.
         Dim CaminhoArquivo As String = String.Format("{0}CT{1}.txt", _directoryAtef, NumeroCupom.PadLeft(6, "0"))
-        If Not IO.File.Exists(CaminhoArquivo) Then
+        If Not System.IO.File.Exists(CaminhoArquivo) Then
             Return "Erro: Processo Abortado"
         End If
-        Dim Arquivo = New IO.StreamReader(CaminhoArquivo)
+        Dim Arquivo = New System.IO.StreamReader(CaminhoArquivo)
         Do Until Arquivo.Peek() < 0
             Retorno = Arquivo.ReadLine
             ' The matches are substring tests over the whole line. A "132" line replaces the brand
@@ -315,18 +315,18 @@ Public Class MOD_TEFAccipiens
         Cod2 = modiPDV.RetornaBranco(modiPDV.PegaCampo("TAB_BandeirasCartao", "Descricao", Cod, "", "Cod"))
         CodRedeCartao = ConversorHelper.Bool(modiPDV.PegaCampo("TAB_BandeirasCartao", "UtilizaTEF", Cod, "", "Cod"))
 
-        Dim DirTefAccipiens As New IO.DirectoryInfo(_directoryAtef)
-        Dim Arqio As IO.FileInfo
+        Dim DirTefAccipiens As New System.IO.DirectoryInfo(_directoryAtef)
+        Dim Arqio As System.IO.FileInfo
         ' Only the first MODAL file whose name contains the coupon number is used. If there is
         ' none, no installments are recorded, yet success is still returned.
-        For Each Arqio In DirTefAccipiens.GetFiles("MODAL*", IO.SearchOption.TopDirectoryOnly)
+        For Each Arqio In DirTefAccipiens.GetFiles("MODAL*", System.IO.SearchOption.TopDirectoryOnly)
             If Arqio.Name.Contains(NumeroCupom) Then
                 Dim QtdParcelas As Integer = 1
                 CaminhoArquivo = String.Format("{0}{1}", _directoryAtef, Arqio.Name)
-                If Not IO.File.Exists(CaminhoArquivo) Then
+                If Not System.IO.File.Exists(CaminhoArquivo) Then
                     Return "Erro: Processo Abortado"
                 End If
-                Arquivo = New IO.StreamReader(CaminhoArquivo)
+                Arquivo = New System.IO.StreamReader(CaminhoArquivo)
                 Dim Linha As Integer = 1
                 Do Until Arquivo.Peek() < 0
                     Retorno = Arquivo.ReadLine
@@ -406,7 +406,7 @@ Public Class MOD_TEFAccipiens
         ' The texts are read before CopiaArquivos, because it empties the ATEF folder.
         If ArquivosCtef.Count > 0 Then
             For Each Arquio As String In ArquivosCtef
-                Dim Arquivo = New IO.StreamReader(Arquio)
+                Dim Arquivo = New System.IO.StreamReader(Arquio)
                 TextoComprovantes.Add(Arquivo.ReadToEnd)
                 Arquivo.Close()
             Next

@@ -110,7 +110,7 @@ Public Class frmCaixaCego
     ''' so both must change together.
     ''' </summary>
     Private Sub txtValorDinheiro_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtValorDinheiro.KeyPress
-        Call ValidacoesHelper.ValidaCampo(sender, e, txtValorPix, TipoDeCampo.DECIMAL, Nothing)
+        Call Util.Forms.ValidacoesHelper.ValidaCampo(sender, e, txtValorPix, Util.Forms.TipoDeCampo.DECIMAL, Nothing)
         If (e.KeyChar = Chr(13)) Then
             Call SetaFocusHelper.Focus(txtValorPix)
             ' The text is reformatted after focus moves, so the value the user leaves is formatted
@@ -120,7 +120,7 @@ Public Class frmCaixaCego
     End Sub
 
     Private Sub txtValorPix_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtValorPix.KeyPress
-        Call ValidacoesHelper.ValidaCampo(sender, e, txtValorCheque, TipoDeCampo.DECIMAL, Nothing)
+        Call Util.Forms.ValidacoesHelper.ValidaCampo(sender, e, txtValorCheque, Util.Forms.TipoDeCampo.DECIMAL, Nothing)
         If (e.KeyChar = Chr(13)) Then
             Call SetaFocusHelper.Focus(txtValorCheque)
             Me.txtValorPix.Text = FormatHelper.Valor(txtValorPix.Text, 2, 2)
@@ -128,7 +128,7 @@ Public Class frmCaixaCego
     End Sub
 
     Private Sub txtValorCheque_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtValorCheque.KeyPress
-        Call ValidacoesHelper.ValidaCampo(sender, e, txtValorCartaoCredito, TipoDeCampo.DECIMAL, Nothing)
+        Call Util.Forms.ValidacoesHelper.ValidaCampo(sender, e, txtValorCartaoCredito, Util.Forms.TipoDeCampo.DECIMAL, Nothing)
         If (e.KeyChar = Chr(13)) Then
             Call SetaFocusHelper.Focus(txtValorCartaoCredito)
             Me.txtValorCheque.Text = FormatHelper.Valor(txtValorCheque.Text, 2, 2)
@@ -136,7 +136,7 @@ Public Class frmCaixaCego
     End Sub
 
     Private Sub txtValorCartaoCredito_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtValorCartaoCredito.KeyPress
-        Call ValidacoesHelper.ValidaCampo(sender, e, txtValorCartaoDebito, TipoDeCampo.DECIMAL, Nothing)
+        Call Util.Forms.ValidacoesHelper.ValidaCampo(sender, e, txtValorCartaoDebito, Util.Forms.TipoDeCampo.DECIMAL, Nothing)
         If (e.KeyChar = Chr(13)) Then
             Call SetaFocusHelper.Focus(txtValorCartaoDebito)
             Me.txtValorCartaoCredito.Text = FormatHelper.Valor(txtValorCartaoCredito.Text, 2, 2)
@@ -144,7 +144,7 @@ Public Class frmCaixaCego
     End Sub
 
     Private Sub txtValorCartaoDebito_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtValorCartaoDebito.KeyPress
-        Call ValidacoesHelper.ValidaCampo(sender, e, txtValorAPrazo, TipoDeCampo.DECIMAL, Nothing)
+        Call Util.Forms.ValidacoesHelper.ValidaCampo(sender, e, txtValorAPrazo, Util.Forms.TipoDeCampo.DECIMAL, Nothing)
         If (e.KeyChar = Chr(13)) Then
             Call SetaFocusHelper.Focus(txtValorAPrazo)
             Me.txtValorCartaoDebito.Text = FormatHelper.Valor(txtValorCartaoDebito.Text, 2, 2)
@@ -152,7 +152,7 @@ Public Class frmCaixaCego
     End Sub
 
     Private Sub txtValorAPrazo_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtValorAPrazo.KeyPress
-        Call ValidacoesHelper.ValidaCampo(sender, e, BtnGravar, TipoDeCampo.DECIMAL, Nothing)
+        Call Util.Forms.ValidacoesHelper.ValidaCampo(sender, e, BtnGravar, Util.Forms.TipoDeCampo.DECIMAL, Nothing)
         If (e.KeyChar = Chr(13)) Then
             Call SetaFocusHelper.Focus(BtnGravar)
             Me.txtValorAPrazo.Text = FormatHelper.Valor(txtValorAPrazo.Text, 2, 2)

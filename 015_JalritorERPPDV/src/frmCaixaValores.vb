@@ -105,7 +105,7 @@ Public Class frmCaixaValores
     ''' their panel is hidden, so for Abertura focus goes straight to the button.
     ''' </summary>
     Private Sub txtValor_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtValor.KeyPress
-        ValidacoesHelper.ValidaCampo(sender, e, btnAdicionar, TipoDeCampo.Decimal, Nothing)
+        ValidacoesHelper.ValidaCampo(sender, e, btnAdicionar, Util.Forms.TipoDeCampo.Decimal, Nothing)
         If e.KeyChar = Chr(13) Then
             If rbtDinheiro.Visible Then
                 rbtDinheiro.Select()

@@ -1,7 +1,3 @@
-Imports Jalritor.Integracoes.POS
-Imports Jalritor.Integracoes.POS.Entidades
-Imports Jalritor.Util.UI.SignalR
-
 ''' <summary>
 ''' Waits for the card payment on the POS terminal: sends the request, asks the terminal for the
 ''' transaction until it answers, and hands the answer (JSON of RetornoTransacaoPOS) to
@@ -10,16 +6,16 @@ Imports Jalritor.Util.UI.SignalR
 Public Class frmPagamentoPOS
     Inherits System.Windows.Forms.Form
 
-    Public Event CloseModal(sender As Object, dados As GerenciadorComunicacaoWeb.DadosComunicacao)
+    Public Event CloseModal(sender As Object, dados As Jalritor.Util.UI.SignalR.GerenciadorComunicacaoWeb.DadosComunicacao)
 
-    Private ReadOnly _parametros As ParametrosSolicitarPagamento
-    Private _acao As AcaoPos
+    Private ReadOnly _parametros As Jalritor.Integracoes.POS.Entidades.ParametrosSolicitarPagamento
+    Private _acao As Jalritor.Integracoes.POS.Entidades.AcaoPos
     Private WithEvents tmrConsulta As New Timer With {.Interval = 2000}
     Private WithEvents btnCancelar As New Button With {.Text = "Cancelar", .Dock = DockStyle.Bottom, .Height = 40}
     Private lblMensagem As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleCenter, .Font = New Font("Segoe UI", 14.0!)}
-    Private _dados As New GerenciadorComunicacaoWeb.DadosComunicacao
+    Private _dados As New Jalritor.Util.UI.SignalR.GerenciadorComunicacaoWeb.DadosComunicacao
 
-    Public Sub New(parametros As ParametrosSolicitarPagamento)
+    Public Sub New(parametros As Jalritor.Integracoes.POS.Entidades.ParametrosSolicitarPagamento)
         _parametros = parametros
         Me.Text = "Pagamento no POS"
         Me.Size = New Size(460, 220)
@@ -30,7 +26,7 @@ Public Class frmPagamentoPOS
         Me.Controls.Add(btnCancelar)
     End Sub
 
-    Public Function Acao(acaoPos As AcaoPos) As frmPagamentoPOS
+    Public Function Acao(acaoPos As Jalritor.Integracoes.POS.Entidades.AcaoPos) As frmPagamentoPOS
         _acao = acaoPos
         _parametros.AcaoPos = acaoPos
         Return Me
@@ -40,7 +36,7 @@ Public Class frmPagamentoPOS
         lblMensagem.Text = "Aguardando o pagamento no POS..."
         Application.DoEvents()
         Try
-            _dados.Conteudo = New POS(_parametros).SolicitarPagamento()
+            _dados.Conteudo = New Jalritor.Integracoes.POS.POS(_parametros).SolicitarPagamento()
             tmrConsulta.Start()
         Catch ex As Exception
             Fecha(ex.Message, True)
@@ -50,7 +46,7 @@ Public Class frmPagamentoPOS
     Private Sub tmrConsulta_Tick(sender As Object, e As EventArgs) Handles tmrConsulta.Tick
         tmrConsulta.Stop()
         Try
-            Dim retorno = New POS(_parametros).VerificaStatusTransacao()
+            Dim retorno = New Jalritor.Integracoes.POS.POS(_parametros).VerificaStatusTransacao()
             If String.IsNullOrEmpty(retorno) Then
                 tmrConsulta.Start()
             Else
@@ -64,7 +60,7 @@ Public Class frmPagamentoPOS
     Private Sub btnCancelar_Click(sender As Object, e As EventArgs) Handles btnCancelar.Click
         tmrConsulta.Stop()
         Try
-            Call New POS(_parametros).CancelarSolicitacaoPagamento()
+            Call New Jalritor.Integracoes.POS.POS(_parametros).CancelarSolicitacaoPagamento()
         Catch
         End Try
         Fecha("Pagamento cancelado.", True)

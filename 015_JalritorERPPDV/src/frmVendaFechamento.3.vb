@@ -1435,7 +1435,7 @@ Partial Public Class frmVendaFechamento
                         ' A numeric reply carries only the note number, so NFCe stays an empty
                         ' object. Empty Ide_ModeloDocumento then sends printing to ImprimirNFe at
                         ' 1532, and NFCe.Ide_NumeroNF at 1665 is empty.
-                        If IsNumeric(Mensagem) Then
+                        If Microsoft.VisualBasic.IsNumeric(Mensagem) Then
                             NotaNum = Mensagem
                             tefVenda.ConfirmaTransacaoPendenteTEF()
                         Else

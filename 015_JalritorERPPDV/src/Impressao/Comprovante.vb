@@ -1,5 +1,3 @@
-Imports System.Drawing.Printing
-
 Namespace Impressao
 ''' <summary>
 ''' Prints a plain-text receipt (TEF vouchers, auxiliary documents) on the terminal's receipt
@@ -19,7 +17,7 @@ Public Class Comprovante
             If Cortar Then linhas = linhas.Concat(Enumerable.Repeat("", 5)).ToArray
             proximaLinha = 0
 
-            Using documento As New PrintDocument
+            Using documento As New System.Drawing.Printing.PrintDocument
                 Dim configuracao As New Entidades.Configuracoes
                 Entidades.Serializacao(Of Entidades.Configuracoes).Deserialize(configuracao, Entidades.Enumerados.pathArquivo.Configuracao)
                 If Not String.IsNullOrEmpty(configuracao.ImpressoraNFCe) Then documento.PrinterSettings.PrinterName = configuracao.ImpressoraNFCe
@@ -29,7 +27,7 @@ Public Class Comprovante
             End Using
         End Sub
 
-        Private Sub ImprimePagina(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        Private Sub ImprimePagina(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
             Using fonte As New Font("Courier New", 8)
                 Dim y As Single = e.MarginBounds.Top
                 Dim altura = fonte.GetHeight(e.Graphics)
