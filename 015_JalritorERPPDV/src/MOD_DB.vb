@@ -61,11 +61,12 @@ Public Class MOD_DB
         End Try
     End Function
 
-    Public Function ExecutaSQLDBLocal(ByVal sql As String) As String
+    Public Function ExecutaSQLDBLocal(ByVal sql As String, ParamArray parametros() As SqlClient.SqlParameter) As String
         Try
             Using conexao As New SqlClient.SqlConnection(StrSql)
                 conexao.Open()
                 Using cmd As New SqlClient.SqlCommand(sql, conexao) With {.CommandTimeout = 999999}
+                    cmd.Parameters.AddRange(parametros)
                     cmd.ExecuteNonQuery()
                 End Using
             End Using
