@@ -176,11 +176,11 @@ Public Class frmCampari
         sql &= " Left Join TAB_Funcionarios fun on fun.Cod = nt.CodVendedor "
         sql &= " Left Join TAB_Funcionarios ger on ger.Cod = fun.CodFuncionarios "
         sql &= " Where nt.Situacao = 'N' and nt.CodEmpresas = @CodEmpresa "
-        sql &= " and convert(date, nt.DataEmissao) >= @DataInicial and convert(date, nt.DataEmissao) <= @DataFinal "
+        sql &= " and nt.DataEmissao >= @DataInicial and nt.DataEmissao < @DataFinal "
         sql &= " Order By nt.DataEmissao, nt.NumeroNota "
 
         Dim dt As DataTable = modiDB.GeraTabela(sql, "tab", New SqlParameter("@CodFornecedor", codFornecedor), New SqlParameter("@CodEmpresa", codEmpresa),
-                                                New SqlParameter("@DataInicial", SqlDbType.Date) With {.Value = dataInicial}, New SqlParameter("@DataFinal", SqlDbType.Date) With {.Value = dataFinal})
+                                                New SqlParameter("@DataInicial", SqlDbType.DateTime) With {.Value = dataInicial.Date}, New SqlParameter("@DataFinal", SqlDbType.DateTime) With {.Value = dataFinal.Date.AddDays(1)})
         Dim clientesGravados As New HashSet(Of String)(clientes.Cabecalho.Clientes.Itens.Cast(Of clsCampariClientes.cClientes).Select(Function(x) x.IdentificacaoCliente))
 
         For Each r As DataRow In dt.Rows
@@ -215,14 +215,14 @@ Public Class frmCampari
         Dim sql As String = "Select distinct prod.Cod as CodProdutos, isnull(prod.Referencia, '') as Referencia, isnull(k.Lote, '') as Lote, "
         sql &= " Isnull((Select top(1) k1.EstoqueAtual From TAB_Kardex k1 "
         sql &= "   Where k1.CodProdutos = prod.Cod and k1.Lote = k.Lote and k1.CodEmpresas = k.CodEmpresas and k1.TipoEstoque = k.TipoEstoque "
-        sql &= "   and convert(date, k1.Data) <= @DataEstoque order by k1.Cod desc, k1.Data desc), 0) as EstoqueAtual "
+        sql &= "   and k1.Data < @DataEstoque order by k1.Cod desc, k1.Data desc), 0) as EstoqueAtual "
         sql &= " From TAB_Produtos prod "
         sql &= " Inner Join TAB_Kardex k on k.CodProdutos = prod.Cod "
         sql &= " Inner Join TAB_ProdutosFornecedores prodF on prodF.CodProdutos = prod.Cod and prodF.CodClientes = @CodFornecedor "
         sql &= " Where prod.Ativo = 1 and k.CodEmpresas = @CodEmpresa and k.TipoEstoque = 1 "
 
         Dim dt As DataTable = modiDB.GeraTabela(sql, "tab", New SqlParameter("@CodFornecedor", codFornecedor), New SqlParameter("@CodEmpresa", codEmpresa),
-                                                New SqlParameter("@DataEstoque", SqlDbType.Date) With {.Value = dataEstoque})
+                                                New SqlParameter("@DataEstoque", SqlDbType.DateTime) With {.Value = dataEstoque.Date.AddDays(1)})
         For Each r As DataRow In dt.Rows
             estoques.Cabecalho.Estoques.Add(New clsCampariEstoques.cEstoques With {
                 .TipoRegistro = "1", .CNPJAgenteDistribuicao = cnpjEmpresa, .CodigoProduto = CodigoProduto(r),

@@ -134,7 +134,7 @@ Public Class frmDow
 
     Private Function LinhasVendas(codEmpresa As Integer, codFornecedor As Integer, dataInicial As Date, dataFinal As Date) As List(Of String)
         Dim parametros As New List(Of SqlParameter) From {New SqlParameter("@CodFornecedor", codFornecedor), New SqlParameter("@CodEmpresa", codEmpresa),
-            New SqlParameter("@DataInicial", SqlDbType.Date) With {.Value = dataInicial}, New SqlParameter("@DataFinal", SqlDbType.Date) With {.Value = dataFinal}}
+            New SqlParameter("@DataInicial", SqlDbType.DateTime) With {.Value = dataInicial.Date}, New SqlParameter("@DataFinal", SqlDbType.DateTime) With {.Value = dataFinal.Date.AddDays(1)}}
 
         Dim sql As String = "Select isnull(emp.CNPJ, '') as CNPJEmpresa, nt.DataEmissao, nt.NumeroNota, "
         sql &= " Case isnull(cli.CPF, '') When '' Then isnull(cli.CNPJ, '') Else cli.CPF End as CPFCNPJ, cli.Descricao as Cliente, "
@@ -149,7 +149,7 @@ Public Class frmDow
         sql &= " Inner Join TAB_Clientes cli on cli.Cod = nt.CodClientes "
         sql &= " Left Join TAB_Cidades cid on cid.Cod = cli.CodCidades "
         sql &= " Where nt.Situacao = 'N' and nt.CodEmpresas = @CodEmpresa "
-        sql &= " and convert(date, nt.DataEmissao) >= @DataInicial and convert(date, nt.DataEmissao) <= @DataFinal "
+        sql &= " and nt.DataEmissao >= @DataInicial and nt.DataEmissao < @DataFinal "
         If Not String.IsNullOrWhiteSpace(modi.Configuracao.CodClientes) Then
             Dim codClientes As String() = modi.Configuracao.CodClientes.Split({","c, "|"c}, StringSplitOptions.RemoveEmptyEntries)
             For i As Integer = 0 To codClientes.Length - 1
@@ -173,7 +173,7 @@ Public Class frmDow
         sql &= " Case isnull(prod.Referencia, '') When '' Then convert(varchar, prod.Cod) Else prod.Referencia End as Produto, prod.Descricao, isnull(k.Lote, '') as Lote, "
         sql &= " Isnull((Select top(1) k1.EstoqueAtual From TAB_Kardex k1 "
         sql &= "   Where k1.CodProdutos = prod.Cod and k1.Lote = k.Lote and k1.CodEmpresas = k.CodEmpresas and k1.TipoEstoque = k.TipoEstoque "
-        sql &= "   and convert(date, k1.Data) <= @DataEstoque order by k1.Cod desc, k1.Data desc), 0) as EstoqueAtual "
+        sql &= "   and k1.Data < @DataEstoque order by k1.Cod desc, k1.Data desc), 0) as EstoqueAtual "
         sql &= " From TAB_Produtos prod "
         sql &= " Inner Join TAB_Kardex k on k.CodProdutos = prod.Cod "
         sql &= " Inner Join TAB_Empresas emp on emp.Cod = k.CodEmpresas "
@@ -182,7 +182,7 @@ Public Class frmDow
 
         Dim linhas As New List(Of String)
         For Each r As DataRow In modiDB.GeraTabela(sql, "tab", New SqlParameter("@CodFornecedor", codFornecedor), New SqlParameter("@CodEmpresa", codEmpresa),
-                                                   New SqlParameter("@DataEstoque", SqlDbType.Date) With {.Value = dataEstoque}).Rows
+                                                   New SqlParameter("@DataEstoque", SqlDbType.DateTime) With {.Value = dataEstoque.Date.AddDays(1)}).Rows
             linhas.Add(String.Join(";", {modi.SomenteNumeros(r("CNPJEmpresa")), Format(dataEstoque, "dd/MM/yyyy"), Campo(r("Produto")),
                                          Campo(r("Descricao")), Campo(r("Lote")), Valor(r("EstoqueAtual"), 3)}))
         Next

@@ -75,4 +75,102 @@ Public Class PDVSincTests
         Assert.Equal(linhas(0).Length, linhas(1).Length)
     End Sub
 
+    <Fact>
+    Public Sub GravaDadosWritesEachValueAsItsColumnTypeNeeds()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes)
+            Dim db As New MOD_DB
+            db.ExecutaSQL("Create Table TAB_Teste (Cod int, Descricao varchar(50), Valor decimal(18,2), Preco money, Data datetime, Dia smalldatetime, Ativo bit, Qtd int, Obs varchar(20))")
+            Dim campos As New ArrayList From {"Descricao", "Valor", "Preco", "Data", "Dia", "Ativo", "Qtd", "Obs"}
+            Dim valores As New ArrayList From {"O'Brien", "1.234,50", "", New Date(2024, 2, 1, 10, 20, 30), New Date(2024, 3, 5), True, "", ""}
+
+            Dim comando As String = db.GravaDados("TAB_Teste", False, 5, "", True, campos, valores)
+
+            Assert.Equal(" Set dateformat dmy; Insert Into TAB_Teste (Cod, Descricao, Valor, Preco, Data, Dia, Ativo, Qtd, Obs) values (5, 'O''Brien', 1234.50, 0, " &
+                         "convert(datetime,'01/02/2024 10:20:30',103), convert(datetime,'05/03/2024',103), '1', null, '')", comando)
+
+            Assert.Equal("", db.GravaDados("TAB_Teste", False, 5, "", False, campos, valores))
+            Dim linha As DataRow = db.GeraTabela("Select * From TAB_Teste").Rows(0)
+            Assert.Equal("O'Brien", linha("Descricao"))
+            Assert.Equal(1234.5D, CDec(linha("Valor")))
+            Assert.Equal(New Date(2024, 2, 1, 10, 20, 30), linha("Data"))
+            Assert.True(IsDBNull(linha("Qtd")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CampariExportWritesTheFilesOfTheSuppliersSales()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .SiglaFornecedor = "CMP", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+
+            Using frm As New frmCampari
+                Assert.Equal("", frm.GerarArquivos(Today, Today))
+            End Using
+
+            Dim sufixo As String = "_CMP_" & Format(Today, "yyyyMMdd") & ".txt"
+            Dim vendas As String() = File.ReadAllLines(Pasta & "VENDAS" & sufixo)
+            Assert.Equal("0XM_VEND55666777000188", vendas(0))
+            Assert.Equal(2, vendas.Length)
+            Assert.Equal(177, vendas(1).Length)
+            Assert.StartsWith("1" & "11222333000144" & "12345678901".PadRight(18) & Format(Today, "yyyyMMdd") & "321".PadRight(20) & "00000007891234", vendas(1))
+            Assert.Equal("000000000000004.0000" & "00025.00", vendas(1).Substring(75, 28).Replace(",", "."))
+            Assert.Single(File.ReadAllLines(Pasta & "CLIENTES" & sufixo).Skip(1))
+            Assert.Contains("Vera", File.ReadAllLines(Pasta & "FORCAVENDAS" & sufixo)(1))
+            Assert.Contains("L1", File.ReadAllLines(Pasta & "ESTOQUES" & sufixo)(1))
+            Assert.Equal(3, File.ReadAllLines(Pasta & "PRODUTOS" & sufixo).Length)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DowExportWritesTheSalesOfTheConfiguredCustomersAndTheStock()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .CodClientes = "9", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+
+            Using frm As New frmDow
+                Assert.Equal("", frm.GerarArquivos(Today, Today))
+            End Using
+
+            Dim vendas As String() = File.ReadAllLines(Pasta & "DOW_VENDAS_" & Format(Today, "yyyyMMdd") & ".txt")
+            Assert.Equal({"CNPJ_DISTRIBUIDOR;DATA;NOTA;CPF_CNPJ_CLIENTE;CLIENTE;CIDADE;UF;PRODUTO;DESCRICAO;QUANTIDADE;VALOR_TOTAL",
+                          "11222333000144;" & Format(Today, "dd/MM/yyyy") & ";321;12345678901;Bar do Zé;Blumenau;SC;7891234;Bitter 900ml;4.000;100.00"}, vendas)
+            Dim estoque As String() = File.ReadAllLines(Pasta & "DOW_ESTOQUE_" & Format(Today, "yyyyMMdd") & ".txt")
+            Assert.Equal("11222333000144;" & Format(Today, "dd/MM/yyyy") & ";7891234;Bitter 900ml;L1;12.000", estoque(1))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' One sale today, by company 1 to customer 9, of product 10 of supplier 50 (and of product 11 of no
+    ''' supplier), with a stock lot of product 10.
+    ''' </summary>
+    Private Shared Sub CriaVendaDoFornecedor()
+        Dim db As New MOD_DB
+        For Each comando In {
+            "Create Table TAB_Empresas (Cod int, CNPJ varchar(18))",
+            "Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2))",
+            "Create Table TAB_Clientes (Cod int, Descricao varchar(60), Endereco varchar(60), Bairro varchar(30), CEP varchar(9), CodCidades int, CPF varchar(14), CNPJ varchar(18))",
+            "Create Table TAB_Funcionarios (Cod int, Descricao varchar(60), CodFuncionarios int)",
+            "Create Table TAB_Produtos (Cod int, Descricao varchar(60), Referencia varchar(20), Ativo bit)",
+            "Create Table TAB_ProdutosFornecedores (CodClientes int, CodProdutos int)",
+            "Create Table TAB_Notas (Cod int, CodEmpresas int, CodClientes int, NumeroNota int, DataEmissao datetime, Situacao char(1), CodVendedor int)",
+            "Create Table TAB_NotasItens (Cod int, CodNotas int, CodProdutos int, QuantidadeLiquida decimal(18,4), ValorTotal money)",
+            "Create Table TAB_Kardex (Cod int, CodProdutos int, Lote varchar(13), CodEmpresas int, TipoEstoque int, EstoqueAtual decimal(18,4), Data datetime)",
+            "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44')",
+            "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC')",
+            "Insert Into TAB_Clientes Values (50, 'Campari do Brasil', '', '', '', 1, '', '55.666.777/0001-88')",
+            "Insert Into TAB_Clientes Values (9, 'Bar do Zé', 'Rua A', 'Centro', '89010-000', 1, '123.456.789-01', '')",
+            "Insert Into TAB_Funcionarios Values (3, 'Vera', 2)",
+            "Insert Into TAB_Funcionarios Values (2, 'Gil', 0)",
+            "Insert Into TAB_Produtos Values (10, 'Bitter 900ml', '7891234', 1)",
+            "Insert Into TAB_Produtos Values (11, 'Outro', '', 1)",
+            "Insert Into TAB_ProdutosFornecedores Values (50, 10)",
+            "Insert Into TAB_Notas Values (1, 1, 9, 321, getdate(), 'N', 3)",
+            "Insert Into TAB_NotasItens Values (1, 1, 10, 4, 100)",
+            "Insert Into TAB_NotasItens Values (2, 1, 11, 1, 7)",
+            "Insert Into TAB_Kardex Values (1, 10, 'L1', 1, 1, 12, getdate())"}
+            Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+        Next
+    End Sub
+
 End Class
