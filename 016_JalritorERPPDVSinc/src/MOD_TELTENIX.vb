@@ -12,7 +12,7 @@ Public Class MOD_TELTENIX
     End Enum
 
     Function Formata(valor As Decimal, tamanho As Integer, tipoCampo As TipoCampo, Optional formato As String = "") As String
-        Dim texto As String = Util.ConversorHelper.SomenteNumeros(Util.FormatHelper.Valor(valor, 2, 2))
+        Dim texto As String = ConversorHelper.SomenteNumeros(FormatHelper.Valor(valor, 2, 2))
         Return Formata(texto, tamanho, tipoCampo, formato)
     End Function
 

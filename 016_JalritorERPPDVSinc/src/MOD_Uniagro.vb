@@ -39,7 +39,7 @@ Public Class MOD_Uniagro
                 ' Text that IsDate rejects is kept as it is and only cut to tamanho. The format
                 ' yyyy-MM-dd yields exactly 10 characters.
                 If IsDate(texto) Then
-                    texto = Strings.Format(Util.ConversorHelper.Data(texto), formato)
+                    texto = Strings.Format(ConversorHelper.Date(texto), formato)
                 End If
                 texto = Mid(texto, 1, tamanho)
         End Select

@@ -914,7 +914,7 @@ Public Class frmConfiguracoes
         ElseIf config.TipoSincronizador = 15 Then
 
             ucConfiguracoesTELTENIX.Instance.txtDiretorioSalvarTELTENIX.Text = config.Diretorio
-            ucConfiguracoesTELTENIX.Instance.txtValorCreditoTELTENIX.Text = ConversorHelper.ValidarCampoDecimal(config.ValorLimiteCredito, 2, ","c)
+            ucConfiguracoesTELTENIX.Instance.txtValorCreditoTELTENIX.Text = FormatHelper.ValorDecimalToString(config.ValorLimiteCredito, 2, ","c)
 
             txtBancoSQL.Text = config.BancoSQL
             txtServidorSQL.Text = config.ServidorSQL

@@ -118,7 +118,7 @@ Public Class frmTELTENIX
         Try
             ' Diretorio is joined to the name directly, so it must end with a path separator. The
             ' name is DESP plus ddMMyyyy plus .txt.
-            bras.Arquivo = modi.Configuracao.Diretorio & "DESP" & Format(ConversorHelper.Data(txtData.Text), "ddMMyyyy") & ".txt"
+            bras.Arquivo = modi.Configuracao.Diretorio & "DESP" & Format(ConversorHelper.Date(txtData.Text), "ddMMyyyy") & ".txt"
             SQL = " Select nt.DataEmissao as DataEmissaoNF, tit.DataVencimento as Data, tit.valor, nt.cod, nt.CodClientes, tit.Sequencia, "
             ' Due day above 15 gives the 16th of the same month; day 15 or below gives the 16th of
             ' the previous month. A due date on day 20 of March gives the 16th of March, and day
@@ -157,7 +157,7 @@ Public Class frmTELTENIX
                 'Código de identificação do tipo de vale
                 cll.TipoVale = 201 'Valor obrigatório
 
-                Dim dtVal As Date = ConversorHelper.Data(modi.RetornaBranco(dr("Data").ToString))
+                Dim dtVal As Date = ConversorHelper.Date(modi.RetornaBranco(dr("Data").ToString))
 
                 ' A due day above 15 starts the deduction in the following month, and December
                 ' rolls into January of the next year. Day 20 of month 12 in year Y gives "01" &

@@ -248,7 +248,7 @@ Public Class frmUniagro
 
         Dim SQL As String = String.Empty
 
-        clsUniagroFiliais.Arquivo = modi.Configuracao.Diretorio & "UNIAGRO_CADFILIAL_" & Format(ConversorHelper.Data(DataCorrente), "yyyyMMdd") & ".txt"
+        clsUniagroFiliais.Arquivo = modi.Configuracao.Diretorio & "UNIAGRO_CADFILIAL_" & Format(ConversorHelper.Date(DataCorrente), "yyyyMMdd") & ".txt"
         SQL = "Select isnull(emp.CNPJ, '') as CNPJ," & Environment.NewLine
         SQL &= " isnull(emp.RazaoSocial, '') as RazaoSocial," & Environment.NewLine
         SQL &= " isnull(emp.Descricao, '') as NomeFantasia," & Environment.NewLine
@@ -306,7 +306,7 @@ Public Class frmUniagro
 
         Dim SQL As String = String.Empty
 
-        clsUniagroProdutos.Arquivo = modi.Configuracao.Diretorio & "UNIAGRO_CADPROD_" & Format(ConversorHelper.Data(DataCorrente), "yyyyMMdd") & ".txt"
+        clsUniagroProdutos.Arquivo = modi.Configuracao.Diretorio & "UNIAGRO_CADPROD_" & Format(ConversorHelper.Date(DataCorrente), "yyyyMMdd") & ".txt"
         SQL = " Select isnull(prod.Descricao, '') As Descricao," & Environment.NewLine
         SQL &= " isnull(prod.CodExterno, 0) As CodigoUniAgro," & Environment.NewLine
         SQL &= " prod.Cod As CodProdutos," & Environment.NewLine
@@ -364,14 +364,14 @@ Public Class frmUniagro
             DataFim = Format(Now.AddDays(-1), "dd/MM/yyyy")
         End If
 
-        d = ConversorHelper.Data(DataInicio)
+        d = ConversorHelper.Date(DataInicio)
 
 
-        clsUniagroEstoques.Arquivo = modi.Configuracao.Diretorio & "UNIAGRO_POSEST_" & Format(ConversorHelper.Data(DataCorrente), "yyyyMMdd") & ".txt"
+        clsUniagroEstoques.Arquivo = modi.Configuracao.Diretorio & "UNIAGRO_POSEST_" & Format(ConversorHelper.Date(DataCorrente), "yyyyMMdd") & ".txt"
         ' There is one physical-stock query per company per day, e.g. 3 companies over 7 days give
         ' 21 queries, plus 3 committed-stock queries.
         For iCont As Integer = 0 To matEmpresas.Length - 1
-            Do While d <= ConversorHelper.Data(DataFim)
+            Do While d <= ConversorHelper.Date(DataFim)
                 Dt = PDVSinc.UtilPDVSinc.ConsultaSQLERP(SQLEstoqueFisicoProdutosUniagro(matEmpresas(iCont).ToString, d))
                 For Each dr As DataRow In Dt.Rows
 
@@ -434,7 +434,7 @@ Public Class frmUniagro
                 End If
             Next
             ' The date is reset so the next company covers the same range again.
-            d = ConversorHelper.Data(DataInicio)
+            d = ConversorHelper.Date(DataInicio)
 
         Next
     End Sub
