@@ -11,6 +11,9 @@ Public Class PDVSincTests
     Private ReadOnly Pasta As String = Path.Combine(Path.GetTempPath(), "pdvsinc-" & Guid.NewGuid().ToString("N")) & "/"
 
     Public Sub New()
+        ' The program reads and writes dates and numbers the Brazilian way, as it runs in pt-BR.
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.DefaultThreadCurrentCulture
         Directory.CreateDirectory(Pasta)
         File.Delete(Serializacao(Of Configuracoes).CarregaPathArquivo(Enumerados.pathArquivo.Configuracao))
     End Sub
@@ -140,6 +143,51 @@ Public Class PDVSincTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RedBullExportWritesTodaysInvoicesOfTheSupplier()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+            Dim db As New MOD_DB
+            db.ExecutaSQL("Create Table TAB_ClientesAtividades (Cod int, Descricao varchar(60))")
+            db.ExecutaSQL("Insert Into TAB_ClientesAtividades Values (4, 'Bar')")
+
+            Using frm As New frmRedBul
+                Assert.Equal("", GetType(frmRedBul).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Dim notas As String() = File.ReadAllLines(Pasta & "invoice.txt")
+            Assert.Equal(2, notas.Length)
+            Assert.Equal({"11219022", "9", "Bar do Ze", "Ze Bar", "Rua A", "Blumenau", "89010000", "4", "321", "10"}, notas(1).Split(ChrW(9)).Take(10))
+            Assert.Equal(2, File.ReadAllLines(Pasta & "stock.txt").Length)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TELTENIXImportSetsCreditLimitStatusAndWorkplaceOfTheEmployees()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.ValorLimiteCredito = 300})
+            Dim db As New MOD_DB
+            For Each comando In {"Create Table TAB_Clientes (Cod int, Descricao varchar(60), LimiteCredito money, Ativo bit, Observacao varchar(500))",
+                                 "Insert Into TAB_Clientes Values (1, 'Ana', 0, 0, '')",
+                                 "Insert Into TAB_Clientes Values (2, 'Bia', 500, 1, 'VIP')"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+            File.WriteAllLines(Pasta & "func.txt", {"0000000001" & "Ana".PadRight(40) & "7  " & "SSA", "0000000002" & "Bia".PadRight(40) & "12 " & "NSI", "0000000099" & "Ninguem".PadRight(40) & "1  SSA"})
+
+            Using frm As New frmTELTENIX
+                GetType(frmTELTENIX).GetProperty("txtArquivoImportar", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm).Text = Pasta & "func.txt"
+                Assert.Equal("", GetType(frmTELTENIX).GetMethod("LerArquivo", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing))
+            End Using
+
+            Dim clientes As DataTable = db.GeraTabela("Select Cod, LimiteCredito, Ativo, Observacao From TAB_Clientes Order By Cod")
+            Assert.Equal({300D, 0D}, clientes.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("LimiteCredito"))))
+            Assert.Equal({True, False}, clientes.Rows.Cast(Of DataRow).Select(Function(r) CBool(r("Ativo"))))
+            Assert.Equal("Local de trabalho do funcionário: 007", clientes.Rows(0)("Observacao"))
+            Assert.Equal("VIP" & Environment.NewLine & "Local de trabalho do funcionário: 012", clientes.Rows(1)("Observacao"))
+        End Using
+    End Sub
+
     ''' <summary>
     ''' One sale today, by company 1 to customer 9, of product 10 of supplier 50 (and of product 11 of no
     ''' supplier), with a stock lot of product 10.
@@ -149,23 +197,25 @@ Public Class PDVSincTests
         For Each comando In {
             "Create Table TAB_Empresas (Cod int, CNPJ varchar(18))",
             "Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2))",
-            "Create Table TAB_Clientes (Cod int, Descricao varchar(60), Endereco varchar(60), Bairro varchar(30), CEP varchar(9), CodCidades int, CPF varchar(14), CNPJ varchar(18))",
+            "Create Table TAB_Clientes (Cod int, Descricao varchar(60), Endereco varchar(60), Bairro varchar(30), CEP varchar(9), CodCidades int, CPF varchar(14), CNPJ varchar(18), NomeFantasia varchar(60), CodAtividades int)",
             "Create Table TAB_Funcionarios (Cod int, Descricao varchar(60), CodFuncionarios int)",
             "Create Table TAB_Produtos (Cod int, Descricao varchar(60), Referencia varchar(20), Ativo bit)",
             "Create Table TAB_ProdutosFornecedores (CodClientes int, CodProdutos int)",
-            "Create Table TAB_Notas (Cod int, CodEmpresas int, CodClientes int, NumeroNota int, DataEmissao datetime, Situacao char(1), CodVendedor int)",
+            "Create Table TAB_Notas (Cod int, CodEmpresas int, CodClientes int, NumeroNota int, DataEmissao datetime, Situacao char(1), CodVendedor int, CodNaturezaOperacao int)",
+            "Create Table TAB_NaturezaOperacao (Cod int, Bonificacao bit, IntegraRedBull bit)",
+            "Insert Into TAB_NaturezaOperacao Values (5, 0, 1)",
             "Create Table TAB_NotasItens (Cod int, CodNotas int, CodProdutos int, QuantidadeLiquida decimal(18,4), ValorTotal money)",
             "Create Table TAB_Kardex (Cod int, CodProdutos int, Lote varchar(13), CodEmpresas int, TipoEstoque int, EstoqueAtual decimal(18,4), Data datetime)",
             "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44')",
             "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC')",
-            "Insert Into TAB_Clientes Values (50, 'Campari do Brasil', '', '', '', 1, '', '55.666.777/0001-88')",
-            "Insert Into TAB_Clientes Values (9, 'Bar do Zé', 'Rua A', 'Centro', '89010-000', 1, '123.456.789-01', '')",
+            "Insert Into TAB_Clientes Values (50, 'Campari do Brasil', '', '', '', 1, '', '55.666.777/0001-88', '', 0)",
+            "Insert Into TAB_Clientes Values (9, 'Bar do Zé', 'Rua A', 'Centro', '89010-000', 1, '123.456.789-01', '', 'Zé Bar', 4)",
             "Insert Into TAB_Funcionarios Values (3, 'Vera', 2)",
             "Insert Into TAB_Funcionarios Values (2, 'Gil', 0)",
             "Insert Into TAB_Produtos Values (10, 'Bitter 900ml', '7891234', 1)",
             "Insert Into TAB_Produtos Values (11, 'Outro', '', 1)",
             "Insert Into TAB_ProdutosFornecedores Values (50, 10)",
-            "Insert Into TAB_Notas Values (1, 1, 9, 321, getdate(), 'N', 3)",
+            "Insert Into TAB_Notas Values (1, 1, 9, 321, getdate(), 'N', 3, 5)",
             "Insert Into TAB_NotasItens Values (1, 1, 10, 4, 100)",
             "Insert Into TAB_NotasItens Values (2, 1, 11, 1, 7)",
             "Insert Into TAB_Kardex Values (1, 10, 'L1', 1, 1, 12, getdate())"}
