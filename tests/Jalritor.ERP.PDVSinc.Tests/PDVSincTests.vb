@@ -188,6 +188,60 @@ Public Class PDVSincTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DJPDVSaleFileIsSentToTheERPAndMovedToLIDOS()
+        Dim porta As Integer = PortaLivre()
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodNaturezaOperacaoDJPDV = "5",
+            .BancoCaixaVendasDJPDV = "2", .CodUsuario = "4", .UrlWebServiceEvraLixPDVSQL = "http://127.0.0.1:" & porta & "/ws_alvolin.asmx"}, Enumerados.pathArquivo.Configuracao)
+        Directory.CreateDirectory(Pasta & "LIDOS")
+        Dim doc As String() = Enumerable.Repeat("", 32).ToArray()
+        doc(0) = "DOC" : doc(1) = "3" : doc(4) = "123" : doc(5) = "RV" : doc(7) = "20240305" : doc(12) = "9" : doc(17) = "12.50" : doc(18) = "-2.50"
+        doc(23) = "N" : doc(25) = "0" : doc(26) = "7" : doc(29) = "obrigado" : doc(31) = "2D"
+        Dim dit As String() = Enumerable.Repeat("", 14).ToArray()
+        dit(0) = "DIT" : dit(4) = "123" : dit(7) = "10" : dit(8) = "2.000" : dit(9) = "6.25" : dit(10) = "0" : dit(11) = "T" : dit(12) = "17.00" : dit(13) = "N"
+        File.WriteAllLines(Pasta & "cx1.djm", {String.Join("|", doc), String.Join("|", dit), "DPG|3||||123|DH||10.00", "FIM"})
+
+        Dim pedido As String = Nothing
+        Using servico As New Net.HttpListener
+            servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
+            servico.Start()
+            Dim resposta = Threading.Tasks.Task.Run(
+                Sub()
+                    Dim contexto = servico.GetContext()
+                    pedido = New StreamReader(contexto.Request.InputStream).ReadToEnd()
+                    Dim corpo As Byte() = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
+                        "<GravaSinvVendaResponse xmlns=""http://tempuri.org/""><GravaSinvVendaResult>1</GravaSinvVendaResult></GravaSinvVendaResponse></soap:Body></soap:Envelope>")
+                    contexto.Response.ContentType = "text/xml; charset=utf-8"
+                    contexto.Response.OutputStream.Write(corpo, 0, corpo.Length)
+                    contexto.Response.Close()
+                End Sub)
+
+            Using frm As New frmDJPDV
+                GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+            End Using
+            Assert.True(resposta.Wait(TimeSpan.FromSeconds(30)))
+        End Using
+
+        Dim envelope As XElement = XElement.Parse(pedido)
+        Dim venda As XElement = envelope.Descendants(XName.Get("GravaSinvVenda", "http://tempuri.org/")).Single()
+        Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
+        Assert.Equal({"1", "9", "7", "05/03/2024", "123", "CF", "2D", "5", "3", "4"},
+                     {campo("CodEmpresas"), campo("CodClientes"), campo("CodFuncionarios"), campo("DataEmissao"), campo("NumeroNota"), campo("Serie"),
+                      campo("Modelo"), campo("CodNaturezaOperacao"), campo("CodTerminal"), campo("CodUsuariosCriacao")})
+        Assert.Equal({"12,50", "2,50", "10,00"}, {campo("ValorTotalProduto"), campo("DescontoValor"), campo("ValorTotalNota")})
+        Dim item As XElement = venda.Descendants("NotasItens").Single()
+        Assert.Equal({"10", "2.000", "6.250", "12.50", "17.00", "5.102"}, {"CodProdutos", "Quantidade", "Preco", "Total", "PercentualAliquotaICM", "CFOP"}.Select(Function(n) item.Element(n).Value))
+        Assert.Empty(Directory.GetFiles(Pasta, "*.djm"))
+        Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
+    End Sub
+
+    Private Shared Function PortaLivre() As Integer
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        PortaLivre = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+        listener.Stop()
+    End Function
+
     ''' <summary>
     ''' One sale today, by company 1 to customer 9, of product 10 of supplier 50 (and of product 11 of no
     ''' supplier), with a stock lot of product 10.
