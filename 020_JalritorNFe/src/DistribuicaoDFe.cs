@@ -281,7 +281,7 @@ namespace Jalritor.NF_e
                                 dataEmissao = new DateTime();
                                 DateTime.TryParse(nfeProc.NFe.infNFe.ide.dhEmi, out dataEmissao);
                                 var pathBase = string.Format(@"{0}\", new Patch_Arquivos(dataEmissao, DocFiscais.Path_Salvar).NFeDownload_Retorno);
-                                DocFiscais.CaminhoArquivo = string.Format(@"{0}{1}{2}.xml", pathBase, DocFiscais.chaveNFDownload, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.dist_, typeof(Tipo_Prefixo_Arquivo_NFE), true));
+                                DocFiscais.CaminhoArquivo = string.Format(@"{0}{1}{2}.xml", pathBase, DocFiscais.chaveNFDownload, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.dist_, true));
                                 new XmlHelper().SalvarXML(xmlResumo, nfeProc.NFe.infNFe.Id.Substring(3), pathBase, Tipo_Prefixo_Arquivo_NFE.dist_);
                             }
 
@@ -340,7 +340,7 @@ namespace Jalritor.NF_e
                                 Emit_NomeRazaoSocial = resumo.xNome,
                                 DataHoraEmissao = FormatHelper.Data(resumo.dhEmi),
                                 TipoEmissao = ConversorHelper.Int(EnumHelper.RetornaXmlAttributeDoEnumerado(resumo.tpNF, typeof(leiauteResumoNFe_1_01.resNFeTpNF))),
-                                ValorTotal = ConversorHelper.ValidarCampoString(resumo.vNF),
+                                ValorTotal = ConversorHelper.Decimal_SeparadorPonto(resumo.vNF),
                                 Situacao = situacao,
                                 NSU = item.NSU,
                                 NumeroNFe = ConversorHelper.Int(resumo.chNFe.ToString().Substring(25, 9)),

@@ -232,7 +232,7 @@ namespace Jalritor.NF_e
                             DateTime.TryParse(nfeProc.NFe.infNFe.ide.dhEmi, out emissao);
                             string Caminho = string.Format("{0}\\", new Patch_Arquivos(emissao, DocFiscais.Path_Salvar).NFeDownload_Retorno);
                             DocFiscais.CaminhoArquivo = string.Format("{0}{1}{2}.xml", Caminho,
-                                DocFiscais.chaveNFDownload, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.dist_, typeof(Tipo_Prefixo_Arquivo_NFE), true));
+                                DocFiscais.chaveNFDownload, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.dist_, true));
 
                             XmlDocument doc = new XmlDocument();
                             doc.LoadXml(xmlRespStr);
@@ -268,7 +268,7 @@ namespace Jalritor.NF_e
                         NFe.Emit_NomeRazaoSocial = resumo_NFe.xNome;
                         NFe.DataHoraEmissao = FormatHelper.Data(resumo_NFe.dhEmi);
                         NFe.TipoEmissao = ConversorHelper.Int(EnumHelper.RetornaXmlAttributeDoEnumerado(resumo_NFe.tpNF, typeof(Schemas.leiauteResumoNFe_1_01.resNFeTpNF)));
-                        NFe.ValorTotal = ConversorHelper.ValidarCampoString(resumo_NFe.vNF);
+                        NFe.ValorTotal = ConversorHelper.Decimal_SeparadorPonto(resumo_NFe.vNF);
                         NFe.UsoAutorizado = situacao;
                         NFe.NSU = item.NSU;
                         // The invoice number is read from the access key at offset 25, length 9; a

@@ -219,7 +219,7 @@ namespace Jalritor.NF_e
                         // the full file name. With several keys, it ends up holding only the last
                         // saved file.
                         nfeDownload.CaminhoArquivo = string.Format("{0}{1}{2}.xml", nfeDownload.CaminhoArquivo, chNFe,
-                            Evvavex.Util.EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.dist_, typeof(Tipo_Prefixo_Arquivo_NFE), true));
+                            Evvavex.Util.EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.dist_, true));
                     }
                 }
             }

@@ -51,7 +51,7 @@ namespace Jalritor.NF_e
 
                 // Expiry is compared against the local clock; an expired certificate stops the
                 // send before any XML is generated.
-                if (ConversorHelper.Data(certificado.GetExpirationDateString()) < DateTime.Now)
+                if (ConversorHelper.Date(certificado.NotAfter) < DateTime.Now)
                 {
                     throw new Exception(string.Format("Certificado Vencido em {0}", certificado.GetExpirationDateString()));
                 }

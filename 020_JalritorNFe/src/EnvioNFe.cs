@@ -31,7 +31,7 @@ namespace Jalritor.NF_e
                 }
 
                 //verifica a validade do certificado
-                if ( ConversorHelper.Data(certificado.GetExpirationDateString()) < DateTime.Now)
+                if ( ConversorHelper.Date(certificado.NotAfter) < DateTime.Now)
                     throw new Exception(string.Format("Certificado Vencido em {0}", certificado.GetExpirationDateString() ));
 
                 // define o serviço que será usado de acordo com o UF

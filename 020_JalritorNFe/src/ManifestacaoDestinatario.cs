@@ -156,7 +156,7 @@ namespace Jalritor.NF_e
             string chaveNFe = nfe.Ide_ChaveAcessoNFe;
 
             //Obtém o item do Enumerador que contém o Código do Evento
-            string codigoItemDoEnumerado = EnumHelper.RetornaIdDoEnumerado(tipoEvento, typeof(Tipo_Manifestacao_NFE));
+            string codigoItemDoEnumerado = EnumHelper.RetornaIdDoEnumeradoInt(tipoEvento, typeof(Tipo_Manifestacao_NFE)).ToString();
 
             //******************************************************
             //Identificador da TAG a ser assinada

@@ -14,7 +14,7 @@ namespace Jalritor.NF_e
     {
 
         // Data a partir da qual o CE passa a usar os WS da Sefaz Virtual RS
-        private static DateTime dataAlteracaoWSCeara = ConversorHelper.Data("10/01/2022 09:00");
+        private static DateTime dataAlteracaoWSCeara = ConversorHelper.Date("10/01/2022 09:00");
 
         /// <summary>
         /// Método para pegar a URL completa do Serviço para Autorizar a Nota Fiscal Eletrônica em Contingência

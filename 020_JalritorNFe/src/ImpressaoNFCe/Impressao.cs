@@ -413,7 +413,7 @@ namespace Jalritor.NF_e.ImpressaoNFCe
             // in contingency.
             if (!emContigencia)
             {
-                string dtAutorizacao = Util.FormatHelper.DataHora(nfce.DataHoraAutorizacao);
+                string dtAutorizacao = Evvavex.Util.FormatHelper.DataHora(nfce.DataHoraAutorizacao);
                 ret.AppendFormat("Protocolo {0} {1}{2}", nfce.Protocolo, dtAutorizacao, quebra);
             }
 
@@ -733,7 +733,7 @@ namespace Jalritor.NF_e.ImpressaoNFCe
             }
             if (!emContigencia)
             {
-                string dtAutorizacao = Util.FormatHelper.DataHora(nfce.DataHoraAutorizacao);
+                string dtAutorizacao = Evvavex.Util.FormatHelper.DataHora(nfce.DataHoraAutorizacao);
                 ret.AppendFormat("Protocolo {0} {1}{2}", nfce.Protocolo, dtAutorizacao, quebra);
             }
 
@@ -1066,7 +1066,7 @@ namespace Jalritor.NF_e.ImpressaoNFCe
             if (!emContigencia)
             {
                 msg = new StringBuilder();
-                string dtAutorizacao = Util.FormatHelper.DataHora(nfce.DataHoraAutorizacao);
+                string dtAutorizacao = Evvavex.Util.FormatHelper.DataHora(nfce.DataHoraAutorizacao);
                 msg.AppendFormat("   Protocolo {0} {1}\n\r", nfce.Protocolo, dtAutorizacao);
                 // The protocol uses font 2, while the signature line below uses font 3 with
                 // emphasis.

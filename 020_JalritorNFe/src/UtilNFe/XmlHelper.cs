@@ -26,7 +26,7 @@ namespace Jalritor.NF_e.UtilNFe
             // description "-x" gives "KEY-x.xml".
             string nomeArquivo = string.Format("{0}{1}.xml",
                                         chaveNfe,
-                                        EnumHelper.RetornaDescricaoDoEnumerado(tpPrefixo, typeof(Tipo_Prefixo_Arquivo_NFE), true));
+                                        EnumHelper.RetornaDescricaoDoEnumerado(tpPrefixo, true));
 
             if (File.Exists(pathArquivos + nomeArquivo))
                 File.Delete(pathArquivos + nomeArquivo);
