@@ -9,6 +9,8 @@ namespace Jalritor.NF_e.Schemas.leiauteNFe_v3_10 {
     public partial class TNFe {
         public TNFeInfNFe infNFe { get; set; }
         public TNFeInfNFeSupl infNFeSupl { get; set; }
+        [System.Xml.Serialization.XmlAnyElementAttribute("Signature", Namespace="http://www.w3.org/2000/09/xmldsig#")]
+        public System.Xml.XmlElement Signature { get; set; }
     }
 
     /// <remarks/>

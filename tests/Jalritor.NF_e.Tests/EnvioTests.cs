@@ -1,0 +1,124 @@
+using System;
+using System.Globalization;
+using System.Security.Cryptography.Xml;
+using System.Xml;
+using Jalritor.NF_e;
+using Xunit;
+
+namespace Jalritor.NF_e.Tests
+{
+    /// <summary>
+    /// The generators run under the Brazilian culture of the shops (dates are parsed as dd/MM/yyyy).
+    /// </summary>
+    public class EnvioTests : IDisposable
+    {
+        private const string Nfe = "http://www.portalfiscal.inf.br/nfe";
+        private readonly CultureInfo _cultura = CultureInfo.CurrentCulture;
+
+        public EnvioTests()
+        {
+            CultureInfo.CurrentCulture = new CultureInfo("pt-BR");
+        }
+
+        public void Dispose()
+        {
+            CultureInfo.CurrentCulture = _cultura;
+        }
+
+        private static XmlDocument Documento(string xml)
+        {
+            var doc = new XmlDocument { PreserveWhitespace = true };
+            doc.LoadXml(xml);
+            return doc;
+        }
+
+        private static XmlNamespaceManager Nomes(XmlDocument doc)
+        {
+            var ns = new XmlNamespaceManager(doc.NameTable);
+            ns.AddNamespace("n", Nfe);
+            ns.AddNamespace("ds", SignedXml.XmlDsigNamespaceUrl);
+            return ns;
+        }
+
+        /// <summary>The infNFe signature checks against the certificate that made it.</summary>
+        private static bool AssinaturaConfere(XmlDocument doc, System.Security.Cryptography.X509Certificates.X509Certificate2 certificado)
+        {
+            var assinatura = (XmlElement)doc.GetElementsByTagName("Signature", SignedXml.XmlDsigNamespaceUrl)[0];
+            var signed = new SignedXml(doc);
+            signed.LoadXml(assinatura);
+            return signed.CheckSignature(certificado, true);
+        }
+
+        private static void ConfereGruposObrigatorios(XmlDocument doc, XmlNamespaceManager ns)
+        {
+            foreach (var grupo in new[] { "ide", "emit", "det", "total", "transp", "pag", "infRespTec" })
+                Assert.NotNull(doc.SelectSingleNode("//n:NFe/n:infNFe/n:" + grupo, ns));
+            Assert.Equal("4.00", doc.SelectSingleNode("//n:NFe/n:infNFe/@versao", ns).Value);
+            Assert.Equal("1", doc.SelectSingleNode("//n:det/@nItem", ns).Value);
+            Assert.Equal("2.0000", doc.SelectSingleNode("//n:det/n:prod/n:qCom", ns).InnerText);
+            Assert.Equal("21.00", doc.SelectSingleNode("//n:det/n:prod/n:vProd", ns).InnerText);
+            Assert.Equal("102", doc.SelectSingleNode("//n:det/n:imposto/n:ICMS/n:ICMSSN102/n:CSOSN", ns).InnerText);
+            Assert.Equal("21.00", doc.SelectSingleNode("//n:total/n:ICMSTot/n:vNF", ns).InnerText);
+            Assert.Equal("01", doc.SelectSingleNode("//n:pag/n:detPag/n:tPag", ns).InnerText);
+            Assert.NotNull(doc.SelectSingleNode("//n:NFe/ds:Signature", ns));
+        }
+
+        [Fact]
+        public void NFeAssinadaComOsGruposDoLeiaute()
+        {
+            var certificado = NotaTeste.Certificado();
+            var nota = NotaTeste.Nota("55");
+
+            nota = new EnvioNFe().GerarXMLEnvio(nota, certificado);
+
+            Assert.True(string.IsNullOrEmpty(nota.Motivo), nota.Motivo);
+            // XmlEnvio holds the SOAP envelope; the lot goes inside nfeDadosMsg.
+            var envelope = Documento(nota.XmlEnvio);
+            var lote = envelope.GetElementsByTagName("enviNFe", Nfe);
+            Assert.Equal(1, lote.Count);
+            Assert.Equal("nfeDadosMsg", lote[0].ParentNode.LocalName);
+            // The envelope passes the schema check that TransmitirNFe makes before sending.
+            Jalritor.NF_e.UtilNFe.ValidarXml.ValidarXMLEnvio_4_00(envelope);
+            var doc = Documento(lote[0].OuterXml);
+            var ns = Nomes(doc);
+            Assert.NotNull(doc.SelectSingleNode("/n:enviNFe[@versao='4.00']/n:idLote", ns));
+            ConfereGruposObrigatorios(doc, ns);
+            Assert.Equal("55", doc.SelectSingleNode("//n:ide/n:mod", ns).InnerText);
+            Assert.Equal(44, nota.Ide_ChaveAcessoNFe.Length);
+            Assert.Equal("NFe" + nota.Ide_ChaveAcessoNFe, doc.SelectSingleNode("//n:infNFe/@Id", ns).Value);
+            Assert.Equal("12345678909", doc.SelectSingleNode("//n:dest/n:CPF", ns).InnerText);
+            Assert.True(AssinaturaConfere(doc, certificado));
+        }
+
+        [Fact]
+        public void NFCeAssinadaComQRCode()
+        {
+            var certificado = NotaTeste.Certificado();
+            var nota = NotaTeste.Nota("65");
+
+            var doc = new EnvioNFCe().GerarNFCe_4_00(nota, certificado);
+
+            doc = Documento(doc.OuterXml);
+            var ns = Nomes(doc);
+            ConfereGruposObrigatorios(doc, ns);
+            Assert.Equal("65", doc.SelectSingleNode("//n:ide/n:mod", ns).InnerText);
+            Assert.Equal("4", doc.SelectSingleNode("//n:ide/n:tpImp", ns).InnerText);
+            var qrCode = doc.SelectSingleNode("//n:NFe/n:infNFeSupl/n:qrCode", ns).InnerText;
+            Assert.Contains(nota.Ide_ChaveAcessoNFe, qrCode);
+            Assert.False(string.IsNullOrEmpty(doc.SelectSingleNode("//n:NFe/n:infNFeSupl/n:urlChave", ns).InnerText));
+            Assert.True(AssinaturaConfere(doc, certificado));
+        }
+
+        [Fact]
+        public void CodigoDeUFInvalidoNaoGeraNota()
+        {
+            var nota = NotaTeste.Nota("55");
+            nota.Ide_CodUFEmitente = 99;
+
+            nota = new EnvioNFe().GerarXMLEnvio(nota, NotaTeste.Certificado());
+
+            Assert.Equal("Erro: UF do emitente inválido!", nota.Motivo);
+            Assert.True(string.IsNullOrEmpty(nota.XmlEnvio));
+        }
+    }
+}
