@@ -118,16 +118,16 @@ namespace Jalritor.ERP.Dominio.Repositorio
         public virtual DbSet<ModelFrota.frota_TAB_Viagens> frota_TAB_Viagens { get; set; }
         public virtual DbSet<ModelFrota.frota_TAB_ViagensEntregas> frota_TAB_ViagensEntregas { get; set; }
         public virtual DbSet<ModelPAF.paf_TAB_DavLogs> paf_TAB_DavLogs { get; set; }
-        public virtual DbSet<ModelPAF.paf_TAB_ECF> paf_TAB_ECFs { get; set; }
         public virtual DbSet<ModelPAF.paf_TAB_ECFMarcas> paf_TAB_ECFMarcas { get; set; }
         public virtual DbSet<ModelPAF.paf_TAB_ECFModelos> paf_TAB_ECFModelos { get; set; }
+        public virtual DbSet<ModelPAF.paf_TAB_ECF> paf_TAB_ECFs { get; set; }
         public virtual DbSet<ModelPAF.paf_TAB_ECFTiposDocumentos> paf_TAB_ECFTiposDocumentos { get; set; }
         public virtual DbSet<ModelPAF.paf_TAB_ECFVersoes> paf_TAB_ECFVersoes { get; set; }
         public virtual DbSet<ModelPAF.paf_TAB_EstoqueFisco> paf_TAB_EstoqueFisco { get; set; }
         public virtual DbSet<ModelPAF.paf_TAB_Evidencia> paf_TAB_Evidencia { get; set; }
         public virtual DbSet<ModelPAF.paf_TAB_EvidenciaAtributos> paf_TAB_EvidenciaAtributos { get; set; }
-        public virtual DbSet<ModelPAF.paf_TAB_MapaResumo> paf_TAB_MapaResumos { get; set; }
         public virtual DbSet<ModelPAF.paf_TAB_MapaResumoAliquotas> paf_TAB_MapaResumoAliquotas { get; set; }
+        public virtual DbSet<ModelPAF.paf_TAB_MapaResumo> paf_TAB_MapaResumos { get; set; }
         public virtual DbSet<ModelPAF.paf_TAB_OperacoesNaoFiscais> paf_TAB_OperacoesNaoFiscais { get; set; }
         public virtual DbSet<ModelPAF.paf_TAB_OperacoesNaoFiscaisComprovantesPagamentos> paf_TAB_OperacoesNaoFiscaisComprovantesPagamentos { get; set; }
         public virtual DbSet<ModelQion.qion_Qion_Local> qion_Qion_Local { get; set; }
@@ -199,6 +199,7 @@ namespace Jalritor.ERP.Dominio.Repositorio
         public virtual DbSet<ModelERP.TAB_Cheques> TAB_Cheques { get; set; }
         public virtual DbSet<ModelERP.TAB_ChequesArquivos> TAB_ChequesArquivos { get; set; }
         public virtual DbSet<ModelERP.TAB_CIAPDepreciacoes> TAB_CIAPDepreciacoes { get; set; }
+        public virtual DbSet<ModelERP.TAB_Cidades> TAB_Cidades { get; set; }
         public virtual DbSet<ModelERP.TAB_CidadesCulturas> TAB_CidadesCulturas { get; set; }
         public virtual DbSet<ModelERP.TAB_Clientes> TAB_Clientes { get; set; }
         public virtual DbSet<ModelERP.TAB_ClientesAreas> TAB_ClientesAreas { get; set; }
@@ -273,6 +274,7 @@ namespace Jalritor.ERP.Dominio.Repositorio
         public virtual DbSet<ModelERP.TAB_ContabilidadeDreContas> TAB_ContabilidadeDreContas { get; set; }
         public virtual DbSet<ModelERP.TAB_ContabilidadeDreItens> TAB_ContabilidadeDreItens { get; set; }
         public virtual DbSet<ModelERP.TAB_ContabilidadePlanoContas> TAB_ContabilidadePlanoContas { get; set; }
+        public virtual DbSet<ModelERP.TAB_Contatos> TAB_Contatos { get; set; }
         public virtual DbSet<ModelERP.TAB_Contratos> TAB_Contratos { get; set; }
         public virtual DbSet<ModelERP.TAB_ContratosArquivos> TAB_ContratosArquivos { get; set; }
         public virtual DbSet<ModelERP.TAB_ContratosDetalhesFaturamentoVenda> TAB_ContratosDetalhesFaturamentoVenda { get; set; }
@@ -615,6 +617,7 @@ namespace Jalritor.ERP.Dominio.Repositorio
         public virtual DbSet<ModelERP.TAB_RegrasEnvioDocumentosEmpresas> TAB_RegrasEnvioDocumentosEmpresas { get; set; }
         public virtual DbSet<ModelERP.TAB_RegrasEnvioDocumentosNaturezas> TAB_RegrasEnvioDocumentosNaturezas { get; set; }
         public virtual DbSet<ModelERP.TAB_RegrasEnvioDocumentosProdutos> TAB_RegrasEnvioDocumentosProdutos { get; set; }
+        public virtual DbSet<ModelERP.TAB_RegrasEnvioDocumentosProdutosGrupos> TAB_RegrasEnvioDocumentosProdutosGrupos { get; set; }
         public virtual DbSet<ModelERP.TAB_RegrasICMS> TAB_RegrasICMS { get; set; }
         public virtual DbSet<ModelERP.TAB_RegrasICMSClientes> TAB_RegrasICMSClientes { get; set; }
         public virtual DbSet<ModelERP.TAB_RegrasICMSCodigoAjusteFiscal> TAB_RegrasICMSCodigoAjusteFiscal { get; set; }

@@ -69,5 +69,19 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica
             [ModulosHelper(AtualizacaoDataBase.Enumerados.ModuloMenuEnum.ModuloMenu.AssinaturaEletronica)]
             PreVenda = 8
         }
+        /// <summary>
+        /// Where a signing request stands; stored on TAB_AssinaturasEletronicasDocumentosSolicitacoes.
+        /// </summary>
+        public enum StatusAssinatura
+        {
+            [System.ComponentModel.Description("Pendente de Envio")]
+            PendenteEnvio = 1,
+            [System.ComponentModel.Description("Enviado")]
+            Enviado = 2,
+            [System.ComponentModel.Description("Assinado")]
+            Assinado = 3,
+            [System.ComponentModel.Description("Requer Atenção")]
+            RequerAtencao = 4
+        }
     }
 }

@@ -4,7 +4,6 @@ using System.Linq;
 using System.Web.UI.WebControls;
 using AtualizacaoDataBase.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
-using Telerik.Web.UI;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
 {
@@ -15,7 +14,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
     {
         public ModuloMenuEnum.ModuloMenu[] _modulo { get; set; }
 
-        public ModulosHelperAttribute(ModuloMenuEnum.ModuloMenu[] modulo)
+        public ModulosHelperAttribute(params ModuloMenuEnum.ModuloMenu[] modulo)
         {
             this._modulo = modulo;
         }

@@ -47,7 +47,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
         /// </summary>
         /// <param name="tipoDeValidacao">Tipo de validação.</param>
         /// <param name="db">Objeto de contexto do DB.</param>
-        public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+        public void Validar(Util.TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
         {
             _tipoDeValidacao = tipoDeValidacao;
             _db = db;

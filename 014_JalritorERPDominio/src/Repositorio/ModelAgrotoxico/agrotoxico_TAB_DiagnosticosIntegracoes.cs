@@ -4,7 +4,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
     using Jalritor.ERP.Dominio.RegrasDeNegocio;
     using System.Linq;
     using Jalritor.ERP.Dominio.Repositorio;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+    using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
     using Evvavex.Util;
     using System.Linq.Expressions;
 
@@ -39,7 +39,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
         /// </summary>
         /// <param name="tipoDeValidacao">Tipo de validação.</param>
         /// <param name="db">Objeto de contexto do DB.</param>
-        public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+        public void Validar(Util.TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
         {
             _tipoDeValidacao = tipoDeValidacao;
             _db = db;

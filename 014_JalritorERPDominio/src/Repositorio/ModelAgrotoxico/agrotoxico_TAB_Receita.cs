@@ -72,7 +72,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
         /// </summary>
         /// <param name="tipoDeValidacao">Tipo de validação.</param>
         /// <param name="db">Objeto de contexto do DB.</param>
-        public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+        public void Validar(Util.TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
         {
             // The validation overrides query _db, so _db and the validation type must be assigned
             // before Validar() runs them.

@@ -3,16 +3,12 @@ using System;
 using System.Linq.Expressions;
 
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Recebimentos;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Vendas;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financas.Enumerados;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financas;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
 {

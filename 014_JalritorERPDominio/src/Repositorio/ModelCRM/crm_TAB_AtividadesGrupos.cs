@@ -16,6 +16,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 			this.TAB_Tarefas = new HashSet<Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Tarefas>();
 			this.crm_TAB_AtividadesGruposMatriz = new HashSet<crm_TAB_AtividadesGruposMatriz>();
 			this.crm_TAB_Projetos = new HashSet<crm_TAB_Projetos>();
+			this.erp_TAB_UsuariosGruposCRM = new HashSet<Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_UsuariosGruposCRM>();
+			this.erp_TAB_UsuariosPermissoesCRMAtividadesTiposCampos = new HashSet<Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_UsuariosPermissoesCRMAtividadesTiposCampos>();
+			this.erp_TAB_UsuariosPermissoesCRMAtividadesTiposCamposEspecificos = new HashSet<Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_UsuariosPermissoesCRMAtividadesTiposCamposEspecificos>();
 		}
 
 		public int Cod { get; set; }
@@ -35,5 +38,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		public virtual ICollection<Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Tarefas> TAB_Tarefas { get; set; }
 		public virtual ICollection<crm_TAB_AtividadesGruposMatriz> crm_TAB_AtividadesGruposMatriz { get; set; }
 		public virtual ICollection<crm_TAB_Projetos> crm_TAB_Projetos { get; set; }
+		public virtual ICollection<Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_UsuariosGruposCRM> erp_TAB_UsuariosGruposCRM { get; set; }
+		public virtual ICollection<Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_UsuariosPermissoesCRMAtividadesTiposCampos> erp_TAB_UsuariosPermissoesCRMAtividadesTiposCampos { get; set; }
+		public virtual ICollection<Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_UsuariosPermissoesCRMAtividadesTiposCamposEspecificos> erp_TAB_UsuariosPermissoesCRMAtividadesTiposCamposEspecificos { get; set; }
 	}
 }

@@ -15,6 +15,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 
 		public int Cod { get; set; }
 		public int CodAtividadesGrupos { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual crm_TAB_AtividadesGrupos crm_TAB_AtividadesGrupos { get; set; }
 		public virtual ICollection<crm_TAB_AtividadesGruposMatrizCriteriosEntrada> crm_TAB_AtividadesGruposMatrizCriteriosEntrada { get; set; }

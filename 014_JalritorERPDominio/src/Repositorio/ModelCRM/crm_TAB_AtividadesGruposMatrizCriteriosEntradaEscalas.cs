@@ -7,7 +7,6 @@ using System.Diagnostics.CodeAnalysis;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util.UI;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.Repositorio.ModelCRM.Atividades;
 using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM

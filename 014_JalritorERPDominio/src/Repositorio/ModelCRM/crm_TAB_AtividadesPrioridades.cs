@@ -15,6 +15,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		}
 
 		public int Cod { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual ICollection<crm_TAB_Atividades> crm_TAB_Atividades { get; set; }
 		public virtual ICollection<crm_TAB_AtividadesAlteracoesPrioridades> crm_TAB_AtividadesAlteracoesPrioridades { get; set; }

@@ -9,7 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 	{
 		public crm_TAB_Produtos()
 		{
-			this.TAB_Produtos_ProdutosFilhos = new HashSet<crm_TAB_Produtos>();
+			this.TAB_Produtos_ProdutosFilhos = new HashSet<Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Produtos>();
 			this.TAB_SLA = new HashSet<crm_TAB_SLA>();
 			this.crm_TAB_BibliotecaConteudo_Produtos = new HashSet<crm_TAB_BibliotecaConteudo>();
 			this.crm_TAB_BibliotecaConteudo_ProdutosItem = new HashSet<crm_TAB_BibliotecaConteudo>();
@@ -19,10 +19,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		}
 
 		public int Cod { get; set; }
-		public int? CodProdutoPai { get; set; }
 
-		public virtual crm_TAB_Produtos TAB_Produtos_ProdutoPai { get; set; }
-		public virtual ICollection<crm_TAB_Produtos> TAB_Produtos_ProdutosFilhos { get; set; }
+		public virtual ICollection<Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Produtos> TAB_Produtos_ProdutosFilhos { get; set; }
 		public virtual ICollection<crm_TAB_SLA> TAB_SLA { get; set; }
 		public virtual ICollection<crm_TAB_BibliotecaConteudo> crm_TAB_BibliotecaConteudo_Produtos { get; set; }
 		public virtual ICollection<crm_TAB_BibliotecaConteudo> crm_TAB_BibliotecaConteudo_ProdutosItem { get; set; }

@@ -26,6 +26,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		public int CodAtividadesGrupos { get; set; }
 		public int CodProjetosTipos { get; set; }
 		public int CodProjetosStatus { get; set; }
+		public int? HorasPrevista { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Clientes TAB_Clientes { get; set; }
 		public virtual crm_TAB_AtividadesGrupos crm_TAB_AtividadesGrupos { get; set; }

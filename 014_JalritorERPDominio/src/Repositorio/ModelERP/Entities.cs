@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.PAF;
 using Jalritor.NF_e;
 using Jalritor.Util;
 using System;
@@ -15,24 +14,16 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util.UI;
 using Evvavex.Util;
 using System.Transactions;
-using EntityFramework.Functions;
 using System.Security.Principal;
 using System.Data.SqlClient;
-using Jalritor.Util.API.Customizacoes.OpenBank;
-using Jalritor.Util.API.Customizacoes;
 using System.Runtime.Remoting.Messaging;
 using System.Web.Http.Results;
 using Newtonsoft.Json;
 using System.Net.Http;
 using System.Xml.Serialization;
 using System.Security.Cryptography.X509Certificates;
-using Jalritor.NF_e.Classes.Post;
-using Jalritor.NF_e.Classes.Get;
-using Jalritor.NF_e.Enums;
 using Evvavex.DigitalSignature;
-using Jalritor.Util.UI.Componentes;
 using Jalritor.Util.Report;
-using Jalritor.Util.API.Customizacoes.OpenBank.QRCode;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {

@@ -1,5 +1,5 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.Enumerados;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using System;

@@ -34,6 +34,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public decimal? CobrancaValorJurosMoraDia { get; set; }
 		public decimal? CobrancaMulta { get; set; }
 		public int? CodEmpresas { get; set; }
+		public int? CodBancosLiquidacaoRetornos { get; set; }
+		public int Cod { get; set; }
 
 		public virtual TAB_Empresas TAB_Empresas { get; set; }
 		public virtual ICollection<TAB_BancosCertificados> TAB_BancosCertificados { get; set; }

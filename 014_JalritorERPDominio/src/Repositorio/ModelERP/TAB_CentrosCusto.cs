@@ -20,9 +20,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		}
 
 		public int Cod { get; set; }
-		public int CodEmpresas { get; set; }
 
-		public virtual TAB_Empresas TAB_Empresas { get; set; }
 		public virtual ICollection<TAB_CentrosCustoEmpresas> TAB_CentrosCustoEmpresas { get; set; }
 		public virtual ICollection<TAB_CentrosCustoSubCentrosCusto> TAB_CentrosCustoSubCentrosCusto { get; set; }
 		public virtual ICollection<TAB_ClientesVeiculos> TAB_ClientesVeiculos { get; set; }

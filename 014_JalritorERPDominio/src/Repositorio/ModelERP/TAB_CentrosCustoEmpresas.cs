@@ -8,8 +8,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	public class TAB_CentrosCustoEmpresas
 	{
 		public int Cod { get; set; }
+		public int CodEmpresas { get; set; }
 		public int CodCentrosCusto { get; set; }
 
 		public virtual TAB_CentrosCusto TAB_CentrosCusto { get; set; }
+		public virtual TAB_Empresas TAB_Empresas { get; set; }
 	}
 }

@@ -31,6 +31,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 			this.TAB_ComexProcessos_CodComprador = new HashSet<TAB_ComexProcessos>();
 			this.TAB_ComexProcessos_CodExportador = new HashSet<TAB_ComexProcessos>();
 			this.TAB_ComexProcessos_CodImportador = new HashSet<TAB_ComexProcessos>();
+			this.TAB_Contatos = new HashSet<TAB_Contatos>();
 			this.TAB_Contratos = new HashSet<TAB_Contratos>();
 			this.TAB_ECommerce = new HashSet<TAB_ECommerce>();
 			this.TAB_EFDICMS_1601_Intermediador = new HashSet<TAB_EFDICMS_1601>();
@@ -88,6 +89,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodRotas { get; set; }
 		public int? CodClientesAtividadeFiscal { get; set; }
 		public int? CodClientesSituacao { get; set; }
+		public int? TipoAssociacaoProduto { get; set; }
 
 		public virtual TAB_ClientesAtividadeFiscal TAB_ClientesAtividadeFiscal { get; set; }
 		public virtual TAB_ClientesSituacao TAB_ClientesSituacao { get; set; }
@@ -116,6 +118,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public virtual ICollection<TAB_ComexProcessos> TAB_ComexProcessos_CodComprador { get; set; }
 		public virtual ICollection<TAB_ComexProcessos> TAB_ComexProcessos_CodExportador { get; set; }
 		public virtual ICollection<TAB_ComexProcessos> TAB_ComexProcessos_CodImportador { get; set; }
+		public virtual ICollection<TAB_Contatos> TAB_Contatos { get; set; }
 		public virtual ICollection<TAB_Contratos> TAB_Contratos { get; set; }
 		public virtual ICollection<TAB_ECommerce> TAB_ECommerce { get; set; }
 		public virtual ICollection<TAB_EFDICMS_1601> TAB_EFDICMS_1601_Intermediador { get; set; }

@@ -3,7 +3,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     using System;
     using System.Collections.Generic;
     using Jalritor.ERP.Dominio.RegrasDeNegocio;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+    using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
     using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
     using Jalritor.Util.UI;
     using Jalritor.Util;

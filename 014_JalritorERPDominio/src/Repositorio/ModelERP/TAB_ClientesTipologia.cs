@@ -7,6 +7,13 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public class TAB_ClientesTipologia
 	{
+		public TAB_ClientesTipologia()
+		{
+			this.TAB_Cidades = new HashSet<TAB_Cidades>();
+		}
+
 		public int Cod { get; set; }
+
+		public virtual ICollection<TAB_Cidades> TAB_Cidades { get; set; }
 	}
 }

@@ -15,7 +15,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int Cod { get; set; }
 		public decimal? ValorFixo { get; set; }
 		public decimal? Acrescimo { get; set; }
+		public int CodComexProcessos { get; set; }
 
+		public virtual TAB_ComexProcessos TAB_ComexProcessos { get; set; }
 		public virtual ICollection<TAB_ComexProcessosArmazenagemContainer> TAB_ComexProcessosArmazenagemContainer { get; set; }
 	}
 }

@@ -7,6 +7,18 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public class TAB_ComexProcessosContainer
 	{
+		public TAB_ComexProcessosContainer()
+		{
+			this.TAB_ComexProcessosArmazenagemContainer = new HashSet<TAB_ComexProcessosArmazenagemContainer>();
+			this.TAB_ComexProcessosProdutosContainer = new HashSet<TAB_ComexProcessosProdutosContainer>();
+		}
+
+		public int Cod { get; set; }
 		public decimal? Peso { get; set; }
+		public int CodComexProcessos { get; set; }
+
+		public virtual TAB_ComexProcessos TAB_ComexProcessos { get; set; }
+		public virtual ICollection<TAB_ComexProcessosArmazenagemContainer> TAB_ComexProcessosArmazenagemContainer { get; set; }
+		public virtual ICollection<TAB_ComexProcessosProdutosContainer> TAB_ComexProcessosProdutosContainer { get; set; }
 	}
 }

@@ -8,5 +8,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	public class TAB_ComexProcessosDocumentos
 	{
 		public int Cod { get; set; }
+		public int CodComexProcessos { get; set; }
+
+		public virtual TAB_ComexProcessos TAB_ComexProcessos { get; set; }
 	}
 }

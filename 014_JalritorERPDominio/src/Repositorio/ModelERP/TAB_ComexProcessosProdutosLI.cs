@@ -7,5 +7,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public class TAB_ComexProcessosProdutosLI
 	{
+		public int Cod { get; set; }
+		public int CodComexProcessosProdutos { get; set; }
+
+		public virtual TAB_ComexProcessosProdutos TAB_ComexProcessosProdutos { get; set; }
 	}
 }

@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.ModelERP;
 using System.Data.Entity;
 using System.Data.Entity.ModelConfiguration;
 using System.Linq.Expressions;

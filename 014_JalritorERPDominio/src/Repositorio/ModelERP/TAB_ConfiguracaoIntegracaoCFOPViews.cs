@@ -7,5 +7,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public class TAB_ConfiguracaoIntegracaoCFOPViews
 	{
+		public int Cod { get; set; }
 	}
 }

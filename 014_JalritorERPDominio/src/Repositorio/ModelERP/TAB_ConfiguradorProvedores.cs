@@ -19,6 +19,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		}
 
 		public int Cod { get; set; }
+		public TipoProvedor TipoProvedor { get; set; }
+		public bool HabilitarEnvioSMSLongo { get; set; }
 
 		public virtual ICollection<TAB_AssinaturasEletronicasConfiguracoesMensagens> TAB_AssinaturasEletronicasConfiguracoesMensagens { get; set; }
 		public virtual ICollection<TAB_ConfiguradorEnvioMensagem> TAB_ConfiguradorEnvioMensagem { get; set; }

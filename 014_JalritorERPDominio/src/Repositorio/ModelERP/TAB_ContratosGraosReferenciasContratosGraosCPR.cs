@@ -9,6 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	{
 		public int? CodContratosGraosCPR { get; set; }
 		public int? CodContratosGraos { get; set; }
+		public int Cod { get; set; }
 
 		public virtual TAB_ContratosGraos TAB_ContratosGraos { get; set; }
 		public virtual TAB_ContratosGraosCPR TAB_ContratosGraosCPR { get; set; }

@@ -1,6 +1,6 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.DescontoImpureza.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.DescontoImpureza.Enumerados;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using System;

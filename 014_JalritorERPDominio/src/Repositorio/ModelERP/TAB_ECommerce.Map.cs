@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.Repositorio.ModelHDPOS;
 using System.ComponentModel.DataAnnotations;
 using System.ComponentModel.DataAnnotations.Schema;
 using System.Data.Entity.ModelConfiguration;

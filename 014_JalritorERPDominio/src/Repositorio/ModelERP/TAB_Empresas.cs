@@ -16,7 +16,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 			this.TAB_Bancos = new HashSet<TAB_Bancos>();
 			this.TAB_BancosCertificados = new HashSet<TAB_BancosCertificados>();
 			this.TAB_BancosEmpresas = new HashSet<TAB_BancosEmpresas>();
-			this.TAB_CentrosCustoEmpresa = new HashSet<TAB_CentrosCusto>();
+			this.TAB_CentrosCustoEmpresa = new HashSet<TAB_CentrosCustoEmpresas>();
 			this.TAB_ClientesOcorrencias = new HashSet<TAB_ClientesOcorrencias>();
 			this.TAB_ComexProcessos = new HashSet<TAB_ComexProcessos>();
 			this.TAB_ComprasItensFaltantes = new HashSet<TAB_ComprasItensFaltantes>();
@@ -107,6 +107,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public decimal? AliquotaCSLL { get; set; }
 		public decimal? PercentualParticipacaoExploracaoImovel { get; set; }
 		public string CodigoAjusteApuracaoDebitoFCPICMS { get; set; }
+		public bool Ativo { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual ICollection<TAB_AssinaturasEletronicasConfiguracoes> TAB_AssinaturasEletronicasConfiguracoes { get; set; }
 		public virtual ICollection<TAB_AssinaturasEletronicasDocumentos> TAB_AssinaturasEletronicasDocumentos { get; set; }
@@ -115,7 +117,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public virtual ICollection<TAB_Bancos> TAB_Bancos { get; set; }
 		public virtual ICollection<TAB_BancosCertificados> TAB_BancosCertificados { get; set; }
 		public virtual ICollection<TAB_BancosEmpresas> TAB_BancosEmpresas { get; set; }
-		public virtual ICollection<TAB_CentrosCusto> TAB_CentrosCustoEmpresa { get; set; }
+		public virtual ICollection<TAB_CentrosCustoEmpresas> TAB_CentrosCustoEmpresa { get; set; }
 		public virtual ICollection<TAB_ClientesOcorrencias> TAB_ClientesOcorrencias { get; set; }
 		public virtual ICollection<TAB_ComexProcessos> TAB_ComexProcessos { get; set; }
 		public virtual ICollection<TAB_ComprasItensFaltantes> TAB_ComprasItensFaltantes { get; set; }

@@ -2,7 +2,6 @@ using System.Data.Entity.ModelConfiguration;
 
 // ReSharper disable RedundantUsingDirective
 using System.Linq.Expressions;
-using Jalritor.ERP.Dominio.Utilidades;
 // ReSharper restore RedundantUsingDirective
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP {

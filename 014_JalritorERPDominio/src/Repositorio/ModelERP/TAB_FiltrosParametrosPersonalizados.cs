@@ -6,7 +6,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Web;
 using Evvavex.Util;
-using Telerik.Web.UI;
 using Jalritor.Util.UI;
 
 

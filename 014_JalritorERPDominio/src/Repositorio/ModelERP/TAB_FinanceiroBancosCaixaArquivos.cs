@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Sincronizadores;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using System.ComponentModel.DataAnnotations.Schema;

@@ -4,7 +4,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     using Jalritor.Util;
     using Jalritor.Util.UI;
     using Jalritor.Util.UI.Mensagens;
-    using Jalritor.Util.Validation;
     using System.ComponentModel.DataAnnotations;
     using System.ComponentModel.DataAnnotations.Schema;
     using Evvavex.Util;

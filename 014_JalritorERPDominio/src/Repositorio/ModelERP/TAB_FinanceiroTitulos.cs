@@ -31,6 +31,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public decimal? Valor { get; set; }
 		public decimal? ValorTaxaCartao { get; set; }
 		public decimal? ValorPago { get; set; }
+		public int? CodComexProcessosFinanceiroDespesas { get; set; }
 		public int? CodEmpresas { get; set; }
 		public int? CodConhecimentosTransporteOS { get; set; }
 		public int? CodBandeirasCartao { get; set; }
@@ -38,10 +39,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodClientes { get; set; }
 		public int? CodConhecimentosTransporte { get; set; }
 		public int? CodFinanceiroTitulosSituacao { get; set; }
+		public int? CodComexProcessosFinanceiroPagamentosRecebimentos { get; set; }
 		public int? CodNotas { get; set; }
+		public int? CodComexProcessos { get; set; }
 
 		public virtual TAB_BandeirasCartao TAB_BandeirasCartao { get; set; }
 		public virtual TAB_Clientes TAB_Clientes { get; set; }
+		public virtual TAB_ComexProcessos TAB_ComexProcessos { get; set; }
+		public virtual TAB_ComexProcessosFinanceiroDespesas TAB_ComexProcessosFinanceiroDespesas { get; set; }
+		public virtual TAB_ComexProcessosFinanceiroPagamentosRecebimentos TAB_ComexProcessosFinanceiroPagamentosRecebimentos { get; set; }
 		public virtual TAB_ConhecimentosTransporte TAB_ConhecimentosTransporte { get; set; }
 		public virtual TAB_ConhecimentosTransporteOS TAB_ConhecimentosTransporteOS { get; set; }
 		public virtual TAB_Empresas TAB_Empresas { get; set; }

@@ -7,11 +7,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public class TAB_GruposAprovacoes
 	{
+		public TAB_GruposAprovacoes()
+		{
+			this.TAB_GruposAprovacoesFaixasValores = new HashSet<TAB_GruposAprovacoesFaixasValores>();
+		}
+
 		public int? CodProdutosGrupos { get; set; }
-		public int? CodUsuarios { get; set; }
-		public int CodUsuariosAprovadores { get; set; }
+		public int Cod { get; set; }
 
 		public virtual TAB_ProdutosGrupos TAB_ProdutosGrupos { get; set; }
-		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
+		public virtual ICollection<TAB_GruposAprovacoesFaixasValores> TAB_GruposAprovacoesFaixasValores { get; set; }
 	}
 }

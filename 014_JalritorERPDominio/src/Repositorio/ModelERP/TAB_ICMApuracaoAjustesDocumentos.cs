@@ -9,5 +9,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	{
 		public int Cod { get; set; }
 		public decimal? ValorAjuste { get; set; }
+		public int CodICMApuracaoAjuste { get; set; }
+
+		public virtual TAB_ICMApuracaoAjustes TAB_ICMApuracaoAjustes { get; set; }
 	}
 }

@@ -7,6 +7,11 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public class TAB_ICMGuias
 	{
+		public TAB_ICMGuias()
+		{
+			this.TAB_ICMGuiasDocumentos = new HashSet<TAB_ICMGuiasDocumentos>();
+		}
+
 		public decimal? ValorAjuste { get; set; }
 		public string CodigoAjuste { get; set; }
 		public string DescricaoComplementar { get; set; }
@@ -15,7 +20,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public string NumeroDocumentoArrecadacao { get; set; }
 		public string DescricaoResumoProcesso { get; set; }
 		public int? CodEmpresas { get; set; }
+		public int Cod { get; set; }
 
 		public virtual TAB_Empresas TAB_Empresas { get; set; }
+		public virtual ICollection<TAB_ICMGuiasDocumentos> TAB_ICMGuiasDocumentos { get; set; }
 	}
 }

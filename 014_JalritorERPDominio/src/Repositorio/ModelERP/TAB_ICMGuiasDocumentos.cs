@@ -7,8 +7,11 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public class TAB_ICMGuiasDocumentos
 	{
+		public int? CodICMGuias { get; set; }
 		public int? CodNotas { get; set; }
+		public int Cod { get; set; }
 
+		public virtual TAB_ICMGuias TAB_ICMGuias { get; set; }
 		public virtual TAB_Notas TAB_Notas { get; set; }
 	}
 }

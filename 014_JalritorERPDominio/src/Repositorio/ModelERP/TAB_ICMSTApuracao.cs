@@ -27,6 +27,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public decimal? ValorIcmsSTRecolher { get; set; }
 		public decimal? ValorSaldoCredorTransportar { get; set; }
 		public int CodEmpresas { get; set; }
+		public int AnoMes { get; set; }
 
 		public virtual TAB_Empresas TAB_Empresas { get; set; }
 		public virtual ICollection<TAB_ICMSTApuracaoAjustes> TAB_ICMSTApuracaoAjustes { get; set; }

@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.Repositorio.Model;
 using System.Data.Entity.ModelConfiguration;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -9,7 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     /// Link between an operation nature and a report generator, held only as the two foreign keys
     /// below.
     /// </summary>
-    public class TAB_NaturezaOperacaoGeradorRelatorios : EntidadeRN, IEntidade
+    public class TAB_NaturezaOperacaoGeradorRelatorios : EntidadeRN, Util.UI.IEntidade
     {
         /// <summary>
         /// Stores the validation kind and database context in the inherited fields, and only then

@@ -65,12 +65,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodUsuariosCancelamento { get; set; }
 		public int CodNaturezaOperacao { get; set; }
 		public int? CodContratos { get; set; }
+		public int? CodComexProcessos { get; set; }
 		public int? CodMotivoCancelamento { get; set; }
 		public int? CodECF { get; set; }
+		public DateTime? DataControleSincronizacao { get; set; }
 
 		public virtual TAB_Clientes TAB_Clientes { get; set; }
 		public virtual TAB_ClientesEnderecos TAB_ClientesEnderecos { get; set; }
 		public virtual TAB_Clientes TAB_Clientes_Transportador { get; set; }
+		public virtual TAB_ComexProcessos TAB_ComexProcessos { get; set; }
 		public virtual TAB_Contratos TAB_Contratos { get; set; }
 		public virtual Jalritor.ERP.Dominio.Repositorio.ModelPAF.paf_TAB_ECF TAB_ECF { get; set; }
 		public virtual TAB_ECommerce TAB_ECommerce { get; set; }

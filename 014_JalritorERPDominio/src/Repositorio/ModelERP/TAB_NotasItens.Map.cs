@@ -1,5 +1,3 @@
-using Jalritor.ERP.Dominio.Base;
-using Jalritor.Util.Report.Dto;
 using System.Data.Entity.Core.Objects;
 using System.Data.Entity.Infrastructure;
 

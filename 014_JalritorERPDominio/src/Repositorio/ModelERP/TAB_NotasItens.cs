@@ -14,7 +14,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     /// Invoice item entity. Validation failures are collected in _inconformidades rather than
     /// thrown, so a single save can report several field problems at once.
     /// </summary>
-    public class TAB_NotasItens : EntidadeRN, IEntidade
+    public class TAB_NotasItens : EntidadeRN, Util.UI.IEntidade
     {
 
         /// <summary>

@@ -10,7 +10,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     /// <summary>
     /// Lot entry of an invoice item.
     /// </summary>
-    public class TAB_NotasItensLote : EntidadeRN, IEntidade
+    public class TAB_NotasItensLote : EntidadeRN, Util.UI.IEntidade
     {
         public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
         {

@@ -83,9 +83,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             // The year and maximum-number rules apply only to the default type and the two listed
             // types. Other types may be saved without a year.
-            if (this.TipoDocumento == default(NumeracaoDocumentos.TipoNumeracaoDocumento) ||
-                this.TipoDocumento == NumeracaoDocumentos.TipoNumeracaoDocumento.rastreabilidade_TAB_LaudosVistorias_Numero ||
-                this.TipoDocumento == NumeracaoDocumentos.TipoNumeracaoDocumento.TAB_SementesTermoAditivo_NumeroTermo)
+            if (this.TipoDocumento == default(RegrasDeNegocio.NumeracaoDocumentos.TipoNumeracaoDocumento) ||
+                this.TipoDocumento == RegrasDeNegocio.NumeracaoDocumentos.TipoNumeracaoDocumento.rastreabilidade_TAB_LaudosVistorias_Numero ||
+                this.TipoDocumento == RegrasDeNegocio.NumeracaoDocumentos.TipoNumeracaoDocumento.TAB_SementesTermoAditivo_NumeroTermo)
             {
                 if (this.Ano == null || this.Ano == 0)
                 {
@@ -132,7 +132,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         #endregion ValidarRegistroDuplicado
 
         public int Cod { get; set; }
-        public NumeracaoDocumentos.TipoNumeracaoDocumento TipoDocumento { get; set; }
+        public RegrasDeNegocio.NumeracaoDocumentos.TipoNumeracaoDocumento TipoDocumento { get; set; }
         public int? CodEmpresas { get; set; }
         public int? Ano { get; set; }
         public int Numero { get; set; }

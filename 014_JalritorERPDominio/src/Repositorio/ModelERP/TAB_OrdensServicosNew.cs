@@ -22,10 +22,12 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodClientes { get; set; }
 		public int? CodBancos { get; set; }
 		public int? CodNaturezaOperacao { get; set; }
+		public int? CodCondicoes { get; set; }
 		public int? CodECF { get; set; }
 
 		public virtual TAB_Bancos TAB_Bancos { get; set; }
 		public virtual TAB_Clientes TAB_Clientes { get; set; }
+		public virtual TAB_Condicoes TAB_Condicoes { get; set; }
 		public virtual Jalritor.ERP.Dominio.Repositorio.ModelPAF.paf_TAB_ECF TAB_ECF { get; set; }
 		public virtual TAB_Empresas TAB_Empresas { get; set; }
 		public virtual TAB_NaturezaOperacao TAB_NaturezaOperacao { get; set; }

@@ -48,6 +48,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodRegrasPromocoes { get; set; }
 		public int? CodProdutos { get; set; }
 		public int? CodEquipamentos { get; set; }
+		public int? CodReceitaDiagnosticos { get; set; }
+		public int Item { get; set; }
 
 		public virtual TAB_Pedidos TAB_Pedidos { get; set; }
 		public virtual TAB_ProdutosFormulacoes TAB_ProdutosFormulacoes { get; set; }

@@ -4,7 +4,6 @@ using System.ComponentModel.DataAnnotations.Schema;
 using EnumHelper = Evvavex.Util.EnumHelper;
 using ReflectionHelper = Evvavex.Util.ReflectionHelper;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.ERP.Dominio.Util;
 using Jalritor.Util;
 using Jalritor.Util.Report;
 using Jalritor.Util.UI;

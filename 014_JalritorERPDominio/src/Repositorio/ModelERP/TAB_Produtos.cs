@@ -119,12 +119,17 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int CodCamposEspecificosConfiguradorVenda { get; set; }
 		public int? CodProdutosGrupos { get; set; }
 		public int CodProdutosCategoriaFiscal { get; set; }
+		public int? CodProdutoPai { get; set; }
+		public bool PermiteVendaFracionada { get; set; }
+		public string Descricao { get; set; }
+		public bool Ativo { get; set; }
 
 		public virtual TAB_CamposEspecificosConfigurador TAB_CamposEspecificosConfigurador_Venda { get; set; }
 		public virtual TAB_ProdutosAgrotoxicos TAB_ProdutosAgrotoxicos { get; set; }
 		public virtual TAB_ProdutosCategoriaFiscal TAB_ProdutosCategoriaFiscal { get; set; }
 		public virtual TAB_ProdutosGrupos TAB_ProdutosGrupos { get; set; }
 		public virtual TAB_ProdutosMarcas TAB_ProdutosMarcas { get; set; }
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelCRM.crm_TAB_Produtos TAB_Produtos_ProdutoPai { get; set; }
 		public virtual ICollection<TAB_AgendamentoEntregaItens> TAB_AgendamentoEntregaItens { get; set; }
 		public virtual ICollection<TAB_AurynProdutos> TAB_AurynProdutos { get; set; }
 		public virtual ICollection<TAB_ClientesProdutosPrecos> TAB_ClientesProdutosPrecos { get; set; }

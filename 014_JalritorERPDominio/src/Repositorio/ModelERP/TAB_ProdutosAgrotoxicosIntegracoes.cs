@@ -1,6 +1,6 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using System.ComponentModel.DataAnnotations.Schema;

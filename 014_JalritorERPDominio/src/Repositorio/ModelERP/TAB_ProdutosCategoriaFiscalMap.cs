@@ -1,9 +1,5 @@
 using System.ComponentModel.DataAnnotations.Schema;
 using System.Data.Entity.ModelConfiguration;
-using Jalritor.ERP.Dominio.DbEnums;
-using Jalritor.ERP.Dominio.Repositorio.ModelERP.Functions;
-using Jalritor.Util.Entity;
-using Jalritor.Util.General;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {

@@ -8,6 +8,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	public class TAB_ProdutosGradeTipoCodigosExterno
 	{
 		public int CodProdutosGradeTipo { get; set; }
+		public int Cod { get; set; }
 
 		public virtual TAB_ProdutosGradeTipo TAB_ProdutosGradeTipo { get; set; }
 	}

@@ -14,7 +14,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 			this.TAB_GruposAprovacoes = new HashSet<TAB_GruposAprovacoes>();
 			this.TAB_Produtos = new HashSet<TAB_Produtos>();
 			this.TAB_ProdutosGrupos_GruposFilhos = new HashSet<TAB_ProdutosGrupos>();
-			this.TAB_RegrasEnvioDocumentosProdutosGrupos = new HashSet<TAB_RegrasEnvioDocumentosProdutos>();
+			this.TAB_RegrasEnvioDocumentosProdutosGrupos = new HashSet<TAB_RegrasEnvioDocumentosProdutosGrupos>();
 			this.TAB_RegrasPromocoes = new HashSet<TAB_RegrasPromocoes>();
 		}
 
@@ -31,7 +31,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public virtual ICollection<TAB_GruposAprovacoes> TAB_GruposAprovacoes { get; set; }
 		public virtual ICollection<TAB_Produtos> TAB_Produtos { get; set; }
 		public virtual ICollection<TAB_ProdutosGrupos> TAB_ProdutosGrupos_GruposFilhos { get; set; }
-		public virtual ICollection<TAB_RegrasEnvioDocumentosProdutos> TAB_RegrasEnvioDocumentosProdutosGrupos { get; set; }
+		public virtual ICollection<TAB_RegrasEnvioDocumentosProdutosGrupos> TAB_RegrasEnvioDocumentosProdutosGrupos { get; set; }
 		public virtual ICollection<TAB_RegrasPromocoes> TAB_RegrasPromocoes { get; set; }
 	}
 }

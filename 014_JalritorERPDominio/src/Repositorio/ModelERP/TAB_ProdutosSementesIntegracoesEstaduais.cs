@@ -1,5 +1,5 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using System;

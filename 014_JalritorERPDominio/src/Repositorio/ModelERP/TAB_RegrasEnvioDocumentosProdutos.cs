@@ -8,12 +8,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	public class TAB_RegrasEnvioDocumentosProdutos
 	{
 		public int Cod { get; set; }
-		public int? CodProdutosGrupos { get; set; }
 		public int? CodRegrasEnvioDocumentos { get; set; }
 		public int? CodProdutos { get; set; }
 
 		public virtual TAB_Produtos TAB_Produtos { get; set; }
-		public virtual TAB_ProdutosGrupos TAB_ProdutosGrupos { get; set; }
 		public virtual TAB_RegrasEnvioDocumentos TAB_RegrasEnvioDocumentos { get; set; }
 	}
 }

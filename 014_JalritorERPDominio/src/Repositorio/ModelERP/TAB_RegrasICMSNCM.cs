@@ -1,7 +1,6 @@
 using System.Linq;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.Util.Database;
 using Jalritor.Util.UI;
 
 // ReSharper disable once CheckNamespace

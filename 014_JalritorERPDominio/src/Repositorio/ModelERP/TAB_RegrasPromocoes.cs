@@ -8,8 +8,6 @@ using System.Data.Entity.Spatial;
 using System.Data.Entity;
 using System.Data.Entity.ModelConfiguration;
 using System.Collections.Concurrent;
-using Jalritor.Util.ExceptionCustomizadas;
-using Jalritor.ERP.Util;
 using Evvavex.RegrasPromocoes;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -2,9 +2,8 @@ using System;
 using System.ComponentModel.DataAnnotations.Schema;
 using Evvavex.Crontab;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
+using static Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.Util.Database;
 using Jalritor.Util.UI;
 
 // ReSharper disable once CheckNamespace

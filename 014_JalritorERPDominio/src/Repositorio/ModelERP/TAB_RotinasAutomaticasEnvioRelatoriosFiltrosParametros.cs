@@ -1,6 +1,5 @@
 using System.ComponentModel.DataAnnotations.Schema;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.Util.Database;
 using Jalritor.Util.UI;
 
 // ReSharper disable once CheckNamespace

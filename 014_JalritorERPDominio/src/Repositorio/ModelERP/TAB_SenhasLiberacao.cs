@@ -8,5 +8,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	public class TAB_SenhasLiberacao
 	{
 		public int Cod { get; set; }
+		public int CodUsuariosCriacao { get; set; }
+		public int? CodUsuariosUtilizacao { get; set; }
+
+		public virtual TAB_Usuarios TAB_Usuarios_Criacao { get; set; }
+		public virtual TAB_Usuarios TAB_Usuarios_Utilizacao { get; set; }
 	}
 }

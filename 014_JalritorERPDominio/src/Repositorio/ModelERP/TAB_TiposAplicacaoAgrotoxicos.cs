@@ -12,7 +12,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     /// Pesticide application type; each description must be unique, and every validation call
     /// writes an audit entry.
     /// </summary>
-    public class TAB_TiposAplicacaoAgrotoxicos : EntidadeRN, IEntidade
+    public class TAB_TiposAplicacaoAgrotoxicos : EntidadeRN, Util.UI.IEntidade
     {
         public void Validar(Util.TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
         {

@@ -15,6 +15,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		}
 
 		public int? CodUsuarios { get; set; }
+		public int Cod { get; set; }
 
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
 		public virtual ICollection<TAB_ECommerce> TAB_ECommerce { get; set; }

@@ -1,7 +1,4 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.ERP.Dominio.Services.SerializacaoReforma;
-using Jalritor.ERP.Dominio.Validacao;
-using Jalritor.ERP.Dominio.Validacao.Integracao;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,6 +1,4 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.ERP.Dominio.Services.SerializacaoReforma;
-using Jalritor.ERP.Dominio.Validacao;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using System;

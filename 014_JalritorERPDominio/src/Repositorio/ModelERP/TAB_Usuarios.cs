@@ -32,8 +32,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 			this.TAB_GeradorRelatoriosFiltrosParametros = new HashSet<TAB_GeradorRelatoriosFiltrosParametros>();
 			this.TAB_GeradorRelatoriosVersoes = new HashSet<TAB_GeradorRelatoriosVersoes>();
 			this.TAB_GerencialClientes = new HashSet<TAB_GerencialClientes>();
-			this.TAB_GruposAprovacoesFixasValores = new HashSet<TAB_GruposAprovacoes>();
-			this.TAB_GruposAprovacoesFixasValoresAprovadores = new HashSet<TAB_GruposAprovacoes>();
+			this.TAB_GruposAprovacoesFixasValores = new HashSet<TAB_GruposAprovacoesFaixasValores>();
+			this.TAB_GruposAprovacoesFixasValoresAprovadores = new HashSet<TAB_GruposAprovacoesFaixasValoresAprovadores>();
 			this.TAB_IndicadoresNew = new HashSet<TAB_IndicadoresNew>();
 			this.TAB_IndicadoresNewDashboards = new HashSet<TAB_IndicadoresNewDashboards>();
 			this.TAB_IndicadoresNewDashboardsFiltros = new HashSet<TAB_IndicadoresNewDashboardsFiltros>();
@@ -82,6 +82,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 			this.TAB_RotinasAutomaticasRotinasSQL = new HashSet<TAB_RotinasAutomaticasRotinasSQL>();
 			this.TAB_SIGEPContratosCartaoPostagem = new HashSet<TAB_SIGEPContratosCartaoPostagem>();
 			this.TAB_SementesTermosConformidade = new HashSet<TAB_SementesTermosConformidade>();
+			this.TAB_SenhaLiberacao_Criacao = new HashSet<TAB_SenhasLiberacao>();
+			this.TAB_SenhaLiberacao_Utilizacao = new HashSet<TAB_SenhasLiberacao>();
 			this.TAB_TabelasFonteDados = new HashSet<TAB_TabelasFonteDados>();
 			this.TAB_TabelasFonteDadosPermissoes = new HashSet<TAB_TabelasFonteDadosPermissoes>();
 			this.TAB_TokenAPI = new HashSet<TAB_TokenAPI>();
@@ -125,6 +127,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodEmpresas { get; set; }
 		public int CodContaCRM { get; set; }
 		public int? CodGerenciadoresComunicacaoWeb { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual TAB_Clientes TAB_Clientes_ContaCRM { get; set; }
 		public virtual TAB_Empresas TAB_Empresas { get; set; }
@@ -152,8 +155,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public virtual ICollection<TAB_GeradorRelatoriosFiltrosParametros> TAB_GeradorRelatoriosFiltrosParametros { get; set; }
 		public virtual ICollection<TAB_GeradorRelatoriosVersoes> TAB_GeradorRelatoriosVersoes { get; set; }
 		public virtual ICollection<TAB_GerencialClientes> TAB_GerencialClientes { get; set; }
-		public virtual ICollection<TAB_GruposAprovacoes> TAB_GruposAprovacoesFixasValores { get; set; }
-		public virtual ICollection<TAB_GruposAprovacoes> TAB_GruposAprovacoesFixasValoresAprovadores { get; set; }
+		public virtual ICollection<TAB_GruposAprovacoesFaixasValores> TAB_GruposAprovacoesFixasValores { get; set; }
+		public virtual ICollection<TAB_GruposAprovacoesFaixasValoresAprovadores> TAB_GruposAprovacoesFixasValoresAprovadores { get; set; }
 		public virtual ICollection<TAB_IndicadoresNew> TAB_IndicadoresNew { get; set; }
 		public virtual ICollection<TAB_IndicadoresNewDashboards> TAB_IndicadoresNewDashboards { get; set; }
 		public virtual ICollection<TAB_IndicadoresNewDashboardsFiltros> TAB_IndicadoresNewDashboardsFiltros { get; set; }
@@ -202,6 +205,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public virtual ICollection<TAB_RotinasAutomaticasRotinasSQL> TAB_RotinasAutomaticasRotinasSQL { get; set; }
 		public virtual ICollection<TAB_SIGEPContratosCartaoPostagem> TAB_SIGEPContratosCartaoPostagem { get; set; }
 		public virtual ICollection<TAB_SementesTermosConformidade> TAB_SementesTermosConformidade { get; set; }
+		public virtual ICollection<TAB_SenhasLiberacao> TAB_SenhaLiberacao_Criacao { get; set; }
+		public virtual ICollection<TAB_SenhasLiberacao> TAB_SenhaLiberacao_Utilizacao { get; set; }
 		public virtual ICollection<TAB_TabelasFonteDados> TAB_TabelasFonteDados { get; set; }
 		public virtual ICollection<TAB_TabelasFonteDadosPermissoes> TAB_TabelasFonteDadosPermissoes { get; set; }
 		public virtual ICollection<TAB_TokenAPI> TAB_TokenAPI { get; set; }

@@ -10,8 +10,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int Cod { get; set; }
 		public int? CodUsuariosGrupos { get; set; }
 		public int CodUsuarios { get; set; }
+		public int CodBibliotecaConteudoStatus { get; set; }
 
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
 		public virtual TAB_UsuariosGrupos TAB_UsuariosGrupos { get; set; }
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelCRM.crm_TAB_BibliotecaConteudoStatus crm_TAB_BibliotecaConteudoStatus { get; set; }
 	}
 }

@@ -10,7 +10,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int Cod { get; set; }
 		public int? CodUsuariosGrupos { get; set; }
 		public int? CodUsuarios { get; set; }
+		public int CodCondicoes { get; set; }
 
+		public virtual TAB_Condicoes TAB_Condicoes { get; set; }
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
 		public virtual TAB_UsuariosGrupos TAB_UsuariosGrupos { get; set; }
 	}

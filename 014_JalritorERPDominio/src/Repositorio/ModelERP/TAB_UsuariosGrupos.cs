@@ -32,6 +32,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 			this.crm_TAB_UsuariosCRM = new HashSet<Jalritor.ERP.Dominio.Repositorio.ModelCRM.crm_TAB_UsuariosCRM>();
 		}
 
+		public int Cod { get; set; }
 
 		public virtual ICollection<TAB_UsuariosAcessos> TAB_UsuariosAcessos { get; set; }
 		public virtual ICollection<TAB_UsuariosBancos> TAB_UsuariosBancos { get; set; }

@@ -9,6 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	{
 		public int? CodUsuariosGrupos { get; set; }
 		public int CodUsuarios { get; set; }
+		public int Cod { get; set; }
 
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
 		public virtual TAB_UsuariosGrupos TAB_UsuariosGrupos { get; set; }

@@ -9,6 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	{
 		public int CodUsuarios { get; set; }
 		public int CodMenu { get; set; }
+		public int Cod { get; set; }
 
 		public virtual TAB_Menu TAB_Menu { get; set; }
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }

@@ -1,7 +1,6 @@
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     using System.ComponentModel;
-    using Jalritor.ERP.Dominio.Util;
     using AtualizacaoDataBase.Enumerados;
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 

@@ -4,7 +4,6 @@ using System.Data.Entity;
 using System.Data.Entity.ModelConfiguration;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Relatorios;
 using Jalritor.Util;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,7 +1,3 @@
-using Jalritor.ERP.Dominio.Entidades.ControleEstoque.AcompanhamentoEntregaMateriasPrimas;
-using Jalritor.ERP.Dominio.Entidades.ControleEstoque;
-using Jalritor.ERP.Dominio.Entidades.Vendas;
-using Jalritor.ERP.Dominio.Entidades.ManutencaoIndustrial;
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

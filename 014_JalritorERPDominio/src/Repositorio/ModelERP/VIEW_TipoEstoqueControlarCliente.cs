@@ -1,9 +1,3 @@
-using Jalritor.ERP.Dominio.Entidades.Vendas;
-using Jalritor.ERP.Dominio.Entidades.ManutencaoIndustrial;
-using Jalritor.ERP.Dominio.Entidades.ControleEstoque.AcompanhamentoEntregaMateriasPrimas.Lanbelor;
-using Jalritor.ERP.Dominio.Entidades.ControleEstoque;
-using Jalritor.ERP.Dominio.Entidades.ControleEstoque.AcompanhamentoEntregaMateriasPrimas;
-using Jalritor.ERP.Dominio.Entidades.ControleEstoque.ColetaPolimeros;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {

@@ -7,5 +7,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public class VIEW_TiposEstoque
 	{
+		public int Cod { get; set; }
+		public string Descricao { get; set; }
 	}
 }

@@ -11,5 +11,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelSellOut
 		public decimal? Devolucoes { get; set; }
 		public decimal? EstoqueInformado { get; set; }
 		public decimal? QuantidadeVendas { get; set; }
+		public DateTime DataEmissao { get; set; }
+		public int CodProdutos { get; set; }
+		public int CodClientes { get; set; }
+		public int? CodVendedor { get; set; }
 	}
 }

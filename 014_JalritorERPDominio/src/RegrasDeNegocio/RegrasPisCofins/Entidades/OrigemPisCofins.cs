@@ -1,5 +1,3 @@
-using Jalritor.ERP.Util.Helper.Helpers;
-using Jalritor.InterfaceSistema.Grids.Target;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPisCofins.Entidades
 {

@@ -1,0 +1,17 @@
+// Entity class written from the maps that relate to it and its users (it has no map of its own).
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_Contatos
+	{
+		[System.ComponentModel.DataAnnotations.Key]
+		public int Cod { get; set; }
+		public int? CodClientes { get; set; }
+		public string Descricao { get; set; }
+
+		public virtual TAB_Clientes TAB_Clientes { get; set; }
+	}
+}

@@ -1,0 +1,18 @@
+// Entity class written from the maps that relate to it and its users (it has no map of its own).
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public class TAB_RegrasEnvioDocumentosProdutosGrupos
+	{
+		[System.ComponentModel.DataAnnotations.Key]
+		public int Cod { get; set; }
+		public int? CodProdutosGrupos { get; set; }
+		public int? CodRegrasEnvioDocumentos { get; set; }
+
+		public virtual TAB_ProdutosGrupos TAB_ProdutosGrupos { get; set; }
+		public virtual TAB_RegrasEnvioDocumentos TAB_RegrasEnvioDocumentos { get; set; }
+	}
+}
