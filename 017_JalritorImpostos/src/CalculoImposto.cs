@@ -1283,7 +1283,7 @@ namespace Jalritor.Impostos
 
 							// The origin state's share comes from the helper for the current year.
 							// The destination state receives the rest.
-							valorDifalUFOrigem = Evvavex.Util.ConversorHelper.Round(DIFAL_valor * Jalritor.Impostos.UtilImpostos.GrupoPartilhaICMSHelper.PercentualPartilhaDiferencialAliquota(DateTime.Now.Year, GrupoPartilhaICMSHelper.TipoGrupoPartilha.UF_Origem) / 100, 2);
+							valorDifalUFOrigem = Evvavex.Util.ConversorHelper.Round(DIFAL_valor * Jalritor.Util.NFe.GrupoPartilhaICMSHelper.PercentualPartilhaDiferencialAliquota(DateTime.Now.Year, Jalritor.Util.NFe.GrupoPartilhaICMSHelper.TipoGrupoPartilha.UF_Origem) / 100, 2);
 
 							valorDifalUFDestino = DIFAL_valor - valorDifalUFOrigem;
 

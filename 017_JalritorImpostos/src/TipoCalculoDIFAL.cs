@@ -3,7 +3,9 @@ using System.ComponentModel;
 namespace Jalritor.Impostos
 {
     /// <summary>
-    /// Values start at 1, so default(TipoCalculoDIFAL) is 0 and matches neither option.
+    /// Values start at 1, so default(TipoCalculoDIFAL) is 0 and matches no option. The values are
+    /// those the ERP stores for the rule; Normal, Por_Fora and Difal_Brinodor are the names the
+    /// calculation reads them under.
     /// </summary>
     public enum TipoCalculoDIFAL
     {
@@ -11,5 +13,13 @@ namespace Jalritor.Impostos
         PorForaBaseUnica = 1,
         [Description("Por Dentro/Base Dupla")]
         PorDentroBaseDupla = 2,
+        [Description("Portaria Sefaz N° 367/2016 (SE)")]
+        PortariaSefazSE = 3,
+        /// <summary>Difference of rates on a single base.</summary>
+        Normal = PorForaBaseUnica,
+        /// <summary>Interstate ICMS taken out, base grossed up by the internal rate.</summary>
+        Por_Fora = PorDentroBaseDupla,
+        /// <summary>Base grossed up by internal rate plus FCP minus interstate rate.</summary>
+        Difal_Brinodor = PortariaSefazSE,
     }
 }

@@ -41,12 +41,12 @@ namespace Jalritor.Impostos.Impostos
 
         /// <summary>
         /// Inside or outside is decided by comparing the company's IBGE city code with
-        /// CodCidadeIBGEIncidenciaISSQN, even though the result names are Dentro_UF and Fora_UF. If
+        /// CodCidadeIBGEIncidenciaISSQN. If
         /// the incidence code is left at 0, it only matches a company whose code is also 0.
         /// </summary>
         internal IncidenciaISSQN IncidenciaISSQN(Empresa empresa)
         {
-            return empresa.CodCidadeIBGE == CodCidadeIBGEIncidenciaISSQN ? Impostos.IncidenciaISSQN.Dentro_UF : Impostos.IncidenciaISSQN.Fora_UF;
+            return empresa.CodCidadeIBGE == CodCidadeIBGEIncidenciaISSQN ? Jalritor.Impostos.IncidenciaISSQN.Dentro_Municipio : Jalritor.Impostos.IncidenciaISSQN.Fora_Municipio;
         }
         
         public bool VendaInterestadualRetiradaPresencial { get; set; }
