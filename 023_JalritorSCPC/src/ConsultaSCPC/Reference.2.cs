@@ -1,4 +1,5 @@
 namespace Jalritor.SCPC.ConsultaSCPC {
+    using Jalritor.SCPC.ManutencaoSCPC;
     /// <remarks/>
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.3056.0")]
     [System.SerializableAttribute()]

@@ -3,6 +3,7 @@ using System.Xml.Serialization;
 #pragma warning disable 1591
 
 namespace Jalritor.SCPC.ConsultaSCPC {
+    using Jalritor.SCPC.ManutencaoSCPC;
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.3056.0")]
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]

@@ -1,4 +1,4 @@
-namespace Jalritor.SCPC.Entidade
+namespace Jalritor.SCPC.Entidades
 {
     public class DadosConsultaSCPC
     {

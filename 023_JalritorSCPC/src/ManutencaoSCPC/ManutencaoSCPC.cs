@@ -1,6 +1,7 @@
 #pragma warning disable 1591
 
 namespace Jalritor.SCPC.ManutencaoSCPC {
+    using Jalritor.SCPC.ConsultaSCPC;
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.3056.0")]
     [System.SerializableAttribute()]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
