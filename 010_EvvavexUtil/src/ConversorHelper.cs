@@ -216,6 +216,85 @@ namespace Evvavex.Util
         }
 
         /// <summary>
+        /// The same as Date: a date read from a DateTime or text, DateTime.MinValue when unreadable.
+        /// </summary>
+        public static DateTime Data(object valor)
+        {
+            return Date(valor);
+        }
+
+        public static DateTime? Data_Null(object valor)
+        {
+            return DateNull(valor);
+        }
+
+        /// <summary>
+        /// Whole intervals from dataInicial to dataFinal, truncated toward zero and negative when
+        /// dataFinal comes first. The interval is any enum whose member names the unit: Day
+        /// (DIAS, DayOfYear), Hour, Minute, Second, Month, Quarter, Year, Weekday or Week (whole
+        /// 7-day spans) and WeekOfYear (weeks between the first days of the two weeks under the
+        /// current culture). Month, Quarter and Year count calendar boundaries: 31 Dec to 1 Jan is
+        /// one month. An unknown unit gives 0.
+        /// </summary>
+        public static int DateDiff(Enum intervalo, DateTime dataInicial, DateTime dataFinal)
+        {
+            TimeSpan diferenca = dataFinal - dataInicial;
+            switch (intervalo == null ? string.Empty : intervalo.ToString().ToUpperInvariant())
+            {
+                case "WEEKOFYEAR":
+                    while (dataFinal.DayOfWeek != DateTimeFormatInfo.CurrentInfo.FirstDayOfWeek)
+                        dataFinal = dataFinal.AddDays(-1);
+                    while (dataInicial.DayOfWeek != DateTimeFormatInfo.CurrentInfo.FirstDayOfWeek)
+                        dataInicial = dataInicial.AddDays(-1);
+                    return (int)((dataFinal - dataInicial).TotalDays / 7);
+                case "DAY":
+                case "DIAS":
+                case "DAYOFYEAR":
+                    return (int)diferenca.TotalDays;
+                case "HOUR":
+                    return (int)diferenca.TotalHours;
+                case "MINUTE":
+                    return (int)diferenca.TotalMinutes;
+                case "SECOND":
+                    return (int)diferenca.TotalSeconds;
+                case "MONTH":
+                    return (dataFinal.Year - dataInicial.Year) * 12 + dataFinal.Month - dataInicial.Month;
+                case "QUARTER":
+                    return 4 * (dataFinal.Year - dataInicial.Year) + (int)Math.Ceiling(dataFinal.Month / 3.0) - (int)Math.Ceiling(dataInicial.Month / 3.0);
+                case "WEEKDAY":
+                case "WEEK":
+                    return (int)(diferenca.TotalDays / 7);
+                case "YEAR":
+                    return dataFinal.Year - dataInicial.Year;
+                default:
+                    return 0;
+            }
+        }
+
+        /// <summary>
+        /// Reads a number the schema classes hold as text with a dot ("1234.56"); the same as
+        /// Decimal_SeparadorPonto.
+        /// </summary>
+        public static decimal ValidarCampoString(object valor)
+        {
+            return Decimal_SeparadorPonto(valor);
+        }
+
+        /// <summary>
+        /// A number for a text field: fixed decimals, no group separator and the separator given,
+        /// so (1500, 2, ',') gives "1500,00".
+        /// </summary>
+        public static string ValidarCampoDecimal(object valor, int casasDecimais, char separador)
+        {
+            return FormatHelper.ValorDecimalToString(valor, casasDecimais, separador);
+        }
+
+        public static string Base64(string texto, Encoding encoding)
+        {
+            return Convert.ToBase64String((encoding ?? Encoding.UTF8).GetBytes(texto ?? string.Empty));
+        }
+
+        /// <summary>
         /// True when the value is a number written the Brazilian way ("123", "-1,5", "1.234,56").
         /// </summary>
         public static bool IsNumeric(object valor)

@@ -65,24 +65,11 @@ namespace Evvavex.Util
         }
 
         /// <summary>
-        /// Whole intervals from dataInicial to dataFinal, negative when dataFinal comes first.
-        /// Month, quarter and year count calendar boundaries (31 Jan to 1 Feb is one month); the
-        /// others count elapsed time (23 hours is 0 days).
+        /// Whole intervals from dataInicial to dataFinal, as ConversorHelper.DateDiff counts them.
         /// </summary>
         public static int DateDiff(DateInterval intervalo, DateTime dataInicial, DateTime dataFinal)
         {
-            TimeSpan diferenca = dataFinal - dataInicial;
-            switch (intervalo)
-            {
-                case DateInterval.Second: return (int)diferenca.TotalSeconds;
-                case DateInterval.Minute: return (int)diferenca.TotalMinutes;
-                case DateInterval.Hour: return (int)diferenca.TotalHours;
-                case DateInterval.Week: return (int)(diferenca.TotalDays / 7);
-                case DateInterval.Month: return (dataFinal.Year - dataInicial.Year) * 12 + dataFinal.Month - dataInicial.Month;
-                case DateInterval.Quarter: return (dataFinal.Year - dataInicial.Year) * 4 + (dataFinal.Month - 1) / 3 - (dataInicial.Month - 1) / 3;
-                case DateInterval.Year: return dataFinal.Year - dataInicial.Year;
-                default: return (int)diferenca.TotalDays;
-            }
+            return ConversorHelper.DateDiff(intervalo, dataInicial, dataFinal);
         }
 
         private static bool DiaUtil(DateTime data, bool sabadoNaoUtil)

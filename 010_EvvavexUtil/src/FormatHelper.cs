@@ -189,6 +189,46 @@ namespace Evvavex.Util
         }
 
         /// <summary>
+        /// The value rounded half away from zero to casasMaximas places and carrying at least
+        /// casasMinimas of them, so ValorDecimal(1234.5, 2, 2) is 1234.50 and prints as such.
+        /// </summary>
+        public static decimal ValorDecimal(decimal valor, int casasMinimas, int casasMaximas)
+        {
+            if (casasMaximas < casasMinimas)
+                casasMaximas = casasMinimas;
+            string formato = "0." + new string('0', casasMinimas) + new string('#', casasMaximas - casasMinimas);
+            return decimal.Parse(ConversorHelper.Round(valor, casasMaximas).ToString(formato, CultureInfo.InvariantCulture), CultureInfo.InvariantCulture);
+        }
+
+        /// <summary>
+        /// Two places by the ABNT rule, as ConversorHelper.DecimalABNT.
+        /// </summary>
+        public static decimal ValorDecimalABNT(decimal valor)
+        {
+            return ConversorHelper.DecimalABNT(valor);
+        }
+
+        /// <summary>
+        /// A time of day (TimeSpan, DateTime or text) as HH:mm; no value gives "".
+        /// </summary>
+        public static string HoraMinuto(object hora)
+        {
+            return HoraDoDia(hora, "HH:mm");
+        }
+
+        public static string HoraMinutoSegundo(object hora)
+        {
+            return HoraDoDia(hora, "HH:mm:ss");
+        }
+
+        private static string HoraDoDia(object hora, string mascara)
+        {
+            if (hora is TimeSpan tempo)
+                return DateTime.Today.Add(tempo).ToString(mascara, Cultura);
+            return Hora(hora, mascara == "HH:mm" ? FormatHoraMinuto.HoraMinuto : FormatHoraMinuto.HoraLonga);
+        }
+
+        /// <summary>
         /// Minutes written as hours and minutes: 90 gives "01:30", 605 gives "10:05".
         /// </summary>
         public static string MinutosEmHoras(decimal minutos)

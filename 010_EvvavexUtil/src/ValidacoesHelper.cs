@@ -29,6 +29,14 @@ namespace Evvavex.Util
         }
 
         /// <summary>
+        /// Instalment days written as whole numbers separated by '/', such as "30/60/90".
+        /// </summary>
+        public static bool ValidaIntervaloDias(string intervaloDias)
+        {
+            return !string.IsNullOrWhiteSpace(intervaloDias) && Regex.IsMatch(intervaloDias.Trim(), @"^\d+(/\d+)*$");
+        }
+
+        /// <summary>
         /// Checks the two check digits. An empty CPF is accepted unless obrigatorio.
         /// </summary>
         public static string ValidaCPF(string cpf, bool obrigatorio = false)

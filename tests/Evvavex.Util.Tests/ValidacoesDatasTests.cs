@@ -30,5 +30,14 @@ namespace Evvavex.Util.Tests
             Assert.Equal(2, DateHelper.DiasCorridos(sexta.AddDays(1)));
             Assert.Equal(new DateTime(2024, 2, 29), DateHelper.UltimoDiaMes(new DateTime(2024, 2, 10)));
         }
+
+        [Fact]
+        public void DiferencaEntreDatas()
+        {
+            var inicio = new DateTime(2024, 12, 31, 12, 0, 0);
+            Assert.Equal(1, DateHelper.DateDiff(DateHelper.DateInterval.Day, inicio, inicio.AddHours(36)));
+            Assert.Equal(1, DateHelper.DateDiff(DateHelper.DateInterval.Month, inicio, new DateTime(2025, 1, 1)));
+            Assert.Equal(-2, DateHelper.DateDiff(DateHelper.DateInterval.Minute, inicio, inicio.AddSeconds(-150)));
+        }
     }
 }
