@@ -33,7 +33,7 @@ namespace Jalritor.NFS_e.EL_2_04
         {
             string arquivo = string.Format("nfse_lote_{0}_{1}.xml", nfse.NumeroNota, nfse.CodEmpresas);
             string arquivo_lote = path_Arquivos.NFSe_Lote + @"\" + arquivo;
-            GerarNfseEnvio GerarNfseEnvio = GerarNfseEnvio(nfse);
+            GerarNfseEnvio GerarNfseEnvio = this.GerarNfseEnvio(nfse);
 
             XmlSerializer xs = new XmlSerializer(typeof(GerarNfseEnvio));
             Stream stream = new FileStream(arquivo_lote, FileMode.Create);

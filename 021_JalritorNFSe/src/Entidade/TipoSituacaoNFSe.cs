@@ -1,4 +1,4 @@
-namespace Jalritor.NFS_e
+namespace Jalritor.NFS_e.Entidade
 {
     /// <summary>
     /// Where an invoice stands with the city hall. The values 1 to 4 are the ABRASF lot
