@@ -1,10 +1,7 @@
 using Evvavex.Cryptography;
-using Evvavex.ExceptionHandling;
 using Evvavex.Util;
-using Microsoft.Reporting.WebForms;
 using Jalritor.NFS_e.Entidade;
 using Jalritor.NFS_e.UtilNfse;
-using Jalritor.NFS_e.UtilNfse.Danfse;
 using System;
 using System.Collections.Generic;
 using System.IO;

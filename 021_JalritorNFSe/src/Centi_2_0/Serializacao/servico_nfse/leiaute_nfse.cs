@@ -108,6 +108,7 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
         public string RazaoSocial { get; set; }
         public tcEndereco Endereco { get; set; }
         public tcContato Contato { get; set; }
+        public string InscricaoEstadual { get; set; }
     }
 
     [Serializable]
@@ -153,6 +154,8 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
     {
         public tcValoresDeclaracaoServico Valores { get; set; }
         public sbyte IssRetido { get; set; }
+        [XmlIgnore]
+        public bool IssRetidoSpecified { get; set; }
         public sbyte ResponsavelRetencao { get; set; }
         [XmlIgnore]
         public bool ResponsavelRetencaoSpecified { get; set; }
@@ -165,6 +168,8 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
         public int CodigoMunicipio { get; set; }
         public string CodigoPais { get; set; }
         public sbyte ExigibilidadeISS { get; set; }
+        [XmlIgnore]
+        public bool ExigibilidadeISSSpecified { get; set; }
         public int MunicipioIncidencia { get; set; }
         [XmlIgnore]
         public bool MunicipioIncidenciaSpecified { get; set; }
@@ -180,6 +185,7 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
         public sbyte Status { get; set; }
         [XmlAttribute]
         public string Id { get; set; }
+        public DateTime DataCompetencia { get; set; }
     }
 
     [Serializable]

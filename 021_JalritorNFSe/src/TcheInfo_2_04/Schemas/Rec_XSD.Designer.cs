@@ -1,0 +1,29 @@
+// Resource class of Rec_XSD.resx (ResGen style): the schemas the provider validates its requests with.
+namespace Jalritor.NFS_e.TcheInfo_2_04.Schemas
+{
+    internal class Rec_XSD
+    {
+        private static global::System.Resources.ResourceManager resourceMan;
+
+        internal static global::System.Resources.ResourceManager ResourceManager
+        {
+            get
+            {
+                if (resourceMan == null)
+                    resourceMan = new global::System.Resources.ResourceManager("Jalritor.NFS_e.TcheInfo_2_04.Schemas.Rec_XSD", typeof(Rec_XSD).Assembly);
+                return resourceMan;
+            }
+        }
+
+        internal static string nfse
+        {
+            get { return ResourceManager.GetString("nfse"); }
+        }
+
+        internal static string xmldsig_core_schema20020212
+        {
+            get { return ResourceManager.GetString("xmldsig_core_schema20020212"); }
+        }
+
+    }
+}
