@@ -7,7 +7,6 @@ using Jalritor.NFS_e.UtilNfse;
 using Jalritor.NFS_e.Entidade;
 using System.Xml.Serialization;
 using System.Collections.Generic;
-using Jalritor.Util.API.Log;
 using Evvavex.Util;
 using Jalritor.NFS_e.NotaCarioca_1_0.Serializacao.servico_nfse;
 using System.Security.Cryptography.X509Certificates;

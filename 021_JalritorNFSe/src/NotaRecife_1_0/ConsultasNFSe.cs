@@ -8,8 +8,6 @@ using System.Xml.Serialization;
 using Jalritor.NFS_e.Entidade;
 using Jalritor.NFS_e.NotaRecife_1_0.Serializacao.servico_nfse;
 using Jalritor.NFS_e.UtilNfse;
-using Evvavex.Log;
-using Jalritor.NFS_e.Log;
 
 namespace Jalritor.NFS_e.NotaRecife_1_0 {
     /// <summary>

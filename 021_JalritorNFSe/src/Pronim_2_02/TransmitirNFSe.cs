@@ -5,13 +5,11 @@ using System.Linq;
 using System.Text;
 using Jalritor.NFS_e.Entidade;
 using Evvavex.Util;
-using Jalritor.Util.API.Servidores.Aplicacao;
 using System.Xml.Serialization;
 using System.Xml;
 using Jalritor.NFS_e.Pronim_2_02.Serializacao.servico_nfse;
 using Jalritor.NFS_e.UtilNfse;
 using System.Net.Http;
-using Jalritor.NFS_e.WebServicePronnim;
 using System.Security.Cryptography.X509Certificates;
 
 namespace Jalritor.NFS_e.Pronim_2_02
