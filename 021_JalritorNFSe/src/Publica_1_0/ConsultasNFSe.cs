@@ -1,4 +1,3 @@
-using nfse_nfse_simpliss_teste;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -8,7 +8,6 @@ using System.Security.Cryptography.X509Certificates;
 using Evvavex.Cryptography;
 using Jalritor.NFS_e.Publica_1_0.Serializacao.servico_nfse;
 using System.Net;
-using nfse_nfse_simpliss_teste;
 using Jalritor.NFS_e.NFSe_Services_Publica_1_0;
 
 namespace Jalritor.NFS_e.Publica_1_0

@@ -28,7 +28,9 @@ namespace Jalritor.NFS_e.Abaco_1_0.Serializacao.servico_nfse
         [XmlIgnore]
         public bool CodigoMunicipioSpecified { get; set; }
         public string Uf { get; set; }
-        public string Cep { get; set; }
+        public int Cep { get; set; }
+        [XmlIgnore]
+        public bool CepSpecified { get; set; }
     }
 
     [Serializable]
@@ -104,6 +106,8 @@ namespace Jalritor.NFS_e.Abaco_1_0.Serializacao.servico_nfse
         public tcDadosServico Servico { get; set; }
         public tcIdentificacaoPrestador Prestador { get; set; }
         public tcDadosTomador Tomador { get; set; }
+        [XmlAttribute]
+        public string id { get; set; }
     }
 
     [Serializable]
@@ -116,6 +120,8 @@ namespace Jalritor.NFS_e.Abaco_1_0.Serializacao.servico_nfse
         public int QuantidadeRps { get; set; }
         [XmlArrayItem("Rps", IsNullable = false)]
         public tcRps[] ListaRps { get; set; }
+        [XmlAttribute]
+        public string id { get; set; }
     }
 
     [Serializable]
@@ -134,6 +140,8 @@ namespace Jalritor.NFS_e.Abaco_1_0.Serializacao.servico_nfse
     {
         public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
         public string CodigoCancelamento { get; set; }
+        [XmlAttribute]
+        public string id { get; set; }
     }
 
     [Serializable]

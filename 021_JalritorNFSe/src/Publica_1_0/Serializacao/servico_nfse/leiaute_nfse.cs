@@ -66,6 +66,12 @@ namespace Jalritor.NFS_e.Publica_1_0.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.publica.inf.br")]
+    public partial class tcParcelas
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.publica.inf.br")]
     public partial class tcDadosTomador
     {
         public tcIdentificacaoTomador IdentificacaoTomador { get; set; }

@@ -1,0 +1,15 @@
+// Service contract of the provider's NFS-e web service, as its client calls it (svcutil style).
+namespace Jalritor.NFS_e.NFSe_Services_Abaco_1_0_RecepcionarLoteRPS
+{
+    [System.ServiceModel.ServiceContract(Namespace = "http://www.e-nfs.com.br", ConfigurationName = "RecepcionarLoteRPSSoapPort")]
+    public interface RecepcionarLoteRPSSoapPort
+    {
+        [System.ServiceModel.OperationContract(Action = "http://www.e-nfs.com.br/Execute", ReplyAction = "*")]
+        [System.ServiceModel.XmlSerializerFormat(SupportFaults = true)]
+        ExecuteResponse Execute(ExecuteRequest request);
+
+        [System.ServiceModel.OperationContract(Action = "http://www.e-nfs.com.br/Execute", ReplyAction = "*")]
+        System.Threading.Tasks.Task<ExecuteResponse> ExecuteAsync(ExecuteRequest request);
+
+    }
+}
