@@ -126,6 +126,14 @@ namespace Jalritor.NFS_e.Abase_2_01.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://nfse.abase.com.br/nfse.xsd")]
+    public partial class ListaNfse
+    {
+        [XmlElement("CompNfse")]
+        public tcCompNfse[] CompNfse { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.abase.com.br/nfse.xsd")]
     public partial class tcDadosIntermediario
     {
         public string RazaoSocial { get; set; }

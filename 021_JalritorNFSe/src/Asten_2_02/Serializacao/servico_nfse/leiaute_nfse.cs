@@ -54,6 +54,7 @@ namespace Jalritor.NFS_e.Asten_2_02.Serializacao.servico_nfse
     {
         public tcCpfCnpj CpfCnpj { get; set; }
         public string InscricaoMunicipal { get; set; }
+        public string Token { get; set; }
     }
 
     [Serializable]
@@ -188,6 +189,36 @@ namespace Jalritor.NFS_e.Asten_2_02.Serializacao.servico_nfse
         public string Id { get; set; }
         [XmlAttribute]
         public string versao { get; set; }
+        public string Token { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcIdentificacaoNfse
+    {
+        public string Numero { get; set; }
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+        public int CodigoMunicipio { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcInfPedidoCancelamento
+    {
+        public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
+        public sbyte CodigoCancelamento { get; set; }
+        [XmlIgnore]
+        public bool CodigoCancelamentoSpecified { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcPedidoCancelamento
+    {
+        public tcInfPedidoCancelamento InfPedidoCancelamento { get; set; }
     }
 
     [Serializable]
@@ -228,6 +259,14 @@ namespace Jalritor.NFS_e.Asten_2_02.Serializacao.servico_nfse
     {
         public tcIdentificacaoRps IdentificacaoRps { get; set; }
         public tcIdentificacaoPrestador Prestador { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    public partial class CancelarNfseEnvio
+    {
+        public tcPedidoCancelamento Pedido { get; set; }
     }
 
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd", IncludeInSchema = false)]

@@ -27,7 +27,9 @@ namespace Jalritor.NFS_e.Coplan_2_02.Serializacao.servico_nfse
         public int CodigoMunicipio { get; set; }
         [XmlIgnore]
         public bool CodigoMunicipioSpecified { get; set; }
-        public string Uf { get; set; }
+        public tsUf Uf { get; set; }
+        [XmlIgnore]
+        public bool UfSpecified { get; set; }
         public string Cep { get; set; }
     }
 
@@ -66,10 +68,78 @@ namespace Jalritor.NFS_e.Coplan_2_02.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcInfNfse
+    {
+        public string Numero { get; set; }
+        public string CodigoVerificacao { get; set; }
+        public DateTime DataEmissao { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcNfse
+    {
+        public tcInfNfse InfNfse { get; set; }
+        [XmlAttribute]
+        public string versao { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcCompNfse
+    {
+        public tcNfse Nfse { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class ListaMensagemRetorno
     {
         [XmlElement("MensagemRetorno")]
         public tcMensagemRetorno[] MensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcMensagemRetornoLote
+    {
+        public tcIdentificacaoRps IdentificacaoRps { get; set; }
+        public string Codigo { get; set; }
+        public string Mensagem { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ListaMensagemRetornoLote
+    {
+        [XmlElement("MensagemRetorno")]
+        public tcMensagemRetornoLote[] MensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    public partial class EnviarLoteRpsSincronoResposta
+    {
+        public string NumeroLote { get; set; }
+        public DateTime DataRecebimento { get; set; }
+        [XmlIgnore]
+        public bool DataRecebimentoSpecified { get; set; }
+        public string Protocolo { get; set; }
+        [XmlElement("ListaNfse", typeof(ListaNfse))]
+        [XmlElement("ListaMensagemRetorno", typeof(ListaMensagemRetorno))]
+        [XmlElement("ListaMensagemRetornoLote", typeof(ListaMensagemRetornoLote))]
+        public object Item { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ListaNfse
+    {
+        [XmlElement("CompNfse")]
+        public tcCompNfse[] CompNfse { get; set; }
     }
 
     [Serializable]
@@ -131,7 +201,7 @@ namespace Jalritor.NFS_e.Coplan_2_02.Serializacao.servico_nfse
         public sbyte ResponsavelRetencao { get; set; }
         [XmlIgnore]
         public bool ResponsavelRetencaoSpecified { get; set; }
-        public string ItemListaServico { get; set; }
+        public tsItemListaServico ItemListaServico { get; set; }
         public int CodigoCnae { get; set; }
         [XmlIgnore]
         public bool CodigoCnaeSpecified { get; set; }
@@ -200,6 +270,35 @@ namespace Jalritor.NFS_e.Coplan_2_02.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcIdentificacaoNfse
+    {
+        public string Numero { get; set; }
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+        public int CodigoMunicipio { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcInfPedidoCancelamento
+    {
+        public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
+        public sbyte CodigoCancelamento { get; set; }
+        [XmlIgnore]
+        public bool CodigoCancelamentoSpecified { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcPedidoCancelamento
+    {
+        public tcInfPedidoCancelamento InfPedidoCancelamento { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class tcMensagemRetorno
     {
         public string Codigo { get; set; }
@@ -247,6 +346,14 @@ namespace Jalritor.NFS_e.Coplan_2_02.Serializacao.servico_nfse
     {
         public tcIdentificacaoRps IdentificacaoRps { get; set; }
         public tcIdentificacaoPrestador Prestador { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    public partial class CancelarNfseEnvio
+    {
+        public tcPedidoCancelamento Pedido { get; set; }
     }
 
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd", IncludeInSchema = false)]

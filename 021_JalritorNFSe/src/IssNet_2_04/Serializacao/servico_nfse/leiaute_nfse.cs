@@ -188,6 +188,35 @@ namespace Jalritor.NFS_e.IssNet_2_04.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcIdentificacaoNfse
+    {
+        public string Numero { get; set; }
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+        public int CodigoMunicipio { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcInfPedidoCancelamento
+    {
+        public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
+        public sbyte CodigoCancelamento { get; set; }
+        [XmlIgnore]
+        public bool CodigoCancelamentoSpecified { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcPedidoCancelamento
+    {
+        public tcInfPedidoCancelamento InfPedidoCancelamento { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
     public partial class EnviarLoteRpsEnvio
     {
@@ -210,6 +239,14 @@ namespace Jalritor.NFS_e.IssNet_2_04.Serializacao.servico_nfse
     {
         public tcIdentificacaoRps IdentificacaoRps { get; set; }
         public tcIdentificacaoPessoaEmpresa Prestador { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    public partial class CancelarNfseEnvio
+    {
+        public tcPedidoCancelamento Pedido { get; set; }
     }
 
     [Serializable]

@@ -118,6 +118,12 @@ namespace Jalritor.NFS_e.NotaGoiania_2_0.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://nfse.goiania.go.gov.br/xsd/nfse_gyn_v02.xsd")]
+    public partial class ListaNfse
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://nfse.goiania.go.gov.br/xsd/nfse_gyn_v02.xsd")]
     public partial class tcDadosIntermediario
     {
         public string RazaoSocial { get; set; }

@@ -28,7 +28,9 @@ namespace Jalritor.NFS_e.Pronim_1_0.Serializacao.servico_nfse
         [XmlIgnore]
         public bool CodigoMunicipioSpecified { get; set; }
         public string Uf { get; set; }
-        public string Cep { get; set; }
+        public int Cep { get; set; }
+        [XmlIgnore]
+        public bool CepSpecified { get; set; }
     }
 
     [Serializable]
@@ -105,6 +107,8 @@ namespace Jalritor.NFS_e.Pronim_1_0.Serializacao.servico_nfse
         public tcIdentificacaoPrestador Prestador { get; set; }
         public tcDadosTomador Tomador { get; set; }
         public tcIdentificacaoIntermediarioServico IntermediarioServico { get; set; }
+        [XmlAttribute]
+        public string id { get; set; }
     }
 
     [Serializable]
@@ -117,6 +121,35 @@ namespace Jalritor.NFS_e.Pronim_1_0.Serializacao.servico_nfse
         public int QuantidadeRps { get; set; }
         [XmlArrayItem("Rps", IsNullable = false)]
         public tcRps[] ListaRps { get; set; }
+        [XmlAttribute]
+        public string id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
+    public partial class tcIdentificacaoNfse
+    {
+        public string Numero { get; set; }
+        public string Cnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+        public int CodigoMunicipio { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
+    public partial class tcInfPedidoCancelamento
+    {
+        public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
+        public string CodigoCancelamento { get; set; }
+        [XmlAttribute]
+        public string id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
+    public partial class tcPedidoCancelamento
+    {
+        public tcInfPedidoCancelamento InfPedidoCancelamento { get; set; }
     }
 
     [Serializable]
@@ -152,6 +185,14 @@ namespace Jalritor.NFS_e.Pronim_1_0.Serializacao.servico_nfse
     {
         public tcIdentificacaoRps IdentificacaoRps { get; set; }
         public tcIdentificacaoPrestador Prestador { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd", IsNullable = false)]
+    public partial class CancelarNfseEnvio
+    {
+        public tcPedidoCancelamento Pedido { get; set; }
     }
 
     [Serializable]

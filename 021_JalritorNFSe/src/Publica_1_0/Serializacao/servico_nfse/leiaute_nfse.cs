@@ -72,6 +72,12 @@ namespace Jalritor.NFS_e.Publica_1_0.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.publica.inf.br")]
+    public partial class ListaNfse
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.publica.inf.br")]
     public partial class tcDadosTomador
     {
         public tcIdentificacaoTomador IdentificacaoTomador { get; set; }

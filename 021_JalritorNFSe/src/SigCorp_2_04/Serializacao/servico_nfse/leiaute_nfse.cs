@@ -27,7 +27,9 @@ namespace Jalritor.NFS_e.SigCorp_2_04.Serializacao.servico_nfse
         public int CodigoMunicipio { get; set; }
         [XmlIgnore]
         public bool CodigoMunicipioSpecified { get; set; }
-        public string Uf { get; set; }
+        public tsUf Uf { get; set; }
+        [XmlIgnore]
+        public bool UfSpecified { get; set; }
         public string CodigoPais { get; set; }
         public string Cep { get; set; }
     }
@@ -124,7 +126,7 @@ namespace Jalritor.NFS_e.SigCorp_2_04.Serializacao.servico_nfse
         public sbyte ResponsavelRetencao { get; set; }
         [XmlIgnore]
         public bool ResponsavelRetencaoSpecified { get; set; }
-        public string ItemListaServico { get; set; }
+        public tsItemListaServico ItemListaServico { get; set; }
         public int CodigoCnae { get; set; }
         [XmlIgnore]
         public bool CodigoCnaeSpecified { get; set; }
@@ -159,6 +161,7 @@ namespace Jalritor.NFS_e.SigCorp_2_04.Serializacao.servico_nfse
         public DateTime Competencia { get; set; }
         public tcDadosServico Servico { get; set; }
         public tcIdentificacaoPrestador Prestador { get; set; }
+        public tcDadosTomador TomadorServico { get; set; }
         public sbyte RegimeEspecialTributacao { get; set; }
         [XmlIgnore]
         public bool RegimeEspecialTributacaoSpecified { get; set; }
@@ -180,8 +183,7 @@ namespace Jalritor.NFS_e.SigCorp_2_04.Serializacao.servico_nfse
     public partial class tcLoteRps
     {
         public string NumeroLote { get; set; }
-        public tcCpfCnpj CpfCnpj { get; set; }
-        public string InscricaoMunicipal { get; set; }
+        public tcPrestador Prestador { get; set; }
         public int QuantidadeRps { get; set; }
         [XmlArrayItem("Rps", IsNullable = false)]
         public tcDeclaracaoPrestacaoServico[] ListaRps { get; set; }
@@ -189,6 +191,35 @@ namespace Jalritor.NFS_e.SigCorp_2_04.Serializacao.servico_nfse
         public string Id { get; set; }
         [XmlAttribute]
         public string versao { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcIdentificacaoNfse
+    {
+        public string Numero { get; set; }
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+        public int CodigoMunicipio { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcInfPedidoCancelamento
+    {
+        public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
+        public sbyte CodigoCancelamento { get; set; }
+        [XmlIgnore]
+        public bool CodigoCancelamentoSpecified { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcPedidoCancelamento
+    {
+        public tcInfPedidoCancelamento InfPedidoCancelamento { get; set; }
     }
 
     [Serializable]
@@ -213,6 +244,22 @@ namespace Jalritor.NFS_e.SigCorp_2_04.Serializacao.servico_nfse
     public partial class GerarNfseEnvio
     {
         public tcDeclaracaoPrestacaoServico Rps { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    public partial class CancelarNfseEnvio
+    {
+        public tcPedidoCancelamento Pedido { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcPrestador
+    {
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
     }
 
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd", IncludeInSchema = false)]

@@ -1,4 +1,4 @@
-namespace Jalritor.NFS_e.Util
+namespace Jalritor.NFS_e
 {
     /// <summary>
     /// How a city wants the values of the RPS written: as the layout does by default, or always
