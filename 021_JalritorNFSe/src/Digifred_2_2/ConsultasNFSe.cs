@@ -3,6 +3,7 @@ namespace Jalritor.NFS_e.Digifred_2_2
 	using Jalritor.NFS_e.Digifred_2_2.Serializacao.servico_nfse;
 	using Jalritor.NFS_e.Entidade;
 	using Jalritor.NFS_e.UtilNfse;
+	using ConversorHelper = Jalritor.NFS_e.ConversorHelper;
 	using Evvavex.Util;
 	using System;
 	using System.IO;

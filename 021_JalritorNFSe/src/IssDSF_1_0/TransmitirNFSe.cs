@@ -13,6 +13,7 @@ namespace Jalritor.NFS_e.IssDSF_1_0
     using Jalritor.NFS_e.Entidade;
     using Jalritor.NFS_e.IssDSF_1_0.Serializacao.EnvioLoteRPS;
     using Jalritor.NFS_e.UtilNfse;
+    using ConversorHelper = Jalritor.NFS_e.ConversorHelper;
 
     /// <summary>
     /// Classe responsável por transmitir as NFSe conforme padrão utilizado pelo município de São Carlos (ISSDSF) - Versão 1.00.

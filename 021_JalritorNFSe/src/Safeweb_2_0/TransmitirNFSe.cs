@@ -4,6 +4,7 @@ namespace Jalritor.NFS_e.Safeweb_2_0
     using Evvavex.Util;
     using Jalritor.NFS_e.Safeweb_2_0.Serializacao.servico_nfse;
     using Jalritor.NFS_e.UtilNfse;
+    using ConversorHelper = Jalritor.NFS_e.ConversorHelper;
     using System;
     using System.Collections.Generic;
     using System.IO;

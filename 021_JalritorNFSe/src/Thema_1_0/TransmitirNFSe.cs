@@ -7,6 +7,7 @@ using Jalritor.NFS_e.Entidade;
 using Jalritor.NFS_e.UtilNfse;
 using System.IO;
 using Jalritor.NFS_e.Thema_1_0.Serializacao.servico_nfse;
+using servico_nfse = Jalritor.NFS_e.Thema_1_0.Serializacao.servico_nfse;
 using Jalritor.NFS_e.Thema_1_0.Serializacao;
 using System.Xml.Serialization;
 using System.Xml;

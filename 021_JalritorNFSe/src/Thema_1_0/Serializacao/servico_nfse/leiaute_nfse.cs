@@ -28,7 +28,9 @@ namespace Jalritor.NFS_e.Thema_1_0.Serializacao.servico_nfse
         [XmlIgnore]
         public bool CodigoMunicipioSpecified { get; set; }
         public string Uf { get; set; }
-        public string Cep { get; set; }
+        public int Cep { get; set; }
+        [XmlIgnore]
+        public bool CepSpecified { get; set; }
     }
 
     [Serializable]
@@ -105,6 +107,8 @@ namespace Jalritor.NFS_e.Thema_1_0.Serializacao.servico_nfse
         public tcIdentificacaoPrestador Prestador { get; set; }
         public tcDadosTomador Tomador { get; set; }
         public tcIdentificacaoIntermediarioServico IntermediarioServico { get; set; }
+        [XmlAttribute]
+        public string id { get; set; }
     }
 
     [Serializable]
@@ -117,6 +121,8 @@ namespace Jalritor.NFS_e.Thema_1_0.Serializacao.servico_nfse
         public int QuantidadeRps { get; set; }
         [XmlArrayItem("Rps", IsNullable = false)]
         public tcRps[] ListaRps { get; set; }
+        [XmlAttribute]
+        public string id { get; set; }
     }
 
     [Serializable]
@@ -135,6 +141,8 @@ namespace Jalritor.NFS_e.Thema_1_0.Serializacao.servico_nfse
     {
         public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
         public string CodigoCancelamento { get; set; }
+        [XmlAttribute]
+        public string id { get; set; }
     }
 
     [Serializable]
