@@ -53,7 +53,7 @@ namespace Jalritor.NFS_e.Safeweb_2_0
                 TextoHelper.SubstituiCaracteresHTML(xmlDoc.ChildNodes[1].ChildNodes);
 
 
-                var assinarNfse = new Jalritor.NFS_e.Safeweb_2_0.AssinarNFSe(certificado, TipoServicoNFSe.Servico_enviar_lote_rps, null);
+                var assinarNfse = new AssinarNFSe(certificado, TipoServicoNFSe.Servico_enviar_lote_rps, null);
                 var _tags = new List<string>()
                         {
                             "InfPedidoCancelamento"

@@ -24,7 +24,7 @@ namespace Jalritor.NFS_e.NotaGoiania_2_0.Serializacao.servico_nfse
         public string Numero { get; set; }
         public string Complemento { get; set; }
         public string Bairro { get; set; }
-        public int CodigoMunicipio { get; set; }
+        public string CodigoMunicipio { get; set; }
         [XmlIgnore]
         public bool CodigoMunicipioSpecified { get; set; }
         public string Uf { get; set; }
@@ -174,6 +174,9 @@ namespace Jalritor.NFS_e.NotaGoiania_2_0.Serializacao.servico_nfse
         public decimal DescontoIncondicionado { get; set; }
         [XmlIgnore]
         public bool DescontoIncondicionadoSpecified { get; set; }
+        public decimal DescontoCondicionado { get; set; }
+        [XmlIgnore]
+        public bool DescontoCondicionadoSpecified { get; set; }
     }
 
     [Serializable]
@@ -181,9 +184,24 @@ namespace Jalritor.NFS_e.NotaGoiania_2_0.Serializacao.servico_nfse
     public partial class tcDadosServico
     {
         public tcValoresDeclaracaoServico Valores { get; set; }
+        public sbyte IssRetido { get; set; }
+        [XmlIgnore]
+        public bool IssRetidoSpecified { get; set; }
+        public sbyte ResponsavelRetencao { get; set; }
+        [XmlIgnore]
+        public bool ResponsavelRetencaoSpecified { get; set; }
+        public int CodigoCnae { get; set; }
+        [XmlIgnore]
+        public bool CodigoCnaeSpecified { get; set; }
         public string CodigoTributacaoMunicipio { get; set; }
         public string Discriminacao { get; set; }
-        public int CodigoMunicipio { get; set; }
+        public string CodigoMunicipio { get; set; }
+        public sbyte ExigibilidadeISS { get; set; }
+        [XmlIgnore]
+        public bool ExigibilidadeISSSpecified { get; set; }
+        public int MunicipioIncidencia { get; set; }
+        [XmlIgnore]
+        public bool MunicipioIncidenciaSpecified { get; set; }
     }
 
     [Serializable]
@@ -203,6 +221,10 @@ namespace Jalritor.NFS_e.NotaGoiania_2_0.Serializacao.servico_nfse
     public partial class tcInfDeclaracaoPrestacaoServico
     {
         public tcInfRps Rps { get; set; }
+        [XmlElement(DataType = "date")]
+        public DateTime Competencia { get; set; }
+        [XmlIgnore]
+        public bool CompetenciaSpecified { get; set; }
         public tcDadosServico Servico { get; set; }
         public tcIdentificacaoPrestador Prestador { get; set; }
         public tcDadosTomador Tomador { get; set; }
@@ -210,6 +232,12 @@ namespace Jalritor.NFS_e.NotaGoiania_2_0.Serializacao.servico_nfse
         public sbyte RegimeEspecialTributacao { get; set; }
         [XmlIgnore]
         public bool RegimeEspecialTributacaoSpecified { get; set; }
+        public sbyte OptanteSimplesNacional { get; set; }
+        [XmlIgnore]
+        public bool OptanteSimplesNacionalSpecified { get; set; }
+        public sbyte IncentivoFiscal { get; set; }
+        [XmlIgnore]
+        public bool IncentivoFiscalSpecified { get; set; }
         [XmlAttribute]
         public string Id { get; set; }
     }

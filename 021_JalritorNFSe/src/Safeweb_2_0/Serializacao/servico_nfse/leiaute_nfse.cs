@@ -182,8 +182,7 @@ namespace Jalritor.NFS_e.Safeweb_2_0.Serializacao.servico_nfse
         public tcCpfCnpj CpfCnpj { get; set; }
         public string InscricaoMunicipal { get; set; }
         public int QuantidadeRps { get; set; }
-        [XmlArrayItem("Rps", IsNullable = false)]
-        public tcDeclaracaoPrestacaoServico[] ListaRps { get; set; }
+        public tcLoteRpsListaRps ListaRps { get; set; }
         [XmlAttribute]
         public string Id { get; set; }
         [XmlAttribute]
@@ -251,6 +250,13 @@ namespace Jalritor.NFS_e.Safeweb_2_0.Serializacao.servico_nfse
     public partial class CancelarNfseEnvio
     {
         public tcPedidoCancelamento Pedido { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
+    public partial class tcLoteRpsListaRps
+    {
+        public tcDeclaracaoPrestacaoServico Rps { get; set; }
     }
 
     [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd", IncludeInSchema = false)]
