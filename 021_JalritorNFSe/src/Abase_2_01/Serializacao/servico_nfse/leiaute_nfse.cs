@@ -202,7 +202,7 @@ namespace Jalritor.NFS_e.Abase_2_01.Serializacao.servico_nfse
         public int CodigoCnae { get; set; }
         [XmlIgnore]
         public bool CodigoCnaeSpecified { get; set; }
-        public string CodigoTributacaoMunicipio { get; set; }
+        public int CodigoTributacaoMunicipio { get; set; }
         public string Discriminacao { get; set; }
         public int CodigoMunicipio { get; set; }
         public sbyte ExigibilidadeISS { get; set; }
@@ -239,6 +239,7 @@ namespace Jalritor.NFS_e.Abase_2_01.Serializacao.servico_nfse
         public bool RegimeEspecialTributacaoSpecified { get; set; }
         public sbyte OptanteSimplesNacional { get; set; }
         public sbyte IncentivoFiscal { get; set; }
+        public string OutrasInformacoes { get; set; }
         [XmlAttribute]
         public string Id { get; set; }
     }
