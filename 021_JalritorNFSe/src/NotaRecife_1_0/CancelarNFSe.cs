@@ -60,7 +60,7 @@ namespace Jalritor.NFS_e.NotaRecife_1_0 {
                 XMLDocument.Save(strFullNameFileOut);
 
                 Transmissao transmissao = new Transmissao(
-                        servicoNfse: _servicoNfse,
+                        servicoNFSe: _servicoNfse,
                         certificado: certificado
                     );
                 string xmlRetorno = transmissao.Cancelar(XMLDocument);

@@ -28,7 +28,9 @@ namespace Jalritor.NFS_e.NotaCarioca_1_0.Serializacao.servico_nfse
         [XmlIgnore]
         public bool CodigoMunicipioSpecified { get; set; }
         public string Uf { get; set; }
-        public string Cep { get; set; }
+        public int Cep { get; set; }
+        [XmlIgnore]
+        public bool CepSpecified { get; set; }
     }
 
     [Serializable]
