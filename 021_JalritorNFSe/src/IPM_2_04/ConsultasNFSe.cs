@@ -2,7 +2,6 @@ using System.Security.Cryptography.X509Certificates;
 using System.Xml;
 using Jalritor.NFS_e.Entidade;
 using Jalritor.NFS_e.IMP_2_04.Serializacao.servico_nfse;
-using Jalritor.NFS_e.Impl;
 using Jalritor.Util;
 using System.IO;
 using System.Text;
