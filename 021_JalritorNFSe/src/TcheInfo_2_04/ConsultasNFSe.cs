@@ -8,7 +8,6 @@ using System.IO;
 using System.Xml;
 using System.Xml.Serialization;
 using Jalritor.NFS_e.UtilNfse;
-using Jalritor.NFS_e.BancoDados;
 using Evvavex.Serialization;
 using Evvavex.Util;
 

@@ -1,11 +1,6 @@
 using System;
 using System.CodeDom.Compiler;
 using System.Xml.Serialization;
-using Jalritor.NFS_e.Abstract;
-using Jalritor.NFS_e.Abstract.Cancelamento;
-using Jalritor.NFS_e.Abstract.Consulta;
-using Jalritor.NFS_e.Abstract.LoteRps;
-using Jalritor.NFS_e.Abstract.Rps;
 using Jalritor.Util;
 using System.Xml.Schema;
 
