@@ -2,7 +2,6 @@ using System;
 using Jalritor.NFS_e.NFSe_Services_Citta_2_03;
 using Jalritor.NFS_e.UtilNfse;
 using System.Security.Cryptography.X509Certificates;
-using Evvavex.EntradaSaida;
 using Jalritor.NFS_e.Entidade;
 using Evvavex.Util;
 using System.Xml;
@@ -10,7 +9,6 @@ using System.IO;
 using System.Linq;
 using System.Security.Cryptography;
 using System.Security.Cryptography.Xml;
-using Jalritor.NFS_e.Serializacao.Del;
 
 namespace Jalritor.NFS_e.Citta_2_03
 {
