@@ -22,7 +22,7 @@ namespace Evvavex.Util
 
         public static decimal Round(this decimal valor, int casasDecimais = 2) => ConversorHelper.Round(valor, casasDecimais);
         public static decimal Round(this decimal? valor, int casasDecimais = 2) => ConversorHelper.Round(valor.GetValueOrDefault(), casasDecimais);
-        public static decimal Round(this double valor, int casasDecimais = 2) => ConversorHelper.Round((object)valor, casasDecimais);
+        public static decimal Round(this object valor, int casasDecimais = 2) => ConversorHelper.Round(valor, casasDecimais);
 
         public static string Valor(this object valor, int casasMinimas = 2, int casasMaximas = 2) => FormatHelper.Valor(valor, casasMinimas, casasMaximas);
         public static string ValorDecimalToString(this decimal valor, int casasDecimais = 2, char separador = ',') => FormatHelper.ValorDecimalToString(valor, casasDecimais, separador);
