@@ -1,6 +1,6 @@
 using Jalritor.DIME.Entidade;
 using Jalritor.DIME.UtilDIME;
-using Jalritor.Util;
+using ConversorHelper = Evvavex.Util.ConversorHelper;
 using System;
 using System.Collections.Generic;
 using System.IO;

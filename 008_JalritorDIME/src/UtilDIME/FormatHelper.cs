@@ -11,7 +11,7 @@ namespace Jalritor.DIME.UtilDIME
         /// </summary>
         public static string FormataDecimal(decimal valor, int tamanho = 17)
         {
-            valor = Jalritor.Util.FormatHelper.ValorDecimal(valor, 2, 2);
+            valor = Evvavex.Util.FormatHelper.ValorDecimal(valor, 2, 2);
             // Both separators are stripped, so the output holds the same digits whatever the
             // current culture's decimal mark.
             return valor.ToString().Replace(",", "").Replace(".", "").PadLeft(tamanho, '0');
