@@ -27,6 +27,13 @@ Public Class Comprovante
             End Using
         End Sub
 
+        ''' <summary>
+        ''' Voucher text of the file-exchange TEF, printed as a whole receipt.
+        ''' </summary>
+        Public Sub ImprimirReportViewer(ByVal Texto As String)
+            Imprimir(Texto, True)
+        End Sub
+
         Private Sub ImprimePagina(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
             Using fonte As New Font("Courier New", 8)
                 Dim y As Single = e.MarginBounds.Top
