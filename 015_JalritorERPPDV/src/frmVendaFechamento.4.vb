@@ -277,7 +277,7 @@ Partial Public Class frmVendaFechamento
     ''' typed here, and its parcels stay in their file.
     ''' </summary>
     Private Sub frmVendaFechamento_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        If Me.DialogResult = DialogResult.Yes OrElse Not IO.File.Exists(Entidades.Serializacao(Of Entidades.Venda).CarregaPathArquivo(Entidades.Enumerados.pathArquivo.Venda)) Then Exit Sub
+        If Me.DialogResult = DialogResult.Yes Then Exit Sub
         Venda.CodClientes = CInt(Val(txtCodClientes.Text))
         Venda.DescricaoConsumidorFinal = txtNome.Text
         Venda.CPFCNPJConsumidorFinal = txtCPFCNPJ.Text
