@@ -340,8 +340,11 @@ Partial Public Class frmVenda
         End Using
     End Sub
 
+    ''' <summary>
+    ''' With the till control (open, supply, withdrawal, close) the till screen, else the closing screen.
+    ''' </summary>
     Private Sub tsbFechamentoCaixa_Click(sender As Object, e As EventArgs) Handles tsbFechamentoCaixa.Click
-        Using frm As New frmCaixa
+        Using frm As Form = If(modiPDV.modiCaixa.UsarControleFechamentoCaixa, CType(New frmCaixa, Form), New frmFechamentoCaixa)
             frm.ShowDialog(Me)
         End Using
     End Sub
