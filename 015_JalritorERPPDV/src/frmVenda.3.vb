@@ -299,7 +299,9 @@ Partial Public Class frmVenda
             txtProduto.Select()
             Exit Sub
         End If
-        Using fechamento As New frmVendaFechamento(modiPDV.Configuracao.CodVendedorPadrao, modiPDV.RetornaZero(txtDescontoGeral.Text))
+        ' The salesperson offered first is the employee of the logged user.
+        Dim funcionarioLogado As Integer = CInt(modiPDV.RetornaZero(modiPDV.PegaCampo("TAB_Usuarios", "CodFuncionarios", modiPDV.Configuracao.CodUsuarioLogado)))
+        Using fechamento As New frmVendaFechamento(funcionarioLogado, modiPDV.RetornaZero(txtDescontoGeral.Text))
             If fechamento.ShowDialog(Me) = DialogResult.Yes Then NovaVenda() Else CarregaItensVenda()
         End Using
     End Sub
