@@ -175,7 +175,8 @@ Partial Public Class MOD_PDV
 
     Public Function RetornaPromocoesAtivas(ByVal Produto As String) As DataSet
         If Configuracao.Rede = 0 Then Return WS.RetornaPromocoesAtivas(Configuracao.CodEmpresas, Produto)
-        Return modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_RegrasPromocoes WHERE @Produto = '' OR Descricao LIKE @Filtro", New SqlClient.SqlParameter("@Produto", Produto), New SqlClient.SqlParameter("@Filtro", "%" & Produto & "%"))
+        Return modiDB.ConsultaSQLDataSet("SELECT reg.*, isnull(pro.Descricao, '') AS Produto FROM TAB_RegrasPromocoes reg LEFT JOIN TAB_Produtos pro ON pro.Cod = reg.CodProdutos " &
+                                         "WHERE isnull(reg.Ativo, 0) = 1 AND (@Produto = '' OR pro.Descricao LIKE @Filtro)", New SqlClient.SqlParameter("@Produto", Produto), New SqlClient.SqlParameter("@Filtro", "%" & Produto & "%"))
     End Function
 
     Public Function RetornaNaoImprimirEspacoDataPagamentoIdentificacaoCarne() As Boolean
@@ -199,7 +200,7 @@ Partial Public Class MOD_PDV
         Dim sql = "SELECT pre.Cod, pre.NumeroControle, pre.NumeroControle AS NumeroControleOrdenacao, pre.CodClientes, isnull(cli.Descricao, pre.DescricaoCliente) AS Cliente, " &
                   " isnull(pre.CNPJCPFCliente, '') AS CPFCNPJ, pre.CodNaturezaOperacao, pre.CodFuncionarios, pre.CodFuncionariosAuxiliar, isnull(aux.Descricao, '') AS VendedorAux, " &
                   " isnull(pre.Observacoes, '') AS Observacao, 'PV' AS Origem, 0 AS FaturarPeloValorLiquido, 0 AS CodCondicoesPagamento, " &
-                  " isnull(pre.TotalVenda, 0) AS TotalVenda, isnull(pre.TotalVenda, 0) - isnull(pre.DescontoValor, 0) + isnull(pre.AcrescimoValor, 0) + isnull(pre.ValorFrete, 0) AS ValorLiquido, " &
+                  " isnull(pre.ValorTotalProdutos, 0) AS TotalVenda, isnull(pre.ValorTotalProdutos, 0) - isnull(pre.DescontoValor, 0) + isnull(pre.AcrescimoValor, 0) + isnull(pre.ValorFrete, 0) AS ValorLiquido, " &
                   " isnull(pre.DescontoValor, 0) AS DescontoValor, isnull(pre.DescontoPercentual, 0) AS DescontoPercentual, isnull(pre.AcrescimoValor, 0) AS AcrescimoValor, " &
                   " isnull(pre.ValorFrete, 0) AS ValorFrete, isnull(pre.ValorDescontoPromocoes, 0) AS ValorDescontoPromocoes " &
                   " FROM TAB_PreVenda pre LEFT JOIN TAB_Clientes cli ON cli.Cod = pre.CodClientes LEFT JOIN TAB_Funcionarios aux ON aux.Cod = pre.CodFuncionariosAuxiliar " &
@@ -216,12 +217,24 @@ Partial Public Class MOD_PDV
         If Configuracao.Rede = 0 Then
             dt = Tabela(WS.RetornaPreVendaItens(CodPreVenda, Origem, Configuracao.CodEmpresas))
         Else
-            dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT it.*, it.CodProdutos AS CodProdutos, isnull(pro.Descricao, '') AS Descricao, isnull(pro.Referencia, '') AS Referencia, " &
-                                                 " it.Quantidade * it.ValorUnitario AS ValorTotal FROM TAB_PreVendaItens it LEFT JOIN TAB_Produtos pro ON pro.Cod = it.CodProdutos " &
-                                                 " WHERE it.CodPreVenda = @CodPreVenda ORDER BY it.Cod", New SqlClient.SqlParameter("@CodPreVenda", CodPreVenda)))
+            dt = Tabela(modiDB.ConsultaSQLDataSet(SqlItensPreVenda, New SqlClient.SqlParameter("@CodPreVenda", CodPreVenda)))
         End If
-        Entidades.Serializacao(Of Entidades.ItemVenda).Serialize(ListaDe(Of Entidades.ItemVenda)(dt), Entidades.Enumerados.pathArquivo.ItemVenda)
+        Entidades.Serializacao(Of Entidades.ItemVenda).Serialize(Numera(ListaDe(Of Entidades.ItemVenda)(dt)), Entidades.Enumerados.pathArquivo.ItemVenda)
     End Sub
+
+    ''' <summary>
+    ''' Items of a pre-sale under the names of ItemVenda.
+    ''' </summary>
+    Private Const SqlItensPreVenda As String = "SELECT it.*, it.Preco AS ValorUnitario, it.Total AS ValorTotal, it.DescontoValor AS ValorDesconto, " &
+                                               " isnull(it.DescricaoProduto, pro.Descricao) AS Descricao, isnull(pro.UnidadeVenda, '') AS Unidade " &
+                                               " FROM TAB_PreVendaItens it LEFT JOIN TAB_Produtos pro ON pro.Cod = it.CodProdutos WHERE it.CodPreVenda = @CodPreVenda ORDER BY it.Cod"
+
+    Private Shared Function Numera(ByVal itens As List(Of Entidades.ItemVenda)) As List(Of Entidades.ItemVenda)
+        For i = 0 To itens.Count - 1
+            itens(i).Item = i + 1
+        Next
+        Return itens
+    End Function
 
     Public Function RetornaPreVendaParcelas(ByVal CodPreVenda As Integer, ByVal Origem As String) As List(Of Entidades.ParcelasVenda)
         If Configuracao.Rede = 0 Then Return ListaDe(Of Entidades.ParcelasVenda)(Tabela(WS.RetornaPreVendaTitulos(CodPreVenda, Origem)))
@@ -290,7 +303,7 @@ Partial Public Class MOD_PDV
 
     Public Function RetornaDadosNFItens(ByVal CodNotas As Integer) As List(Of Entidades.ItemVenda)
         If Configuracao.Rede = 0 Then Return ListaDe(Of Entidades.ItemVenda)(Tabela(WS.RetornaDadosNFItens(CodNotas)))
-        Return ListaDe(Of Entidades.ItemVenda)(Tabela(modiDB.ConsultaSQLDataSet("SELECT it.*, isnull(pro.Descricao, '') AS Descricao FROM TAB_PreVendaItens it LEFT JOIN TAB_Produtos pro ON pro.Cod = it.CodProdutos WHERE it.CodPreVenda = @Cod ORDER BY it.Cod", New SqlClient.SqlParameter("@Cod", CodNotas))))
+        Return Numera(ListaDe(Of Entidades.ItemVenda)(Tabela(modiDB.ConsultaSQLDataSet(SqlItensPreVenda, New SqlClient.SqlParameter("@CodPreVenda", CodNotas)))))
     End Function
 
     Public Function RetornaDadosNFPagamentos(ByVal CodNotas As Integer) As List(Of Entidades.ParcelasVenda)

@@ -22,15 +22,21 @@ Public Class MOD_RegrasPromocoes
                 _regras = New List(Of Evvavex.RegrasPromocoes.Entidades.Regras)
                 If ds IsNot Nothing AndAlso ds.Tables.Count > 0 Then
                     For Each linha As DataRow In ds.Tables(0).Rows
+                        ' Columns the rules' source does not send read as empty.
+                        Dim valor = Function(coluna As String) If(linha.Table.Columns.Contains(coluna), linha(coluna), DBNull.Value)
                         _regras.Add(New Evvavex.RegrasPromocoes.Entidades.Regras With {
                             .Cod = linha("Cod"), .Ativo = True,
-                            .CodProdutos = If(IsDBNull(linha("CodProdutos")), 0, linha("CodProdutos")),
-                            .CodProdutosGrupos = If(IsDBNull(linha("CodProdutosGrupos")), Nothing, CType(linha("CodProdutosGrupos"), Integer?)),
-                            .DataInicial = If(IsDBNull(linha("DataInicial")), Date.MinValue, linha("DataInicial")),
-                            .DataFinal = If(IsDBNull(linha("DataFinal")), Date.MaxValue, linha("DataFinal")),
-                            .QuantidadeMinima = modiPDV.RetornaZero(linha("QuantidadeMinima")),
-                            .PrazoMaximo = If(IsDBNull(linha("PrazoMaximo")), Nothing, CType(linha("PrazoMaximo"), Integer?)),
-                            .PercentualDescontoUnitario = modiPDV.RetornaZero(linha("PercentualDescontoUnitario"))})
+                            .CodProdutos = CInt(modiPDV.RetornaZero(valor("CodProdutos"))),
+                            .CodProdutosGrupos = If(IsDBNull(valor("CodProdutosGrupos")), Nothing, CType(valor("CodProdutosGrupos"), Integer?)),
+                            .CodProdutosMarcas = CInt(modiPDV.RetornaZero(valor("CodProdutosMarcas"))),
+                            .CodProdutosPrecosTipos = CInt(modiPDV.RetornaZero(valor("CodProdutosPrecosTipos"))),
+                            .DataInicial = If(IsDBNull(valor("DataInicial")), Date.MinValue, valor("DataInicial")),
+                            .DataFinal = If(IsDBNull(valor("DataFinal")), Date.MaxValue, valor("DataFinal")),
+                            .QuantidadeMinima = modiPDV.RetornaZero(valor("QuantidadeMinima")),
+                            .PrazoMaximo = If(IsDBNull(valor("PrazoMaximo")), Nothing, CType(valor("PrazoMaximo"), Integer?)),
+                            .PercentualDescontoUnitario = modiPDV.RetornaZero(valor("PercentualDescontoUnitario")),
+                            .ValorDescontoUnitario = modiPDV.RetornaZero(valor("ValorDescontoUnitario")),
+                            .ConsiderarRegraPorProduto = modiPDV.RetornaZero(valor("ConsiderarRegraPorProduto")) <> 0})
                     Next
                 End If
             End If
