@@ -1,0 +1,42 @@
+using System;
+using System.Globalization;
+using System.Text;
+using Jalritor.NF_e.ImpressaoNFCe;
+using Xunit;
+
+namespace Jalritor.NF_e.Tests
+{
+    /// <summary>
+    /// The DANFE NFC-e as PDF through the ReportViewer stand-in (the PDF printer option of the PDV).
+    /// </summary>
+    public class ImpressaoTests : IDisposable
+    {
+        private readonly CultureInfo _cultura = CultureInfo.CurrentCulture;
+
+        public ImpressaoTests()
+        {
+            CultureInfo.CurrentCulture = new CultureInfo("pt-BR");
+        }
+
+        public void Dispose()
+        {
+            CultureInfo.CurrentCulture = _cultura;
+        }
+
+        [Fact]
+        public void DanfeNFCeEmPDF()
+        {
+            var nota = NotaTeste.Nota("65");
+            new EnvioNFCe().GerarNFCe_4_00(nota, NotaTeste.Certificado());
+
+            var relatorio = new ImpressaoPDF().Imprimir(nota, false, false);
+
+            var pdf = relatorio.LocalReport.Render("PDF");
+            var texto = Encoding.GetEncoding("ISO-8859-1").GetString(pdf);
+            Assert.StartsWith("%PDF", texto);
+            Assert.Contains("ARROZ TIPO 1 5KG", texto);
+            Assert.Contains(nota.Ide_ChaveAcessoNFe + " | Dinheiro | 21,00", texto);
+            Assert.Contains("EMITIDA EM AMBIENTE DE HOMOLOGA", texto);
+        }
+    }
+}
