@@ -5,7 +5,6 @@ using Jalritor.SAT.Entidades;
 using Jalritor.SAT.Extrato;
 using Jalritor.SAT.Extrato.ModelView;
 using Jalritor.SAT.ImpressaoCfe;
-using Jalritor.SAT.ImpressaoCfe.CFe;
 using Jalritor.SAT.XML;
 using System;
 using System.Collections.Generic;
