@@ -35,7 +35,25 @@ namespace Jalritor.NF_e
         /// <summary>
         /// Imprimir para a impressora setada no Windows
         /// </summary>
-        ImpressoraWindows = 8
+        ImpressoraWindows = 8,
+        Bematech20ILC = 9,
+        Bematech4200TH = 10,
+        Epson_T70ii = 11,
+        TicketEpson = 12,
+        ElginI7 = 13,
+        ElginI9 = 14,
+        GPRINTER = 15,
+        INNERPRINTER = 16,
+        ESCPOS = 17,
+        ComandosPersonalizados_Termica = 18,
+        Impressora_Laser = 19,
+        PDFA4 = 20,
+        PDFA4_Auto = 21,
+        SAT_SaveBox = 22,
+        // Other names the PDV uses for the models above.
+        Nenhuma = SemImpressora,
+        NenhumaImpressora = SemImpressora,
+        ImpressoraTermicaWindows = ImpressoraWindows
     }
     /// <summary>
     /// The values go up from zero in steps of one, so Padrao is the default.
