@@ -135,7 +135,7 @@ static const char *emitir(int sessao, const char *xml_entrada, const char *abre_
     char cnpj[32] = "", chave[48], ide[512], atributos[160], carimbo[16], valor[32];
     valor_tag(xml_entrada, "<emit>", "CNPJ", cnpj, sizeof cnpj);
     ultimo_ncf++;
-    montar_chave(cnpj, ultimo_ncf, (sessao * 7919) % 1000000, chave);
+    montar_chave(cnpj, ultimo_ncf, (int)(((unsigned)sessao * 7919u) % 1000000u), chave);
 
     time_t t = time(NULL);
     struct tm *d = localtime(&t);
