@@ -89,6 +89,22 @@ namespace Jalritor.TEF.Tests
         }
 
         [Fact]
+        public void ConfirmacaoEscreveCNFComOsDadosDaVenda()
+        {
+            var gerenciador = Gerenciador(null);
+
+            var confirmada = new Transacao(_diretorio, Enumerados.TipoTEF.Auttar_Getnet)
+                .ConfirmacaoVenda("FIN123", "123", "REDE", "998877", "55", false);
+
+            var pedido = gerenciador.Result;
+            Assert.True(confirmada);
+            Assert.Contains("000-000 = CNF", pedido);
+            Assert.Contains("010-000 = REDE", pedido);
+            Assert.Contains("012-000 = 998877", pedido);
+            Assert.Contains("027-000 = FIN123", pedido);
+        }
+
+        [Fact]
         public void SitefExigeCnpjDaEmpresa()
         {
             Assert.Throws<Exception>(() => new Transacao(_diretorio, Enumerados.TipoTEF.Sitef));
