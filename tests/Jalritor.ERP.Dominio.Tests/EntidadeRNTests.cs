@@ -90,5 +90,24 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Empty(db.GetValidationErrors());
             }
         }
+    
+
+        [Fact]
+        public void AlteracaoAuditaSoOsCamposQueMudaram()
+        {
+            using (var db = ContextoSemServidor.Abrir())
+            {
+                var gravada = new Moeda { Cod = 7, Descricao = "Dólar", Simbolo = "US$" };
+                var nova = new Moeda { Cod = 7, Descricao = "Dólar americano", Simbolo = "US$" };
+
+                new Auditoria(db).Gravar(gravada, gravada, db, "Moedas");
+                new Auditoria(db).Gravar(gravada, nova, db, "Moedas");
+
+                var registro = db.ChangeTracker.Entries<TAB_Auditoria>().Single().Entity;
+                Assert.Equal("Alterou", registro.Acao);
+                Assert.Equal("7", registro.Chave);
+                Assert.Equal("Alterou Moedas. [7] Descricao: Dólar -> Dólar americano", registro.Texto);
+            }
+        }
     }
 }

@@ -12,15 +12,19 @@ namespace Jalritor.ERP.Dominio.Tests
         /// <summary>
         /// The store side of the model the context builds from the assembly's *Map classes.
         /// </summary>
-        private static XElement TabelaDoBanco(string tabela)
+        private static XElement ModeloDoBanco()
         {
             var texto = new StringWriter();
             using (var db = ContextoSemServidor.Abrir())
             using (var xml = XmlWriter.Create(texto))
                 EdmxWriter.WriteEdmx(db, xml);
 
-            var ssdl = XDocument.Parse(texto.ToString()).Descendants().Single(e => e.Name.LocalName == "StorageModels");
-            return ssdl.Descendants().Single(e => e.Name.LocalName == "EntityType" && (string)e.Attribute("Name") == tabela);
+            return XDocument.Parse(texto.ToString()).Descendants().Single(e => e.Name.LocalName == "StorageModels");
+        }
+
+        private static XElement TabelaDoBanco(string tabela)
+        {
+            return ModeloDoBanco().Descendants().Single(e => e.Name.LocalName == "EntityType" && (string)e.Attribute("Name") == tabela);
         }
 
         private static XElement Coluna(XElement tabela, string nome)
@@ -39,6 +43,21 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Equal("money", (string)Coluna(configuracao, "ValorMinimoBoleto").Attribute("Type"));
             Assert.Equal("date", (string)Coluna(configuracao, "DataUltimaVerificacaoNCM").Attribute("Type"));
             Assert.Equal("5", (string)Coluna(configuracao, "DespesasAcessoriasClienteNFHoraInicialTurno").Attribute("MaxLength"));
+        }
+    
+
+        [Fact]
+        public void TabelasDeOutrosEsquemasERelacoesVemDosMapas()
+        {
+            var ssdl = ModeloDoBanco();
+
+            var contas = ssdl.Descendants().Single(e => e.Name.LocalName == "EntitySet" && (string)e.Attribute("Table") == "TAB_Contas");
+            Assert.Equal("crm", (string)contas.Attribute("Schema"));
+
+            var tipologia = ssdl.Descendants().Where(e => e.Name.LocalName == "ReferentialConstraint")
+                .Single(r => r.Elements().Any(e => e.Name.LocalName == "Principal" && e.Descendants().Any(p => (string)p.Attribute("Name") == "Cod"))
+                          && r.Elements().Any(e => e.Name.LocalName == "Dependent" && (string)e.Attribute("Role") == "TAB_Cidades" && e.Descendants().Any(p => (string)p.Attribute("Name") == "CodTipologia")));
+            Assert.Equal("TAB_ClientesTipologia", (string)tipologia.Elements().Single(e => e.Name.LocalName == "Principal").Attribute("Role"));
         }
     }
 }

@@ -1,4 +1,6 @@
 using System;
+using System.Collections.Generic;
+using System.Linq;
 using System.Web;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelAuditoria;
@@ -57,6 +59,37 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio
                 if (salvar)
                     _db.SaveChanges();
             }
+        }
+
+        /// <summary>
+        /// Records an update by comparing the stored row with the new one: one "Alterou" entry
+        /// listing each plain field whose value changed ("Campo: antes -> depois"), keyed by Cod.
+        /// Nothing is written when no field changed.
+        /// </summary>
+        public void Gravar<T>(T anterior, T atual, DataBaseEntities db, string objeto = null) where T : class
+        {
+            var alteracoes = new List<string>();
+            foreach (var propriedade in typeof(T).GetProperties().Where(p => p.CanRead && p.GetIndexParameters().Length == 0 && CampoSimples(p.PropertyType)))
+            {
+                var antes = anterior == null ? null : propriedade.GetValue(anterior);
+                var depois = propriedade.GetValue(atual);
+                if (!Equals(antes, depois))
+                    alteracoes.Add(string.Format("{0}: {1} -> {2}", propriedade.Name, antes, depois));
+            }
+
+            if (alteracoes.Count == 0)
+                return;
+
+            objeto = objeto ?? typeof(T).Name.Replace("TAB_", string.Empty);
+            var chave = typeof(T).GetProperty("Cod")?.GetValue(atual)?.ToString() ?? string.Empty;
+
+            new Auditoria(db ?? _db).Gravar(Acao.Alterou, string.Format("Alterou {0}. [{1}] {2}", objeto, chave, string.Join("; ", alteracoes)), objeto, chave);
+        }
+
+        private static bool CampoSimples(Type tipo)
+        {
+            tipo = Nullable.GetUnderlyingType(tipo) ?? tipo;
+            return tipo.IsPrimitive || tipo.IsEnum || tipo == typeof(string) || tipo == typeof(decimal) || tipo == typeof(DateTime) || tipo == typeof(TimeSpan) || tipo == typeof(Guid);
         }
 
         private static string EnderecoRequisicao()

@@ -12,6 +12,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos
         /// </summary>
         public enum TipoIntegracao
         {
+            Default = 0,
+            Nenhum = 0,
+            NaoInformado = 0,
+            NaoAplicavel = 0,
             [Description("SIGA")]
             [ModulosHelper(ModuloMenu.Agrotoxicos_Integracoes_SIGA)]
             SIGA = 1,
@@ -34,6 +38,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos
         /// </summary>
         public enum TipoUnidadesMedidas
         {
+            Default = 0,
             [Description("Área a Tratar")]
             Area_Tratar = 1,
 

@@ -7,6 +7,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     /// </summary>
     public enum RequisicoesComprasPrioridade
     {
+        Nenhum = 0,
         [Description("Normal")]
         Normal = 1,
         [Description("Urgente")]

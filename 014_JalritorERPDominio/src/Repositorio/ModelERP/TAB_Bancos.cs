@@ -36,6 +36,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodEmpresas { get; set; }
 		public int? CodBancosLiquidacaoRetornos { get; set; }
 		public int Cod { get; set; }
+		public bool ControlarFechamentoCaixa { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual TAB_Empresas TAB_Empresas { get; set; }
 		public virtual ICollection<TAB_BancosCertificados> TAB_BancosCertificados { get; set; }

@@ -16,12 +16,12 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public decimal? ValorMinimoBoleto { get; set; }
 		public string DespesasAcessoriasClienteNFHoraInicialTurno { get; set; }
 		public decimal? PercentualCorrecaoPrecoVendaCustoBaseAVista { get; set; }
-		public bool UsarMeiosPagamentos { get; set; }
 		public bool UtilizarComposicaoPrecoVenda { get; set; }
-		public string PlanoAtivo { get; set; }
-		public bool HabilitaAssociacaoProdutosPorEmpresa { get; set; }
-		public bool ControleAprovacaoAlcadasOrdemCompra { get; set; }
 		public bool ObrigarNCMCotacao { get; set; }
+		public string PlanoAtivo { get; set; }
+		public int? UsarMeiosPagamentos { get; set; }
+		public bool HabilitaAssociacaoProdutosPorEmpresa { get; set; }
+		public ControleAprovacaoAlcadasOrdemCompra ControleAprovacaoAlcadasOrdemCompra { get; set; }
 		public bool HabilitarGeracaoArquivosRemessaRetornoBancarioNovoFormato { get; set; }
 	}
 }

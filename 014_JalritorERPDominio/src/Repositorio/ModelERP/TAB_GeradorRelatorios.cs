@@ -17,7 +17,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int CodUsuarios { get; set; }
 		public int CodMenuTipos { get; set; }
 		public int? CodMenuSubTipos { get; set; }
-		public TipoConteudoMensagem Finalidade { get; set; }
+		public GeradorRelatoriosFinalidade? Finalidade { get; set; }
 
 		public virtual TAB_MenuSubTipo TAB_MenuSubTipo { get; set; }
 		public virtual TAB_MenuTipo TAB_MenuTipo { get; set; }

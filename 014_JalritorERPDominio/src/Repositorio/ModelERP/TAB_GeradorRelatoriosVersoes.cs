@@ -17,7 +17,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int Cod { get; set; }
 		public int CodUsuariosCriacao { get; set; }
 		public int? CodGeradorRelatorios { get; set; }
-		public string Status { get; set; }
+		public StatusVersaoGeradorRelatorios Status { get; set; }
 
 		public virtual TAB_GeradorRelatorios TAB_GeradorRelatorios { get; set; }
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }

@@ -120,9 +120,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodProdutosGrupos { get; set; }
 		public int CodProdutosCategoriaFiscal { get; set; }
 		public int? CodProdutoPai { get; set; }
-		public bool PermiteVendaFracionada { get; set; }
 		public string Descricao { get; set; }
 		public bool Ativo { get; set; }
+		public int? PermiteVendaFracionada { get; set; }
 
 		public virtual TAB_CamposEspecificosConfigurador TAB_CamposEspecificosConfigurador_Venda { get; set; }
 		public virtual TAB_ProdutosAgrotoxicos TAB_ProdutosAgrotoxicos { get; set; }

@@ -9,6 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     /// </summary>
     public enum TipoDocumento
     {
+        Nenhum = 0,
         [Description("Pré-Venda")]
         [ModulosHelper(ModuloMenuEnum.ModuloMenu.PreVendas)]
         PreVenda = 1,

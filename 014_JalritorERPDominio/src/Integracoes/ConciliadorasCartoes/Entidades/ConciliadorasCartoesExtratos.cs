@@ -45,6 +45,8 @@ namespace Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades
         /// </summary>
         public enum ConciliadoraCartao
         {
+            Nenhuma = 0,
+            NA = 0,
             [Description("Boa Vista")]
             [Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes.ModulosHelper(AtualizacaoDataBase.Enumerados.ModuloMenuEnum.ModuloMenu.C13_C15_7_BoaVista)]
             BoaVista = 1,
@@ -62,6 +64,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades
 
         public enum TipoOperacao
         {
+            Nenhum = 0,
             [Description("Crédito")] Credito = 1,
             [Description("Débito")] Debito = 2,
         }

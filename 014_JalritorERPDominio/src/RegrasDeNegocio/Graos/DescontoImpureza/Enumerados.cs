@@ -10,6 +10,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.DescontoImpureza
         /// </summary>
         public enum TipoImpureza : byte
         {
+            NaoDefinido = 0,
             [Description("Impureza")]
             Impureza = 1,
             [Description("Ardido")]
