@@ -63,7 +63,7 @@ namespace Jalritor.NF_e
                 ValidarXml.ValidarXMLConfirmacaoRecebimento_v4_00(soap);
 
                 //Envia o Xml
-                XmlDocument documento = new Transmissao().TransmitirNFE(soap, certificado, url, webProxy: null, 
+                XmlDocument documento = new Transmissao().TransmitirNFE(soap, certificado, url, proxy: null, 
                     TransmitirNFe4_00 : nfe.TransmitirNFe4_00);
 
                 //Trata o retorno do envio da Manifestação para a nfe
@@ -156,7 +156,7 @@ namespace Jalritor.NF_e
             string chaveNFe = nfe.Ide_ChaveAcessoNFe;
 
             //Obtém o item do Enumerador que contém o Código do Evento
-            string codigoItemDoEnumerado = EnumHelper.RetornaIdDoEnumerado(tipoEvento, typeof(Tipo_Manifestacao_NFE));
+            string codigoItemDoEnumerado = EnumHelper.RetornaIdDoEnumeradoInt(tipoEvento, typeof(Tipo_Manifestacao_NFE)).ToString();
 
             //******************************************************
             //Identificador da TAG a ser assinada

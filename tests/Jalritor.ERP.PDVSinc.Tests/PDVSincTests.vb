@@ -1,0 +1,280 @@
+Imports System.Reflection
+Imports Jalritor.ERP.PDVSinc
+Imports Jalritor.ERP.PDVSinc.Entidades
+
+' Every test reads or writes Configuracao.xml beside the program, so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class PDVSincTests
+    Implements IDisposable
+
+    Private ReadOnly Pasta As String = Path.Combine(Path.GetTempPath(), "pdvsinc-" & Guid.NewGuid().ToString("N")) & "/"
+
+    Public Sub New()
+        ' The program reads and writes dates and numbers the Brazilian way, as it runs in pt-BR.
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.DefaultThreadCurrentCulture
+        Directory.CreateDirectory(Pasta)
+        File.Delete(Serializacao(Of Configuracoes).CarregaPathArquivo(Enumerados.pathArquivo.Configuracao))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Pasta, True)
+    End Sub
+
+    <Theory>
+    <InlineData(Enumerados.TipoSincronizador.Integracao_Campari, GetType(frmCampari))>
+    <InlineData(Enumerados.TipoSincronizador.DOW, GetType(frmDow))>
+    <InlineData(Enumerados.TipoSincronizador.Red_Bull, GetType(frmRedBul))>
+    Public Sub StartOpensTheScreenOfTheConfiguredSyncType(tipo As Enumerados.TipoSincronizador, tela As Type)
+        Using sql As New SqlServerStub, start As New frmStart
+            sql.Configura(New Configuracoes With {.TipoSincronizador = tipo, .HorarioSalvar = "23:59"})
+            GetType(frmStart).GetMethod("AbreTela", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(start, Nothing)
+            Dim aberta As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) Not TypeOf f Is frmStart)
+            Try
+                Assert.IsType(tela, aberta)
+            Finally
+                aberta.Hide()
+                aberta.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CampariCustomerFileHasItsHeaderAndFixedWidthLines()
+        Dim clientes As New clsCampariClientes
+        clientes.Cabecalho.Arquivo = Pasta & "CLIENTES.txt"
+        clientes.Cabecalho.TipoRegisto = "0"
+        clientes.Cabecalho.Identificador = "XM_CLIE"
+        clientes.Cabecalho.CNPJFornecedor = "12.345.678/0001-90"
+        clientes.Cabecalho.Clientes.Add(New clsCampariClientes.cClientes With {.TipoRegistro = "1", .CNPJAgenteDistribuicao = "11222333000144",
+            .IdentificacaoCliente = "98765432100", .RazaoSocial = "José Peçanha", .CEP = "89010000", .Representatividade = "2"})
+
+        clientes.Gerar()
+
+        Dim linhas As String() = File.ReadAllLines(clientes.Cabecalho.Arquivo)
+        Assert.Equal("0XM_CLIE12345678000190", linhas(0))
+        Assert.Equal(326, linhas(1).Length)
+        Assert.Equal("111222333000144" & "98765432100".PadRight(18) & "Jose Pecanha".PadRight(40), linhas(1).Substring(0, 73))
+        Assert.Equal("89010-000", linhas(1).Substring(1 + 14 + 18 + 40 + 40 + 30, 9))
+        Assert.False(File.Exists(Pasta & "CLIENTES.tmp"))
+    End Sub
+
+    <Fact>
+    Public Sub DJPDVCustomerFileMarksInactiveCustomersAsDeleted()
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioGravacaoDJPDV = Pasta}, Enumerados.pathArquivo.Configuracao)
+        Directory.CreateDirectory(Pasta & "GERACAO")
+        Dim clientes As New clsDJPDVClientes
+        clientes.ListaClientes.Add(New clsDJPDVClientes.cClientes With {.Codigo = 7, .Nome = "Ana", .CPF_CNPJ = "123", .DataCadastro = "01012024", .FlagAtivo = True})
+        clientes.ListaClientes.Add(New clsDJPDVClientes.cClientes With {.Codigo = 8, .Nome = "Bia", .CPF_CNPJ = "456", .DataCadastro = "01012024", .FlagAtivo = False})
+
+        clientes.Gerar()
+
+        Dim linhas As String() = File.ReadAllLines(Pasta & "CLIENTE.txt")
+        Assert.Equal(2, linhas.Length)
+        Assert.StartsWith("7".PadRight(20) & " " & "Ana".PadRight(50), linhas(0))
+        Assert.EndsWith("000000", linhas(0))
+        Assert.EndsWith("-00001", linhas(1))
+        Assert.Equal(linhas(0).Length, linhas(1).Length)
+    End Sub
+
+    <Fact>
+    Public Sub GravaDadosWritesEachValueAsItsColumnTypeNeeds()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes)
+            Dim db As New MOD_DB
+            db.ExecutaSQL("Create Table TAB_Teste (Cod int, Descricao varchar(50), Valor decimal(18,2), Preco money, Data datetime, Dia smalldatetime, Ativo bit, Qtd int, Obs varchar(20))")
+            Dim campos As New ArrayList From {"Descricao", "Valor", "Preco", "Data", "Dia", "Ativo", "Qtd", "Obs"}
+            Dim valores As New ArrayList From {"O'Brien", "1.234,50", "", New Date(2024, 2, 1, 10, 20, 30), New Date(2024, 3, 5), True, "", ""}
+
+            Dim comando As String = db.GravaDados("TAB_Teste", False, 5, "", True, campos, valores)
+
+            Assert.Equal(" Set dateformat dmy; Insert Into TAB_Teste (Cod, Descricao, Valor, Preco, Data, Dia, Ativo, Qtd, Obs) values (5, 'O''Brien', 1234.50, 0, " &
+                         "convert(datetime,'01/02/2024 10:20:30',103), convert(datetime,'05/03/2024',103), '1', null, '')", comando)
+
+            Assert.Equal("", db.GravaDados("TAB_Teste", False, 5, "", False, campos, valores))
+            Dim linha As DataRow = db.GeraTabela("Select * From TAB_Teste").Rows(0)
+            Assert.Equal("O'Brien", linha("Descricao"))
+            Assert.Equal(1234.5D, CDec(linha("Valor")))
+            Assert.Equal(New Date(2024, 2, 1, 10, 20, 30), linha("Data"))
+            Assert.True(IsDBNull(linha("Qtd")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CampariExportWritesTheFilesOfTheSuppliersSales()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .SiglaFornecedor = "CMP", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+
+            Using frm As New frmCampari
+                Assert.Equal("", frm.GerarArquivos(Today, Today))
+            End Using
+
+            Dim sufixo As String = "_CMP_" & Format(Today, "yyyyMMdd") & ".txt"
+            Dim vendas As String() = File.ReadAllLines(Pasta & "VENDAS" & sufixo)
+            Assert.Equal("0XM_VEND55666777000188", vendas(0))
+            Assert.Equal(2, vendas.Length)
+            Assert.Equal(177, vendas(1).Length)
+            Assert.StartsWith("1" & "11222333000144" & "12345678901".PadRight(18) & Format(Today, "yyyyMMdd") & "321".PadRight(20) & "00000007891234", vendas(1))
+            Assert.Equal("000000000000004.0000" & "00025.00", vendas(1).Substring(75, 28).Replace(",", "."))
+            Assert.Single(File.ReadAllLines(Pasta & "CLIENTES" & sufixo).Skip(1))
+            Assert.Contains("Vera", File.ReadAllLines(Pasta & "FORCAVENDAS" & sufixo)(1))
+            Assert.Contains("L1", File.ReadAllLines(Pasta & "ESTOQUES" & sufixo)(1))
+            Assert.Equal(3, File.ReadAllLines(Pasta & "PRODUTOS" & sufixo).Length)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DowExportWritesTheSalesOfTheConfiguredCustomersAndTheStock()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .CodClientes = "9", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+
+            Using frm As New frmDow
+                Assert.Equal("", frm.GerarArquivos(Today, Today))
+            End Using
+
+            Dim vendas As String() = File.ReadAllLines(Pasta & "DOW_VENDAS_" & Format(Today, "yyyyMMdd") & ".txt")
+            Assert.Equal({"CNPJ_DISTRIBUIDOR;DATA;NOTA;CPF_CNPJ_CLIENTE;CLIENTE;CIDADE;UF;PRODUTO;DESCRICAO;QUANTIDADE;VALOR_TOTAL",
+                          "11222333000144;" & Format(Today, "dd/MM/yyyy") & ";321;12345678901;Bar do Zé;Blumenau;SC;7891234;Bitter 900ml;4.000;100.00"}, vendas)
+            Dim estoque As String() = File.ReadAllLines(Pasta & "DOW_ESTOQUE_" & Format(Today, "yyyyMMdd") & ".txt")
+            Assert.Equal("11222333000144;" & Format(Today, "dd/MM/yyyy") & ";7891234;Bitter 900ml;L1;12.000", estoque(1))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RedBullExportWritesTodaysInvoicesOfTheSupplier()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+            Dim db As New MOD_DB
+            db.ExecutaSQL("Create Table TAB_ClientesAtividades (Cod int, Descricao varchar(60))")
+            db.ExecutaSQL("Insert Into TAB_ClientesAtividades Values (4, 'Bar')")
+
+            Using frm As New frmRedBul
+                Assert.Equal("", GetType(frmRedBul).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Dim notas As String() = File.ReadAllLines(Pasta & "invoice.txt")
+            Assert.Equal(2, notas.Length)
+            Assert.Equal({"11219022", "9", "Bar do Ze", "Ze Bar", "Rua A", "Blumenau", "89010000", "4", "321", "10"}, notas(1).Split(ChrW(9)).Take(10))
+            Assert.Equal(2, File.ReadAllLines(Pasta & "stock.txt").Length)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TELTENIXImportSetsCreditLimitStatusAndWorkplaceOfTheEmployees()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.ValorLimiteCredito = 300})
+            Dim db As New MOD_DB
+            For Each comando In {"Create Table TAB_Clientes (Cod int, Descricao varchar(60), LimiteCredito money, Ativo bit, Observacao varchar(500))",
+                                 "Insert Into TAB_Clientes Values (1, 'Ana', 0, 0, '')",
+                                 "Insert Into TAB_Clientes Values (2, 'Bia', 500, 1, 'VIP')"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+            File.WriteAllLines(Pasta & "func.txt", {"0000000001" & "Ana".PadRight(40) & "7  " & "SSA", "0000000002" & "Bia".PadRight(40) & "12 " & "NSI", "0000000099" & "Ninguem".PadRight(40) & "1  SSA"})
+
+            Using frm As New frmTELTENIX
+                GetType(frmTELTENIX).GetProperty("txtArquivoImportar", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm).Text = Pasta & "func.txt"
+                Assert.Equal("", GetType(frmTELTENIX).GetMethod("LerArquivo", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing))
+            End Using
+
+            Dim clientes As DataTable = db.GeraTabela("Select Cod, LimiteCredito, Ativo, Observacao From TAB_Clientes Order By Cod")
+            Assert.Equal({300D, 0D}, clientes.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("LimiteCredito"))))
+            Assert.Equal({True, False}, clientes.Rows.Cast(Of DataRow).Select(Function(r) CBool(r("Ativo"))))
+            Assert.Equal("Local de trabalho do funcionário: 007", clientes.Rows(0)("Observacao"))
+            Assert.Equal("VIP" & Environment.NewLine & "Local de trabalho do funcionário: 012", clientes.Rows(1)("Observacao"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DJPDVSaleFileIsSentToTheERPAndMovedToLIDOS()
+        Dim porta As Integer = PortaLivre()
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodNaturezaOperacaoDJPDV = "5",
+            .BancoCaixaVendasDJPDV = "2", .CodUsuario = "4", .UrlWebServiceEvraLixPDVSQL = "http://127.0.0.1:" & porta & "/ws_alvolin.asmx"}, Enumerados.pathArquivo.Configuracao)
+        Directory.CreateDirectory(Pasta & "LIDOS")
+        Dim doc As String() = Enumerable.Repeat("", 32).ToArray()
+        doc(0) = "DOC" : doc(1) = "3" : doc(4) = "123" : doc(5) = "RV" : doc(7) = "20240305" : doc(12) = "9" : doc(17) = "12.50" : doc(18) = "-2.50"
+        doc(23) = "N" : doc(25) = "0" : doc(26) = "7" : doc(29) = "obrigado" : doc(31) = "2D"
+        Dim dit As String() = Enumerable.Repeat("", 14).ToArray()
+        dit(0) = "DIT" : dit(4) = "123" : dit(7) = "10" : dit(8) = "2.000" : dit(9) = "6.25" : dit(10) = "0" : dit(11) = "T" : dit(12) = "17.00" : dit(13) = "N"
+        File.WriteAllLines(Pasta & "cx1.djm", {String.Join("|", doc), String.Join("|", dit), "DPG|3||||123|DH||10.00", "FIM"})
+
+        Dim pedido As String = Nothing
+        Using servico As New Net.HttpListener
+            servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
+            servico.Start()
+            Dim resposta = Threading.Tasks.Task.Run(
+                Sub()
+                    Dim contexto = servico.GetContext()
+                    pedido = New StreamReader(contexto.Request.InputStream).ReadToEnd()
+                    Dim corpo As Byte() = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
+                        "<GravaSinvVendaResponse xmlns=""http://tempuri.org/""><GravaSinvVendaResult>1</GravaSinvVendaResult></GravaSinvVendaResponse></soap:Body></soap:Envelope>")
+                    contexto.Response.ContentType = "text/xml; charset=utf-8"
+                    contexto.Response.OutputStream.Write(corpo, 0, corpo.Length)
+                    contexto.Response.Close()
+                End Sub)
+
+            Using frm As New frmDJPDV
+                GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+            End Using
+            Assert.True(resposta.Wait(TimeSpan.FromSeconds(30)))
+        End Using
+
+        Dim envelope As XElement = XElement.Parse(pedido)
+        Dim venda As XElement = envelope.Descendants(XName.Get("GravaSinvVenda", "http://tempuri.org/")).Single()
+        Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
+        Assert.Equal({"1", "9", "7", "05/03/2024", "123", "CF", "2D", "5", "3", "4"},
+                     {campo("CodEmpresas"), campo("CodClientes"), campo("CodFuncionarios"), campo("DataEmissao"), campo("NumeroNota"), campo("Serie"),
+                      campo("Modelo"), campo("CodNaturezaOperacao"), campo("CodTerminal"), campo("CodUsuariosCriacao")})
+        Assert.Equal({"12,50", "2,50", "10,00"}, {campo("ValorTotalProduto"), campo("DescontoValor"), campo("ValorTotalNota")})
+        Dim item As XElement = venda.Descendants("NotasItens").Single()
+        Assert.Equal({"10", "2.000", "6.250", "12.50", "17.00", "5.102"}, {"CodProdutos", "Quantidade", "Preco", "Total", "PercentualAliquotaICM", "CFOP"}.Select(Function(n) item.Element(n).Value))
+        Assert.Empty(Directory.GetFiles(Pasta, "*.djm"))
+        Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
+    End Sub
+
+    Private Shared Function PortaLivre() As Integer
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        PortaLivre = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+        listener.Stop()
+    End Function
+
+    ''' <summary>
+    ''' One sale today, by company 1 to customer 9, of product 10 of supplier 50 (and of product 11 of no
+    ''' supplier), with a stock lot of product 10.
+    ''' </summary>
+    Private Shared Sub CriaVendaDoFornecedor()
+        Dim db As New MOD_DB
+        For Each comando In {
+            "Create Table TAB_Empresas (Cod int, CNPJ varchar(18))",
+            "Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2))",
+            "Create Table TAB_Clientes (Cod int, Descricao varchar(60), Endereco varchar(60), Bairro varchar(30), CEP varchar(9), CodCidades int, CPF varchar(14), CNPJ varchar(18), NomeFantasia varchar(60), CodAtividades int)",
+            "Create Table TAB_Funcionarios (Cod int, Descricao varchar(60), CodFuncionarios int)",
+            "Create Table TAB_Produtos (Cod int, Descricao varchar(60), Referencia varchar(20), Ativo bit)",
+            "Create Table TAB_ProdutosFornecedores (CodClientes int, CodProdutos int)",
+            "Create Table TAB_Notas (Cod int, CodEmpresas int, CodClientes int, NumeroNota int, DataEmissao datetime, Situacao char(1), CodVendedor int, CodNaturezaOperacao int)",
+            "Create Table TAB_NaturezaOperacao (Cod int, Bonificacao bit, IntegraRedBull bit)",
+            "Insert Into TAB_NaturezaOperacao Values (5, 0, 1)",
+            "Create Table TAB_NotasItens (Cod int, CodNotas int, CodProdutos int, QuantidadeLiquida decimal(18,4), ValorTotal money)",
+            "Create Table TAB_Kardex (Cod int, CodProdutos int, Lote varchar(13), CodEmpresas int, TipoEstoque int, EstoqueAtual decimal(18,4), Data datetime)",
+            "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44')",
+            "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC')",
+            "Insert Into TAB_Clientes Values (50, 'Campari do Brasil', '', '', '', 1, '', '55.666.777/0001-88', '', 0)",
+            "Insert Into TAB_Clientes Values (9, 'Bar do Zé', 'Rua A', 'Centro', '89010-000', 1, '123.456.789-01', '', 'Zé Bar', 4)",
+            "Insert Into TAB_Funcionarios Values (3, 'Vera', 2)",
+            "Insert Into TAB_Funcionarios Values (2, 'Gil', 0)",
+            "Insert Into TAB_Produtos Values (10, 'Bitter 900ml', '7891234', 1)",
+            "Insert Into TAB_Produtos Values (11, 'Outro', '', 1)",
+            "Insert Into TAB_ProdutosFornecedores Values (50, 10)",
+            "Insert Into TAB_Notas Values (1, 1, 9, 321, getdate(), 'N', 3, 5)",
+            "Insert Into TAB_NotasItens Values (1, 1, 10, 4, 100)",
+            "Insert Into TAB_NotasItens Values (2, 1, 11, 1, 7)",
+            "Insert Into TAB_Kardex Values (1, 10, 'L1', 1, 1, 12, getdate())"}
+            Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+        Next
+    End Sub
+
+End Class
