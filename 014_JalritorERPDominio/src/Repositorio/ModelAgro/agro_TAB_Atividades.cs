@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelAgro
 {
-	public class agro_TAB_Atividades
+	public partial class agro_TAB_Atividades
 	{
 		public agro_TAB_Atividades()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelAgro
 {
-	public class agro_TAB_OcorrenciasImagens
+	public partial class agro_TAB_OcorrenciasImagens
 	{
 		public int Cod { get; set; }
 	}

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
 {
-	public class agrotoxico_TAB_ReceitaAgronomica
+	public partial class agrotoxico_TAB_ReceitaAgronomica
 	{
 		public agrotoxico_TAB_ReceitaAgronomica()
 		{

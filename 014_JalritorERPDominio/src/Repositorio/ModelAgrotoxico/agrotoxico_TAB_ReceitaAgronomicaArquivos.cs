@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
 {
-	public class agrotoxico_TAB_ReceitaAgronomicaArquivos
+	public partial class agrotoxico_TAB_ReceitaAgronomicaArquivos
 	{
 		public int Cod { get; set; }
 		public int CodReceitaAgronomica { get; set; }

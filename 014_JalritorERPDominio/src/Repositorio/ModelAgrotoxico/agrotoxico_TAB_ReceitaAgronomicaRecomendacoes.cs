@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
 {
-	public class agrotoxico_TAB_ReceitaAgronomicaRecomendacoes
+	public partial class agrotoxico_TAB_ReceitaAgronomicaRecomendacoes
 	{
 		public int Cod { get; set; }
 		public decimal? Quantidade { get; set; }

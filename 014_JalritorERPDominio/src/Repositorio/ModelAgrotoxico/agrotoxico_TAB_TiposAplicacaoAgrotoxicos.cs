@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
 {
-	public class agrotoxico_TAB_TiposAplicacaoAgrotoxicos
+	public partial class agrotoxico_TAB_TiposAplicacaoAgrotoxicos
 	{
 		public agrotoxico_TAB_TiposAplicacaoAgrotoxicos()
 		{

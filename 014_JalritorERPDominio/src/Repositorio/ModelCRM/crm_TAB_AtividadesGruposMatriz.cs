@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public class crm_TAB_AtividadesGruposMatriz
+	public partial class crm_TAB_AtividadesGruposMatriz
 	{
 		public crm_TAB_AtividadesGruposMatriz()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public class crm_TAB_AtividadesStatusTarefasTipos
+	public partial class crm_TAB_AtividadesStatusTarefasTipos
 	{
 		public int Cod { get; set; }
 		public int CodAtividadesStatus { get; set; }

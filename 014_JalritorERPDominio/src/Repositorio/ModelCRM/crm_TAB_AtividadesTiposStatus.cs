@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public class crm_TAB_AtividadesTiposStatus
+	public partial class crm_TAB_AtividadesTiposStatus
 	{
 		public int Cod { get; set; }
 		public int CodAtividadesStatus { get; set; }

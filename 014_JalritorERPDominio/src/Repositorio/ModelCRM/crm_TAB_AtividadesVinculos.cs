@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public class crm_TAB_AtividadesVinculos
+	public partial class crm_TAB_AtividadesVinculos
 	{
 		public int CodAtividadesAntecessor { get; set; }
 		public int CodAtividadesSucessor { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public class crm_TAB_ConfiguracoesAzureDevops
+	public partial class crm_TAB_ConfiguracoesAzureDevops
 	{
 		public int Cod { get; set; }
 	}

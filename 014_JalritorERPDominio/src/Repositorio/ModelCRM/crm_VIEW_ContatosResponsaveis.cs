@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public class crm_VIEW_ContatosResponsaveis
+	public partial class crm_VIEW_ContatosResponsaveis
 	{
 		public int Cod { get; set; }
 	}

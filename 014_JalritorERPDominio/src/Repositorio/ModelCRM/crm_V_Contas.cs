@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public class crm_V_Contas
+	public partial class crm_V_Contas
 	{
 		public crm_V_Contas()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_AgendamentoEntregaTipos
+	public partial class TAB_AgendamentoEntregaTipos
 	{
 		public TAB_AgendamentoEntregaTipos()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_AlertasDestinatarios
+	public partial class TAB_AlertasDestinatarios
 	{
 		public int Cod { get; set; }
 		public int CodAlertas { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_AssinaturasEletronicasDePara
+	public partial class TAB_AssinaturasEletronicasDePara
 	{
 		public int Cod { get; set; }
 		public int CodAssinaturasEletronicasConfiguracoes { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_AurynConfiguracoesCheckListObjetos
+	public partial class TAB_AurynConfiguracoesCheckListObjetos
 	{
 		public int Cod { get; set; }
 		public int CodObjetosConfiguracaoCheckList { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_AurynProdutos
+	public partial class TAB_AurynProdutos
 	{
 		public int Cod { get; set; }
 		public int CodProdutos { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_AutorizacaoFaturamentoNewItens
+	public partial class TAB_AutorizacaoFaturamentoNewItens
 	{
 		public int Cod { get; set; }
 		public decimal? ValorTotal { get; set; }

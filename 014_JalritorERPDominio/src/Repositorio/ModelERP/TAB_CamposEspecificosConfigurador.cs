@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_CamposEspecificosConfigurador
+	public partial class TAB_CamposEspecificosConfigurador
 	{
 		public TAB_CamposEspecificosConfigurador()
 		{

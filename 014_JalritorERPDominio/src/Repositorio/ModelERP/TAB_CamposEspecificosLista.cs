@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_CamposEspecificosLista
+	public partial class TAB_CamposEspecificosLista
 	{
 		public int Cod { get; set; }
 		public int CodCamposEspecificos { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_CidadesCulturas
+	public partial class TAB_CidadesCulturas
 	{
 		public int Cod { get; set; }
 		public int CodCulturas { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_Clientes
+	public partial class TAB_Clientes
 	{
 		public TAB_Clientes()
 		{

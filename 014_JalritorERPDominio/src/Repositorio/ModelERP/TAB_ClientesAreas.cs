@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ClientesAreas
+	public partial class TAB_ClientesAreas
 	{
 		public int Cod { get; set; }
 		public decimal? Area { get; set; }

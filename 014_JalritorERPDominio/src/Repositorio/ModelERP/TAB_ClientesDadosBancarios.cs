@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ClientesDadosBancarios
+	public partial class TAB_ClientesDadosBancarios
 	{
 		public int Cod { get; set; }
 		public decimal? Limite { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ClientesGrupoEconomico
+	public partial class TAB_ClientesGrupoEconomico
 	{
 		public decimal? ValorLimiteCredito { get; set; }
 		public int CodClientes { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ClientesLimiteCreditoHistorico
+	public partial class TAB_ClientesLimiteCreditoHistorico
 	{
 		public int Cod { get; set; }
 		public decimal? LimiteCredito { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ClientesOcorrencias
+	public partial class TAB_ClientesOcorrencias
 	{
 		public int Cod { get; set; }
 		public int? CodEmpresas { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ClientesPontosFidelidade
+	public partial class TAB_ClientesPontosFidelidade
 	{
 		public int Cod { get; set; }
 		public decimal? Pontos { get; set; }

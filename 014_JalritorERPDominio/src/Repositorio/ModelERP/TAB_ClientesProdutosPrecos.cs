@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ClientesProdutosPrecos
+	public partial class TAB_ClientesProdutosPrecos
 	{
 		public int Cod { get; set; }
 		public decimal? Preco { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ClientesVisitas
+	public partial class TAB_ClientesVisitas
 	{
 		public TAB_ClientesVisitas()
 		{

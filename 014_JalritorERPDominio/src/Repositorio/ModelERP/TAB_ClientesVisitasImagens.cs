@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ClientesVisitasImagens
+	public partial class TAB_ClientesVisitasImagens
 	{
 		public int Cod { get; set; }
 		public decimal? Latitude { get; set; }

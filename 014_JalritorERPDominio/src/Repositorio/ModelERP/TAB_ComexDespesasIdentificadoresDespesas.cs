@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ComexDespesasIdentificadoresDespesas
+	public partial class TAB_ComexDespesasIdentificadoresDespesas
 	{
 		public int Cod { get; set; }
 		public int CodComexDespesas { get; set; }

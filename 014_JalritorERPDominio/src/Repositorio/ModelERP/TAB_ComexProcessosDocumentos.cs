@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ComexProcessosDocumentos
+	public partial class TAB_ComexProcessosDocumentos
 	{
 		public int Cod { get; set; }
 		public int CodComexProcessos { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ComexProcessosProdutosLI
+	public partial class TAB_ComexProcessosProdutosLI
 	{
 		public int Cod { get; set; }
 		public int CodComexProcessosProdutos { get; set; }

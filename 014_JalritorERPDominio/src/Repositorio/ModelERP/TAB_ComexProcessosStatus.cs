@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ComexProcessosStatus
+	public partial class TAB_ComexProcessosStatus
 	{
 		public TAB_ComexProcessosStatus()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ConfiguracaoIntegracaoFornecedoresViews
+	public partial class TAB_ConfiguracaoIntegracaoFornecedoresViews
 	{
 		public int Cod { get; set; }
 	}

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ConfiguradorCodigoBarrasEtiquetas
+	public partial class TAB_ConfiguradorCodigoBarrasEtiquetas
 	{
 		public TAB_ConfiguradorCodigoBarrasEtiquetas()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ConfiguradorGeral
+	public partial class TAB_ConfiguradorGeral
 	{
 		public int Cod { get; set; }
 		public DateTime? DataUltimaVerificacaoNCM { get; set; }
@@ -18,10 +18,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public decimal? PercentualCorrecaoPrecoVendaCustoBaseAVista { get; set; }
 		public bool UtilizarComposicaoPrecoVenda { get; set; }
 		public bool ObrigarNCMCotacao { get; set; }
-		public string PlanoAtivo { get; set; }
 		public int? UsarMeiosPagamentos { get; set; }
 		public bool HabilitaAssociacaoProdutosPorEmpresa { get; set; }
 		public ControleAprovacaoAlcadasOrdemCompra ControleAprovacaoAlcadasOrdemCompra { get; set; }
 		public bool HabilitarGeracaoArquivosRemessaRetornoBancarioNovoFormato { get; set; }
+		public string PlanoContratado { get; set; }
 	}
 }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ConfiguradorGeralNCMFundoReformaRS
+	public partial class TAB_ConfiguradorGeralNCMFundoReformaRS
 	{
 		public int Cod { get; set; }
 		public string NCM { get; set; }

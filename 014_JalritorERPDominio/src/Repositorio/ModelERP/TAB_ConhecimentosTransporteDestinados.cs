@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ConhecimentosTransporteDestinados
+	public partial class TAB_ConhecimentosTransporteDestinados
 	{
 		public int Cod { get; set; }
 		public decimal? ValorPrestacao { get; set; }

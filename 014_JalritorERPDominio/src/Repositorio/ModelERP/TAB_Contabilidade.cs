@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_Contabilidade
+	public partial class TAB_Contabilidade
 	{
 		public int Cod { get; set; }
 		public decimal? Valor { get; set; }

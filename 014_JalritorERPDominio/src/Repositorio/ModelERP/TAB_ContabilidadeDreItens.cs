@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ContabilidadeDreItens
+	public partial class TAB_ContabilidadeDreItens
 	{
 		public int Cod { get; set; }
 		public string CodAGL { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_Contatos
+	public partial class TAB_Contatos
 	{
 		[System.ComponentModel.DataAnnotations.Key]
 		public int Cod { get; set; }

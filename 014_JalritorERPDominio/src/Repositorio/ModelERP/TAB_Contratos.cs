@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_Contratos
+	public partial class TAB_Contratos
 	{
 		public TAB_Contratos()
 		{

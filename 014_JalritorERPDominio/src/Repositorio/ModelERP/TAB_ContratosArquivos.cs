@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ContratosArquivos
+	public partial class TAB_ContratosArquivos
 	{
 		public int Cod { get; set; }
 		public int CodContratos { get; set; }

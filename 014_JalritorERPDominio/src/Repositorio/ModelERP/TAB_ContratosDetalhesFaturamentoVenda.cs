@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ContratosDetalhesFaturamentoVenda
+	public partial class TAB_ContratosDetalhesFaturamentoVenda
 	{
 		public int Cod { get; set; }
 		public decimal? Valor { get; set; }

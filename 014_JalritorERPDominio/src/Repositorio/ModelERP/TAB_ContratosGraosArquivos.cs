@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ContratosGraosArquivos
+	public partial class TAB_ContratosGraosArquivos
 	{
 		public int Cod { get; set; }
 		public int CodContratosGraos { get; set; }

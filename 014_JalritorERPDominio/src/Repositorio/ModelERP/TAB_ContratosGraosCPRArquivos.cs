@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ContratosGraosCPRArquivos
+	public partial class TAB_ContratosGraosCPRArquivos
 	{
 		public int Cod { get; set; }
 		public int CodContratosGraosCPR { get; set; }

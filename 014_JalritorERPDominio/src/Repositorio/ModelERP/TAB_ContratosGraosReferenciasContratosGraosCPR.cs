@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ContratosGraosReferenciasContratosGraosCPR
+	public partial class TAB_ContratosGraosReferenciasContratosGraosCPR
 	{
 		public int? CodContratosGraosCPR { get; set; }
 		public int? CodContratosGraos { get; set; }

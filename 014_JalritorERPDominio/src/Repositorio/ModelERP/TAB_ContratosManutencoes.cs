@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ContratosManutencoes
+	public partial class TAB_ContratosManutencoes
 	{
 		public int Cod { get; set; }
 		public decimal? ValorAnterior { get; set; }

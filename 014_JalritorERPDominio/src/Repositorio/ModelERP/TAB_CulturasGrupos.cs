@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_CulturasGrupos
+	public partial class TAB_CulturasGrupos
 	{
 		public int Cod { get; set; }
 		public decimal? ValorBaixa { get; set; }

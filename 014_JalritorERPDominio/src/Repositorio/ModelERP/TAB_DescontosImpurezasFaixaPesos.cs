@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_DescontosImpurezasFaixaPesos
+	public partial class TAB_DescontosImpurezasFaixaPesos
 	{
 		public int Cod { get; set; }
 		public decimal? PesoInicial { get; set; }

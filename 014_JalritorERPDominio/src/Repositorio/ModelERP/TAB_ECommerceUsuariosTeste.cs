@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ECommerceUsuariosTeste
+	public partial class TAB_ECommerceUsuariosTeste
 	{
 		public int Cod { get; set; }
 		public int CodECommerce { get; set; }

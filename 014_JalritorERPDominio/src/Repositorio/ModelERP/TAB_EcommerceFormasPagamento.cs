@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_EcommerceFormasPagamento
+	public partial class TAB_EcommerceFormasPagamento
 	{
 		public int Cod { get; set; }
 		public int? CodBandeirasCartao { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_EcommerceStatusAtualizacao
+	public partial class TAB_EcommerceStatusAtualizacao
 	{
 		public int Cod { get; set; }
 		public int CodEcommerce { get; set; }

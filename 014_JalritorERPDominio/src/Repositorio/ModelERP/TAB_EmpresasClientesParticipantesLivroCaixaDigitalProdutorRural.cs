@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_EmpresasClientesParticipantesLivroCaixaDigitalProdutorRural
+	public partial class TAB_EmpresasClientesParticipantesLivroCaixaDigitalProdutorRural
 	{
 		public int Cod { get; set; }
 		public decimal? PercentualParticipacao { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_EtiquetasImpressao
+	public partial class TAB_EtiquetasImpressao
 	{
 		public int Cod { get; set; }
 		public int CodUsuarios { get; set; }

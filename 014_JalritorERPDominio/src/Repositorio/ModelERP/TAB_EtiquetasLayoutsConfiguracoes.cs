@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_EtiquetasLayoutsConfiguracoes
+	public partial class TAB_EtiquetasLayoutsConfiguracoes
 	{
 		public int Cod { get; set; }
 		public decimal? PosicaoVertical { get; set; }

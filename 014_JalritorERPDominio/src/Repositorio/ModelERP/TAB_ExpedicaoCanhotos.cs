@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ExpedicaoCanhotos
+	public partial class TAB_ExpedicaoCanhotos
 	{
 		public int Cod { get; set; }
 		public int CodExpedicao { get; set; }

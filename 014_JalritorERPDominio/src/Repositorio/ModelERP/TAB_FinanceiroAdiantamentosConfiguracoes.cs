@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_FinanceiroAdiantamentosConfiguracoes
+	public partial class TAB_FinanceiroAdiantamentosConfiguracoes
 	{
 		public int Cod { get; set; }
 		public int? CodSubCentrosCusto { get; set; }

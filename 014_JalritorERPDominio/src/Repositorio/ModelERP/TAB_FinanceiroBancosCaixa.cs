@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_FinanceiroBancosCaixa
+	public partial class TAB_FinanceiroBancosCaixa
 	{
 		public TAB_FinanceiroBancosCaixa()
 		{

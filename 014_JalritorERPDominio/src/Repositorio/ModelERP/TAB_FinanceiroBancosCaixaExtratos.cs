@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_FinanceiroBancosCaixaExtratos
+	public partial class TAB_FinanceiroBancosCaixaExtratos
 	{
 		public TAB_FinanceiroBancosCaixaExtratos()
 		{

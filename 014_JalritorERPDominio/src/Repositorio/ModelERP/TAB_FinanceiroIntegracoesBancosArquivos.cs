@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_FinanceiroIntegracoesBancosArquivos
+	public partial class TAB_FinanceiroIntegracoesBancosArquivos
 	{
 		public int Cod { get; set; }
 		public int CodBancos { get; set; }

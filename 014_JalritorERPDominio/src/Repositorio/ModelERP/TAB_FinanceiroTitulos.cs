@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_FinanceiroTitulos
+	public partial class TAB_FinanceiroTitulos
 	{
 		public TAB_FinanceiroTitulos()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_FinanceiroTitulosCobranca
+	public partial class TAB_FinanceiroTitulosCobranca
 	{
 		public int Cod { get; set; }
 		public int CodFinanceiroTitulos { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_FinanceiroTitulosCobrancasRetornos
+	public partial class TAB_FinanceiroTitulosCobrancasRetornos
 	{
 		public int Cod { get; set; }
 		public decimal? Valor { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_FinanceiroTitulosPagamentosRetornos
+	public partial class TAB_FinanceiroTitulosPagamentosRetornos
 	{
 		public int Cod { get; set; }
 		public decimal? ValorPago { get; set; }

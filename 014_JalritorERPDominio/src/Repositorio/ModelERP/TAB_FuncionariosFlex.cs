@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_FuncionariosFlex
+	public partial class TAB_FuncionariosFlex
 	{
 		public int Cod { get; set; }
 		public decimal? Valor { get; set; }

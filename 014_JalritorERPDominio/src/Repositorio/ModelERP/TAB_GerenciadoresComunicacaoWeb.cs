@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_GerenciadoresComunicacaoWeb
+	public partial class TAB_GerenciadoresComunicacaoWeb
 	{
 		public TAB_GerenciadoresComunicacaoWeb()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_GerenciadoresComunicacaoWebImpressoras
+	public partial class TAB_GerenciadoresComunicacaoWebImpressoras
 	{
 		public int Cod { get; set; }
 		public int CodImpressoras { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_GraosBalanca
+	public partial class TAB_GraosBalanca
 	{
 		public TAB_GraosBalanca()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ICMApuracaoFCPDIFAL
+	public partial class TAB_ICMApuracaoFCPDIFAL
 	{
 		public int Cod { get; set; }
 		public decimal? ValorSaldoCredorAnteriorDifal { get; set; }

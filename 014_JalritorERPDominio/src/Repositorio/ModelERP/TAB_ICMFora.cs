@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ICMFora
+	public partial class TAB_ICMFora
 	{
 		public int Cod { get; set; }
 		public decimal? AlicotaDiferenciadaImportacao { get; set; }

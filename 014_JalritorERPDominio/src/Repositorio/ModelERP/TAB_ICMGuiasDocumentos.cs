@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ICMGuiasDocumentos
+	public partial class TAB_ICMGuiasDocumentos
 	{
 		public int? CodICMGuias { get; set; }
 		public int? CodNotas { get; set; }

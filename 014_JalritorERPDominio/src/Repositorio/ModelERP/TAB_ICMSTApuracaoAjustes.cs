@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ICMSTApuracaoAjustes
+	public partial class TAB_ICMSTApuracaoAjustes
 	{
 		public int Cod { get; set; }
 		public decimal? ValorAjuste { get; set; }

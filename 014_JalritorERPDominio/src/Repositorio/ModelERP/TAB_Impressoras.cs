@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_Impressoras
+	public partial class TAB_Impressoras
 	{
 		public TAB_Impressoras()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_IndicadoresNewCondicoes
+	public partial class TAB_IndicadoresNewCondicoes
 	{
 		public int Cod { get; set; }
 		public int CodIndicadoresNew { get; set; }

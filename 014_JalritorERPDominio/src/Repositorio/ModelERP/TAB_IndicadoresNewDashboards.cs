@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_IndicadoresNewDashboards
+	public partial class TAB_IndicadoresNewDashboards
 	{
 		public TAB_IndicadoresNewDashboards()
 		{

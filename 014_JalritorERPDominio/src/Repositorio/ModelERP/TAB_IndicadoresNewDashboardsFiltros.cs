@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_IndicadoresNewDashboardsFiltros
+	public partial class TAB_IndicadoresNewDashboardsFiltros
 	{
 		public int Cod { get; set; }
 		public int CodIndicadoresNewDashboards { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_IndicadoresNewMetas
+	public partial class TAB_IndicadoresNewMetas
 	{
 		public int Cod { get; set; }
 		public decimal? AgrupamentoValor { get; set; }

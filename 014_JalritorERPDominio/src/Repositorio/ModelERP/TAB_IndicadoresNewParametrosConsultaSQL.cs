@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_IndicadoresNewParametrosConsultaSQL
+	public partial class TAB_IndicadoresNewParametrosConsultaSQL
 	{
 		public int Cod { get; set; }
 		public string EnderecoLink { get; set; }

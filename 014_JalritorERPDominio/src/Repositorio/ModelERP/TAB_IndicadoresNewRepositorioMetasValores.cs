@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_IndicadoresNewRepositorioMetasValores
+	public partial class TAB_IndicadoresNewRepositorioMetasValores
 	{
 		public int Cod { get; set; }
 		public decimal? ValorMeta { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_IndicadoresNewUsuarios
+	public partial class TAB_IndicadoresNewUsuarios
 	{
 		public int Cod { get; set; }
 		public int CodIndicadoresNew { get; set; }

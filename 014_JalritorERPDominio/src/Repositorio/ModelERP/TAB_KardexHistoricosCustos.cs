@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_KardexHistoricosCustos
+	public partial class TAB_KardexHistoricosCustos
 	{
 		public int Cod { get; set; }
 		public decimal? ValorUnitario { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_Mensagens
+	public partial class TAB_Mensagens
 	{
 		public int Cod { get; set; }
 		public int? CodUsuariosDestinatario { get; set; }

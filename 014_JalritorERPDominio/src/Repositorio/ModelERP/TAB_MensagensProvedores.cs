@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_MensagensProvedores
+	public partial class TAB_MensagensProvedores
 	{
 		public int Cod { get; set; }
 		public int? CodUsuarios { get; set; }

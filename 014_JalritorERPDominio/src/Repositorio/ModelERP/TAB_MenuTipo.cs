@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_MenuTipo
+	public partial class TAB_MenuTipo
 	{
 		public TAB_MenuTipo()
 		{

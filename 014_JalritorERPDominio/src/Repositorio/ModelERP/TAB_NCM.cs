@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_NCM
+	public partial class TAB_NCM
 	{
 		public int Cod { get; set; }
 		public DateTime? DataUltimaAlteracao { get; set; }

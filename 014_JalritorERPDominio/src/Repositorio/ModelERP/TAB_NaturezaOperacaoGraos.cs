@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_NaturezaOperacaoGraos
+	public partial class TAB_NaturezaOperacaoGraos
 	{
 		public int Cod { get; set; }
 		public int? CodNaturezaOperacao { get; set; }

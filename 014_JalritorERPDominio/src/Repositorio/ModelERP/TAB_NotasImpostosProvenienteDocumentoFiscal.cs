@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_NotasImpostosProvenienteDocumentoFiscal
+	public partial class TAB_NotasImpostosProvenienteDocumentoFiscal
 	{
 		public int Cod { get; set; }
 		public decimal? Aliquota { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_NotasItensRessarcimentoICMSST
+	public partial class TAB_NotasItensRessarcimentoICMSST
 	{
 		public int Cod { get; set; }
 		public decimal? Quantidade { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_NotasManifestacaoDestinatario
+	public partial class TAB_NotasManifestacaoDestinatario
 	{
 		public int Cod { get; set; }
 		public int CodUsuarios { get; set; }

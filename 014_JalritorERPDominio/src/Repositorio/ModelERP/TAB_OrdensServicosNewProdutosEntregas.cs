@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_OrdensServicosNewProdutosEntregas
+	public partial class TAB_OrdensServicosNewProdutosEntregas
 	{
 		public int Cod { get; set; }
 		public int CodOrdensServicosNewProdutos { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_PedidosArquivos
+	public partial class TAB_PedidosArquivos
 	{
 		public int Cod { get; set; }
 		public int CodPedidos { get; set; }

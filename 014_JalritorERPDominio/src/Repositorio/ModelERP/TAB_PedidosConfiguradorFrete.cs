@@ -57,7 +57,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             // Inverted limits are reported, but the overlap checks below still run against the
             // inverted values.
             if (IntervaloInicialValorPedido > IntervaloFinalValorPedido)
-                _inconformidades.Add(new RegraInvalida("Intervalo Superior deve ser maior que o Intervalo Inferior.", Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_PedidosConfiguradorFrete>(x => x.IntervaloFinalValorPedido)));
+                _inconformidades.Add(new RegraInvalida("Intervalo Superior deve ser maior que o Intervalo Inferior.", Evvavex.Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_PedidosConfiguradorFrete>(x => x.IntervaloFinalValorPedido)));
 
             var inconformidade = true;
 
@@ -72,7 +72,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             if (registros.Count > 0)
             {
-                _inconformidades.Add(new RegraInvalida("Intervalo Inferior dentro do intervalo de valores de outro registro.", Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_PedidosConfiguradorFrete>(x => x.IntervaloInicialValorPedido)));
+                _inconformidades.Add(new RegraInvalida("Intervalo Inferior dentro do intervalo de valores de outro registro.", Evvavex.Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_PedidosConfiguradorFrete>(x => x.IntervaloInicialValorPedido)));
                 inconformidade = false;
             }
 
@@ -84,7 +84,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             if (registros.Count > 0)
             {
-                _inconformidades.Add(new RegraInvalida("Intervalo Superior dentro do intervalo de valores de outro registro.", Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_PedidosConfiguradorFrete>(x => x.IntervaloFinalValorPedido)));
+                _inconformidades.Add(new RegraInvalida("Intervalo Superior dentro do intervalo de valores de outro registro.", Evvavex.Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_PedidosConfiguradorFrete>(x => x.IntervaloFinalValorPedido)));
                 inconformidade = false;
             }
 
@@ -99,7 +99,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
                 if (registros.Count > 0)
                 {
-                    _inconformidades.Add(new RegraInvalida("Intervalo informado dentro do intervalo de valores de outro registro.", Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_PedidosConfiguradorFrete>(x => x.IntervaloFinalValorPedido)));
+                    _inconformidades.Add(new RegraInvalida("Intervalo informado dentro do intervalo de valores de outro registro.", Evvavex.Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_PedidosConfiguradorFrete>(x => x.IntervaloFinalValorPedido)));
                 }
             }
         }

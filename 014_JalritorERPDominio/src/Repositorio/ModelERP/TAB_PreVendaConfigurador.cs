@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_PreVendaConfigurador
+	public partial class TAB_PreVendaConfigurador
 	{
 		public int Cod { get; set; }
 		public string FormulaColunaEstoque { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_PreVendaConfiguradorStatus
+	public partial class TAB_PreVendaConfiguradorStatus
 	{
 		public TAB_PreVendaConfiguradorStatus()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_PreVendaDevolucaoItens
+	public partial class TAB_PreVendaDevolucaoItens
 	{
 		public int Cod { get; set; }
 		public int CodPreVendaDevolucao { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_PreVendaItensCamposEspecificos
+	public partial class TAB_PreVendaItensCamposEspecificos
 	{
 		public int Cod { get; set; }
 		public int? CodCamposEspecificos { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_Premiacoes
+	public partial class TAB_Premiacoes
 	{
 		public int Cod { get; set; }
 		public decimal? ValorPremiacao { get; set; }

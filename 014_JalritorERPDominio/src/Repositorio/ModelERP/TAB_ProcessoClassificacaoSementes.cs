@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProcessoClassificacaoSementes
+	public partial class TAB_ProcessoClassificacaoSementes
 	{
 		public int Cod { get; set; }
 		public decimal? LeituraInicial { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProducaoLote
+	public partial class TAB_ProducaoLote
 	{
 		public int Cod { get; set; }
 		public int? CodProducao { get; set; }

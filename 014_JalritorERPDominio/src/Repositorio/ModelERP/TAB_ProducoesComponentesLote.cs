@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProducoesComponentesLote
+	public partial class TAB_ProducoesComponentesLote
 	{
 		public int Cod { get; set; }
 		public decimal? Quantidade { get; set; }

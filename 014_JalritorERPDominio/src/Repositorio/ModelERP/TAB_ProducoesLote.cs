@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProducoesLote
+	public partial class TAB_ProducoesLote
 	{
 		public int Cod { get; set; }
 		public decimal? Quantidade { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProducoesSementes
+	public partial class TAB_ProducoesSementes
 	{
 		public TAB_ProducoesSementes()
 		{

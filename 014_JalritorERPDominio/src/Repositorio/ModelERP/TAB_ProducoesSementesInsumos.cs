@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProducoesSementesInsumos
+	public partial class TAB_ProducoesSementesInsumos
 	{
 		public int Cod { get; set; }
 		public string Lote { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProducoesSementesItensEtapas
+	public partial class TAB_ProducoesSementesItensEtapas
 	{
 		public int Cod { get; set; }
 		public string Tipo { get; set; }

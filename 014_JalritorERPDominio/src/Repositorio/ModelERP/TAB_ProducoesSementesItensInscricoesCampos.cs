@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProducoesSementesItensInscricoesCampos
+	public partial class TAB_ProducoesSementesItensInscricoesCampos
 	{
 		public int Cod { get; set; }
 		public int CodProducoesSementesItens { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProducoesSementesStatus
+	public partial class TAB_ProducoesSementesStatus
 	{
 		public TAB_ProducoesSementesStatus()
 		{

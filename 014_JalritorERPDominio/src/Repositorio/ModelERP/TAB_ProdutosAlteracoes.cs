@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosAlteracoes
+	public partial class TAB_ProdutosAlteracoes
 	{
 		public int Cod { get; set; }
 		public int CodProdutos { get; set; }

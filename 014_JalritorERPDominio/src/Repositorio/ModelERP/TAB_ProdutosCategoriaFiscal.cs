@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosCategoriaFiscal
+	public partial class TAB_ProdutosCategoriaFiscal
 	{
 		public TAB_ProdutosCategoriaFiscal()
 		{

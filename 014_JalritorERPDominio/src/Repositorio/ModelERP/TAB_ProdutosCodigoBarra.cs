@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosCodigoBarra
+	public partial class TAB_ProdutosCodigoBarra
 	{
 		public int Cod { get; set; }
 		public int? CodUsuarios { get; set; }

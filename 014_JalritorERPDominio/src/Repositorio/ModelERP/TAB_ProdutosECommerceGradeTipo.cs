@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosECommerceGradeTipo
+	public partial class TAB_ProdutosECommerceGradeTipo
 	{
 		public int Cod { get; set; }
 		public int CodEcommerce { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosECommerceVariantes
+	public partial class TAB_ProdutosECommerceVariantes
 	{
 		public int Cod { get; set; }
 		public int? CodProdutosGradeTipo { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosEcommerceImagens
+	public partial class TAB_ProdutosEcommerceImagens
 	{
 		public int Cod { get; set; }
 		public int? CodProdutosImagens { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosFormacaoPrecos
+	public partial class TAB_ProdutosFormacaoPrecos
 	{
 		public int Cod { get; set; }
 		public decimal? ICMS { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosFornecedores
+	public partial class TAB_ProdutosFornecedores
 	{
 		public int Cod { get; set; }
 		public int CodClientes { get; set; }

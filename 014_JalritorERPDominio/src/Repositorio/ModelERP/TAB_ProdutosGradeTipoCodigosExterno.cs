@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosGradeTipoCodigosExterno
+	public partial class TAB_ProdutosGradeTipoCodigosExterno
 	{
 		public int CodProdutosGradeTipo { get; set; }
 		public int Cod { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosICMS
+	public partial class TAB_ProdutosICMS
 	{
 		public int Cod { get; set; }
 		public decimal? Base { get; set; }

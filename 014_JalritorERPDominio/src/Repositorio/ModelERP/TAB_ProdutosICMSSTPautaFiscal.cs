@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosICMSSTPautaFiscal
+	public partial class TAB_ProdutosICMSSTPautaFiscal
 	{
 		public int Cod { get; set; }
 		public decimal? PrecoPauta { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosICMSSTRetidoAnteriormente
+	public partial class TAB_ProdutosICMSSTRetidoAnteriormente
 	{
 		public int Cod { get; set; }
 		public decimal? PercentualAliquotaICMSSTRetidoCompra { get; set; }

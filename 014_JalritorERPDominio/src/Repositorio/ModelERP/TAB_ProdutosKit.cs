@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ProdutosKit
+	public partial class TAB_ProdutosKit
 	{
 		public TAB_ProdutosKit()
 		{

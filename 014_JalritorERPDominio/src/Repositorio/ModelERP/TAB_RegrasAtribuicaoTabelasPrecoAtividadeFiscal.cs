@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RegrasAtribuicaoTabelasPrecoAtividadeFiscal
+	public partial class TAB_RegrasAtribuicaoTabelasPrecoAtividadeFiscal
 	{
 		public int Cod { get; set; }
 		public int CodRegrasAtribuicaoTabelasPreco { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RegrasAtribuicaoTabelasPrecoCategoriaCliente
+	public partial class TAB_RegrasAtribuicaoTabelasPrecoCategoriaCliente
 	{
 		public int Cod { get; set; }
 		public int CodRegrasAtribuicaoTabelasPreco { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RegrasAtribuicaoTabelasPrecoClientes
+	public partial class TAB_RegrasAtribuicaoTabelasPrecoClientes
 	{
 		public int Cod { get; set; }
 		public int CodClientes { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos
+	public partial class TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos
 	{
 		public int Cod { get; set; }
 		public int CodProdutosPrecosTipos { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RegrasAtribuicaoTabelasPrecoUF
+	public partial class TAB_RegrasAtribuicaoTabelasPrecoUF
 	{
 		public int Cod { get; set; }
 		public int CodRegrasAtribuicaoTabelasPreco { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RegrasComissoes
+	public partial class TAB_RegrasComissoes
 	{
 		public int Cod { get; set; }
 		public decimal? ValorInicial { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RegrasEnvioDocumentosProdutos
+	public partial class TAB_RegrasEnvioDocumentosProdutos
 	{
 		public int Cod { get; set; }
 		public int? CodRegrasEnvioDocumentos { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RegrasICMSCodigoAjusteFiscal
+	public partial class TAB_RegrasICMSCodigoAjusteFiscal
 	{
 		public int Cod { get; set; }
 		public int CodRegrasICMS { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RegrasICMSProdutosCategoriaFiscal
+	public partial class TAB_RegrasICMSProdutosCategoriaFiscal
 	{
 		public int Cod { get; set; }
 		public int CodRegrasICMS { get; set; }

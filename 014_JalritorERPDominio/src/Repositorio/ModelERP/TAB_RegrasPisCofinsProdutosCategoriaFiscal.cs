@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RegrasPisCofinsProdutosCategoriaFiscal
+	public partial class TAB_RegrasPisCofinsProdutosCategoriaFiscal
 	{
 		public int Cod { get; set; }
 		public int CodProdutosCategoriaFiscal { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RelatorioClassificacaoClienteConfiguracoes
+	public partial class TAB_RelatorioClassificacaoClienteConfiguracoes
 	{
 		public int Cod { get; set; }
 		public decimal? IntervaloInferior { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RomaneiosImagens
+	public partial class TAB_RomaneiosImagens
 	{
 		public int Cod { get; set; }
 		public int? CodRomaneio { get; set; }

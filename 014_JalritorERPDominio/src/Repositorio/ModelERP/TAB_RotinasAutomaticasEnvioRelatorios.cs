@@ -82,7 +82,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             // Unlike the other routines, the expression is not first checked for blank or length.
             // Every value goes straight to ValidaExpressaoCron.
-            if (!ValidacoesHelper.ValidaExpressaoCron(ExpressaoCrontab))
+            if (!Evvavex.Crontab.ValidacoesHelper.ValidaExpressaoCron(ExpressaoCrontab))
                 _inconformidades.Add(new RegraInvalida("Expressão Crontab inválida.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasEnvioRelatorios>(x => x.ExpressaoCrontab)));
         }
 

@@ -110,7 +110,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 _inconformidades.Add(new RegraInvalida("Expressão Crontab não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasEnvioXmlAcode>(x => x.ExpressaoCrontab)));
             else if (ExpressaoCrontab.Length > 100)
                 _inconformidades.Add(new RegraInvalida("Expressão Crontab informada não pode conter mais de 100 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasEnvioXmlAcode>(x => x.ExpressaoCrontab)));
-            else if (!ValidacoesHelper.ValidaExpressaoCron(ExpressaoCrontab))
+            else if (!Evvavex.Crontab.ValidacoesHelper.ValidaExpressaoCron(ExpressaoCrontab))
                 _inconformidades.Add(new RegraInvalida("Expressão Crontab inválida.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasEnvioXmlAcode>(x => x.ExpressaoCrontab)));
 
             // A null date and DateTime.MinValue both count as missing.

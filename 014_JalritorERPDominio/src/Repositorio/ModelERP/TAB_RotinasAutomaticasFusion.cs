@@ -87,7 +87,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 _inconformidades.Add(new RegraInvalida("Expressão Crontab não informado.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasFusion>(x => x.ExpressaoCrontab)));
             else if (ExpressaoCrontab.Length > 100)
                 _inconformidades.Add(new RegraInvalida("Expressão Crontab não deve conter mais que 100 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasFusion>(x => x.ExpressaoCrontab)));
-            else if (!ValidacoesHelper.ValidaExpressaoCron(ExpressaoCrontab))
+            else if (!Evvavex.Crontab.ValidacoesHelper.ValidaExpressaoCron(ExpressaoCrontab))
                 _inconformidades.Add(new RegraInvalida("Expressão Crontab inválida.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasFusion>(x => x.ExpressaoCrontab)));
         }
 

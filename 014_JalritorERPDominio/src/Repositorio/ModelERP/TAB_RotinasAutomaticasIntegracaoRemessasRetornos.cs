@@ -108,7 +108,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 _inconformidades.Add(new RegraInvalida("Expressão crontab não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasIntegracaoRemessasRetornos>(x => x.ExpressaoCrontab)));
             else if (ExpressaoCrontab.Length > 100)
                 _inconformidades.Add(new RegraInvalida("Expressão crontab não deve conter mais que 100 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasIntegracaoRemessasRetornos>(x => x.ExpressaoCrontab)));
-            else if (!ValidacoesHelper.ValidaExpressaoCron(ExpressaoCrontab))
+            else if (!Evvavex.Crontab.ValidacoesHelper.ValidaExpressaoCron(ExpressaoCrontab))
                 _inconformidades.Add(new RegraInvalida("Expressão crontab inválida.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasIntegracaoRemessasRetornos>(x => x.ExpressaoCrontab)));
 
             if (TipoIntegracao == RotinasAutomaticasTipoIntegracao.Remessa && DataBase == DateTime.MinValue)

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_RotinasAutomaticasLancamentoCte
+	public partial class TAB_RotinasAutomaticasLancamentoCte
 	{
 		public int Cod { get; set; }
 		public int CodPlanoContas { get; set; }

@@ -92,7 +92,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 this._inconformidades.Add(new RegraInvalida("Expressão Crontab não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasRotinasSQL>(x => x.ExpressaoCrontab)));
             else if (this.ExpressaoCrontab.Length > 100)
                 this._inconformidades.Add(new RegraInvalida("Expressão Crontab informada não pode conter mais de 100 carecteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasRotinasSQL>(x => x.ExpressaoCrontab)));
-            else if (!ValidacoesHelper.ValidaExpressaoCron(this.ExpressaoCrontab))
+            else if (!Evvavex.Crontab.ValidacoesHelper.ValidaExpressaoCron(this.ExpressaoCrontab))
                 this._inconformidades.Add(new RegraInvalida("Expressão Crontab inválida.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasRotinasSQL>(x => x.ExpressaoCrontab)));
 
             if (string.IsNullOrWhiteSpace(this.SQLExecutar))

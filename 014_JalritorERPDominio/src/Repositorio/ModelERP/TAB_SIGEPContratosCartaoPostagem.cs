@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_SIGEPContratosCartaoPostagem
+	public partial class TAB_SIGEPContratosCartaoPostagem
 	{
 		public TAB_SIGEPContratosCartaoPostagem()
 		{

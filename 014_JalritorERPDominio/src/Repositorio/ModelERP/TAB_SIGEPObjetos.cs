@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_SIGEPObjetos
+	public partial class TAB_SIGEPObjetos
 	{
 		public int Cod { get; set; }
 		public decimal? ValorDeclarado { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_SementesTermoAditivoLotes
+	public partial class TAB_SementesTermoAditivoLotes
 	{
 		public int Cod { get; set; }
 		public decimal? PesoEmbalagemOriginal { get; set; }

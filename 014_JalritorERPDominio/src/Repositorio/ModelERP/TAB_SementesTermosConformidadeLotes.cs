@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_SementesTermosConformidadeLotes
+	public partial class TAB_SementesTermosConformidadeLotes
 	{
 		public int Cod { get; set; }
 		public int CodSementesTermosConformidade { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_SenhasLiberacao
+	public partial class TAB_SenhasLiberacao
 	{
 		public int Cod { get; set; }
 		public int CodUsuariosCriacao { get; set; }

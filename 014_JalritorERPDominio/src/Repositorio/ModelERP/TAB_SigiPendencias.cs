@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_SigiPendencias
+	public partial class TAB_SigiPendencias
 	{
 		public TAB_SigiPendencias()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_SigiPendenciasProdutos
+	public partial class TAB_SigiPendenciasProdutos
 	{
 		public int Cod { get; set; }
 		public int CodSigiPendencias { get; set; }

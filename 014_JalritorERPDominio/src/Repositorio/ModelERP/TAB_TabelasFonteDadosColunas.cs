@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_TabelasFonteDadosColunas
+	public partial class TAB_TabelasFonteDadosColunas
 	{
 		public int Cod { get; set; }
 		public int CodTabelasFonteDados { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_TabelasFonteDadosPermissoes
+	public partial class TAB_TabelasFonteDadosPermissoes
 	{
 		public int Cod { get; set; }
 		public int CodTabelasFonteDados { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_TarefasTempos
+	public partial class TAB_TarefasTempos
 	{
 		public int Cod { get; set; }
 		public int CodTarefas { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_TemplatesMensagensComponentes
+	public partial class TAB_TemplatesMensagensComponentes
 	{
 		public TAB_TemplatesMensagensComponentes()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_TemplatesMensagensProvedores
+	public partial class TAB_TemplatesMensagensProvedores
 	{
 		public int Cod { get; set; }
 		public int CodTemplatesMensagens { get; set; }

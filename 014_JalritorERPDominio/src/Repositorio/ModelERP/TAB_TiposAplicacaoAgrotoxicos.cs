@@ -63,11 +63,11 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         {
             if (string.IsNullOrEmpty(Descricao))
             {
-                _inconformidades.Add(new RegraInvalida("Descrição não informada.", Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_TiposAplicacaoAgrotoxicos>(x => x.Descricao)));
+                _inconformidades.Add(new RegraInvalida("Descrição não informada.", Evvavex.Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_TiposAplicacaoAgrotoxicos>(x => x.Descricao)));
             }
             else if (Descricao.Length > 50)
             {
-                _inconformidades.Add(new RegraInvalida("Descrição não pode conter mais de 50 caracteres.", Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_TiposAplicacaoAgrotoxicos>(x => x.Descricao)));
+                _inconformidades.Add(new RegraInvalida("Descrição não pode conter mais de 50 caracteres.", Evvavex.Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_TiposAplicacaoAgrotoxicos>(x => x.Descricao)));
             }
         }
 
@@ -79,7 +79,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             if (tiposAplicacaoAgrotoxico.Count() > 0)
             {
-                _inconformidades.Add(new RegraInvalida(string.Format("Já existe um tipo de aplicação agrotóxicos com essa descrição."), Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_TiposAplicacaoAgrotoxicos>(x => x.Descricao)));
+                _inconformidades.Add(new RegraInvalida(string.Format("Já existe um tipo de aplicação agrotóxicos com essa descrição."), Evvavex.Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_TiposAplicacaoAgrotoxicos>(x => x.Descricao)));
             }
         }
 

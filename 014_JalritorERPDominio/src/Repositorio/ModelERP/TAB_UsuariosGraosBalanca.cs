@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_UsuariosGraosBalanca
+	public partial class TAB_UsuariosGraosBalanca
 	{
 		public int Cod { get; set; }
 		public int CodGraosBalanca { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_UsuariosGruposUsuarios
+	public partial class TAB_UsuariosGruposUsuarios
 	{
 		public int CodUsuariosGrupos { get; set; }
 		public int CodUsuarios { get; set; }

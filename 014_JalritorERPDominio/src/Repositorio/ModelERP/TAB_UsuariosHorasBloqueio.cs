@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_UsuariosHorasBloqueio
+	public partial class TAB_UsuariosHorasBloqueio
 	{
 		public int? CodUsuariosGrupos { get; set; }
 		public int CodUsuarios { get; set; }

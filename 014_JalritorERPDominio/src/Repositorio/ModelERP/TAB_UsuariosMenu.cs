@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_UsuariosMenu
+	public partial class TAB_UsuariosMenu
 	{
 		public int CodUsuarios { get; set; }
 		public int CodMenu { get; set; }

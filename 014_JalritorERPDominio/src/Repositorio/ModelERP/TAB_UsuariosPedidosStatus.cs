@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_UsuariosPedidosStatus
+	public partial class TAB_UsuariosPedidosStatus
 	{
 		public int Cod { get; set; }
 		public int? CodUsuariosGrupos { get; set; }

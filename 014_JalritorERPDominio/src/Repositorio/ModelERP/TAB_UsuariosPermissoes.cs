@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_UsuariosPermissoes
+	public partial class TAB_UsuariosPermissoes
 	{
 		public TAB_UsuariosPermissoes()
 		{

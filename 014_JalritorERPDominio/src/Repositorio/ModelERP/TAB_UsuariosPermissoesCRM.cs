@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_UsuariosPermissoesCRM
+	public partial class TAB_UsuariosPermissoesCRM
 	{
 		public int Cod { get; set; }
 		public int? CodUsuariosGrupos { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_UsuariosPreVendaStatus
+	public partial class TAB_UsuariosPreVendaStatus
 	{
 		public int Cod { get; set; }
 		public int CodPreVendaStatus { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_UsuariosProdutosPrecosTipos
+	public partial class TAB_UsuariosProdutosPrecosTipos
 	{
 		public int Cod { get; set; }
 		public int? CodUsuariosGrupos { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class VIEW_SenhasLiberacaoValida
+	public partial class VIEW_SenhasLiberacaoValida
 	{
 		public int Cod { get; set; }
 	}

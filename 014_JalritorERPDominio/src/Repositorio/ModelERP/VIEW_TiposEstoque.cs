@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class VIEW_TiposEstoque
+	public partial class VIEW_TiposEstoque
 	{
 		public int Cod { get; set; }
 		public string Descricao { get; set; }

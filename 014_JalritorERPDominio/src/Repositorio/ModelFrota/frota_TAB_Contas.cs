@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelFrota
 {
-	public class frota_TAB_Contas
+	public partial class frota_TAB_Contas
 	{
 		public frota_TAB_Contas()
 		{

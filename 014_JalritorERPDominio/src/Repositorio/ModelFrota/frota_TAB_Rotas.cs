@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelFrota
 {
-	public class frota_TAB_Rotas
+	public partial class frota_TAB_Rotas
 	{
 		public frota_TAB_Rotas()
 		{

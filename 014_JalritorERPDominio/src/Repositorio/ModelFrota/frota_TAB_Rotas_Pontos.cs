@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelFrota
 {
-	public class frota_TAB_Rotas_Pontos
+	public partial class frota_TAB_Rotas_Pontos
 	{
 		public frota_TAB_Rotas_Pontos()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelFrota
 {
-	public class frota_TAB_Rotas_PontosClientes
+	public partial class frota_TAB_Rotas_PontosClientes
 	{
 		public int Cod { get; set; }
 		public int CodClientes { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelFrota
 {
-	public class frota_TAB_VeiculosAbastecimentos
+	public partial class frota_TAB_VeiculosAbastecimentos
 	{
 		public int Cod { get; set; }
 		public decimal? Valor { get; set; }

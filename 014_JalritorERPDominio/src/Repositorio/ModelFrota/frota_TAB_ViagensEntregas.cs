@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelFrota
 {
-	public class frota_TAB_ViagensEntregas
+	public partial class frota_TAB_ViagensEntregas
 	{
 		public int Cod { get; set; }
 		public decimal? ValorDesconto { get; set; }

@@ -1,3 +1,4 @@
+using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;
 using System.ComponentModel.DataAnnotations;

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelQion
 {
-	public class qion_Qion_LocalTelefone
+	public partial class qion_Qion_LocalTelefone
 	{
 		public string IdLocalTelefone { get; set; }
 	}

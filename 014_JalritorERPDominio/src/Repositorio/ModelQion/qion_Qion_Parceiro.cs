@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelQion
 {
-	public class qion_Qion_Parceiro
+	public partial class qion_Qion_Parceiro
 	{
 		public String IdParceiro { get; set; }
 	}

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelRastreabilidade
 {
-	public class rastreabilidade_TAB_LaudosVistorias
+	public partial class rastreabilidade_TAB_LaudosVistorias
 	{
 		public int Cod { get; set; }
 		public decimal? AprovadoHA { get; set; }

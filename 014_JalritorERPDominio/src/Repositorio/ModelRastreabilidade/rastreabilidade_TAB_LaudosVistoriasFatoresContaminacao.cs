@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelRastreabilidade
 {
-	public class rastreabilidade_TAB_LaudosVistoriasFatoresContaminacao
+	public partial class rastreabilidade_TAB_LaudosVistoriasFatoresContaminacao
 	{
 		public rastreabilidade_TAB_LaudosVistoriasFatoresContaminacao()
 		{

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelRastreabilidade
 {
-	public class rastreabilidade_TAB_VisitasTecnicasTrajetos
+	public partial class rastreabilidade_TAB_VisitasTecnicasTrajetos
 	{
 		public int Cod { get; set; }
 		public decimal? Latitude { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelSellOut
 {
-	public class sellout_TAB_ProdutosEstoqueClientes
+	public partial class sellout_TAB_ProdutosEstoqueClientes
 	{
 		public int Cod { get; set; }
 		public decimal? Quantidade { get; set; }

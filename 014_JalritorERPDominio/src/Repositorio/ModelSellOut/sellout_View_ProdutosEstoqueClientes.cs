@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelSellOut
 {
-	public class sellout_View_ProdutosEstoqueClientes
+	public partial class sellout_View_ProdutosEstoqueClientes
 	{
 		public decimal? Compras { get; set; }
 		public decimal? Devolucoes { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelTributacao
 {
-	public class tributacao_TAB_ClassificacaoTributaria
+	public partial class tributacao_TAB_ClassificacaoTributaria
 	{
 		public int Cod { get; set; }
 	}
