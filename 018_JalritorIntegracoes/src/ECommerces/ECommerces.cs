@@ -1,8 +1,9 @@
-using Evvavex.Serialization.JSON;
+using Evvavex.Serialization.Json;
 using Jalritor.Integracoes.ECommerces.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Collections.Generic;
 using System.Linq;
+using TipoECommerce = Jalritor.Integracoes.ECommercesDelivery.Entidades.TipoECommerce;
 
 namespace Jalritor.Integracoes.ECommerces
 {

@@ -11,6 +11,8 @@ using System.IO;
 using System.Linq;
 using System.Net;
 
+using Token = Jalritor.Integracoes.ConciliacaoBancaria.Sicoob.Model.Token;
+
 namespace Jalritor.Integracoes.ConciliacaoBancaria.Sicoob
 {
     public class Sicoob : ConciliacaoBancariaBase

@@ -1,5 +1,6 @@
 using Jalritor.Util;
 using System;
+using TipoECommerce = Jalritor.Integracoes.ECommercesDelivery.Entidades.TipoECommerce;
 
 namespace Jalritor.Integracoes.ECommerces.Entidades
 {

@@ -326,7 +326,7 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada
                 };
 
                 List<PedidoItem> listaPedidoItens = new List<PedidoItem>();
-                foreach(ECommerces.LojaIntegrada.Model.Item item in pedidoRetornado.itens)
+                foreach(Model.Item item in pedidoRetornado.itens)
                 {
                     listaPedidoItens.Add(new PedidoItem()
                     {

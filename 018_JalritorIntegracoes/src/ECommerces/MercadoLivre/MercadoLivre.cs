@@ -2,7 +2,7 @@ using Jalritor.Integracoes.ECommerces.Entidades;
 using Jalritor.Integracoes.ECommerces.Excecao;
 using Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos;
 using Jalritor.Integracoes.ECommerces.MercadoLivre.Model;
-using Jalritor.Integracoes.ECommerces.MercadoLivre.Model.CategoryAttributes;
+using static Jalritor.Integracoes.ECommerces.MercadoLivre.Model.CategoryAttributes;
 using Jalritor.Util.API;
 using Jalritor.Util.API.Entidades;
 using Jalritor.Util.API.Exceptions;

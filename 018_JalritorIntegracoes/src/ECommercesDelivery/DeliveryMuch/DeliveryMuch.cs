@@ -4,7 +4,6 @@ using Jalritor.Integracoes.ECommercesDelivery.Entidades;
 using Jalritor.Util.API;
 using Jalritor.Util.API.Entidades;
 using Jalritor.Util.API.Exceptions;
-using Jalritor.Util.Helper;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Collections.Generic;

@@ -1,5 +1,5 @@
 using Evvavex.Serialization;
-using Jalritor.Integracoes.ECommercesConversorEntidades.Enumerados;
+using static Jalritor.Integracoes.ECommercesConversorEntidades.Enumerados;
 
 namespace Jalritor.Integracoes.ECommercesDelivery.Entidades
 {

@@ -281,7 +281,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.iFood
             return new Metodos.Pedido(_configuracao).RetornaPedidos(filtros);
         }
 
-        public void AlterarStatusPedido(PedidoStatus pedidoStatus)
+        public void AlterarStatusPedido(Entidades.PedidoStatus pedidoStatus)
         {
             new Metodos.Pedido(_configuracao).AlterarStatusPedido(pedidoStatus);
         }
@@ -290,13 +290,13 @@ namespace Jalritor.Integracoes.ECommercesDelivery.iFood
 
         #region Polling
 
-        public List<EventosPolling> RetornaEventosPolling()
+        public List<Entidades.EventosPolling> RetornaEventosPolling()
         {
             return new Metodos.EventosPolling(_configuracao)
                 .ConsultarEventos();
         }
 
-        public void ConfirmarRecebimentoEventos(List<EventosPolling> eventosPolling)
+        public void ConfirmarRecebimentoEventos(List<Entidades.EventosPolling> eventosPolling)
         {
             new Metodos.EventosPolling(_configuracao)
                 .ConfirmarEventos(eventosPolling);

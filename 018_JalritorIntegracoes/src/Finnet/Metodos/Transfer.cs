@@ -10,6 +10,9 @@ using Jalritor.Util.API;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Evvavex.Serialization.Xml;
 
+using EnviarArquivos = Jalritor.Integracoes.Finnet.Model.EnviarArquivos;
+using ListarArquivos = Jalritor.Integracoes.Finnet.Model.ListarArquivos;
+
 namespace Jalritor.Integracoes.Finnet.Metodos
 {
     internal class Transfer

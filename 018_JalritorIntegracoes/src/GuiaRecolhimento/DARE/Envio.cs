@@ -6,7 +6,7 @@ using System.Collections.Generic;
 using Jalritor.Util.API;
 using Jalritor.Util.API.Entidades;
 using Evvavex.Util;
-using Jalritor.Integracoes.GuiaRecolhimento.Enumerados;
+using static Jalritor.Integracoes.GuiaRecolhimento.Enumerados;
 
 namespace Jalritor.Integracoes.GuiaRecolhimento.DARE
 {

@@ -1,4 +1,4 @@
-using Jalritor.Integracoes.GuiaRecolhimento.Enumerados;
+using static Jalritor.Integracoes.GuiaRecolhimento.Enumerados;
 using System;
 
 namespace Jalritor.Integracoes.GuiaRecolhimento.Entidades

@@ -1,7 +1,6 @@
 using Evvavex.Serialization.Json;
 using Jalritor.Integracoes.ECommerces.Excecao;
 using Jalritor.Integracoes.ECommerces.Hub2b.Model;
-using Jalritor.Util.Config;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 

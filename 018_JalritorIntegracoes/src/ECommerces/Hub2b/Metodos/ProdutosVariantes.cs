@@ -3,7 +3,6 @@ using Jalritor.Integracoes.ECommerces.Entidades;
 using Jalritor.Integracoes.ECommerces.Hub2b.Model;
 using Jalritor.Util.API;
 using Jalritor.Util.API.Entidades;
-using Jalritor.Util.Config;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Collections.Generic;

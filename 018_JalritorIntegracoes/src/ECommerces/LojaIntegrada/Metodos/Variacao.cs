@@ -1,6 +1,5 @@
 using Jalritor.Integracoes.ECommerces.Entidades;
 using Jalritor.Integracoes.ECommerces.LojaIntegrada.Model;
-using Jalritor.Integracoes.ECommerces.LojaIntegrada.Model.Base;
 using Jalritor.Util.API;
 using Evvavex.Serialization.Json;
 using Evvavex.Util;

@@ -5,7 +5,7 @@ using Evvavex.Serialization.Xml;
 using Evvavex.Util;
 using Jalritor.Integracoes.ECommerces.Entidades;
 using Jalritor.Integracoes.ECommerces.Magento_2_0.Model;
-using Jalritor.Integracoes.ECommerces.Magento_2_0.Model.ImageCreateRequest;
+using static Jalritor.Integracoes.ECommerces.Magento_2_0.Model.ImageCreateRequest;
 using Jalritor.Integracoes.ECommerces.Magento_2_0.Model.ImageDeleteRequest;
 using Jalritor.Util.API;
 

@@ -30,7 +30,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
         /// stops the whole run, while any other failure is added to MensagemErro and the loop
         /// continues.
         /// </summary>
-        public Produto Integrar(Produto produto)
+        public Entidades.Produto Integrar(Entidades.Produto produto)
         {
             if (produto.Catalogos.Count > 0 && !produto.Excluir)
             {

@@ -1,7 +1,7 @@
 using Newtonsoft.Json;
 using Jalritor.Integracoes.ECommerces.Excecao;
 using Jalritor.Integracoes.ECommerces.MercadoLivre.Model;
-using Jalritor.Integracoes.ECommerces.MercadoLivre.Model.CategoryAttributes;
+using static Jalritor.Integracoes.ECommerces.MercadoLivre.Model.CategoryAttributes;
 using Jalritor.Util.API;
 using Jalritor.Util.API.Entidades;
 using Jalritor.Util.API.Exceptions;
@@ -21,10 +21,10 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
     /// </summary>
     internal class Produto
     {
-        private ECommerces.Entidades.ECommerceConfiguracao _eCommerceConfiguracao;
+        private Integracoes.ECommerces.Entidades.ECommerceConfiguracao _eCommerceConfiguracao;
         private ParameterHeader _parameterHeader = new ParameterHeader();
 
-        public Produto(ECommerces.Entidades.ECommerceConfiguracao eCommerceConfiguracao, ParameterHeader parameterHeader)
+        public Produto(Integracoes.ECommerces.Entidades.ECommerceConfiguracao eCommerceConfiguracao, ParameterHeader parameterHeader)
         {
             _eCommerceConfiguracao = eCommerceConfiguracao;
             _parameterHeader = parameterHeader;
@@ -33,7 +33,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
         /// Errors other than TokenException never leave this method; they are recorded in
         /// produto.MensagemErro and the same product instance is returned.
         /// </summary>
-        public ECommerces.Entidades.Produto Integrar(ECommerces.Entidades.Produto produto)
+        public Integracoes.ECommerces.Entidades.Produto Integrar(Integracoes.ECommerces.Entidades.Produto produto)
         {
             try
             {
@@ -66,7 +66,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
             }
             return produto;
         }
-        private void Cadastrar(ECommerces.Entidades.Produto produto)
+        private void Cadastrar(Integracoes.ECommerces.Entidades.Produto produto)
         {
             try
             {
@@ -84,7 +84,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
                 produto.CodigoProdutoIntegracao = productResponse.id;
                 produto.StatusAnuncioIntegracao = "active";
 
-                foreach (ECommerces.Entidades.ProdutoVariante prodVariante in produto.Variantes)
+                foreach (Integracoes.ECommerces.Entidades.ProdutoVariante prodVariante in produto.Variantes)
                 {
                     // Every variant receives the id of the first variation in the response, not
                     // one id per variant. With no variations, FirstOrDefault returns null and the
@@ -102,7 +102,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
                 MercadoLivreHelper.TratarErro(exception.Message);
             }
         }
-        private void Atualizar(ECommerces.Entidades.Produto produto)
+        private void Atualizar(Integracoes.ECommerces.Entidades.Produto produto)
         {
             try
             {
@@ -131,7 +131,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
                 if (_eCommerceConfiguracao.EnviarTextoProduto && !string.IsNullOrWhiteSpace(produto.Texto))
                     PutItemsDescription(productResponse.id, produto.Texto);
 
-                foreach (ECommerces.Entidades.ProdutoVariante prodVariante in produto.Variantes)
+                foreach (Integracoes.ECommerces.Entidades.ProdutoVariante prodVariante in produto.Variantes)
                 {
                     // A new variant takes the first returned variation id that no local variant
                     // holds yet. This relies on the response order when several variants are new
@@ -162,7 +162,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
         /// Deletion takes two PUTs: the listing is closed first, then marked deleted. Only the
         /// second step is retried.
         /// </summary>
-        private void Deletar(ECommerces.Entidades.Produto produto)
+        private void Deletar(Integracoes.ECommerces.Entidades.Produto produto)
         {
             try
             {
@@ -215,7 +215,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
         /// Builds the POST body for a new listing. The first six image paths are kept and shared by
         /// every variant.
         /// </summary>
-        private string MontaJsonCadastrarProduto(ECommerces.Entidades.Produto produto)
+        private string MontaJsonCadastrarProduto(Integracoes.ECommerces.Entidades.Produto produto)
         {
             ProductPostRequest productPostRequest = new ProductPostRequest();
             // video_id is written to the JSON only when sending video is enabled.
@@ -271,7 +271,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
         /// Builds the PUT body. The configuration flags decide which fields are serialized, so any
         /// field that is turned off stays unchanged on the marketplace.
         /// </summary>
-        private string MontaJsonAtualizarProduto(ECommerces.Entidades.Produto produto)
+        private string MontaJsonAtualizarProduto(Integracoes.ECommerces.Entidades.Produto produto)
         {
             ProductPostRequest productPostRequest = new ProductPostRequest();
             productPostRequest.ProprieadesSerializar = new ProprieadesSerializar { SerializarTitle = _eCommerceConfiguracao.EnviarDescricaoProduto,
@@ -392,7 +392,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
         /// true, brand, dimensions and weight are required and sent only if the matching send flag
         /// is on.
         /// </summary>
-        private List<Attribute> RetornaCategoriaAtributos(ECommerces.Entidades.Produto produto, bool atualizandoProduto)
+        private List<Attribute> RetornaCategoriaAtributos(Integracoes.ECommerces.Entidades.Produto produto, bool atualizandoProduto)
         {
             Attribute attribute;
             List<Attribute> attributes = new List<Attribute>();
@@ -400,10 +400,10 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
 
             // Attributes that allow variations are skipped here; they travel in each variation's
             // attribute_combinations.
-            List<ECommerces.Entidades.CategoriaAtributos> categoriaAtributos = Evvavex.Serialization.Json.JsonHelper.DeserializeObject<List<ECommerces.Entidades.CategoriaAtributos>>(produto.JsonAtributosCategoria).Where(x => !x.PermiteVariacoes).ToList();
-            List<ECommerces.Entidades.CategoriaAtributosRetorno> categoriaAtributosRetorno = new Categoria(_eCommerceConfiguracao, _parameterHeader).RetornaCategoriasAtributos(produto.CodigoCategoriasIntegracao);
+            List<Integracoes.ECommerces.Entidades.CategoriaAtributos> categoriaAtributos = Evvavex.Serialization.Json.JsonHelper.DeserializeObject<List<Integracoes.ECommerces.Entidades.CategoriaAtributos>>(produto.JsonAtributosCategoria).Where(x => !x.PermiteVariacoes).ToList();
+            List<Integracoes.ECommerces.Entidades.CategoriaAtributosRetorno> categoriaAtributosRetorno = new Categoria(_eCommerceConfiguracao, _parameterHeader).RetornaCategoriasAtributos(produto.CodigoCategoriasIntegracao);
 
-            foreach (ECommerces.Entidades.CategoriaAtributos categoriaAtributo in categoriaAtributos)
+            foreach (Integracoes.ECommerces.Entidades.CategoriaAtributos categoriaAtributo in categoriaAtributos)
             {
                 attribute = new Attribute();
                 attribute.id = categoriaAtributo.Cod;
@@ -497,7 +497,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
         /// attribute combinations; the others send at most id and price, so their remaining data
         /// stays as it is on the marketplace.
         /// </summary>
-        private Variation RetornaProdutoVariante(ECommerces.Entidades.ProdutoVariante variante, List<string> imagensVariantes, ProductsDataResponse productsDataResponse = null)
+        private Variation RetornaProdutoVariante(Integracoes.ECommerces.Entidades.ProdutoVariante variante, List<string> imagensVariantes, ProductsDataResponse productsDataResponse = null)
         {
             Variation variation = new Variation();
             if (!string.IsNullOrWhiteSpace(variante.CodigoVarianteIntegracao) && !variante.Excluir)
@@ -576,7 +576,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
         /// Replaces sale_terms with the warranty type. Only the two warranty codes below add a
         /// WARRANTY_TIME term built from TempoGarantia and TipoGarantiaPeriodo.
         /// </summary>
-        public ProductPostRequest RetornaGarantiaProduto(ProductPostRequest productPostRequest, ECommerces.Entidades.Produto produto)
+        public ProductPostRequest RetornaGarantiaProduto(ProductPostRequest productPostRequest, Integracoes.ECommerces.Entidades.Produto produto)
         {
             productPostRequest.sale_terms = new List<Sale_Terms>
             {
@@ -628,7 +628,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Metodos
         /// <summary>
         /// Checked before any request is made, for both insert and update.
         /// </summary>
-        private void ValidaCampos(ECommerces.Entidades.Produto produto)
+        private void ValidaCampos(Integracoes.ECommerces.Entidades.Produto produto)
         {
             if (string.IsNullOrWhiteSpace(produto.CodigoCategoriasIntegracao))
                 throw new RegraDeNegocioException("Categoria não informada.");

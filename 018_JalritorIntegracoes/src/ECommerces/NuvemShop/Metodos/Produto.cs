@@ -37,7 +37,7 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop.Metodos
             listaParameterHeader.Add(new ParameterHeader { Name = "User-Agent", Value = userAgent });
             eCommerceConfiguracao = configuracao;
         }
-        public ECommerces.Entidades.Produto Integrar(ECommerces.Entidades.Produto produto)
+        public Integracoes.ECommerces.Entidades.Produto Integrar(Integracoes.ECommerces.Entidades.Produto produto)
         {
             try
             {
@@ -167,7 +167,7 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop.Metodos
         /// Updates only product-level fields and attributes. Variant prices, stock, weight and
         /// dimensions are not sent here.
         /// </summary>
-        public void Put(ECommerces.Entidades.Produto produto)
+        public void Put(Integracoes.ECommerces.Entidades.Produto produto)
         {
             ProductNew productNew = new ProductNew();
             ProductResponse productResponse = new ProductResponse();
@@ -241,7 +241,7 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop.Metodos
                 NuvemShopHelper.TrataErro(ex);
             }
         }
-        public void Delete(ECommerces.Entidades.Produto produto)
+        public void Delete(Integracoes.ECommerces.Entidades.Produto produto)
         {
             try
             {

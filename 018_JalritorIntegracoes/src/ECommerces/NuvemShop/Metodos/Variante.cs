@@ -43,9 +43,9 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop.Metodos
         /// Variants are handled one by one. A failure is recorded on that variant and the loop
         /// moves on; only token errors leave the loop.
         /// </summary>
-        public ECommerces.Entidades.Produto Integrar(ECommerces.Entidades.Produto produto)
+        public Integracoes.ECommerces.Entidades.Produto Integrar(Integracoes.ECommerces.Entidades.Produto produto)
         {
-            foreach (ECommerces.Entidades.ProdutoVariante produtoVariante in produto.Variantes)
+            foreach (Integracoes.ECommerces.Entidades.ProdutoVariante produtoVariante in produto.Variantes)
             {
                 try
                 {
@@ -68,7 +68,7 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop.Metodos
 
             return produto;
         }
-        public void Post(ECommerces.Entidades.ProdutoVariante produtoVariante)
+        public void Post(Integracoes.ECommerces.Entidades.ProdutoVariante produtoVariante)
         {
             Variant variant = new Variant();
 
@@ -122,7 +122,7 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop.Metodos
                 NuvemShopHelper.TrataErro(ex);
             }
         }
-        public void Put(ECommerces.Entidades.ProdutoVariante produtoVariante)
+        public void Put(Integracoes.ECommerces.Entidades.ProdutoVariante produtoVariante)
         {
             Variant variant = new Variant();
 
@@ -212,7 +212,7 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop.Metodos
                 NuvemShopHelper.TrataErro(ex);
             }
         }
-        public void Delete(ECommerces.Entidades.ProdutoVariante produtoVariante)
+        public void Delete(Integracoes.ECommerces.Entidades.ProdutoVariante produtoVariante)
         {
             try
             {

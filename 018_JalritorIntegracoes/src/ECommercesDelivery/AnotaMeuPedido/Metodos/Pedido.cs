@@ -110,7 +110,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.AnotaMeuPedido.Metodos
                         },
                         CodBandeiraCartao = ped.bandeira_cod_sinc.Int(),
                         BandeiraCartaoDescricao = ped.bandeira,
-                        TipoBandeiraCartao = ped.tipo_bandeira.Int() == EnumHelper.RetornaIdDoEnumerado(TipoBandeiraCartao.Credito) ? TipoBandeiraCartaoDelivery.Credito : TipoBandeiraCartaoDelivery.Debito,
+                        TipoBandeiraCartao = ped.tipo_bandeira.Int() == EnumHelper.RetornaIdDoEnumerado(TipoBandeiraCartao.Credito) ? TipoBandeiraCartao.Credito : TipoBandeiraCartao.Debito,
                         Itens = ped.itens.Select(itemPed => new PedidoItens()
                             {
                                 IdItem = itemPed.id.ToString(),

@@ -1,6 +1,6 @@
 using Evvavex.Serialization.Json;
 using Evvavex.Util;
-using Jalritor.Integracoes.ECommercesConversorEntidades.Enumerados;
+using static Jalritor.Integracoes.ECommercesConversorEntidades.Enumerados;
 using Jalritor.Integracoes.ECommercesDelivery.AnotaMeuPedido.Model;
 using Jalritor.Integracoes.ECommercesDelivery.Entidades;
 using Jalritor.Util.API;

@@ -98,7 +98,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.iFood.Metodos
 
         private string MontaJsonConfirmarEventos(List<Entidades.EventosPolling> eventosPolling)
         {
-            var eventsPolling = eventosPolling.Select(ev => new iFood.Model.EventsPolling
+            var eventsPolling = eventosPolling.Select(ev => new Model.EventsPolling
             {
                 id = ev.IdEvento
             }).ToList();
@@ -106,7 +106,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.iFood.Metodos
             return JsonHelper.SerializeObject(eventsPolling);
         }
 
-        private List<iFood.Model.EventsPolling> GetEventsPolling()
+        private List<Model.EventsPolling> GetEventsPolling()
         {
             // The x-polling-merchants header limits the poll to the configured merchant, and the
             // bearer token authorizes the call.
@@ -119,7 +119,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.iFood.Metodos
             })
             .GetAsync();
 
-            return JsonHelper.DeserializeObject<List<iFood.Model.EventsPolling>>(json);
+            return JsonHelper.DeserializeObject<List<Model.EventsPolling>>(json);
         }
 
         /// <summary>

@@ -283,7 +283,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.iFood.Metodos
         /// Translates an internal status into the matching marketplace action and posts it;
         /// statuses that need no marketplace call are skipped.
         /// </summary>
-        public void AlterarStatusPedido(PedidoStatus pedidoDelivery)
+        public void AlterarStatusPedido(Entidades.PedidoStatus pedidoDelivery)
         {
             try
             {

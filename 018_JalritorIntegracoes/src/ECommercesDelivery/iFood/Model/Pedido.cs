@@ -91,4 +91,11 @@ namespace Jalritor.Integracoes.ECommercesDelivery.iFood.Model
         public string latitude { get; set; }
         public string longitude { get; set; }
     }
+
+    /// <summary>
+    /// The merchant's address as the order JSON gives it; the import reads none of its fields.
+    /// </summary>
+    class Address
+    {
+    }
 }

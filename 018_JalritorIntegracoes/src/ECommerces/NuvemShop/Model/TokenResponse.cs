@@ -1,0 +1,6 @@
+namespace Jalritor.Integracoes.ECommerces.NuvemShop.Model
+{
+    internal class TokenResponse
+    {
+    }
+}
