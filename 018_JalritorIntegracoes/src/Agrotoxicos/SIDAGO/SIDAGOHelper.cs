@@ -1,6 +1,5 @@
 using Evvavex.Serialization.Json;
 using Jalritor.Integracoes.Agrotoxicos.SIDAGO.Entidades;
-using Jalritor.Integracoes.Agrotoxicos.SIDAGO.Login.Model;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Collections.Generic;
 using System.Text;

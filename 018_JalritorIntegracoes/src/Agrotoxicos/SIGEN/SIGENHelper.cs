@@ -19,7 +19,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN
         /// <summary>
         /// Trata o erro que está vindo no corpo da requisição e retorna a mensagem de exceção tradada.
         /// </summary>
-        internal static string TrataErro(string exception, Origem origem, bool geraException = true)
+        internal static string TrataErro(string exception, Origem origem = Origem.None, bool geraException = true)
         {
             // Messages are added to this text one after another, each ending in a newline.
             string retorno = "";
@@ -102,7 +102,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN
         /// <summary>
         /// Trata o erro que está vindo no corpo da requisição e retorna a mensagem de exceção tradada.
         /// </summary>
-        internal static string TrataErro(WebException webException, Origem origem, bool geraException = true)
+        internal static string TrataErro(WebException webException, Origem origem = Origem.None, bool geraException = true)
         {
             // Starts with the exception message and replaces it with the response body when a
             // response exists.

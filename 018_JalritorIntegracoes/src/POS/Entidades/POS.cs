@@ -83,7 +83,7 @@ namespace Jalritor.Integracoes.POS.Entidades
         public string MerchantDocumentNumber { get; set; }
         public string DeviceToken { get; set; }
 
-        public POS.VeroBanrisul.MetodoPagamentoVeroBanri MetodoPagamentoVeroBanri { get; set; }
+        public VeroBanrisul.MetodoPagamentoVeroBanri MetodoPagamentoVeroBanri { get; set; }
 
         public bool IntegracaoUtilizaWebhook { get; set; }
 
