@@ -3,7 +3,6 @@ using System;
 namespace Jalritor.Integracoes.MensagemInstantanea.Zenvia
 {
     using Jalritor.Integracoes.MensagemInstantanea.Entidades;
-    using Jalritor.Integracoes.MensagemInstantanea.Zenvia.Metodos;
     using Jalritor.Integracoes.Mensagens.Entidades;
     using Jalritor.Util.UI.Mensagens.Exception;
 

@@ -1,4 +1,3 @@
-using Jalritor.Integracoes.AzureDevops.Response;
 using System.Web;
 
 namespace Jalritor.Integracoes.AzureDevops.WorkItem.Model
