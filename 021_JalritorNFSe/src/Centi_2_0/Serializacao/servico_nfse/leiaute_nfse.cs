@@ -75,6 +75,26 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
+    public partial class tcIdentificacaoConsulente
+    {
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
+    public partial class ConsultarNfseServicoTomadoEnvioPeriodoEmissao
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
+    public partial class ConsultarNfseServicoTomadoEnvioPeriodoCompetencia
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
     public partial class tcDadosIntermediario
     {
         public string RazaoSocial { get; set; }
@@ -88,6 +108,7 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
         public string RazaoSocial { get; set; }
         public tcEndereco Endereco { get; set; }
         public tcContato Contato { get; set; }
+        public string InscricaoEstadual { get; set; }
     }
 
     [Serializable]
@@ -133,6 +154,8 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
     {
         public tcValoresDeclaracaoServico Valores { get; set; }
         public sbyte IssRetido { get; set; }
+        [XmlIgnore]
+        public bool IssRetidoSpecified { get; set; }
         public sbyte ResponsavelRetencao { get; set; }
         [XmlIgnore]
         public bool ResponsavelRetencaoSpecified { get; set; }
@@ -145,6 +168,8 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
         public int CodigoMunicipio { get; set; }
         public string CodigoPais { get; set; }
         public sbyte ExigibilidadeISS { get; set; }
+        [XmlIgnore]
+        public bool ExigibilidadeISSSpecified { get; set; }
         public int MunicipioIncidencia { get; set; }
         [XmlIgnore]
         public bool MunicipioIncidenciaSpecified { get; set; }
@@ -160,6 +185,7 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
         public sbyte Status { get; set; }
         [XmlAttribute]
         public string Id { get; set; }
+        public DateTime DataCompetencia { get; set; }
     }
 
     [Serializable]
