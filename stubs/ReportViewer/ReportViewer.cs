@@ -171,11 +171,6 @@ namespace Microsoft.Reporting.WebForms
             SetParameters(new[] { parameter });
         }
 
-        public ReportParameterCollection GetParameters()
-        {
-            return parametros;
-        }
-
         public void Refresh()
         {
         }

@@ -46,11 +46,6 @@ namespace Telerik.Web.UI
         {
             return Find(item => item.Value == value);
         }
-
-        public RadComboBoxItem FindItemByText(string text)
-        {
-            return Find(item => item.Text == text);
-        }
     }
 
     public delegate void RadComboBoxItemEventHandler(object sender, RadComboBoxItemEventArgs e);
@@ -64,9 +59,6 @@ namespace Telerik.Web.UI
     public class RadComboBoxLocalization
     {
         public string CheckAllString { get; set; } = "Check All";
-        public string AllItemsCheckedString { get; set; } = "All items checked";
-        public string ItemsCheckedString { get; set; } = "items checked";
-        public string NoMatches { get; set; } = "No matches";
     }
 
     public class RadComboBox : DataBoundControl
@@ -75,7 +67,6 @@ namespace Telerik.Web.UI
         public string DataTextField { get; set; }
         public string DataValueField { get; set; }
         public string Text { get; set; }
-        public string EmptyMessage { get; set; }
         public bool CheckBoxes { get; set; }
         public bool EnableAutomaticLoadOnDemand { get; set; }
         public bool EnableLoadOnDemand { get; set; }
@@ -196,11 +187,6 @@ namespace Telerik.Web.UI
             get { return ((List<RadTreeNode>)GetAllNodes()).FindAll(node => node.Checked); }
         }
 
-        public RadTreeNode SelectedNode
-        {
-            get { return ((List<RadTreeNode>)GetAllNodes()).Find(node => node.Selected); }
-        }
-
         public void UncheckAllNodes()
         {
             foreach (var node in GetAllNodes()) node.Checked = false;
@@ -209,11 +195,6 @@ namespace Telerik.Web.UI
         public void UnselectAllNodes()
         {
             foreach (var node in GetAllNodes()) node.Selected = false;
-        }
-
-        public RadTreeNode FindNodeByValue(string value)
-        {
-            return ((List<RadTreeNode>)GetAllNodes()).Find(node => node.Value == value);
         }
 
         private static void Juntar(List<RadTreeNode> nodes, List<RadTreeNode> todos)

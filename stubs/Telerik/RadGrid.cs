@@ -278,7 +278,6 @@ namespace Telerik.Web.UI
     public class GridHTMLExportingEventArgs : EventArgs
     {
         public System.Text.StringBuilder Styles { get; } = new System.Text.StringBuilder();
-        public System.Text.StringBuilder XmlOptions { get; } = new System.Text.StringBuilder();
     }
 
     public class GridExportingArgs : EventArgs
