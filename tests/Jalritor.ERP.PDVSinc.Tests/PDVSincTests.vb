@@ -201,28 +201,14 @@ Public Class PDVSincTests
         dit(0) = "DIT" : dit(4) = "123" : dit(7) = "10" : dit(8) = "2.000" : dit(9) = "6.25" : dit(10) = "0" : dit(11) = "T" : dit(12) = "17.00" : dit(13) = "N"
         File.WriteAllLines(Pasta & "cx1.djm", {String.Join("|", doc), String.Join("|", dit), "DPG|3||||123|DH||10.00", "FIM"})
 
-        Dim pedido As String = Nothing
-        Using servico As New Net.HttpListener
-            servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
-            servico.Start()
-            Dim resposta = Threading.Tasks.Task.Run(
-                Sub()
-                    Dim contexto = servico.GetContext()
-                    pedido = New StreamReader(contexto.Request.InputStream).ReadToEnd()
-                    Dim corpo As Byte() = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
-                        "<GravaSinvVendaResponse xmlns=""http://tempuri.org/""><GravaSinvVendaResult>1</GravaSinvVendaResult></GravaSinvVendaResponse></soap:Body></soap:Envelope>")
-                    contexto.Response.ContentType = "text/xml; charset=utf-8"
-                    contexto.Response.OutputStream.Write(corpo, 0, corpo.Length)
-                    contexto.Response.Close()
-                End Sub)
-
-            Using frm As New frmDJPDV
-                GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
-            End Using
-            Assert.True(resposta.Wait(TimeSpan.FromSeconds(30)))
+        Dim pedido = RespondeUmaVez(porta, "text/xml; charset=utf-8", "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
+            "<GravaSinvVendaResponse xmlns=""http://tempuri.org/""><GravaSinvVendaResult>1</GravaSinvVendaResult></GravaSinvVendaResponse></soap:Body></soap:Envelope>")
+        Using frm As New frmDJPDV
+            GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
         End Using
+        Assert.True(pedido.Wait(TimeSpan.FromSeconds(30)))
 
-        Dim envelope As XElement = XElement.Parse(pedido)
+        Dim envelope As XElement = XElement.Parse(pedido.Result(2))
         Dim venda As XElement = envelope.Descendants(XName.Get("GravaSinvVenda", "http://tempuri.org/")).Single()
         Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
         Assert.Equal({"1", "9", "7", "05/03/2024", "123", "CF", "2D", "5", "3", "4"},
@@ -234,6 +220,57 @@ Public Class PDVSincTests
         Assert.Empty(Directory.GetFiles(Pasta, "*.djm"))
         Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
     End Sub
+
+    <Fact>
+    Public Sub ECommerceTriggerPostsTheShopSettingsToTheERPAndLogsTheResult()
+        Dim porta As Integer = PortaLivre()
+        Dim config As New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .ConfiguracoesECommerce = New List(Of ConfiguracaoECommerce) From {
+            New ConfiguracaoECommerce With {.Cod = 3, .StatusPedidoIntegrar = "1;2", .IntegrarPedidos = True, .IntegrarProdutos = False, .DiasSincronizacaoPedidos = 15}}}
+        Serializacao(Of Configuracoes).Serialize(config, Enumerados.pathArquivo.Configuracao)
+        Call New LogHelper().RemoverLogs()
+
+        Dim pedido = RespondeUmaVez(porta, "application/json", """ok""")
+        Using frm As New frmECommerces
+            GetType(frmECommerces).GetMethod("MandaIntegrar", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+        End Using
+
+        Assert.True(pedido.Wait(TimeSpan.FromSeconds(30)))
+        Assert.Equal({"/api/v2/IntegracaoECommerce", "Bearer tk1", "[{""Cod"":3,""StatusPedidoIntegrar"":[""1"",""2""],""IntegrarPedidos"":true,""IntegrarProdutos"":false,""DiasSincronizacaoPedidos"":15}]"}, pedido.Result)
+        Assert.Equal("Sincronização realizada com sucesso.", New LogHelper().CarregaLogs().Last().Message)
+    End Sub
+
+    <Fact>
+    Public Sub ModuleCheckRefusesWhenTheERPCannotAnswer()
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & PortaLivre(), .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
+
+        Assert.Throws(Of Jalritor.Util.Forms.Menssagens.RegraDeNegocioException)(Function() UtilPDVSinc.ModuloAtivoERP(UtilPDVSinc.ModulosERP.Uniagro))
+    End Sub
+
+    ''' <summary>
+    ''' Answers one HTTP request on 127.0.0.1:porta with corpo and gives back its path, its
+    ''' Authorization header and its body.
+    ''' </summary>
+    Private Shared Function RespondeUmaVez(porta As Integer, tipo As String, corpo As String) As Threading.Tasks.Task(Of String())
+        Dim servico As New Net.HttpListener
+        servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
+        servico.Start()
+        Return Threading.Tasks.Task.Run(
+            Function()
+                Try
+                    Dim contexto = servico.GetContext()
+                    Dim recebido As String() = {contexto.Request.Url.AbsolutePath, contexto.Request.Headers("Authorization"), New StreamReader(contexto.Request.InputStream).ReadToEnd()}
+                    Dim resposta As Byte() = Text.Encoding.UTF8.GetBytes(corpo)
+                    contexto.Response.ContentType = tipo
+                    contexto.Response.ContentLength64 = resposta.Length
+                    contexto.Response.KeepAlive = False
+                    contexto.Response.OutputStream.Write(resposta, 0, resposta.Length)
+                    contexto.Response.Close()
+                    Return recebido
+                Finally
+                    servico.Close()
+                End Try
+            End Function)
+    End Function
 
     Private Shared Function PortaLivre() As Integer
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
