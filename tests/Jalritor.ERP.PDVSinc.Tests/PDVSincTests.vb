@@ -164,6 +164,30 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub LorealAcceraExportWritesTheDistributionCentresOfTheCompanies()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .HorarioSalvar = "00:50"})
+            Dim db As New MOD_DB
+            For Each comando In {"Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2))",
+                                 "Create Table TAB_Empresas (Cod int, CNPJ varchar(18), Descricao varchar(60), CodCidades int, Bairro varchar(30), CEP varchar(9))",
+                                 "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC')",
+                                 "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44', 'Loja Centro', 1, 'Centro', '89010-000')"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+
+            Using frm As New frmLorealAccera
+                Dim resultado = GetType(frmLorealAccera).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False})
+                Assert.Equal("", resultado)
+            End Using
+
+            Assert.Equal({"VMIJ|11222333000144|" & Format(Now.AddDays(-1), "yyyyMMdd"), "VMIK|11222333000144|Loja Centro|SC|Blumenau|Centro|89010000|A", "VMIL"}, File.ReadAllLines(Pasta & "vmi_cds.txt"))
+            For Each arquivo In {"vmi_pdv.txt", "vmi_prod.txt", "vmi_vend.txt", "vmiposest_" & Format(Now, "yyyyMMdd") & ".txt", "vmisellout_" & Format(Now, "yyyyMMdd") & ".txt"}
+                Assert.True(File.Exists(Pasta & arquivo), arquivo)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TELTENIXImportSetsCreditLimitStatusAndWorkplaceOfTheEmployees()
         Using sql As New SqlServerStub
             sql.Configura(New Configuracoes With {.ValorLimiteCredito = 300})
