@@ -299,7 +299,9 @@ Partial Public Class frmVenda
             txtProduto.Select()
             Exit Sub
         End If
-        Using fechamento As New frmVendaFechamento(modiPDV.Configuracao.CodVendedorPadrao, modiPDV.RetornaZero(txtDescontoGeral.Text))
+        ' The salesperson offered first is the employee of the logged user.
+        Dim funcionarioLogado As Integer = CInt(modiPDV.RetornaZero(modiPDV.PegaCampo("TAB_Usuarios", "CodFuncionarios", modiPDV.Configuracao.CodUsuarioLogado)))
+        Using fechamento As New frmVendaFechamento(funcionarioLogado, modiPDV.RetornaZero(txtDescontoGeral.Text))
             If fechamento.ShowDialog(Me) = DialogResult.Yes Then NovaVenda() Else CarregaItensVenda()
         End Using
     End Sub
@@ -340,8 +342,11 @@ Partial Public Class frmVenda
         End Using
     End Sub
 
+    ''' <summary>
+    ''' With the till control (open, supply, withdrawal, close) the till screen, else the closing screen.
+    ''' </summary>
     Private Sub tsbFechamentoCaixa_Click(sender As Object, e As EventArgs) Handles tsbFechamentoCaixa.Click
-        Using frm As New frmCaixa
+        Using frm As Form = If(modiPDV.modiCaixa.UsarControleFechamentoCaixa, CType(New frmCaixa, Form), New frmFechamentoCaixa)
             frm.ShowDialog(Me)
         End Using
     End Sub
