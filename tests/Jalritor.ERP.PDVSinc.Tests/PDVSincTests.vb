@@ -188,6 +188,22 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub SyngentaExportWritesTodaysInvoicesOfTheSupplier()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+
+            Using frm As New frmSyngenta
+                Assert.Equal("", GetType(frmSyngenta).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Dim notas As String() = File.ReadAllLines(Pasta & "XB_LojaCentro1-" & Format(Now, "yyyyMMdd") & "_NOTAS.txt")
+            Dim hoje As String = Format(Now, "yyyyMMdd")
+            Assert.Equal({"321;1;5102;" & hoje & ";" & hoje & ";1;4202404;BLUMENAU;;123.456.789-01;0;10;11.222.333 0001-44;4,000;0,000;100,00;100,00;0,00"}, notas)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TELTENIXImportSetsCreditLimitStatusAndWorkplaceOfTheEmployees()
         Using sql As New SqlServerStub
             sql.Configura(New Configuracoes With {.ValorLimiteCredito = 300})
@@ -310,29 +326,30 @@ Public Class PDVSincTests
     Private Shared Sub CriaVendaDoFornecedor()
         Dim db As New MOD_DB
         For Each comando In {
-            "Create Table TAB_Empresas (Cod int, CNPJ varchar(18))",
-            "Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2))",
-            "Create Table TAB_Clientes (Cod int, Descricao varchar(60), Endereco varchar(60), Bairro varchar(30), CEP varchar(9), CodCidades int, CPF varchar(14), CNPJ varchar(18), NomeFantasia varchar(60), CodAtividades int)",
+            "Create Table TAB_Empresas (Cod int, CNPJ varchar(18), Descricao varchar(60))",
+            "Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2), CodCidadeIBGE int)",
+            "Create Table TAB_Clientes (Cod int, Descricao varchar(60), Endereco varchar(60), Bairro varchar(30), CEP varchar(9), CodCidades int, CPF varchar(14), CNPJ varchar(18), NomeFantasia varchar(60), CodAtividades int, TipoPessoa int)",
             "Create Table TAB_Funcionarios (Cod int, Descricao varchar(60), CodFuncionarios int)",
             "Create Table TAB_Produtos (Cod int, Descricao varchar(60), Referencia varchar(20), Ativo bit)",
             "Create Table TAB_ProdutosFornecedores (CodClientes int, CodProdutos int)",
-            "Create Table TAB_Notas (Cod int, CodEmpresas int, CodClientes int, NumeroNota int, DataEmissao datetime, Situacao char(1), CodVendedor int, CodNaturezaOperacao int)",
-            "Create Table TAB_NaturezaOperacao (Cod int, Bonificacao bit, IntegraRedBull bit)",
-            "Insert Into TAB_NaturezaOperacao Values (5, 0, 1)",
-            "Create Table TAB_NotasItens (Cod int, CodNotas int, CodProdutos int, QuantidadeLiquida decimal(18,4), ValorTotal money)",
+            "Create Table TAB_Notas (Cod int, CodEmpresas int, CodClientes int, NumeroNota int, DataEmissao datetime, Situacao char(1), CodVendedor int, CodNaturezaOperacao int, Serie varchar(3))",
+            "Create Table TAB_NaturezaOperacao (Cod int, Bonificacao bit, IntegraRedBull bit, RemessaEntregaFutura bit, VendaMercadorias bit, DevolucaoNotaOrigem bit, Tipo int)",
+            "Insert Into TAB_NaturezaOperacao Values (5, 0, 1, 0, 1, 0, 1)",
+            "Create Table TAB_FinanceiroTitulos (Cod int, CodNotas int, DataVencimento datetime)",
+            "Create Table TAB_NotasItens (Cod int, CodNotas int, CodProdutos int, QuantidadeLiquida decimal(18,4), ValorTotal money, CFOP varchar(5))",
             "Create Table TAB_Kardex (Cod int, CodProdutos int, Lote varchar(13), CodEmpresas int, TipoEstoque int, EstoqueAtual decimal(18,4), Data datetime)",
-            "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44')",
-            "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC')",
-            "Insert Into TAB_Clientes Values (50, 'Campari do Brasil', '', '', '', 1, '', '55.666.777/0001-88', '', 0)",
-            "Insert Into TAB_Clientes Values (9, 'Bar do Zé', 'Rua A', 'Centro', '89010-000', 1, '123.456.789-01', '', 'Zé Bar', 4)",
+            "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44', 'Loja Centro')",
+            "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC', 4202404)",
+            "Insert Into TAB_Clientes Values (50, 'Campari do Brasil', '', '', '', 1, '', '55.666.777/0001-88', '', 0, 1)",
+            "Insert Into TAB_Clientes Values (9, 'Bar do Zé', 'Rua A', 'Centro', '89010-000', 1, '123.456.789-01', '', 'Zé Bar', 4, 0)",
             "Insert Into TAB_Funcionarios Values (3, 'Vera', 2)",
             "Insert Into TAB_Funcionarios Values (2, 'Gil', 0)",
             "Insert Into TAB_Produtos Values (10, 'Bitter 900ml', '7891234', 1)",
             "Insert Into TAB_Produtos Values (11, 'Outro', '', 1)",
             "Insert Into TAB_ProdutosFornecedores Values (50, 10)",
-            "Insert Into TAB_Notas Values (1, 1, 9, 321, getdate(), 'N', 3, 5)",
-            "Insert Into TAB_NotasItens Values (1, 1, 10, 4, 100)",
-            "Insert Into TAB_NotasItens Values (2, 1, 11, 1, 7)",
+            "Insert Into TAB_Notas Values (1, 1, 9, 321, getdate(), 'N', 3, 5, '1')",
+            "Insert Into TAB_NotasItens Values (1, 1, 10, 4, 100, '5.102')",
+            "Insert Into TAB_NotasItens Values (2, 1, 11, 1, 7, '5.102')",
             "Insert Into TAB_Kardex Values (1, 10, 'L1', 1, 1, 12, getdate())"}
             Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
         Next
