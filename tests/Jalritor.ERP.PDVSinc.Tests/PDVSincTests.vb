@@ -262,6 +262,69 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub PreSaleFileIsLookedUpAndSentToTheERPAndMovedToLIDOS()
+        Dim porta As Integer = PortaLivre()
+        Dim url As String = "http://127.0.0.1:" & porta & "/ws.asmx"
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2",
+            .CodStatusPreVenda = "3", .CodUsuario = "4", .UrlWebServiceSQL = url, .UrlWebServiceEvraLixPDVSQL = url}, Enumerados.pathArquivo.Configuracao)
+        File.WriteAllLines(Pasta & "pv.txt", {"P000123;x;12345678901", "I;CP9;2.5;10.40;sem gelo"})
+
+        Dim pedidos As New List(Of String)
+        Using servico As New Net.HttpListener
+            servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
+            servico.Start()
+            Dim atende = Threading.Tasks.Task.Run(
+                Sub()
+                    While servico.IsListening
+                        Dim contexto As Net.HttpListenerContext
+                        Try
+                            contexto = servico.GetContext()
+                        Catch ex As Net.HttpListenerException
+                            Exit While
+                        End Try
+                        Dim corpo As String = New StreamReader(contexto.Request.InputStream).ReadToEnd()
+                        Dim operacao As String = contexto.Request.Headers("SOAPAction").Trim(""""c).Replace("http://tempuri.org/", "")
+                        pedidos.Add(corpo)
+                        Dim resultado As String = "1"
+                        If operacao = "VerificaConexao" Then resultado = "true"
+                        If operacao = "GeraTabelaWeb" Then
+                            Dim tabela As New DataTable("Tabela")
+                            tabela.Columns.Add("Cod", GetType(Integer))
+                            tabela.Columns.Add("Descricao", GetType(String))
+                            If corpo.Contains("TAB_Clientes") Then tabela.Rows.Add(9, "Bar do Zé")
+                            If corpo.Contains("TAB_Produtos") Then tabela.Rows.Add(10, "Bitter")
+                            Dim xml As New StringWriter
+                            Call New Xml.Serialization.XmlSerializer(GetType(DataTable)).Serialize(xml, tabela)
+                            resultado = String.Concat(XElement.Parse(xml.ToString()).Nodes()).Replace("<DocumentElement>", "<DocumentElement xmlns="""">")
+                        End If
+                        Dim resposta As Byte() = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
+                            "<" & operacao & "Response xmlns=""http://tempuri.org/""><" & operacao & "Result>" & resultado & "</" & operacao & "Result></" & operacao & "Response></soap:Body></soap:Envelope>")
+                        contexto.Response.ContentType = "text/xml; charset=utf-8"
+                        contexto.Response.ContentLength64 = resposta.Length
+                        contexto.Response.KeepAlive = False
+                        contexto.Response.OutputStream.Write(resposta, 0, resposta.Length)
+                        contexto.Response.Close()
+                    End While
+                End Sub)
+
+            Using frm As New frmImportacaoPreVenda
+                Dim retorno As String = GetType(frmImportacaoPreVenda).GetMethod("LerArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                Assert.Equal("", retorno)
+            End Using
+            servico.Stop()
+        End Using
+
+        Dim venda As XElement = XElement.Parse(pedidos.Last()).Descendants(XName.Get("GravaPreVenda", "http://tempuri.org/")).Single()
+        Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
+        Assert.Equal({"1", "9", "123", "Bar do Zé", "12345678901", "4", "3"},
+                     {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroControle"), campo("DescricaoConsumidorFinal"), campo("CPFCNPJConsumidorFinal"), campo("CodUsuario"), campo("CodStatusPreVenda")})
+        Dim item As XElement = venda.Descendants("Itens").Single()
+        Assert.Equal({"10", "Bitter", "2.5", "10.40", "26.000", "sem gelo", "2"}, {"CodProdutos", "Descricao", "Quantidade", "ValorUnitario", "ValorTotal", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item.Element(n).Value))
+        Assert.Empty(Directory.GetFiles(Pasta, "*.txt"))
+        Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
+    End Sub
+
+    <Fact>
     Public Sub ECommerceTriggerPostsTheShopSettingsToTheERPAndLogsTheResult()
         Dim porta As Integer = PortaLivre()
         Dim config As New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .ConfiguracoesECommerce = New List(Of ConfiguracaoECommerce) From {
