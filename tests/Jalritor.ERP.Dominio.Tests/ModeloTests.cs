@@ -59,5 +59,20 @@ namespace Jalritor.ERP.Dominio.Tests
                           && r.Elements().Any(e => e.Name.LocalName == "Dependent" && (string)e.Attribute("Role") == "TAB_Cidades" && e.Descendants().Any(p => (string)p.Attribute("Name") == "CodTipologia")));
             Assert.Equal("TAB_ClientesTipologia", (string)tipologia.Elements().Single(e => e.Name.LocalName == "Principal").Attribute("Role"));
         }
+    
+
+        [Fact]
+        public void FuncoesDoBancoViramChamadasNoSql()
+        {
+            using (var db = ContextoSemServidor.Abrir())
+            {
+                var sql = db.Set<Repositorio.ModelERP.TAB_Umidade>()
+                    .Select(u => new { Email = db.FUN_EmailCliente(u.CodEmpresas, 2), Custo = db.FUN_CustoCotacaoLiquidoComponentes(u.Cod) })
+                    .ToString();
+
+                Assert.Contains("[dbo].[FUN_EmailCliente]([Extent1].[CodEmpresas], 2)", sql);
+                Assert.Contains("[dbo].[FUN_CustoCotacaoLiquidoComponentes]([Extent1].[Cod])", sql);
+            }
+        }
     }
 }

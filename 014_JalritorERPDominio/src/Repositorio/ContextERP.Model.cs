@@ -9,13 +9,14 @@ namespace Jalritor.ERP.Dominio.Repositorio
     public partial class ContextERP
     {
         /// <summary>
-        /// Registers every EntityTypeConfiguration (*Map) of this assembly. Table names are the
-        /// entity names, so no pluralizing.
+        /// Registers every EntityTypeConfiguration (*Map) of this assembly and the database's
+        /// scalar functions. Table names are the entity names, so no pluralizing.
         /// </summary>
         protected override void OnModelCreating(DbModelBuilder modelBuilder)
         {
             modelBuilder.Conventions.Remove<PluralizingTableNameConvention>();
             modelBuilder.Configurations.AddFromAssembly(typeof(ContextERP).Assembly);
+            modelBuilder.Conventions.Add(new FuncoesBanco());
         }
     }
 }

@@ -18,7 +18,7 @@ using LinqKit;
 namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 {
     [RoutePrefix("api")]
-    public class FinanceiroTitulosMobileController : ApiController
+    public partial class FinanceiroTitulosMobileController : ApiController
     {
         [System.Web.Http.Route("FinanceiroTitulosMobile")]
         public IHttpActionResult Get_V1(

@@ -13,7 +13,7 @@ using Jalritor.Util.UI.Mensagens.Exception;
 namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 {
     [RoutePrefix("api")]
-    public class NotasMobileController : ApiController
+    public partial class NotasMobileController : ApiController
     {
         [Route("NotasMobile")]
         public IHttpActionResult Get_V1([FromUri] int diasPermanencia = 0)

@@ -12,7 +12,7 @@ using System.Web.Http;
 namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 {
     [RoutePrefix("api")]
-    public class VisitasMobileController : ApiController
+    public partial class VisitasMobileController : ApiController
     {
         /// <summary>
         /// Buscando as visitas do Funcionario logado

@@ -16,7 +16,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
    /// <summary>
    /// Fills Telerik combo boxes from enums, database tables and the partner portal integration.
    /// </summary>
-   public class RadComboBox
+   public partial class RadComboBox
    {
       Repositorio.DataBaseEntities db;
 

@@ -8,7 +8,6 @@ using System.Data.SqlClient;
 using Jalritor.Util;
 using Jalritor.ERP.Dominio.Utilidades;
 using Jalritor.Util.UI.Helpers;
-using EntityFramework.Functions;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto
 {

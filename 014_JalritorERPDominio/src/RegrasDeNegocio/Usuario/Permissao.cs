@@ -10,7 +10,7 @@ using static Jalritor.ERP.Dominio.RegrasDeNegocio.Email.Email;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
 {
-    public class Permissao
+    public partial class Permissao
     {
 
         #region [ Construtor ]

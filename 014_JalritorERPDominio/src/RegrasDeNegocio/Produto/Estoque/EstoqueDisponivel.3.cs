@@ -4,7 +4,6 @@ using System.Web.Http;
 using System.Data.Entity;
 using System.Data.Common;
 using System.Data.SqlClient;
-using EntityFramework.Functions;
 using Jalritor.ERP.BLL.Atualizacao.DAL.MD;
 using Jalritor.ERP.Dominio.Contexto;
 using EstoqueDisponivelEntidade = Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades.EstoqueDisponivel;

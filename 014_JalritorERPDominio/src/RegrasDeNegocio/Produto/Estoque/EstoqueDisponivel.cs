@@ -3,7 +3,6 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Enums;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
-using EntityFramework.Functions;
 using LinqKit;
 using System;
 using System.Collections.Generic;
