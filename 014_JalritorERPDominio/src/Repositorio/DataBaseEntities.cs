@@ -11,6 +11,9 @@ namespace Jalritor.ERP.Dominio.Repositorio
     public partial class DataBaseEntities : ContextERP
     {
         private TAB_ConfiguradorGeral _confGeral;
+        private TAB_ConfiguradorGraos _confGraos;
+        private TAB_PreVendaConfigurador _confPreVenda;
+        private TAB_ConfiguradorSenhaUsuario _confSenhaUsuario;
 
         static DataBaseEntities()
         {
@@ -49,6 +52,45 @@ namespace Jalritor.ERP.Dominio.Repositorio
                 if (_confGeral == null)
                     _confGeral = Set<TAB_ConfiguradorGeral>().FirstOrDefault();
                 return _confGeral;
+            }
+        }
+
+        /// <summary>
+        /// The grain settings (the row of TAB_ConfiguradorGraos), read once per context.
+        /// </summary>
+        public TAB_ConfiguradorGraos ConfGraos
+        {
+            get
+            {
+                if (_confGraos == null)
+                    _confGraos = Set<TAB_ConfiguradorGraos>().FirstOrDefault();
+                return _confGraos;
+            }
+        }
+
+        /// <summary>
+        /// The pre-sale settings (the row of TAB_PreVendaConfigurador), read once per context.
+        /// </summary>
+        public TAB_PreVendaConfigurador ConfPreVenda
+        {
+            get
+            {
+                if (_confPreVenda == null)
+                    _confPreVenda = Set<TAB_PreVendaConfigurador>().FirstOrDefault();
+                return _confPreVenda;
+            }
+        }
+
+        /// <summary>
+        /// The password rules (the row of TAB_ConfiguradorSenhaUsuario), read once per context.
+        /// </summary>
+        public TAB_ConfiguradorSenhaUsuario ConfSenhaUsuario
+        {
+            get
+            {
+                if (_confSenhaUsuario == null)
+                    _confSenhaUsuario = Set<TAB_ConfiguradorSenhaUsuario>().FirstOrDefault();
+                return _confSenhaUsuario;
             }
         }
 

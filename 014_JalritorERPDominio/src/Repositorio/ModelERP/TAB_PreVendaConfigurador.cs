@@ -9,5 +9,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	{
 		public int Cod { get; set; }
 		public string FormulaColunaEstoque { get; set; }
+		public bool? UtilizarRegrasPromocoesPreVenda { get; set; }
+		public bool? UtilizaPassagemStatusAutomatica { get; set; }
+		public bool? FaturarPeloValorBruto { get; set; }
 	}
 }
