@@ -116,6 +116,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public virtual ICollection<TAB_DescontosImpurezasFaixaPesos> TAB_DescontosImpurezasFaixaPesos { get; set; }
 
         public virtual ICollection<TAB_Romaneios> TAB_Romaneios { get; set; }
+        public virtual ICollection<TAB_Romaneios> TAB_Romaneios1 { get; set; }
     }
 
 }

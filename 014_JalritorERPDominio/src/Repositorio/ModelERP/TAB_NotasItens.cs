@@ -364,6 +364,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public virtual ICollection<TAB_NotasItensLote> TAB_NotasItensLote { get; set; }
         public virtual ICollection<TAB_NotasItensRateioFreteCTe> TAB_NotasItensRateioFreteCTe { get; set; }
         public virtual ICollection<TAB_NotasItensRessarcimentoICMSST> TAB_NotasItensRessarcimentoICMSST { get; set; }
+        public virtual ICollection<TAB_NotasItensRessarcimentoICMSST> TAB_NotasItensRessarcimentoICMSST1 { get; set; }
         public virtual ICollection<TAB_ProdutosVendaCompraFutura> TAB_ProdutosVendaCompraFutura { get; set; }
         public virtual ICollection<TAB_ProdutosICMSSTRetidoAnteriormente> TAB_ProdutosICMSSTRetidoAnteriormente { get; set; }
     }

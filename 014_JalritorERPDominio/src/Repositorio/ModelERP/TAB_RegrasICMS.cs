@@ -88,6 +88,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public decimal? BaseCalculoDIFAL { get; set; }
         public string CSTIPI { get; set; }
         public int? CodigoEnquadramentoIPI { get; set; }
+        public Nullable<int> CodICMMensagem { get; set; }
         public bool? CalcularFundoReformaRS { get; set; }
         public decimal? PercentualFundoReformaRS { get; set; }
         public bool? UtilizarCustoBaseCalculoICMS { get; set; }
@@ -101,6 +102,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
         public virtual TAB_ClientesAtividadeFiscal TAB_ClientesAtividadeFiscal { get; set; }
         public virtual TAB_MensagensDocumentos TAB_MensagensDocumentos { get; set; }
+        public virtual TAB_ICMMensagem TAB_ICMMensagem { get; set; }
         public virtual TAB_Produtos TAB_Produtos { get; set; }
         public virtual ICollection<TAB_PedidosItens> TAB_PedidosItens { get; set; }
         public virtual ICollection<TAB_NotasItens> TAB_NotasItens { get; set; }

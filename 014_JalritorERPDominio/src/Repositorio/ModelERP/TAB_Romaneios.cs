@@ -90,6 +90,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public virtual TAB_Clientes TAB_Clientes { get; set; }
         public virtual TAB_NaturezaOperacao TAB_NaturezaOperacao { get; set; }
         public virtual TAB_DescontosImpurezas TAB_DescontosImpurezas { get; set; }
+        public virtual TAB_DescontosImpurezas TAB_DescontosImpurezas1 { get; set; }
         public virtual ICollection<TAB_RomaneiosImagens> TAB_RomaneiosImagens { get; set; }
     }
 }
