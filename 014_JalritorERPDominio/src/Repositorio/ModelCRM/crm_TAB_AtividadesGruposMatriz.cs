@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public class crm_TAB_AtividadesGruposMatriz
+	public partial class crm_TAB_AtividadesGruposMatriz
 	{
 		public crm_TAB_AtividadesGruposMatriz()
 		{
@@ -15,6 +15,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 
 		public int Cod { get; set; }
 		public int CodAtividadesGrupos { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual crm_TAB_AtividadesGrupos crm_TAB_AtividadesGrupos { get; set; }
 		public virtual ICollection<crm_TAB_AtividadesGruposMatrizCriteriosEntrada> crm_TAB_AtividadesGruposMatrizCriteriosEntrada { get; set; }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public class crm_TAB_AtividadesPrioridades
+	public partial class crm_TAB_AtividadesPrioridades
 	{
 		public crm_TAB_AtividadesPrioridades()
 		{
@@ -15,6 +15,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		}
 
 		public int Cod { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual ICollection<crm_TAB_Atividades> crm_TAB_Atividades { get; set; }
 		public virtual ICollection<crm_TAB_AtividadesAlteracoesPrioridades> crm_TAB_AtividadesAlteracoesPrioridades { get; set; }

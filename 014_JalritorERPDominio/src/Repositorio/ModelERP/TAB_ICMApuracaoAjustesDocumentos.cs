@@ -5,9 +5,12 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ICMApuracaoAjustesDocumentos
+	public partial class TAB_ICMApuracaoAjustesDocumentos
 	{
 		public int Cod { get; set; }
 		public decimal? ValorAjuste { get; set; }
+		public int CodICMApuracaoAjuste { get; set; }
+
+		public virtual TAB_ICMApuracaoAjustes TAB_ICMApuracaoAjustes { get; set; }
 	}
 }

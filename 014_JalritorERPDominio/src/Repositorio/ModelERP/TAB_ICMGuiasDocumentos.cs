@@ -5,10 +5,13 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_ICMGuiasDocumentos
+	public partial class TAB_ICMGuiasDocumentos
 	{
+		public int? CodICMGuias { get; set; }
 		public int? CodNotas { get; set; }
+		public int Cod { get; set; }
 
+		public virtual TAB_ICMGuias TAB_ICMGuias { get; set; }
 		public virtual TAB_Notas TAB_Notas { get; set; }
 	}
 }

@@ -2,9 +2,8 @@ using System;
 using System.ComponentModel.DataAnnotations.Schema;
 using Evvavex.Crontab;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
+using static Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.Util.Database;
 using Jalritor.Util.UI;
 
 // ReSharper disable once CheckNamespace
@@ -212,7 +211,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 _inconformidades.Add(new RegraInvalida("Expressão Crontab não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasConciliadoraCartoes>(x => x.ExpressaoCrontab)));
             } else if (ExpressaoCrontab.Length > 100) {
                 _inconformidades.Add(new RegraInvalida("Expressão Crontab informada não pode conter mais de 100 carecteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasConciliadoraCartoes>(x => x.ExpressaoCrontab)));
-            } else if (!ValidacoesHelper.ValidaExpressaoCron(ExpressaoCrontab)) {
+            } else if (!Evvavex.Crontab.ValidacoesHelper.ValidaExpressaoCron(ExpressaoCrontab)) {
                 _inconformidades.Add(new RegraInvalida("Expressão Crontab inválida.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasConciliadoraCartoes>(x => x.ExpressaoCrontab)));
             }
 

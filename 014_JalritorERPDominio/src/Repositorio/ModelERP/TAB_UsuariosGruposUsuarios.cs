@@ -5,10 +5,11 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_UsuariosGruposUsuarios
+	public partial class TAB_UsuariosGruposUsuarios
 	{
 		public int CodUsuariosGrupos { get; set; }
 		public int CodUsuarios { get; set; }
+		public int Cod { get; set; }
 
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
 		public virtual TAB_UsuariosGrupos TAB_UsuariosGrupos { get; set; }

@@ -5,10 +5,11 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_UsuariosMenu
+	public partial class TAB_UsuariosMenu
 	{
 		public int CodUsuarios { get; set; }
 		public int CodMenu { get; set; }
+		public int Cod { get; set; }
 
 		public virtual TAB_Menu TAB_Menu { get; set; }
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }

@@ -1,7 +1,6 @@
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     using System.ComponentModel;
-    using Jalritor.ERP.Dominio.Util;
     using AtualizacaoDataBase.Enumerados;
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 
@@ -10,6 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     /// </summary>
     public enum TipoDocumento
     {
+        Nenhum = 0,
         [Description("Pré-Venda")]
         [ModulosHelper(ModuloMenuEnum.ModuloMenu.PreVendas)]
         PreVenda = 1,
