@@ -26,13 +26,13 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Notas
         /// The first failed request stops the loop and raises a business exception, and the entries
         /// already built are dropped.
         /// </summary>
-        internal List<NotaRetorno> EnviarNotas(List<Agrotoxicos.Entidades.Nota> notas)
+        internal List<NotaRetorno> EnviarNotas(List<Integracoes.Agrotoxicos.Entidades.Nota> notas)
         {
             List<NotaRetorno> retornoNota = new List<NotaRetorno>();
             NotaRetorno nota = new NotaRetorno();
             RetornoVinculoNota retorno = new RetornoVinculoNota();
 
-            foreach (Agrotoxicos.Entidades.Nota notaItem in notas)
+            foreach (Integracoes.Agrotoxicos.Entidades.Nota notaItem in notas)
             {
                 try
                 {
@@ -62,7 +62,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Notas
             return retornoNota;
         }
 
-        private string MontaJsonEnvio(Agrotoxicos.Entidades.Nota nota)
+        private string MontaJsonEnvio(Integracoes.Agrotoxicos.Entidades.Nota nota)
         {
             // The invoice is tied to the prescription through the prescription number issued by
             // the agency, not through the local prescription code.
@@ -73,7 +73,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Notas
 
             return JsonHelper.SerializeObject(receita);
         }
-        public NotaFiscal MontarNota(Agrotoxicos.Entidades.Nota nota)
+        public NotaFiscal MontarNota(Integracoes.Agrotoxicos.Entidades.Nota nota)
         {
             NotaFiscal notaNova = new NotaFiscal();
             notaNova.ds_chaveacesso = nota.ChaveAcesso;
@@ -87,7 +87,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Notas
 
             Model.Produto produto;
             notaNova.produtos = new List<Model.Produto>();
-            foreach (Agrotoxicos.Entidades.NotaItem item in nota.NotaItens)
+            foreach (Integracoes.Agrotoxicos.Entidades.NotaItem item in nota.NotaItens)
             {
                 produto = new Model.Produto();
                 notaNova.produtos.Add(produto);

@@ -28,7 +28,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Receitas
         /// Returns one entry per cancelled prescription plus one per prescription the agency lists
         /// as valid or invalid; the output order follows that grouping, not the input order.
         /// </summary>
-        internal List<ReceitaRetorno> EnviarReceitas(List<Agrotoxicos.Entidades.Receita> receitas)
+        internal List<ReceitaRetorno> EnviarReceitas(List<Integracoes.Agrotoxicos.Entidades.Receita> receitas)
         {
             List<ReceitaRetorno> listaRetorno = new List<ReceitaRetorno>();
             ReceitaRetorno receitaRetorno;
@@ -39,7 +39,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Receitas
                 // Stays as an empty reply when no prescription is new, so no batch request is
                 // made.
                 LoteRetornoReceita retornoReceita = new LoteRetornoReceita();
-                foreach (Agrotoxicos.Entidades.Receita receita in receitas)
+                foreach (Integracoes.Agrotoxicos.Entidades.Receita receita in receitas)
                 {
                     // A cancelled prescription is never added to the batch; it only gets its own
                     // cancel request.
@@ -57,7 +57,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Receitas
                         // IntegradoCancelamento carries the outcome.
                         receitaRetorno.Integrado = true;
                         receitaRetorno.Motivo = string.Empty;
-                        receitaRetorno.TipoIntegracao = Agrotoxicos.Entidades.Enumerados.TipoIntegracao.SIDAGO;
+                        receitaRetorno.TipoIntegracao = Integracoes.Agrotoxicos.Entidades.Enumerados.TipoIntegracao.SIDAGO;
                         receitaRetorno.NumeroReceita = receita.NumeroReceitaIntegracao;
                     }
                     else
@@ -90,7 +90,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Receitas
                             listaRetorno.Add(receitaRetorno);
                             receitaRetorno.CodReceitaAgronomica = ConversorHelper.Int(invalida.codigo_receita);
                             receitaRetorno.Integrado = false;
-                            receitaRetorno.TipoIntegracao = Agrotoxicos.Entidades.Enumerados.TipoIntegracao.SIDAGO;
+                            receitaRetorno.TipoIntegracao = Integracoes.Agrotoxicos.Entidades.Enumerados.TipoIntegracao.SIDAGO;
                             receitaRetorno.Motivo = SIDAGOHelper.TratarMotivos(invalida.messages);
                         }
                     }
@@ -103,7 +103,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Receitas
                             listaRetorno.Add(receitaRetorno);
                             receitaRetorno.CodReceitaAgronomica = ConversorHelper.Int(valida.codigo_receita);
                             receitaRetorno.Integrado = true;
-                            receitaRetorno.TipoIntegracao = Agrotoxicos.Entidades.Enumerados.TipoIntegracao.SIDAGO;
+                            receitaRetorno.TipoIntegracao = Integracoes.Agrotoxicos.Entidades.Enumerados.TipoIntegracao.SIDAGO;
                             receitaRetorno.NumeroReceita = valida.nu_receita;
                         }
                     }
@@ -123,7 +123,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Receitas
         /// Builds the JSON of one new prescription. The crop code comes from the first diagnosis,
         /// so Diagnosticos must not be empty.
         /// </summary>
-        private string MontaJsonCadastro(Agrotoxicos.Entidades.Receita receita)
+        private string MontaJsonCadastro(Integracoes.Agrotoxicos.Entidades.Receita receita)
         {
             Model.Receita ReitaNova = new Model.Receita();
             ReitaNova.codigo_receita = ConversorHelper.String(receita.CodReceitaAgronomica);
@@ -143,7 +143,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Receitas
             List<Item> itens = new List<Item>();
             ReitaNova.itens = itens;
 
-            foreach (Agrotoxicos.Entidades.ReceitaDiagnosticos diagnostico in receita.Diagnosticos)
+            foreach (Integracoes.Agrotoxicos.Entidades.ReceitaDiagnosticos diagnostico in receita.Diagnosticos)
             {
                 Item item = new Item();
                 itens.Add(item);
@@ -163,7 +163,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Receitas
             {
                 ReitaNova.nota_fiscal = new List<NotaFiscal>();
                 NotaFiscal notaFiscal;
-                foreach (Agrotoxicos.Entidades.Nota nota in receita.NotasVinculadas)
+                foreach (Integracoes.Agrotoxicos.Entidades.Nota nota in receita.NotasVinculadas)
                 {
                     notaFiscal = new NotaFiscal();
                     ReitaNova.nota_fiscal.Add(notaFiscal);
@@ -178,7 +178,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Receitas
 
                     Model.Produto produto;
                     notaFiscal.produtos = new List<Model.Produto>();
-                    foreach (Agrotoxicos.Entidades.NotaItem item in nota.NotaItens)
+                    foreach (Integracoes.Agrotoxicos.Entidades.NotaItem item in nota.NotaItens)
                     {
                         produto = new Model.Produto();
                         notaFiscal.produtos.Add(produto);
@@ -197,7 +197,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIDAGO.Receitas
             return JsonHelper.SerializeObject(ReitaNova);
         }
 
-        private string MontaJsonCancelamento(Agrotoxicos.Entidades.Receita receita)
+        private string MontaJsonCancelamento(Integracoes.Agrotoxicos.Entidades.Receita receita)
         {
             ReceitaCancelar receitaCancelamento = new ReceitaCancelar();
             receitaCancelamento.codigo_receita = ConversorHelper.String(receita.CodReceitaAgronomica);

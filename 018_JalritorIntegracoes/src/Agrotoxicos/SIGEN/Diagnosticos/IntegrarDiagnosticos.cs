@@ -18,9 +18,9 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Diagnosticos
             _configuracoesSIGEN = configuracoesSIGEN;
         }
 
-        internal List<Agrotoxicos.Entidades.Diagnostico> RetornaDiagnosticos()
+        internal List<Integracoes.Agrotoxicos.Entidades.Diagnostico> RetornaDiagnosticos()
         {
-            List<Agrotoxicos.Entidades.Diagnostico> diagnosticos = new List<Agrotoxicos.Entidades.Diagnostico>();
+            List<Integracoes.Agrotoxicos.Entidades.Diagnostico> diagnosticos = new List<Integracoes.Agrotoxicos.Entidades.Diagnostico>();
             try
             {
                 List<Model.Praga> praga = Get();
@@ -28,7 +28,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Diagnosticos
                 foreach (Model.Praga item in praga)
                 {
                     diagnosticos.Add(
-                        new Agrotoxicos.Entidades.Diagnostico
+                        new Integracoes.Agrotoxicos.Entidades.Diagnostico
                         {
                             Cod = item.idPraga,
                             Descricao = $"{item.idPraga} - {item.nmCientificoPraga}"

@@ -17,12 +17,12 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Localidades
             _configuracoesSIGEN = configuracoesSIGEN;
         }
 
-        internal List<Agrotoxicos.Entidades.Localidade> RetornaLocalidades(int codCidadeIBGE)
+        internal List<Integracoes.Agrotoxicos.Entidades.Localidade> RetornaLocalidades(int codCidadeIBGE)
         {
             if (codCidadeIBGE == 0)
                 throw new Exception("Para consultar a localidade é necessário informar o código do IBGE.");
 
-            List<Agrotoxicos.Entidades.Localidade> localidades = new List<Agrotoxicos.Entidades.Localidade>();
+            List<Integracoes.Agrotoxicos.Entidades.Localidade> localidades = new List<Integracoes.Agrotoxicos.Entidades.Localidade>();
             try
             {
                 List<Model.Localidade> localidadesSIGEN = Get(codCidadeIBGE);
@@ -30,7 +30,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Localidades
                 foreach (Model.Localidade localidade in localidadesSIGEN)
                 {
                     localidades.Add(
-                        new Agrotoxicos.Entidades.Localidade
+                        new Integracoes.Agrotoxicos.Entidades.Localidade
                         {
                             Cod = localidade.idLocalidade,
                             Descricao = $"{localidade.idLocalidade} - {localidade.nmMunicipio} - {localidade.nmlocalidade}"

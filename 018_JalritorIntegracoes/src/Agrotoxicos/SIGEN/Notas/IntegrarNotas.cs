@@ -23,16 +23,16 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Notas
             _configuracoesSIGEN = configuracoesSIGEN;
         }
 
-        internal List<NotaRetorno> EnviarNotas(List<Agrotoxicos.Entidades.Nota> notas)
+        internal List<NotaRetorno> EnviarNotas(List<Integracoes.Agrotoxicos.Entidades.Nota> notas)
         {
             List<NotaRetorno> notasRetorno = new List<NotaRetorno>();
 
             LoginResponse loginResponse = new Login.Login(_configuracoesSIGEN).GetSessionID(Origem.IntegrarNota);
 
             //Dessa forma, quando a nota fiscal tem CST totalmente isento, como a nota não gera item, será possível o sistema integrar a nota.
-            foreach (Agrotoxicos.Entidades.Nota nota in notas)
+            foreach (Integracoes.Agrotoxicos.Entidades.Nota nota in notas)
             {
-                List<Agrotoxicos.Entidades.NotaItem> notaItens = nota.NotaItens.GroupBy(it =>
+                List<Integracoes.Agrotoxicos.Entidades.NotaItem> notaItens = nota.NotaItens.GroupBy(it =>
                                                                    new
                                                                    {
                                                                        it.Integrado,
@@ -48,7 +48,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Notas
                                                                        it.VolumeEmbalagem
                                                                    })
                                                                    .Select(groupResult =>
-                                                                       new Agrotoxicos.Entidades.NotaItem
+                                                                       new Integracoes.Agrotoxicos.Entidades.NotaItem
                                                                        {
                                                                            Integrado = groupResult.Key.Integrado,
                                                                            IDIntegracao = groupResult.Key.IDIntegracao,
@@ -67,7 +67,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Notas
 
                 //InsereNotasProdutos trata o caso de nota informar uma CST isenta e não gerar um item na nota fiscal
                 //Dessa forma é possível o programa tentar inserir a nota SIGEN
-                foreach (Agrotoxicos.Entidades.NotaItem item in notaItens)
+                foreach (Integracoes.Agrotoxicos.Entidades.NotaItem item in notaItens)
                 {
                     bool integradoCancelamento = false;
                     string motivo = "";
@@ -127,7 +127,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Notas
         }
 
         //Fluxo diferente do Sigef, pois quando a nota tem CST isenta, não gera item e a nota mesmo assim será enviada para o Sigen
-        private string MontaJsonCadastro(Agrotoxicos.Entidades.NotaItem item, Agrotoxicos.Entidades.Nota nota)
+        private string MontaJsonCadastro(Integracoes.Agrotoxicos.Entidades.NotaItem item, Integracoes.Agrotoxicos.Entidades.Nota nota)
         {
             NotaIncluir notaDados = new NotaIncluir();
 
@@ -194,7 +194,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Notas
             return JsonHelper.SerializeObject(notaDados);
         }
 
-        private string MontaJsonCancelamento(Agrotoxicos.Entidades.NotaItem item)
+        private string MontaJsonCancelamento(Integracoes.Agrotoxicos.Entidades.NotaItem item)
         {
             NotaCancelar notaDados = new NotaCancelar();
 

@@ -22,9 +22,9 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Produtos
         /// Any failure is passed to TrataErro with true and whatever was collected so far is
         /// returned, so an empty list can mean either no products or an error.
         /// </summary>
-        internal List<Agrotoxicos.Entidades.Produto> RetornaProdutos()
+        internal List<Integracoes.Agrotoxicos.Entidades.Produto> RetornaProdutos()
         {
-            var listaProdutos = new List<Agrotoxicos.Entidades.Produto>();
+            var listaProdutos = new List<Integracoes.Agrotoxicos.Entidades.Produto>();
 
             try
             {
@@ -33,7 +33,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Produtos
 
                 foreach (var agrotoxico in listaAgrotoxicos)
                 {
-                    listaProdutos.Add(new Agrotoxicos.Entidades.Produto()
+                    listaProdutos.Add(new Integracoes.Agrotoxicos.Entidades.Produto()
                     {
                         Cod = agrotoxico.idAgrotoxico,
                         Descricao = $"{agrotoxico.idAgrotoxico} - {agrotoxico.nmMarcaComercial} - {agrotoxico.nrRegistroMapa} - {agrotoxico.csSituacao}",

@@ -24,7 +24,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Receitas
             _configuracoesSIGEN = configuracoesSIGEN;
         }
 
-        internal List<ReceitaRetorno> EnviarReceitas(List<Agrotoxicos.Entidades.Receita> receitas)
+        internal List<ReceitaRetorno> EnviarReceitas(List<Integracoes.Agrotoxicos.Entidades.Receita> receitas)
         {
             var listaRetorno = new List<ReceitaRetorno>();
             // One session is obtained before the loop and reused for every prescription in the
@@ -96,7 +96,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Receitas
             return listaRetorno;
         }
 
-        private string MontaJsonCadastro(Agrotoxicos.Entidades.Receita receita)
+        private string MontaJsonCadastro(Integracoes.Agrotoxicos.Entidades.Receita receita)
         {
             var model = new ReceitaIncluir()
             {
@@ -120,7 +120,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Receitas
             // summed, every other field takes the first row of the group. Example: two rows for
             // one product with areas 10 and 5 send qtArea 15, using the dosage of the first row.
             var groupDiagnosticos = receita.Diagnosticos.GroupBy(diag => new { diag.CodReceitaAgronomica, diag.CodigoIntegracaoProduto }).Select(
-                groupResult => new Agrotoxicos.Entidades.ReceitaDiagnosticos()
+                groupResult => new Integracoes.Agrotoxicos.Entidades.ReceitaDiagnosticos()
                 {
                     CodReceitaAgronomica = groupResult.Key.CodReceitaAgronomica,
                     CodigoIntegracaoProduto = groupResult.Key.CodigoIntegracaoProduto,
@@ -173,7 +173,7 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Receitas
             return json;
         }
 
-        private string MontaJsonCancelamento(Agrotoxicos.Entidades.Receita receita)
+        private string MontaJsonCancelamento(Integracoes.Agrotoxicos.Entidades.Receita receita)
         {
             var model = new ReceitaCancelar()
             {

@@ -26,16 +26,16 @@ namespace Jalritor.Integracoes.Agrotoxicos.SISDEV.Produtos
         /// Never throws back to the caller for service errors: every exception goes to TrataErro,
         /// then the list built so far (possibly empty) is returned.
         /// </summary>
-        internal List<Agrotoxicos.Entidades.Produto> RetornaProdutos(string numeroRegistroMAPA)
+        internal List<Integracoes.Agrotoxicos.Entidades.Produto> RetornaProdutos(string numeroRegistroMAPA)
         {
-            List<Agrotoxicos.Entidades.Produto> retorno = new List<Agrotoxicos.Entidades.Produto>();
+            List<Integracoes.Agrotoxicos.Entidades.Produto> retorno = new List<Integracoes.Agrotoxicos.Entidades.Produto>();
 
             try
             {
                 var produtosRetorno = Get(numeroRegistroMAPA);
                 foreach (var pro in produtosRetorno)
                 {
-                    retorno.Add(new Agrotoxicos.Entidades.Produto()
+                    retorno.Add(new Integracoes.Agrotoxicos.Entidades.Produto()
                     {
                         Cod = pro.id,
                         Descricao = string.Format("{0} - {1} - {2} - {3} - {4} - {5} - {6}", pro.id, pro.nome, pro.fabricante, pro.embalagem, pro.tipoEmbalagem, pro.volume, pro.unidade)
