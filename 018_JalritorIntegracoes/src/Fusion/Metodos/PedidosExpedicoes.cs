@@ -3,8 +3,6 @@ using Newtonsoft.Json;
 using Jalritor.Integracoes.Fusion;
 using Jalritor.Integracoes.Fusion.Entidades;
 using Jalritor.Integracoes.Fusion.Metodos;
-using Jalritor.Integracoes.Fusion.Utils;
-using Jalritor.Integracoes.Fusion.Webservice;
 using System;
 using System.Collections.Generic;
 using System.Linq;

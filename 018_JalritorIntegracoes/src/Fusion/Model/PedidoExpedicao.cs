@@ -1,4 +1,3 @@
-using Jalritor.Integracoes.Integra.Models.Views;
 using System.Collections.Generic;
 
 namespace Jalritor.Integracoes.Fusion.Model
