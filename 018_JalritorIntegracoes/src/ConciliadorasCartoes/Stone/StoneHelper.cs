@@ -56,7 +56,7 @@ namespace Jalritor.Integracoes.ConciliadorasCartoes.Stone
         }
 
         /// <summary>
-        /// This always throws. If the exception parses as an Error, the message becomes its
+        /// This always throws. If the exception's message parses as an Error, the message becomes its
         /// instance field; otherwise the original exception is rethrown.
         /// </summary>
         internal static void TrataErro(Exception exception)
@@ -64,7 +64,7 @@ namespace Jalritor.Integracoes.ConciliadorasCartoes.Stone
             Error error;
             try
             {
-                error = JsonHelper.DeserializeObject<Error>(exception);
+                error = JsonHelper.DeserializeObject<Error>(exception.Message);
             }
             catch
             {
