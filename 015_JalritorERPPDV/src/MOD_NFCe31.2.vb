@@ -499,7 +499,7 @@ Partial Public Class MOD_NFCe31
 
                     ' The unit must be non-empty and not numeric, so "UN" passes and "1" is
                     ' rejected.
-                    If String.IsNullOrEmpty(NFCeItem.Prod_UnidadeComercial) Or IsNumeric(NFCeItem.Prod_UnidadeComercial) Then
+                    If String.IsNullOrEmpty(NFCeItem.Prod_UnidadeComercial) Or Microsoft.VisualBasic.IsNumeric(NFCeItem.Prod_UnidadeComercial) Then
                         Return "Erro: Unidade de Venda inválida no produto [" & NFCeItem.Prod_Codigo & "], verifique."
                     End If
 
@@ -1190,5 +1190,24 @@ Partial Public Class MOD_NFCe31
 
 #End Region
 
+
+    ' This file calls the MOD_PDV helpers unqualified, as on a module; here they run on modiPDV.
+    Private ReadOnly Property Configuracao As Entidades.Configuracoes
+        Get
+            Return modiPDV.Configuracao
+        End Get
+    End Property
+    Private Function RetornaZero(ByVal Valor As Object) As Decimal
+        Return modiPDV.RetornaZero(Valor)
+    End Function
+    Private Function RetornaBranco(ByVal Valor As Object) As String
+        Return modiPDV.RetornaBranco(Valor)
+    End Function
+    Private Function SomenteNumeros(ByVal Str As String) As String
+        Return modiPDV.SomenteNumeros(Str)
+    End Function
+    Private Function PegaCampo(ByVal Tabela As String, ByVal Campo As String, ByVal Chave As Integer, Optional SQL As String = "", Optional campoChave As String = "Cod") As String
+        Return modiPDV.PegaCampo(Tabela, Campo, Chave, SQL, campoChave)
+    End Function
 
 End Class

@@ -35,7 +35,25 @@ namespace Jalritor.NF_e
         /// <summary>
         /// Imprimir para a impressora setada no Windows
         /// </summary>
-        ImpressoraWindows = 8
+        ImpressoraWindows = 8,
+        Bematech20ILC = 9,
+        Bematech4200TH = 10,
+        Epson_T70ii = 11,
+        TicketEpson = 12,
+        ElginI7 = 13,
+        ElginI9 = 14,
+        GPRINTER = 15,
+        INNERPRINTER = 16,
+        ESCPOS = 17,
+        ComandosPersonalizados_Termica = 18,
+        Impressora_Laser = 19,
+        PDFA4 = 20,
+        PDFA4_Auto = 21,
+        SAT_SaveBox = 22,
+        // Other names the PDV uses for the models above.
+        Nenhuma = SemImpressora,
+        NenhumaImpressora = SemImpressora,
+        ImpressoraTermicaWindows = ImpressoraWindows
     }
     /// <summary>
     /// The values go up from zero in steps of one, so Padrao is the default.
@@ -168,5 +186,31 @@ namespace Jalritor.NF_e
     {
         Avista = 0,
         Aprazo = 1
+    }
+
+    /// <summary>
+    /// Situation of a queried NF-e as written to NFe.Situacao (same numbers as Situacao).
+    /// </summary>
+    public enum StatusNFe
+    {
+        AUTORIZADA = 2,
+        RECUSADA = 3
+    }
+
+    /// <summary>
+    /// cStatus values set by the program itself, outside the SEFAZ reply codes.
+    /// </summary>
+    public enum StatusEspecial
+    {
+        TRANSMISSAO_INVALIDA = -1
+    }
+
+    /// <summary>
+    /// Fiscal document model by its layout code (mod).
+    /// </summary>
+    public static class ModeloDocumento
+    {
+        public const string NFe = "55";
+        public const string NFCe = "65";
     }
 }

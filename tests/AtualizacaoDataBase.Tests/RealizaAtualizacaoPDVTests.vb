@@ -4,7 +4,7 @@ Imports AtualizacaoDataBase
 
 ''' <summary>
 ''' The PDV's database jobs (formStart: CriarDataBasePDV when the database is missing, AtualizarPDV
-''' otherwise) against the SQL Server stand-in.
+''' otherwise) against the SQL Server stand-in, called as formStart calls them (on master to create).
 ''' </summary>
 Public Class RealizaAtualizacaoPDVTests
     Implements IClassFixture(Of SqlServerStub)
@@ -59,8 +59,8 @@ Public Class RealizaAtualizacaoPDVTests
 
     Private Function CriaBanco() As String
         Dim Nome As String = NovoNome()
-        Dim Retorno As String = New RealizaAtualizacao().CriarDataBasePDV(Servidor.StrSQL(Nome), Nome)
-        Assert.Equal(String.Empty, Retorno)
+        Dim Retorno As String = New RealizaAtualizacao().CriarDataBasePDV(Servidor.StrSQL("master"), Nome)
+        Assert.True(Retorno = String.Empty, Retorno)
         Return Nome
     End Function
 
@@ -94,7 +94,8 @@ Public Class RealizaAtualizacaoPDVTests
         Dim Antes = Esquema(Nome)
         Dim NumeroAntes = NumeroAtualizacao(Nome)
 
-        Assert.Equal(String.Empty, New RealizaAtualizacao().AtualizarPDV(Servidor.StrSQL(Nome)))
+        Dim Retorno As String = New RealizaAtualizacao().AtualizarPDV(Servidor.StrSQL(Nome))
+        Assert.True(Retorno = String.Empty, Retorno)
 
         Assert.Equal(NumeroAntes, NumeroAtualizacao(Nome))
         Assert.Equal(Antes, Esquema(Nome))
@@ -117,10 +118,20 @@ Public Class RealizaAtualizacaoPDVTests
         Dim Nome As String = CriaBanco()
         Dim NumeroAntes = NumeroAtualizacao(Nome)
 
-        Dim Retorno As String = New RealizaAtualizacao().CriarDataBasePDV(Servidor.StrSQL(Nome), Nome)
+        Dim Retorno As String = New RealizaAtualizacao().CriarDataBasePDV(Servidor.StrSQL("master"), Nome)
 
         Assert.StartsWith("Erro: ", Retorno)
         Assert.Equal(NumeroAntes, NumeroAtualizacao(Nome))
+    End Sub
+
+    <Fact>
+    Public Sub ModuloMenuAtivo_SemPlanoContratadoNenhumModuloEstaAtivo()
+        Dim Nome As String = CriaBanco()
+        Dim Atualizacao As New RealizaAtualizacao()
+        Assert.Equal(String.Empty, Atualizacao.AtualizarPDV(Servidor.StrSQL(Nome)))
+
+        Assert.False(Atualizacao.ModuloMenuAtivo(Enumerados.ModuloMenuEnum.ModuloMenu.F_NFE_MODELO_65))
+        Assert.Empty(Atualizacao.CodigoPlanoContratado)
     End Sub
 
     <Fact>

@@ -1,6 +1,6 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.DescontoImpureza.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.DescontoImpureza.Enumerados;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using System;
@@ -116,6 +116,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public virtual ICollection<TAB_DescontosImpurezasFaixaPesos> TAB_DescontosImpurezasFaixaPesos { get; set; }
 
         public virtual ICollection<TAB_Romaneios> TAB_Romaneios { get; set; }
+        public virtual ICollection<TAB_Romaneios> TAB_Romaneios1 { get; set; }
     }
 
 }

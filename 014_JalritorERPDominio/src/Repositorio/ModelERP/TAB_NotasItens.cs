@@ -14,7 +14,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     /// Invoice item entity. Validation failures are collected in _inconformidades rather than
     /// thrown, so a single save can report several field problems at once.
     /// </summary>
-    public class TAB_NotasItens : EntidadeRN, IEntidade
+    public class TAB_NotasItens : EntidadeRN, Util.UI.IEntidade
     {
 
         /// <summary>
@@ -364,6 +364,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public virtual ICollection<TAB_NotasItensLote> TAB_NotasItensLote { get; set; }
         public virtual ICollection<TAB_NotasItensRateioFreteCTe> TAB_NotasItensRateioFreteCTe { get; set; }
         public virtual ICollection<TAB_NotasItensRessarcimentoICMSST> TAB_NotasItensRessarcimentoICMSST { get; set; }
+        public virtual ICollection<TAB_NotasItensRessarcimentoICMSST> TAB_NotasItensRessarcimentoICMSST1 { get; set; }
         public virtual ICollection<TAB_ProdutosVendaCompraFutura> TAB_ProdutosVendaCompraFutura { get; set; }
         public virtual ICollection<TAB_ProdutosICMSSTRetidoAnteriormente> TAB_ProdutosICMSSTRetidoAnteriormente { get; set; }
     }

@@ -1,0 +1,120 @@
+using System.Data.Entity;
+using System.Linq;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+
+namespace Jalritor.ERP.Dominio.Repositorio
+{
+    /// <summary>
+    /// The ERP's context: every table of the model (see ContextERP) plus the settings and the user
+    /// the rules read from it. It opens the connection string named DataBaseEntities.
+    /// </summary>
+    public partial class DataBaseEntities : ContextERP
+    {
+        private TAB_ConfiguradorGeral _confGeral;
+        private TAB_ConfiguradorGraos _confGraos;
+        private TAB_PreVendaConfigurador _confPreVenda;
+        private TAB_ConfiguradorSenhaUsuario _confSenhaUsuario;
+
+        static DataBaseEntities()
+        {
+            Database.SetInitializer<DataBaseEntities>(null);
+        }
+
+        public DataBaseEntities() : this(false) { }
+
+        /// <summary>
+        /// rotinaAutomatica: opened by a background job, outside a user's request.
+        /// </summary>
+        public DataBaseEntities(bool rotinaAutomatica) : base("name=DataBaseEntities")
+        {
+            RotinaAutomatica = rotinaAutomatica;
+        }
+
+        /// <summary>
+        /// Opens the context on the given connection string.
+        /// </summary>
+        public DataBaseEntities(string connStr) : base(connStr) { }
+
+        public bool RotinaAutomatica { get; private set; }
+
+        /// <summary>
+        /// Context of the audit database; when null the audit trail is kept in this context.
+        /// </summary>
+        public ContextAuditoria Auditoria { get; set; }
+
+        /// <summary>
+        /// The general settings (the one row of TAB_ConfiguradorGeral), read once per context.
+        /// </summary>
+        public TAB_ConfiguradorGeral ConfGeral
+        {
+            get
+            {
+                if (_confGeral == null)
+                    _confGeral = Set<TAB_ConfiguradorGeral>().FirstOrDefault();
+                return _confGeral;
+            }
+        }
+
+        /// <summary>
+        /// The grain settings (the row of TAB_ConfiguradorGraos), read once per context.
+        /// </summary>
+        public TAB_ConfiguradorGraos ConfGraos
+        {
+            get
+            {
+                if (_confGraos == null)
+                    _confGraos = Set<TAB_ConfiguradorGraos>().FirstOrDefault();
+                return _confGraos;
+            }
+        }
+
+        /// <summary>
+        /// The pre-sale settings (the row of TAB_PreVendaConfigurador), read once per context.
+        /// </summary>
+        public TAB_PreVendaConfigurador ConfPreVenda
+        {
+            get
+            {
+                if (_confPreVenda == null)
+                    _confPreVenda = Set<TAB_PreVendaConfigurador>().FirstOrDefault();
+                return _confPreVenda;
+            }
+        }
+
+        /// <summary>
+        /// The password rules (the row of TAB_ConfiguradorSenhaUsuario), read once per context.
+        /// </summary>
+        public TAB_ConfiguradorSenhaUsuario ConfSenhaUsuario
+        {
+            get
+            {
+                if (_confSenhaUsuario == null)
+                    _confSenhaUsuario = Set<TAB_ConfiguradorSenhaUsuario>().FirstOrDefault();
+                return _confSenhaUsuario;
+            }
+        }
+
+        /// <summary>
+        /// Code of the active user, written in the audit trail (0 when there is none).
+        /// </summary>
+        internal int CodUsuarioAuditoria()
+        {
+            int codUsuarios = 0;
+            UsuarioAuditoria(ref codUsuarios);
+            return codUsuarios;
+        }
+
+        partial void UsuarioAuditoria(ref int codUsuarios);
+
+        /// <summary>
+        /// Saves this context, then the audit entries of the audit context.
+        /// </summary>
+        public override int SaveChanges()
+        {
+            var total = base.SaveChanges();
+            if (Auditoria != null)
+                Auditoria.SaveChanges();
+            return total;
+        }
+    }
+}

@@ -1,0 +1,13 @@
+// Entity class written from its map (TAB_RotinasAutomaticasIntegracaoRemessasRetornosEmpresasMap.cs) and its users.
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Spatial;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+	public partial class VIEW_TiposEstoque
+	{
+		public int Cod { get; set; }
+		public string Descricao { get; set; }
+	}
+}
