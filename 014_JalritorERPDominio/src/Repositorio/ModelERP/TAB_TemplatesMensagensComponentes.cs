@@ -17,6 +17,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
 		public int Cod { get; set; }
 		public int CodTemplatesMensagens { get; set; }
+		public string Valor { get; set; }
 
 		public virtual TAB_TemplatesMensagens TAB_TemplatesMensagens { get; set; }
 		public virtual ICollection<TAB_AssinaturasEletronicasDePara> TAB_AssinaturasEletronicasDePara { get; set; }
