@@ -164,6 +164,46 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub LorealAcceraExportWritesTheDistributionCentresOfTheCompanies()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .HorarioSalvar = "00:50"})
+            Dim db As New MOD_DB
+            For Each comando In {"Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2))",
+                                 "Create Table TAB_Empresas (Cod int, CNPJ varchar(18), Descricao varchar(60), CodCidades int, Bairro varchar(30), CEP varchar(9))",
+                                 "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC')",
+                                 "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44', 'Loja Centro', 1, 'Centro', '89010-000')"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+
+            Using frm As New frmLorealAccera
+                Dim resultado = GetType(frmLorealAccera).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False})
+                Assert.Equal("", resultado)
+            End Using
+
+            Assert.Equal({"VMIJ|11222333000144|" & Format(Now.AddDays(-1), "yyyyMMdd"), "VMIK|11222333000144|Loja Centro|SC|Blumenau|Centro|89010000|A", "VMIL"}, File.ReadAllLines(Pasta & "vmi_cds.txt"))
+            For Each arquivo In {"vmi_pdv.txt", "vmi_prod.txt", "vmi_vend.txt", "vmiposest_" & Format(Now, "yyyyMMdd") & ".txt", "vmisellout_" & Format(Now, "yyyyMMdd") & ".txt"}
+                Assert.True(File.Exists(Pasta & arquivo), arquivo)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SyngentaExportWritesTodaysInvoicesOfTheSupplier()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+
+            Using frm As New frmSyngenta
+                Assert.Equal("", GetType(frmSyngenta).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Dim notas As String() = File.ReadAllLines(Pasta & "XB_LojaCentro1-" & Format(Now, "yyyyMMdd") & "_NOTAS.txt")
+            Dim hoje As String = Format(Now, "yyyyMMdd")
+            Assert.Equal({"321;1;5102;" & hoje & ";" & hoje & ";1;4202404;BLUMENAU;;123.456.789-01;0;10;11.222.333 0001-44;4,000;0,000;100,00;100,00;0,00"}, notas)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TELTENIXImportSetsCreditLimitStatusAndWorkplaceOfTheEmployees()
         Using sql As New SqlServerStub
             sql.Configura(New Configuracoes With {.ValorLimiteCredito = 300})
@@ -201,28 +241,14 @@ Public Class PDVSincTests
         dit(0) = "DIT" : dit(4) = "123" : dit(7) = "10" : dit(8) = "2.000" : dit(9) = "6.25" : dit(10) = "0" : dit(11) = "T" : dit(12) = "17.00" : dit(13) = "N"
         File.WriteAllLines(Pasta & "cx1.djm", {String.Join("|", doc), String.Join("|", dit), "DPG|3||||123|DH||10.00", "FIM"})
 
-        Dim pedido As String = Nothing
-        Using servico As New Net.HttpListener
-            servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
-            servico.Start()
-            Dim resposta = Threading.Tasks.Task.Run(
-                Sub()
-                    Dim contexto = servico.GetContext()
-                    pedido = New StreamReader(contexto.Request.InputStream).ReadToEnd()
-                    Dim corpo As Byte() = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
-                        "<GravaSinvVendaResponse xmlns=""http://tempuri.org/""><GravaSinvVendaResult>1</GravaSinvVendaResult></GravaSinvVendaResponse></soap:Body></soap:Envelope>")
-                    contexto.Response.ContentType = "text/xml; charset=utf-8"
-                    contexto.Response.OutputStream.Write(corpo, 0, corpo.Length)
-                    contexto.Response.Close()
-                End Sub)
-
-            Using frm As New frmDJPDV
-                GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
-            End Using
-            Assert.True(resposta.Wait(TimeSpan.FromSeconds(30)))
+        Dim pedido = RespondeUmaVez(porta, "text/xml; charset=utf-8", "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
+            "<GravaSinvVendaResponse xmlns=""http://tempuri.org/""><GravaSinvVendaResult>1</GravaSinvVendaResult></GravaSinvVendaResponse></soap:Body></soap:Envelope>")
+        Using frm As New frmDJPDV
+            GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
         End Using
+        Assert.True(pedido.Wait(TimeSpan.FromSeconds(30)))
 
-        Dim envelope As XElement = XElement.Parse(pedido)
+        Dim envelope As XElement = XElement.Parse(pedido.Result(2))
         Dim venda As XElement = envelope.Descendants(XName.Get("GravaSinvVenda", "http://tempuri.org/")).Single()
         Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
         Assert.Equal({"1", "9", "7", "05/03/2024", "123", "CF", "2D", "5", "3", "4"},
@@ -234,6 +260,120 @@ Public Class PDVSincTests
         Assert.Empty(Directory.GetFiles(Pasta, "*.djm"))
         Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
     End Sub
+
+    <Fact>
+    Public Sub PreSaleFileIsLookedUpAndSentToTheERPAndMovedToLIDOS()
+        Dim porta As Integer = PortaLivre()
+        Dim url As String = "http://127.0.0.1:" & porta & "/ws.asmx"
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2",
+            .CodStatusPreVenda = "3", .CodUsuario = "4", .UrlWebServiceSQL = url, .UrlWebServiceEvraLixPDVSQL = url}, Enumerados.pathArquivo.Configuracao)
+        File.WriteAllLines(Pasta & "pv.txt", {"P000123;x;12345678901", "I;CP9;2.5;10.40;sem gelo"})
+
+        Dim pedidos As New List(Of String)
+        Using servico As New Net.HttpListener
+            servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
+            servico.Start()
+            Dim atende = Threading.Tasks.Task.Run(
+                Sub()
+                    While servico.IsListening
+                        Dim contexto As Net.HttpListenerContext
+                        Try
+                            contexto = servico.GetContext()
+                        Catch ex As Net.HttpListenerException
+                            Exit While
+                        End Try
+                        Dim corpo As String = New StreamReader(contexto.Request.InputStream).ReadToEnd()
+                        Dim operacao As String = contexto.Request.Headers("SOAPAction").Trim(""""c).Replace("http://tempuri.org/", "")
+                        pedidos.Add(corpo)
+                        Dim resultado As String = "1"
+                        If operacao = "VerificaConexao" Then resultado = "true"
+                        If operacao = "GeraTabelaWeb" Then
+                            Dim tabela As New DataTable("Tabela")
+                            tabela.Columns.Add("Cod", GetType(Integer))
+                            tabela.Columns.Add("Descricao", GetType(String))
+                            If corpo.Contains("TAB_Clientes") Then tabela.Rows.Add(9, "Bar do Zé")
+                            If corpo.Contains("TAB_Produtos") Then tabela.Rows.Add(10, "Bitter")
+                            Dim xml As New StringWriter
+                            Call New Xml.Serialization.XmlSerializer(GetType(DataTable)).Serialize(xml, tabela)
+                            resultado = String.Concat(XElement.Parse(xml.ToString()).Nodes()).Replace("<DocumentElement>", "<DocumentElement xmlns="""">")
+                        End If
+                        Dim resposta As Byte() = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
+                            "<" & operacao & "Response xmlns=""http://tempuri.org/""><" & operacao & "Result>" & resultado & "</" & operacao & "Result></" & operacao & "Response></soap:Body></soap:Envelope>")
+                        contexto.Response.ContentType = "text/xml; charset=utf-8"
+                        contexto.Response.ContentLength64 = resposta.Length
+                        contexto.Response.KeepAlive = False
+                        contexto.Response.OutputStream.Write(resposta, 0, resposta.Length)
+                        contexto.Response.Close()
+                    End While
+                End Sub)
+
+            Using frm As New frmImportacaoPreVenda
+                Dim retorno As String = GetType(frmImportacaoPreVenda).GetMethod("LerArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                Assert.Equal("", retorno)
+            End Using
+            servico.Stop()
+        End Using
+
+        Dim venda As XElement = XElement.Parse(pedidos.Last()).Descendants(XName.Get("GravaPreVenda", "http://tempuri.org/")).Single()
+        Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
+        Assert.Equal({"1", "9", "123", "Bar do Zé", "12345678901", "4", "3"},
+                     {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroControle"), campo("DescricaoConsumidorFinal"), campo("CPFCNPJConsumidorFinal"), campo("CodUsuario"), campo("CodStatusPreVenda")})
+        Dim item As XElement = venda.Descendants("Itens").Single()
+        Assert.Equal({"10", "Bitter", "2.5", "10.40", "26.000", "sem gelo", "2"}, {"CodProdutos", "Descricao", "Quantidade", "ValorUnitario", "ValorTotal", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item.Element(n).Value))
+        Assert.Empty(Directory.GetFiles(Pasta, "*.txt"))
+        Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
+    End Sub
+
+    <Fact>
+    Public Sub ECommerceTriggerPostsTheShopSettingsToTheERPAndLogsTheResult()
+        Dim porta As Integer = PortaLivre()
+        Dim config As New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .ConfiguracoesECommerce = New List(Of ConfiguracaoECommerce) From {
+            New ConfiguracaoECommerce With {.Cod = 3, .StatusPedidoIntegrar = "1;2", .IntegrarPedidos = True, .IntegrarProdutos = False, .DiasSincronizacaoPedidos = 15}}}
+        Serializacao(Of Configuracoes).Serialize(config, Enumerados.pathArquivo.Configuracao)
+        Call New LogHelper().RemoverLogs()
+
+        Dim pedido = RespondeUmaVez(porta, "application/json", """ok""")
+        Using frm As New frmECommerces
+            GetType(frmECommerces).GetMethod("MandaIntegrar", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+        End Using
+
+        Assert.True(pedido.Wait(TimeSpan.FromSeconds(30)))
+        Assert.Equal({"/api/v2/IntegracaoECommerce", "Bearer tk1", "[{""Cod"":3,""StatusPedidoIntegrar"":[""1"",""2""],""IntegrarPedidos"":true,""IntegrarProdutos"":false,""DiasSincronizacaoPedidos"":15}]"}, pedido.Result)
+        Assert.Equal("Sincronização realizada com sucesso.", New LogHelper().CarregaLogs().Last().Message)
+    End Sub
+
+    <Fact>
+    Public Sub ModuleCheckRefusesWhenTheERPCannotAnswer()
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & PortaLivre(), .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
+
+        Assert.Throws(Of Jalritor.Util.Forms.Menssagens.RegraDeNegocioException)(Function() UtilPDVSinc.ModuloAtivoERP(UtilPDVSinc.ModulosERP.Uniagro))
+    End Sub
+
+    ''' <summary>
+    ''' Answers one HTTP request on 127.0.0.1:porta with corpo and gives back its path, its
+    ''' Authorization header and its body.
+    ''' </summary>
+    Private Shared Function RespondeUmaVez(porta As Integer, tipo As String, corpo As String) As Threading.Tasks.Task(Of String())
+        Dim servico As New Net.HttpListener
+        servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
+        servico.Start()
+        Return Threading.Tasks.Task.Run(
+            Function()
+                Try
+                    Dim contexto = servico.GetContext()
+                    Dim recebido As String() = {contexto.Request.Url.AbsolutePath, contexto.Request.Headers("Authorization"), New StreamReader(contexto.Request.InputStream).ReadToEnd()}
+                    Dim resposta As Byte() = Text.Encoding.UTF8.GetBytes(corpo)
+                    contexto.Response.ContentType = tipo
+                    contexto.Response.ContentLength64 = resposta.Length
+                    contexto.Response.KeepAlive = False
+                    contexto.Response.OutputStream.Write(resposta, 0, resposta.Length)
+                    contexto.Response.Close()
+                    Return recebido
+                Finally
+                    servico.Close()
+                End Try
+            End Function)
+    End Function
 
     Private Shared Function PortaLivre() As Integer
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
@@ -249,29 +389,30 @@ Public Class PDVSincTests
     Private Shared Sub CriaVendaDoFornecedor()
         Dim db As New MOD_DB
         For Each comando In {
-            "Create Table TAB_Empresas (Cod int, CNPJ varchar(18))",
-            "Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2))",
-            "Create Table TAB_Clientes (Cod int, Descricao varchar(60), Endereco varchar(60), Bairro varchar(30), CEP varchar(9), CodCidades int, CPF varchar(14), CNPJ varchar(18), NomeFantasia varchar(60), CodAtividades int)",
+            "Create Table TAB_Empresas (Cod int, CNPJ varchar(18), Descricao varchar(60))",
+            "Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2), CodCidadeIBGE int)",
+            "Create Table TAB_Clientes (Cod int, Descricao varchar(60), Endereco varchar(60), Bairro varchar(30), CEP varchar(9), CodCidades int, CPF varchar(14), CNPJ varchar(18), NomeFantasia varchar(60), CodAtividades int, TipoPessoa int)",
             "Create Table TAB_Funcionarios (Cod int, Descricao varchar(60), CodFuncionarios int)",
             "Create Table TAB_Produtos (Cod int, Descricao varchar(60), Referencia varchar(20), Ativo bit)",
             "Create Table TAB_ProdutosFornecedores (CodClientes int, CodProdutos int)",
-            "Create Table TAB_Notas (Cod int, CodEmpresas int, CodClientes int, NumeroNota int, DataEmissao datetime, Situacao char(1), CodVendedor int, CodNaturezaOperacao int)",
-            "Create Table TAB_NaturezaOperacao (Cod int, Bonificacao bit, IntegraRedBull bit)",
-            "Insert Into TAB_NaturezaOperacao Values (5, 0, 1)",
-            "Create Table TAB_NotasItens (Cod int, CodNotas int, CodProdutos int, QuantidadeLiquida decimal(18,4), ValorTotal money)",
+            "Create Table TAB_Notas (Cod int, CodEmpresas int, CodClientes int, NumeroNota int, DataEmissao datetime, Situacao char(1), CodVendedor int, CodNaturezaOperacao int, Serie varchar(3))",
+            "Create Table TAB_NaturezaOperacao (Cod int, Bonificacao bit, IntegraRedBull bit, RemessaEntregaFutura bit, VendaMercadorias bit, DevolucaoNotaOrigem bit, Tipo int)",
+            "Insert Into TAB_NaturezaOperacao Values (5, 0, 1, 0, 1, 0, 1)",
+            "Create Table TAB_FinanceiroTitulos (Cod int, CodNotas int, DataVencimento datetime)",
+            "Create Table TAB_NotasItens (Cod int, CodNotas int, CodProdutos int, QuantidadeLiquida decimal(18,4), ValorTotal money, CFOP varchar(5))",
             "Create Table TAB_Kardex (Cod int, CodProdutos int, Lote varchar(13), CodEmpresas int, TipoEstoque int, EstoqueAtual decimal(18,4), Data datetime)",
-            "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44')",
-            "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC')",
-            "Insert Into TAB_Clientes Values (50, 'Campari do Brasil', '', '', '', 1, '', '55.666.777/0001-88', '', 0)",
-            "Insert Into TAB_Clientes Values (9, 'Bar do Zé', 'Rua A', 'Centro', '89010-000', 1, '123.456.789-01', '', 'Zé Bar', 4)",
+            "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44', 'Loja Centro')",
+            "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC', 4202404)",
+            "Insert Into TAB_Clientes Values (50, 'Campari do Brasil', '', '', '', 1, '', '55.666.777/0001-88', '', 0, 1)",
+            "Insert Into TAB_Clientes Values (9, 'Bar do Zé', 'Rua A', 'Centro', '89010-000', 1, '123.456.789-01', '', 'Zé Bar', 4, 0)",
             "Insert Into TAB_Funcionarios Values (3, 'Vera', 2)",
             "Insert Into TAB_Funcionarios Values (2, 'Gil', 0)",
             "Insert Into TAB_Produtos Values (10, 'Bitter 900ml', '7891234', 1)",
             "Insert Into TAB_Produtos Values (11, 'Outro', '', 1)",
             "Insert Into TAB_ProdutosFornecedores Values (50, 10)",
-            "Insert Into TAB_Notas Values (1, 1, 9, 321, getdate(), 'N', 3, 5)",
-            "Insert Into TAB_NotasItens Values (1, 1, 10, 4, 100)",
-            "Insert Into TAB_NotasItens Values (2, 1, 11, 1, 7)",
+            "Insert Into TAB_Notas Values (1, 1, 9, 321, getdate(), 'N', 3, 5, '1')",
+            "Insert Into TAB_NotasItens Values (1, 1, 10, 4, 100, '5.102')",
+            "Insert Into TAB_NotasItens Values (2, 1, 11, 1, 7, '5.102')",
             "Insert Into TAB_Kardex Values (1, 10, 'L1', 1, 1, 12, getdate())"}
             Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
         Next
