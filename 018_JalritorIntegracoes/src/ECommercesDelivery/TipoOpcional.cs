@@ -1,6 +1,6 @@
 using System.ComponentModel;
 
-namespace Jalritor.Integracoes.ECommercesDelivery.Entidades
+namespace Jalritor.Integracoes.ECommercesDelivery
 {
     /// <summary>
     /// Kind of a product option (complement) group; its number is kept with each option of an order item.
