@@ -34,7 +34,7 @@ namespace Jalritor.Integracoes.ECommerces.Hub2b.Metodos
         /// Each variant inherits the parent's integration code before it is sent. Variants marked
         /// for deletion that have no integration code are skipped.
         /// </summary>
-        public Produto Integrar(Produto produto)
+        public Entidades.Produto Integrar(Entidades.Produto produto)
         {
             foreach (var variante in produto.Variantes)
             {

@@ -53,7 +53,7 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
         {
             if (produto.Contains("id_externo"))
             {
-                var produtoObj = JsonHelper.DeserializeObject<Produto>(produto);
+                var produtoObj = JsonHelper.DeserializeObject<Model.Produto>(produto);
 
                 var dictionary = new Dictionary<string, object>();
                 dictionary = new Dictionary<string, object>();

@@ -43,7 +43,7 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
         /// Options are create-only: any option that already has an id gets an error message and is
         /// not sent again. A failure on one option does not stop the others.
         /// </summary>
-        public Grade Integrar(Grade grade)
+        public Entidades.Grade Integrar(Entidades.Grade grade)
         {
             foreach (GradeTipo gradeTipo in grade.ListaGradeTipos)
             {

@@ -24,7 +24,7 @@ namespace Jalritor.Integracoes.ECommerces.Mercos.Metodos
             _parameterHeader = parameterHeader;
         }
 
-        public Produto Integrar(Produto produto)
+        public Entidades.Produto Integrar(Entidades.Produto produto)
         {
             foreach (var imagem in produto.Imagens)
             {

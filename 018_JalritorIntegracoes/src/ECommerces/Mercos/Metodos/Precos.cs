@@ -22,7 +22,7 @@ namespace Jalritor.Integracoes.ECommerces.Mercos.Metodos
             _parameterHeader = parameterHeader;
         }
 
-        public Produto Integrar(Produto produto)
+        public Entidades.Produto Integrar(Entidades.Produto produto)
         {
             try
             {
@@ -38,7 +38,7 @@ namespace Jalritor.Integracoes.ECommerces.Mercos.Metodos
             return produto;
         }
 
-        private void Atualizar(Produto produto)
+        private void Atualizar(Entidades.Produto produto)
         {
             try
             {
