@@ -263,65 +263,74 @@ Public Class PDVSincTests
 
     <Fact>
     Public Sub PreSaleFileIsLookedUpAndSentToTheERPAndMovedToLIDOS()
-        Dim porta As Integer = PortaLivre()
-        Dim url As String = "http://127.0.0.1:" & porta & "/ws.asmx"
-        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2",
-            .CodStatusPreVenda = "3", .CodUsuario = "4", .UrlWebServiceSQL = url, .UrlWebServiceEvraLixPDVSQL = url}, Enumerados.pathArquivo.Configuracao)
-        File.WriteAllLines(Pasta & "pv.txt", {"P000123;x;12345678901", "I;CP9;2.5;10.40;sem gelo"})
-
-        Dim pedidos As New List(Of String)
-        Using servico As New Net.HttpListener
-            servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
-            servico.Start()
-            Dim atende = Threading.Tasks.Task.Run(
-                Sub()
-                    While servico.IsListening
-                        Dim contexto As Net.HttpListenerContext
-                        Try
-                            contexto = servico.GetContext()
-                        Catch ex As Net.HttpListenerException
-                            Exit While
-                        End Try
-                        Dim corpo As String = New StreamReader(contexto.Request.InputStream).ReadToEnd()
-                        Dim operacao As String = contexto.Request.Headers("SOAPAction").Trim(""""c).Replace("http://tempuri.org/", "")
-                        pedidos.Add(corpo)
-                        Dim resultado As String = "1"
-                        If operacao = "VerificaConexao" Then resultado = "true"
-                        If operacao = "GeraTabelaWeb" Then
-                            Dim tabela As New DataTable("Tabela")
-                            tabela.Columns.Add("Cod", GetType(Integer))
-                            tabela.Columns.Add("Descricao", GetType(String))
-                            If corpo.Contains("TAB_Clientes") Then tabela.Rows.Add(9, "Bar do Zé")
-                            If corpo.Contains("TAB_Produtos") Then tabela.Rows.Add(10, "Bitter")
-                            Dim xml As New StringWriter
-                            Call New Xml.Serialization.XmlSerializer(GetType(DataTable)).Serialize(xml, tabela)
-                            resultado = String.Concat(XElement.Parse(xml.ToString()).Nodes()).Replace("<DocumentElement>", "<DocumentElement xmlns="""">")
-                        End If
-                        Dim resposta As Byte() = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
-                            "<" & operacao & "Response xmlns=""http://tempuri.org/""><" & operacao & "Result>" & resultado & "</" & operacao & "Result></" & operacao & "Response></soap:Body></soap:Envelope>")
-                        contexto.Response.ContentType = "text/xml; charset=utf-8"
-                        contexto.Response.ContentLength64 = resposta.Length
-                        contexto.Response.KeepAlive = False
-                        contexto.Response.OutputStream.Write(resposta, 0, resposta.Length)
-                        contexto.Response.Close()
-                    End While
-                End Sub)
+        Using erp As New ServicoSoap(
+            Function(operacao, corpo)
+                If operacao = "VerificaConexao" Then Return "true"
+                If operacao <> "GeraTabelaWeb" Then Return "1"
+                Dim tabela As New DataTable("Tabela")
+                tabela.Columns.Add("Cod", GetType(Integer))
+                tabela.Columns.Add("Descricao", GetType(String))
+                If corpo.Contains("TAB_Clientes") Then tabela.Rows.Add(9, "Bar do Zé")
+                If corpo.Contains("TAB_Produtos") Then tabela.Rows.Add(10, "Bitter")
+                Return ServicoSoap.Tabela(tabela)
+            End Function)
+            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2",
+                .CodStatusPreVenda = "3", .CodUsuario = "4", .UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url}, Enumerados.pathArquivo.Configuracao)
+            File.WriteAllLines(Pasta & "pv.txt", {"P000123;x;12345678901", "I;CP9;2.5;10.40;sem gelo"})
 
             Using frm As New frmImportacaoPreVenda
-                Dim retorno As String = GetType(frmImportacaoPreVenda).GetMethod("LerArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
-                Assert.Equal("", retorno)
+                Assert.Equal("", GetType(frmImportacaoPreVenda).GetMethod("LerArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing))
             End Using
-            servico.Stop()
-        End Using
 
-        Dim venda As XElement = XElement.Parse(pedidos.Last()).Descendants(XName.Get("GravaPreVenda", "http://tempuri.org/")).Single()
-        Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
-        Assert.Equal({"1", "9", "123", "Bar do Zé", "12345678901", "4", "3"},
-                     {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroControle"), campo("DescricaoConsumidorFinal"), campo("CPFCNPJConsumidorFinal"), campo("CodUsuario"), campo("CodStatusPreVenda")})
-        Dim item As XElement = venda.Descendants("Itens").Single()
-        Assert.Equal({"10", "Bitter", "2.5", "10.40", "26.000", "sem gelo", "2"}, {"CodProdutos", "Descricao", "Quantidade", "ValorUnitario", "ValorTotal", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item.Element(n).Value))
+            Dim venda As XElement = erp.Argumentos("GravaPreVenda")
+            Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
+            Assert.Equal({"1", "9", "123", "Bar do Zé", "12345678901", "4", "3"},
+                         {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroControle"), campo("DescricaoConsumidorFinal"), campo("CPFCNPJConsumidorFinal"), campo("CodUsuario"), campo("CodStatusPreVenda")})
+            Dim item As XElement = venda.Descendants("Itens").Single()
+            Assert.Equal({"10", "Bitter", "2.5", "10.40", "26.000", "sem gelo", "2"}, {"CodProdutos", "Descricao", "Quantidade", "ValorUnitario", "ValorTotal", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item.Element(n).Value))
+        End Using
         Assert.Empty(Directory.GetFiles(Pasta, "*.txt"))
         Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
+    End Sub
+
+    <Fact>
+    Public Sub TillSalesAreSentToTheERPAndMarkedAsUpdated()
+        Using sql As New SqlServerStub, erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "VerificaConexao", "true", "456"))
+            sql.Configura(New Configuracoes With {.UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url})
+            Dim db As New MOD_DB
+            For Each comando In {
+                "Create Table TAB_SincVendas (Cod int, IDVenda varchar(40), CodEmpresas int, CodClientes int, DataEmissao datetime, HoraEmissao varchar(8), NumeroNota varchar(10), Serie varchar(3), " &
+                "CodNaturezaOperacao int, DataSaida datetime, HoraSaida varchar(8), Especie varchar(5), ValorTotalProduto money, ValorTotalServico money, ValorTotalNota money, CodFuncionarios int, " &
+                "CodFuncionariosSuplente int, ValorFrete money, CodTransportadores int, ValorDesconto money, PercentualDesconto decimal(9,2), ValorAcrescimo money, PercentualAcrescimo decimal(9,2), " &
+                "ValorDespesas money, CodBancos int, CodPlanoContas int, MensagemNota varchar(200), CodTerminal int, CodPreVenda varchar(10), CodCentrosCusto int, UsuarioLiberacao varchar(20), " &
+                "SenhaLiberacao varchar(20), ValorIRRF money, Origem varchar(10), PercentualComissaoNota decimal(9,2), DataHoraVenda varchar(20), DataHoraFaturamento varchar(20), DataHoraEntrega varchar(20), " &
+                "CNPJCPFCliente varchar(18), DescricaoCliente varchar(60), Modelo varchar(5), ValorBaseICM money, ValorICM money, ValorICMIsento money, ValorICMOutras money, ValorISSQN money, NFeID varchar(50), " &
+                "NFeProtocoloEnvio varchar(20), NFeProtocoloCancelamento varchar(20), NFeLote varchar(20), NFeContingencia int, NFeTipoAmbiente int, NFeDataRecebimento varchar(20), NFeXMLDistribuicao varchar(100), " &
+                "AlvoLin varchar(5), Cancelamento bit, EmailAlertaEnviado bit, CodUsuariosCriacao int, DescricaoTransportador varchar(60), EmailEnviado int, Atualizado bit, Status varchar(200))",
+                "Create Table TAB_SincVendasItens (IDVenda varchar(40), CodProdutos int, Quantidade decimal(18,3), Unitario money, Total money)",
+                "Create Table TAB_SincVendasFormasPagamento (IDVenda varchar(40), CodFormasPagamento int, Valor money)",
+                "Create Table TAB_SincVendasItensLote (IDVenda varchar(40), CodProdutos int, Lote varchar(13))",
+                "Insert Into TAB_SincVendas (Cod, IDVenda, CodEmpresas, CodClientes, DataEmissao, NumeroNota, Serie, CodNaturezaOperacao, ValorTotalNota, CodFuncionarios, ValorFrete, " &
+                "CodTerminal, NFeDataRecebimento, AlvoLin, Cancelamento, EmailAlertaEnviado, CodUsuariosCriacao) Values (1, 'V-1', 1, 9, getdate(), '77', '1', 5, 25, 3, 0, 2, '', 'TRUE', 0, 0, 8)",
+                "Insert Into TAB_SincVendasItens Values ('V-1', 10, 2, 12.5, 25)",
+                "Insert Into TAB_SincVendasFormasPagamento Values ('V-1', 1, 25)"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+
+            Using frm As New frmPrincipal
+                GetType(frmPrincipal).GetMethod("MudaStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                frm.ImportaNotas(frm.CarregaFilaVendasPDV())
+            End Using
+
+            Dim cupom As XElement = erp.Argumentos("GravaCupomNFCe")
+            Dim campo = Function(nome As String) cupom.Element(XName.Get(nome, "http://tempuri.org/")).Value
+            Assert.Equal({"1", "9", "77", "5", "3", "2", "8"}, {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroNota"), campo("CodNaturezaOperacao"), campo("CodFuncionarios"), campo("CodTerminal"), campo("CodUsuario")})
+            Dim item As XElement = cupom.Descendants("it").Single()
+            Assert.Equal({"10", "12.5000", "25.0000"}, {"CodProdutos", "ValorUnitario", "ValorTotal"}.Select(Function(n) item.Element(n).Value))
+            Dim venda As DataRow = db.GeraTabela("Select Atualizado, NumeroNota From TAB_SincVendas").Rows(0)
+            Assert.True(CBool(venda("Atualizado")))
+            Assert.Equal("456", venda("NumeroNota").ToString)
+        End Using
     End Sub
 
     <Fact>
