@@ -334,6 +334,40 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub QionOrdersAreSentToTheERPAndMarkedWithTheERPCodes()
+        Using sql As New SqlServerStub, erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "VerificaConexao", "true", "70"))
+            sql.Configura(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.Pedidos_Qion, .UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url})
+            Dim db As New MOD_DB
+            For Each comando In {
+                "Create Schema qion",
+                "Create Table qion.Qion_Pedido (idPedido int, numeroPedido int, observacaoPedido varchar(100), observacaoEntrega varchar(100), dataPedido datetime, idTipoPedido int, idLocal int, " &
+                "idUsuario int, idLocalFilialVenda int, IDCondicaoPagamento int, idnGravadoErp bit, dataHoraAtualizacaoErp datetime, numeroPedidoERP int, codigoERP int)",
+                "Create Table qion.Qion_PedidoProduto (idPedido int, idProduto int, idTabelaPreco int, precoVenda money, quantidade decimal(18,3), idnGravadoErp bit, dataHoraAtualizacaoErp datetime, codigoERP int)",
+                "Create Table TAB_PedidosItens (Cod int, CodPedidos int, CodProdutos int)",
+                "Insert Into qion.Qion_Pedido (idPedido, numeroPedido, observacaoPedido, observacaoEntrega, dataPedido, idTipoPedido, idLocal, idUsuario, idLocalFilialVenda, IDCondicaoPagamento) " &
+                "Values (4, 900, 'urgente', 'portaria', getdate(), 2, 9, 3, 1, 6)",
+                "Insert Into qion.Qion_PedidoProduto (idPedido, idProduto, idTabelaPreco, precoVenda, quantidade) Values (4, 10, 1, 12.5, 2)",
+                "Insert Into TAB_PedidosItens Values (81, 70, 10)"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+
+            Using frm As New frmPrincipal
+                GetType(frmPrincipal).GetMethod("MudaStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                Dim fila = GetType(frmPrincipal).GetMethod("CarregaFilaPorjetoQion", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {""})
+                GetType(frmPrincipal).GetMethod("ImportaPedidosProjetoQion", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {fila})
+            End Using
+
+            Dim pedido As XElement = erp.Argumentos("GravaPedido")
+            Dim campo = Function(nome As String) pedido.Element(XName.Get(nome, "http://tempuri.org/")).Value
+            Assert.Equal({"1", "900", "9", "2", "3", "urgente portaria", "6"}, {campo("CodEmpresas"), campo("Numero"), campo("CodClientes"), campo("CodNaturezaOperacao"), campo("CodFuncionarios"), campo("Observacoes"), campo("CodCondicoes")})
+            Dim gravado As DataRow = db.GeraTabela("Select idnGravadoErp, numeroPedidoERP, codigoERP From qion.Qion_Pedido").Rows(0)
+            Assert.True(CBool(gravado("idnGravadoErp")))
+            Assert.Equal({900, 70}, {CInt(gravado("numeroPedidoERP")), CInt(gravado("codigoERP"))})
+            Assert.Equal(81, CInt(db.GeraTabela("Select codigoERP From qion.Qion_PedidoProduto").Rows(0)("codigoERP")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ECommerceTriggerPostsTheShopSettingsToTheERPAndLogsTheResult()
         Dim porta As Integer = PortaLivre()
         Dim config As New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .ConfiguracoesECommerce = New List(Of ConfiguracaoECommerce) From {
