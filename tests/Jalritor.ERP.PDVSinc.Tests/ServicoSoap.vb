@@ -1,6 +1,7 @@
-' Answers the SOAP calls a test's job makes to the ERP's services (WS_PDV, WS_AlvoLin) on a free
-' 127.0.0.1 port: each call gets resposta(operation, request body) as its result; the request
-' bodies are kept in order.
+' Answers the calls a test's job makes to the ERP on a free 127.0.0.1 port: the SOAP services
+' (WS_PDV, WS_AlvoLin), where each call gets resposta(operation, request body) as its result, or,
+' with soap False, the REST API, where each call gets resposta(path, request body) as its JSON
+' body. The request bodies are kept in order.
 Public NotInheritable Class ServicoSoap
     Implements IDisposable
 
@@ -8,7 +9,7 @@ Public NotInheritable Class ServicoSoap
     Public ReadOnly Pedidos As New List(Of String)
     Public ReadOnly Property Url As String
 
-    Public Sub New(resposta As Func(Of String, String, String))
+    Public Sub New(resposta As Func(Of String, String, String), Optional soap As Boolean = True)
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         listener.Start()
         Dim porta As Integer = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
@@ -26,13 +27,19 @@ Public NotInheritable Class ServicoSoap
                         Exit While
                     End Try
                     Dim corpo As String = New StreamReader(contexto.Request.InputStream).ReadToEnd()
-                    Dim operacao As String = contexto.Request.Headers("SOAPAction").Trim(""""c).Replace("http://tempuri.org/", "")
                     SyncLock Pedidos
                         Pedidos.Add(corpo)
                     End SyncLock
-                    Dim envelope As Byte() = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
-                        "<" & operacao & "Response xmlns=""http://tempuri.org/""><" & operacao & "Result>" & resposta(operacao, corpo) & "</" & operacao & "Result></" & operacao & "Response></soap:Body></soap:Envelope>")
-                    contexto.Response.ContentType = "text/xml; charset=utf-8"
+                    Dim envelope As Byte()
+                    If soap Then
+                        Dim operacao As String = contexto.Request.Headers("SOAPAction").Trim(""""c).Replace("http://tempuri.org/", "")
+                        envelope = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
+                            "<" & operacao & "Response xmlns=""http://tempuri.org/""><" & operacao & "Result>" & resposta(operacao, corpo) & "</" & operacao & "Result></" & operacao & "Response></soap:Body></soap:Envelope>")
+                        contexto.Response.ContentType = "text/xml; charset=utf-8"
+                    Else
+                        envelope = Text.Encoding.UTF8.GetBytes(resposta(contexto.Request.Url.AbsolutePath, corpo))
+                        contexto.Response.ContentType = "application/json"
+                    End If
                     contexto.Response.ContentLength64 = envelope.Length
                     contexto.Response.KeepAlive = False
                     contexto.Response.OutputStream.Write(envelope, 0, envelope.Length)
