@@ -164,6 +164,46 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub LorealAcceraExportWritesTheDistributionCentresOfTheCompanies()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .HorarioSalvar = "00:50"})
+            Dim db As New MOD_DB
+            For Each comando In {"Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2))",
+                                 "Create Table TAB_Empresas (Cod int, CNPJ varchar(18), Descricao varchar(60), CodCidades int, Bairro varchar(30), CEP varchar(9))",
+                                 "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC')",
+                                 "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44', 'Loja Centro', 1, 'Centro', '89010-000')"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+
+            Using frm As New frmLorealAccera
+                Dim resultado = GetType(frmLorealAccera).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False})
+                Assert.Equal("", resultado)
+            End Using
+
+            Assert.Equal({"VMIJ|11222333000144|" & Format(Now.AddDays(-1), "yyyyMMdd"), "VMIK|11222333000144|Loja Centro|SC|Blumenau|Centro|89010000|A", "VMIL"}, File.ReadAllLines(Pasta & "vmi_cds.txt"))
+            For Each arquivo In {"vmi_pdv.txt", "vmi_prod.txt", "vmi_vend.txt", "vmiposest_" & Format(Now, "yyyyMMdd") & ".txt", "vmisellout_" & Format(Now, "yyyyMMdd") & ".txt"}
+                Assert.True(File.Exists(Pasta & arquivo), arquivo)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SyngentaExportWritesTodaysInvoicesOfTheSupplier()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+
+            Using frm As New frmSyngenta
+                Assert.Equal("", GetType(frmSyngenta).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Dim notas As String() = File.ReadAllLines(Pasta & "XB_LojaCentro1-" & Format(Now, "yyyyMMdd") & "_NOTAS.txt")
+            Dim hoje As String = Format(Now, "yyyyMMdd")
+            Assert.Equal({"321;1;5102;" & hoje & ";" & hoje & ";1;4202404;BLUMENAU;;123.456.789-01;0;10;11.222.333 0001-44;4,000;0,000;100,00;100,00;0,00"}, notas)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TELTENIXImportSetsCreditLimitStatusAndWorkplaceOfTheEmployees()
         Using sql As New SqlServerStub
             sql.Configura(New Configuracoes With {.ValorLimiteCredito = 300})
@@ -201,28 +241,14 @@ Public Class PDVSincTests
         dit(0) = "DIT" : dit(4) = "123" : dit(7) = "10" : dit(8) = "2.000" : dit(9) = "6.25" : dit(10) = "0" : dit(11) = "T" : dit(12) = "17.00" : dit(13) = "N"
         File.WriteAllLines(Pasta & "cx1.djm", {String.Join("|", doc), String.Join("|", dit), "DPG|3||||123|DH||10.00", "FIM"})
 
-        Dim pedido As String = Nothing
-        Using servico As New Net.HttpListener
-            servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
-            servico.Start()
-            Dim resposta = Threading.Tasks.Task.Run(
-                Sub()
-                    Dim contexto = servico.GetContext()
-                    pedido = New StreamReader(contexto.Request.InputStream).ReadToEnd()
-                    Dim corpo As Byte() = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
-                        "<GravaSinvVendaResponse xmlns=""http://tempuri.org/""><GravaSinvVendaResult>1</GravaSinvVendaResult></GravaSinvVendaResponse></soap:Body></soap:Envelope>")
-                    contexto.Response.ContentType = "text/xml; charset=utf-8"
-                    contexto.Response.OutputStream.Write(corpo, 0, corpo.Length)
-                    contexto.Response.Close()
-                End Sub)
-
-            Using frm As New frmDJPDV
-                GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
-            End Using
-            Assert.True(resposta.Wait(TimeSpan.FromSeconds(30)))
+        Dim pedido = RespondeUmaVez(porta, "text/xml; charset=utf-8", "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
+            "<GravaSinvVendaResponse xmlns=""http://tempuri.org/""><GravaSinvVendaResult>1</GravaSinvVendaResult></GravaSinvVendaResponse></soap:Body></soap:Envelope>")
+        Using frm As New frmDJPDV
+            GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
         End Using
+        Assert.True(pedido.Wait(TimeSpan.FromSeconds(30)))
 
-        Dim envelope As XElement = XElement.Parse(pedido)
+        Dim envelope As XElement = XElement.Parse(pedido.Result(2))
         Dim venda As XElement = envelope.Descendants(XName.Get("GravaSinvVenda", "http://tempuri.org/")).Single()
         Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
         Assert.Equal({"1", "9", "7", "05/03/2024", "123", "CF", "2D", "5", "3", "4"},
@@ -234,6 +260,190 @@ Public Class PDVSincTests
         Assert.Empty(Directory.GetFiles(Pasta, "*.djm"))
         Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
     End Sub
+
+    <Fact>
+    Public Sub PreSaleFileIsLookedUpAndSentToTheERPAndMovedToLIDOS()
+        Using erp As New ServicoSoap(
+            Function(operacao, corpo)
+                If operacao = "VerificaConexao" Then Return "true"
+                If operacao <> "GeraTabelaWeb" Then Return "1"
+                Dim tabela As New DataTable("Tabela")
+                tabela.Columns.Add("Cod", GetType(Integer))
+                tabela.Columns.Add("Descricao", GetType(String))
+                If corpo.Contains("TAB_Clientes") Then tabela.Rows.Add(9, "Bar do Zé")
+                If corpo.Contains("TAB_Produtos") Then tabela.Rows.Add(10, "Bitter")
+                Return ServicoSoap.Tabela(tabela)
+            End Function)
+            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2",
+                .CodStatusPreVenda = "3", .CodUsuario = "4", .UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url}, Enumerados.pathArquivo.Configuracao)
+            File.WriteAllLines(Pasta & "pv.txt", {"P000123;x;12345678901", "I;CP9;2.5;10.40;sem gelo"})
+
+            Using frm As New frmImportacaoPreVenda
+                Assert.Equal("", GetType(frmImportacaoPreVenda).GetMethod("LerArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing))
+            End Using
+
+            Dim venda As XElement = erp.Argumentos("GravaPreVenda")
+            Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
+            Assert.Equal({"1", "9", "123", "Bar do Zé", "12345678901", "4", "3"},
+                         {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroControle"), campo("DescricaoConsumidorFinal"), campo("CPFCNPJConsumidorFinal"), campo("CodUsuario"), campo("CodStatusPreVenda")})
+            Dim item As XElement = venda.Descendants("Itens").Single()
+            Assert.Equal({"10", "Bitter", "2.5", "10.40", "26.000", "sem gelo", "2"}, {"CodProdutos", "Descricao", "Quantidade", "ValorUnitario", "ValorTotal", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item.Element(n).Value))
+        End Using
+        Assert.Empty(Directory.GetFiles(Pasta, "*.txt"))
+        Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
+    End Sub
+
+    <Fact>
+    Public Sub TillSalesAreSentToTheERPAndMarkedAsUpdated()
+        Using sql As New SqlServerStub, erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "VerificaConexao", "true", "456"))
+            sql.Configura(New Configuracoes With {.UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url})
+            Dim db As New MOD_DB
+            For Each comando In {
+                "Create Table TAB_SincVendas (Cod int, IDVenda varchar(40), CodEmpresas int, CodClientes int, DataEmissao datetime, HoraEmissao varchar(8), NumeroNota varchar(10), Serie varchar(3), " &
+                "CodNaturezaOperacao int, DataSaida datetime, HoraSaida varchar(8), Especie varchar(5), ValorTotalProduto money, ValorTotalServico money, ValorTotalNota money, CodFuncionarios int, " &
+                "CodFuncionariosSuplente int, ValorFrete money, CodTransportadores int, ValorDesconto money, PercentualDesconto decimal(9,2), ValorAcrescimo money, PercentualAcrescimo decimal(9,2), " &
+                "ValorDespesas money, CodBancos int, CodPlanoContas int, MensagemNota varchar(200), CodTerminal int, CodPreVenda varchar(10), CodCentrosCusto int, UsuarioLiberacao varchar(20), " &
+                "SenhaLiberacao varchar(20), ValorIRRF money, Origem varchar(10), PercentualComissaoNota decimal(9,2), DataHoraVenda varchar(20), DataHoraFaturamento varchar(20), DataHoraEntrega varchar(20), " &
+                "CNPJCPFCliente varchar(18), DescricaoCliente varchar(60), Modelo varchar(5), ValorBaseICM money, ValorICM money, ValorICMIsento money, ValorICMOutras money, ValorISSQN money, NFeID varchar(50), " &
+                "NFeProtocoloEnvio varchar(20), NFeProtocoloCancelamento varchar(20), NFeLote varchar(20), NFeContingencia int, NFeTipoAmbiente int, NFeDataRecebimento varchar(20), NFeXMLDistribuicao varchar(100), " &
+                "AlvoLin varchar(5), Cancelamento bit, EmailAlertaEnviado bit, CodUsuariosCriacao int, DescricaoTransportador varchar(60), EmailEnviado int, Atualizado bit, Status varchar(200))",
+                "Create Table TAB_SincVendasItens (IDVenda varchar(40), CodProdutos int, Quantidade decimal(18,3), Unitario money, Total money)",
+                "Create Table TAB_SincVendasFormasPagamento (IDVenda varchar(40), CodFormasPagamento int, Valor money)",
+                "Create Table TAB_SincVendasItensLote (IDVenda varchar(40), CodProdutos int, Lote varchar(13))",
+                "Insert Into TAB_SincVendas (Cod, IDVenda, CodEmpresas, CodClientes, DataEmissao, NumeroNota, Serie, CodNaturezaOperacao, ValorTotalNota, CodFuncionarios, ValorFrete, " &
+                "CodTerminal, NFeDataRecebimento, AlvoLin, Cancelamento, EmailAlertaEnviado, CodUsuariosCriacao) Values (1, 'V-1', 1, 9, getdate(), '77', '1', 5, 25, 3, 0, 2, '', 'TRUE', 0, 0, 8)",
+                "Insert Into TAB_SincVendasItens Values ('V-1', 10, 2, 12.5, 25)",
+                "Insert Into TAB_SincVendasFormasPagamento Values ('V-1', 1, 25)"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+
+            Using frm As New frmPrincipal
+                GetType(frmPrincipal).GetMethod("MudaStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                frm.ImportaNotas(frm.CarregaFilaVendasPDV())
+            End Using
+
+            Dim cupom As XElement = erp.Argumentos("GravaCupomNFCe")
+            Dim campo = Function(nome As String) cupom.Element(XName.Get(nome, "http://tempuri.org/")).Value
+            Assert.Equal({"1", "9", "77", "5", "3", "2", "8"}, {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroNota"), campo("CodNaturezaOperacao"), campo("CodFuncionarios"), campo("CodTerminal"), campo("CodUsuario")})
+            Dim item As XElement = cupom.Descendants("it").Single()
+            Assert.Equal({"10", "12.5000", "25.0000"}, {"CodProdutos", "ValorUnitario", "ValorTotal"}.Select(Function(n) item.Element(n).Value))
+            Dim venda As DataRow = db.GeraTabela("Select Atualizado, NumeroNota From TAB_SincVendas").Rows(0)
+            Assert.True(CBool(venda("Atualizado")))
+            Assert.Equal("456", venda("NumeroNota").ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QionOrdersAreSentToTheERPAndMarkedWithTheERPCodes()
+        Using sql As New SqlServerStub, erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "VerificaConexao", "true", "70"))
+            sql.Configura(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.Pedidos_Qion, .UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url})
+            Dim db As New MOD_DB
+            For Each comando In {
+                "Create Schema qion",
+                "Create Table qion.Qion_Pedido (idPedido int, numeroPedido int, observacaoPedido varchar(100), observacaoEntrega varchar(100), dataPedido datetime, idTipoPedido int, idLocal int, " &
+                "idUsuario int, idLocalFilialVenda int, IDCondicaoPagamento int, idnGravadoErp bit, dataHoraAtualizacaoErp datetime, numeroPedidoERP int, codigoERP int)",
+                "Create Table qion.Qion_PedidoProduto (idPedido int, idProduto int, idTabelaPreco int, precoVenda money, quantidade decimal(18,3), idnGravadoErp bit, dataHoraAtualizacaoErp datetime, codigoERP int)",
+                "Create Table TAB_PedidosItens (Cod int, CodPedidos int, CodProdutos int)",
+                "Insert Into qion.Qion_Pedido (idPedido, numeroPedido, observacaoPedido, observacaoEntrega, dataPedido, idTipoPedido, idLocal, idUsuario, idLocalFilialVenda, IDCondicaoPagamento) " &
+                "Values (4, 900, 'urgente', 'portaria', getdate(), 2, 9, 3, 1, 6)",
+                "Insert Into qion.Qion_PedidoProduto (idPedido, idProduto, idTabelaPreco, precoVenda, quantidade) Values (4, 10, 1, 12.5, 2)",
+                "Insert Into TAB_PedidosItens Values (81, 70, 10)"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+
+            Using frm As New frmPrincipal
+                GetType(frmPrincipal).GetMethod("MudaStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                Dim fila = GetType(frmPrincipal).GetMethod("CarregaFilaPorjetoQion", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {""})
+                GetType(frmPrincipal).GetMethod("ImportaPedidosProjetoQion", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {fila})
+            End Using
+
+            Dim pedido As XElement = erp.Argumentos("GravaPedido")
+            Dim campo = Function(nome As String) pedido.Element(XName.Get(nome, "http://tempuri.org/")).Value
+            Assert.Equal({"1", "900", "9", "2", "3", "urgente portaria", "6"}, {campo("CodEmpresas"), campo("Numero"), campo("CodClientes"), campo("CodNaturezaOperacao"), campo("CodFuncionarios"), campo("Observacoes"), campo("CodCondicoes")})
+            Dim gravado As DataRow = db.GeraTabela("Select idnGravadoErp, numeroPedidoERP, codigoERP From qion.Qion_Pedido").Rows(0)
+            Assert.True(CBool(gravado("idnGravadoErp")))
+            Assert.Equal({900, 70}, {CInt(gravado("numeroPedidoERP")), CInt(gravado("codigoERP"))})
+            Assert.Equal(81, CInt(db.GeraTabela("Select codigoERP From qion.Qion_PedidoProduto").Rows(0)("codigoERP")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UniagroExportWritesBranchesProductsAndStockReadThroughTheERPAPI()
+        Using erp As New ServicoSoap(
+            Function(caminho, corpo)
+                If corpo.Contains("TAB_Cidades") Then Return "[{""CNPJ"":""11.222.333/0001-44"",""RazaoSocial"":""Agro Ltda"",""NomeFantasia"":""Agro"",""Email"":""a@b.c"",""Endereco"":""Rua A"",""EnderecoNr"":""5"",""Complemento"":"""",""Bairro"":""Centro"",""CEP"":""89010-000"",""Cidade"":""Blumenau"",""Telefone"":""4733"",""Status"":""A""}]"
+                If corpo.Contains("SaldoPedidosVenda") Then Return "[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""SaldoPedidosVenda"":2.0,""SaldoVendaEntregaFutura"":0.0,""SaldoPreVenda"":1.0}]"
+                If corpo.Contains("ValidadeLote") Then Return "[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""Lote"":""L1"",""ValidadeLote"":""31/12/2027"",""EstoqueAtual"":12.0,""VolumeEmbalagemVenda"":4.0}]"
+                Return "[{""CodProdutos"":10,""Descricao"":""Herbicida 5L"",""CodigoUniAgro"":""U77"",""TipoEmbalagemVenda"":""GL"",""VolumeEmbalagemVenda"":5.0,""Status"":""A""}]"
+            End Function, False)
+            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .UrlSistema = erp.Url.Replace("ws.asmx", ""), .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
+
+            Using frm As New frmUniagro
+                GetType(frmUniagro).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
+                Assert.Equal("", GetType(frmUniagro).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Assert.Equal(4, erp.Pedidos.Count)
+            Dim hoje As String = Format(Today, "yyyyMMdd")
+            Assert.StartsWith("11222333000144;Agro Ltda;Agro;a@b.c;Rua A;5;;Centro;89010000;Blumenau;", File.ReadAllLines(Pasta & "UNIAGRO_CADFILIAL_" & hoje & ".txt").Single())
+            Assert.Contains("Herbicida 5L", File.ReadAllLines(Pasta & "UNIAGRO_CADPROD_" & hoje & ".txt").Single())
+            Dim estoque As String() = File.ReadAllLines(Pasta & "UNIAGRO_POSEST_" & hoje & ".txt")
+            Assert.Equal(2, estoque.Length)
+            Assert.StartsWith("EF", estoque(0))
+            Assert.StartsWith("EC", estoque(1))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ECommerceTriggerPostsTheShopSettingsToTheERPAndLogsTheResult()
+        Dim porta As Integer = PortaLivre()
+        Dim config As New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .ConfiguracoesECommerce = New List(Of ConfiguracaoECommerce) From {
+            New ConfiguracaoECommerce With {.Cod = 3, .StatusPedidoIntegrar = "1;2", .IntegrarPedidos = True, .IntegrarProdutos = False, .DiasSincronizacaoPedidos = 15}}}
+        Serializacao(Of Configuracoes).Serialize(config, Enumerados.pathArquivo.Configuracao)
+        Call New LogHelper().RemoverLogs()
+
+        Dim pedido = RespondeUmaVez(porta, "application/json", """ok""")
+        Using frm As New frmECommerces
+            GetType(frmECommerces).GetMethod("MandaIntegrar", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+        End Using
+
+        Assert.True(pedido.Wait(TimeSpan.FromSeconds(30)))
+        Assert.Equal({"/api/v2/IntegracaoECommerce", "Bearer tk1", "[{""Cod"":3,""StatusPedidoIntegrar"":[""1"",""2""],""IntegrarPedidos"":true,""IntegrarProdutos"":false,""DiasSincronizacaoPedidos"":15}]"}, pedido.Result)
+        Assert.Equal("Sincronização realizada com sucesso.", New LogHelper().CarregaLogs().Last().Message)
+    End Sub
+
+    <Fact>
+    Public Sub ModuleCheckRefusesWhenTheERPCannotAnswer()
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & PortaLivre(), .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
+
+        Assert.Throws(Of Jalritor.Util.Forms.Menssagens.RegraDeNegocioException)(Function() UtilPDVSinc.ModuloAtivoERP(UtilPDVSinc.ModulosERP.Uniagro))
+    End Sub
+
+    ''' <summary>
+    ''' Answers one HTTP request on 127.0.0.1:porta with corpo and gives back its path, its
+    ''' Authorization header and its body.
+    ''' </summary>
+    Private Shared Function RespondeUmaVez(porta As Integer, tipo As String, corpo As String) As Threading.Tasks.Task(Of String())
+        Dim servico As New Net.HttpListener
+        servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
+        servico.Start()
+        Return Threading.Tasks.Task.Run(
+            Function()
+                Try
+                    Dim contexto = servico.GetContext()
+                    Dim recebido As String() = {contexto.Request.Url.AbsolutePath, contexto.Request.Headers("Authorization"), New StreamReader(contexto.Request.InputStream).ReadToEnd()}
+                    Dim resposta As Byte() = Text.Encoding.UTF8.GetBytes(corpo)
+                    contexto.Response.ContentType = tipo
+                    contexto.Response.ContentLength64 = resposta.Length
+                    contexto.Response.KeepAlive = False
+                    contexto.Response.OutputStream.Write(resposta, 0, resposta.Length)
+                    contexto.Response.Close()
+                    Return recebido
+                Finally
+                    servico.Close()
+                End Try
+            End Function)
+    End Function
 
     Private Shared Function PortaLivre() As Integer
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
@@ -249,29 +459,30 @@ Public Class PDVSincTests
     Private Shared Sub CriaVendaDoFornecedor()
         Dim db As New MOD_DB
         For Each comando In {
-            "Create Table TAB_Empresas (Cod int, CNPJ varchar(18))",
-            "Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2))",
-            "Create Table TAB_Clientes (Cod int, Descricao varchar(60), Endereco varchar(60), Bairro varchar(30), CEP varchar(9), CodCidades int, CPF varchar(14), CNPJ varchar(18), NomeFantasia varchar(60), CodAtividades int)",
+            "Create Table TAB_Empresas (Cod int, CNPJ varchar(18), Descricao varchar(60))",
+            "Create Table TAB_Cidades (Cod int, Descricao varchar(50), Estado varchar(2), CodCidadeIBGE int)",
+            "Create Table TAB_Clientes (Cod int, Descricao varchar(60), Endereco varchar(60), Bairro varchar(30), CEP varchar(9), CodCidades int, CPF varchar(14), CNPJ varchar(18), NomeFantasia varchar(60), CodAtividades int, TipoPessoa int)",
             "Create Table TAB_Funcionarios (Cod int, Descricao varchar(60), CodFuncionarios int)",
             "Create Table TAB_Produtos (Cod int, Descricao varchar(60), Referencia varchar(20), Ativo bit)",
             "Create Table TAB_ProdutosFornecedores (CodClientes int, CodProdutos int)",
-            "Create Table TAB_Notas (Cod int, CodEmpresas int, CodClientes int, NumeroNota int, DataEmissao datetime, Situacao char(1), CodVendedor int, CodNaturezaOperacao int)",
-            "Create Table TAB_NaturezaOperacao (Cod int, Bonificacao bit, IntegraRedBull bit)",
-            "Insert Into TAB_NaturezaOperacao Values (5, 0, 1)",
-            "Create Table TAB_NotasItens (Cod int, CodNotas int, CodProdutos int, QuantidadeLiquida decimal(18,4), ValorTotal money)",
+            "Create Table TAB_Notas (Cod int, CodEmpresas int, CodClientes int, NumeroNota int, DataEmissao datetime, Situacao char(1), CodVendedor int, CodNaturezaOperacao int, Serie varchar(3))",
+            "Create Table TAB_NaturezaOperacao (Cod int, Bonificacao bit, IntegraRedBull bit, RemessaEntregaFutura bit, VendaMercadorias bit, DevolucaoNotaOrigem bit, Tipo int)",
+            "Insert Into TAB_NaturezaOperacao Values (5, 0, 1, 0, 1, 0, 1)",
+            "Create Table TAB_FinanceiroTitulos (Cod int, CodNotas int, DataVencimento datetime)",
+            "Create Table TAB_NotasItens (Cod int, CodNotas int, CodProdutos int, QuantidadeLiquida decimal(18,4), ValorTotal money, CFOP varchar(5))",
             "Create Table TAB_Kardex (Cod int, CodProdutos int, Lote varchar(13), CodEmpresas int, TipoEstoque int, EstoqueAtual decimal(18,4), Data datetime)",
-            "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44')",
-            "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC')",
-            "Insert Into TAB_Clientes Values (50, 'Campari do Brasil', '', '', '', 1, '', '55.666.777/0001-88', '', 0)",
-            "Insert Into TAB_Clientes Values (9, 'Bar do Zé', 'Rua A', 'Centro', '89010-000', 1, '123.456.789-01', '', 'Zé Bar', 4)",
+            "Insert Into TAB_Empresas Values (1, '11.222.333/0001-44', 'Loja Centro')",
+            "Insert Into TAB_Cidades Values (1, 'Blumenau', 'SC', 4202404)",
+            "Insert Into TAB_Clientes Values (50, 'Campari do Brasil', '', '', '', 1, '', '55.666.777/0001-88', '', 0, 1)",
+            "Insert Into TAB_Clientes Values (9, 'Bar do Zé', 'Rua A', 'Centro', '89010-000', 1, '123.456.789-01', '', 'Zé Bar', 4, 0)",
             "Insert Into TAB_Funcionarios Values (3, 'Vera', 2)",
             "Insert Into TAB_Funcionarios Values (2, 'Gil', 0)",
             "Insert Into TAB_Produtos Values (10, 'Bitter 900ml', '7891234', 1)",
             "Insert Into TAB_Produtos Values (11, 'Outro', '', 1)",
             "Insert Into TAB_ProdutosFornecedores Values (50, 10)",
-            "Insert Into TAB_Notas Values (1, 1, 9, 321, getdate(), 'N', 3, 5)",
-            "Insert Into TAB_NotasItens Values (1, 1, 10, 4, 100)",
-            "Insert Into TAB_NotasItens Values (2, 1, 11, 1, 7)",
+            "Insert Into TAB_Notas Values (1, 1, 9, 321, getdate(), 'N', 3, 5, '1')",
+            "Insert Into TAB_NotasItens Values (1, 1, 10, 4, 100, '5.102')",
+            "Insert Into TAB_NotasItens Values (2, 1, 11, 1, 7, '5.102')",
             "Insert Into TAB_Kardex Values (1, 10, 'L1', 1, 1, 12, getdate())"}
             Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
         Next

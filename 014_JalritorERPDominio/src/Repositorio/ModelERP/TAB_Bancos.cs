@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_Bancos
+	public partial class TAB_Bancos
 	{
 		public TAB_Bancos()
 		{
@@ -36,6 +36,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodEmpresas { get; set; }
 		public int? CodBancosLiquidacaoRetornos { get; set; }
 		public int Cod { get; set; }
+		public bool ControlarFechamentoCaixa { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual TAB_Empresas TAB_Empresas { get; set; }
 		public virtual ICollection<TAB_BancosCertificados> TAB_BancosCertificados { get; set; }

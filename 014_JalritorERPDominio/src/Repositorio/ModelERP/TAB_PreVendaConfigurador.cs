@@ -5,9 +5,12 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_PreVendaConfigurador
+	public partial class TAB_PreVendaConfigurador
 	{
 		public int Cod { get; set; }
 		public string FormulaColunaEstoque { get; set; }
+		public bool? UtilizarRegrasPromocoesPreVenda { get; set; }
+		public bool? UtilizaPassagemStatusAutomatica { get; set; }
+		public bool? FaturarPeloValorBruto { get; set; }
 	}
 }

@@ -5,7 +5,7 @@ using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public class TAB_TemplatesMensagensComponentes
+	public partial class TAB_TemplatesMensagensComponentes
 	{
 		public TAB_TemplatesMensagensComponentes()
 		{
@@ -17,6 +17,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
 		public int Cod { get; set; }
 		public int CodTemplatesMensagens { get; set; }
+		public string Valor { get; set; }
 
 		public virtual TAB_TemplatesMensagens TAB_TemplatesMensagens { get; set; }
 		public virtual ICollection<TAB_AssinaturasEletronicasDePara> TAB_AssinaturasEletronicasDePara { get; set; }
