@@ -16,10 +16,13 @@ namespace Jalritor.Impostos
         [Description("Portaria Sefaz N° 367/2016 (SE)")]
         PortariaSefazSE = 3,
         /// <summary>Difference of rates on a single base.</summary>
+        [Description("Por Fora/Base Única")]
         Normal = PorForaBaseUnica,
         /// <summary>Interstate ICMS taken out, base grossed up by the internal rate.</summary>
+        [Description("Por Dentro/Base Dupla")]
         Por_Fora = PorDentroBaseDupla,
         /// <summary>Base grossed up by internal rate plus FCP minus interstate rate.</summary>
+        [Description("Portaria Sefaz N° 367/2016 (SE)")]
         Difal_Brinodor = PortariaSefazSE,
     }
 }

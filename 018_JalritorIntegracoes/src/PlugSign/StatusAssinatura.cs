@@ -17,9 +17,13 @@ namespace Jalritor.Integracoes.PlugSign
         Assinado = 2,
         [Description("Requer atenção")]
         RequerAtencao = 3,
+        [Description("Enviado")]
         Pending = Enviado,
+        [Description("Assinado")]
         Signed = Assinado,
+        [Description("Requer atenção")]
         Cancelled = RequerAtencao,
+        [Description("Requer atenção")]
         Declined = RequerAtencao
     }
 }

@@ -25,7 +25,7 @@ namespace Jalritor.Integracoes.ECommerces.Entidades
         Retomado = 7,
         [Description("Cancelado")]
         Cancelado = 8,
-        [Description("Cancelada")]
+        [Description("Cancelado")]
         Cancelada = Cancelado
     }
 }
