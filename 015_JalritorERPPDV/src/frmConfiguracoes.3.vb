@@ -39,14 +39,14 @@ Partial Public Class frmConfiguracoes
         MostraCombo(cmbCodCondicoes, Configuracao.CondicaoPadrao, True)
 
         ' Balança
-        ComboBoxHelper.MontaComboPortaCom(cmbPortaBalanca, False)
+        Util.Forms.ComboBoxHelper.MontaComboPortaCom(cmbPortaBalanca, False)
         ' The option lists are built here so the MostraCombo calls further down find their
         ' entries. Those calls fail to select anything if this order is reversed.
-        ComboBoxHelper.MontaComboOpcaoBalanca(cmbBitsDados, ConfiguracaoBalanca.BitsDados, False)
-        ComboBoxHelper.MontaComboOpcaoBalanca(cmbBitsParada, ConfiguracaoBalanca.BitsParada, False)
-        ComboBoxHelper.MontaComboOpcaoBalanca(cmbParidade, ConfiguracaoBalanca.Paridade, False)
-        ComboBoxHelper.MontaComboOpcaoBalanca(cmbTaxaTransmissao, ConfiguracaoBalanca.TaxaTransmissao, False)
-        ComboBoxHelper.MontaComboOpcaoBalanca(cmbFluxo, ConfiguracaoBalanca.Fluxo, False)
+        Util.Forms.ComboBoxHelper.MontaComboOpcaoBalanca(cmbBitsDados, ConfiguracaoBalanca.BitsDados, False)
+        Util.Forms.ComboBoxHelper.MontaComboOpcaoBalanca(cmbBitsParada, ConfiguracaoBalanca.BitsParada, False)
+        Util.Forms.ComboBoxHelper.MontaComboOpcaoBalanca(cmbParidade, ConfiguracaoBalanca.Paridade, False)
+        Util.Forms.ComboBoxHelper.MontaComboOpcaoBalanca(cmbTaxaTransmissao, ConfiguracaoBalanca.TaxaTransmissao, False)
+        Util.Forms.ComboBoxHelper.MontaComboOpcaoBalanca(cmbFluxo, ConfiguracaoBalanca.Fluxo, False)
 
         ' PDV
         rbtPreVendaNunca.Checked = False

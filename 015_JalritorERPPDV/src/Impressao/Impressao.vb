@@ -23,10 +23,10 @@ Public Class Impressao
 
         Select Case modiPDV.Configuracao.ModeloImpressora
             Case 1
-                retorno = MP2032.IniciaPorta(porta)
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.IniciaPorta(porta)
 
             Case 2
-                retorno = MP2064.IniciaPorta(porta)
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.IniciaPorta(porta)
 
             Case 3
                 retorno = Epson32.IniciaPorta(porta)
@@ -54,10 +54,10 @@ Public Class Impressao
 
         Select Case modiPDV.Configuracao.ModeloImpressora
             Case 1
-                retorno = MP2032.FechaPorta()
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.FechaPorta()
 
             Case 2
-                retorno = MP2064.FechaPorta()
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.FechaPorta()
 
             Case 3
                 retorno = Epson32.FechaPorta()
@@ -79,9 +79,9 @@ Public Class Impressao
 
         Select Case modiPDV.Configuracao.ModeloImpressora
             Case 1
-                retorno = MP2032.FormataTX(texto, TipoLetra, italico, sublinhado, expandido, enfatizado)
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.FormataTX(texto, TipoLetra, italico, sublinhado, expandido, enfatizado)
             Case 2
-                retorno = MP2064.FormataTX(texto, TipoLetra, italico, sublinhado, expandido, enfatizado)
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.FormataTX(texto, TipoLetra, italico, sublinhado, expandido, enfatizado)
         End Select
 
         Return retorno
@@ -112,10 +112,10 @@ Public Class Impressao
 
         Select Case modiPDV.Configuracao.ModeloImpressora
             Case 1
-                retorno = MP2032.AcionaGuilhotina(0)
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.AcionaGuilhotina(0)
 
             Case 2
-                retorno = MP2064.AcionaGuilhotina(0)
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.AcionaGuilhotina(0)
         End Select
 
         Return retorno
@@ -137,10 +137,10 @@ Public Class Impressao
         ' The branch follows the configured model, not the modeloImpressora argument.
         Select Case modiPDV.Configuracao.ModeloImpressora
             Case 1
-                retorno = MP2032.ComandoTX(super_comando, super_comando.Length)
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.ComandoTX(super_comando, super_comando.Length)
 
             Case 2
-                retorno = MP2064.ComandoTX(super_comando, super_comando.Length)
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.ComandoTX(super_comando, super_comando.Length)
 
             Case 3, 4
                 ' The Epson ComandoTX takes a Byte array, so this command is sent as four raw
@@ -173,10 +173,10 @@ Public Class Impressao
 
         Select Case modiPDV.Configuracao.ModeloImpressora
             Case 1
-                retorno = MP2032.Le_Status()
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.Le_Status()
 
             Case 2
-                retorno = MP2064.Le_Status()
+                retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.Le_Status()
 
             Case 3
                 retorno = Epson32.Le_Status()

@@ -141,7 +141,7 @@ Public Class Sangria
 
             Dim dt = _modiDB.GeraTabela(.ToString, "tab")
 
-            Return dt.DataTableToList(Of ModelView.MV_Fechamento)
+            Return ConversorHelper.DataTableToList(Of ModelView.MV_Fechamento)(dt)
 
         End With
 
