@@ -204,11 +204,11 @@ Public Class MOD_TEF
                     ' SAT_SaveBox prints each receipt copy as its own job. Other printers get both
                     ' copies in one job, separated by a blank line.
                     If modiPDV.Configuracao.ModeloImpressora = ModeloImpressora_NFCE.SAT_SaveBox Then
-                        cImpressao.Imprimir(Comprovante.Via_1, False)
-                        cImpressao.Imprimir(Comprovante.Via_2, False)
+                        cImpressao.Imprimir(Comprovante.FirstVia, False)
+                        cImpressao.Imprimir(Comprovante.SecondVia, False)
                     Else
-                        Dim cancelamento As String = Comprovante.Via_1 & Environment.NewLine & Environment.NewLine
-                        cancelamento &= Comprovante.Via_2
+                        Dim cancelamento As String = Comprovante.FirstVia & Environment.NewLine & Environment.NewLine
+                        cancelamento &= Comprovante.SecondVia
 
                         cImpressao.Imprimir(cancelamento, False)
                     End If
@@ -216,7 +216,7 @@ Public Class MOD_TEF
                 Else
                     ' For a finalized sale the receipt is returned as text instead of being
                     ' printed.
-                    msgComprovante = Comprovante.Via_1 & Environment.NewLine & Environment.NewLine & Comprovante.Via_2
+                    msgComprovante = Comprovante.FirstVia & Environment.NewLine & Environment.NewLine & Comprovante.SecondVia
 
                 End If
 

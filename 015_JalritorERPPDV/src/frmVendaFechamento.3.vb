@@ -770,7 +770,7 @@ Partial Public Class frmVendaFechamento
 
                                         ' Arguments are positional and must follow GravaParcelas'
                                         ' parameter order.
-                                        Mensagem = modiPDV.GravaParcelas(CStr(D_atual.Date), ValorParcela, 3, transacao.CodBandeirasCartao, 0, "", CStr(retornoTef.DataTransacao.Date), FormatHelper.Hora(retornoTef.DataTransacao), retornoTef.IDTransacaoCartao, transacao.DescricaoBandeiraCartao, retornoTef.RedeArquirente, retornoTef.CodigoFinalizacaoTransacaoCartao, retornoTef.Via_1, retornoTef.Via_2, 0, transacao.TipoCartao, I, quantidadeParcelasTef, transacao.UtilizaTEF, 0, valorTotalParcelasTef, "", "", "", Nothing, False, retornoTef.NSUCartao)
+                                        Mensagem = modiPDV.GravaParcelas(CStr(D_atual.Date), ValorParcela, 3, transacao.CodBandeirasCartao, 0, "", CStr(retornoTef.DataTransacao.Date), FormatHelper.Hora(retornoTef.DataTransacao), retornoTef.IDTransacaoCartao, transacao.DescricaoBandeiraCartao, retornoTef.RedeArquirente, retornoTef.CodigoFinalizacaoTransacaoCartao, retornoTef.FirstVia, retornoTef.SecondVia, 0, transacao.TipoCartao, I, quantidadeParcelasTef, transacao.UtilizaTEF, 0, valorTotalParcelasTef, "", "", "", Nothing, False, retornoTef.NSUCartao)
 
                                         If InStr(Mensagem, "Erro") <> 0 Then
                                             MsgBox(Mensagem, MsgBoxStyle.Critical)
