@@ -742,8 +742,9 @@ Public Class frmConfiguracoes
         ' select.
         MontaCombo(Of ComboboxItem)(cmbTipoSincronizador, MontaListaEnumeradosTipoSincronizador(), False, "Value", "Text")
         ' Assigning SelectedValue can raise SelectedIndexChanged, which calls MostraIntegracao and
-        ' docks the stored type's control before its fields are filled below.
-        cmbTipoSincronizador.SelectedValue = config.TipoSincronizador
+        ' docks the stored type's control before its fields are filled below. The items hold the
+        ' enum values, so the stored integer is looked up as the enum.
+        cmbTipoSincronizador.SelectedValue = CType(config.TipoSincronizador, Enumerados.TipoSincronizador)
 
         ' These branches compare the stored type with plain integers, while the rest of the form
         ' uses the Enumerados names. A stored value with no branch here loads only the type

@@ -415,6 +415,33 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub SettingsScreenShowsAndSavesTheSettingsOfTheSyncType()
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.TELTENIX, .Diretorio = "C:\antes\", .ValorLimiteCredito = 250}, Enumerados.pathArquivo.Configuracao)
+        Dim campo = Function(dono As Object, nome As String) CType(dono.GetType().GetProperty(nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dono), Control)
+        ' Closes the notice the screen shows after saving.
+        Dim fechaAviso As New Timer With {.Interval = 200}
+        AddHandler fechaAviso.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList().ForEach(Sub(f) f.Close())
+
+        Using frm As New frmConfiguracoes
+            frm.Show()
+            Assert.Equal("C:\antes\", campo(ucConfiguracoesTELTENIX.Instance, "txtDiretorioSalvarTELTENIX").Text)
+            Assert.Equal("250,00", campo(ucConfiguracoesTELTENIX.Instance, "txtValorCreditoTELTENIX").Text)
+
+            campo(ucConfiguracoesTELTENIX.Instance, "txtDiretorioSalvarTELTENIX").Text = "D:\depois\"
+            campo(ucConfiguracoesTELTENIX.Instance, "txtValorCreditoTELTENIX").Text = "300,50"
+            fechaAviso.Start()
+            GetType(frmConfiguracoes).GetMethod("BtnOK_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+            fechaAviso.Stop()
+        End Using
+
+        Dim salvo As New Configuracoes
+        Serializacao(Of Configuracoes).Deserialize(salvo, Enumerados.pathArquivo.Configuracao)
+        Assert.Equal(Enumerados.TipoSincronizador.TELTENIX, CType(salvo.TipoSincronizador, Enumerados.TipoSincronizador))
+        Assert.Equal("D:\depois\", salvo.Diretorio)
+        Assert.Equal(300.5D, salvo.ValorLimiteCredito)
+    End Sub
+
+    <Fact>
     Public Sub ECommerceTriggerPostsTheShopSettingsToTheERPAndLogsTheResult()
         Dim porta As Integer = PortaLivre()
         Dim config As New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .ConfiguracoesECommerce = New List(Of ConfiguracaoECommerce) From {
