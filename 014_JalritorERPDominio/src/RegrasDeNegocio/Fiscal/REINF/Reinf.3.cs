@@ -23,7 +23,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
 {
     public partial class Reinf
     {
-        protected DataBaseEntities _db;
 
         #region Consulta Eventos
 

@@ -22,7 +22,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
 {
     public partial class Reinf
     {
-        protected DataBaseEntities _db;
 
         #region Métodos Genéricos
 

@@ -12,7 +12,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
 {
     public partial class Reinf
     {
-        protected DataBaseEntities _db;
         
         /// <summary>
         /// Retorno Notas

@@ -16,7 +16,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
 {
     public partial class Reinf
     {
-        protected DataBaseEntities _db;
 
         public IQueryable<MV_NotasServicos> RetornaNotasContribuicoesPrevidenciarias(Filtros filtros)
         {

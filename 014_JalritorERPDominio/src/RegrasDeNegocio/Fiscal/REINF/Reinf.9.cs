@@ -11,7 +11,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
     public partial class Reinf
     {
 
-        protected DataBaseEntities _db;
 
         #region EVENTOS PESSOA JURÍDICA
 

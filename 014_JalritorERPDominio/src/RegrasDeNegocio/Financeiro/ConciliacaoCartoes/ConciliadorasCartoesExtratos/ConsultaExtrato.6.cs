@@ -10,7 +10,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.Con
 {
     public partial class ConsultaExtrato
     {
-        private DataBaseEntities _db;
 
         /// <summary>
         /// Returns the rows whose Cod equals codExtrato, so an unknown code gives an empty list.
