@@ -296,6 +296,9 @@ namespace Jalritor.MDF_e
             XmlDocument xmlEnvioSoap = new XmlDocument();
             xmlEnvioSoap.LoadXml(SOAP_Envelopes.SOAP_Request_MdfeRecepcaoSinc_v3_00);
 
+            if (xmlEnvioSoap.GetElementsByTagName("cUF").Count > 0)
+                xmlEnvioSoap.GetElementsByTagName("cUF")[0].InnerText = codUF;
+
             // Inclui no XML de envio, os MDF-e que serão enviados.
             if (xmlEnvioSoap.GetElementsByTagName("mdfeDadosMsg").Count > 0)
             {

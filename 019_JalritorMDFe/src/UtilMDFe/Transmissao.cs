@@ -20,7 +20,7 @@ namespace Jalritor.MDF_e.UtilMDFe
         /// <param name="xmlSOAPEnvelope"></param>
         /// <param name="url"></param>
         /// <returns></returns>
-        public XmlDocument TransmitirMDFe(XmlDocument xmlSOAPEnvelope, X509Certificate2 certificado, string url, WebProxy proxy)
+        public XmlDocument TransmitirMDFe(XmlDocument xmlSOAPEnvelope, X509Certificate2 certificado, string url, WebProxy proxy = null)
         {
             //Força utilizar protocolo de segurança TLS 1.2
             System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;

@@ -1,0 +1,84 @@
+// Layout classes of the official MDF-e 3.00 schemas, with only the members the code uses.
+namespace Jalritor.MDF_e.Schemas.leiauteEncMDFe_v3_00
+{
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.portalfiscal.inf.br/mdfe")]
+    [System.Xml.Serialization.XmlRootAttribute("evEncMDFe", Namespace="http://www.portalfiscal.inf.br/mdfe", IsNullable=false)]
+    public partial class evEncMDFe
+    {
+        public evEncMDFeDescEvento descEvento { get; set; }
+        public string nProt { get; set; }
+        public string dtEnc { get; set; }
+        public TCodUfIBGE_EX cUF { get; set; }
+        public string cMun { get; set; }
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.portalfiscal.inf.br/mdfe")]
+    public enum evEncMDFeDescEvento
+    {
+        Encerramento,
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.portalfiscal.inf.br/mdfe")]
+    public enum TCodUfIBGE_EX
+    {
+        [System.Xml.Serialization.XmlEnumAttribute("11")]
+        Item11,
+        [System.Xml.Serialization.XmlEnumAttribute("12")]
+        Item12,
+        [System.Xml.Serialization.XmlEnumAttribute("13")]
+        Item13,
+        [System.Xml.Serialization.XmlEnumAttribute("14")]
+        Item14,
+        [System.Xml.Serialization.XmlEnumAttribute("15")]
+        Item15,
+        [System.Xml.Serialization.XmlEnumAttribute("16")]
+        Item16,
+        [System.Xml.Serialization.XmlEnumAttribute("17")]
+        Item17,
+        [System.Xml.Serialization.XmlEnumAttribute("21")]
+        Item21,
+        [System.Xml.Serialization.XmlEnumAttribute("22")]
+        Item22,
+        [System.Xml.Serialization.XmlEnumAttribute("23")]
+        Item23,
+        [System.Xml.Serialization.XmlEnumAttribute("24")]
+        Item24,
+        [System.Xml.Serialization.XmlEnumAttribute("25")]
+        Item25,
+        [System.Xml.Serialization.XmlEnumAttribute("26")]
+        Item26,
+        [System.Xml.Serialization.XmlEnumAttribute("27")]
+        Item27,
+        [System.Xml.Serialization.XmlEnumAttribute("28")]
+        Item28,
+        [System.Xml.Serialization.XmlEnumAttribute("29")]
+        Item29,
+        [System.Xml.Serialization.XmlEnumAttribute("31")]
+        Item31,
+        [System.Xml.Serialization.XmlEnumAttribute("32")]
+        Item32,
+        [System.Xml.Serialization.XmlEnumAttribute("33")]
+        Item33,
+        [System.Xml.Serialization.XmlEnumAttribute("35")]
+        Item35,
+        [System.Xml.Serialization.XmlEnumAttribute("41")]
+        Item41,
+        [System.Xml.Serialization.XmlEnumAttribute("42")]
+        Item42,
+        [System.Xml.Serialization.XmlEnumAttribute("43")]
+        Item43,
+        [System.Xml.Serialization.XmlEnumAttribute("50")]
+        Item50,
+        [System.Xml.Serialization.XmlEnumAttribute("51")]
+        Item51,
+        [System.Xml.Serialization.XmlEnumAttribute("52")]
+        Item52,
+        [System.Xml.Serialization.XmlEnumAttribute("53")]
+        Item53,
+        [System.Xml.Serialization.XmlEnumAttribute("99")]
+        Item99,
+    }
+}

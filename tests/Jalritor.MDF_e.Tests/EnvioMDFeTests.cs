@@ -1,0 +1,125 @@
+using System;
+using System.Globalization;
+using System.Reflection;
+using System.Security.Cryptography.Xml;
+using System.Xml;
+using Jalritor.MDF_e.Entidade;
+using Xunit;
+
+namespace Jalritor.MDF_e.Tests
+{
+    /// <summary>The generators run under the Brazilian culture of the shops (dates are parsed as dd/MM/yyyy).</summary>
+    public class EnvioMDFeTests : IDisposable
+    {
+        private const string Mdfe = "http://www.portalfiscal.inf.br/mdfe";
+        private readonly CultureInfo _cultura = CultureInfo.CurrentCulture;
+
+        public EnvioMDFeTests()
+        {
+            CultureInfo.CurrentCulture = new CultureInfo("pt-BR");
+        }
+
+        public void Dispose()
+        {
+            CultureInfo.CurrentCulture = _cultura;
+        }
+
+        private static MDFe Manifesto()
+        {
+            var mdfe = new MDFe
+            {
+                nrLote = "1",
+                Ide_CodUFEmitente = 43,
+                Ide_Ambiente = 2,
+                Ide_TipoEmitente = 2,
+                Ide_Serie = 1,
+                Ide_NumeroMDFe = 1234,
+                Ide_ModalidadeTransporte = 1,
+                Ide_DataHoraEmissao = new DateTime(2024, 3, 5, 10, 0, 0),
+                Ide_TipoEmissao = TipoEmissao.NORMAL,
+                Ide_ProcessoMDFe = 0,
+                Ide_VersaoProcesso = "1.0",
+                Ide_UFCarregamento = "RS",
+                Ide_UFDescarregamento = "SC",
+                Ide_TipoCarga = "05",
+                Ide_DescricaoProdutoPredominante = "SOJA EM GRAOS",
+                Ide_CEPCidadeCarregamento = "95000000",
+                Ide_CEPCidadeDescarregamento = "88000000",
+                Emit_CNPJ = "61099008000141",
+                Emit_InscricaoEstadual = "0290000000",
+                Emit_NomeRazaoSocial = "EMPRESA TESTE LTDA",
+                Emit_Logradouro = "RUA UM",
+                Emit_Numero = "10",
+                Emit_Bairro = "CENTRO",
+                Emit_CodMunicipio = 4305108,
+                Emit_NomeMunicipio = "CAXIAS DO SUL",
+                Emit_CEP = "95000000",
+                Emit_SiglaUF = "RS",
+                Rodo_RNTRC = "12345678",
+                VeiTra_PlacaVeiculo = "abc1d23",
+                VeiTra_Tara = 8000,
+                VeiTra_CapacidadeKG = 25000,
+                VeiTra_TipoRodado = 3,
+                VeiTra_TipoCarroceria = 2,
+                VeiTra_UFVeiculoLicenciamento = "RS"
+            };
+            mdfe.ListaMunicipiosCarregamento.Add(new MDFeMunicipiosCarregamento { CodMunicipio = 4305108, NomeMunicipio = "CAXIAS DO SUL" });
+            mdfe.ListaCondutor.Add(new MDFeCondutor { Nome = "MOTORISTA TESTE", CPF = "12345678909" });
+            var descarga = new MDFeMunicipiosDescarregamento { CodMunicipio = 4205407, NomeMunicipio = "FLORIANOPOLIS" };
+            descarga.MDFeNFe.Add(new MDFeNFe { ChaveAcesso = "43240361099008000141550010000012341000012345", ValorTotalCarga = 1500.5m, PesoBrutoCarga = 1200.25m });
+            descarga.MDFeNFe.Add(new MDFeNFe { ChaveAcesso = "43240361099008000141550010000012351000012351", ValorTotalCarga = 499.5m, PesoBrutoCarga = 300m });
+            mdfe.ListaMunicipiosDescarregamento.Add(descarga);
+            return mdfe;
+        }
+
+        /// <summary>
+        /// The manifest built from the entity: key, the groups of infMDFe with the road modal, the
+        /// totals of the NF-e carried, the QR code, a signature that checks against the certificate,
+        /// and the schema checks that TransferirMDFe makes before sending.
+        /// </summary>
+        [Fact]
+        public void MDFeAssinadoComOsGruposDoLeiaute()
+        {
+            var certificado = CertificadoTeste.Certificado();
+
+            var mdfe = new EnvioMDFe().GerarXMLEnvio(Manifesto(), certificado);
+
+            Assert.True(string.IsNullOrEmpty(mdfe.Motivo), mdfe.Motivo);
+            Assert.Equal(44, mdfe.Ide_ChaveAcessoMDFe.Length);
+            Assert.StartsWith("4324036109900800014158001000001234105032434", mdfe.Ide_ChaveAcessoMDFe);
+
+            var envelope = new XmlDocument { PreserveWhitespace = true };
+            envelope.LoadXml(mdfe.XmlEnvio);
+            var ns = new XmlNamespaceManager(envelope.NameTable);
+            ns.AddNamespace("m", Mdfe);
+            ns.AddNamespace("ds", SignedXml.XmlDsigNamespaceUrl);
+
+            Assert.Equal("mdfeDadosMsg", envelope.SelectSingleNode("//m:enviMDFe", ns).ParentNode.LocalName);
+            Assert.Equal("43", envelope.GetElementsByTagName("cUF")[0].InnerText);
+            var inf = envelope.SelectSingleNode("//m:MDFe/m:infMDFe", ns);
+            Assert.Equal("MDFe" + mdfe.Ide_ChaveAcessoMDFe, inf.Attributes["Id"].Value);
+            foreach (var grupo in new[] { "ide", "emit", "infModal/m:rodo/m:veicTracao", "infDoc/m:infMunDescarga", "prodPred", "tot", "infRespTec" })
+                Assert.NotNull(inf.SelectSingleNode("m:" + grupo, ns));
+            Assert.Equal("58", inf.SelectSingleNode("m:ide/m:mod", ns).InnerText);
+            Assert.Equal("2024-03-05T10:00:00-03:00", inf.SelectSingleNode("m:ide/m:dhEmi", ns).InnerText);
+            Assert.Equal("ABC1D23", inf.SelectSingleNode("m:infModal/m:rodo/m:veicTracao/m:placa", ns).InnerText);
+            Assert.Equal("03", inf.SelectSingleNode("m:infModal/m:rodo/m:veicTracao/m:tpRod", ns).InnerText);
+            Assert.Equal("2", inf.SelectSingleNode("m:tot/m:qNFe", ns).InnerText);
+            Assert.Equal("2000.00", inf.SelectSingleNode("m:tot/m:vCarga", ns).InnerText);
+            Assert.Equal("1500.2500", inf.SelectSingleNode("m:tot/m:qCarga", ns).InnerText);
+            Assert.Contains("chMDFe=" + mdfe.Ide_ChaveAcessoMDFe, envelope.SelectSingleNode("//m:infMDFeSupl/m:qrCodMDFe", ns).InnerText);
+
+            // The signature is checked on the lot as the service reads it, out of the envelope.
+            var lote = new XmlDocument { PreserveWhitespace = true };
+            lote.LoadXml(envelope.SelectSingleNode("//m:enviMDFe", ns).OuterXml);
+            var assinatura = (XmlElement)lote.SelectSingleNode("//m:MDFe/ds:Signature", ns);
+            var signed = new SignedXml(lote);
+            signed.LoadXml(assinatura);
+            Assert.True(signed.CheckSignature(certificado, true));
+
+            var validar = typeof(EnvioMDFe).Assembly.GetType("Jalritor.MDF_e.UtilMDFe.ValidarXml");
+            validar.GetMethod("ValidarXMLEnvio").Invoke(null, new object[] { envelope });
+            validar.GetMethod("ValidarXMLModalRodoviario").Invoke(null, new object[] { envelope });
+        }
+    }
+}
