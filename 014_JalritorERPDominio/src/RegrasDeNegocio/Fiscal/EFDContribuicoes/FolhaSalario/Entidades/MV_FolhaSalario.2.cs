@@ -4,17 +4,9 @@ using Evvavex.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.FolhaSalario.Entidades
 {
-    public class MV_FolhaSalario
+    public partial class MV_FolhaSalario
     {
         private int anoMes;
-        public bool Edit { get; set; }
-        public int Cod { get; set; }
-
-        /// <summary>
-        /// Nullable; copied to the entity as is.
-        /// </summary>
-        public int? CodEmpresasMatriz { get; set; }
-
         public string AnoMesTela { get; set; }
 
         /// <summary>
@@ -35,16 +27,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.FolhaSala
                 anoMes = value;
             }
         }
-
-        public decimal? ValorTotalFolhaSalario { get; set; }
-
-        public decimal? ValorTotalExclusaoBaseCalculo { get; set; }
-
-        public decimal? ValorTotalBaseCalculo { get; set; }
-
-        public decimal? AliquotaPIS { get; set; }
-
-        public decimal? ValorTotalContribuicaoFolhaSalario { get; set; }
 
         /// <summary>
         /// Expects AnoMes as six digits YYYYMM; 202403 gives "03/2024".

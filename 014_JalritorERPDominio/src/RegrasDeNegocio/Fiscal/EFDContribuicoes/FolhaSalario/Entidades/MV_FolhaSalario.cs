@@ -7,7 +7,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.FolhaSala
     /// Screen model of a folha de salário record. The listing query fills only the identifier,
     /// company, period and value fields.
     /// </summary>
-    public class MV_FolhaSalario
+    public partial class MV_FolhaSalario
     {
         /// <summary>
         /// Not set by the listing query, so it is always false there.
@@ -29,10 +29,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.FolhaSala
         /// </summary>
         public int CodUsuariosAlteracao { get; set; }
      
-        /// <summary>
-        /// Ano e mês de referência
-        /// </summary>
-        public int AnoMes { get; set; }
 
         public decimal? ValorTotalFolhaSalario { get; set; }
 

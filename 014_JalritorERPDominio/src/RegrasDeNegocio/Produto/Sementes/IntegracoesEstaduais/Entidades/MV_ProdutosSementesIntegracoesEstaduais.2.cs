@@ -1,27 +1,12 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Evvavex.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Sementes.IntegracoesEstaduais.Entidades
 {
-    public class MV_ProdutosSementesIntegracoesEstaduais
+    public partial class MV_ProdutosSementesIntegracoesEstaduais
     {
         internal TAB_Produtos TAB_Produtos { get; set; }
-
-        /// <summary>
-        /// CodProdutosIntegracoesEstaduais
-        /// </summary>
-        public int Cod { get; set; }
-
-        public int CodProdutos { get; set; }
-
-        public TipoIntegracao TipoIntegracaoEstadual { get; set; }
-
-        public int QuantidadeVolumeEmbalagem { get; set; }
-
-        public int CodIntegracaoEstadual { get; set; }
-
-        public string DescricaoIntegracaoEstadual { get; set; }
 
         /// <summary>
         /// Read-only and recomputed from TipoIntegracaoEstadual on each access, so it cannot drift

@@ -1,4 +1,4 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
@@ -13,7 +13,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Sementes.IntegracoesEstad
     /// Used both for listing and for input. The listing query fills neither CodProdutoFornecedor
     /// nor Descricao.
     /// </summary>
-    public class MV_ProdutosSementesIntegracoesEstaduais
+    public partial class MV_ProdutosSementesIntegracoesEstaduais
     {
         [Display(Name = "Código")]
         public int Cod { get; set; }
@@ -37,7 +37,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Sementes.IntegracoesEstad
         /// Defaults to 1 when no volume is given.
         /// </summary>
         [Display(Name = "Volume Embalagem")]
-        public decimal QuantidadeVolumeEmbalagem { get; set; } = 1;
+        public int QuantidadeVolumeEmbalagem { get; set; } = 1;
 
         [Display(Name = "Descrição")]
         [Evvavex.Util.ReadOnly]
