@@ -323,7 +323,7 @@ Partial Public Class MOD_NFCe31
                     nfce.CodEmpresas = dt.Rows(0)("CodEmpresas")
                     nfce.Ide_CodUFEmitente = dt.Rows(0)("CodEstadoIBGE")
                     nfce.Emit_SiglaUF = dt.Rows(0)("Estado").ToString.ToUpper
-                    nfce.Ide_TipoEmissao = NF_e.TipoEmissao.Normal
+                    nfce.Ide_TipoEmissao = NF_e.Tipo_Emissao_NFE.Normal
 
                     'Verifica Status de Serviço antes para pegar data/hora certos
                     Dim statusServico As New NF_e.ConsultaStatusServico
@@ -343,7 +343,7 @@ Partial Public Class MOD_NFCe31
                     nfce.Ide_CodUFEmitente = dt.Rows(0)("CodEstadoIBGE")
                     nfce.FusoHorario = dt.Rows(0)("FusoHorario")
                     nfce.CodEmpresas = dt.Rows(0)("CodEmpresas")
-                    nfce.Ide_TipoEmissao = NF_e.TipoEmissao.Normal
+                    nfce.Ide_TipoEmissao = NF_e.Tipo_Emissao_NFE.Normal
                     nfce.FusoHorarioHorasVariacao = 0
                     nfce.XmlSalvarAquivo = False
 
