@@ -7,6 +7,7 @@ namespace Jalritor.Boleto
     {
         CRM,
         REM,
-        TXT
+        TXT,
+        CSV
     }
 }

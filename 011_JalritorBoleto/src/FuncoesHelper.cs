@@ -3,7 +3,7 @@ namespace Jalritor.Boleto
     using Evvavex.Util;
     using System;
 
-    public class FuncoesHelper
+    public static class FuncoesHelper
     {
         /// <summary>
         /// Several codes map to the same name; unknown codes give an empty string.
@@ -191,7 +191,7 @@ namespace Jalritor.Boleto
             return dv;
         }
 
-        internal static string FormataCampo(string valor, int tamanho, string caractere, AlinhametoValor alinhamento)
+        internal static string FormataCampo(this string valor, int tamanho, string caractere, AlinhametoValor alinhamento)
         {
             string str;
             valor = ConversorHelper.String(valor);
@@ -212,5 +212,9 @@ namespace Jalritor.Boleto
             }
             return str;
         }
+
+        internal static string MesArquivo() => Cobranca.UtilBoleto.FuncoesHelper.MesArquivo();
+
+        internal static string GravarArquivoDisco(string dados, string nomeArquivo, Extencion extensao) => Cobranca.UtilBoleto.FuncoesHelper.GravarArquivoDisco(dados, nomeArquivo, extensao);
     }
 }

@@ -7,6 +7,13 @@ namespace Jalritor.Boleto
     {
         Sistema,
 
-        Finnet
+        Finnet,
+
+        /// <summary>
+        /// Names the callers use: CNAB for the file sent by the system, TXT for the integration
+        /// (Finnet) file.
+        /// </summary>
+        CNAB = Sistema,
+        TXT = Finnet
     }
 }

@@ -49,7 +49,7 @@ namespace Jalritor.Boleto.Cobranca
                             // empty record created before the loop.
                             retorno = new MV_Retorno();
                             retorno.TipoRetorno = TipoRetorno.Movimentacao;
-                            retorno.TipoRetornoDescricao = FuncoesHelper.DescricaoMovimentoRetorno(linha.Substring(15, 2), linha.Substring(213, 10), NumeroBanco);
+                            retorno.TipoRetornoDescricao = UtilBoleto.FuncoesHelper.DescricaoMovimentoRetorno(linha.Substring(15, 2), linha.Substring(213, 10), NumeroBanco);
                             switch (NumeroBanco)
                             {
                                 case 104:
@@ -64,7 +64,7 @@ namespace Jalritor.Boleto.Cobranca
                                 case 136:
                                     // For these two banks, leading zeros are stripped from the
                                     // nosso número so it matches the number as issued.
-                                    retorno.NossoNumero = linha.Substring(38, 19).Trim().RemoveZerosEsquerda();
+                                    retorno.NossoNumero = FormatHelper.RemoveZerosEsquerda(linha.Substring(38, 19).Trim());
                                     retorno.Numero = linha.Substring(58, 15).Trim();
                                     break;
                                 case 756:

@@ -5,7 +5,6 @@ using System.Text;
 using Jalritor.Boleto.Pagamento.Entidades;
 using Jalritor.Boleto.Pagamento.UtilPagamento;
 using Evvavex.Util;
-using Jalritor.Boleto.DadosWS;
 
 namespace Jalritor.Boleto.Pagamento
 {
@@ -58,7 +57,7 @@ namespace Jalritor.Boleto.Pagamento
 			StringBuilder result = null;
 			if (!this.layout.HasValue)
 			{
-				this.layout = FuncoesHelper.RetornaLayout(this.emitenteBanco.NumeroBanco);
+				this.layout = UtilPagamento.FuncoesHelper.RetornaLayout(this.emitenteBanco.NumeroBanco);
 			}
 			switch (this.layout)
 			{

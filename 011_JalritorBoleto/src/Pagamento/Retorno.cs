@@ -4,7 +4,6 @@ using Jalritor.Boleto.Pagamento.Entidades;
 using System.IO;
 using Jalritor.Boleto.Pagamento.UtilPagamento;
 using Evvavex.Util;
-using Jalritor.Boleto.DadosWS;
 using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.Boleto.Pagamento
@@ -57,7 +56,7 @@ namespace Jalritor.Boleto.Pagamento
                             retorno.Add(new Entidades.Retorno()
                             {
                                 TipoRetorno = TipoRetorno.Movimentacao,
-                                TiposRetornosDescricoes = FuncoesHelper.DescricaoMovimentoRetorno(x.Substring(230, 10), numeroBanco),
+                                TiposRetornosDescricoes = UtilPagamento.FuncoesHelper.DescricaoMovimentoRetorno(x.Substring(230, 10), numeroBanco),
                                 OcorrenciaCodigoMotivo = x.Substring(230, 10),
                                 Numero = x.Substring(182, 20).Trim(),
                                 Fornecedor = x.Substring(61, 30).Trim(),

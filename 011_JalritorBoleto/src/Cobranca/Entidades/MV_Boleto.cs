@@ -17,7 +17,7 @@ namespace Jalritor.Boleto.Cobranca.Entidades
                 if (this.Layout == string.Empty || this.Layout == null)
                     this.Layout = "240";
 
-                return this.Layout == "240" ? UtilBoleto.Layout.CNAB_240 : UtilBoleto.Layout.CNAB_400;
+                return this.Layout == "240" ? Jalritor.Boleto.Layout.CNAB_240 : Jalritor.Boleto.Layout.CNAB_400;
             }
         }
         

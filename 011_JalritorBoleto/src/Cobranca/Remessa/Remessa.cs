@@ -26,13 +26,13 @@ namespace Jalritor.Boleto.Cobranca.Remessa
                 {
                     // Each of these fields must be non-null, as the extension methods are called
                     // on the value.
-                    boleto.Emi_RazaoSocial = boleto.Emi_RazaoSocial.RemoveAcentos().RemoveCaracteresEspeciais();
-                    boleto.Cli_NomeRazaoSocial = boleto.Cli_NomeRazaoSocial.RemoveAcentos().RemoveCaracteresEspeciais();
-                    boleto.Cli_Bairro = boleto.Cli_Bairro.RemoveAcentos().RemoveCaracteresEspeciais();
-                    boleto.Cli_Cidade = boleto.Cli_Cidade.RemoveAcentos().RemoveCaracteresEspeciais();
-                    boleto.Cli_Complemento = boleto.Cli_Complemento.RemoveAcentos().RemoveCaracteresEspeciais();
-                    boleto.Cli_Endereco = boleto.Cli_Endereco.RemoveAcentos().RemoveCaracteresEspeciais();
-                    boleto.Cli_Estado = boleto.Cli_Estado.RemoveAcentos().RemoveCaracteresEspeciais();
+                    boleto.Emi_RazaoSocial = TextoHelper.RemoveCaracteresEspeciais(boleto.Emi_RazaoSocial.RemoveAcentos());
+                    boleto.Cli_NomeRazaoSocial = TextoHelper.RemoveCaracteresEspeciais(boleto.Cli_NomeRazaoSocial.RemoveAcentos());
+                    boleto.Cli_Bairro = TextoHelper.RemoveCaracteresEspeciais(boleto.Cli_Bairro.RemoveAcentos());
+                    boleto.Cli_Cidade = TextoHelper.RemoveCaracteresEspeciais(boleto.Cli_Cidade.RemoveAcentos());
+                    boleto.Cli_Complemento = TextoHelper.RemoveCaracteresEspeciais(boleto.Cli_Complemento.RemoveAcentos());
+                    boleto.Cli_Endereco = TextoHelper.RemoveCaracteresEspeciais(boleto.Cli_Endereco.RemoveAcentos());
+                    boleto.Cli_Estado = TextoHelper.RemoveCaracteresEspeciais(boleto.Cli_Estado.RemoveAcentos());
                 }
             }
 

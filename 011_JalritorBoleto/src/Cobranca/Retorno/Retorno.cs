@@ -59,7 +59,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno
                         ValorPago = item.ValorRecebido,
                         Valor = item.Valor,
                         IntermediadorPagamentoIDTransacao = item.IDTransacao,
-                        Layout = UtilBoleto.Layout.API
+                        Layout = Layout.API
                     };
 
                     // Credit, fee, payment and occurrence dates all share one value. It is the
@@ -125,7 +125,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno
                         ValorTitulo = item.ValorAtual,
                         ValorRecebido = item.Valor,
                         Valor = item.Valor,
-                        Layout = UtilBoleto.Layout.API
+                        Layout = Layout.API
                     };
 
                     if (item.Liquidacao)

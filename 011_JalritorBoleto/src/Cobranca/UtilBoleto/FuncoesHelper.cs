@@ -4469,6 +4469,8 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
         /// October, November and December are "O", "N" and "D". For example, November gives "N". It
         /// uses the server's local clock at the moment of the call.
         /// </summary>
+        internal static string FormataCampo(string valor, int tamanho, string caractere, AlinhametoValor alinhamento) => Jalritor.Boleto.FuncoesHelper.FormataCampo(valor, tamanho, caractere, alinhamento);
+
         internal static string MesArquivo()
         {
             // The "MM" format always gives two digits, so the default branch is reached only if

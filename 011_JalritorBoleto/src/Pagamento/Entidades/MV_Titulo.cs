@@ -1,4 +1,3 @@
-using Jalritor.Boleto.Boletos;
 using Jalritor.Boleto.Pagamento.UtilPagamento;
 using System;
 

@@ -1,8 +1,6 @@
 using Evvavex.Util;
 using System;
 using System.Collections.Generic;
-using Jalritor.Integracoes.API.Itau;
-using Jalritor.Integracoes.API.Bradesco;
 
 namespace Jalritor.Boleto.Pagamento.UtilPagamento
 {

@@ -14,8 +14,8 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Itau
             // Dispatches on the layout chosen for the remessa.
             switch (remessaBoleto.Layout)
             {
-                case Model.Layout.CNAB_240: return new Layouts.CNAB240(remessaBoleto).Gerar();
-                case Model.Layout.CNAB_400: return new Layouts.CNAB400(remessaBoleto).Gerar();
+                case Layout.CNAB_240: return new Layouts.CNAB240(remessaBoleto).Gerar();
+                case Layout.CNAB_400: return new Layouts.CNAB400(remessaBoleto).Gerar();
             }
             // A layout other than 240 or 400 returns an empty MV_Arquivo instead of raising an
             // error.

@@ -8,7 +8,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Entidades
 
         public string OcorrenciaCodigoMotivo { get; set; }
 
-        public UtilBoleto.Layout Layout { get; set; }
+        public Layout Layout { get; set; }
 
         public string Numero { get; set; }
 
@@ -50,7 +50,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Entidades
         {
             get
             {
-                if (this.Layout == UtilBoleto.Layout.API)
+                if (this.Layout == Layout.API)
                     return DataOcorrencia ?? (DataPagamentoBoleto ?? (DataCredito ?? (DataPagamento == null ? DataTarifa : DataPagamento)));
                 else
                 {

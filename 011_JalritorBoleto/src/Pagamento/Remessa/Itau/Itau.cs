@@ -14,7 +14,7 @@ namespace Jalritor.Boleto.Pagamento.Remessa.Itau
             Layout layout = remessaPagamento.Layout;
             switch (layout)
             {
-                case UtilPagamento.Layout.CNAB240:
+                case Layout.CNAB240:
                     return new CNAB240(remessaPagamento).Gerar();
             }
 

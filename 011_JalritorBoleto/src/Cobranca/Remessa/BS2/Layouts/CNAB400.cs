@@ -4,7 +4,6 @@ using System;
 using System.Linq;
 using System.Text;
 using Evvavex.Util;
-using Jalritor.Util.Text;
 using Jalritor.Boleto.Entidades;
 
 namespace Jalritor.Boleto.Cobranca.Remessa.BS2.Layouts

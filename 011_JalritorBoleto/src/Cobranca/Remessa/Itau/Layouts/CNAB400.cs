@@ -33,11 +33,11 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Itau.Layouts
                 {
                     case TipoArquivo.Sistema:
                         arquivo.Nome = string.Format("{0}{1:dd}{2:0000}.CRM", UtilBoleto.FuncoesHelper.MesArquivo(), DateTime.Now, _remessaBoleto.SequenciaArquivo);
-                        arquivo.Extensao = Enumeradores.Extencion.CRM;
+                        arquivo.Extensao = Extencion.CRM;
                         break;
                     case TipoArquivo.Finnet:
                         arquivo.Nome = string.Format("COB.{0:000}.{1}{2:ddMMyy}{3}.REM", boleto.NumeroBancoNomenclaturaFinnet, boleto.ContaCedenteNomenclaturaFinnet, DateTime.Now, _remessaBoleto.SequencialCobrancaFinnet);
-                        arquivo.Extensao = Enumeradores.Extencion.REM;
+                        arquivo.Extensao = Extencion.REM;
                         break;
                 }
                 arquivo.Conteudo = GerarRemessa(boleto);

@@ -6,7 +6,6 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Sicredi.Layouts
 
     using Entidades;
     using Jalritor.Boleto.Entidades;
-    using Jalritor.Boleto.UtilBoleto;
 
     using FuncoesHelper = Jalritor.Boleto.Cobranca.UtilBoleto.FuncoesHelper;
     using Emitente = Jalritor.Boleto.Cobranca.UtilBoleto.Emitente;

@@ -317,7 +317,7 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Unicred.Layouts
             #endregion
             // Both branches take 15 columns: 5 blanks plus a right-aligned 10-character document
             // number, or the number left-aligned in 15.
-            if (boleto.TipoArquivo == TipoArquivo.Sistema)
+            if (boleto.TipoArquivo == (int)TipoArquivo.Sistema)
             {
                 #region Campo: 16 - Seu número
                 corpo.Append(" ".FormataCampo(5, " ", AlinhametoValor.Direita));

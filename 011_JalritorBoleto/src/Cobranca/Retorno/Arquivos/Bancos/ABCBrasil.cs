@@ -55,7 +55,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                         titulo = new MV_Titulos();
                         titulo.OcorrenciaCodigoRetorno = TextoHelper.Substring(linha, 15, 2);
                         titulo.OcorrenciaCodigoMotivo = TextoHelper.Substring(linha, 213, 2);
-                        titulo.Layout = Model.Layout.CNAB_240;
+                        titulo.Layout = Layout.CNAB_240;
                         titulo.Numero = TextoHelper.Substring(linha, 58, 15).Trim();
                         // Nosso número is 11 characters from offset 46 here, but the fee pass
                         // below compares 20 characters from offset 37.

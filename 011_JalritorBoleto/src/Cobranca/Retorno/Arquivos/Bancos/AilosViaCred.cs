@@ -60,7 +60,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                         titulo = new MV_Titulos();
                         titulo.OcorrenciaCodigoRetorno = TextoHelper.Substring(linha, 15, 2);
                         titulo.OcorrenciaCodigoMotivo = TextoHelper.Substring(linha, 213, 2);
-                        titulo.Layout = Model.Layout.CNAB_240;
+                        titulo.Layout = Layout.CNAB_240;
                         titulo.Numero = TextoHelper.Substring(linha, 58, 15).Trim();
                         titulo.NossoNumero = TextoHelper.Substring(linha, 37, 17).Trim();
                         titulo.Cliente = TextoHelper.Substring(linha, 148, 40).Trim();

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using Evvavex.Util;
-using Jalritor.Boleto.Cobranca.Banco;
 using Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos.Entidades;
 using Jalritor.Boleto.Cobranca.Retorno.Entidades;
 

@@ -23,7 +23,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
             string linha = string.Empty;
             decimal valorPago = default(decimal);
             string dataCreditoStr = string.Empty;
-            MV_CodigosLiquidacao codigosLiquidacao = Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos.Arquivos.RetornaCodigosLiquidacao(BancosBase.FiltrosParamentros.CodigosLiquidacao, null, new System.Collections.Generic.List<string>
+            MV_CodigosLiquidacao codigosLiquidacao = Jalritor.Boleto.Cobranca.Retorno.Arquivos.Arquivos.RetornaCodigosLiquidacao(BancosBase.FiltrosParamentros.CodigosLiquidacao, null, new System.Collections.Generic.List<string>
             {
                 "06",
                 "07",

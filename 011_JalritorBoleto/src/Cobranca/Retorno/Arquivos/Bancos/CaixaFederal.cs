@@ -28,7 +28,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
             decimal tarifa = default(decimal);
             decimal valorPago = default(decimal);
             string dataCreditoStr = string.Empty;
-            MV_CodigosLiquidacao codigosLiquidacao = Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos.Arquivos.RetornaCodigosLiquidacao(BancosBase.FiltrosParamentros.CodigosLiquidacao, new System.Collections.Generic.List<string>
+            MV_CodigosLiquidacao codigosLiquidacao = Jalritor.Boleto.Cobranca.Retorno.Arquivos.Arquivos.RetornaCodigosLiquidacao(BancosBase.FiltrosParamentros.CodigosLiquidacao, new System.Collections.Generic.List<string>
             {
                 "06",
                 "17"
@@ -139,7 +139,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                     }
                     if (TextoHelper.Substring(linha, 13, 1) == "T")
                     {
-                        if (Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos.Arquivos.CodigosMovimentoBaixa().Contains(TextoHelper.Substring(linha, 15, 2)))
+                        if (Jalritor.Boleto.Cobranca.Retorno.Arquivos.Arquivos.CodigosMovimentoBaixa().Contains(TextoHelper.Substring(linha, 15, 2)))
                         {
                             if (BancosBase.FiltrosParamentros.TipoNossoNumero == 16)
                             {

@@ -24,7 +24,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
 			string linha = string.Empty;
 			string dataPagStr = string.Empty;
 			string dataCreditoStr = string.Empty;
-			MV_CodigosLiquidacao codigosLiquidacao = Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos.Arquivos.RetornaCodigosLiquidacao(BancosBase.FiltrosParamentros.CodigosLiquidacao, null, new System.Collections.Generic.List<string>
+			MV_CodigosLiquidacao codigosLiquidacao = Jalritor.Boleto.Cobranca.Retorno.Arquivos.Arquivos.RetornaCodigosLiquidacao(BancosBase.FiltrosParamentros.CodigosLiquidacao, null, new System.Collections.Generic.List<string>
 			{
 				"06",
 				"15",

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.IO;
 using Evvavex.Util;
 using Jalritor.Boleto.Cobranca.Retorno.Entidades;
-using Jalritor.Boleto.Cobranca.Retorno.EntidadesAuxiliares;
 
 namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
 {

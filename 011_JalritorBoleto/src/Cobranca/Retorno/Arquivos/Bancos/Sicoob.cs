@@ -3,9 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using Evvavex.Util;
 using Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos.Entidades;
-using Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos.Parametros;
 using Jalritor.Boleto.Cobranca.Retorno.Entidades;
-using Jalritor.Boleto.Cobranca.Retorno.EntidadesAuxiliares;
 using Jalritor.Util.UI.Mensagens;
 
 namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos

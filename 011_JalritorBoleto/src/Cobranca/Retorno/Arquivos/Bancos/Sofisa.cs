@@ -37,7 +37,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
             string dtaCredito = string.Empty;
             DateTime? dtaTarifa = null;
             // The 240 defaults are 06 and 17, combined with the user's chosen codes.
-            Arquivos.Bancos.Entidades.MV_CodigosLiquidacao lstCodigosLiquidacao = Arquivos.RetornaCodigosLiquidacao(FiltrosParamentros.CodigosLiquidacao, new List<string> { "06", "17" }, null);
+            Entidades.MV_CodigosLiquidacao lstCodigosLiquidacao = Arquivos.RetornaCodigosLiquidacao(FiltrosParamentros.CodigosLiquidacao, new List<string> { "06", "17" }, null);
 
             using (StreamReader sr = new StreamReader(FiltrosParamentros.DiretorioArquivo))
             {

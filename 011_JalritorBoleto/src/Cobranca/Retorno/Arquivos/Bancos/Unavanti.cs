@@ -31,7 +31,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
             string dtaCredito = string.Empty;
             // The user's codes are combined with the 400 defaults 06 and 09, passed in the 400
             // slot.
-            Arquivos.Bancos.Entidades.MV_CodigosLiquidacao lstCodigosLiquidacao = Arquivos.RetornaCodigosLiquidacao(FiltrosParamentros.CodigosLiquidacao, null, new List<string> { "06", "09" });
+            Entidades.MV_CodigosLiquidacao lstCodigosLiquidacao = Arquivos.RetornaCodigosLiquidacao(FiltrosParamentros.CodigosLiquidacao, null, new List<string> { "06", "09" });
 
             using (StreamReader sr = new StreamReader(FiltrosParamentros.DiretorioArquivo))
             {

@@ -43,7 +43,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
             string dtaCredito = string.Empty;
             // The settlement filter uses the user's chosen codes together with the 240 defaults
             // 06, 09 and 01.
-            Arquivos.Bancos.Entidades.MV_CodigosLiquidacao lstCodigosLiquidacao = Arquivos.RetornaCodigosLiquidacao(FiltrosParamentros.CodigosLiquidacao, new List<string> { "06", "09", "01" }, null);
+            Entidades.MV_CodigosLiquidacao lstCodigosLiquidacao = Arquivos.RetornaCodigosLiquidacao(FiltrosParamentros.CodigosLiquidacao, new List<string> { "06", "09", "01" }, null);
 
             using (StreamReader sr = new StreamReader(FiltrosParamentros.DiretorioArquivo))
             {

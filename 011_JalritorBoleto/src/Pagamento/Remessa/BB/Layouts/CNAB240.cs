@@ -1,7 +1,6 @@
 using Evvavex.Util;
 using Jalritor.Boleto.Pagamento.Entidades;
 using Jalritor.Boleto.Pagamento.UtilPagamento;
-using Jalritor.Boleto.UtilRegistro;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -416,7 +415,7 @@ namespace Jalritor.Boleto.Pagamento.Remessa.BB.Layouts
             detalhe.Append("B");                                        // 014 a 014 - Cód. Segmento do Reg. Detalhe
             // A title with no key type is sent as CPF/CNPJ. The enum id is left-padded with zeros
             // to two digits.
-            detalhe.Append(FuncoesHelper.FormataCampo(titulo.TipoChavePIX.GetValueOrDefault(TipoChavePIX.CPFCNPJ).RetornaIdDoEnumerado().ToString(),2,"0",AlinhametoValor.Direita)); // 015 a 016 - Tipo de chave Pix
+            detalhe.Append(FuncoesHelper.FormataCampo(EnumHelper.RetornaIdDoEnumerado(titulo.TipoChavePIX.GetValueOrDefault(TipoChavePIX.CPFCNPJ)).ToString(),2,"0",AlinhametoValor.Direita)); // 015 a 016 - Tipo de chave Pix
             detalhe.Append(" "); // 017 - Brancos
             if (emitente.Emi_CNPJ?.Length <= 11) // 018 a 018 - Tipo de Inscrição Empresa
                 detalhe.Append("1");

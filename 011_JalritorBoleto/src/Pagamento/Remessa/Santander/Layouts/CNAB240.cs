@@ -37,14 +37,14 @@ namespace Jalritor.Boleto.Pagamento.Remessa.Santander.Layouts
             {
                 switch (_remessaPagamento.TipoArquivo)
                 {
-                    case Util.TipoArquivo.Sistema:
+                    case TipoArquivo.Sistema:
                         // Name carries day and month of generation plus the file sequence, so two
                         // files on the same day need different SequenciaArquivo values to get
                         // different names.
                         arquivo.Nome = string.Format("PG{0:ddMM}{1:00}.REM", DateTime.Now, _remessaPagamento.SequenciaArquivo);
                         arquivo.Extensao = Extencion.REM;
                         break;
-                    case Util.TipoArquivo.Finnet:
+                    case TipoArquivo.Finnet:
                         arquivo.Nome = string.Format("PGF.{0:000}.{1}.{2:ddMMyy}{3}.REM", _remessaPagamento.EmitenteBanco.NumeroBancoNomenclaturaFinnet, _remessaPagamento.EmitenteBanco.ContaCedenteNomenclaturaFinnet, DateTime.Now, _remessaPagamento.SequencialPagamentoFinnet);
                         arquivo.Extensao = Extencion.REM;
                         break;

@@ -1,7 +1,6 @@
 using Evvavex.Util;
 using Jalritor.Boleto.Pagamento.Entidades;
 using Jalritor.Boleto.Pagamento.UtilPagamento;
-using Jalritor.Boleto.Pagamento.Util;
 using System;
 using System.Collections.Generic;
 using System.Linq;

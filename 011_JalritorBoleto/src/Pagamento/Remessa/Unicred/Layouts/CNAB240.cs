@@ -381,7 +381,7 @@ namespace Jalritor.Boleto.Pagamento.Remessa.Unicred.Layouts
             linha.Append("B");
             // Key type defaults to CPF/CNPJ when not set, written as its enum id padded to two
             // digits.
-            linha.Append(FuncoesHelper.FormataCampo(titulo.TipoChavePIX.GetValueOrDefault(TipoChavePIX.CPFCNPJ).RetornaIdDoEnumerado().ToString(), 2, "0", AlinhametoValor.Direita));
+            linha.Append(FuncoesHelper.FormataCampo(EnumHelper.RetornaIdDoEnumerado(titulo.TipoChavePIX.GetValueOrDefault(TipoChavePIX.CPFCNPJ)).ToString(), 2, "0", AlinhametoValor.Direita));
             linha.Append(" ");
             // Unlike the other records, no null check is made here, so a missing issuer CNPJ
             // throws.
