@@ -1,0 +1,210 @@
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Text;
+using Jalritor.Boleto.Cobranca;
+using Jalritor.Boleto.Cobranca.Entidades;
+using Jalritor.Boleto.Cobranca.UtilBoleto;
+using Jalritor.Boleto.Pagamento.Entidades;
+using Xunit;
+
+namespace Jalritor.Boleto.Tests
+{
+    public class BoletoTests
+    {
+        static readonly DateTime Vencimento = new DateTime(2025, 7, 14);
+
+        static MV_Boleto NovoBoleto(int banco)
+        {
+            var b = new MV_Boleto();
+            // Every text field starts empty, as the rows read from the database give them.
+            foreach (var p in typeof(MV_Boleto).GetProperties().Where(p => p.PropertyType == typeof(string) && p.CanWrite))
+                p.SetValue(b, "");
+            b.NumeroBanco = banco;
+            b.Agencia = "3069"; b.DigitoAgencia = "5"; b.Conta = "123456"; b.DigitoConta = "7";
+            b.Convenio = "1234567"; b.Carteira = "17"; b.CodigoCedente = "123456";
+            b.Emi_CNPJ = "12345678000195"; b.Emi_RazaoSocial = "Empresa Teste Ltda";
+            b.Cli_CPFCNPJ = "12345678909"; b.Cli_NomeRazaoSocial = "Cliente Teste";
+            b.NossoNumero = "12345678901234567"; b.NumeroDocumento = "NF123";
+            b.DataDocumento = new DateTime(2025, 6, 14); b.DataVencimento = Vencimento;
+            b.Valor = 150.75m;
+            return b;
+        }
+
+        static string[] Linhas(string conteudo) =>
+            conteudo.Split(new[] { "\r\n", "\n" }, StringSplitOptions.RemoveEmptyEntries);
+
+        [Fact]
+        public void RemessaCobrancaCnab240DoBancoDoBrasilPoeCadaCampoNaSuaPosicao()
+        {
+            var arquivo = new Cobranca.Remessa.Remessa().Gerar(new MV_RemessaBoleto
+            {
+                Layout = Layout.CNAB_240, TipoArquivo = TipoArquivo.Sistema, GravarArquivo = false,
+                SequenciaArquivo = 7, Boletos = { NovoBoleto(1) }
+            });
+
+            var l = Linhas(arquivo.Conteudo);
+            // File header, batch header, segments P and Q, batch trailer, file trailer.
+            Assert.Equal(6, l.Length);
+            Assert.All(l, x => Assert.Equal(240, x.Length));
+            Assert.Equal("00100000", l[0].Substring(0, 8));
+            Assert.Equal("2", l[0].Substring(17, 1));
+            Assert.Equal("12345678000195", l[0].Substring(18, 14));
+            Assert.Equal("000007", l[0].Substring(157, 6));
+            Assert.Equal("00100011R01", l[1].Substring(0, 11));
+            var p = l[2];
+            Assert.Equal("0010001300001P", p.Substring(0, 14));
+            Assert.Equal("12345678901234567   ", p.Substring(37, 20));
+            Assert.Equal("14072025", p.Substring(77, 8));
+            Assert.Equal("000000000015075", p.Substring(85, 15));
+            Assert.Equal("Q", l[3].Substring(13, 1));
+            Assert.Equal("5", l[4].Substring(7, 1));
+            Assert.Equal("9", l[5].Substring(7, 1));
+            Assert.EndsWith(".CRM", arquivo.Nome);
+        }
+
+        [Fact]
+        public void RemessaCobrancaCnab400DoBancoDoBrasilNumeraOsRegistrosEmOrdem()
+        {
+            var arquivo = new Cobranca.Remessa.Remessa().Gerar(new MV_RemessaBoleto
+            {
+                Layout = Layout.CNAB_400, TipoArquivo = TipoArquivo.Sistema, GravarArquivo = false,
+                SequenciaArquivo = 3, Boletos = { NovoBoleto(1) }
+            });
+
+            var l = Linhas(arquivo.Conteudo);
+            Assert.Equal(3, l.Length);
+            Assert.All(l, x => Assert.Equal(400, x.Length));
+            Assert.Equal("01REMESSA01COBRANCA       ", l[0].Substring(0, 26));
+            var d = l[1];
+            Assert.Equal("7", d.Substring(0, 1));
+            Assert.Equal("12345678000195", d.Substring(3, 14));
+            Assert.Equal("12345678901234567", d.Substring(63, 17));
+            Assert.Equal("140725", d.Substring(120, 6));
+            Assert.Equal("0000000015075", d.Substring(126, 13));
+            Assert.Equal("9", l[2].Substring(0, 1));
+            Assert.Equal(new[] { "000001", "000002", "000003" }, l.Select(x => x.Substring(394, 6)));
+        }
+
+        [Fact]
+        public void RetornoCnab240DoSicoobLeLiquidacaoDosSegmentosTeU()
+        {
+            string Linha(params (int pos, string valor)[] campos)
+            {
+                var sb = new StringBuilder(new string(' ', 240));
+                foreach (var c in campos) { sb.Remove(c.pos - 1, c.valor.Length); sb.Insert(c.pos - 1, c.valor); }
+                return sb.ToString();
+            }
+            var arquivo = string.Join("\r\n",
+                Linha((1, "75600000")),
+                Linha((1, "7560001300001"), (14, "T"), (16, "06"), (38, "0000123456"), (59, "NF123"),
+                      (74, "14072025"), (82, "000000000015075"), (199, "000000000000250")),
+                Linha((1, "7560001300002"), (14, "U"), (16, "06"), (18, "000000000000100"), (33, "000000000000000"),
+                      (78, "000000000015175"), (138, "15072025"), (146, "16072025")),
+                Linha((1, "75699999")));
+
+            var lista = new RetornoBoleto().CarregaRetorno(new MemoryStream(Encoding.ASCII.GetBytes(arquivo)), 756);
+
+            var t = Assert.Single(lista);
+            Assert.Equal("0000123456", t.NossoNumero);
+            Assert.Equal("NF123", t.Numero);
+            Assert.Equal(Vencimento, t.DataVencimento);
+            Assert.Equal(2.50m, t.ValorTarifa);
+            Assert.Equal(1.00m, t.ValorJuros);
+            Assert.Equal(151.75m, t.ValorPago);
+            Assert.Equal(TipoRetorno.Liquidacao, t.TipoRetorno);
+            Assert.Equal(new DateTime(2025, 7, 16), t.DataCredito);
+        }
+
+        [Fact]
+        public void RetornoDeOutroBancoEhRecusado()
+        {
+            var arquivo = Encoding.ASCII.GetBytes("00100000" + new string(' ', 232));
+            var erro = Assert.Throws<Exception>(() => new RetornoBoleto().CarregaRetorno(new MemoryStream(arquivo), 756));
+            Assert.Contains("Banco do Brasil", erro.Message);
+        }
+
+        [Fact]
+        public void BoletoSicoobTemCodigoDeBarrasELinhaDigitavelComSeusDigitos()
+        {
+            var b = NovoBoleto(756);
+            b.Carteira = "1"; b.Agencia = "4133"; b.CodigoCedente = "1234567"; b.NossoNumero = "21";
+
+            new Cobranca.Emissao.Sicoob().GerarBoleto(ref b);
+
+            // Nosso número: 9 digits of the number, then its check digit.
+            Assert.StartsWith("000000021", b.NossoNumero);
+            string campoLivre = "1" + "4133" + "01" + "1234567" + long.Parse(b.NossoNumero).ToString("00000000") + "001";
+            string semDv = "756" + "9" + Febraban.FatorVencimento(Vencimento).ToString("0000") + "0000015075" + campoLivre;
+            int dv = Febraban.Modulo11CodigoBarras(semDv);
+            Assert.Equal(semDv.Substring(0, 4) + dv + semDv.Substring(4), b.CodigoBarras);
+            Assert.Equal(44, b.CodigoBarras.Length);
+
+            string c1 = "7569" + campoLivre.Substring(0, 5), c2 = campoLivre.Substring(5, 10), c3 = campoLivre.Substring(15, 10);
+            c1 += Febraban.Modulo10(c1); c2 += Febraban.Modulo10(c2); c3 += Febraban.Modulo10(c3);
+            string esperada = string.Format("{0}.{1} {2}.{3} {4}.{5} {6} {7}",
+                c1.Substring(0, 5), c1.Substring(5), c2.Substring(0, 5), c2.Substring(5), c3.Substring(0, 5), c3.Substring(5),
+                dv, b.CodigoBarras.Substring(5, 14));
+            Assert.Equal(esperada, b.LinhaDigitavel);
+        }
+
+        [Fact]
+        public void LinhaDigitavelEhRefeitaDoCodigoDeBarrasEVoltaAEle()
+        {
+            // A Sicoob bar code assembled here, with its check digit worked out by the FEBRABAN rule.
+            string semDv = "7569" + "1153" + "0000015075" + "1413301123456700000210001".Substring(0, 25);
+            string codigo = semDv.Substring(0, 4) + Febraban.Modulo11CodigoBarras(semDv) + semDv.Substring(4);
+
+            string linha = FuncoesHelper.CalcularLinhaDigitavel(codigo);
+
+            string c1 = codigo.Substring(0, 4) + codigo.Substring(19, 5);
+            Assert.Equal(c1 + Febraban.Modulo10(c1), linha.Substring(0, 10));
+            Assert.Equal(codigo.Substring(4, 1), linha.Substring(32, 1));
+            Assert.Equal(codigo, FuncoesHelper.CalcularCodigoBarras(linha));
+            // A bar code whose check digit is off is refused.
+            string errado = codigo.Substring(0, 4) + ((codigo[4] - '0' + 1) % 10) + codigo.Substring(5);
+            Assert.Equal(string.Empty, FuncoesHelper.CalcularLinhaDigitavel(errado));
+        }
+
+        [Fact]
+        public void RemessaPagamentoPadraoFebrabanDoBancoDoBrasilEscreveSegmentosJeJ52()
+        {
+            string codigoBarras = "34191" + "1153" + "0000020000" + "1090000012345678901234500";
+            var titulo = new MV_Titulo
+            {
+                CodigoBarras = codigoBarras.Substring(0, 44), FornecedorNome = "Fornecedor Ltda", FornecedorCNPJCPF = "11222333000181",
+                DataVencimento = Vencimento, DataPagamento = Vencimento, ValorTitulo = 200m, ValorPagamento = 200m, NumeroSequencia = "55"
+            };
+            var emitente = new MV_EmitenteBanco
+            {
+                NumeroBanco = 1, Emi_CNPJ = "12345678000195", Emi_RazaoSocial = "Empresa Teste", Emi_Endereco = "Rua A", Emi_Numero = "10",
+                Emi_Complemento = "", Emi_Bairro = "Centro", Emi_Cidade = "Porto Alegre", Emi_CEP = "90000-000", Emi_Estado = "RS",
+                Convenio = "123456789", Agencia = "3069", DigitoAgencia = "5", Conta = "123456", DigitoConta = "7"
+            };
+
+            var arquivo = new Pagamento.Remessa.Remessa().Gerar(new MV_RemessaPagamento
+            {
+                Titulos = { titulo }, EmitenteBanco = emitente, Layout = Layout.PadraoFebraban, TipoArquivo = TipoArquivo.Sistema, SequenciaArquivo = 2
+            });
+
+            var l = Linhas(arquivo.Conteudo);
+            // File header, batch header, J, J-52, batch trailer, file trailer.
+            Assert.Equal(6, l.Length);
+            Assert.All(l, x => Assert.Equal(240, x.Length));
+            Assert.Equal("00100000", l[0].Substring(0, 8));
+            Assert.Equal("000002", l[0].Substring(157, 6));
+            Assert.Equal("00100011C9831", l[1].Substring(0, 13));
+            var j = l[2];
+            Assert.Equal("0010001300001J", j.Substring(0, 14));
+            Assert.Equal(titulo.CodigoBarras, j.Substring(17, 44));
+            Assert.Equal("FORNECEDOR LTDA", j.Substring(61, 30).TrimEnd());
+            Assert.Equal("000000000020000", j.Substring(99, 15));
+            Assert.Equal("000000000020000", j.Substring(152, 15));
+            Assert.Equal("52", l[3].Substring(17, 2));
+            Assert.Equal("2011222333000181", l[3].Substring(75, 16));
+            Assert.EndsWith(".TXT", arquivo.Nome);
+        }
+    }
+}
