@@ -395,6 +395,73 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub NeogridExportWritesItsReportsAndAdvancesTheFileSequence()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .SeqArquivo = "7", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+
+            Using frm As New frmNeogrid
+                Assert.Equal("", GetType(frmNeogrid).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Dim arquivos As String() = Directory.GetFiles(Pasta).Select(Function(f) Path.GetFileName(f)).ToArray()
+            For Each relatorio In {"RELCLI_11222333000144_", "RELVEN_11222333000144_", "RELPRO_11222333000144_", "RELEST_11222333000144_", "VENDAS_11222333000144_"}
+                Assert.Contains(arquivos, Function(f) f.StartsWith(relatorio))
+            Next
+            Dim config As New Configuracoes
+            Serializacao(Of Configuracoes).Deserialize(config, Enumerados.pathArquivo.Configuracao)
+            Assert.Equal("8", config.SeqArquivo)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SettingsScreenShowsAndSavesTheSettingsOfTheSyncType()
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.TELTENIX, .Diretorio = "C:\antes\", .ValorLimiteCredito = 250}, Enumerados.pathArquivo.Configuracao)
+        Dim campo = Function(dono As Object, nome As String) CType(dono.GetType().GetProperty(nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dono), Control)
+        ' Closes the notice the screen shows after saving.
+        Dim fechaAviso As New Timer With {.Interval = 200}
+        AddHandler fechaAviso.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList().ForEach(Sub(f) f.Close())
+
+        Using frm As New frmConfiguracoes
+            frm.Show()
+            Assert.Equal("C:\antes\", campo(ucConfiguracoesTELTENIX.Instance, "txtDiretorioSalvarTELTENIX").Text)
+            Assert.Equal("250,00", campo(ucConfiguracoesTELTENIX.Instance, "txtValorCreditoTELTENIX").Text)
+
+            campo(ucConfiguracoesTELTENIX.Instance, "txtDiretorioSalvarTELTENIX").Text = "D:\depois\"
+            campo(ucConfiguracoesTELTENIX.Instance, "txtValorCreditoTELTENIX").Text = "300,50"
+            fechaAviso.Start()
+            GetType(frmConfiguracoes).GetMethod("BtnOK_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+            fechaAviso.Stop()
+        End Using
+
+        Dim salvo As New Configuracoes
+        Serializacao(Of Configuracoes).Deserialize(salvo, Enumerados.pathArquivo.Configuracao)
+        Assert.Equal(Enumerados.TipoSincronizador.TELTENIX, CType(salvo.TipoSincronizador, Enumerados.TipoSincronizador))
+        Assert.Equal("D:\depois\", salvo.Diretorio)
+        Assert.Equal(300.5D, salvo.ValorLimiteCredito)
+    End Sub
+
+    <Fact>
+    Public Sub AcceraExportReadsTheERPThroughItsAPIAndWritesItsSixFiles()
+        Using erp As New ServicoSoap(Function(caminho, corpo) If(corpo.Contains("Select CNPJ From TAB_Empresas Where Cod"), "[{""CNPJ"":""11222333000144""}]", "[]"), False)
+            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodEmpresasMatriz = "1", .CodFornecedores = "50",
+                .UrlSistema = erp.Url.Replace("ws.asmx", ""), .TokenApi = "tk1", .SeqArquivo = "1"}, Enumerados.pathArquivo.Configuracao)
+
+            Using frm As New frmRalsarexAccera
+                GetType(frmRalsarexAccera).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
+                GetType(frmRalsarexAccera).GetField("DataMovimento", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today.AddDays(-1))
+                Assert.Equal("", GetType(frmRalsarexAccera).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Assert.All(erp.Pedidos, Sub(p) Assert.Contains("""SQL"":", p))
+            For Each arquivo In {"ACC_CADSITE_", "ACC_PDVS_", "ACC_CADPROD_", "ACC_SELLOUT_", "ACC_POSESTQ_", "ACC_NFS_"}
+                Assert.True(File.Exists(Pasta & arquivo & Format(Today, "yyyyMMdd") & ".TXT"), arquivo)
+            Next
+            Assert.Contains("11222333000144", File.ReadAllText(Pasta & "ACC_CADSITE_" & Format(Today, "yyyyMMdd") & ".TXT"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ECommerceTriggerPostsTheShopSettingsToTheERPAndLogsTheResult()
         Dim porta As Integer = PortaLivre()
         Dim config As New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .ConfiguracoesECommerce = New List(Of ConfiguracaoECommerce) From {
