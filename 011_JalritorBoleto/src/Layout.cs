@@ -13,6 +13,11 @@ namespace Jalritor.Boleto
 
         API_2,
 
+        /// <summary>
+        /// Não Definido 
+        /// </summary>
+        Indefinido,
+
         Sicredi,
 
         Mvt201,
@@ -28,11 +33,6 @@ namespace Jalritor.Boleto
         CNAB240 = CNAB_240,
         Cnab240 = CNAB_240,
         PadraoFebraban = CNAB_240,
-        CNAB400 = CNAB_400,
-
-        /// <summary>
-        /// Não Definido 
-        /// </summary>
-        Indefinido
+        CNAB400 = CNAB_400
     }
 }
