@@ -16,6 +16,7 @@ namespace Evvavex.Util
         public static decimal Decimal(this object valor) => ConversorHelper.Decimal(valor);
         public static double Double(this object valor) => ConversorHelper.Double(valor);
         public static bool Bool(this object valor) => ConversorHelper.Bool(valor);
+        public static decimal Decimal_SeparadorPonto(this object valor) => ConversorHelper.Decimal_SeparadorPonto(valor);
         public static DateTime Date(this object valor) => ConversorHelper.Date(valor);
         public static DateTime? DateNull(this object valor) => ConversorHelper.DateNull(valor);
         public static bool IsNumeric(this object valor) => ConversorHelper.IsNumeric(valor);

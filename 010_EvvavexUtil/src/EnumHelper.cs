@@ -15,7 +15,7 @@ namespace Evvavex.Util
         /// <param name="descriptionAttribute">If true, Description Attribute is used, otherwise ToString is used. 
         /// Defaults to true unless a Description attribute is not found and then use the ToString.</param>
         /// <returns></returns>
-        public static string RetornaDescricaoDoEnumerado(Enum valEnum, bool descriptionAttribute = true)
+        public static string RetornaDescricaoDoEnumerado(this Enum valEnum, bool descriptionAttribute = true)
         {
             string result = string.Empty;
             // Values with no declared member, such as combined flags or casts like (MyEnum)99,
@@ -69,7 +69,7 @@ namespace Evvavex.Util
             return result;
         }
 
-        public static int RetornaIdDoEnumerado<T>(T enumValue) where T : struct, Enum
+        public static int RetornaIdDoEnumerado<T>(this T enumValue) where T : struct, Enum
         {
             return Convert.ToInt32(enumValue);        
         }
@@ -99,13 +99,13 @@ namespace Evvavex.Util
             return atributo?.Name ?? nome;
         }
 
-        public static T RetornaEnum<T>(int valEnum) where T : struct, Enum
+        public static T RetornaEnum<T>(this int valEnum) where T : struct, Enum
         {
             // No range check is done: numbers with no matching member still produce a value of T.
             return (T)Enum.ToObject(typeof(T), valEnum);
         }
 
-        public static T RetornaEnum<T>(string valEnum) where T : struct, Enum
+        public static T RetornaEnum<T>(this string valEnum) where T : struct, Enum
         {
             // IsDefined matches names case-sensitively, so the ignore-case flag on the following
             // Parse only matters for the exact match already found.

@@ -154,7 +154,7 @@ namespace Evvavex.Util
         }
 
 
-        public static string RemoveCaracteresEspeciais(string texto)
+        public static string RemoveCaracteresEspeciais(this string texto)
         {
             if (string.IsNullOrEmpty(texto))
             {
@@ -265,7 +265,7 @@ namespace Evvavex.Util
             return RetirarTagHtml(stringBuilder.ToString().Trim()).Replace("<", " ");
         }
 
-        public static string RetirarTagHtml(string texto)
+        public static string RetirarTagHtml(this string texto)
         {
             // Each tag becomes a space so that words on either side stay separated.
             return Regex.Replace(texto, @"<[^>]*>", " ");

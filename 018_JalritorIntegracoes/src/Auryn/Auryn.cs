@@ -421,7 +421,7 @@ namespace Jalritor.Integracoes.Auryn
 
                         // The capa field is itself a JSON string and needs a second
                         // deserialization.
-                        capaModel = JsonHelper.DeserializeObject<Model.Capa>(Convert.ToString(produtomodel.capa));
+                        capaModel = JsonHelper.DeserializeObject<Model.Capa>(produtomodel.capa);
 
                         Entidades.Capa capaEntidade = new Entidades.Capa();
                         Entidades.OpcionaisCapa opcionaisCapa = new Entidades.OpcionaisCapa();
@@ -489,7 +489,7 @@ namespace Jalritor.Integracoes.Auryn
                 {
                     try
                     { 
-                        mioloModel = JsonHelper.DeserializeObject<Model.Miolo>(Convert.ToString(produtomodel.miolo));
+                        mioloModel = JsonHelper.DeserializeObject<Model.Miolo>(produtomodel.miolo);
 
                         Entidades.Miolo mioloEntidade = new Entidades.Miolo();
                         Entidades.OpcionaisMiolo opcionaisMiolo = new Entidades.OpcionaisMiolo();
@@ -545,7 +545,7 @@ namespace Jalritor.Integracoes.Auryn
                 {
                     try
                     {
-                        estojoModel = JsonHelper.DeserializeObject<Model.Estojo>(Convert.ToString(produtomodel.estojo));
+                        estojoModel = JsonHelper.DeserializeObject<Model.Estojo>(produtomodel.estojo);
 
                         Entidades.Estojo estojoEntidade = new Entidades.Estojo();
                         Entidades.OpcionaisEstojo opcionaisEstojo = new Entidades.OpcionaisEstojo();

@@ -1,6 +1,8 @@
+using System;
 using System.Collections.Generic;
 using System.Data;
 using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
 
 namespace Evvavex.Serialization.Json
 {
@@ -10,7 +12,7 @@ namespace Evvavex.Serialization.Json
     /// </summary>
     public static class JsonHelper
     {
-        public static string SerializeObject(object objeto)
+        public static string SerializeObject(this object objeto)
         {
             return JsonConvert.SerializeObject(objeto);
         }
@@ -18,14 +20,27 @@ namespace Evvavex.Serialization.Json
         /// <summary>
         /// With NullValueHandling.Ignore, null properties are left out of the text.
         /// </summary>
-        public static string SerializeObject(object objeto, NullValueHandling nullValueHandling)
+        public static string SerializeObject(this object objeto, NullValueHandling nullValueHandling)
         {
             return JsonConvert.SerializeObject(objeto, new JsonSerializerSettings { NullValueHandling = nullValueHandling });
         }
 
-        public static T DeserializeObject<T>(string json)
+        public static T DeserializeObject<T>(this string json)
         {
             return JsonConvert.DeserializeObject<T>(json);
+        }
+
+        /// <summary>
+        /// A part of an answer already read (a JToken, as a dynamic property gives it) or its
+        /// text, read as T; null gives T's default.
+        /// </summary>
+        public static T DeserializeObject<T>(object objeto)
+        {
+            if (objeto == null)
+                return default(T);
+            if (objeto is JToken token)
+                return token.ToObject<T>();
+            return JsonConvert.DeserializeObject<T>(Convert.ToString(objeto));
         }
 
         /// <summary>

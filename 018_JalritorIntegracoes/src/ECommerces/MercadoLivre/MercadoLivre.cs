@@ -609,7 +609,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre
             {
                 status = status
             };
-            return SerializeObject(statusRequest);
+            return statusRequest.SerializeObject();
         }
 
         private string MontaJsonGerarUsuarioTeste()
@@ -618,7 +618,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre
             {
                 site_id = "MLB"
             };
-            return SerializeObject(testUserRequest);
+            return testUserRequest.SerializeObject();
         }
 
         private string MontaJsonAtributosCategoria(ProductsDataResponse productsDataResponse)
@@ -643,7 +643,7 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre
                 });
             }
 
-            return SerializeObject(categoriaAtributos);
+            return categoriaAtributos.SerializeObject();
         }
         #endregion
 

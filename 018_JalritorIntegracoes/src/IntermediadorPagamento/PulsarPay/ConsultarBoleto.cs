@@ -60,7 +60,7 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                     {
                         foreach (var item in consultaBoletoResponse.data)
                         {
-                            boletoResponse = JsonHelper.DeserializeObject<Model.BoletoResponse>(Convert.ToString(item));
+                            boletoResponse = JsonHelper.DeserializeObject<Model.BoletoResponse>(item);
                             // Reset for each slip, so a slip without a credit never inherits the
                             // previous slip's transaction id.
                             idTransacao = 0;
@@ -194,7 +194,7 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                         {
                             foreach (var item in consultaBoletoResponse.data)
                             {
-                                boletoResponse = JsonHelper.DeserializeObject<Model.BoletoResponse>(Convert.ToString(item));
+                                boletoResponse = JsonHelper.DeserializeObject<Model.BoletoResponse>(item);
                                 idTransacao = 0;
                                 if (boletoResponse.boleto_credito_id > 0)
                                 {

@@ -59,7 +59,7 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                     {
                         foreach (var item in consultarTransferenciaResponse.data)
                         {
-                            transferenciaResponse = JsonHelper.DeserializeObject<Model.DataTransferenciaResponse>(Convert.ToString(item));
+                            transferenciaResponse = JsonHelper.DeserializeObject<Model.DataTransferenciaResponse>(item);
                             statusTransferencia = EnumHelper.RetornaEnum<StatusTransferencia>(transferenciaResponse.transferencias_status_id);
 
                             // A missing or non-numeric transaction id is expected to end up as 0,

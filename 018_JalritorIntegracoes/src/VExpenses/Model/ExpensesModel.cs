@@ -26,7 +26,7 @@ namespace Jalritor.Integracoes.VExpenses.Model
         {
             try
             {
-                return JsonHelper.DeserializeObject<T>(Convert.ToString(dados));
+                return JsonHelper.DeserializeObject<T>(dados);
             }
             catch
             {
