@@ -28,7 +28,7 @@ namespace Jalritor.NFS_e.AmbienteNacional
         {
             // The serialized type comes from the NFe 4.00 schema classes but is written under the
             // NFS-e namespace root set below.
-            NF_e.Schemas._4_00.leiauteNFe_v4_00.TCPedRegEvt pedido = GerarInfPedReg(nfse);
+            Serializacao.NFSeNacional.cs.TCPedRegEvt pedido = GerarInfPedReg(nfse);
 
             string fileName = string.Format("{0}.xml", nfse.ChaveAcessoNFSe);
             string localFile = Path.Combine(path_Arquivos.NFSe_Cancelamento, fileName);
@@ -41,7 +41,7 @@ namespace Jalritor.NFS_e.AmbienteNacional
                 Namespace = "http://www.sped.fazenda.gov.br/nfse",     // NFSe v1.01
                 IsNullable = false
             };
-            XmlSerializer serializer = new XmlSerializer(typeof(NF_e.Schemas._4_00.leiauteNFe_v4_00.TCPedRegEvt), xmlRoot);
+            XmlSerializer serializer = new XmlSerializer(typeof(Serializacao.NFSeNacional.cs.TCPedRegEvt), xmlRoot);
 
             XmlSerializerNamespaces ns = new XmlSerializerNamespaces();
             // The empty prefix puts the namespace as the default xmlns, so elements carry no
@@ -138,20 +138,20 @@ namespace Jalritor.NFS_e.AmbienteNacional
         /// Mapeamento conforme Schemas\_4_00\leiauteNFe_v4_00.xsd  
         /// </summary>
         /// <param name="nfse"></param>
-        private static NF_e.Schemas._4_00.leiauteNFe_v4_00.TCPedRegEvt GerarInfPedReg(Entidade.CAD_NFSe nfse)
+        private static Serializacao.NFSeNacional.cs.TCPedRegEvt GerarInfPedReg(Entidade.CAD_NFSe nfse)
         {
-            NF_e.Schemas._4_00.leiauteNFe_v4_00.TCPedRegEvt pedido = new NF_e.Schemas._4_00.leiauteNFe_v4_00.TCPedRegEvt();
+            Serializacao.NFSeNacional.cs.TCPedRegEvt pedido = new Serializacao.NFSeNacional.cs.TCPedRegEvt();
             // Campos Obrigatórios
-            pedido = new NF_e.Schemas._4_00.leiauteNFe_v4_00.TCPedRegEvt();
+            pedido = new Serializacao.NFSeNacional.cs.TCPedRegEvt();
             pedido.versao = "1.00";
 
-            NF_e.Schemas._4_00.leiauteNFe_v4_00.TCInfPedReg infPedReg = new NF_e.Schemas._4_00.leiauteNFe_v4_00.TCInfPedReg();
+            Serializacao.NFSeNacional.cs.TCInfPedReg infPedReg = new Serializacao.NFSeNacional.cs.TCInfPedReg();
             // Only the value 1 maps to Item1; every other ambient value, including 0, maps to
             // Item2.
             if (nfse.tipopAmbiente == 1)
-                infPedReg.tpAmb = NF_e.Schemas._4_00.leiauteNFe_v4_00.TSTipoAmbiente.Item1;
+                infPedReg.tpAmb = Serializacao.NFSeNacional.cs.TSTipoAmbiente.Item1;
             else
-                infPedReg.tpAmb = NF_e.Schemas._4_00.leiauteNFe_v4_00.TSTipoAmbiente.Item2;
+                infPedReg.tpAmb = Serializacao.NFSeNacional.cs.TSTipoAmbiente.Item2;
             infPedReg.verAplic = Helper.GetVersaoAplicacao();
             // The format K adds the local offset, for example 2024-05-10T14:30:00-03:00. It comes
             // from DateTime.Now, so the offset depends on the host's time zone.
@@ -160,9 +160,9 @@ namespace Jalritor.NFS_e.AmbienteNacional
             // A document of exactly 11 characters is treated as a CPF. Anything else, including
             // null or a formatted value, is sent as a CNPJ.
             if (!string.IsNullOrEmpty(nfse.Emi_CPF_CNPJ) && nfse.Emi_CPF_CNPJ.Length == 11)
-                infPedReg.ItemElementName = NF_e.Schemas._4_00.leiauteNFe_v4_00.ItemChoiceType.CPFAutor;
+                infPedReg.ItemElementName = Serializacao.NFSeNacional.cs.ItemChoiceType.CPFAutor;
             else
-                infPedReg.ItemElementName = NF_e.Schemas._4_00.leiauteNFe_v4_00.ItemChoiceType.CNPJAutor;
+                infPedReg.ItemElementName = Serializacao.NFSeNacional.cs.ItemChoiceType.CNPJAutor;
             infPedReg.Item = nfse.Emi_CPF_CNPJ;
 
             infPedReg.chNFSe = nfse.ChaveAcessoNFSe;
@@ -174,18 +174,18 @@ namespace Jalritor.NFS_e.AmbienteNacional
             // sequence 001. It has to agree with nPedRegEvento above.
             infPedReg.Id = "PRE" + nfse.ChaveAcessoNFSe + "101101001";
 
-            NF_e.Schemas._4_00.leiauteNFe_v4_00.TE101101 infCancelamento = new NF_e.Schemas._4_00.leiauteNFe_v4_00.TE101101();
-            infCancelamento.xDesc = NF_e.Schemas._4_00.leiauteNFe_v4_00.TE101101XDesc.CancelamentodeNFSe;
+            Serializacao.NFSeNacional.cs.TE101101 infCancelamento = new Serializacao.NFSeNacional.cs.TE101101();
+            infCancelamento.xDesc = Serializacao.NFSeNacional.cs.TE101101XDesc.CancelamentodeNFSe;
             switch (nfse.CodigoCancelamento)
             {
                 case 1: // Cancelamento por erro na emissão
-                    infCancelamento.cMotivo = NF_e.Schemas._4_00.leiauteNFe_v4_00.TSCodJustCanc.Item1; //        <cMotivo>1</cMotivo><!--1 = Erro de emissão-->
+                    infCancelamento.cMotivo = Serializacao.NFSeNacional.cs.TSCodJustCanc.Item1; //        <cMotivo>1</cMotivo><!--1 = Erro de emissão-->
                     break;
                 case 2: // Serviço não prestado
-                    infCancelamento.cMotivo = NF_e.Schemas._4_00.leiauteNFe_v4_00.TSCodJustCanc.Item2; //        <cMotivo>2</cMotivo><!--2 = Serviço não prestado-->
+                    infCancelamento.cMotivo = Serializacao.NFSeNacional.cs.TSCodJustCanc.Item2; //        <cMotivo>2</cMotivo><!--2 = Serviço não prestado-->
                     break;
                 default: // Outros
-                    infCancelamento.cMotivo = NF_e.Schemas._4_00.leiauteNFe_v4_00.TSCodJustCanc.Item9; //        <cMotivo>9</cMotivo><!--9 = Outros-->
+                    infCancelamento.cMotivo = Serializacao.NFSeNacional.cs.TSCodJustCanc.Item9; //        <cMotivo>9</cMotivo><!--9 = Outros-->
                     break;
             }
             infCancelamento.xMotivo = nfse.MotivoCancelamento; // xMotivo Descrição do motivo do cancelamento

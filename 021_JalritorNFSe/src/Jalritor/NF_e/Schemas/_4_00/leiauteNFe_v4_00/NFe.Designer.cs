@@ -1,6 +1,6 @@
 #pragma warning disable 1591
 
-namespace Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00 {
+namespace Jalritor.NFS_e.AmbienteNacional.Serializacao.NFSeNacional.cs {
     
     
     [global::System.Diagnostics.DebuggerStepThroughAttribute()]
