@@ -462,6 +462,44 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub DJPDVExportWritesTheChangedCustomersAndSellersReadThroughTheERPService()
+        Using erp As New ServicoSoap(
+            Function(operacao, corpo)
+                If operacao = "VerificaConexao" Then Return "true"
+                Dim tabela As New DataTable("Tabela")
+                If corpo.Contains("from TAB_Funcionarios") Then
+                    tabela.Columns.Add("Codigo", GetType(String))
+                    tabela.Columns.Add("Nome", GetType(String))
+                    tabela.Rows.Add("3", "Vera")
+                ElseIf corpo.Contains("FROM TAB_Clientes") Then
+                    For Each coluna In {"Codigo", "Nome", "Endereco", "Numero", "Complemento", "Bairro", "Cidade", "UF", "CEP", "CPF_CNPJ"}
+                        tabela.Columns.Add(coluna, GetType(String))
+                    Next
+                    tabela.Columns.Add("DataUltimaAlteracao", GetType(Date))
+                    tabela.Columns.Add("FlagAtivo", GetType(Boolean))
+                    tabela.Rows.Add("9", "9 - Bar do Zé", "Rua A", "5", "", "Centro", "4202404", "SC", "89010-000", "12345678901", New Date(2026, 3, 5), False)
+                End If
+                Return ServicoSoap.Tabela(tabela)
+            End Function)
+            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioGravacaoDJPDV = Pasta, .CodEmpresaDJPDV = "1",
+                .UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url}, Enumerados.pathArquivo.Configuracao)
+            Directory.CreateDirectory(Pasta & "GERACAO")
+
+            Using frm As New frmDJPDV
+                Assert.Equal("", GetType(frmDJPDV).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing))
+            End Using
+        End Using
+
+        Assert.Equal({"3".PadRight(6) & "Vera".PadRight(30)}, File.ReadAllLines(Pasta & "VENDEDOR.txt"))
+        Dim cliente As String = File.ReadAllLines(Pasta & "CLIENTE.txt").Single()
+        Assert.StartsWith("9".PadRight(20) & " " & "9 - Bar do Ze".PadRight(50) & "".PadRight(30) & "05032026", cliente)
+        Assert.EndsWith("-00001", cliente)
+        Dim config As New Configuracoes
+        Serializacao(Of Configuracoes).Deserialize(config, Enumerados.pathArquivo.Configuracao)
+        Assert.Equal(Today, config.DataUltimaGeracao.Date)
+    End Sub
+
+    <Fact>
     Public Sub ECommerceTriggerPostsTheShopSettingsToTheERPAndLogsTheResult()
         Dim porta As Integer = PortaLivre()
         Dim config As New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .ConfiguracoesECommerce = New List(Of ConfiguracaoECommerce) From {
