@@ -110,7 +110,7 @@ namespace Jalritor.Util.UI.Controls
 
                 // Stored value is the enum itself but it is read back through its text form and
                 // parsed, so a string stored under this key is also accepted.
-                return ViewState["pgv_orderbydirection"].ToString().RetornaEnum<SortDirection>();
+                return EnumHelper.RetornaEnum<SortDirection>(ViewState["pgv_orderbydirection"].ToString());
             }
             set
             {
@@ -151,7 +151,7 @@ namespace Jalritor.Util.UI.Controls
                 if (ViewState["pgv_records"] == null)
                     ViewState["pgv_records"] = RecordsPageEnum.Todos;
                 else
-                    records = ViewState["pgv_records"].ToString().RetornaEnum<RecordsPageEnum>();
+                    records = EnumHelper.RetornaEnum<RecordsPageEnum>(ViewState["pgv_records"].ToString());
 
                 if (!records.HasValue)
                     records = RecordsPageEnum._25;
@@ -162,7 +162,7 @@ namespace Jalritor.Util.UI.Controls
             {
                 // The setter stores the enum id rather than the enum value; the getter parses it
                 // back through RetornaEnum.
-                ViewState["pgv_records"] = (value).RetornaIdDoEnumerado<RecordsPageEnum>();
+                ViewState["pgv_records"] = EnumHelper.RetornaIdDoEnumerado<RecordsPageEnum>(value);
             }
         }
 
@@ -359,7 +359,7 @@ namespace Jalritor.Util.UI.Controls
             
             // Writes the selector value back so the first-use default of _25 is persisted into
             // view state.
-            this.RecordsPage = drlRecords.SelectedValue.RetornaEnum<RecordsPageEnum>();
+            this.RecordsPage = EnumHelper.RetornaEnum<RecordsPageEnum>(drlRecords.SelectedValue);
         }
 
         protected void lnkAddItem_Click(object sender, EventArgs e)
@@ -373,7 +373,7 @@ namespace Jalritor.Util.UI.Controls
         protected virtual void drlRecords_SelectedIndexChanged(object sender, EventArgs e)
         {
             var drlRecords = (DropDownList)sender;
-            this.RecordsPage = drlRecords.SelectedValue.RetornaEnum<RecordsPageEnum>();
+            this.RecordsPage = EnumHelper.RetornaEnum<RecordsPageEnum>(drlRecords.SelectedValue);
             // Changing page size restarts at page 0 so the new size never points past the last
             // page.
             OnPageIndexChanging(new GridViewPageEventArgs(0)); 

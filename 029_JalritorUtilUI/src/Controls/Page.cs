@@ -157,7 +157,7 @@ namespace Jalritor.Util.UI.Controls
             var setting = ConfigurationManager.AppSettings["ServerSideViewState"];
 
             if (setting != null)
-                if (ConfigurationManager.AppSettings["ServerSideViewState"].ToUpper() == "TRUE" && CookieHelper.ValorCookie(Cookie.FormaAcesso) == EnumHelper.RetornaIdDoEnumerado(FormaAcesso.Internet, typeof(FormaAcesso)))
+                if (ConfigurationManager.AppSettings["ServerSideViewState"].ToUpper() == "TRUE" && CookieHelper.ValorCookie(Cookie.FormaAcesso) == EnumHelper.RetornaIdDoEnumeradoInt(FormaAcesso.Internet, typeof(FormaAcesso)).ToString())
                     result = true;
 
             return result;

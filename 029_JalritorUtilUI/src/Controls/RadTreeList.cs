@@ -85,7 +85,7 @@ namespace Jalritor.Util.UI.Controls
                 if (ViewState["pgv_orderbydirection"] == null)
                     ViewState["pgv_orderbydirection"] = SortDirection.Ascending;
 
-                return ViewState["pgv_orderbydirection"].ToString().RetornaEnum<TreeListSortOrder>();
+                return EnumHelper.RetornaEnum<TreeListSortOrder>(ViewState["pgv_orderbydirection"].ToString());
             }
             protected set
             {
