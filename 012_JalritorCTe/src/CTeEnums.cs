@@ -86,3 +86,50 @@ namespace Jalritor.CT_e
         Outros = 5
     }
 }
+
+namespace Jalritor.CT_e
+{
+    /// <summary>
+    /// File name suffixes of the saved XML (key + description + ".xml").
+    /// </summary>
+    public enum Tipo_Prefixo_Arquivo_CTE
+    {
+        [Description("-env")]
+        env_,
+        [Description("-procCTe")]
+        dist_,
+        [Description("-procEventoCTe")]
+        can_,
+        [Description("-can-ret")]
+        can_ret_,
+        [Description("-ped-CCe")]
+        cart_,
+        [Description("-cart")]
+        cart_ret_,
+        [Description("-desac")]
+        desac_,
+        [Description("-desac-ret")]
+        desac_ret_,
+        [Description("-procEventoDesac")]
+        desac_dist_
+    }
+
+    /// <summary>Codes of CTe.Ide_TipoEmissao (tpEmis) that choose the contingency services.</summary>
+    public enum Tipo_Emissao_CTe
+    {
+        Normal = 1,
+        SVC_RS = 7,
+        SVC_SP = 8
+    }
+
+    /// <summary>Values written to Situacao by the transmission and event replies.</summary>
+    public enum SituacaoCTe
+    {
+        Processado = 1,
+        Autorizado = 2,
+        Denegado = 3,
+        Erro = 3,
+        Falha = 3,
+        Cancelado = 4
+    }
+}

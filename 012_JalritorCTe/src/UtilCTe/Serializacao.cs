@@ -5,13 +5,13 @@ using System.Xml.Serialization;
 
 namespace Jalritor.CT_e.UtilCTe
 {
-    public class Serializacao
+    public static class Serializacao
     {
         /// <summary>
         /// Maps the empty prefix to uri, so elements are written in that default namespace without
         /// a prefix.
         /// </summary>
-        public static XmlDocument Serializar<T>(T obj, string uri = ("http://www.portalfiscal.inf.br/cte"))
+        public static XmlDocument Serializar<T>(this T obj, string uri = ("http://www.portalfiscal.inf.br/cte"))
         {
             //Adicionar Namespaces dos objetos para validação
             XmlSerializer xsSubmit = new XmlSerializer(typeof(T));

@@ -14,7 +14,7 @@ namespace Jalritor.CT_e.UtilCTe
         /// response parsed as XML. A WebException comes back as a plain Exception carrying only
         /// text.
         /// </summary>
-        public XmlDocument TransmitirCTE(XmlDocument xmlSOAPEnvelope, X509Certificate2 certificado, string url, WebProxy proxy)
+        public XmlDocument TransmitirCTE(XmlDocument xmlSOAPEnvelope, X509Certificate2 certificado, string url, WebProxy proxy = null)
         {
             try
             {
