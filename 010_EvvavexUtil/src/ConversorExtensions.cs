@@ -16,13 +16,14 @@ namespace Evvavex.Util
         public static decimal Decimal(this object valor) => ConversorHelper.Decimal(valor);
         public static double Double(this object valor) => ConversorHelper.Double(valor);
         public static bool Bool(this object valor) => ConversorHelper.Bool(valor);
+        public static decimal Decimal_SeparadorPonto(this object valor) => ConversorHelper.Decimal_SeparadorPonto(valor);
         public static DateTime Date(this object valor) => ConversorHelper.Date(valor);
         public static DateTime? DateNull(this object valor) => ConversorHelper.DateNull(valor);
         public static bool IsNumeric(this object valor) => ConversorHelper.IsNumeric(valor);
 
         public static decimal Round(this decimal valor, int casasDecimais = 2) => ConversorHelper.Round(valor, casasDecimais);
         public static decimal Round(this decimal? valor, int casasDecimais = 2) => ConversorHelper.Round(valor.GetValueOrDefault(), casasDecimais);
-        public static decimal Round(this double valor, int casasDecimais = 2) => ConversorHelper.Round((object)valor, casasDecimais);
+        public static decimal Round(this object valor, int casasDecimais = 2) => ConversorHelper.Round(valor, casasDecimais);
 
         public static string Valor(this object valor, int casasMinimas = 2, int casasMaximas = 2) => FormatHelper.Valor(valor, casasMinimas, casasMaximas);
         public static string ValorDecimalToString(this decimal valor, int casasDecimais = 2, char separador = ',') => FormatHelper.ValorDecimalToString(valor, casasDecimais, separador);

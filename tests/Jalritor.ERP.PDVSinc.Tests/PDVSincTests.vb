@@ -263,65 +263,202 @@ Public Class PDVSincTests
 
     <Fact>
     Public Sub PreSaleFileIsLookedUpAndSentToTheERPAndMovedToLIDOS()
-        Dim porta As Integer = PortaLivre()
-        Dim url As String = "http://127.0.0.1:" & porta & "/ws.asmx"
-        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2",
-            .CodStatusPreVenda = "3", .CodUsuario = "4", .UrlWebServiceSQL = url, .UrlWebServiceEvraLixPDVSQL = url}, Enumerados.pathArquivo.Configuracao)
-        File.WriteAllLines(Pasta & "pv.txt", {"P000123;x;12345678901", "I;CP9;2.5;10.40;sem gelo"})
-
-        Dim pedidos As New List(Of String)
-        Using servico As New Net.HttpListener
-            servico.Prefixes.Add("http://127.0.0.1:" & porta & "/")
-            servico.Start()
-            Dim atende = Threading.Tasks.Task.Run(
-                Sub()
-                    While servico.IsListening
-                        Dim contexto As Net.HttpListenerContext
-                        Try
-                            contexto = servico.GetContext()
-                        Catch ex As Net.HttpListenerException
-                            Exit While
-                        End Try
-                        Dim corpo As String = New StreamReader(contexto.Request.InputStream).ReadToEnd()
-                        Dim operacao As String = contexto.Request.Headers("SOAPAction").Trim(""""c).Replace("http://tempuri.org/", "")
-                        pedidos.Add(corpo)
-                        Dim resultado As String = "1"
-                        If operacao = "VerificaConexao" Then resultado = "true"
-                        If operacao = "GeraTabelaWeb" Then
-                            Dim tabela As New DataTable("Tabela")
-                            tabela.Columns.Add("Cod", GetType(Integer))
-                            tabela.Columns.Add("Descricao", GetType(String))
-                            If corpo.Contains("TAB_Clientes") Then tabela.Rows.Add(9, "Bar do Zé")
-                            If corpo.Contains("TAB_Produtos") Then tabela.Rows.Add(10, "Bitter")
-                            Dim xml As New StringWriter
-                            Call New Xml.Serialization.XmlSerializer(GetType(DataTable)).Serialize(xml, tabela)
-                            resultado = String.Concat(XElement.Parse(xml.ToString()).Nodes()).Replace("<DocumentElement>", "<DocumentElement xmlns="""">")
-                        End If
-                        Dim resposta As Byte() = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
-                            "<" & operacao & "Response xmlns=""http://tempuri.org/""><" & operacao & "Result>" & resultado & "</" & operacao & "Result></" & operacao & "Response></soap:Body></soap:Envelope>")
-                        contexto.Response.ContentType = "text/xml; charset=utf-8"
-                        contexto.Response.ContentLength64 = resposta.Length
-                        contexto.Response.KeepAlive = False
-                        contexto.Response.OutputStream.Write(resposta, 0, resposta.Length)
-                        contexto.Response.Close()
-                    End While
-                End Sub)
+        Using erp As New ServicoSoap(
+            Function(operacao, corpo)
+                If operacao = "VerificaConexao" Then Return "true"
+                If operacao <> "GeraTabelaWeb" Then Return "1"
+                Dim tabela As New DataTable("Tabela")
+                tabela.Columns.Add("Cod", GetType(Integer))
+                tabela.Columns.Add("Descricao", GetType(String))
+                If corpo.Contains("TAB_Clientes") Then tabela.Rows.Add(9, "Bar do Zé")
+                If corpo.Contains("TAB_Produtos") Then tabela.Rows.Add(10, "Bitter")
+                Return ServicoSoap.Tabela(tabela)
+            End Function)
+            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2",
+                .CodStatusPreVenda = "3", .CodUsuario = "4", .UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url}, Enumerados.pathArquivo.Configuracao)
+            File.WriteAllLines(Pasta & "pv.txt", {"P000123;x;12345678901", "I;CP9;2.5;10.40;sem gelo"})
 
             Using frm As New frmImportacaoPreVenda
-                Dim retorno As String = GetType(frmImportacaoPreVenda).GetMethod("LerArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
-                Assert.Equal("", retorno)
+                Assert.Equal("", GetType(frmImportacaoPreVenda).GetMethod("LerArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing))
             End Using
-            servico.Stop()
-        End Using
 
-        Dim venda As XElement = XElement.Parse(pedidos.Last()).Descendants(XName.Get("GravaPreVenda", "http://tempuri.org/")).Single()
-        Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
-        Assert.Equal({"1", "9", "123", "Bar do Zé", "12345678901", "4", "3"},
-                     {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroControle"), campo("DescricaoConsumidorFinal"), campo("CPFCNPJConsumidorFinal"), campo("CodUsuario"), campo("CodStatusPreVenda")})
-        Dim item As XElement = venda.Descendants("Itens").Single()
-        Assert.Equal({"10", "Bitter", "2.5", "10.40", "26.000", "sem gelo", "2"}, {"CodProdutos", "Descricao", "Quantidade", "ValorUnitario", "ValorTotal", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item.Element(n).Value))
+            Dim venda As XElement = erp.Argumentos("GravaPreVenda")
+            Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
+            Assert.Equal({"1", "9", "123", "Bar do Zé", "12345678901", "4", "3"},
+                         {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroControle"), campo("DescricaoConsumidorFinal"), campo("CPFCNPJConsumidorFinal"), campo("CodUsuario"), campo("CodStatusPreVenda")})
+            Dim item As XElement = venda.Descendants("Itens").Single()
+            Assert.Equal({"10", "Bitter", "2.5", "10.40", "26.000", "sem gelo", "2"}, {"CodProdutos", "Descricao", "Quantidade", "ValorUnitario", "ValorTotal", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item.Element(n).Value))
+        End Using
         Assert.Empty(Directory.GetFiles(Pasta, "*.txt"))
         Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
+    End Sub
+
+    <Fact>
+    Public Sub TillSalesAreSentToTheERPAndMarkedAsUpdated()
+        Using sql As New SqlServerStub, erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "VerificaConexao", "true", "456"))
+            sql.Configura(New Configuracoes With {.UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url})
+            Dim db As New MOD_DB
+            For Each comando In {
+                "Create Table TAB_SincVendas (Cod int, IDVenda varchar(40), CodEmpresas int, CodClientes int, DataEmissao datetime, HoraEmissao varchar(8), NumeroNota varchar(10), Serie varchar(3), " &
+                "CodNaturezaOperacao int, DataSaida datetime, HoraSaida varchar(8), Especie varchar(5), ValorTotalProduto money, ValorTotalServico money, ValorTotalNota money, CodFuncionarios int, " &
+                "CodFuncionariosSuplente int, ValorFrete money, CodTransportadores int, ValorDesconto money, PercentualDesconto decimal(9,2), ValorAcrescimo money, PercentualAcrescimo decimal(9,2), " &
+                "ValorDespesas money, CodBancos int, CodPlanoContas int, MensagemNota varchar(200), CodTerminal int, CodPreVenda varchar(10), CodCentrosCusto int, UsuarioLiberacao varchar(20), " &
+                "SenhaLiberacao varchar(20), ValorIRRF money, Origem varchar(10), PercentualComissaoNota decimal(9,2), DataHoraVenda varchar(20), DataHoraFaturamento varchar(20), DataHoraEntrega varchar(20), " &
+                "CNPJCPFCliente varchar(18), DescricaoCliente varchar(60), Modelo varchar(5), ValorBaseICM money, ValorICM money, ValorICMIsento money, ValorICMOutras money, ValorISSQN money, NFeID varchar(50), " &
+                "NFeProtocoloEnvio varchar(20), NFeProtocoloCancelamento varchar(20), NFeLote varchar(20), NFeContingencia int, NFeTipoAmbiente int, NFeDataRecebimento varchar(20), NFeXMLDistribuicao varchar(100), " &
+                "AlvoLin varchar(5), Cancelamento bit, EmailAlertaEnviado bit, CodUsuariosCriacao int, DescricaoTransportador varchar(60), EmailEnviado int, Atualizado bit, Status varchar(200))",
+                "Create Table TAB_SincVendasItens (IDVenda varchar(40), CodProdutos int, Quantidade decimal(18,3), Unitario money, Total money)",
+                "Create Table TAB_SincVendasFormasPagamento (IDVenda varchar(40), CodFormasPagamento int, Valor money)",
+                "Create Table TAB_SincVendasItensLote (IDVenda varchar(40), CodProdutos int, Lote varchar(13))",
+                "Insert Into TAB_SincVendas (Cod, IDVenda, CodEmpresas, CodClientes, DataEmissao, NumeroNota, Serie, CodNaturezaOperacao, ValorTotalNota, CodFuncionarios, ValorFrete, " &
+                "CodTerminal, NFeDataRecebimento, AlvoLin, Cancelamento, EmailAlertaEnviado, CodUsuariosCriacao) Values (1, 'V-1', 1, 9, getdate(), '77', '1', 5, 25, 3, 0, 2, '', 'TRUE', 0, 0, 8)",
+                "Insert Into TAB_SincVendasItens Values ('V-1', 10, 2, 12.5, 25)",
+                "Insert Into TAB_SincVendasFormasPagamento Values ('V-1', 1, 25)"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+
+            Using frm As New frmPrincipal
+                GetType(frmPrincipal).GetMethod("MudaStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                frm.ImportaNotas(frm.CarregaFilaVendasPDV())
+            End Using
+
+            Dim cupom As XElement = erp.Argumentos("GravaCupomNFCe")
+            Dim campo = Function(nome As String) cupom.Element(XName.Get(nome, "http://tempuri.org/")).Value
+            Assert.Equal({"1", "9", "77", "5", "3", "2", "8"}, {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroNota"), campo("CodNaturezaOperacao"), campo("CodFuncionarios"), campo("CodTerminal"), campo("CodUsuario")})
+            Dim item As XElement = cupom.Descendants("it").Single()
+            Assert.Equal({"10", "12.5000", "25.0000"}, {"CodProdutos", "ValorUnitario", "ValorTotal"}.Select(Function(n) item.Element(n).Value))
+            Dim venda As DataRow = db.GeraTabela("Select Atualizado, NumeroNota From TAB_SincVendas").Rows(0)
+            Assert.True(CBool(venda("Atualizado")))
+            Assert.Equal("456", venda("NumeroNota").ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QionOrdersAreSentToTheERPAndMarkedWithTheERPCodes()
+        Using sql As New SqlServerStub, erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "VerificaConexao", "true", "70"))
+            sql.Configura(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.Pedidos_Qion, .UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url})
+            Dim db As New MOD_DB
+            For Each comando In {
+                "Create Schema qion",
+                "Create Table qion.Qion_Pedido (idPedido int, numeroPedido int, observacaoPedido varchar(100), observacaoEntrega varchar(100), dataPedido datetime, idTipoPedido int, idLocal int, " &
+                "idUsuario int, idLocalFilialVenda int, IDCondicaoPagamento int, idnGravadoErp bit, dataHoraAtualizacaoErp datetime, numeroPedidoERP int, codigoERP int)",
+                "Create Table qion.Qion_PedidoProduto (idPedido int, idProduto int, idTabelaPreco int, precoVenda money, quantidade decimal(18,3), idnGravadoErp bit, dataHoraAtualizacaoErp datetime, codigoERP int)",
+                "Create Table TAB_PedidosItens (Cod int, CodPedidos int, CodProdutos int)",
+                "Insert Into qion.Qion_Pedido (idPedido, numeroPedido, observacaoPedido, observacaoEntrega, dataPedido, idTipoPedido, idLocal, idUsuario, idLocalFilialVenda, IDCondicaoPagamento) " &
+                "Values (4, 900, 'urgente', 'portaria', getdate(), 2, 9, 3, 1, 6)",
+                "Insert Into qion.Qion_PedidoProduto (idPedido, idProduto, idTabelaPreco, precoVenda, quantidade) Values (4, 10, 1, 12.5, 2)",
+                "Insert Into TAB_PedidosItens Values (81, 70, 10)"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+
+            Using frm As New frmPrincipal
+                GetType(frmPrincipal).GetMethod("MudaStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+                Dim fila = GetType(frmPrincipal).GetMethod("CarregaFilaPorjetoQion", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {""})
+                GetType(frmPrincipal).GetMethod("ImportaPedidosProjetoQion", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {fila})
+            End Using
+
+            Dim pedido As XElement = erp.Argumentos("GravaPedido")
+            Dim campo = Function(nome As String) pedido.Element(XName.Get(nome, "http://tempuri.org/")).Value
+            Assert.Equal({"1", "900", "9", "2", "3", "urgente portaria", "6"}, {campo("CodEmpresas"), campo("Numero"), campo("CodClientes"), campo("CodNaturezaOperacao"), campo("CodFuncionarios"), campo("Observacoes"), campo("CodCondicoes")})
+            Dim gravado As DataRow = db.GeraTabela("Select idnGravadoErp, numeroPedidoERP, codigoERP From qion.Qion_Pedido").Rows(0)
+            Assert.True(CBool(gravado("idnGravadoErp")))
+            Assert.Equal({900, 70}, {CInt(gravado("numeroPedidoERP")), CInt(gravado("codigoERP"))})
+            Assert.Equal(81, CInt(db.GeraTabela("Select codigoERP From qion.Qion_PedidoProduto").Rows(0)("codigoERP")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UniagroExportWritesBranchesProductsAndStockReadThroughTheERPAPI()
+        Using erp As New ServicoSoap(
+            Function(caminho, corpo)
+                If corpo.Contains("TAB_Cidades") Then Return "[{""CNPJ"":""11.222.333/0001-44"",""RazaoSocial"":""Agro Ltda"",""NomeFantasia"":""Agro"",""Email"":""a@b.c"",""Endereco"":""Rua A"",""EnderecoNr"":""5"",""Complemento"":"""",""Bairro"":""Centro"",""CEP"":""89010-000"",""Cidade"":""Blumenau"",""Telefone"":""4733"",""Status"":""A""}]"
+                If corpo.Contains("SaldoPedidosVenda") Then Return "[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""SaldoPedidosVenda"":2.0,""SaldoVendaEntregaFutura"":0.0,""SaldoPreVenda"":1.0}]"
+                If corpo.Contains("ValidadeLote") Then Return "[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""Lote"":""L1"",""ValidadeLote"":""31/12/2027"",""EstoqueAtual"":12.0,""VolumeEmbalagemVenda"":4.0}]"
+                Return "[{""CodProdutos"":10,""Descricao"":""Herbicida 5L"",""CodigoUniAgro"":""U77"",""TipoEmbalagemVenda"":""GL"",""VolumeEmbalagemVenda"":5.0,""Status"":""A""}]"
+            End Function, False)
+            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .UrlSistema = erp.Url.Replace("ws.asmx", ""), .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
+
+            Using frm As New frmUniagro
+                GetType(frmUniagro).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
+                Assert.Equal("", GetType(frmUniagro).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Assert.Equal(4, erp.Pedidos.Count)
+            Dim hoje As String = Format(Today, "yyyyMMdd")
+            Assert.StartsWith("11222333000144;Agro Ltda;Agro;a@b.c;Rua A;5;;Centro;89010000;Blumenau;", File.ReadAllLines(Pasta & "UNIAGRO_CADFILIAL_" & hoje & ".txt").Single())
+            Assert.Contains("Herbicida 5L", File.ReadAllLines(Pasta & "UNIAGRO_CADPROD_" & hoje & ".txt").Single())
+            Dim estoque As String() = File.ReadAllLines(Pasta & "UNIAGRO_POSEST_" & hoje & ".txt")
+            Assert.Equal(2, estoque.Length)
+            Assert.StartsWith("EF", estoque(0))
+            Assert.StartsWith("EC", estoque(1))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NeogridExportWritesItsReportsAndAdvancesTheFileSequence()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .SeqArquivo = "7", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+
+            Using frm As New frmNeogrid
+                Assert.Equal("", GetType(frmNeogrid).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Dim arquivos As String() = Directory.GetFiles(Pasta).Select(Function(f) Path.GetFileName(f)).ToArray()
+            For Each relatorio In {"RELCLI_11222333000144_", "RELVEN_11222333000144_", "RELPRO_11222333000144_", "RELEST_11222333000144_", "VENDAS_11222333000144_"}
+                Assert.Contains(arquivos, Function(f) f.StartsWith(relatorio))
+            Next
+            Dim config As New Configuracoes
+            Serializacao(Of Configuracoes).Deserialize(config, Enumerados.pathArquivo.Configuracao)
+            Assert.Equal("8", config.SeqArquivo)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SettingsScreenShowsAndSavesTheSettingsOfTheSyncType()
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.TELTENIX, .Diretorio = "C:\antes\", .ValorLimiteCredito = 250}, Enumerados.pathArquivo.Configuracao)
+        Dim campo = Function(dono As Object, nome As String) CType(dono.GetType().GetProperty(nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dono), Control)
+        ' Closes the notice the screen shows after saving.
+        Dim fechaAviso As New Timer With {.Interval = 200}
+        AddHandler fechaAviso.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList().ForEach(Sub(f) f.Close())
+
+        Using frm As New frmConfiguracoes
+            frm.Show()
+            Assert.Equal("C:\antes\", campo(ucConfiguracoesTELTENIX.Instance, "txtDiretorioSalvarTELTENIX").Text)
+            Assert.Equal("250,00", campo(ucConfiguracoesTELTENIX.Instance, "txtValorCreditoTELTENIX").Text)
+
+            campo(ucConfiguracoesTELTENIX.Instance, "txtDiretorioSalvarTELTENIX").Text = "D:\depois\"
+            campo(ucConfiguracoesTELTENIX.Instance, "txtValorCreditoTELTENIX").Text = "300,50"
+            fechaAviso.Start()
+            GetType(frmConfiguracoes).GetMethod("BtnOK_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+            fechaAviso.Stop()
+        End Using
+
+        Dim salvo As New Configuracoes
+        Serializacao(Of Configuracoes).Deserialize(salvo, Enumerados.pathArquivo.Configuracao)
+        Assert.Equal(Enumerados.TipoSincronizador.TELTENIX, CType(salvo.TipoSincronizador, Enumerados.TipoSincronizador))
+        Assert.Equal("D:\depois\", salvo.Diretorio)
+        Assert.Equal(300.5D, salvo.ValorLimiteCredito)
+    End Sub
+
+    <Fact>
+    Public Sub AcceraExportReadsTheERPThroughItsAPIAndWritesItsSixFiles()
+        Using erp As New ServicoSoap(Function(caminho, corpo) If(corpo.Contains("Select CNPJ From TAB_Empresas Where Cod"), "[{""CNPJ"":""11222333000144""}]", "[]"), False)
+            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodEmpresasMatriz = "1", .CodFornecedores = "50",
+                .UrlSistema = erp.Url.Replace("ws.asmx", ""), .TokenApi = "tk1", .SeqArquivo = "1"}, Enumerados.pathArquivo.Configuracao)
+
+            Using frm As New frmRalsarexAccera
+                GetType(frmRalsarexAccera).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
+                GetType(frmRalsarexAccera).GetField("DataMovimento", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today.AddDays(-1))
+                Assert.Equal("", GetType(frmRalsarexAccera).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Assert.All(erp.Pedidos, Sub(p) Assert.Contains("""SQL"":", p))
+            For Each arquivo In {"ACC_CADSITE_", "ACC_PDVS_", "ACC_CADPROD_", "ACC_SELLOUT_", "ACC_POSESTQ_", "ACC_NFS_"}
+                Assert.True(File.Exists(Pasta & arquivo & Format(Today, "yyyyMMdd") & ".TXT"), arquivo)
+            Next
+            Assert.Contains("11222333000144", File.ReadAllText(Pasta & "ACC_CADSITE_" & Format(Today, "yyyyMMdd") & ".TXT"))
+        End Using
     End Sub
 
     <Fact>
