@@ -212,11 +212,11 @@ namespace Jalritor.CT_e
                     cte.DataHoraAutorizacao = FormatHelper.DataHora(dataEvento, FormatHelper.FormatHoraMinuto.HH_MM_SS);
                 }
 
-                cte.Situacao = (int)CTeSituacao.Autorizado;
+                cte.Situacao = (int)SituacaoCTe.Autorizado;
             }
             else
             {
-                cte.Situacao = (int)CTeSituacao.Falha;
+                cte.Situacao = (int)SituacaoCTe.Falha;
             }
         }
     }

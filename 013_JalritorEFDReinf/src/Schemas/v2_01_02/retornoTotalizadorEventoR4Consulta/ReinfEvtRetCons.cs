@@ -7,7 +7,7 @@ namespace Jalritor.EFDReinf.Schemas.v2_01_02.retornoTotalizadorEventoR4Consulta 
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtRetCons/v2_01_02")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    public class ReinfEvtRetCons {
+    public partial class ReinfEvtRetCons {
         
         private ReinfEvtRetConsIdeEvento ideEventoField;
         
