@@ -3,6 +3,8 @@ using Jalritor.EFDReinf.UtilReinf;
 using Jalritor.EFDReinf.Schemas.v1_05_01.retornoRecibosChaveEvento;
 using System.Xml;
 using Evvavex.Serialization.Xml;
+using XmlHelper = Evvavex.Serialization.Xml.XmlHelper;
+using Reinf = Jalritor.EFDReinf.Schemas.v1_05_01.retornoRecibosChaveEvento.Reinf;
 
 namespace Jalritor.EFDReinf.Recibos
 {
