@@ -168,26 +168,29 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal(string.Empty, FuncoesHelper.CalcularLinhaDigitavel(errado));
         }
 
-        [Fact]
-        public void RemessaPagamentoPadraoFebrabanDoBancoDoBrasilEscreveSegmentosJeJ52()
+        static MV_Titulo NovoTitulo() => new MV_Titulo
         {
-            string codigoBarras = "34191" + "1153" + "0000020000" + "1090000012345678901234500";
-            var titulo = new MV_Titulo
-            {
-                CodigoBarras = codigoBarras.Substring(0, 44), FornecedorNome = "Fornecedor Ltda", FornecedorCNPJCPF = "11222333000181",
-                DataVencimento = Vencimento, DataPagamento = Vencimento, ValorTitulo = 200m, ValorPagamento = 200m, NumeroSequencia = "55"
-            };
-            var emitente = new MV_EmitenteBanco
+            CodigoBarras = ("34191" + "1153" + "0000020000" + "1090000012345678901234500").Substring(0, 44),
+            FornecedorNome = "Fornecedor Ltda", FornecedorCNPJCPF = "11222333000181",
+            DataVencimento = Vencimento, DataPagamento = Vencimento.AddDays(1), ValorTitulo = 200m, ValorPagamento = 200m, NumeroSequencia = "55"
+        };
+
+        static Entidades.MV_Arquivo RemessaPagamentoBB(MV_Titulo titulo) => new Pagamento.Remessa.Remessa().Gerar(new MV_RemessaPagamento
+        {
+            Titulos = { titulo }, Layout = Layout.PadraoFebraban, TipoArquivo = TipoArquivo.Sistema, SequenciaArquivo = 2,
+            EmitenteBanco = new MV_EmitenteBanco
             {
                 NumeroBanco = 1, Emi_CNPJ = "12345678000195", Emi_RazaoSocial = "Empresa Teste", Emi_Endereco = "Rua A", Emi_Numero = "10",
                 Emi_Complemento = "", Emi_Bairro = "Centro", Emi_Cidade = "Porto Alegre", Emi_CEP = "90000-000", Emi_Estado = "RS",
                 Convenio = "123456789", Agencia = "3069", DigitoAgencia = "5", Conta = "123456", DigitoConta = "7"
-            };
+            }
+        });
 
-            var arquivo = new Pagamento.Remessa.Remessa().Gerar(new MV_RemessaPagamento
-            {
-                Titulos = { titulo }, EmitenteBanco = emitente, Layout = Layout.PadraoFebraban, TipoArquivo = TipoArquivo.Sistema, SequenciaArquivo = 2
-            });
+        [Fact]
+        public void RemessaPagamentoPadraoFebrabanDoBancoDoBrasilEscreveSegmentosJeJ52()
+        {
+            var titulo = NovoTitulo();
+            var arquivo = RemessaPagamentoBB(titulo);
 
             var l = Linhas(arquivo.Conteudo);
             // File header, batch header, J, J-52, batch trailer, file trailer.
@@ -201,10 +204,48 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal(titulo.CodigoBarras, j.Substring(17, 44));
             Assert.Equal("FORNECEDOR LTDA", j.Substring(61, 30).TrimEnd());
             Assert.Equal("000000000020000", j.Substring(99, 15));
+            Assert.Equal("15072025", j.Substring(144, 8));
             Assert.Equal("000000000020000", j.Substring(152, 15));
             Assert.Equal("52", l[3].Substring(17, 2));
             Assert.Equal("2011222333000181", l[3].Substring(75, 16));
             Assert.EndsWith(".TXT", arquivo.Nome);
+        }
+
+        [Fact]
+        public void RetornoPagamentoLeOsSegmentosJDoArquivoDoBanco()
+        {
+            // The bank answers with the file it was sent, marked as a return (143 = 2) with its
+            // occurrence codes (231-240).
+            var l = Linhas(RemessaPagamentoBB(NovoTitulo()).Conteudo)
+                .Select((x, i) => i == 0 ? x.Substring(0, 142) + "2" + x.Substring(143) : x)
+                .Select(x => x.Substring(13, 1) == "J" ? x.Substring(0, 230) + "00BD      " : x);
+            string caminho = Path.GetTempFileName();
+            File.WriteAllLines(caminho, l);
+
+            var lista = new Pagamento.Retorno().CarregaRetorno(caminho, 1);
+            File.Delete(caminho);
+
+            // One entry for the J segment; the J-52 beside it is skipped.
+            var r = Assert.Single(lista);
+            Assert.Equal(NovoTitulo().CodigoBarras, r.CodigoBarras);
+            Assert.Equal("FORNECEDOR LTDA", r.Fornecedor);
+            Assert.Equal("55", r.Numero);
+            Assert.Equal(Vencimento, r.DataVencimento);
+            Assert.Equal(Vencimento.AddDays(1), r.DataPagamento);
+            Assert.Equal(200m, r.ValorPago);
+            Assert.Equal("00BD      ", r.OcorrenciaCodigoMotivo);
+            Assert.Equal(new[] { "00", "BD" }, r.TiposRetornosDescricoes.Keys);
+            Assert.Equal(DateTime.Today, r.DataOcorrencia);
+        }
+
+        [Fact]
+        public void RetornoPagamentoRecusaUmArquivoDeRemessa()
+        {
+            string caminho = Path.GetTempFileName();
+            File.WriteAllText(caminho, RemessaPagamentoBB(NovoTitulo()).Conteudo);
+            var erro = Assert.ThrowsAny<Exception>(() => new Pagamento.Retorno().CarregaRetorno(caminho, 1));
+            File.Delete(caminho);
+            Assert.Contains("arquivo de remessa", erro.Message);
         }
     }
 }
