@@ -2,6 +2,7 @@ using Evvavex.Serialization.Json;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 using Jalritor.Integracoes.Mensagens.Whatsapp.Entidades;
+using Jalritor.Integracoes.Mensagens.Whatsapp.Funcionalidades;
 using Jalritor.Util;
 using Jalritor.Util.API;
 using System;
