@@ -40,7 +40,7 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
         /// Only variants already linked to the store and not marked for deletion are sent; the
         /// first failure stops the loop and is stored on the product.
         /// </summary>
-        public Produto Integrar(Produto produto)
+        public Entidades.Produto Integrar(Entidades.Produto produto)
         {
             try
             {

@@ -41,7 +41,7 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
         /// A product without variants gets one default variant "&lt;Cod&gt;-0" so stock and price
         /// go through the variant loops; negative stock becomes 0.
         /// </summary>
-        public static void AjustaProduto(Produto produto)
+        public static void AjustaProduto(Entidades.Produto produto)
         {
             if (!produto.Excluir)
             {

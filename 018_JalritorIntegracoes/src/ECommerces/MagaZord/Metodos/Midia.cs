@@ -43,7 +43,7 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
         /// Each image is handled on its own: a failure is stored on that image and the loop goes
         /// on, but a token failure stops all of them.
         /// </summary>
-        internal void Integrar(Produto produto)
+        internal void Integrar(Entidades.Produto produto)
         {
 
             foreach (var imagem in produto.Imagens)

@@ -34,7 +34,7 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
             });
         }
 
-        public Produto Integrar(Produto produto)
+        public Entidades.Produto Integrar(Entidades.Produto produto)
         {
             try
             {
