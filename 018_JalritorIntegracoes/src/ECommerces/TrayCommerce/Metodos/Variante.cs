@@ -62,8 +62,8 @@ namespace Jalritor.Integracoes.ECommerces.TrayCommerce.Metodos
         }
         private void Post(Entidades.ProdutoVariante variante)
         {
-            TrayCommerce.Model.Variant post = new TrayCommerce.Model.Variant();
-            TrayCommerce.Model.Response response = new TrayCommerce.Model.Response();
+            Model.Variant post = new Model.Variant();
+            Model.Response response = new Model.Response();
             post.product_id = this.product_id;
             // Two attributes are sent only when Linha and Coluna are both filled. Otherwise one
             // attribute holds both: Linha "M" and Coluna "Azul" give "M-Azul", and an empty Coluna
@@ -119,7 +119,7 @@ namespace Jalritor.Integracoes.ECommerces.TrayCommerce.Metodos
                 var json = Evvavex.Serialization.Json.JsonHelper.SerializeObject(post);
                 Comunicacao comunicacao = new Comunicacao(this.urlComunicacao, "/variants/", "");
                 var result = comunicacao.PostJsonAsync(json, this.dictionary);
-                response = Evvavex.Serialization.Json.JsonHelper.DeserializeObject<TrayCommerce.Model.Response>(result);
+                response = Evvavex.Serialization.Json.JsonHelper.DeserializeObject<Model.Response>(result);
                 // Only 201 counts as created. The store's id is kept so the next run updates this
                 // variant instead of creating it again.
                 if (response.code == 201)
@@ -152,8 +152,8 @@ namespace Jalritor.Integracoes.ECommerces.TrayCommerce.Metodos
         }
         private void Put(Entidades.ProdutoVariante variante)
         {
-            TrayCommerce.Model.Variant post = new TrayCommerce.Model.Variant();
-            TrayCommerce.Model.Response response = new TrayCommerce.Model.Response();
+            Model.Variant post = new Model.Variant();
+            Model.Response response = new Model.Response();
             post.product_id = this.product_id;
             if(this.eCommerceConfiguracao.TipoCadastroVariacaoProdutoTrayCommerce == Entidades.TipoCadastroVariacaoProdutoTrayCommerce.VariacaoDupla
                 && (!string.IsNullOrEmpty(variante.Linha)
@@ -227,7 +227,7 @@ namespace Jalritor.Integracoes.ECommerces.TrayCommerce.Metodos
                 var json = Evvavex.Serialization.Json.JsonHelper.SerializeObject(post);
                 Comunicacao comunicacao = new Comunicacao(this.urlComunicacao, "/variants/" + variante.CodigoVarianteIntegracao.ToString(), "");
                 var result = comunicacao.PutJsonAsync(json, this.dictionary);
-                response = Evvavex.Serialization.Json.JsonHelper.DeserializeObject<TrayCommerce.Model.Response>(result);
+                response = Evvavex.Serialization.Json.JsonHelper.DeserializeObject<Model.Response>(result);
                 // An update is accepted only with code 200.
                 if (response.code == 200)
                 {
@@ -274,12 +274,12 @@ namespace Jalritor.Integracoes.ECommerces.TrayCommerce.Metodos
         }
         private void Delete(Entidades.ProdutoVariante variante)
         {
-            TrayCommerce.Model.Response response = new TrayCommerce.Model.Response();
+            Model.Response response = new Model.Response();
             try
             {
                 Comunicacao comunicacao = new Comunicacao(this.urlComunicacao, "/variants/" + variante.CodigoVarianteIntegracao.ToString(), "");
                 var result = comunicacao.DeleteAsync(this.dictionary);
-                response = Evvavex.Serialization.Json.JsonHelper.DeserializeObject<TrayCommerce.Model.Response>(result);
+                response = Evvavex.Serialization.Json.JsonHelper.DeserializeObject<Model.Response>(result);
                 // On success the integration code is cleared and the variant is flagged "EXCLUIR"
                 // in upper case, which differs from the "Excluir" set when the store rejects the
                 // id.
