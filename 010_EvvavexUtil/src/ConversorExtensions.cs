@@ -20,6 +20,12 @@ namespace Evvavex.Util
         public static DateTime Date(this object valor) => ConversorHelper.Date(valor);
         public static DateTime? DateNull(this object valor) => ConversorHelper.DateNull(valor);
         public static bool IsNumeric(this object valor) => ConversorHelper.IsNumeric(valor);
+        public static int ToInt(this object valor) => ConversorHelper.Int(valor);
+        public static int ConvertInt(this object valor) => ConversorHelper.Int(valor);
+        public static decimal ToDecimal(this object valor) => ConversorHelper.Decimal(valor);
+        public static bool ToBool(this object valor) => ConversorHelper.Bool(valor);
+        public static bool IsNullOrEmpty(this string texto) => string.IsNullOrEmpty(texto);
+        public static bool ValidaOperacoesSQL(this string sql, bool palavraInteira = true) => ValidacoesHelper.ValidaOperacoesSQL(sql, palavraInteira);
 
         public static decimal Round(this decimal valor, int casasDecimais = 2) => ConversorHelper.Round(valor, casasDecimais);
         public static decimal Round(this decimal? valor, int casasDecimais = 2) => ConversorHelper.Round(valor.GetValueOrDefault(), casasDecimais);
