@@ -2,7 +2,6 @@ using Evvavex.Serialization;
 using Evvavex.Util;
 using Jalritor.Util.API;
 using Jalritor.NFS_e.Entidade;
-using Jalritor.NFS_e.Entidade.TipoDados;
 using Jalritor.NFS_e.IssCuritiba_1_0.Serializacao.servico_nfse;
 using Jalritor.NFS_e.UtilNfse;
 using System;

@@ -5,7 +5,6 @@ using System.Security.Cryptography.X509Certificates;
 using System.Net;
 using Jalritor.NFS_e.Entidade;
 using Jalritor.NFS_e.UtilNfse;
-using Jalritor.NFS_e.Entidade.TipoDados;
 
 namespace Jalritor.NFS_e.IssCuritiba_1_0
 {

@@ -2,7 +2,7 @@ using System.Data.SqlClient;
 using System.Security.Cryptography.X509Certificates;
 using System.ServiceModel;
 using System.Xml;
-using Jalritor.Entidade.UtilHelper;
+using Evvavex.Util;
 using Nfse = Jalritor.NFS_e.NFSe_Services_IssOnline_4R_2_0_RecepcionarLoteRPS_Prod;
 using NfseHom = Jalritor.NFS_e.NFSe_Services_IssOnline_4R_2_0_RecepcionarLoteRPS_Hom;
 

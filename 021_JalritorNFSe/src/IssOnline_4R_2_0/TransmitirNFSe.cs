@@ -1,4 +1,4 @@
-using Jalritor.Entidade.UtilHelper;
+using Evvavex.Util;
 using Jalritor.NFS_e.IssOnline_4R_2_0.Serializacao;
 using System;
 using System.Collections.Generic;
