@@ -66,7 +66,63 @@ namespace Jalritor.NFS_e.NFSe_Services_IssWeb_2_02
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcIdentificacaoIntermediario
+    {
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcCompNfse
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class ListaMensagemRetorno
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoTomadoEnvioPeriodoEmissao
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoTomadoEnvioPeriodoCompetencia
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoPrestadoEnvioPeriodoEmissao
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoPrestadoEnvioPeriodoCompetencia
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseFaixaRespostaListaNfse
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoPrestadoRespostaListaNfse
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoTomadoRespostaListaNfse
     {
     }
 
@@ -234,6 +290,12 @@ namespace Jalritor.NFS_e.NFSe_Services_IssWeb_2_02
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcPedidoCancelamento
+    {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class tcCancelamentoNfse
     {
     }
@@ -285,6 +347,139 @@ namespace Jalritor.NFS_e.NFSe_Services_IssWeb_2_02
     [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
     public partial class CancelarNfseEnvio
     {
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class EnviarLoteRpsResposta
+    {
+        public string NumeroLote { get; set; }
+        public DateTime DataRecebimento { get; set; }
+        public string Protocolo { get; set; }
+        public ListaMensagemRetorno ListaMensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseRpsResposta
+    {
+        public tcCompNfse CompNfse { get; set; }
+        public ListaMensagemRetorno ListaMensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class GerarNfseResposta
+    {
+        public ListaNfse ListaNfse { get; set; }
+        public ListaMensagemRetorno ListaMensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class CancelarNfseResposta
+    {
+        public tcRetCancelamentoNfse RetCancelamento { get; set; }
+        public ListaMensagemRetorno ListaMensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcRetCancelamentoNfse
+    {
+        public tcCancelamentoNfse NfseCancelamento { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarLoteRpsResposta
+    {
+        public sbyte Situacao { get; set; }
+        public ListaNfse ListaNfse { get; set; }
+        public ListaMensagemRetorno ListaMensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class SubstituirNfseEnvio
+    {
+        public tcSubstituirNfse SubstituicaoNfse { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcSubstituirNfse
+    {
+        public tcPedidoCancelamento Pedido { get; set; }
+        public tcDeclaracaoPrestacaoServico Rps { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class SubstituirNfseResposta
+    {
+        public tcRetSubstituicao RetSubstituicao { get; set; }
+        public ListaMensagemRetorno ListaMensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcRetSubstituicao
+    {
+        public tcCompNfse NfseSubstituida { get; set; }
+        public tcCompNfse NfseSubstituidora { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoPrestadoEnvio
+    {
+        public tcIdentificacaoPrestador Prestador { get; set; }
+        public string NumeroNfse { get; set; }
+        public ConsultarNfseServicoPrestadoEnvioPeriodoEmissao PeriodoEmissao { get; set; }
+        public ConsultarNfseServicoPrestadoEnvioPeriodoCompetencia PeriodoCompetencia { get; set; }
+        public tcIdentificacaoTomador Tomador { get; set; }
+        public tcIdentificacaoIntermediario Intermediario { get; set; }
+        public int Pagina { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoPrestadoResposta
+    {
+        public ConsultarNfseServicoPrestadoRespostaListaNfse ListaNfse { get; set; }
+        public ListaMensagemRetorno ListaMensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoTomadoEnvio
+    {
+        public tcIdentificacaoPrestador Prestador { get; set; }
+        public string NumeroNfse { get; set; }
+        public ConsultarNfseServicoTomadoEnvioPeriodoEmissao PeriodoEmissao { get; set; }
+        public ConsultarNfseServicoTomadoEnvioPeriodoCompetencia PeriodoCompetencia { get; set; }
+        public tcIdentificacaoTomador Tomador { get; set; }
+        public tcIdentificacaoIntermediario Intermediario { get; set; }
+        public int Pagina { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseServicoTomadoResposta
+    {
+        public ConsultarNfseServicoTomadoRespostaListaNfse ListaNfse { get; set; }
+        public ListaMensagemRetorno ListaMensagemRetorno { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class ConsultarNfseFaixaResposta
+    {
+        public ConsultarNfseFaixaRespostaListaNfse ListaNfse { get; set; }
+        public ListaMensagemRetorno ListaMensagemRetorno { get; set; }
     }
 
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd", IncludeInSchema = false)]
