@@ -1,0 +1,222 @@
+// ABRASF NFS-e layout classes (xsd.exe style) with the members this provider's code uses.
+using System;
+using System.Xml.Serialization;
+
+namespace Jalritor.NFS_e.IssOnline_4R_2_0.Serializacao
+{
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcCpfCnpj
+    {
+        [XmlElement("Cnpj", typeof(string))]
+        [XmlElement("Cpf", typeof(string))]
+        [XmlChoiceIdentifier("ItemElementName")]
+        public string Item { get; set; }
+        [XmlIgnore]
+        public ItemChoiceType ItemElementName { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcEndereco
+    {
+        public string Endereco { get; set; }
+        public string Numero { get; set; }
+        public string Complemento { get; set; }
+        public string Bairro { get; set; }
+        public int CodigoMunicipio { get; set; }
+        [XmlIgnore]
+        public bool CodigoMunicipioSpecified { get; set; }
+        public string Uf { get; set; }
+        public string Cep { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcContato
+    {
+        public string Telefone { get; set; }
+        public string Email { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcIdentificacaoRps
+    {
+        public string Numero { get; set; }
+        public string Serie { get; set; }
+        public sbyte Tipo { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcIdentificacaoPrestador
+    {
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcIdentificacaoTomador
+    {
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcDadosTomador
+    {
+        public tcIdentificacaoTomador IdentificacaoTomador { get; set; }
+        public string RazaoSocial { get; set; }
+        public tcEndereco Endereco { get; set; }
+        public tcContato Contato { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcValoresDeclaracaoServico
+    {
+        public decimal ValorServicos { get; set; }
+        public decimal ValorDeducoes { get; set; }
+        [XmlIgnore]
+        public bool ValorDeducoesSpecified { get; set; }
+        public decimal ValorPis { get; set; }
+        [XmlIgnore]
+        public bool ValorPisSpecified { get; set; }
+        public decimal ValorCofins { get; set; }
+        [XmlIgnore]
+        public bool ValorCofinsSpecified { get; set; }
+        public decimal ValorInss { get; set; }
+        [XmlIgnore]
+        public bool ValorInssSpecified { get; set; }
+        public decimal ValorIr { get; set; }
+        [XmlIgnore]
+        public bool ValorIrSpecified { get; set; }
+        public decimal ValorCsll { get; set; }
+        [XmlIgnore]
+        public bool ValorCsllSpecified { get; set; }
+        public decimal OutrasRetencoes { get; set; }
+        [XmlIgnore]
+        public bool OutrasRetencoesSpecified { get; set; }
+        public decimal ValorIss { get; set; }
+        [XmlIgnore]
+        public bool ValorIssSpecified { get; set; }
+        public decimal Aliquota { get; set; }
+        [XmlIgnore]
+        public bool AliquotaSpecified { get; set; }
+        public decimal DescontoIncondicionado { get; set; }
+        [XmlIgnore]
+        public bool DescontoIncondicionadoSpecified { get; set; }
+        public decimal DescontoCondicionado { get; set; }
+        [XmlIgnore]
+        public bool DescontoCondicionadoSpecified { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcDadosServico
+    {
+        public tcValoresDeclaracaoServico Valores { get; set; }
+        public sbyte IssRetido { get; set; }
+        public sbyte ResponsavelRetencao { get; set; }
+        [XmlIgnore]
+        public bool ResponsavelRetencaoSpecified { get; set; }
+        public string ItemListaServico { get; set; }
+        public int CodigoCnae { get; set; }
+        [XmlIgnore]
+        public bool CodigoCnaeSpecified { get; set; }
+        public string CodigoTributacaoMunicipio { get; set; }
+        public string Discriminacao { get; set; }
+        public int CodigoMunicipio { get; set; }
+        public sbyte ExigibilidadeISS { get; set; }
+        public int MunicipioIncidencia { get; set; }
+        [XmlIgnore]
+        public bool MunicipioIncidenciaSpecified { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcInfRps
+    {
+        public tcIdentificacaoRps IdentificacaoRps { get; set; }
+        [XmlElement(DataType = "date")]
+        public DateTime DataEmissao { get; set; }
+        public sbyte Status { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcInfDeclaracaoPrestacaoServico
+    {
+        public tcInfRps Rps { get; set; }
+        [XmlElement(DataType = "date")]
+        public DateTime Competencia { get; set; }
+        public tcDadosServico Servico { get; set; }
+        public tcIdentificacaoPrestador Prestador { get; set; }
+        public tcDadosTomador Tomador { get; set; }
+        public sbyte RegimeEspecialTributacao { get; set; }
+        [XmlIgnore]
+        public bool RegimeEspecialTributacaoSpecified { get; set; }
+        public sbyte OptanteSimplesNacional { get; set; }
+        public sbyte IncentivoFiscal { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcDeclaracaoPrestacaoServico
+    {
+        public tcInfDeclaracaoPrestacaoServico InfDeclaracaoPrestacaoServico { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcLoteRps
+    {
+        public string NumeroLote { get; set; }
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+        public int QuantidadeRps { get; set; }
+        public tcLoteRpsListaRps ListaRps { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+        [XmlAttribute]
+        public string versao { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    public partial class EnviarLoteRpsEnvio
+    {
+        public tcLoteRps LoteRps { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    public partial class EnviarLoteRpsSincronoEnvio
+    {
+        public tcLoteRps LoteRps { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcLoteRpsListaRps
+    {
+        public tcDeclaracaoPrestacaoServico Rps { get; set; }
+    }
+
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd", IncludeInSchema = false)]
+    public enum ItemChoiceType
+    {
+        Cnpj,
+        Cpf
+    }
+
+}
