@@ -12,7 +12,6 @@ using Evvavex.Util;
 using Jalritor.NFS_e.Entidade;
 using Jalritor.NFS_e.NFSe_Services_IssWeb_2_02;
 using Jalritor.Util;
-using Jalritor.Util.API.NotaFiscalDeServico;
 
 namespace Jalritor.NFS_e.IssWeb_2_02
 {

@@ -8,12 +8,8 @@ namespace Jalritor.NFS_e.NFSe_Services_IssWeb_2_02
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class tcCpfCnpj
     {
-        [XmlElement("Cnpj", typeof(string))]
-        [XmlElement("Cpf", typeof(string))]
-        [XmlChoiceIdentifier("ItemElementName")]
-        public string Item { get; set; }
-        [XmlIgnore]
-        public ItemChoiceType ItemElementName { get; set; }
+        public string Cnpj { get; set; }
+        public string Cpf { get; set; }
     }
 
     [Serializable]
@@ -480,13 +476,6 @@ namespace Jalritor.NFS_e.NFSe_Services_IssWeb_2_02
     {
         public ConsultarNfseFaixaRespostaListaNfse ListaNfse { get; set; }
         public ListaMensagemRetorno ListaMensagemRetorno { get; set; }
-    }
-
-    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd", IncludeInSchema = false)]
-    public enum ItemChoiceType
-    {
-        Cnpj,
-        Cpf
     }
 
 }

@@ -1,0 +1,51 @@
+using Evvavex.Serialization.Xml;
+using Jalritor.NFS_e.Entidade;
+using Jalritor.NFS_e.NFSe_Services_IssWeb_2_02;
+using System.Security.Cryptography.X509Certificates;
+using System.ServiceModel;
+using System.Xml;
+
+namespace Jalritor.NFS_e.IssWeb_2_02
+{
+    /// <summary>
+    /// Sends the signed batch to the IssWeb 2.02 service, as the 2.01 version does: a new WCF client per
+    /// call, with the service's username and password passed to the operation and the client
+    /// certificate used when the URL is https.
+    /// </summary>
+    internal class Transmissao
+    {
+        X509Certificate2 _certificado;
+        SIS_ServicoNFSe _servicoNFSe;
+
+        internal Transmissao(SIS_ServicoNFSe servicoNFSe, X509Certificate2 certificado)
+        {
+            _certificado = certificado;
+            _servicoNFSe = servicoNFSe;
+        }
+
+        internal string EnviarLoteRpsEnvio(XmlDocument xmlDoc)
+        {
+            BasicHttpBinding binding = new BasicHttpBinding();
+            var https = _servicoNFSe.URLRecepcionarLoteRPS.Contains("https");
+            if (https)
+            {
+                binding.Security.Mode = BasicHttpSecurityMode.Transport;
+                binding.Security.Transport.ClientCredentialType = HttpClientCredentialType.Certificate;
+            }
+
+            System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12;
+
+            EndpointAddress endpoint = new EndpointAddress(_servicoNFSe.URLRecepcionarLoteRPS);
+            IssWebWSClient IssWeb = new IssWebWSClient(binding, endpoint);
+            if (https)
+                IssWeb.ClientCredentials.ClientCertificate.Certificate = _certificado;
+
+            EnviarLoteRpsSincronoEnvio Envio = XmlHelper.Deserialize<EnviarLoteRpsSincronoEnvio>(xmlDoc);
+            EnviarLoteRpsSincronoResposta response = IssWeb.recepcionarLoteRpsSincrono(Envio, _servicoNFSe.Username, _servicoNFSe.Password);
+            IssWeb.Close();
+
+            XmlDocument xmlResposta = XmlHelper.Serialize(response, null);
+            return xmlResposta.InnerXml;
+        }
+    }
+}
