@@ -286,8 +286,31 @@ namespace Jalritor.NFS_e.NFSe_Services_IssWeb_2_02
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcIdentificacaoNfse
+    {
+        public string Numero { get; set; }
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+        public int CodigoMunicipio { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcInfPedidoCancelamento
+    {
+        public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
+        public sbyte CodigoCancelamento { get; set; }
+        [XmlIgnore]
+        public bool CodigoCancelamentoSpecified { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class tcPedidoCancelamento
     {
+        public tcInfPedidoCancelamento InfPedidoCancelamento { get; set; }
     }
 
     [Serializable]
@@ -343,6 +366,7 @@ namespace Jalritor.NFS_e.NFSe_Services_IssWeb_2_02
     [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
     public partial class CancelarNfseEnvio
     {
+        public tcPedidoCancelamento Pedido { get; set; }
     }
 
     [Serializable]
