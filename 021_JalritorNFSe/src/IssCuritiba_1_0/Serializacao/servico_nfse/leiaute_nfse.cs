@@ -104,6 +104,8 @@ namespace Jalritor.NFS_e.IssCuritiba_1_0.Serializacao.servico_nfse
         public tcDadosServico Servico { get; set; }
         public tcIdentificacaoPrestador Prestador { get; set; }
         public tcDadosTomador Tomador { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
     }
 
     [Serializable]
@@ -116,6 +118,35 @@ namespace Jalritor.NFS_e.IssCuritiba_1_0.Serializacao.servico_nfse
         public int QuantidadeRps { get; set; }
         [XmlArrayItem("Rps", IsNullable = false)]
         public tcRps[] ListaRps { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
+    public partial class tcIdentificacaoNfse
+    {
+        public string Numero { get; set; }
+        public string Cnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+        public int CodigoMunicipio { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
+    public partial class tcInfPedidoCancelamento
+    {
+        public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
+        public string CodigoCancelamento { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
+    public partial class tcPedidoCancelamento
+    {
+        public tcInfPedidoCancelamento InfPedidoCancelamento { get; set; }
     }
 
     [Serializable]
@@ -151,6 +182,14 @@ namespace Jalritor.NFS_e.IssCuritiba_1_0.Serializacao.servico_nfse
     {
         public tcIdentificacaoRps IdentificacaoRps { get; set; }
         public tcIdentificacaoPrestador Prestador { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd", IsNullable = false)]
+    public partial class CancelarNfseEnvio
+    {
+        public tcPedidoCancelamento Pedido { get; set; }
     }
 
     [Serializable]
