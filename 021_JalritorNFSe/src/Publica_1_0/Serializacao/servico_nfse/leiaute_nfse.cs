@@ -122,6 +122,23 @@ namespace Jalritor.NFS_e.Publica_1_0.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.publica.inf.br")]
+    public partial class tcInfPedidoCancelamento
+    {
+        public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
+        public string CodigoCancelamento { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.publica.inf.br")]
+    public partial class tcPedidoCancelamento
+    {
+        public tcInfPedidoCancelamento InfPedidoCancelamento { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.publica.inf.br")]
     [XmlRoot(Namespace = "http://www.publica.inf.br", IsNullable = false)]
     public partial class EnviarLoteRpsEnvio
     {
@@ -153,6 +170,14 @@ namespace Jalritor.NFS_e.Publica_1_0.Serializacao.servico_nfse
     {
         public tcIdentificacaoRps IdentificacaoRps { get; set; }
         public tcIdentificacaoPrestador Prestador { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.publica.inf.br")]
+    [XmlRoot(Namespace = "http://www.publica.inf.br", IsNullable = false)]
+    public partial class CancelarNfseEnvio
+    {
+        public tcPedidoCancelamento Pedido { get; set; }
     }
 
     [Serializable]
