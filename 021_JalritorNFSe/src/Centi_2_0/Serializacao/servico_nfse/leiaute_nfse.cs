@@ -215,6 +215,35 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
+    public partial class tcIdentificacaoNfse
+    {
+        public string Numero { get; set; }
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+        public int CodigoMunicipio { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
+    public partial class tcInfPedidoCancelamento
+    {
+        public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
+        public sbyte CodigoCancelamento { get; set; }
+        [XmlIgnore]
+        public bool CodigoCancelamentoSpecified { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
+    public partial class tcPedidoCancelamento
+    {
+        public tcInfPedidoCancelamento InfPedidoCancelamento { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
     [XmlRoot(Namespace = "http://www.centi.com.br/files/nfse.xsd", IsNullable = false)]
     public partial class GerarNfseEnvio
     {
@@ -228,6 +257,14 @@ namespace Jalritor.NFS_e.Centi_2_0.Serializacao.servico_nfse
     {
         public tcIdentificacaoRps IdentificacaoRps { get; set; }
         public tcIdentificacaoPrestador Prestador { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.centi.com.br/files/nfse.xsd", IsNullable = false)]
+    public partial class CancelarNfseEnvio
+    {
+        public tcPedidoCancelamento Pedido { get; set; }
     }
 
     [XmlType(Namespace = "http://www.centi.com.br/files/nfse.xsd", IncludeInSchema = false)]
