@@ -47,5 +47,31 @@ namespace Jalritor.NFS_e.Pronim_2_03
             WSGeracao.Close();
             return retorno;
         }
+
+        /// <summary>
+        /// CancelarNfse, at the cancellation URL, with the same header and security rules.
+        /// </summary>
+        internal string Cancelar(XmlDocument xmlDoc)
+        {
+            BasicHttpBinding parametrosBinding = new BasicHttpBinding();
+            var https = _servicoNFSe.URLCancelarNfse.Contains("https");
+            if (https)
+            {
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
+                parametrosBinding.Security.Mode = BasicHttpSecurityMode.Transport;
+                parametrosBinding.Security.Transport.ClientCredentialType = HttpClientCredentialType.Certificate;
+            }
+            EndpointAddress enderecoWebService = new EndpointAddress(_servicoNFSe.URLCancelarNfse);
+
+            Cabecalho cabec = new Cabecalho { versao = "2.03" };
+
+            NFSEGeracaoClient WSGeracao = new NFSEGeracaoClient(parametrosBinding, enderecoWebService);
+            if (https)
+                WSGeracao.ClientCredentials.ClientCertificate.Certificate = _certificado;
+
+            string retorno = WSGeracao.CancelarNfse(ref cabec, xmlDoc.InnerXml);
+            WSGeracao.Close();
+            return retorno;
+        }
     }
 }

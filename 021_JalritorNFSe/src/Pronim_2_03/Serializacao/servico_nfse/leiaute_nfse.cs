@@ -203,6 +203,35 @@ namespace Jalritor.NFS_e.Pronim_2_03.Serializacao.servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcIdentificacaoNfse
+    {
+        public string Numero { get; set; }
+        public tcCpfCnpj CpfCnpj { get; set; }
+        public string InscricaoMunicipal { get; set; }
+        public int CodigoMunicipio { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcInfPedidoCancelamento
+    {
+        public tcIdentificacaoNfse IdentificacaoNfse { get; set; }
+        public sbyte CodigoCancelamento { get; set; }
+        [XmlIgnore]
+        public bool CodigoCancelamentoSpecified { get; set; }
+        [XmlAttribute]
+        public string Id { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    public partial class tcPedidoCancelamento
+    {
+        public tcInfPedidoCancelamento InfPedidoCancelamento { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class tcCancelamentoNfse
     {
     }
@@ -213,6 +242,14 @@ namespace Jalritor.NFS_e.Pronim_2_03.Serializacao.servico_nfse
     public partial class EnviarLoteRpsEnvio
     {
         public tcLoteRps LoteRps { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    public partial class CancelarNfseEnvio
+    {
+        public tcPedidoCancelamento Pedido { get; set; }
     }
 
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd", IncludeInSchema = false)]
