@@ -206,6 +206,7 @@ namespace Jalritor.NFS_e.NFSe_Services_Coplan_2_03 {
         }
     }
 
+#if COPLAN_CONSULTARNFSEFAIXA_REPEAT // repeat of the class in nfse_web_serviceSoapPort.cs, which builds
     /// <summary>
     /// The wrapper is CONSULTARNFSEFAIXA, but the body element takes the field's name,
     /// Consultarnfseporfaixarequest, because no Name is set.
@@ -229,4 +230,5 @@ namespace Jalritor.NFS_e.NFSe_Services_Coplan_2_03 {
             this.Consultarnfseporfaixarequest = Consultarnfseporfaixarequest;
         }
     }
+#endif
 }

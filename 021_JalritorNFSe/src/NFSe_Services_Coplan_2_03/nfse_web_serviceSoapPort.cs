@@ -3,7 +3,7 @@ namespace Jalritor.NFS_e.NFSe_Services_Coplan_2_03 {
     [System.Diagnostics.DebuggerStepThrough()]
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
     [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)]
-    [System.ServiceModel.MessageContractAttribute(WrapperName = "nfse_web_service.CONSULTARNFSEFAIXARequest", WrapperNamespace = "Tribut" +
+    [System.ServiceModel.MessageContractAttribute(WrapperName = "nfse_web_service.CONSULTARNFSEFAIXA", WrapperNamespace = "Tribut" +
         "ario", IsWrapped = true)]
     public partial class CONSULTARNFSEFAIXARequest {
         
