@@ -37,7 +37,7 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop.Metodos
         /// Replaces the product code given to the constructor. Every later image request is
         /// addressed under this code.
         /// </summary>
-        public Produto Integrar(Produto produto)
+        public Entidades.Produto Integrar(Entidades.Produto produto)
         {
             this.codProdutoIntegracao = ConversorHelper.Int(produto.CodigoProdutoIntegracao);
 

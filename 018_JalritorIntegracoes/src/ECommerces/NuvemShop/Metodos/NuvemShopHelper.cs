@@ -58,7 +58,7 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop.Metodos
         /// <summary>
         /// Products being deleted are left as they are.
         /// </summary>
-        public static void AjustaProduto(Produto produto)
+        public static void AjustaProduto(Entidades.Produto produto)
         {
             if (!produto.Excluir)
             {
