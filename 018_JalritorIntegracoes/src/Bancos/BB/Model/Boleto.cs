@@ -16,4 +16,16 @@ namespace Jalritor.Integracoes.Bancos.BB.Model
     {
         public List<Erro> erros { get; set; }
     }
+
+    /// <summary>
+    /// One error of the API's answer; the registration answers with codigo and mensagem, the
+    /// lookup with codigoMensagem and textoMensagem.
+    /// </summary>
+    public class Erro
+    {
+        public string codigo { get; set; }
+        public string mensagem { get; set; }
+        public string codigoMensagem { get; set; }
+        public string textoMensagem { get; set; }
+    }
 }

@@ -15,4 +15,18 @@ namespace Jalritor.Integracoes.Bancos.BB.Model
         public int proximoIndice { get; set; }
         public List<BoletoInfo> boletos { get; set; }
     }
+
+    /// <summary>
+    /// One boleto of the lookup; dates come as dd.MM.yyyy text.
+    /// </summary>
+    class BoletoInfo
+    {
+        public string numeroBoletoBB { get; set; }
+        public string dataVencimento { get; set; }
+        public string dataMovimento { get; set; }
+        public string dataCredito { get; set; }
+        public decimal valorAtual { get; set; }
+        public decimal valorPago { get; set; }
+        public string estadoTituloCobranca { get; set; }
+    }
 }

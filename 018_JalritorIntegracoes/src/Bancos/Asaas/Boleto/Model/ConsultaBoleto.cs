@@ -46,5 +46,34 @@ namespace Jalritor.Integracoes.Bancos.Asaas.Boleto.Model
         [JsonProperty] internal Interest interest { get; set; }
         [JsonProperty] internal Fine fine { get; set; }
     }
+
+    /// <summary>
+    /// Discount given until dueDateLimitDays before the due date; type says whether value is an
+    /// amount or a percentage.
+    /// </summary>
+    internal sealed class Discount
+    {
+        [JsonProperty] internal decimal value { get; set; }
+        [JsonProperty] internal int dueDateLimitDays { get; set; }
+        [JsonProperty] internal string type { get; set; }
+    }
+
+    /// <summary>
+    /// Monthly late interest charged after the due date.
+    /// </summary>
+    internal sealed class Interest
+    {
+        [JsonProperty] internal decimal value { get; set; }
+        [JsonProperty] internal string type { get; set; }
+    }
+
+    /// <summary>
+    /// Fine charged once the boleto is overdue.
+    /// </summary>
+    internal sealed class Fine
+    {
+        [JsonProperty] internal decimal value { get; set; }
+        [JsonProperty] internal string type { get; set; }
+    }
     #endregion
 }
