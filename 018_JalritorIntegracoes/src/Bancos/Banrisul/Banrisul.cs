@@ -8,6 +8,7 @@ using Evvavex.Serialization.Json;
 using Evvavex.Util;
 using Jalritor.Integracoes.Bancos.Entidades;
 using Jalritor.Integracoes.IntermediadorPagamento.Entidades;
+using Configuracao = Jalritor.Integracoes.Bancos.Entidades.Configuracao;
 
 namespace Jalritor.Integracoes.Bancos.Banrisul
 {
@@ -32,7 +33,7 @@ namespace Jalritor.Integracoes.Bancos.Banrisul
         /// <summary>
         /// Returns an empty string on success, or a message when the bank does not know the slip.
         /// </summary>
-        internal string CancelarBoleto(Bancos.Entidades.BoletoCancelamento boletoCancelamento)
+        internal string CancelarBoleto(Entidades.BoletoCancelamento boletoCancelamento)
         {
             return new Bancos.Banrisul.Boleto(_configuracao).Baixar(boletoCancelamento);
         }

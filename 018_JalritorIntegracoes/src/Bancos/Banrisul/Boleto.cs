@@ -7,6 +7,7 @@ using Evvavex.Util;
 using Newtonsoft.Json;
 using Jalritor.Integracoes.Bancos.Entidades;
 using Jalritor.Integracoes.IntermediadorPagamento.Entidades;
+using Configuracao = Jalritor.Integracoes.Bancos.Entidades.Configuracao;
 using Jalritor.Util.API;
 using Jalritor.Util.API.Entidades;
 using Jalritor.Util.API.Exceptions;

@@ -3,6 +3,8 @@ using Evvavex.Util;
 using Jalritor.Integracoes.Bancos.Bradesco.Model;
 using Jalritor.Integracoes.Bancos.Entidades;
 using Jalritor.Integracoes.IntermediadorPagamento.Entidades;
+using Configuracao = Jalritor.Integracoes.Bancos.Entidades.Configuracao;
+using ConsultarBoletoResponse = Jalritor.Integracoes.Bancos.Entidades.ConsultarBoletoResponse;
 using Jalritor.Util.API;
 using System;
 using System.Collections.Generic;

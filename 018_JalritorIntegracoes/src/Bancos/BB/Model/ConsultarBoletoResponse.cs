@@ -29,4 +29,17 @@ namespace Jalritor.Integracoes.Bancos.BB.Model
         public decimal valorPago { get; set; }
         public string estadoTituloCobranca { get; set; }
     }
+
+    /// <summary>
+    /// One boleto read by its number: its state code (1 open, 6 and 12 settled, 7 written off),
+    /// the payer's name and the amounts received with it.
+    /// </summary>
+    class ConsultarBoletoDetalhadoResponse
+    {
+        public int codigoEstadoTituloCobranca { get; set; }
+        public string nomeSacadoCobranca { get; set; }
+        public decimal valorJuroMoraRecebido { get; set; }
+        public decimal valorMultaRecebido { get; set; }
+        public decimal valorDescontoUtilizado { get; set; }
+    }
 }

@@ -34,7 +34,7 @@ namespace Jalritor.Integracoes.Bancos.Caixa.Boleto
                 // Null members are left out of the JSON, so optional blocks such as multa,
                 // descontos, cpf or pessoa_fisica set to null are omitted rather than sent as
                 // null.
-                var json = SerializeObject(boletoData, NullValueHandling.Ignore);
+                var json = boletoData.SerializeObject(NullValueHandling.Ignore);
                 var url = "/cobranca-bancaria/v4/beneficiarios/" + _configuracao.Cedente + "/boletos";
                 var comunicacao = new Comunicacao(_configuracao.URLAPIBoletos, url, "")
                     .asMediaType("application/json"); //REQUEST
@@ -45,7 +45,7 @@ namespace Jalritor.Integracoes.Bancos.Caixa.Boleto
                 // The request body and the target configuration are logged before the POST so that
                 // a failed call still leaves a record of what was sent.
                 boleto.DadosRequisicaoAPI += $"Request: {json}" + Environment.NewLine;
-                boleto.DadosRequisicaoAPI += $"Configuração: {SerializeObject(new { _configuracao.Cedente, _configuracao.URLAPIBoletos })}" + Environment.NewLine;
+                boleto.DadosRequisicaoAPI += $"Configuração: {new { _configuracao.Cedente, _configuracao.URLAPIBoletos }.SerializeObject()}" + Environment.NewLine;
 
                 var response = comunicacao.PostJsonAsync(json);
 

@@ -6,6 +6,7 @@ using Newtonsoft.Json;
 using Jalritor.Integracoes.Bancos.Entidades;
 using Jalritor.Integracoes.Bancos.Sicredi.APICobranca.Model;
 using Jalritor.Integracoes.IntermediadorPagamento.Entidades;
+using Configuracao = Jalritor.Integracoes.Bancos.Entidades.Configuracao;
 using Jalritor.Util.API;
 using Jalritor.Util.API.Entidades;
 using Jalritor.Util.API.Exceptions;

@@ -1,6 +1,8 @@
 using Jalritor.Integracoes.Bancos.Entidades;
 using Jalritor.Integracoes.Bancos.Sicredi.APIEcomm.Model;
 using Jalritor.Integracoes.IntermediadorPagamento.Entidades;
+using Configuracao = Jalritor.Integracoes.Bancos.Entidades.Configuracao;
+using ConsultarBoletoResponse = Jalritor.Integracoes.Bancos.Entidades.ConsultarBoletoResponse;
 using Jalritor.Util.API;
 using Jalritor.Util.API.Entidades;
 using Jalritor.Util.API.Exceptions;
