@@ -37,7 +37,7 @@ namespace Jalritor.Integracoes.Bancos.Itau
                 comunicacao.asCertificado(configuracao.Certificado);
                 comunicacao.asParameterHeader(new List<ParameterHeader>() { new ParameterHeader { Name = "User-Agent", Value = "Evvavex.ERP360" } });
                 string response = comunicacao.asMediaType("application/x-www-form-urlencoded").PostJsonAsync(request);
-                LoginResponse loginResponse = JsonHelper.DeserializeObject<LoginResponse>(response);
+                AuthResponse loginResponse = JsonHelper.DeserializeObject<AuthResponse>(response);
 
                 retorno = new Autenticacao();
                 retorno.ChaveTransacao = loginResponse.access_token;

@@ -637,7 +637,7 @@ namespace Jalritor.Integracoes.Bancos.Sicoob
 			}
 			catch (Exception ex)
 			{
-				return Bancos.Pix.ErrosHelper.DesserializarErro(ex.Message);
+				return Pix.ErrosHelper.DesserializarErro(ex.Message);
 			}
 
 			return string.Empty;
