@@ -26,12 +26,22 @@ namespace Jalritor.Integracoes.Tests
         private readonly HttpListener listener = new HttpListener();
         public readonly List<Requisicao> Requisicoes = new List<Requisicao>();
 
-        public ServidorLocal(Func<string, string, Tuple<int, string>> resposta)
+        public ServidorLocal(Func<string, string, Tuple<int, string>> resposta) : this(0, resposta)
         {
-            var socket = new TcpListener(IPAddress.Loopback, 0);
-            socket.Start();
-            int porta = ((IPEndPoint)socket.LocalEndpoint).Port;
-            socket.Stop();
+        }
+
+        /// <summary>
+        /// On the given port, for code that takes its address from a setting (0 picks a free one).
+        /// </summary>
+        public ServidorLocal(int porta, Func<string, string, Tuple<int, string>> resposta)
+        {
+            if (porta == 0)
+            {
+                var socket = new TcpListener(IPAddress.Loopback, 0);
+                socket.Start();
+                porta = ((IPEndPoint)socket.LocalEndpoint).Port;
+                socket.Stop();
+            }
 
             Url = string.Format("http://127.0.0.1:{0}/", porta);
             listener.Prefixes.Add(Url);

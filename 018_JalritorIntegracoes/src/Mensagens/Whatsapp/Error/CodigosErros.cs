@@ -119,10 +119,12 @@ namespace Jalritor.Integracoes.Mensagens.Whatsapp.Error
 
     /// <summary>
     /// The platform's sub-codes (error.error_subcode), read with the code. 0 is an answer with no
-    /// sub-code and gives no text.
+    /// sub-code: its title and description are empty, so it adds no text.
     /// </summary>
     public enum SubCodigosErros
     {
+        [TituloErro("")]
+        [Description("")]
         Nenhum = 0,
 
         [TituloErro("Idioma do template em exclusão")]
