@@ -10,6 +10,28 @@ namespace Jalritor.ERP.Dominio.Repositorio
         /// </summary>
         public TAB_Usuarios UsuarioAtivo { get; set; }
 
+        private RegrasDeNegocio.Usuario.SessionUser _sessionUser;
+
+        /// <summary>
+        /// The signed-in user's session; when none was given, the one of the active user (its code
+        /// and company).
+        /// </summary>
+        public RegrasDeNegocio.Usuario.SessionUser SessionUser
+        {
+            get
+            {
+                if (_sessionUser == null && UsuarioAtivo != null)
+                    _sessionUser = new RegrasDeNegocio.Usuario.SessionUser { Cod = UsuarioAtivo.Cod, CodEmpresa = UsuarioAtivo.CodEmpresas.GetValueOrDefault() };
+                return _sessionUser;
+            }
+            set { _sessionUser = value; }
+        }
+
+        /// <summary>
+        /// The same session, read where the caller must not end it.
+        /// </summary>
+        public RegrasDeNegocio.Usuario.SessionUser SessionUserNoAbandon => SessionUser;
+
         private TAB_UsuariosPermissoes _usuarioPermissoes;
 
         /// <summary>

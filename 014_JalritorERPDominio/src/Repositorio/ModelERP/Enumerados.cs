@@ -22,6 +22,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         PorForaBaseUnica = 1,
         [System.ComponentModel.Description("Por Dentro/Base Dupla")]
         PorDentroBaseDupla = 2,
+        // 3 is the SE ordinance's calculation in 025's TipoCalculoDIFAL.
+        [System.ComponentModel.Description("Calcula Diferença")]
+        CalculaDiferenca = 4,
     }
 
     public enum TipoICMS
@@ -57,7 +60,16 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         [System.ComponentModel.Description("Zenvia")]
         Zenvia = 1,
         [System.ComponentModel.Description("KingSMS")]
-        KingSMS = 2
+        KingSMS = 2,
+        // 3 is Whatsapp in the other provider enums (025, 018), whose ids this one shares.
+        [System.ComponentModel.Description("TotalVoice")]
+        TotalVoice = 4,
+        [System.ComponentModel.Description("SMS Barato")]
+        SMS_Barato = 5,
+        [System.ComponentModel.Description("Gateway")]
+        Gateway = 6,
+        [System.ComponentModel.Description("Protocolo")]
+        Protocolo = 7
     }
     public enum TipoVencimentoAlertaFinanceiro
     {

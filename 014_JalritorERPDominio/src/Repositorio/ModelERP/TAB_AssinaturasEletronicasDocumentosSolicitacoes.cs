@@ -64,5 +64,13 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public Nullable<DateTime> DataVencimento { get; set; }
         public Nullable<DateTime> DataEnvio { get; set; }
         public Nullable<DateTime> DataUltimaAlteracao { get; set; }
+
+        // Columns the map configures as well (NumSolicitacao to CodAssinaturasEletronicasDePara).
+        public string NumSolicitacao { get; set; }
+        public string Situacao { get; set; }
+        public string XML { get; set; }
+        public Nullable<int> CodAssinaturasEletronicasDocumentos { get; set; }
+        public Nullable<RegrasDeNegocio.AssinaturaEletronica.Enumerados.TipoDocumentoOrigem> TipoDocumentoOrigem { get; set; }
+        public Nullable<int> CodAssinaturasEletronicasDePara { get; set; }
     }
 }

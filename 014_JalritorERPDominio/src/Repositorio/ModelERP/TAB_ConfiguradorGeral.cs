@@ -18,6 +18,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public decimal? PercentualCorrecaoPrecoVendaCustoBaseAVista { get; set; }
 		public bool UtilizarComposicaoPrecoVenda { get; set; }
 		public bool ObrigarNCMCotacao { get; set; }
+		public int? UtilizaEFDPisCofins { get; set; }
 		public int? UsarMeiosPagamentos { get; set; }
 		public bool HabilitaAssociacaoProdutosPorEmpresa { get; set; }
 		public ControleAprovacaoAlcadasOrdemCompra ControleAprovacaoAlcadasOrdemCompra { get; set; }
