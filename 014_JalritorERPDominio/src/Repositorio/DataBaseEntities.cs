@@ -37,6 +37,18 @@ namespace Jalritor.ERP.Dominio.Repositorio
 
         public bool RotinaAutomatica { get; private set; }
 
+        private System.Web.HttpContext _context;
+
+        /// <summary>
+        /// The web request the context serves (the current one unless another was given); its
+        /// Server maps the site's paths.
+        /// </summary>
+        public System.Web.HttpContext Context
+        {
+            get { return _context ?? System.Web.HttpContext.Current; }
+            set { _context = value; }
+        }
+
         /// <summary>
         /// Context of the audit database; when null the audit trail is kept in this context.
         /// </summary>

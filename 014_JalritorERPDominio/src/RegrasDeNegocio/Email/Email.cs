@@ -71,7 +71,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Email
         /// blank line. The trace is captured inside this method, so it shows the path to this call
         /// and not an exception's trace.
         /// </summary>
-        public void EnviarEmailErro(string titulo, DestinatarioEmail[] destinatariosEmail, string texto, bool adicionarStackTrace, bool adcionarCodigoCliente)
+        public void EnviarEmailErro(string titulo, DestinatarioEmail[] destinatariosEmail, string texto, bool adicionarStackTrace = true, bool adcionarCodigoCliente = true)
         {
             StringBuilder sb = new StringBuilder();
             sb.AppendLine(texto);

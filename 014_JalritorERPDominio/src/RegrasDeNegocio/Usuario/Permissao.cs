@@ -169,6 +169,32 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
             return null;
         }
 
+        /// <summary>
+        /// Codes of the companies the user may work in: those linked to the user or to one of the
+        /// user's groups. Zero stands for the logged-in user.
+        /// </summary>
+        public IQueryable<int> QueryEmpresas(int codUsuario = 0)
+        {
+            if (codUsuario == 0)
+                codUsuario = _db.SessionUser.Cod;
+
+            return (from ue in _db.TAB_UsuariosEmpresas
+                    where ue.CodUsuarios == codUsuario
+                       || _db.TAB_UsuariosGruposUsuarios.Any(ug => ug.CodUsuarios == codUsuario && ug.CodUsuariosGrupos == ue.CodUsuariosGrupos)
+                    select ue.CodEmpresas).Distinct();
+        }
+
+        /// <summary>
+        /// Names of the companies QueryEmpresas gives.
+        /// </summary>
+        public IQueryable<string> QueryEmpresasDescricao(int codUsuario = 0)
+        {
+            var queryEmpresas = QueryEmpresas(codUsuario);
+            return from e in _db.TAB_Empresas
+                   where queryEmpresas.Contains(e.Cod)
+                   select e.Descricao;
+        }
+
         #endregion
     }
 }

@@ -19,6 +19,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public bool UtilizarComposicaoPrecoVenda { get; set; }
 		public bool ObrigarNCMCotacao { get; set; }
 		public int? UtilizaEFDPisCofins { get; set; }
+		public string VersaoAtual { get; set; }
 		public int? UsarMeiosPagamentos { get; set; }
 		public bool HabilitaAssociacaoProdutosPorEmpresa { get; set; }
 		public ControleAprovacaoAlcadasOrdemCompra ControleAprovacaoAlcadasOrdemCompra { get; set; }

@@ -4,7 +4,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     using System.ComponentModel.DataAnnotations;
     using System.ComponentModel.DataAnnotations.Schema;
     using System.Data.Entity.Spatial;
-    using static Util.Enumerador;
     
     public class TAB_OrdensServicosNewProdutosCamposEspecificos
     {

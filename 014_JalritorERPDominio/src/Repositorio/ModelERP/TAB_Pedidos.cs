@@ -5,7 +5,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     using System.ComponentModel.DataAnnotations;
     using System.ComponentModel.DataAnnotations.Schema;
     using System.Data.Entity.Spatial;
-    using static Util.Enumerador;
     
     /// <summary>
     /// Sales order header. Totals, discounts and freight are stored columns, and nothing in this

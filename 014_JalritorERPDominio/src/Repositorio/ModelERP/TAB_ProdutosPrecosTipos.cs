@@ -34,6 +34,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		}
 
 		public int Cod { get; set; }
+		public string Descricao { get; set; }
+		public bool? Inativo { get; set; }
 		public decimal? PercentualDescontoMaximo { get; set; }
 
 		public virtual ICollection<TAB_AurynConfiguracoes> TAB_AurynConfiguracoes { get; set; }

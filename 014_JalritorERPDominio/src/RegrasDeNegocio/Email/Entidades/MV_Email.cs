@@ -1,4 +1,3 @@
-using Jalritor.Util.UI.Validacao;
 using System.ComponentModel.DataAnnotations.Schema;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Email.Entidades
