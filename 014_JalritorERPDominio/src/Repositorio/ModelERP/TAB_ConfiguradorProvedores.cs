@@ -2,10 +2,12 @@
 using System;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
+using Jalritor.Util;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public partial class TAB_ConfiguradorProvedores
+	public partial class TAB_ConfiguradorProvedores : EntidadeRN
 	{
 		public TAB_ConfiguradorProvedores()
 		{
@@ -21,6 +23,16 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int Cod { get; set; }
 		public TipoProvedor TipoProvedor { get; set; }
 		public bool HabilitarEnvioSMSLongo { get; set; }
+		public string Descricao { get; set; }
+		public TipoAmbienteProvedor TipoAmbiente { get; set; }
+		public string Token { get; set; }
+		public string Usuario { get; set; }
+		public string Senha { get; set; }
+		public string PhoneNumberId { get; set; }
+		public string WhatsappBusinessId { get; set; }
+		public string AccessToken { get; set; }
+		public string IdAplicativo { get; set; }
+		public string RespostaPadrao { get; set; }
 
 		public virtual ICollection<TAB_AssinaturasEletronicasConfiguracoesMensagens> TAB_AssinaturasEletronicasConfiguracoesMensagens { get; set; }
 		public virtual ICollection<TAB_ConfiguradorEnvioMensagem> TAB_ConfiguradorEnvioMensagem { get; set; }
@@ -29,5 +41,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public virtual ICollection<TAB_RotinasAutomaticasEnvioMensagens> TAB_RotinasAutomaticasEnvioMensagens { get; set; }
 		public virtual ICollection<TAB_TemplatesMensagens> TAB_TemplatesMensagens { get; set; }
 		public virtual ICollection<TAB_TemplatesMensagensProvedores> TAB_TemplatesMensagensProvedores { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }
