@@ -59,8 +59,8 @@ namespace Jalritor.EFDReinf.Schemas.v2_01_02.retornoLoteEventosAssincrono
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.reinf.esocial.gov.br/schemas/retornoLoteEventosAssincrono/v1_00_00")]
     public partial class ReinfRetornoLoteEventosAssincronoRetornoEventosEvento
     {
-        [System.Xml.Serialization.XmlAnyElementAttribute()]
-        public System.Xml.XmlElement Any { get; set; }
+        /// <summary>The retornoEvento element, which holds the event's answer (Reinf with evtTotal or evtRetCons).</summary>
+        public System.Xml.XmlElement retornoEvento { get; set; }
         [System.Xml.Serialization.XmlAttributeAttribute()]
         public string Id { get; set; }
     }
