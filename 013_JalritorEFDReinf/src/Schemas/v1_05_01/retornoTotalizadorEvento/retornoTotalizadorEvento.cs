@@ -1,0 +1,64 @@
+// Layout classes of the official EFD-Reinf retornoTotalizadorEvento schema (v1_05_01), with only the members the code uses.
+namespace Jalritor.EFDReinf.Schemas.v1_05_01.retornoTotalizadorEvento
+{
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    [System.Xml.Serialization.XmlRootAttribute("Reinf", Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01", IsNullable=false)]
+    public partial class Reinf
+    {
+        public ReinfEvtTotal evtTotal { get; set; }
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    public partial class ReinfEvtTotal
+    {
+        public ReinfEvtTotalIdeRecRetorno ideRecRetorno { get; set; }
+        public ReinfEvtTotalInfoRecEv infoRecEv { get; set; }
+        public ReinfEvtTotalInfoTotal infoTotal { get; set; }
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    public partial class ReinfEvtTotalIdeRecRetorno
+    {
+        public TStatus ideStatus { get; set; }
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    public partial class ReinfEvtTotalInfoRecEv
+    {
+        public string nrProtEntr { get; set; }
+        public System.DateTime dhProcess { get; set; }
+        public string tpEv { get; set; }
+        public string idEv { get; set; }
+        public string hash { get; set; }
+        public string nrRecArqBase { get; set; }
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    public partial class ReinfEvtTotalInfoTotal
+    {
+        public string nrRecArqBase { get; set; }
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    public partial class TRegistroOcorrencias
+    {
+        public string codResp { get; set; }
+        public string dscResp { get; set; }
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    public partial class TStatus
+    {
+        public ushort cdRetorno { get; set; }
+        public string descRetorno { get; set; }
+        [System.Xml.Serialization.XmlElementAttribute("regOcorrs")]
+        public TRegistroOcorrencias[] regOcorrs { get; set; }
+    }
+}
