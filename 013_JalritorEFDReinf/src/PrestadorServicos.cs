@@ -2,6 +2,7 @@
 using Evvavex.Util;
 using Jalritor.EFDReinf.Entidade;
 using Jalritor.EFDReinf.UtilReinf;
+using Jalritor.EFDReinf.UtilReinf.Extensions;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Collections.Generic;

@@ -7,6 +7,45 @@ namespace Jalritor.EFDReinf.Schemas.v1_05_01.retornoTotalizadorEvento
     public partial class Reinf
     {
         public ReinfEvtTotal evtTotal { get; set; }
+        public ReinfEvtExclusao evtExclusao { get; set; }
+        public ReinfEvtRet evtRet { get; set; }
+        public string evtServPrest { get; set; }
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    public partial class ReinfEvtExclusao
+    {
+        public string id { get; set; }
+        public ReinfEvtExclusaoIdeContri ideContri { get; set; }
+        public ReinfEvtExclusaoIdeEvento ideEvento { get; set; }
+        public ReinfEvtExclusaoInfoExclusao infoExclusao { get; set; }
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    public partial class ReinfEvtExclusaoIdeContri
+    {
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    public partial class ReinfEvtExclusaoIdeEvento
+    {
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    public partial class ReinfEvtExclusaoInfoExclusao
+    {
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtTotal/v1_05_01")]
+    public partial class ReinfEvtRet
+    {
+        public ReinfEvtTotalIdeRecRetorno ideRecRetorno { get; set; }
+        public ReinfEvtTotalInfoRecEv infoRecEv { get; set; }
     }
 
     [System.SerializableAttribute()]
