@@ -108,9 +108,9 @@ namespace SqlServerStandIn
                 if (IsNull(a[0])) return null;
                 var d = Date(s, a[0]);
                 if (a.Length > 1 && !IsNull(a[1])) d = d.AddMonths((int)Values.ToInt64(a[1]));
-                return new DateTime(d.Year, d.Month, DateTime.DaysInMonth(d.Year, d.Month)).ToString("yyyy-MM-dd", Inv);
+                return Values.FormatDate(new DateTime(d.Year, d.Month, DateTime.DaysInMonth(d.Year, d.Month)));
             });
-            F(c, "t_datefromparts", a => a.Any(IsNull) ? null : new DateTime((int)Values.ToInt64(a[0]), (int)Values.ToInt64(a[1]), (int)Values.ToInt64(a[2])).ToString("yyyy-MM-dd", Inv));
+            F(c, "t_datefromparts", a => a.Any(IsNull) ? null : Values.FormatDate(new DateTime((int)Values.ToInt64(a[0]), (int)Values.ToInt64(a[1]), (int)Values.ToInt64(a[2]))));
             F(c, "t_round", a =>
             {
                 if (IsNull(a[0])) return null;
@@ -407,7 +407,7 @@ namespace SqlServerStandIn
                     else d = Values.ToDateTime(v);
                     switch (t.Name)
                     {
-                        case "date": return d.ToString("yyyy-MM-dd", Inv);
+                        case "date": return Values.FormatDate(d.Date);
                         case "time": return d.TimeOfDay.ToString("c", Inv);
                         case "smalldatetime": return Values.FormatDate(new DateTime(d.Ticks - d.Ticks % TimeSpan.TicksPerMinute).AddMinutes(d.Second >= 30 ? 1 : 0));
                         case "datetime": return Values.FormatDate(Values.RoundDateTime(d));

@@ -919,6 +919,13 @@ namespace SqlServerStandIn
                     }
                     if (spec.Columns.Count == 0) vis.IsDefaultValues = true;
                 }
+                else if (spec.InsertSource is SelectInsertSource sis && sis.Select is QuerySpecification qs && qs.SelectElements.Count == spec.Columns.Count)
+                {
+                    // dates selected into date columns take the stored form too
+                    for (int i = 0; i < spec.Columns.Count; i++)
+                        if (qs.SelectElements[i] is SelectScalarExpression se && def.Column(spec.Columns[i].MultiPartIdentifier.Identifiers.Last().Value)?.SqlType is SqlType ct && ct.IsDate)
+                            se.Expression = WrapConvert(tr, se.Expression, ct);
+                }
             }
             var p = tr.Prepare(ins, null);
             int n;

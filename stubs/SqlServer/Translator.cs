@@ -27,6 +27,7 @@ namespace SqlServerStandIn
         readonly Dictionary<string, TableDef> scope = new Dictionary<string, TableDef>(StringComparer.OrdinalIgnoreCase);
         readonly List<TableDef> scopeTables = new List<TableDef>();
         readonly Dictionary<TSqlFragment, SqlType> types = new Dictionary<TSqlFragment, SqlType>();
+        readonly Dictionary<TSqlFragment, SqlType[]> operandTypes = new Dictionary<TSqlFragment, SqlType[]>();
         readonly HashSet<string> vars = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
 
         public Translator(Session s) { this.s = s; }
@@ -349,16 +350,10 @@ namespace SqlServerStandIn
                         types[be.FirstExpression] = Infer(be.FirstExpression);
                         types[be.SecondExpression] = Infer(be.SecondExpression);
                         break;
-                    case BooleanComparisonExpression bc:
-                        if (bc.FirstExpression is ColumnReferenceExpression c1) types[c1] = ColumnType(c1);
-                        if (bc.SecondExpression is ColumnReferenceExpression c2) types[c2] = ColumnType(c2);
-                        break;
-                    case BooleanTernaryExpression bt:
-                        if (bt.FirstExpression is ColumnReferenceExpression c3) types[c3] = ColumnType(c3);
-                        break;
-                    case InPredicate ip:
-                        if (ip.Expression is ColumnReferenceExpression c4) types[c4] = ColumnType(c4);
-                        break;
+                    // the operands' types, kept under the predicate: the walk replaces rewritten operands
+                    case BooleanComparisonExpression bc: operandTypes[bc] = new[] { Infer(bc.FirstExpression), Infer(bc.SecondExpression) }; break;
+                    case BooleanTernaryExpression bt: operandTypes[bt] = new[] { Infer(bt.FirstExpression), Infer(bt.SecondExpression), Infer(bt.ThirdExpression) }; break;
+                    case InPredicate ip: operandTypes[ip] = new[] { Infer(ip.Expression) }.Concat(ip.Values.Select(Infer)).ToArray(); break;
                 }
             }
         }
@@ -539,18 +534,18 @@ namespace SqlServerStandIn
                     }
                     return qs;
                 }
-                case BooleanComparisonExpression bc:
+                case BooleanComparisonExpression bc when operandTypes.TryGetValue(bc, out var ct):
                 {
-                    bc.SecondExpression = CoerceLiteral(bc.FirstExpression, bc.SecondExpression);
-                    bc.FirstExpression = CoerceLiteral(bc.SecondExpression, bc.FirstExpression);
+                    bc.SecondExpression = CoerceOperand(ct[0], bc.SecondExpression, ct[1]);
+                    bc.FirstExpression = CoerceOperand(ct[1], bc.FirstExpression, ct[0]);
                     return bc;
                 }
-                case BooleanTernaryExpression bt:
-                    bt.SecondExpression = CoerceLiteral(bt.FirstExpression, bt.SecondExpression);
-                    bt.ThirdExpression = CoerceLiteral(bt.FirstExpression, bt.ThirdExpression);
+                case BooleanTernaryExpression bt when operandTypes.TryGetValue(bt, out var tt):
+                    bt.SecondExpression = CoerceOperand(tt[0], bt.SecondExpression, tt[1]);
+                    bt.ThirdExpression = CoerceOperand(tt[0], bt.ThirdExpression, tt[2]);
                     return bt;
-                case InPredicate ip:
-                    for (int i = 0; i < ip.Values.Count; i++) ip.Values[i] = CoerceLiteral(ip.Expression, ip.Values[i]);
+                case InPredicate ip when operandTypes.TryGetValue(ip, out var it) && it.Length == ip.Values.Count + 1:
+                    for (int i = 0; i < ip.Values.Count; i++) ip.Values[i] = CoerceOperand(it[0], ip.Values[i], it[i + 1]);
                     return ip;
                 case InsertSpecification isp:
                     isp.InsertOption = InsertOption.Into;
@@ -578,21 +573,24 @@ namespace SqlServerStandIn
             return node;
         }
 
-        ScalarExpression CoerceLiteral(ScalarExpression column, ScalarExpression value)
+        /// <summary>A string compared with a date (or bit, uniqueidentifier) becomes that type, read by the session's
+        /// DATEFORMAT, as SQL Server converts it: a literal here, any other string when the query runs.</summary>
+        ScalarExpression CoerceOperand(SqlType t, ScalarExpression value, SqlType valueType)
         {
-            if (!(column is ColumnReferenceExpression cr) || !(value is StringLiteral sl)) return value;
-            if (!types.TryGetValue(cr, out var t) || t == null) t = ColumnType(cr);
-            if (t == null || t.IsString) return value;
-            try
+            if (t == null || t.IsString || !(t.IsDate || t.Name == "bit" || t.Name == "uniqueidentifier")) return value;
+            if (value is StringLiteral sl)
             {
-                if (t.IsDate || t.Name == "bit" || t.Name == "uniqueidentifier")
+                try
                 {
                     var r = Functions.Convert(s, t.ToString(), sl.Value, -1, "varchar", false);
                     if (r is long l) return new IntegerLiteral { Value = l.ToString(CultureInfo.InvariantCulture) };
                     if (r is string str) return Str(str);
                 }
+                catch (TsqlException) { }
+                return value;
             }
-            catch (TsqlException) { }
+            if (t.IsDate && valueType != null && valueType.IsString)
+                return Call("t_convert", Str(t.ToString()), value, null, Str(valueType.ToString()), new IntegerLiteral { Value = "0" });
             return value;
         }
 

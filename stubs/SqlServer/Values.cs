@@ -10,7 +10,8 @@ namespace SqlServerStandIn
     {
         static readonly CultureInfo Inv = CultureInfo.InvariantCulture;
 
-        /// <summary>Dates are stored in SQLite as sortable text.</summary>
+        /// <summary>Dates of every type (date included) are stored in SQLite in this one sortable text form, so that
+        /// they compare as text whatever form they came in.</summary>
         public static string FormatDate(DateTime d)
         {
             return d.ToString(d.Ticks % TimeSpan.TicksPerMillisecond != 0 ? "yyyy-MM-dd HH:mm:ss.fffffff" : "yyyy-MM-dd HH:mm:ss.fff", Inv);

@@ -98,6 +98,36 @@ namespace SqlServer.Tests
             }
         }
 
+        static object Scalar(SqlConnection c, string sql, DateTime? data = null)
+        {
+            using (var cmd = new SqlCommand(sql, c))
+            {
+                if (data != null) cmd.Parameters.Add("@Data", SqlDbType.Date).Value = data.Value;
+                return cmd.ExecuteScalar();
+            }
+        }
+
+        [Fact]
+        public void DatesReadByStyleAndDateFormatCompareWhateverFormTheyArriveIn()
+        {
+            using (var c = Open())
+            {
+                Exec(c, "CREATE TABLE TAB_Datas (Cod int, Data datetime, Dia date)");
+                Exec(c, "Set dateformat dmy; Insert Into TAB_Datas (Cod, Data, Dia) values (1, convert(datetime,'05/03/2026',103), '16/03/2026')");
+                Exec(c, "Set dateformat dmy; Insert Into TAB_Datas (Cod, Data, Dia) select 2, '16/03/2026 10:20:30', convert(date, '16/3/2026')");
+                // style 103 is dd/mm/yyyy whatever the session's DATEFORMAT
+                Assert.Equal(new DateTime(2026, 3, 5), Scalar(c, "select Data from TAB_Datas where Cod = 1"));
+                Assert.Equal(1, Scalar(c, "Set dateformat dmy; select Cod from TAB_Datas where Data = '05/03/2026'"));
+                Assert.Equal(2, Scalar(c, "Set dateformat dmy; select Cod from TAB_Datas where convert(date, Data) = '16/03/2026'"));
+                Assert.Equal(1, Scalar(c, "Set dateformat dmy; select Cod from TAB_Datas where Data = convert(date,'5/3/2026')"));
+                Assert.Equal(2, Scalar(c, "Set dateformat dmy; declare @d varchar(10) = '16/03/2026'; select count(*) from TAB_Datas where Dia = @d"));
+                // a Date parameter against a date column and a datetime cut to its date
+                Assert.Equal(2, Scalar(c, "select count(*) from TAB_Datas where Dia = @Data", new DateTime(2026, 3, 16)));
+                Assert.Equal(2, Scalar(c, "select Cod from TAB_Datas where convert(date, Data) = @Data", new DateTime(2026, 3, 16)));
+                Assert.Equal(2, Scalar(c, "select count(*) from TAB_Datas where Data < getdate() and Dia <= convert(date, getdate())"));
+            }
+        }
+
         [Fact]
         public void RolledBackTransactionLeavesNoRows()
         {
@@ -116,6 +146,16 @@ namespace SqlServer.Tests
                     Assert.IsType<decimal>(cmd.ExecuteScalar());
                 using (var cmd = new SqlCommand("select count(*) from TAB_Vendas", c))
                     Assert.Equal(2, (int)cmd.ExecuteScalar());
+            }
+        }
+
+        [Fact]
+        public void SysProceduresListsACreatedProcedureWithItsDates()
+        {
+            using (var c = Open())
+            {
+                Exec(c, "CREATE PROCEDURE DropColumn @Tabela varchar(100) AS BEGIN SELECT 1 END");
+                Assert.Equal(1, Scalar(c, "IF(EXISTS (SELECT name, create_date, modify_date FROM sys.procedures WHERE name = 'DropColumn')) SELECT 1 ELSE SELECT 0"));
             }
         }
 
