@@ -153,7 +153,10 @@ namespace SqlServerStandIn
                 }
                 foreach (var d in declared)
                     if (!preset.ContainsKey(d.Item1)) preset[d.Item1] = new Variable { Type = d.Item2 };
-                ExecuteBatch(stmt, preset, output);
+                // a SET DATEFORMAT of the statement lasts as long as it, as in SQL Server's dynamic SQL
+                string dateFormat = DateFormat;
+                try { ExecuteBatch(stmt, preset, output); }
+                finally { DateFormat = dateFormat; }
                 return;
             }
             var args = pars.Select(p => (p.Name, Values.ToStorage(p.Value))).ToList();

@@ -122,7 +122,10 @@ namespace SqlServer.Tests
                 Assert.Equal(1, Scalar(c, "Set dateformat dmy; select Cod from TAB_Datas where Data = convert(date,'5/3/2026')"));
                 Assert.Equal(2, Scalar(c, "Set dateformat dmy; declare @d varchar(10) = '16/03/2026'; select count(*) from TAB_Datas where Dia = @d"));
                 // a Date parameter against a date column and a datetime cut to its date
-                Assert.Equal(2, Scalar(c, "select count(*) from TAB_Datas where Dia = @Data", new DateTime(2026, 3, 16)));
+                Exec(c, "Set dateformat mdy");
+                Assert.Equal(2, Scalar(c, "Set dateformat dmy; select count(*) from TAB_Datas where Dia = @Data", new DateTime(2026, 3, 16)));
+                // the DATEFORMAT set in a parameterised statement (sp_executesql) ends with it
+                Assert.Equal(5, Scalar(c, "select month('05/03/2026')"));
                 Assert.Equal(2, Scalar(c, "select Cod from TAB_Datas where convert(date, Data) = @Data", new DateTime(2026, 3, 16)));
                 Assert.Equal(2, Scalar(c, "select count(*) from TAB_Datas where Data < getdate() and Dia <= convert(date, getdate())"));
             }
