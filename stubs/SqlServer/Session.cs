@@ -153,7 +153,10 @@ namespace SqlServerStandIn
                 }
                 foreach (var d in declared)
                     if (!preset.ContainsKey(d.Item1)) preset[d.Item1] = new Variable { Type = d.Item2 };
-                ExecuteBatch(stmt, preset, output);
+                // a SET DATEFORMAT of the statement lasts as long as it, as in SQL Server's dynamic SQL
+                string dateFormat = DateFormat;
+                try { ExecuteBatch(stmt, preset, output); }
+                finally { DateFormat = dateFormat; }
                 return;
             }
             var args = pars.Select(p => (p.Name, Values.ToStorage(p.Value))).ToList();
@@ -918,6 +921,13 @@ namespace SqlServerStandIn
                             row.ColumnValues[i] = WrapConvert(tr, row.ColumnValues[i], cd?.SqlType);
                     }
                     if (spec.Columns.Count == 0) vis.IsDefaultValues = true;
+                }
+                else if (spec.InsertSource is SelectInsertSource sis && sis.Select is QuerySpecification qs && qs.SelectElements.Count == spec.Columns.Count)
+                {
+                    // dates selected into date columns take the stored form too
+                    for (int i = 0; i < spec.Columns.Count; i++)
+                        if (qs.SelectElements[i] is SelectScalarExpression se && def.Column(spec.Columns[i].MultiPartIdentifier.Identifiers.Last().Value)?.SqlType is SqlType ct && ct.IsDate)
+                            se.Expression = WrapConvert(tr, se.Expression, ct);
                 }
             }
             var p = tr.Prepare(ins, null);
