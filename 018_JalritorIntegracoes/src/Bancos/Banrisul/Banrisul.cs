@@ -27,7 +27,7 @@ namespace Jalritor.Integracoes.Bancos.Banrisul
         /// </summary>
         internal Entidades.Boleto GerarBoleto(Entidades.Boleto boleto)
         {
-            return new Bancos.Banrisul.Boleto(_configuracao).Gerar(boleto);
+            return new Boleto(_configuracao).Gerar(boleto);
         }
 
         /// <summary>
@@ -35,7 +35,7 @@ namespace Jalritor.Integracoes.Bancos.Banrisul
         /// </summary>
         internal string CancelarBoleto(Entidades.BoletoCancelamento boletoCancelamento)
         {
-            return new Bancos.Banrisul.Boleto(_configuracao).Baixar(boletoCancelamento);
+            return new Boleto(_configuracao).Baixar(boletoCancelamento);
         }
     }
 }

@@ -20,7 +20,7 @@ namespace Jalritor.Integracoes.Bancos.Sicredi
         /// <summary>
         /// Issues a slip through the configured API and returns the filled slip.
         /// </summary>
-        public Boleto GerarBoleto(Boleto boleto)
+        public Entidades.Boleto GerarBoleto(Entidades.Boleto boleto)
         {
             if (configuracao.VersaoAPISicredi == VersaoAPISicredi.APIEcomm)
                 return new APIEcomm.Boleto(configuracao).Gerar(boleto);
