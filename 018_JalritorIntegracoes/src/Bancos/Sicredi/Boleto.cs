@@ -1,6 +1,7 @@
 using Jalritor.Integracoes.Bancos.Entidades;
 using Jalritor.Integracoes.Bancos.Sicredi.Model;
 using Jalritor.Util;
+using Evvavex.Util;
 using Jalritor.Util.API;
 using System;
 using System.Collections.Generic;
