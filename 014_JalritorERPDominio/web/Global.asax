@@ -1,0 +1,1 @@
+<%@ Application Codebehind="Global.asax.cs" Inherits="Jalritor.ERP.Web.WebApiApplication" Language="C#" %>

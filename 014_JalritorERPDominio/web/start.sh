@@ -1,0 +1,51 @@
+#!/usr/bin/env bash
+# Starts the web host of 014's Web API controllers on this machine: Mono's ASP.NET FastCGI server
+# (fastcgi-mono-server4) behind nginx, both on 127.0.0.1. Build Jalritor.ERP.Web.csproj first.
+# Usage: start.sh [http-port (8080)] [fastcgi-port (9000)]. Ctrl-C or SIGTERM stops both.
+set -euo pipefail
+web="$(cd "$(dirname "$0")" && pwd)"
+port="${1:-8080}"
+fcgi="${2:-9000}"
+tmp="$(mktemp -d)"
+mkdir -p "$tmp/logs"
+chmod 755 "$tmp"
+
+cat > "$tmp/nginx.conf" <<CONF
+worker_processes 1;
+daemon off;
+pid $tmp/nginx.pid;
+error_log $tmp/logs/error.log;
+events { worker_connections 64; }
+http {
+    access_log $tmp/logs/access.log;
+    client_body_temp_path $tmp/client_body;
+    fastcgi_temp_path $tmp/fastcgi;
+    proxy_temp_path $tmp/proxy;
+    server {
+        listen 127.0.0.1:$port;
+        root $web;
+        location / {
+            include /etc/nginx/fastcgi_params;
+            fastcgi_param PATH_INFO "";
+            fastcgi_param SCRIPT_FILENAME \$document_root\$fastcgi_script_name;
+            fastcgi_pass 127.0.0.1:$fcgi;
+        }
+    }
+}
+CONF
+
+pids=()
+stop() {
+    trap - EXIT INT TERM
+    for p in "${pids[@]}"; do kill "$p" 2>/dev/null || true; done
+    wait 2>/dev/null || true
+    rm -rf "$tmp"
+}
+trap stop EXIT INT TERM
+
+fastcgi-mono-server4 --applications="/:$web" --socket="tcp:127.0.0.1:$fcgi" --printlog --loglevels=Error,Warning &
+pids+=($!)
+nginx -p "$tmp" -c "$tmp/nginx.conf" -e "$tmp/logs/error.log" &
+pids+=($!)
+echo "web host listening on http://127.0.0.1:$port/"
+wait
