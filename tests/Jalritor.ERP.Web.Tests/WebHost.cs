@@ -1,0 +1,88 @@
+// Starts the web host (014_JalritorERPDominio/web/start.sh: FastCGI server behind nginx) on free
+// 127.0.0.1 ports for the tests, and stops it with SIGTERM so the script stops both servers.
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Http;
+using System.Net.Sockets;
+using System.Threading;
+
+namespace Jalritor.ERP.Web.Tests
+{
+    public sealed class WebHost : IDisposable
+    {
+        readonly Process process;
+        public HttpClient Client { get; }
+
+        public WebHost()
+        {
+            string script = FindScript();
+            int port = FreePort(), fcgi = FreePort();
+            var psi = new ProcessStartInfo("bash", "\"" + script + "\" " + port + " " + fcgi)
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true,
+                RedirectStandardError = true,
+            };
+            process = Process.Start(psi);
+            process.OutputDataReceived += (s, e) => { };
+            process.ErrorDataReceived += (s, e) => { };
+            process.BeginOutputReadLine();
+            process.BeginErrorReadLine();
+            Client = new HttpClient { BaseAddress = new Uri("http://127.0.0.1:" + port + "/"), Timeout = TimeSpan.FromSeconds(120) };
+            var until = DateTime.UtcNow.AddSeconds(60);
+            while (true)
+            {
+                try
+                {
+                    // The first answer from ASP.NET (any status but nginx's 502) means the application started
+                    using (var r = Client.GetAsync("api").Result)
+                        if (r.StatusCode != HttpStatusCode.BadGateway) break;
+                }
+                catch (AggregateException) { }
+                if (process.HasExited || DateTime.UtcNow > until)
+                {
+                    Dispose();
+                    throw new InvalidOperationException("the web host did not answer: " + script);
+                }
+                Thread.Sleep(500);
+            }
+        }
+
+        static int FreePort()
+        {
+            var l = new TcpListener(IPAddress.Loopback, 0);
+            l.Start();
+            int port = ((IPEndPoint)l.LocalEndpoint).Port;
+            l.Stop();
+            return port;
+        }
+
+        static string FindScript()
+        {
+            var dir = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
+            while (dir != null)
+            {
+                string p = Path.Combine(dir.FullName, "014_JalritorERPDominio", "web", "start.sh");
+                if (File.Exists(p)) return p;
+                dir = dir.Parent;
+            }
+            throw new FileNotFoundException("014_JalritorERPDominio/web/start.sh not found");
+        }
+
+        public void Dispose()
+        {
+            Client.Dispose();
+            try
+            {
+                if (!process.HasExited)
+                {
+                    using (var kill = Process.Start("kill", "-TERM " + process.Id)) kill.WaitForExit();
+                    if (!process.WaitForExit(15000)) process.Kill();
+                }
+            }
+            catch (InvalidOperationException) { }
+        }
+    }
+}
