@@ -8,6 +8,7 @@ using Evvavex.Serialization.Json;
 using Evvavex.Util;
 using Jalritor.Integracoes.Bancos.Entidades;
 using Jalritor.Integracoes.IntermediadorPagamento.Entidades;
+using Configuracao = Jalritor.Integracoes.Bancos.Entidades.Configuracao;
 
 namespace Jalritor.Integracoes.Bancos.Banrisul
 {
@@ -26,15 +27,15 @@ namespace Jalritor.Integracoes.Bancos.Banrisul
         /// </summary>
         internal Entidades.Boleto GerarBoleto(Entidades.Boleto boleto)
         {
-            return new Bancos.Banrisul.Boleto(_configuracao).Gerar(boleto);
+            return new Boleto(_configuracao).Gerar(boleto);
         }
 
         /// <summary>
         /// Returns an empty string on success, or a message when the bank does not know the slip.
         /// </summary>
-        internal string CancelarBoleto(Bancos.Entidades.BoletoCancelamento boletoCancelamento)
+        internal string CancelarBoleto(Entidades.BoletoCancelamento boletoCancelamento)
         {
-            return new Bancos.Banrisul.Boleto(_configuracao).Baixar(boletoCancelamento);
+            return new Boleto(_configuracao).Baixar(boletoCancelamento);
         }
     }
 }
