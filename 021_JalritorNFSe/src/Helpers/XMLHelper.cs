@@ -4,6 +4,7 @@ using System.Xml;
 using System.Xml.Schema;
 using System;
 using Jalritor.Util;
+using Evvavex.Util;
 
 namespace Jalritor.NFS_e.Helpers
 {
