@@ -44,4 +44,11 @@ namespace Jalritor.EFDReinf.Entidade
         Fechamento = 0,
         Abertura = 1
     }
+
+    /// <summary>tpInsc of the taxpayer: 1 CNPJ, 2 CPF.</summary>
+    public enum TipoInscricao
+    {
+        CNPJ = 1,
+        CPF = 2
+    }
 }

@@ -10,6 +10,10 @@ namespace Jalritor.EFDReinf.Schemas.v1_05_01.retornoLoteEventos
         public ReinfEvtExclusao evtExclusao { get; set; }
         public ReinfEvtRet evtRet { get; set; }
         public string evtServPrest { get; set; }
+        public string evtAqProd { get; set; }
+        public string evtComProd { get; set; }
+        public string evtInfoContri { get; set; }
+        public string evtServTom { get; set; }
     }
 
     [System.SerializableAttribute()]
@@ -76,9 +80,19 @@ namespace Jalritor.EFDReinf.Schemas.v1_05_01.retornoLoteEventos
 
     [System.SerializableAttribute()]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.reinf.esocial.gov.br/schemas/retornoLoteEventos/v1_03_00")]
+    public partial class TDadosRegistroOcorrenciaLote
+    {
+        public string codigo { get; set; }
+        public string descricao { get; set; }
+    }
+
+    [System.SerializableAttribute()]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.reinf.esocial.gov.br/schemas/retornoLoteEventos/v1_03_00")]
     public partial class TStatus
     {
         public string cdStatus { get; set; }
         public string descRetorno { get; set; }
+        [System.Xml.Serialization.XmlArrayItemAttribute("ocorrencias", IsNullable=false)]
+        public TDadosRegistroOcorrenciaLote[] dadosRegistroOcorrenciaLote { get; set; }
     }
 }

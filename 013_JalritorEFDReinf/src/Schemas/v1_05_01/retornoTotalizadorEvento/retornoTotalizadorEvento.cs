@@ -10,6 +10,10 @@ namespace Jalritor.EFDReinf.Schemas.v1_05_01.retornoTotalizadorEvento
         public ReinfEvtExclusao evtExclusao { get; set; }
         public ReinfEvtRet evtRet { get; set; }
         public string evtServPrest { get; set; }
+        public string evtAqProd { get; set; }
+        public string evtComProd { get; set; }
+        public string evtInfoContri { get; set; }
+        public string evtServTom { get; set; }
     }
 
     [System.SerializableAttribute()]
@@ -99,5 +103,6 @@ namespace Jalritor.EFDReinf.Schemas.v1_05_01.retornoTotalizadorEvento
         public string descRetorno { get; set; }
         [System.Xml.Serialization.XmlElementAttribute("regOcorrs")]
         public TRegistroOcorrencias[] regOcorrs { get; set; }
+        public string dadosRegistroOcorrenciaLote { get; set; }
     }
 }

@@ -10,6 +10,10 @@ namespace Jalritor.EFDReinf.Schemas.v2_01_02.retornoTotalizadorEvento
         public ReinfEvtExclusao evtExclusao { get; set; }
         public ReinfEvtRet evtRet { get; set; }
         public string evtServPrest { get; set; }
+        public string evtAqProd { get; set; }
+        public string evtComProd { get; set; }
+        public string evtInfoContri { get; set; }
+        public string evtServTom { get; set; }
     }
 
     [System.SerializableAttribute()]

@@ -9,6 +9,7 @@ namespace Jalritor.EFDReinf.Schemas.v2_01_02.retornoTotalizadorEvento9005
         public ReinfEvtExclusao evtExclusao { get; set; }
         public ReinfEvtRet evtRet { get; set; }
         public string evtRetPF { get; set; }
+        public string evtRetPJ { get; set; }
     }
 
     [System.SerializableAttribute()]
