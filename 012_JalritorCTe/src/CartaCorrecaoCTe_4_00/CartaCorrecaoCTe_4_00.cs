@@ -111,11 +111,11 @@ namespace Jalritor.CT_e.CartaCorrecaoCTe_4_00
                     cteCC.DataHoraAutorizacao = FormatHelper.DataHora(DataHoraAutorizacao, FormatHelper.FormatHoraMinuto.Normal);
                 }
 
-                cteCC.Situacao = (int)SituacaoNFSe.Autorizado;
+                cteCC.Situacao = (int)SituacaoCTe.Autorizado;
             }
             else
             {
-                cteCC.Situacao = (int)SituacaoNFSe.Erro;
+                cteCC.Situacao = (int)SituacaoCTe.Erro;
             }
         }
 

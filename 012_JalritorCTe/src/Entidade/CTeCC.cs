@@ -41,6 +41,7 @@ namespace Jalritor.CT_e.Entidade
         public int Ide_TipoEmissao { get; set; }
 
         public string Emit_CNPJ { get; set; }
+        public string Emit_CPF { get; set; }
         public string Emit_InscricaoEstadual { get; set; }
         public string Emit_NomeRazaoSocial { get; set; }
         public string Emit_NomeFantasia { get; set; }
