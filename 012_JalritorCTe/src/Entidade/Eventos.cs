@@ -42,21 +42,24 @@ namespace Jalritor.CT_e.Entidade
         public string NSU { get; set; } = "0";
         public string UltimoNSURegistrado { get; set; }
         public string UltimoNSUConsulta { get; set; }
+        public string cStat { get; set; }
         public string Motivo { get; set; }
         public List<DownloadDocFiscaisItens> ListaItens { get; set; } = new List<DownloadDocFiscaisItens>();
+        /// <summary>Keys of the CT-e whose cancellation events came in the query.</summary>
+        public List<string> ListaCTesCancelados { get; set; } = new List<string>();
     }
 
     public class DownloadDocFiscaisItens : IEntidade
     {
         public string NSU { get; set; }
         public string ChaveCTeId { get; set; }
-        public string NumeroCTe { get; set; }
-        public string DataHoraEmissao { get; set; }
+        public int NumeroCTe { get; set; }
+        public DateTime DataHoraEmissao { get; set; }
         public string Emit_CNPJCPF { get; set; }
         public string Emit_NomeRazaoSocial { get; set; }
         public string Rem_NomeRazaoSocial { get; set; }
         public string Dest_NomeRazaoSocial { get; set; }
-        public string ValorPrestacao { get; set; }
+        public decimal ValorPrestacao { get; set; }
         public string Emit_UF { get; set; }
         public List<string> Chaves { get; set; } = new List<string>();
     }
