@@ -74,5 +74,16 @@ namespace Evvavex.ClienteInfo.Tests
 
             Assert.Equal(5, cadastro.cStatus);
         }
+
+        /// <summary>A malformed key fails the schema check before anything is sent: status 5 with the field named.</summary>
+        [Fact]
+        public void CnpjInvalidoRecusadoAntesDoEnvio()
+        {
+            var cadastro = new ConsultarCadastro().Consultar(
+                new CadastroConsulta { SiglaUF = "SP", TpConsulta = CadastroConsulta.TipoConsulta.Cnpj, Cnpj = "123" }, null);
+
+            Assert.Equal(5, cadastro.cStatus);
+            Assert.Contains("CNPJ", cadastro.xMotivo);
+        }
     }
 }
