@@ -458,7 +458,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros
             return _filtros;
         }
 
-        public List<MV_FiltrosIndicadorMetasValores> RetornaFiltrosPersonalizadosIndicadoresMetasValores(FonteDados fonteDados, List<TAB_FiltrosParametrosPersonalizados> filtrosParametrosPersonalizados,
+        public List<MV_FiltrosIndicadorMetasValores> RetornaFiltrosPersonalizadosIndicadoresMetasValores(Indicadores.FonteDados fonteDados, List<TAB_FiltrosParametrosPersonalizados> filtrosParametrosPersonalizados,
             MV_FiltrosParametrosPersonalizadosListView mvFiltrosParametrosPersonalizados, int codIndicadoresNewRepositorioMetas, List<MV_IndicadoresRepositorioMetasAgrupamentos> indicadoresRepositorioMetasAgrupamentos)
         {
             var mvFiltrosIndicadorMetasValores = new List<MV_FiltrosIndicadorMetasValores>();

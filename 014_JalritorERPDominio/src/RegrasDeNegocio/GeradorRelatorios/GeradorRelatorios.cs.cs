@@ -19,6 +19,7 @@ using Jalritor.Util.Report;
 using Jalritor.Util.UI;
 using Jalritor.Util.UI.Mensagens;
 using Jalritor.Util.UI.Mensagens.Exception;
+using ReportViewer = Jalritor.ERP.Dominio.Relatorios.Impressao.ReportViewer;
 
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios

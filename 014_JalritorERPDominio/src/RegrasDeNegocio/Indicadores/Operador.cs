@@ -20,6 +20,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
         [Description("Maior que")]
         Maior = 6,
         [Description("Contém Em")]
-        ContemEm = 7
+        ContemEm = 7,
+        [Description("E")]
+        E = 8,
+        [Description("Ou")]
+        Ou = 9
     }
 }
