@@ -10,15 +10,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
     public partial class Permissao
     {
         /// <summary>
-        /// When the setting is neither NaoPermitir nor BloquearFuncionarios, the result is returned
+        /// When the setting is neither DeFuncionariosHabilitados nor BloquearFuncionarios, the result is returned
         /// with no employees added.
         /// </summary>
-        public MV_PermissaoUsuarioFuncionarios PermissaoFuncionarios(Boolean usoPorQuery)
+        public MV_PermissaoUsuarioFuncionarios PermissaoFuncionarios(Boolean usoPorQuery = true)
         {
             int codUsuario = _db.SessionUser.Cod;
 
             MV_PermissaoUsuarioFuncionarios permissaoVisualizacaoFuncionarios = new MV_PermissaoUsuarioFuncionarios(usoPorQuery, _db.UsuarioPermissoes.PermiteVisualizarRegistrosFuncionarios);
-            if (permissaoVisualizacaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.NaoPermitir || permissaoVisualizacaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.BloquearFuncionarios) {
+            if (permissaoVisualizacaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados || permissaoVisualizacaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.BloquearFuncionarios) {
 
                 int codUsuarioFuncionario = -1;
                 if (permissaoVisualizacaoFuncionarios.PermiteVisualizarRegistros == Repositorio.ModelERP.PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados) codUsuarioFuncionario = _db.UsuarioAtivo.CodFuncionarios.Int();
