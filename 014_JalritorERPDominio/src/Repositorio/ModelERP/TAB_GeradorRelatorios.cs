@@ -18,6 +18,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int CodMenuTipos { get; set; }
 		public int? CodMenuSubTipos { get; set; }
 		public GeradorRelatoriosFinalidade? Finalidade { get; set; }
+		public bool ImprimirFiltrosRelatorio { get; set; }
 
 		public virtual TAB_MenuSubTipo TAB_MenuSubTipo { get; set; }
 		public virtual TAB_MenuTipo TAB_MenuTipo { get; set; }

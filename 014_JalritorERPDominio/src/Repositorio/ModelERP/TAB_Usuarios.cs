@@ -125,6 +125,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public string SenhaLiberacao { get; set; }
 		public decimal? PercentualDescontoMaximoSenhaLiberacao { get; set; }
 		public int? CodEmpresas { get; set; }
+		public int? CodFuncionarios { get; set; }
 		public int CodContaCRM { get; set; }
 		public int? CodGerenciadoresComunicacaoWeb { get; set; }
 		public string Descricao { get; set; }

@@ -16,6 +16,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodUsuariosGrupos { get; set; }
 		public int? CodUsuarios { get; set; }
 		public bool BloquearAlteracaoTitulos { get; set; }
+		public PermiteVisualizarRegistrosFuncionarios PermiteVisualizarRegistrosFuncionarios { get; set; }
 
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
 		public virtual TAB_UsuariosGrupos TAB_UsuariosGrupos { get; set; }
