@@ -119,6 +119,36 @@ namespace Jalritor.ERP.Dominio.Repositorio
         partial void UsuarioAuditoria(ref int codUsuarios);
 
         /// <summary>
+        /// Runs a query given as text on this context's connection (inside its transaction, if
+        /// one is open) and returns its rows in a DataTable named nomeTabela.
+        /// </summary>
+        public System.Data.DataTable GerarTabela(string sql, string nomeTabela)
+        {
+            var tabela = new System.Data.DataTable(nomeTabela);
+            var conexao = Database.Connection;
+            bool abrir = conexao.State != System.Data.ConnectionState.Open;
+            if (abrir)
+                conexao.Open();
+            try
+            {
+                using (var comando = conexao.CreateCommand())
+                {
+                    comando.CommandText = sql;
+                    if (Database.CurrentTransaction != null)
+                        comando.Transaction = Database.CurrentTransaction.UnderlyingTransaction;
+                    using (var leitor = comando.ExecuteReader())
+                        tabela.Load(leitor);
+                }
+            }
+            finally
+            {
+                if (abrir)
+                    conexao.Close();
+            }
+            return tabela;
+        }
+
+        /// <summary>
         /// Saves this context, then the audit entries of the audit context.
         /// </summary>
         public override int SaveChanges()

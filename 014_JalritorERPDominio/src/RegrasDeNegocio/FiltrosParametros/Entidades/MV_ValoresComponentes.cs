@@ -20,7 +20,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros.Entidades
         public string ValorCampoAuxiliar { get; set; }
         public string ValorDescricaoCampoAuxiliar { get; set; }
         public bool RotinasAutomaticas { get; set; }
-        public SolicitarParametroEmTela SolicitarParametroEmTela { get; set; }
+        public SolicitarParametroEmTela? SolicitarParametroEmTela { get; set; }
         public string ConsultaSQLParametro { get; set; }
         public bool? CarregarInscricoesCliente { get; set; }
         public bool? CarregarGrupoEconomicoCliente { get; set; }
