@@ -24,5 +24,11 @@ namespace Jalritor.Util
         [Description("Base Cheia")]
         [InformacaoAdicional("Para o cálculo do DIFAL será utilizada base cheia, independente de ter redução ou não na Base de ICMS")]
         BaseCheia = 3,
+
+        /// <summary>
+        /// The rule's own reduction percentage is taken off the base (TAB_RegrasICMS.BaseCalculoDIFAL).
+        /// </summary>
+        [Description("Percentual de Redução")]
+        PercentualReducao = 4,
     }
 }
