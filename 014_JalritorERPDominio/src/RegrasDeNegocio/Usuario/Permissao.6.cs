@@ -63,6 +63,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
             return query;
         }
 
+        public IQueryable<string> QueryBancoMovimentacaoDescricao(int codUsuario = 0)
+        {
+            var bancos = QueryBancoMovimentacao(codUsuario);
+            return from b in _db.TAB_Bancos
+                   where bancos.Contains(b.Cod)
+                   select b.Descricao;
+        }
+
         public List<MV_Banco> BancosPermissoes(MV_BancosFiltros bancosFiltros)
         {
             var codUsuario = _db.SessionUser.Cod;

@@ -29,5 +29,30 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
                            select up.CodProdutosPrecosTipos).Contains(ppt.Cod) == false
                 select ppt.Cod;
         }
+
+        /// <summary>
+        /// Operation types blocked for the user, directly or through a group the user belongs
+        /// to: blocked for posting (bloquearLancamento) or for lookup. Zero selects the logged-in
+        /// user.
+        /// </summary>
+        public IQueryable<int> QueryNaturezaOperacaoBloqueadas(bool bloquearLancamento = false, int codUsuario = 0)
+        {
+            if (codUsuario == 0) codUsuario = _db.SessionUser.Cod;
+
+            return
+                from un in _db.TAB_UsuariosNaturezaOperacao
+                from ug in _db.TAB_UsuariosGruposUsuarios.Where(ug => ug.CodUsuariosGrupos == un.CodUsuariosGrupos).DefaultIfEmpty()
+                where (un.CodUsuarios == codUsuario || ug.CodUsuarios == codUsuario)
+                       && (bloquearLancamento ? un.BloquearLancamento : un.BloquearConsulta)
+                select un.CodNaturezaOperacao;
+        }
+
+        public IQueryable<string> QueryNaturezaOperacaoBloqueadasDescricao(bool bloquearLancamento = false, int codUsuario = 0)
+        {
+            var naturezas = QueryNaturezaOperacaoBloqueadas(bloquearLancamento, codUsuario);
+            return from nat in _db.TAB_NaturezaOperacao
+                   where naturezas.Contains(nat.Cod)
+                   select nat.Descricao;
+        }
     }
 }

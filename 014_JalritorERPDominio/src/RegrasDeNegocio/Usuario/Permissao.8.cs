@@ -2,19 +2,9 @@ using System;
 using System.Linq;
 using System.Data.Entity;
 using System.Linq.Expressions;
-using Jalritor.Util.Queryable;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Comercial;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Contabilidade;
-using Jalritor.Util.Base;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Promocoes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NotificacaoDeMensagens;
-using Jalritor.ERP.Dominio.AppPortal;
-using Jalritor.ERP.Dominio.AppPortal.Models;
-using Jalritor.ERP.Dominio.ViewModels;
-using static Jalritor.ERP.Dominio.RegrasDeNegocio.Comercial.CaixaOperacoes;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario {
     public partial class Permissao
