@@ -195,6 +195,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
                    select e.Descricao;
         }
 
+        /// <summary>
+        /// The codes QueryEmpresas gives, loaded.
+        /// </summary>
+        public System.Collections.Generic.List<int> Empresas(int codUsuario = 0)
+        {
+            return QueryEmpresas(codUsuario).ToList();
+        }
+
         #endregion
     }
 }
