@@ -130,7 +130,11 @@ namespace Jalritor.NF_e
         con_rec,
         con_rec_ret_,
         cfe_ret,
-        cfe_can_ret
+        cfe_can_ret,
+        [System.ComponentModel.Description("-procNFe")]
+        Autorizado,
+        [System.ComponentModel.Description("-procCancNFe")]
+        Cancelamento
     }
 
     /// <summary>
@@ -154,7 +158,17 @@ namespace Jalritor.NF_e
         Nao_processado_Sefaz = 1,
         Processado_Sefaz = 2,
         Retorno_Atualizado = 3,
-        Contigencia = 4
+        Contigencia = 4,
+        Cancelada = 5
+    }
+
+    /// <summary>
+    /// Situation of an emitted note as the PDV reads NFe.Situacao (2 as the replies write it).
+    /// </summary>
+    public enum Status
+    {
+        Emissao_Finalizada_Autorizado = 2,
+        Cancelado = Tipo_Situacao_NFE.Cancelada
     }
 
     /// <summary>

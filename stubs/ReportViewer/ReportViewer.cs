@@ -32,6 +32,9 @@ namespace Microsoft.Reporting.WebForms
 
         public LocalReport LocalReport { get; private set; }
         public ProcessingMode ProcessingMode { get; set; }
+        public bool ShowRefreshButton { get; set; }
+        public bool ShowZoomControl { get; set; }
+        public bool ShowPageNavigationControls { get; set; }
     }
 
     public class ReportDataSource

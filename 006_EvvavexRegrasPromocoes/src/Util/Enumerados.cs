@@ -10,7 +10,11 @@ namespace Evvavex.RegrasPromocoes.Util
             NaoValidar,                         //Não valida as promoções que o cliente já usou
             Validar,                            //Irá validar e restringir a uma promoção de itens 
             NaoValidarQuantidadeItensPromocao,  //Irá validar, caso o cliente tenha uma promoção porém ele ainda esteja dentro do prazo para comprar mais itens na venda com o desconto da regra será usada
-            ValidarSomentePrazoMaximo           //Irá validar somente se a data ainda esta dentro do prazo máximo para comprar mais itens com o desconto da regra
+            ValidarSomentePrazoMaximo,          //Irá validar somente se a data ainda esta dentro do prazo máximo para comprar mais itens com o desconto da regra
+            Sim = Validar,                      //Nome usado pelo PDV ao finalizar a venda
+            Nao = NaoValidarQuantidadeItensPromocao,          //Usuário confirmou a venda sem a quantidade da promoção
+            NaoVerificar = NaoValidarQuantidadeItensPromocao, //Regra de faturamento já validou a venda
+            SomaItensPreencher = NaoValidarQuantidadeItensPromocao //Itens sendo lançados: a quantidade é validada ao finalizar
         }
         
         //Parâmetro para utilização do DateDiff

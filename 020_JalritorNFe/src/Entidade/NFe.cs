@@ -42,6 +42,7 @@ namespace Jalritor.NF_e.Entidade {
         public int CodSolicitacaoServico { get; set; }
         public bool TransmitirNFe4_00 { get; set; }
         public bool VendaInterestadualRetiradaPresencial { get; set; }
+        public bool NaoImprimirDescontosProdutosDanfeNfce { get; set; }
         public int TipoEmissaoContingenciaNFCe { get; set; }
 
         public string MotivoRejeicao { get; set; }

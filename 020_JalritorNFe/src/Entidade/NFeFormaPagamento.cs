@@ -47,5 +47,11 @@ namespace Jalritor.NF_e.Entidade
         public string Card_Band { get; set; }
 
         public string Card_NumAutorizacao { get; set; }
+
+        public bool PixDinamico { get; set; }
+
+        public bool PixEstatico { get; set; }
+
+        public string TxidPIX { get; set; }
     }
 }

@@ -135,6 +135,9 @@ namespace Jalritor.NF_e.Entidade {
         public bool Prod_RepasseIcmsST { get; set; }
         public decimal Prod_IcmsAliqCredSN { get; set; }
         public decimal Prod_IcmsValorCredSN { get; set; }
+        public decimal Prod_PercentualCreditoPresumido { get; set; }
+        public decimal Prod_ValorCreditoPresumido { get; set; }
+        public string Prod_CodigoCreditoPresumido { get; set; }
 
         //ICMS Interestadual
         public decimal Prod_IcmsValorBC_UFDestino { get; set; }
