@@ -1,7 +1,7 @@
 // Plain stand-in for Microsoft.Reporting.WebForms (the WebForms ReportViewer, which no registry
 // serves). It keeps what the code hands it (the report definition, its data sources and
 // parameters, the subreports) and renders them plainly: the report's name, its parameters and
-// each data source as a table, as a simple PDF for "PDF" and as HTML for every other format. It
+// each data source as a table, as a simple PDF for "PDF", as plain lines of text for "TEXT" and as HTML for every other format. It
 // does not lay out the RDLC definition.
 using System;
 using System.Collections;
@@ -218,6 +218,13 @@ namespace Microsoft.Reporting.WebForms
                 mimeType = "application/pdf";
                 fileNameExtension = "pdf";
                 return PdfSimples.Gerar(Linhas(titulo, secoes));
+            }
+
+            if (string.Equals(format, "TEXT", StringComparison.OrdinalIgnoreCase))
+            {
+                mimeType = "text/plain";
+                fileNameExtension = "txt";
+                return Encoding.UTF8.GetBytes(string.Join("\n", Linhas(titulo, secoes)));
             }
 
             mimeType = "text/html";

@@ -151,7 +151,7 @@ namespace Jalritor.NF_e
                 uCOM = i.Prod_UnidadeComercial,
                 ProdQuantidadeItens = i.Prod_QuantidadeComercial,
                 ProdValorUnitario = i.Prod_ValorUnitario,
-                ProdValorTotalDesconto = i.Prod_ValorTotalDesconto,
+                ProdValorTotalDesconto = _nfce.NaoImprimirDescontosProdutosDanfeNfce ? 0 : i.Prod_ValorTotalDesconto,
                 ProdValorTotal = i.Prod_ValorTotalProdutos
             }).ToList();
         }

@@ -2,6 +2,7 @@ using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using Jalritor.NF_e.Entidade;
+using Jalritor.Util.Forms.Impressao;
 
 namespace Jalritor.NF_e.ImpressaoNFCe
 {
