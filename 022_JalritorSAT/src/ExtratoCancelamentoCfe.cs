@@ -183,7 +183,7 @@ namespace Jalritor.SAT
 			codbar.Code = TextoHelper.SomenteNumeros(ChaveAcesso);
 			// The Code 128 barcode encodes only the digits of the key and is returned as a Base64
 			// PNG string.
-			Bitmap bm = new Bitmap(codbar.CreateDrawingImage(Color.Black, Color.White));
+			Bitmap bm = new Bitmap(new MemoryStream(SkiaSharp.SKImage.FromBitmap(codbar.CreateDrawingImage(Color.Black, Color.White)).Encode(SkiaSharp.SKEncodedImageFormat.Png, 100).ToArray()));
 			MemoryStream ms = new MemoryStream();
 			bm.Save(ms, ImageFormat.Png);
 			byte[] byteImage = ms.ToArray();

@@ -175,7 +175,7 @@ namespace Jalritor.SAT
 				StartStopText = true,
 				Code = TextoHelper.SomenteNumeros(nfe.Ide_ChaveAcessoNFe)
 			};
-			Bitmap bitmap1 = new Bitmap(barcode128.CreateDrawingImage(Color.Black, Color.White));
+			Bitmap bitmap1 = new Bitmap(new MemoryStream(SkiaSharp.SKImage.FromBitmap(barcode128.CreateDrawingImage(Color.Black, Color.White)).Encode(SkiaSharp.SKEncodedImageFormat.Png, 100).ToArray()));
 			MemoryStream memoryStream1 = new MemoryStream();
 			bitmap1.Save(memoryStream1, ImageFormat.Png);
 			byte[] array = memoryStream1.ToArray();

@@ -115,7 +115,15 @@ namespace Microsoft.Reporting.WebForms
         public ReportDataSourceCollection DataSources { get; private set; }
     }
 
-    public class LocalReport
+    /// <summary>
+    /// What every report has, whatever renders it.
+    /// </summary>
+    public abstract class Report
+    {
+        public string DisplayName { get; set; }
+    }
+
+    public class LocalReport : Report
     {
         private byte[] definicao;
         private readonly Dictionary<string, byte[]> subrelatorios = new Dictionary<string, byte[]>();
@@ -127,7 +135,6 @@ namespace Microsoft.Reporting.WebForms
         }
 
         public string ReportPath { get; set; }
-        public string DisplayName { get; set; }
         public bool EnableExternalImages { get; set; }
         public ReportDataSourceCollection DataSources { get; private set; }
 
