@@ -138,6 +138,7 @@ namespace Jalritor.NF_e.Entidade {
         public decimal Prod_PercentualCreditoPresumido { get; set; }
         public decimal Prod_ValorCreditoPresumido { get; set; }
         public string Prod_CodigoCreditoPresumido { get; set; }
+        public string Prod_CodigoBeneficioFiscalReducaoBaseCalculo { get; set; }
 
         //ICMS Interestadual
         public decimal Prod_IcmsValorBC_UFDestino { get; set; }
