@@ -104,7 +104,12 @@ namespace Jalritor.Util
         /// NF-e de Devolução/Retorno
         /// </summary>
         [Description("NFe de Devolução/Retorno")]
-        NFedeDevolucaoRetorno = 4
+        NFedeDevolucaoRetorno = 4,
+        /// <summary>
+        /// The name the tax engine uses for NF-e de Devolução/Retorno
+        /// </summary>
+        [Description("NFe de Devolução/Retorno")]
+        DevolucaoRetorno = NFedeDevolucaoRetorno
     }
 
     /// <summary>

@@ -12,5 +12,17 @@ namespace Jalritor.Util
 
         [Description("Base Por Dentro(IN GSE N°1563 - GO)")]
         BasePorDentroINGSE1563GO = 2,
+
+        /// <summary>
+        /// A rule saved without a format; the tax engine treats it as format 1.
+        /// </summary>
+        [Description("Não Informado")]
+        NaoInformado_AssumeRegraFormato1 = 0,
+
+        [Description("Base Simples")]
+        EquacaoBasicaOuCalculoPorFora = BaseSimples,
+
+        [Description("Base Por Dentro(IN GSE N°1563 - GO)")]
+        EquacaoComplexaOuCalculoPorDentro = BasePorDentroINGSE1563GO,
     }
 }
