@@ -1,0 +1,140 @@
+using System.Collections.Generic;
+using Jalritor.Impostos;
+using Jalritor.Impostos.Cadastros;
+using Jalritor.Impostos.Impostos;
+using Xunit;
+
+namespace Jalritor.Impostos.Tests
+{
+    public class CalculoImpostoTests
+    {
+        // One item of 1000.00 sold by a company in SP under the normal regime; the ICMS rule is
+        // chosen on the item.
+        private static Venda NovaVenda(string estadoCliente, RegraICMS regra)
+        {
+            var venda = new Venda();
+            venda.Empresa.Add(new Empresa { Cod = 1, Estado = "SP", CodigoRegimeTributario = CodigoRegimeTributario.RegimeNormal });
+            venda.Cliente = new Cliente { Cod = 1, Estado = estadoCliente, TipoPessoa = TipoPessoa.Juridica, InscricaoEstadual = "" };
+            venda.NaturezaOperacao = new NaturezaOperacao { Cod = 1, Tipo = TipoNaturezaOperacao.Saida, VendaMercadorias = true, CFOPDentroUF = "5102", CFOPForaUF = "6102", CFOPDentroUFST = "5403", CFOPForaUFST = "6403", CSTDentroEstado = "00", CSTForaEstado = "00", FinalidadeNFe = Jalritor.Util.FinalidadeNF.NFeNormal, NFSeReterINSS = false, NFSeReterIRRF = false, NFSeReterCSLL = false, NFSeCalcularISSQN = false };
+            venda.ModeloNF = "55";
+            venda.Produtos.Add(new Produto { Cod = 10, NCM = "84713012", CEST = "", CSTIPISaida = "99", CSTPISSaida = "01", CSTCofinsSaida = "01" });
+            regra.Cod = 7;
+            regra.BuscaAliquotaInterestadualUF = false;
+            venda.RegrasICMS.Add(regra);
+            venda.RegrasICMSInterestadual.Add(new RegraICMSInterestadual { EstadoOrigem = "", EstadoDestino = "SP", AliquotaICMSInterna = 18, AliquotaICMSPessoaJuridica = 18, AliquotaICMSPessoaFisica = 18 });
+            venda.RegrasICMSInterestadual.Add(new RegraICMSInterestadual { EstadoOrigem = "SP", EstadoDestino = "MG", AliquotaICMSInterna = 18, AliquotaICMSPessoaJuridica = 12, AliquotaICMSPessoaFisica = 12 });
+            venda.ItensVenda.Add(new ItemVenda { CodEmpresa = 1, CodProduto = 10, QuantidadeLiquida = 10, ValorUnitario = 100, CodRegraICMSInformada = 7 });
+            foreach (var o in new object[] { venda.Empresa[0], venda.Cliente, venda.NaturezaOperacao, venda.Produtos[0], regra })
+                SemNulos(o);
+            return venda;
+        }
+
+        // Text columns come from the database as empty, never null.
+        private static void SemNulos(object o)
+        {
+            foreach (var p in o.GetType().GetProperties())
+                if (p.PropertyType == typeof(string) && p.CanWrite && p.GetValue(o) == null)
+                    p.SetValue(o, "");
+        }
+
+        [Fact]
+        public void IcmsProprioDentroDoEstado()
+        {
+            var r = new CalculoImposto(NovaVenda("SP", new RegraICMS { CST = "00", AliquotaICMS = 18, PercentualBaseCalculoICMS = 100 })).Calcular()[0];
+
+            Assert.Equal("5102", r.CFOP);
+            Assert.Equal(1000m, r.BaseCalculoICMS);
+            Assert.Equal(180m, r.ValorICMS);
+            Assert.Equal(0m, r.ValorICMSST);
+            Assert.Equal(0m, r.ValorDifal);
+        }
+
+        [Fact]
+        public void IcmsSTForaDoEstadoSomaMVAeSubtraiIcmsProprio()
+        {
+            // Base ST 1000 + MVA 40% = 1400; 1400 x 18% (internal rate of MG) = 252; less own ICMS 120.
+            var r = new CalculoImposto(NovaVenda("MG", new RegraICMS { CST = "10", AliquotaICMS = 12, PercentualBaseCalculoICMS = 100, PercentualBaseCalculoICMSST = 100, MVA = 40 })).Calcular()[0];
+
+            Assert.Equal("6403", r.CFOP);
+            Assert.Equal(120m, r.ValorICMS);
+            Assert.Equal(1400m, r.BaseCalculoICMSST);
+            Assert.Equal(132m, r.ValorICMSST);
+        }
+
+        private static Venda VendaConsumidorFinalMG(TipoCalculoDIFAL tipo)
+        {
+            var venda = NovaVenda("MG", new RegraICMS { CST = "00", AliquotaICMS = 12, PercentualBaseCalculoICMS = 100, AliquotaInternaUFDestino = 18, TipoCalculoDIFAL = tipo, TipoBaseCalculoDIFAL = Jalritor.Util.BaseCalculoDIFAL.Valor_Produto });
+            venda.Cliente.ConsumidorFinal = true;
+            venda.NaturezaOperacao.CalcularDiferencialAliquota = true;
+            return venda;
+        }
+
+        [Fact]
+        public void DifalBaseUnica()
+        {
+            // 1000 x (18% - 12%); the whole DIFAL goes to the destination state.
+            var r = new CalculoImposto(VendaConsumidorFinalMG(TipoCalculoDIFAL.Normal)).Calcular()[0];
+
+            Assert.Equal(1000m, r.BaseCalculoDifal);
+            Assert.Equal(60m, r.ValorDifal);
+            Assert.Equal(60m, r.ValorDifalUFDestino);
+        }
+
+        [Fact]
+        public void DifalBaseDupla()
+        {
+            // 1000 - 120 = 880; 880 / 0.82 = 1073.17; x 18% = 193.17; less 120.
+            var r = new CalculoImposto(VendaConsumidorFinalMG(TipoCalculoDIFAL.Por_Fora)).Calcular()[0];
+
+            Assert.Equal(73.17m, r.ValorDifal);
+        }
+
+        [Fact]
+        public void DifalNaoCalculadoQuandoARegraDispensa()
+        {
+            var venda = VendaConsumidorFinalMG(TipoCalculoDIFAL.Normal);
+            venda.RegrasICMS[0].NaoCalcularDIFAL = true;
+
+            Assert.Equal(0m, new CalculoImposto(venda).Calcular()[0].ValorDifal);
+        }
+
+        private static Venda VendaTributada()
+        {
+            var venda = NovaVenda("SP", new RegraICMS { CST = "00", AliquotaICMS = 18, PercentualBaseCalculoICMS = 100 });
+            venda.Empresa[0].ContribuinteIPI = true;
+            venda.Empresa[0].AliquotaPIS = 1.65m;
+            venda.Empresa[0].AliquotaCofins = 7.6m;
+            venda.Produtos[0].AliquotaIPI = 10;
+            venda.Produtos[0].CSTIPISaida = "50";
+            venda.Produtos[0].PisCofins = 1;
+            venda.NaturezaOperacao.TributadoPis = true;
+            venda.NaturezaOperacao.TributadoCofins = true;
+            return venda;
+        }
+
+        [Fact]
+        public void IpiEPisCofinsSobreOValorDoItem()
+        {
+            var r = new CalculoImposto(VendaTributada()).Calcular()[0];
+
+            Assert.Equal(1000m, r.BaseCalculoIPI);
+            Assert.Equal(100m, r.ValorIPI);
+            Assert.Equal(1000m, r.BaseCalculoPis);
+            Assert.Equal(16.50m, r.ValorPis);
+            Assert.Equal(76.00m, r.ValorCofins);
+        }
+
+        [Fact]
+        public void PisCofinsSemOIcmsNaBaseQuandoAEmpresaPede()
+        {
+            // 1000 - ICMS 180 = 820.
+            var venda = VendaTributada();
+            venda.Empresa[0].DiminuirValorICMSBaseCalculoPisCofinsSaida = true;
+            var r = new CalculoImposto(venda).Calcular()[0];
+
+            Assert.Equal(820m, r.BaseCalculoPis);
+            Assert.Equal(13.53m, r.ValorPis);
+            Assert.Equal(62.32m, r.ValorCofins);
+        }
+    }
+}
