@@ -485,8 +485,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros
                 {
                     switch (fonteDados)
                     {
-                        case FonteDados.NotasValor:
-                        case FonteDados.NotasQuantidade:
+                        case Indicadores.FonteDados.NotasValor:
+                        case Indicadores.FonteDados.NotasQuantidade:
 
                             #region NotasFiscais
 
@@ -587,7 +587,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros
                             #endregion
 
                             break;
-                        case FonteDados.FinanceiroMovimentacaoRegimeCaixa:
+                        case Indicadores.FonteDados.FinanceiroMovimentacaoRegimeCaixa:
 
                             #region MovimentacaoFinanceira
 
@@ -638,8 +638,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros
                             #endregion
 
                             break;
-                        case FonteDados.PedidosValor:
-                        case FonteDados.PedidosQuantidade:
+                        case Indicadores.FonteDados.PedidosValor:
+                        case Indicadores.FonteDados.PedidosQuantidade:
 
                             #region PedidosVenda
 
@@ -759,15 +759,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros
 
                                 switch (fonteDados)
                                 {
-                                    case FonteDados.NotasQuantidade:
-                                    case FonteDados.NotasValor:
+                                    case Indicadores.FonteDados.NotasQuantidade:
+                                    case Indicadores.FonteDados.NotasValor:
 
                                         if (EnumHelper.RetornaEnum<AgrupamentoIndicadorNotas>(chaveEnumerada) == AgrupamentoIndicadorNotas.GrupoProduto)
                                             trataGrupoProduto = true;
 
                                         break;
-                                    case FonteDados.PedidosQuantidade:
-                                    case FonteDados.PedidosValor:
+                                    case Indicadores.FonteDados.PedidosQuantidade:
+                                    case Indicadores.FonteDados.PedidosValor:
 
                                         if (EnumHelper.RetornaEnum<AgrupamentoIndicadorPedidos>(chaveEnumerada) == AgrupamentoIndicadorPedidos.GrupoProduto)
                                             trataGrupoProduto = true;
