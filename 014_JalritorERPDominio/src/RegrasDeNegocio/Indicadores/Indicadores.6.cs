@@ -481,7 +481,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
                                 CentrosCustoGridItens = _parametros.CentrosCustoGridItens
                             };
 
-                            condicao = filtrosParametrosPersonalizados.RetornaFiltroPersonalizado(filtroAlias, filtroParametroPersonalizado, listView, isExportacaoExcel: false);
+                            condicao = filtrosParametrosPersonalizados.RetornaFiltroPersonalizado(filtroAlias, filtroParametroPersonalizado, listView, false);
                             sqlConsulta = variavelAntes + condicao + variavelDepois;
                         }
                         else
@@ -536,7 +536,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
                     condicaoPalavraReservada = filtroAlias + " in (" + string.Join(",", permissao.QueryEmpresas(0).ToArray()) + ") ";
                     break;
                 case "$FiltroVendedor(":
-                    MV_PermissaoUsuarioFuncionarios permissaoFuncionario = new Permissao(_db).PermissaoFuncionarios(isVendedores: false);
+                    MV_PermissaoUsuarioFuncionarios permissaoFuncionario = new Permissao(_db).PermissaoFuncionarios(false);
                     // A permission outside these three values leaves the condition empty.
                     if (permissaoFuncionario.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios)
                         condicaoPalavraReservada = " 1 = 1 ";
