@@ -47,6 +47,19 @@ namespace Evvavex.RegrasPromocoes.Tests
         }
 
         [Fact]
+        public void VendaConfirmadaPeloPdvSemSaldoMantemODesconto()
+        {
+            var regra = Regra(2, 10, 10);
+            regra.QuantidadeItensPromocionais = 15;
+            var regrasPromocoes = new RegrasPromocoes();
+            regrasPromocoes.BuscaQuantidadeVendida += (s, e) => e.QuantidadeVendida = 10;
+
+            var retorno = regrasPromocoes.RetornaRegrasPromocoes(Itens, new List<Regras> { regra }, DateTime.MinValue, Enumerados.ValidarQuantidadeItens.Nao).Single();
+
+            Assert.Equal(2, retorno.CodRegrasPromocoes);
+        }
+
+        [Fact]
         public void ParcelaAlemDoPrazoMaximoRecusaAPromocao()
         {
             var regra = Regra(2, 10, 10);
