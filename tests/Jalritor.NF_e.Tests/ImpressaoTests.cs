@@ -38,5 +38,20 @@ namespace Jalritor.NF_e.Tests
             Assert.Contains(nota.Ide_ChaveAcessoNFe + " | Dinheiro | 21,00", texto);
             Assert.Contains("EMITIDA EM AMBIENTE DE HOMOLOGA", texto);
         }
+
+        [Fact]
+        public void DanfeNFCeSemDescontosDosProdutosQuandoConfigurado()
+        {
+            var nota = NotaTeste.Nota("65");
+            new EnvioNFCe().GerarNFCe_4_00(nota, NotaTeste.Certificado());
+            nota.ListaItens[0].Prod_ValorTotalDesconto = 1.37m;
+
+            var comDesconto = Encoding.UTF8.GetString(new ImpressaoPDF().Imprimir(nota, false, false).LocalReport.Render("TEXT"));
+            nota.NaoImprimirDescontosProdutosDanfeNfce = true;
+            var semDesconto = Encoding.UTF8.GetString(new ImpressaoPDF().Imprimir(nota, false, false).LocalReport.Render("TEXT"));
+
+            Assert.Contains("1,37", comDesconto);
+            Assert.DoesNotContain("1,37", semDesconto);
+        }
     }
 }
