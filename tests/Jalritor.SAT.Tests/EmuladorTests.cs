@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Text;
 using Jalritor.NF_e.Entidade;
 using Jalritor.SAT;
 using Jalritor.SAT.Entidades;
@@ -91,6 +92,10 @@ namespace Jalritor.SAT.Tests
             Assert.True(cancelamento.cancelado, cancelamento.CodigoRetorno + " " + cancelamento.Mensagem);
             Assert.Contains("chCanc='" + venda.ChaveConsulta + "'", cancelamento.XmlAutorizado);
             Assert.NotEqual(venda.ChaveConsulta, cancelamento.ChaveConsulta);
+
+            var extrato = Encoding.GetEncoding("ISO-8859-1").GetString(new ExtratoCancelamentoCfe(nfe, cancelamento).RetornaBytes());
+            Assert.StartsWith("%PDF", extrato);
+            Assert.Contains("dts_cancelamento", extrato);
         }
 
         [Fact]
