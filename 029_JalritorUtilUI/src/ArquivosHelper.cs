@@ -571,6 +571,20 @@ namespace Jalritor.Util.UI
             }
         }
 
-
+        /// <summary>
+        /// True while another program still holds the file open (it cannot be opened alone).
+        /// </summary>
+        public static bool ArquivoSendoUsado(FileInfo arquivo)
+        {
+            try
+            {
+                using (arquivo.Open(FileMode.Open, FileAccess.Read, FileShare.None)) { }
+                return false;
+            }
+            catch (IOException)
+            {
+                return true;
+            }
+        }
     }
 }
