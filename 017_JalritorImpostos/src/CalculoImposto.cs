@@ -268,7 +268,7 @@ namespace Jalritor.Impostos
 
 				motivoDesoneracaoICMS = CodigoMotivoDesoneracaoICMS.Nenhum;
 
-				formatoCalculoIcmsDesonerado = FormatoCalculoIcmsDesonerado.EquacaoBasicaOuCalculoPorFora;
+				formatoCalculoIcmsDesonerado = FormatoCalculoIcmsDesonerado.BaseSimples;
 
 				desconsideraIcmsDesoneradoTotalNF = false;
 
@@ -292,7 +292,7 @@ namespace Jalritor.Impostos
 
 				calcularCalculoDIFAL_InterestadualRegraICMS = TipoCalculoDIFAL.Normal;
 
-				baseCalculoDifalRegraICMS = BaseCalculoDIFAL.Valor_Produto;
+				baseCalculoDifalRegraICMS = BaseCalculoDIFAL.BaseICMS;
 
 				percentualAliquotaICMFederacaoSobreDIFAL = 0;
 
@@ -502,7 +502,7 @@ namespace Jalritor.Impostos
 					// An unset format falls back to the basic (outside) equation.
 					if (regraICMS.FormatoCalculoIcmsDesonerado == FormatoCalculoIcmsDesonerado.NaoInformado_AssumeRegraFormato1)
 					{
-						formatoCalculoIcmsDesonerado = FormatoCalculoIcmsDesonerado.EquacaoBasicaOuCalculoPorFora;
+						formatoCalculoIcmsDesonerado = FormatoCalculoIcmsDesonerado.BaseSimples;
 					}
 					else
 					{
@@ -557,13 +557,13 @@ namespace Jalritor.Impostos
 				{
 					switch (regraICMS.TipoCustoBaseCalculoICMS)
 					{
-						case TipoCustoBaseCalculoICMSIPI.UltimoCusto:
+						case TipoCustoBaseCalculoICMSIPI.Custo:
 							productCost = itemVenda.QuantidadeLiquida * (produtoCusto != null ? produtoCusto.Custo : 0);
 							break;
 						case TipoCustoBaseCalculoICMSIPI.CustoMedio:
 							productCost = itemVenda.QuantidadeLiquida * (produtoCusto != null ? produtoCusto.CustoMedio : 0);
 							break;
-						case TipoCustoBaseCalculoICMSIPI.CustoUltimaCompra:
+						case TipoCustoBaseCalculoICMSIPI.CustoReposicao:
 							productCost = itemVenda.QuantidadeLiquida * itemVenda.CustoReposicao;
 							break;
 						default:
@@ -577,13 +577,13 @@ namespace Jalritor.Impostos
 				{
 					switch (regraICMS.TipoCustoBaseCalculoIPI)
 					{
-						case TipoCustoBaseCalculoICMSIPI.UltimoCusto:
+						case TipoCustoBaseCalculoICMSIPI.Custo:
 							productCostST = itemVenda.QuantidadeLiquida * (produtoCusto != null ? produtoCusto.Custo : 0);
 							break;
 						case TipoCustoBaseCalculoICMSIPI.CustoMedio:
 							productCostST = itemVenda.QuantidadeLiquida * (produtoCusto != null ? produtoCusto.CustoMedio : 0);
 							break;
-						case TipoCustoBaseCalculoICMSIPI.CustoUltimaCompra:
+						case TipoCustoBaseCalculoICMSIPI.CustoReposicao:
 							productCostST = itemVenda.QuantidadeLiquida * itemVenda.CustoReposicao;
 							break;
 						default:
@@ -1124,10 +1124,10 @@ namespace Jalritor.Impostos
 						{
 							switch (formatoCalculoIcmsDesonerado)
 							{
-								case FormatoCalculoIcmsDesonerado.EquacaoBasicaOuCalculoPorFora:
+								case FormatoCalculoIcmsDesonerado.BaseSimples:
 									ValorICMSDesonerado = Evvavex.Util.ConversorHelper.Round(baseCalculoICMSDesonerado * icms_aliquotaBaseCalculo / 100, 2);
 									break;
-								case FormatoCalculoIcmsDesonerado.EquacaoComplexaOuCalculoPorDentro:
+								case FormatoCalculoIcmsDesonerado.BasePorDentroINGSE1563GO:
 									// Relief calculated inside: the item value grossed up by the
 									// rate on the reduced portion, minus the item value.
 									ValorICMSDesonerado = Evvavex.Util.ConversorHelper.Round(((itemVenda.ValorTotalLiquido * (1 - ((icms_aliquotaBaseCalculo / 100) * (1 - ((100 - icms_baseCalculo) / 100)))) / (1 - (icms_aliquotaBaseCalculo / 100))) - itemVenda.ValorTotalLiquido), 2);
@@ -1232,15 +1232,15 @@ namespace Jalritor.Impostos
 								DIFAL_baseCalculo = itemVenda.ValorTotalLiquido + valorIPI + valorDespesasAcessorias;
 							else
 							{
-								if (baseCalculoDifalRegraICMS.Equals(BaseCalculoDIFAL.Valor_Produto))
+								if (baseCalculoDifalRegraICMS.Equals(BaseCalculoDIFAL.BaseICMS))
 								{
 									DIFAL_baseCalculo = icms_temp_baseCalculoICMS;
 								}
-								else if (baseCalculoDifalRegraICMS.Equals(BaseCalculoDIFAL.Valor_Operacao))
+								else if (baseCalculoDifalRegraICMS.Equals(BaseCalculoDIFAL.BaseCheia))
 								{
 									DIFAL_baseCalculo = itemVenda.ValorTotalLiquido + valorIPI + valorDespesasAcessorias;
 								}
-								else if (baseCalculoDifalRegraICMS.Equals(BaseCalculoDIFAL.Valor_Operacao_Com_Reducao))
+								else if (baseCalculoDifalRegraICMS.Equals(BaseCalculoDIFAL.PercentualReducao))
 								{
 									DIFAL_baseCalculo = itemVenda.ValorTotalLiquido + valorIPI + valorDespesasAcessorias;
 									DIFAL_baseCalculo -= percentualBaseCalculoDifalRegraICMS * DIFAL_baseCalculo / 100;
@@ -2813,7 +2813,7 @@ namespace Jalritor.Impostos
 						temp_PISCOFINS_base_pis += produtoImposto.ValorDespesasAcessorias;
 
 					// Caso a empresa estiver configurado diminuir icms valor da base de calculo
-					if (PISCOFINS_diminuir_valor_icms_base_pis || (empresa.DiminuirValorICMSBaseCalculoPisCofinsEntrada == true && Venda.NaturezaOperacao.Tipo == 0) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsSaida == true && Venda.NaturezaOperacao.Tipo == TipoNaturezaOperacao.Saida) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsEntrada == true && Venda.NaturezaOperacao.Tipo == TipoNaturezaOperacao.Saida && Venda.NaturezaOperacao.FinalidadeNFe == FinalidadeNF.DevolucaoRetorno) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsSaida == true && Venda.NaturezaOperacao.Tipo == 0 && Venda.NaturezaOperacao.FinalidadeNFe == FinalidadeNF.DevolucaoRetorno))
+					if (PISCOFINS_diminuir_valor_icms_base_pis || (empresa.DiminuirValorICMSBaseCalculoPisCofinsEntrada == true && Venda.NaturezaOperacao.Tipo == 0) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsSaida == true && Venda.NaturezaOperacao.Tipo == TipoNaturezaOperacao.Saida) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsEntrada == true && Venda.NaturezaOperacao.Tipo == TipoNaturezaOperacao.Saida && Venda.NaturezaOperacao.FinalidadeNFe == FinalidadeNF.NFedeDevolucaoRetorno) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsSaida == true && Venda.NaturezaOperacao.Tipo == 0 && Venda.NaturezaOperacao.FinalidadeNFe == FinalidadeNF.NFedeDevolucaoRetorno))
 						temp_PISCOFINS_base_pis -= produtoImposto.ValorICMS;
 
 					// Caso a regra estiver marcada para diminuir, diminui o valor do ICMS ST da BC do PIS/COFINS.
@@ -2880,7 +2880,7 @@ namespace Jalritor.Impostos
 						temp_PISCOFINS_base_cofins += produtoImposto.ValorDespesasAcessorias;
 
 					// Caso a empresa estiver configurado diminuir icms valor da base de calculo
-					if (PISCOFINS_diminuir_valor_icms_base_pis || (empresa.DiminuirValorICMSBaseCalculoPisCofinsEntrada == true && Venda.NaturezaOperacao.Tipo == 0) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsSaida == true && Venda.NaturezaOperacao.Tipo == TipoNaturezaOperacao.Saida) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsEntrada == true && Venda.NaturezaOperacao.Tipo == TipoNaturezaOperacao.Saida && Venda.NaturezaOperacao.FinalidadeNFe == FinalidadeNF.DevolucaoRetorno) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsSaida == true && Venda.NaturezaOperacao.Tipo == 0 && Venda.NaturezaOperacao.FinalidadeNFe == FinalidadeNF.DevolucaoRetorno))
+					if (PISCOFINS_diminuir_valor_icms_base_pis || (empresa.DiminuirValorICMSBaseCalculoPisCofinsEntrada == true && Venda.NaturezaOperacao.Tipo == 0) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsSaida == true && Venda.NaturezaOperacao.Tipo == TipoNaturezaOperacao.Saida) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsEntrada == true && Venda.NaturezaOperacao.Tipo == TipoNaturezaOperacao.Saida && Venda.NaturezaOperacao.FinalidadeNFe == FinalidadeNF.NFedeDevolucaoRetorno) || (empresa.DiminuirValorICMSBaseCalculoPisCofinsSaida == true && Venda.NaturezaOperacao.Tipo == 0 && Venda.NaturezaOperacao.FinalidadeNFe == FinalidadeNF.NFedeDevolucaoRetorno))
 						temp_PISCOFINS_base_cofins -= produtoImposto.ValorICMS;
 
 					// Caso a regra estiver marcada para diminuir, diminui o valor do ICMS ST da BC do PIS/COFINS.

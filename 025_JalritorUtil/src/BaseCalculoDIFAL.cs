@@ -30,19 +30,5 @@ namespace Jalritor.Util
         /// </summary>
         [Description("Percentual de Redução")]
         PercentualReducao = 4,
-
-        /// <summary>
-        /// Names the tax engine uses: the product's ICMS base, the full operation value (item,
-        /// IPI and expenses), and the operation value less the rule's percentage.
-        /// </summary>
-        [Description("Base ICMS")]
-        Valor_Produto = BaseICMS,
-
-        [Description("Base Cheia")]
-        [InformacaoAdicional("Para o cálculo do DIFAL será utilizada base cheia, independente de ter redução ou não na Base de ICMS")]
-        Valor_Operacao = BaseCheia,
-
-        [Description("Percentual de Redução")]
-        Valor_Operacao_Com_Reducao = PercentualReducao,
     }
 }

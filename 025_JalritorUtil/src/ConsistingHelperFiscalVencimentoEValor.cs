@@ -104,12 +104,7 @@ namespace Jalritor.Util
         /// NF-e de Devolução/Retorno
         /// </summary>
         [Description("NFe de Devolução/Retorno")]
-        NFedeDevolucaoRetorno = 4,
-        /// <summary>
-        /// The name the tax engine uses for NF-e de Devolução/Retorno
-        /// </summary>
-        [Description("NFe de Devolução/Retorno")]
-        DevolucaoRetorno = NFedeDevolucaoRetorno
+        NFedeDevolucaoRetorno = 4
     }
 
     /// <summary>

@@ -18,11 +18,5 @@ namespace Jalritor.Util
         /// </summary>
         [Description("Não Informado")]
         NaoInformado_AssumeRegraFormato1 = 0,
-
-        [Description("Base Simples")]
-        EquacaoBasicaOuCalculoPorFora = BaseSimples,
-
-        [Description("Base Por Dentro(IN GSE N°1563 - GO)")]
-        EquacaoComplexaOuCalculoPorDentro = BasePorDentroINGSE1563GO,
     }
 }

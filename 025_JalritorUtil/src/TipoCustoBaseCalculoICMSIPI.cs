@@ -15,14 +15,5 @@ namespace Jalritor.Util
 
         [Description("Custo Reposição")]
         CustoReposicao = 3,
-
-        /// <summary>
-        /// Names the tax engine uses: the product's cost, and the item's replacement cost.
-        /// </summary>
-        [Description("Custo")]
-        UltimoCusto = Custo,
-
-        [Description("Custo Reposição")]
-        CustoUltimaCompra = CustoReposicao,
     }
 }

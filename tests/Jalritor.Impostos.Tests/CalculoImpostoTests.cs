@@ -63,7 +63,7 @@ namespace Jalritor.Impostos.Tests
 
         private static Venda VendaConsumidorFinalMG(TipoCalculoDIFAL tipo)
         {
-            var venda = NovaVenda("MG", new RegraICMS { CST = "00", AliquotaICMS = 12, PercentualBaseCalculoICMS = 100, AliquotaInternaUFDestino = 18, TipoCalculoDIFAL = tipo, TipoBaseCalculoDIFAL = Jalritor.Util.BaseCalculoDIFAL.Valor_Produto });
+            var venda = NovaVenda("MG", new RegraICMS { CST = "00", AliquotaICMS = 12, PercentualBaseCalculoICMS = 100, AliquotaInternaUFDestino = 18, TipoCalculoDIFAL = tipo, TipoBaseCalculoDIFAL = Jalritor.Util.BaseCalculoDIFAL.BaseICMS });
             venda.Cliente.ConsumidorFinal = true;
             venda.NaturezaOperacao.CalcularDiferencialAliquota = true;
             return venda;
