@@ -42,7 +42,7 @@ namespace Evvavex.Serialization.Xml
                 return (T)serializer.Deserialize(reader);
         }
 
-        public static T Deserialize<T>(XmlNode xml)
+        public static T Deserialize<T>(this XmlNode xml)
         {
             var serializer = new XmlSerializer(typeof(T));
             using (var reader = new XmlNodeReader(xml))
