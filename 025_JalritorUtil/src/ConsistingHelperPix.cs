@@ -4,8 +4,17 @@ namespace Jalritor.Util
 {
     public enum TipoIntegrador
     {
+        [Description("Nenhum")]
+        Nenhum = 0,
+
         [Description("Pix")]
         Pix = 1,
+
+        /// <summary>
+        /// The payment is a dynamic Pix charge whose transaction id the fiscal coupon carries.
+        /// </summary>
+        [Description("Pix Dinâmico")]
+        Pix_Dinamico = 2,
     }
 
     /// <summary>

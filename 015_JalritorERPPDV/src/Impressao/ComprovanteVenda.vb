@@ -24,7 +24,7 @@ Namespace Impressao
         Dim listComprovanteVendaParcelamentos As List(Of MV_ComprovanteVendaParcelamentos)
         Dim listComprovanteVendaCarne As List(Of MV_ComprovanteVendaCarne)
         Dim listComprovanteTEF As List(Of MV_ComprovanteTEF)
-        Friend WithEvents rptViewer As New ReportViewer
+        Friend WithEvents rptViewer As New Microsoft.Reporting.WebForms.ReportViewer
 
 
         Private Function Imprimir(ByVal ItemVenda As List(Of ItemVenda), ByVal Parcelas As List(Of ParcelasVenda), ByVal Cliente As String, ByVal CPFCNPJCliente As String, ByVal Vendedor As String, ByVal NumeroCupom As String,
@@ -291,7 +291,7 @@ Namespace Impressao
             End If
             'Fim Comprovante de venda
 
-            Dim ReportViewerLocal As ReportViewer = GerarReportViewer(ImpressaoEmPDF)
+            Dim ReportViewerLocal As Microsoft.Reporting.WebForms.ReportViewer = GerarReportViewer(ImpressaoEmPDF)
             If ImpressaoEmPDF = False Then
                 Dim printReport As Object = New ReportPrintDocument(ReportViewerLocal.LocalReport, modiPDV.Configuracao.ImpressoraNFCe)
 
@@ -364,7 +364,7 @@ Namespace Impressao
             End If
 
         End Sub
-        Private Function GerarReportViewer(ByVal ImpressaoEmPDF As Boolean) As ReportViewer
+        Private Function GerarReportViewer(ByVal ImpressaoEmPDF As Boolean) As Microsoft.Reporting.WebForms.ReportViewer
             rptViewer.Visible = True
 
             ' All report builders share the single rptViewer field and load a new definition into
@@ -411,7 +411,7 @@ Namespace Impressao
             Return rptViewer
         End Function
 
-        Private Function GerarReportViewerParcelas() As ReportViewer
+        Private Function GerarReportViewerParcelas() As Microsoft.Reporting.WebForms.ReportViewer
             rptViewer.Visible = True
 
             Dim rptStream As Object = New MemoryStream(My.Resources.Rec_Impressao.ComprovanteVendaParcelamentos)
@@ -431,7 +431,7 @@ Namespace Impressao
             Return rptViewer
         End Function
 
-        Private Function GerarReportViewerCarne() As ReportViewer
+        Private Function GerarReportViewerCarne() As Microsoft.Reporting.WebForms.ReportViewer
             rptViewer.Visible = True
 
             Dim rptStream As Object = New MemoryStream(My.Resources.Rec_Impressao.ComprovanteVendaCarne)
@@ -445,7 +445,7 @@ Namespace Impressao
             Return rptViewer
         End Function
 
-        Private Function GerarReportViewerComprovanteTEF() As ReportViewer
+        Private Function GerarReportViewerComprovanteTEF() As Microsoft.Reporting.WebForms.ReportViewer
             rptViewer.Visible = True
 
             Dim rptStream As Object = New MemoryStream(My.Resources.Rec_Impressao.ComprovanteTEF)

@@ -24,7 +24,7 @@ Public Class TicketTroca
 
     Private _codPreVenda As Integer = 0
 
-    Friend WithEvents _rptViewer As New ReportViewer
+    Friend WithEvents _rptViewer As New Microsoft.Reporting.WebForms.ReportViewer
 
     ''' <summary>
     ''' Does nothing for codes of zero or less, or when the configured model is neither PDFA4 nor
@@ -88,7 +88,7 @@ Public Class TicketTroca
 
     End Sub
 
-    Private Function GerarReportViewer() As ReportViewer
+    Private Function GerarReportViewer() As Microsoft.Reporting.WebForms.ReportViewer
 
         _rptViewer.Visible = True
 
