@@ -7,10 +7,8 @@ using Evvavex.Serialization.Json;
 using Evvavex.Serialization.Xml;
 using Jalritor.Util;
 using System.Linq;
-using Jalritor.Util.UI.Ferramentas;
 using Newtonsoft.Json.Linq;
 using Jalritor.Util.UI.Mensagens;
-using Jalritor.Util.Infraestrutura.Correios;
 using Evvavex.Util;
 
 namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay

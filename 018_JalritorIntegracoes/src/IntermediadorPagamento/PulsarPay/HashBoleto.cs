@@ -7,9 +7,7 @@ using Jalritor.Util;
 using System;
 using Jalritor.Util.API;
 using System.Collections.Generic;
-using Jalritor.Util.UI.Ferramentas;
 using Jalritor.Util.UI.Mensagens;
-using Jalritor.Util.Infraestrutura.Correios;
 using Evvavex.Util;
 
 namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay

@@ -1,5 +1,6 @@
 using System;
 using Jalritor.Util;
+using Evvavex.Util;
 using Jalritor.Util.API;
 using Jalritor.Util.API.Entidades;
 using Jalritor.Integracoes.MensagemInstantanea.Entidades;

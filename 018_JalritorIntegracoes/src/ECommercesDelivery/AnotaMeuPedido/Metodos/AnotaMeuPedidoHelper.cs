@@ -91,7 +91,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.AnotaMeuPedido.Metodos
         /// <summary>
         /// Products marked for deletion are left untouched.
         /// </summary>
-        internal static void AjustaProdutoOpcionais(Produto produtoDelivery)
+        internal static void AjustaProdutoOpcionais(Entidades.Produto produtoDelivery)
         {
             if (!produtoDelivery.Excluir)
             {

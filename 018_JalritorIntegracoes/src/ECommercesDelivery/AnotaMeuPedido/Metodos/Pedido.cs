@@ -90,7 +90,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.AnotaMeuPedido.Metodos
                             .Select(pedidos => new PedidoFormaPagamento()
                             {
                                 TipoPagamento = pedidos.tipo_pagamento.Int() == EnumHelper.RetornaIdDoEnumerado(TipoPagamento.Dinheiro) ? TipoPagamentoDelivery.Dinheiro :
-                                    pedidos.tipo_pagamento.Int() == EnumHelper.RetornaIdDoEnumerado(TipoPagamento.Maquininha) ? TipoPagamentoDelivery.MaquinhaCartao : TipoPagamentoDelivery.FormaNaoDefinida,
+                                    pedidos.tipo_pagamento.Int() == EnumHelper.RetornaIdDoEnumerado(TipoPagamento.Maquininha) ? TipoPagamentoDelivery.Maquininha : TipoPagamentoDelivery.FormaNaoDefinida,
                                 Descricao = pedidos.tipo_pagamento_str,
                                 PagamentoOnlineAprovado = pedidos.pagseguro_status.Int() == EnumHelper.RetornaIdDoEnumerado(StatusPedidoPagSeguro.Paga)
                             }).ToList(),

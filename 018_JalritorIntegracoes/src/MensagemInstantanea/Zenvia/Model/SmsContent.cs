@@ -7,6 +7,10 @@ namespace Jalritor.Integracoes.MensagemInstantanea.Zenvia.Model
         public string from { get; set; }
         public string to { get; set; }
         /// <summary>
+        /// Text of the message as the "send-sms" endpoint takes it.
+        /// </summary>
+        public string msg { get; set; }
+        /// <summary>
         /// Fixed default external id sent with every message unless it is overwritten.
         /// </summary>
         public string externalId { get; set; } = "meus-envios-ERP360";
