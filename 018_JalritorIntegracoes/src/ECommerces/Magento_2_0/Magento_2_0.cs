@@ -17,7 +17,7 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0
     /// </summary>
     class Magento_2_0
     {
-        private LoginResponse.Envelope loginResponse;
+        private Model.LoginResponse.Envelope loginResponse;
         private string url;
         private string login;
         private string senha;

@@ -27,7 +27,7 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
         /// Each image is handled on its own. A failure is stored in MensagemErro and the loop moves
         /// on to the next image.
         /// </summary>
-        public Produto Integrar(Produto produto)
+        public Entidades.Produto Integrar(Entidades.Produto produto)
         {
             foreach (ProdutoImagem produtoImagem in produto.Imagens)
             {
@@ -53,7 +53,7 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
             XmlDocument xmlDocument = new XmlDocument();
 
             catalogProductAttributeMediaCreate imageCreateRequest = new catalogProductAttributeMediaCreate();
-            Magento_2_0.Model.ImageCreateResponse.Envelope imageCreateResponseEnvelope = new Magento_2_0.Model.ImageCreateResponse.Envelope();
+            Model.ImageCreateResponse.Envelope imageCreateResponseEnvelope = new Model.ImageCreateResponse.Envelope();
 
             imageCreateRequest.sessionId = sessionID;
             imageCreateRequest.product = produtoID;
@@ -77,7 +77,7 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
 
                 Magento_2_0Helper.TrataErro(xmlDocument);
 
-                imageCreateResponseEnvelope = XmlHelper.Deserialize<Magento_2_0.Model.ImageCreateResponse.Envelope>(xmlDocument);
+                imageCreateResponseEnvelope = XmlHelper.Deserialize<Model.ImageCreateResponse.Envelope>(xmlDocument);
 
                 // Set to 1 as a marker that the image was sent. The id returned in the reply is
                 // not stored.
@@ -93,7 +93,7 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
         {
             XmlDocument xmlDocument = new XmlDocument();
             catalogProductAttributeMediaRemove imageDeleteRequest = new catalogProductAttributeMediaRemove();
-            Magento_2_0.Model.ImageDeleteResponse.Envelope imageDeleteResponseEnvelope = new Magento_2_0.Model.ImageDeleteResponse.Envelope();
+            Model.ImageDeleteResponse.Envelope imageDeleteResponseEnvelope = new Model.ImageDeleteResponse.Envelope();
 
             imageDeleteRequest.sessionId = sessionID;
             imageDeleteRequest.product = produtoID;
@@ -116,7 +116,7 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
 
                 Magento_2_0Helper.TrataErro(xmlDocument);
 
-                imageDeleteResponseEnvelope = XmlHelper.Deserialize<Magento_2_0.Model.ImageDeleteResponse.Envelope>(xmlDocument);
+                imageDeleteResponseEnvelope = XmlHelper.Deserialize<Model.ImageDeleteResponse.Envelope>(xmlDocument);
 
                 produtoImagem.CodigoEcommerceIntegracao = 0;
                 produtoImagem.URLImagem = string.Empty;

@@ -17,7 +17,7 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
         public Envelope GetSessionID(string url, string login, string senha)
         {
             XmlDocument xmlDocument = new XmlDocument();
-            Magento_2_0.Model.LoginRequest.login loginRequest = new Magento_2_0.Model.LoginRequest.login();
+            Model.LoginRequest.login loginRequest = new Model.LoginRequest.login();
             Envelope loginResponseEnvelope = new Envelope();
 
             loginRequest.username = login;
@@ -25,7 +25,7 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
 
             // Serialized directly instead of through XmlHelper. The resulting declaration is still
             // stripped later by GeraEnvelope.
-            System.Xml.Serialization.XmlSerializer xmlSerializer = new System.Xml.Serialization.XmlSerializer(typeof(Magento_2_0.Model.LoginRequest.login));
+            System.Xml.Serialization.XmlSerializer xmlSerializer = new System.Xml.Serialization.XmlSerializer(typeof(Model.LoginRequest.login));
             using (System.IO.StringWriter textWriter = new System.IO.StringWriter())
             {
                 xmlSerializer.Serialize(textWriter, loginRequest);

@@ -45,7 +45,7 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
         {
             try
             {
-                Magento_2_0.Model.ErroResponse.Envelope erroEnvelope = XmlHelper.Deserialize<Magento_2_0.Model.ErroResponse.Envelope>(xmlDocument);
+                Model.ErroResponse.Envelope erroEnvelope = XmlHelper.Deserialize<Model.ErroResponse.Envelope>(xmlDocument);
 
                 if (erroEnvelope.Body.Fault != null)
                 {

@@ -1,0 +1,31 @@
+using System.Xml.Serialization;
+
+namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Model
+{
+    /// <summary>
+    /// The image upload reply; result is the stored file's name.
+    /// </summary>
+    public class ImageCreateResponse
+    {
+        [XmlType(AnonymousType = true, Namespace = "http://schemas.xmlsoap.org/soap/envelope/")]
+        [XmlRoot(Namespace = "http://schemas.xmlsoap.org/soap/envelope/", IsNullable = false)]
+        public class Envelope
+        {
+            public EnvelopeBody Body { get; set; }
+        }
+
+        [XmlType(AnonymousType = true, Namespace = "http://schemas.xmlsoap.org/soap/envelope/")]
+        public class EnvelopeBody
+        {
+            [XmlElement(Namespace = "urn:Magento")]
+            public Resultado catalogProductAttributeMediaCreateResponse { get; set; }
+        }
+
+        [XmlType(AnonymousType = true, Namespace = "urn:Magento")]
+        public class Resultado
+        {
+            [XmlElement(Namespace = "")]
+            public string result { get; set; }
+        }
+    }
+}
