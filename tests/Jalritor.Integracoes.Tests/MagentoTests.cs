@@ -1,0 +1,54 @@
+using System;
+using Jalritor.Integracoes.ECommerces.Entidades;
+using TipoECommerce = Jalritor.Integracoes.ECommercesDelivery.Entidades.TipoECommerce;
+using Xunit;
+
+namespace Jalritor.Integracoes.Tests
+{
+    public class MagentoTests
+    {
+        private const string Envelope = "<SOAP-ENV:Envelope xmlns:SOAP-ENV=\"http://schemas.xmlsoap.org/soap/envelope/\" xmlns:ns1=\"urn:Magento\" xmlns:xsi=\"http://www.w3.org/2001/XMLSchema-instance\" xmlns:xsd=\"http://www.w3.org/2001/XMLSchema\" xmlns:SOAP-ENC=\"http://schemas.xmlsoap.org/soap/encoding/\"><SOAP-ENV:Body>{0}</SOAP-ENV:Body></SOAP-ENV:Envelope>";
+
+        private const string Login = "<ns1:loginResponse><loginReturn xsi:type=\"xsd:string\">sessao-9</loginReturn></ns1:loginResponse>";
+
+        private const string Lista = "<ns1:catalogProductListResponse><storeView SOAP-ENC:arrayType=\"ns1:catalogProductEntity[1]\" xsi:type=\"ns1:catalogProductEntityArray\">" +
+            "<item xsi:type=\"ns1:catalogProductEntity\"><product_id xsi:type=\"xsd:string\">15</product_id><sku xsi:type=\"xsd:string\">CAM-01</sku><name xsi:type=\"xsd:string\">Camisa</name></item>" +
+            "</storeView></ns1:catalogProductListResponse>";
+
+        [Fact]
+        public void RetornaProdutos_LogsInThenListsByNameAndReadsTheProducts()
+        {
+            int chamadas = 0;
+            using (var servidor = new ServidorLocal((metodo, caminho) => Tuple.Create(200, string.Format(Envelope, chamadas++ == 0 ? Login : Lista))))
+            {
+                var loja = new ECommerces.ECommerces(new ECommerceConfiguracao { Tipo = TipoECommerce.Magento_2_0, WebService = servidor.Url + "api/v2_soap", LoginMagento = "api", SenhaMagento = "chave" });
+
+                var retorno = loja.RetornaProdutos(new ProdutoIntegradoFiltros { Nome = "camisa" });
+
+                Assert.Contains(">api</username>", servidor.Requisicoes[0].Corpo);
+                Assert.Contains(">chave</apiKey>", servidor.Requisicoes[0].Corpo);
+                var lista = servidor.Requisicoes[1].Corpo;
+                Assert.Contains("<sessionId>sessao-9</sessionId>", lista);
+                Assert.Contains("<complex_filter><item><key>name</key><value><key>like</key><value>%camisa%</value></value></item></complex_filter>", lista);
+                var produto = Assert.Single(retorno.ListaProdutosIntegrados);
+                Assert.Equal("15", produto.CodigoProdutoIntegracao);
+                Assert.Equal("CAM-01", produto.SKU);
+                Assert.Equal("Camisa", produto.Produto);
+            }
+        }
+
+        [Fact]
+        public void RetornaProdutos_Fault_ThrowsItsCodeAndText()
+        {
+            var falha = "<SOAP-ENV:Fault><faultcode>2</faultcode><faultstring>Access denied.</faultstring></SOAP-ENV:Fault>";
+            using (var servidor = new ServidorLocal(200, string.Format(Envelope, falha)))
+            {
+                var loja = new ECommerces.ECommerces(new ECommerceConfiguracao { Tipo = TipoECommerce.Magento_2_0, WebService = servidor.Url, LoginMagento = "api", SenhaMagento = "errada" });
+
+                var ex = Assert.Throws<Exception>(() => loja.RetornaProdutos(new ProdutoIntegradoFiltros()));
+
+                Assert.Equal("Erro [2] - Access denied.", ex.Message);
+            }
+        }
+    }
+}
