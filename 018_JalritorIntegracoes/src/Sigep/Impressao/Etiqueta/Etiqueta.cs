@@ -35,7 +35,7 @@ namespace Jalritor.Integracoes.Sigep.Impressao.Etiqueta
                 codigoBarraCEP128NumeroEtiqueta.GenerateChecksum = true;
                 codigoBarraCEP128NumeroEtiqueta.StartStopText = true;
                 codigoBarraCEP128NumeroEtiqueta.Code = etiqueta.NumeroEtiqueta;
-                Bitmap imageCodigoBarraCEP128NumeroEtiqueta = new Bitmap(codigoBarraCEP128NumeroEtiqueta.CreateDrawingImage(Color.Black, Color.White));
+                Bitmap imageCodigoBarraCEP128NumeroEtiqueta = new Bitmap(new MemoryStream(SkiaSharp.SKImage.FromBitmap(codigoBarraCEP128NumeroEtiqueta.CreateDrawingImage(Color.Black, Color.White)).Encode(SkiaSharp.SKEncodedImageFormat.Png, 100).ToArray()));
                 MemoryStream msBarcodeNumeroEtiqueta = new MemoryStream();
                 imageCodigoBarraCEP128NumeroEtiqueta.Save(msBarcodeNumeroEtiqueta, ImageFormat.Png);
                 byte[] ImageCodigoBarraCEP128NumeroEtiqueta = msBarcodeNumeroEtiqueta.ToArray();
@@ -52,7 +52,7 @@ namespace Jalritor.Integracoes.Sigep.Impressao.Etiqueta
                 // Only the digits of the postal code are encoded. For example, "01310-100" becomes
                 // "01310100".
                 codigoBarraCEP128CEPCliente.Code = Evvavex.Util.TextoHelper.SomenteNumeros(etiqueta.CEPCliente);
-                Bitmap imageCodigoBarraCEP128CEPCliente = new Bitmap(codigoBarraCEP128CEPCliente.CreateDrawingImage(Color.Black, Color.White));
+                Bitmap imageCodigoBarraCEP128CEPCliente = new Bitmap(new MemoryStream(SkiaSharp.SKImage.FromBitmap(codigoBarraCEP128CEPCliente.CreateDrawingImage(Color.Black, Color.White)).Encode(SkiaSharp.SKEncodedImageFormat.Png, 100).ToArray()));
                 MemoryStream msBarcodeCEPCliente = new MemoryStream();
                 imageCodigoBarraCEP128CEPCliente.Save(msBarcodeCEPCliente, ImageFormat.Png);
                 byte[] ImageCodigoBarraCEP128CEPCliente = msBarcodeCEPCliente.ToArray();
@@ -64,7 +64,7 @@ namespace Jalritor.Integracoes.Sigep.Impressao.Etiqueta
                 // Builds the DataMatrix from the fixed-layout string in RetornaConteudoDataMatrix.
                 codigoBarraDataMatrix.Generate(RetornaConteudoDataMatrix(etiqueta));
 
-                Bitmap imageCodigoBarraDataMatrix = new Bitmap(codigoBarraDataMatrix.CreateDrawingImage(Color.Black, Color.White));
+                Bitmap imageCodigoBarraDataMatrix = new Bitmap(new MemoryStream(SkiaSharp.SKImage.FromBitmap(codigoBarraDataMatrix.CreateDrawingImage(Color.Black, Color.White)).Encode(SkiaSharp.SKEncodedImageFormat.Png, 100).ToArray()));
                 MemoryStream msBarcodeDataMatrix = new MemoryStream();
                 imageCodigoBarraDataMatrix.Save(msBarcodeDataMatrix, ImageFormat.Png);
                 byte[] ImageCodigoBarraDataMatrix = msBarcodeDataMatrix.ToArray();
