@@ -10,6 +10,7 @@ Public Class InicioProgramaTests
     <InlineData("Jalritor.ERP.PDV.formStart")>
     <InlineData("Jalritor.ERP.PDV.frmLogin")>
     Public Sub FormulariosDoInicio_CarregamIconeELogo(Formulario As String)
+        Terminal.Configura()
         Using Tela As Form = CType(Activator.CreateInstance(GetType(MOD_DB).Assembly.GetType(Formulario, True), True), Form)
             Assert.NotNull(Tela.Icon)
             Dim Logo = CType(Tela.Controls.Find("picLogoEvvavex", True).Single(), PictureBox)
