@@ -1,7 +1,6 @@
 using Jalritor.NFS_e.Entidade;
 using Jalritor.NFS_e.UtilNfse;
 using Jalritor.NFS_e.WebISS_2_02.Serializacao;
-using Jalritor.Util;
 using System;
 using System.IO;
 using System.Linq;

@@ -28,7 +28,9 @@ namespace Jalritor.NFS_e.IssCuritiba_1_0.Serializacao.servico_nfse
         [XmlIgnore]
         public bool CodigoMunicipioSpecified { get; set; }
         public string Uf { get; set; }
-        public string Cep { get; set; }
+        public int Cep { get; set; }
+        [XmlIgnore]
+        public bool CepSpecified { get; set; }
     }
 
     [Serializable]
@@ -105,7 +107,7 @@ namespace Jalritor.NFS_e.IssCuritiba_1_0.Serializacao.servico_nfse
         public tcIdentificacaoPrestador Prestador { get; set; }
         public tcDadosTomador Tomador { get; set; }
         [XmlAttribute]
-        public string Id { get; set; }
+        public string id { get; set; }
     }
 
     [Serializable]
@@ -119,7 +121,7 @@ namespace Jalritor.NFS_e.IssCuritiba_1_0.Serializacao.servico_nfse
         [XmlArrayItem("Rps", IsNullable = false)]
         public tcRps[] ListaRps { get; set; }
         [XmlAttribute]
-        public string Id { get; set; }
+        public string id { get; set; }
     }
 
     [Serializable]

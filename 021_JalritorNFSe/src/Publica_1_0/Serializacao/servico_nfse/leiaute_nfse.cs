@@ -29,6 +29,8 @@ namespace Jalritor.NFS_e.Publica_1_0.Serializacao.servico_nfse
         public bool CodigoMunicipioSpecified { get; set; }
         public string Uf { get; set; }
         public string Cep { get; set; }
+        [XmlIgnore]
+        public bool CepSpecified { get; set; }
     }
 
     [Serializable]
@@ -52,8 +54,15 @@ namespace Jalritor.NFS_e.Publica_1_0.Serializacao.servico_nfse
     [XmlType(Namespace = "http://www.publica.inf.br")]
     public partial class tcIdentificacaoPrestador
     {
-        public string Cnpj { get; set; }
+        [XmlElement("Cnpj", typeof(string))]
+        [XmlElement("Cpf", typeof(string))]
+        [XmlChoiceIdentifier("ItemElementName")]
+        public string Item { get; set; }
+        [XmlIgnore]
+        public ItemChoiceType ItemElementName { get; set; }
         public string InscricaoMunicipal { get; set; }
+        [XmlAttribute]
+        public string id { get; set; }
     }
 
     [Serializable]
@@ -94,6 +103,7 @@ namespace Jalritor.NFS_e.Publica_1_0.Serializacao.servico_nfse
         public string ItemListaServico { get; set; }
         public string Discriminacao { get; set; }
         public int CodigoMunicipio { get; set; }
+        public string InformacoesComplementares { get; set; }
     }
 
     [Serializable]
@@ -108,6 +118,8 @@ namespace Jalritor.NFS_e.Publica_1_0.Serializacao.servico_nfse
         public tcRps[] ListaRps { get; set; }
         [XmlAttribute]
         public string Id { get; set; }
+        [XmlAttribute]
+        public string versao { get; set; }
     }
 
     [Serializable]
