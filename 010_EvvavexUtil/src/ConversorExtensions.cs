@@ -31,6 +31,8 @@ namespace Evvavex.Util
         public static decimal Round(this decimal? valor, int casasDecimais = 2) => ConversorHelper.Round(valor.GetValueOrDefault(), casasDecimais);
         public static decimal Round(this object valor, int casasDecimais = 2) => ConversorHelper.Round(valor, casasDecimais);
 
+        public static System.Data.DataTable ListToDataTable<T>(this System.Collections.Generic.IEnumerable<T> lista) => ConversorHelper.ListToDataTable(lista);
+
         public static string Valor(this object valor, int casasMinimas = 2, int casasMaximas = 2) => FormatHelper.Valor(valor, casasMinimas, casasMaximas);
         public static string ValorDecimalToString(this decimal valor, int casasDecimais = 2, char separador = ',') => FormatHelper.ValorDecimalToString(valor, casasDecimais, separador);
         public static string Data(this object data, FormatHelper.FormatData formato = FormatHelper.FormatData.DiaMesAno) => FormatHelper.Data(data, formato);
