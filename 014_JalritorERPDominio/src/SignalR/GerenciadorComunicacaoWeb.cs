@@ -75,7 +75,7 @@ namespace Jalritor.ERP.Dominio.SignalR
             try
             {
                 var Conexao = new Util.UI.SignalR.GerenciadorComunicacaoWeb(
-                    Token, TipoComunicacao.TransacaoTEF, Conteudo, Caminho, null, null);
+                    Token, TipoComunicacao.TEF, Conteudo, Caminho, null, null);
                 var Retorno = await Conexao.Conecta();
                 if (Retorno.TipoComunicacao == TipoComunicacao.Erro)
                     return new Retorno { Erro = Retorno.Mensagem, Conteudo = string.Empty };

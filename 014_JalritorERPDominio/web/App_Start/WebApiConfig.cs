@@ -1,4 +1,5 @@
 using System.Web.Http;
+using Jalritor.ERP.Dominio.ApiControllers;
 
 namespace Jalritor.ERP.Web
 {
@@ -6,14 +7,9 @@ namespace Jalritor.ERP.Web
     {
         public static void Register(HttpConfiguration config)
         {
-            // The controllers' [RoutePrefix]/[Route] attributes
-            config.MapHttpAttributeRoutes();
-
-            config.Routes.MapHttpRoute(
-                name: "DefaultApi",
-                routeTemplate: "api/{controller}/{id}",
-                defaults: new { id = RouteParameter.Optional }
-            );
+            // The domain's own registration: the controllers' [RoutePrefix]/[Route] attributes,
+            // the api/{controller}/{action}/{id} and api/{controller}/{id} routes and JSON only
+            RoutesApiHelper.Regiter(config);
         }
     }
 }

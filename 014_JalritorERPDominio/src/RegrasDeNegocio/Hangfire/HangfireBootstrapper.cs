@@ -2,7 +2,6 @@ using System;
 using System.Web.Hosting;
 using Hangfire;
 using Hangfire.SqlServer;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Conversores;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.Conn;
 

@@ -2,7 +2,6 @@ using System;
 using System.Linq;
 using Hangfire;
 using Owin;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Conversores;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.Conn;
 
