@@ -19,6 +19,7 @@ namespace Evvavex.Util
         public static decimal Decimal_SeparadorPonto(this object valor) => ConversorHelper.Decimal_SeparadorPonto(valor);
         public static DateTime Date(this object valor) => ConversorHelper.Date(valor);
         public static DateTime? DateNull(this object valor) => ConversorHelper.DateNull(valor);
+        public static DateTime? Data_Null(this object valor) => ConversorHelper.Data_Null(valor);
         public static bool IsNumeric(this object valor) => ConversorHelper.IsNumeric(valor);
         public static int ToInt(this object valor) => ConversorHelper.Int(valor);
         public static int ConvertInt(this object valor) => ConversorHelper.Int(valor);
@@ -35,6 +36,10 @@ namespace Evvavex.Util
         public static string ValorDecimalToString(this decimal valor, int casasDecimais = 2, char separador = ',') => FormatHelper.ValorDecimalToString(valor, casasDecimais, separador);
         public static string Data(this object data, FormatHelper.FormatData formato = FormatHelper.FormatData.DiaMesAno) => FormatHelper.Data(data, formato);
         public static string DataHora(this object data, FormatHelper.FormatHoraMinuto formato = FormatHelper.FormatHoraMinuto.Normal) => FormatHelper.DataHora(data, formato);
+        public static string CPF(this string cpf) => FormatHelper.CPF(cpf);
+        public static string CNPJ(this string cnpj) => FormatHelper.CNPJ(cnpj);
+        public static string CNPJ_CPF(this string documento) => FormatHelper.CPF_CNPJ(documento);
+        public static string CEP(this string cep) => FormatHelper.CEP(cep);
 
         public static string SomenteNumeros(this string texto) => TextoHelper.SomenteNumeros(texto);
         public static string RemoveAcentos(this string texto) => TextoHelper.RemoveAcentos(texto);

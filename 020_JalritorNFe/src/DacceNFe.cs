@@ -95,7 +95,7 @@ namespace Jalritor.NF_e
             // The barcode encodes the access key with checksum, rendered black on white and stored
             // as a Base64 PNG for the report.
             code128.Code = Nfe.Ide_ChaveAcessoNFe;
-            Bitmap bm = new System.Drawing.Bitmap(code128.CreateDrawingImage(System.Drawing.Color.Black, System.Drawing.Color.White));
+            Bitmap bm = new System.Drawing.Bitmap(new MemoryStream(SkiaSharp.SKImage.FromBitmap(code128.CreateDrawingImage(System.Drawing.Color.Black, System.Drawing.Color.White)).Encode(SkiaSharp.SKEncodedImageFormat.Png, 100).ToArray()));
             var stream = new MemoryStream();
             bm.Save(stream, ImageFormat.Png);
             Byte[] bytes = stream.ToArray();

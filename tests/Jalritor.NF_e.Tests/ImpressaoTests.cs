@@ -53,5 +53,24 @@ namespace Jalritor.NF_e.Tests
             Assert.Contains("1,37", comDesconto);
             Assert.DoesNotContain("1,37", semDesconto);
         }
-    }
+    
+        [Fact]
+        public void DacceComTextoDaCorrecaoEDocumentosFormatados()
+        {
+            var nota = NotaTeste.Nota("55");
+            nota.Ide_ChaveAcessoNFe = "35260361099008000141550010000012341000012345";
+            nota.Protocolo = "135260000000001";
+            nota.DataHoraAutorizacao = "15/03/2026 10:05:00";
+
+            var dacce = new DacceNFe(nota, "ONDE SE LE PESO 10 KG LEIA-SE 12 KG");
+            var texto = Encoding.UTF8.GetString(dacce.GerarDacceNFe().LocalReport.Render("TEXT"));
+
+            Assert.Contains("Layout: 1", texto);
+            Assert.Contains("ONDE SE LE PESO 10 KG LEIA-SE 12 KG", texto);
+            Assert.Contains("61.099.008/0001-41", texto);
+            Assert.Contains("10:05:00", texto);
+            Assert.Contains("00.000.000/0001-91", texto);
+            Assert.True(dacce.CarregarDadosNFE().CodBarra.Length > 100);
+        }
+}
 }
