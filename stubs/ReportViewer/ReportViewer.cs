@@ -1,6 +1,6 @@
 // Plain stand-in for Microsoft.Reporting.WebForms (the WebForms ReportViewer, which no registry
 // serves). It keeps what the code hands it (the report definition, its data sources and
-// parameters, the subreports) and renders them plainly: the report's name, its parameters and
+// parameters, the subreports, which it hands their parameters as the definition sets them) and renders them plainly: the report's name, its parameters and
 // each data source as a table, as a simple PDF for "PDF", as plain lines of text for "TEXT" and as HTML for every other format. It
 // does not lay out the RDLC definition.
 using System;
@@ -15,6 +15,8 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Text;
+using System.Text.RegularExpressions;
+using System.Xml.Linq;
 using System.Web.UI.WebControls;
 
 namespace Microsoft.Reporting.WebForms
@@ -206,11 +208,14 @@ namespace Microsoft.Reporting.WebForms
 
             var secoes = new List<KeyValuePair<string, object>>();
             foreach (var fonte in DataSources) secoes.Add(new KeyValuePair<string, object>(fonte.Name, fonte.Value));
-            foreach (var subrelatorio in subrelatorios.Keys)
+            foreach (var subrelatorio in subrelatorios)
             {
-                var args = new SubreportProcessingEventArgs(subrelatorio, parametros);
-                SubreportProcessing?.Invoke(this, args);
-                foreach (var fonte in args.DataSources) secoes.Add(new KeyValuePair<string, object>(subrelatorio + " / " + fonte.Name, fonte.Value));
+                foreach (var parametrosSubrelatorio in ParametrosDosSubrelatorios(subrelatorio.Key, subrelatorio.Value))
+                {
+                    var args = new SubreportProcessingEventArgs(subrelatorio.Key, parametrosSubrelatorio);
+                    SubreportProcessing?.Invoke(this, args);
+                    foreach (var fonte in args.DataSources) secoes.Add(new KeyValuePair<string, object>(subrelatorio.Key + " / " + fonte.Name, fonte.Value));
+                }
             }
 
             string titulo = !string.IsNullOrEmpty(DisplayName) ? DisplayName
@@ -237,6 +242,123 @@ namespace Microsoft.Reporting.WebForms
             mimeType = "text/html";
             fileNameExtension = "html";
             return Encoding.UTF8.GetBytes(Html(titulo, secoes));
+        }
+
+        /// <summary>
+        /// The parameters of each instance of a subreport, one instance per row of the data the
+        /// main report places it in, as the real viewer hands them on. A Subreport item of the main
+        /// definition that names the subreport gives them: each Parameter's value is a field of the
+        /// row (=Fields!Name.Value), a parameter of the main report (=Parameters!Name.Value) or
+        /// plain text. Where the main definition holds no such item (a plain definition), each row
+        /// hands on its fields that the subreport's definition declares as parameters or, declaring
+        /// none, as fields of its data sets, beside the main report's own parameters.
+        /// </summary>
+        private IEnumerable<ReportParameterCollection> ParametrosDosSubrelatorios(string nome, byte[] definicaoSubrelatorio)
+        {
+            XElement item = null;
+            var principal = Definicao(definicao);
+            if (principal != null)
+                item = principal.Descendants().FirstOrDefault(e => e.Name.LocalName == "Subreport"
+                    && (string)Filho(e, "ReportName") == nome);
+
+            if (item != null)
+            {
+                var conjunto = item.Ancestors().Select(e => (string)Filho(e, "DataSetName")).FirstOrDefault(n => n != null);
+                var fonte = (conjunto != null ? DataSources[conjunto] : null) ?? DataSources.FirstOrDefault();
+                var declarados = (Filho(item, "Parameters")?.Elements() ?? Enumerable.Empty<XElement>())
+                    .Where(e => e.Name.LocalName == "Parameter").ToList();
+                foreach (var registro in Registros(fonte))
+                {
+                    var colecao = new ReportParameterCollection();
+                    foreach (var declarado in declarados)
+                        colecao.Add(new ReportParameter((string)declarado.Attribute("Name"), Avaliar((string)Filho(declarado, "Value"), registro)));
+                    yield return colecao;
+                }
+                yield break;
+            }
+
+            var nomes = new HashSet<string>();
+            var sub = Definicao(definicaoSubrelatorio);
+            if (sub != null)
+            {
+                foreach (var p in sub.Descendants().Where(e => e.Name.LocalName == "ReportParameter")) nomes.Add((string)p.Attribute("Name"));
+                if (nomes.Count == 0)
+                    foreach (var f in sub.Descendants().Where(e => e.Name.LocalName == "Field")) nomes.Add((string)f.Attribute("Name"));
+            }
+            foreach (var registro in Registros(DataSources.FirstOrDefault()))
+            {
+                var colecao = new ReportParameterCollection();
+                foreach (var parametro in parametros) colecao.Add(parametro);
+                foreach (var campo in nomes)
+                {
+                    object valor;
+                    if (colecao[campo] == null && Campo(registro, campo, out valor))
+                        colecao.Add(new ReportParameter(campo, Convert.ToString(valor, CultureInfo.CurrentCulture)));
+                }
+                yield return colecao;
+            }
+        }
+
+        private static XElement Definicao(byte[] bytes)
+        {
+            if (bytes == null) return null;
+            try
+            {
+                using (var ms = new MemoryStream(bytes)) return XDocument.Load(ms).Root;
+            }
+            catch (System.Xml.XmlException)
+            {
+                return null;
+            }
+        }
+
+        private static XElement Filho(XElement elemento, string nome)
+        {
+            return elemento.Elements().FirstOrDefault(e => e.Name.LocalName == nome);
+        }
+
+        /// <summary>
+        /// The rows of a data source; a report without data still shows its subreports once.
+        /// </summary>
+        private static List<object> Registros(ReportDataSource fonte)
+        {
+            var registros = new List<object>();
+            var tabela = fonte?.Value as DataTable;
+            if (tabela != null)
+                registros.AddRange(tabela.Rows.Cast<object>());
+            else if (fonte?.Value is IEnumerable)
+                registros.AddRange(((IEnumerable)fonte.Value).Cast<object>().Where(r => r != null));
+            if (registros.Count == 0) registros.Add(null);
+            return registros;
+        }
+
+        private static bool Campo(object registro, string nome, out object valor)
+        {
+            valor = null;
+            var linha = registro as DataRow;
+            if (linha != null)
+            {
+                if (!linha.Table.Columns.Contains(nome)) return false;
+                valor = linha[nome];
+                return true;
+            }
+            var propriedade = registro == null ? null : TypeDescriptor.GetProperties(registro).Find(nome, false);
+            if (propriedade == null) return false;
+            valor = propriedade.GetValue(registro);
+            return true;
+        }
+
+        private string Avaliar(string expressao, object registro)
+        {
+            var texto = (expressao ?? string.Empty).Trim();
+            var campo = Regex.Match(texto, @"^=\s*Fields!(\w+)\.Value\s*$");
+            object valor;
+            if (campo.Success)
+                return Campo(registro, campo.Groups[1].Value, out valor) ? Convert.ToString(valor, CultureInfo.CurrentCulture) : null;
+            var parametro = Regex.Match(texto, @"^=\s*Parameters!(\w+)\.Value\s*$");
+            if (parametro.Success)
+                return parametros[parametro.Groups[1].Value]?.Values.Cast<string>().FirstOrDefault();
+            return texto;
         }
 
         private IEnumerable<string> Linhas(string titulo, List<KeyValuePair<string, object>> secoes)
