@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Configuracoes.MensagemInstantanea;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,5 +1,4 @@
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.Integracoes.Auryn.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;

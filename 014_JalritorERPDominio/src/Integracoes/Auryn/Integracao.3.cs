@@ -1,25 +1,19 @@
 /*UTF-8*/
 
 using Evvavex.ClienteInfo;
-using Evvavex.Compression.Zip;
 using Evvavex.RegrasPromocoes;
 using Evvavex.Serialization.Json;
 using Evvavex.Util;
 using Hangfire;
 using Hangfire.Common;
-using Jalritor.ERP.Dominio.Integracoes.Auryn.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.NFe;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.FluxoCaixa;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.FluxoCaixa.MovimentoCaixa;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAuryn;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Integracoes.Auryn.Entidades;
 using Jalritor.Util;
-using Jalritor.Util.Relatorios;
 using Jalritor.Util.UI.Mensagens;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;

@@ -1,5 +1,4 @@
 using System.Linq;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAuryn.Pendencias;
 using Jalritor.Integracoes.Auryn.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 

@@ -5,7 +5,6 @@ using Jalritor.Integracoes.Auryn.Entidades;
 using Jalritor.Util.AppPortal;
 using Jalritor.Util;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Integracoes.Auryn.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using LinqKit;
 using System.Data.Entity;

@@ -1,6 +1,5 @@
 using Evvavex.Cryptography.X509Certificates;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Certificado;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Integracoes.Bancos;

@@ -1,15 +1,13 @@
-using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
+using static Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
 using System;
 using System.Linq;
 using System.IO;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Agrotoxicos.Entidades;
 using Jalritor.Integracoes.ConciliadorasCartoes.Entidades;
 using System.Collections.Generic;
 using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades;
 using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Getnet;
-using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Banrisul;
 using Jalritor.Util;
 namespace Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes
 {

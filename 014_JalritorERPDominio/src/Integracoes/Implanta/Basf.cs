@@ -5,7 +5,6 @@ using FormatHelper = Evvavex.Util.FormatHelper;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using VO = Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Entidades;
 
 namespace Jalritor.ERP.Dominio.Integracoes.Implanta
 {

@@ -7,10 +7,9 @@ using Jalritor.Util.UI;
 using Jalritor.Integracoes.Bancos;
 using Jalritor.Integracoes.Bancos.Entidades;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Enumerados;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Certificado;
 
 namespace Jalritor.ERP.Dominio.Integracoes.Pix
 {

@@ -6,17 +6,15 @@ using System.Web.UI;
 using System.Web.UI.WebControls;
 using Telerik.Web.UI;
 using Jalritor.Util.UI;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAzureDevops.AreaPath;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAzureDevops.WorkItems;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Integracoes.AzureDevops.AreaPath.Entidades;
 using Jalritor.Integracoes.AzureDevops.WorkItem.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Sementes;
 using Jalritor.Integracoes.Agrotoxicos.Entidades;
-using Jalritor.Util.Div;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
 {

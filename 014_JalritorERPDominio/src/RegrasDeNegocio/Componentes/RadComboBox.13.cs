@@ -1,6 +1,5 @@
 using Jalritor.Integracoes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Agronegocios;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Culturas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Diagnosticos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Localidades;
@@ -11,7 +10,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgro;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Repositorio.ModelGlobal;
 using Jalritor.Util;
 using Jalritor.Util.Report;
 using Jalritor.Util.UI;

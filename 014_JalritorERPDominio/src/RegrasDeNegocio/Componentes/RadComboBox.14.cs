@@ -5,9 +5,8 @@ using Jalritor.Util.UI;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.DIME.EnumeradosDIME;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI.Enumerados;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.LivroCaixaDigitalProdutorRural.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.DIME.EnumeradosDIME;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI.Enumerados;
 
 
 

@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.TabelaPreco;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

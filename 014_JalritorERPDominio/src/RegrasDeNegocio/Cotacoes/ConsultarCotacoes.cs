@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Cotacoes.Entidades;
 using System.Collections.Generic;
 using System.Linq;
 using System.Web;

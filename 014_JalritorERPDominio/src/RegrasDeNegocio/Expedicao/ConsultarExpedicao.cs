@@ -1,12 +1,9 @@
-using Jalritor.ERP.Dominio.CodificacaoProdutos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Expedicao.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.DAO.Configuracoes;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using LinqKit;
-using Jalritor.ERP.Dominio.CodificacaoProdutos.Entidades;
 using System.Linq.Expressions;
 using System.Web.UI.WebControls;
 

@@ -1,7 +1,6 @@
 using LinqKit;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.FasesObra.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.DAO.Configuracoes;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 using System.Linq;

@@ -1,6 +1,4 @@
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.DAO.Configuracoes;
-using Jalritor.ERP.Dominio.Repositorio.DAO.Financeiro;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.FasesObra.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.DAO.Configuracoes;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;

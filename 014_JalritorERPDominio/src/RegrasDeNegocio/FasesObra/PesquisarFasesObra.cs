@@ -1,7 +1,6 @@
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Repositorio.DAO.Configuracoes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.ApuracaoICMS.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FasesObra

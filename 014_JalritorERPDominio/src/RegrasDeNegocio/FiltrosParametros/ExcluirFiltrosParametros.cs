@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using LinqKit;
-using Jalritor.ERP.Dominio.Mensagens;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System.Linq;

@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.Models;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro

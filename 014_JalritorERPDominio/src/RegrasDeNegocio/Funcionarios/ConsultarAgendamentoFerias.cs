@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.CEP.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Funcionarios.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,14 +1,10 @@
 using System;
 using System.Linq;
-using Jalritor.ERP.Dominio.Funcoes.Extensoes;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Seguranca.Funcoes;
-using Jalritor.ERP.Dominio.Repositorio.Utilitarios;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Jalritor.Util.Extension;
 using AtualizacaoDataBase.Enumerados;
 using System.Linq.Expressions;
 using System.Threading;

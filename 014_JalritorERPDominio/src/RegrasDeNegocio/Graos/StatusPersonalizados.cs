@@ -1,12 +1,8 @@
-using Jalritor.ERP.Dominio.Funcoes.Extensoes;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Seguranca.Funcoes;
-using Jalritor.ERP.Dominio.Repositorio.Utilitarios;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Jalritor.Util.Extension;
 using AtualizacaoDataBase.Enumerados;
 using Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex;
 using System.Linq.Expressions;

@@ -10,7 +10,6 @@ using Jalritor.Util.UI;
 using System.Text;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
 using MV_Clientes = Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades.MV_Clientes;
 using MV_Telefones = Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades.MV_Telefones;
 using System.IO;

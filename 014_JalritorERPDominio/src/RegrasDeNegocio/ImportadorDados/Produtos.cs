@@ -10,7 +10,6 @@ using System.Web;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 using static Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes.ProgressBar;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.PAF.Evidencias;
 using System.Collections.Generic;
 using System.Threading.Tasks;
 using System.Data.Entity;

@@ -3,8 +3,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.RepositorioMetasValores;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.RepositorioMetasValores.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;

@@ -1,10 +1,6 @@
 using Evvavex.RegrasPromocoes;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.Repositorio.ModelBI;
-using Jalritor.ERP.Dominio.Repositorio.ModelBI.Enumeradores;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Servico.Impostos;
-using Jalritor.ERP.Dominio.Servico.Principal;
 using Jalritor.Impostos;
 using Jalritor.Impostos.Cadastros;
 using Jalritor.Util.UI;

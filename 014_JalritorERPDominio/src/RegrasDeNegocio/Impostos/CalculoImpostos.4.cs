@@ -1,6 +1,4 @@
 using Evvavex.Util;
-using Evvavex.Util.Validadores;
-using Jalritor.ERP.Dominio.Repositorio.ModelDominio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Impostos;
 using Jalritor.Impostos.Cadastros;

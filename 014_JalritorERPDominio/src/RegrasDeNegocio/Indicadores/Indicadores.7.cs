@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.Tipos;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 using System.Collections.Generic;

@@ -1,4 +1,4 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
 using System;
 using System.Linq;

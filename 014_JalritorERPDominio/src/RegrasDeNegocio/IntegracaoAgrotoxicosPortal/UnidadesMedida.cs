@@ -8,7 +8,7 @@ using System.Linq;
 using System.Web;
 using AtualizacaoDataBase.Enumerados;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal
 {

@@ -4,7 +4,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces
     using Jalritor.ERP.Dominio.Repositorio;
     using Jalritor.ERP.Dominio.Repositorio.ModelERP;
     using Jalritor.Integracoes.ECommerces.Entidades;
-    using Jalritor.Util.Validacao;
     using System;
     using System.Linq;
     using System.Web;

@@ -5,7 +5,6 @@ using System.Transactions;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Certificado;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Entidade = Jalritor.NF_e.Entidade;
 using Entidades = Jalritor.ERP.Dominio.RegrasDeNegocio.Nota.NotasDestinadas.Entidades;

@@ -1,12 +1,8 @@
 using LinqKit;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Cliente.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguracoesEmpresa;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Interfaces;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Nota.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util;
-using Jalritor.Util.UI.FilterHelper;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Collections.Generic;

@@ -1,7 +1,6 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.Util.Report.Helpers;
 using System.Collections.Generic;
 using System.Data.Entity;
 using System.Linq;

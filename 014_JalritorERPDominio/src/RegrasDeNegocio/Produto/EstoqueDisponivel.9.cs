@@ -1,7 +1,6 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Parametros;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -1,13 +1,9 @@
 using System.Collections.Generic;
 using System.Data.Entity;
 using System.Linq;
-using Jalritor.ERP.Dominio.Services;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Estoque;
 using Jalritor.ERP.Dominio.Repositorio;
 using System.Data.SqlClient;
 using Jalritor.Util;
-using Jalritor.ERP.Dominio.Utilidades;
-using Jalritor.Util.UI.Helpers;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto
 {

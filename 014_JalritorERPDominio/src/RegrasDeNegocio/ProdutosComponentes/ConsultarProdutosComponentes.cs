@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.OrdensServicos.Produtos.Componentes;
 using System.Collections.Generic;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosItens.PedidosItensComponentes;
 

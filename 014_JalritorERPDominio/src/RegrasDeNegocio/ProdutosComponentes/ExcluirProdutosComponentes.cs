@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.OrdensServicos.Produtos.Componentes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosItens.PedidosItensComponentes;
 using Jalritor.Util.UI.Mensagens.Exception;
 

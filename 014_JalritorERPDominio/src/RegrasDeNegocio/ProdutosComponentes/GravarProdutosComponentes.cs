@@ -2,7 +2,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes.Entidades;
 using System.Collections.Generic;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosItens.PedidosItensComponentes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.OrdensServicos.Produtos.Componentes;
 using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes

@@ -18,7 +18,6 @@ using System;
 using System.Data.Entity;
 using System.Web;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasICMS.Estados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasICMS.CodigoAjusteFiscal;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasICMS

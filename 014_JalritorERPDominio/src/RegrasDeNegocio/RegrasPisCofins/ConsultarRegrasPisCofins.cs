@@ -1,4 +1,3 @@
-using Evvavex.Util.Mensagens.Exception;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPisCofins.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

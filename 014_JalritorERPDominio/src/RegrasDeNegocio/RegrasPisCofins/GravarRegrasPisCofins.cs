@@ -1,4 +1,3 @@
-using Evvavex.Util.Mensagens.Exception;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPisCofins.Empresas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPisCofins.NaturezaOperacao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPisCofins.NCM;

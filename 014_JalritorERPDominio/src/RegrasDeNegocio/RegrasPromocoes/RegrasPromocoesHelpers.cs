@@ -1,7 +1,5 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.SessaoUsuario;
-using Jalritor.ERP.Dominio.Sistema;
 using Jalritor.Util;
 using Evvavex.Util;
 using System;

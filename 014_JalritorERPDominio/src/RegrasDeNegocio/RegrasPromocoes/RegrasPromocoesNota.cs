@@ -1,7 +1,7 @@
 using Evvavex.RegrasPromocoes;
 using Evvavex.RegrasPromocoes.Entidades;
 using Evvavex.RegrasPromocoes.Util;
-using Evvavex.RegrasPromocoes.Util.Enumerados;
+using static Evvavex.RegrasPromocoes.Util.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,14 +1,12 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.OrdensServicos.Interacoes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.OrdensServicos.Interacoes.Entidades;
 using System;
 using System.Collections.Generic;
 using System.Data.Entity;
 using System.Linq;
 using Evvavex.RegrasPromocoes;
 using Evvavex.RegrasPromocoes.Entidades;
-using Evvavex.RegrasPromocoes.Util.Enumerados;
+using static Evvavex.RegrasPromocoes.Util.Enumerados;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Evvavex.Util;
 

@@ -1,7 +1,7 @@
 using Evvavex.RegrasPromocoes;
 using Evvavex.RegrasPromocoes.Entidades;
 using Evvavex.RegrasPromocoes.Util;
-using Evvavex.RegrasPromocoes.Util.Enumerados;
+using static Evvavex.RegrasPromocoes.Util.Enumerados;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosInteracoes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosInteracoes.Entidades;

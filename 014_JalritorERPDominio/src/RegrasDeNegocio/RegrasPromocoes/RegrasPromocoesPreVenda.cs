@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Interacoes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Interacoes.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;

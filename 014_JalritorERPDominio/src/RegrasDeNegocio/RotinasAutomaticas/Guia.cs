@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agendas.AdministradorDeTarefas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 using Jalritor.Util;
 

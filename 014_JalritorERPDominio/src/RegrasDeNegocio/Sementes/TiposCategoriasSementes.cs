@@ -1,5 +1,4 @@
 using System.ComponentModel;
-using Jalritor.InterfaceSistema.Grids.Target;
 
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Sementes

@@ -3,7 +3,6 @@ using System.ComponentModel;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Repositorio.ModelERP.SQLView;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
 {

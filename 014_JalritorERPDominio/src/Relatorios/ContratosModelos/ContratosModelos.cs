@@ -1,9 +1,6 @@
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.Notas;
-using Jalritor.ERP.Dominio.Relatorios.ContratosModelos.Entidades;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos;
-using Jalritor.ERP.Dominio.Repositorio.Helpers;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.Report;

@@ -15,12 +15,9 @@ using Jalritor.Util.UI;
 using Microsoft.Reporting.WebForms;
 
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
-using Jalritor.ERP.Dominio.Relatorios.OrdemEntrega.Visual;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Relatorios.OrdemEntrega.ModelView;
 
 using System.Web.UI;
-using Jalritor.ERP.Dominio.Relatorios.OrdemEntrega.PagamentoFacil;
 
 using System.Web.UI.WebControls;
 using EL = Evvavex.Util;

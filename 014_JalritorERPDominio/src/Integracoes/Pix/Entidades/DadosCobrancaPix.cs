@@ -1,4 +1,4 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Enumerados;
 
 namespace Jalritor.ERP.Dominio.Integracoes.Pix.Entidades {
     /// <summary>

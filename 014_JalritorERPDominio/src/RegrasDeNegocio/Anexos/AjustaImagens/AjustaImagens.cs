@@ -1,7 +1,6 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI;
 using Evvavex.Util;
-using Jalritor.Util.Utilidades;
 using System.Web;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Anexos.AjustaImagens

@@ -8,7 +8,6 @@ using Jalritor.Integracoes.PlugSign.Entidades;
 using Jalritor.Integracoes.PlugSign.Pasta;
 using Jalritor.Integracoes.PlugSign.Pasta.Entidades;
 using Jalritor.Util;
-using Jalritor.Util.Criptografia;
 using Jalritor.Util.UI;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Collections.Generic;

@@ -1,8 +1,5 @@
 using System.Data.Entity;
 using LinqKit;
-using Jalritor.ERP.Dominio.DTO;
-using Jalritor.ERP.Dominio.DTO.CRM.Atividades;
-using Jalritor.ERP.Dominio.Extensoes;
 using Jalritor.ERP.Dominio.Repositorio;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades

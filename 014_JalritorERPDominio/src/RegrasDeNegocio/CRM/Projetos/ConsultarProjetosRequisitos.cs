@@ -1,7 +1,6 @@
 using System.Linq;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
-using Jalritor.Util.Helper;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 

@@ -4,7 +4,6 @@ using Jalritor.Util;
 using Jalritor.Util.UI;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
-using Jalritor.Util.Helper;
 using Jalritor.ERP.Dominio.Repositorio;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos

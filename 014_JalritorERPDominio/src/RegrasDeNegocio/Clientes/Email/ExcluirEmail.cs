@@ -5,7 +5,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Jalritor.Util.UI.Mensagens.Resource;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Email
 {

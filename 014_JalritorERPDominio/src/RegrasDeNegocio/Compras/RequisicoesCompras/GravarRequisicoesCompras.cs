@@ -1,7 +1,5 @@
-using Evvavex.Util.Extensions;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produtos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Compras.RequisicoesCompras.Entidades;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.Util.UI.Configuracoes;
 using Jalritor.Util.UI.Mensagens;
 using Jalritor.Util.UI.Mensagens.Exception;
 

@@ -1,6 +1,5 @@
 #region Usings
 
-using Evvavex.Util.Extensions;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Compras.SolicitacaoAprovacao.Entidades;
 

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Web.UI.WebControls;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.Linq;
 
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.TokenApi.Entidades;

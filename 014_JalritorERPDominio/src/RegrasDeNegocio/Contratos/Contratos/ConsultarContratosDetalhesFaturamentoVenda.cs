@@ -2,7 +2,6 @@ using System;
 using System.Linq;
 using System.Web;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Gerais.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Contratos.Contratos.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System.Web.UI.WebControls;

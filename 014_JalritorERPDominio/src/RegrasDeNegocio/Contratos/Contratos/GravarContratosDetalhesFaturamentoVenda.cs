@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Repositorio.Repository;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Contratos.Contratos.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;

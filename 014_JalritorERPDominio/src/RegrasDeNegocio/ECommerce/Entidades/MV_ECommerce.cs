@@ -1,27 +1,14 @@
 using System;
 using System.Collections.Generic;
-using Jalritor.ComponenteUI.ControlesDinamicos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.Categorias.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.ClienteFiltro.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.FormasPagamento.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.Configuracoes.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.CondicoesPagamento.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.EmpresasEstoquePortal.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.GradesCor.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.GradesTamanho.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.ImportacaoEstoque.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.IntegracoesEstoquePortal.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.PedidosVendasCondicoesPagamento.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.Status.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.StatusAtualizacao.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.StatusCancelamento.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.StatusIntegracao.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.UsuariosTeste.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.Integracoes.HabilitacaoFuncionalidades;
 using IndicadorIntermediador = Jalritor.ERP.Dominio.Repositorio.ModelERP.IndicadorIntermediador;
 using IntegraCom = Jalritor.ERP.Dominio.Repositorio.ModelERP.IntegraCom;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.ParametroIntegracao.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.Entidades
 {

@@ -1,5 +1,4 @@
 using System.Diagnostics.CodeAnalysis;
-using Jalritor.Core.Util.Consistencia;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;

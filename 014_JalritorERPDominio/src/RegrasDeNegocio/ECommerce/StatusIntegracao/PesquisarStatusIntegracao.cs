@@ -1,5 +1,4 @@
 using System.Linq;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.Status.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.StatusIntegracao.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,11 +1,9 @@
-using Evvavex.Crontab.Core;
 using Evvavex.Util;
 using System;
 using System.Linq;
 using System.Web;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.Util.UI.Logoff;
 using Jalritor.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -4,17 +4,12 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.ConfiguracoesEnvioMensa
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Entidades.MVs;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
-using Jalritor.ERP.Dominio.Repositorio.EFCollection;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Integracoes.MensagemInstantanea;
 using Jalritor.Integracoes.MensagemInstantanea.Entidades;
-using Jalritor.Integracoes.MensagemInstantanea.EnvioMensagem;
-using Jalritor.Integracoes.MensagemInstantanea.Enumerados;
-using Jalritor.Integracoes.MensagemInstantanea.Sender.SenderSMS;
+using static Jalritor.Integracoes.MensagemInstantanea.Enumerados;
 using Jalritor.Integracoes.Mensagens;
 using Jalritor.Integracoes.Mensagens.Entidades;
-using Jalritor.Integracoes.Mensagens.EnvioMensagem;
-using Jalritor.Integracoes.Mensagens.EnvioMensagem.Entidades;
 using System;
 using System.Collections.Generic;
 using System.Runtime.CompilerServices;

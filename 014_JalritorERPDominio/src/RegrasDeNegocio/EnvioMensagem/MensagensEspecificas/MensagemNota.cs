@@ -1,10 +1,8 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Nota.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.EFCollection;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Integracoes.MensagemInstantanea.Entidades;
-using Jalritor.Integracoes.MensagemInstantanea.EnvioMensagem;
 using Jalritor.Integracoes.Mensagens;
 using System.Linq.Expressions;
 using System.Runtime.CompilerServices;

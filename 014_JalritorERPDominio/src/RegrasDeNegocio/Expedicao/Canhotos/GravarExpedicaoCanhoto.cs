@@ -1,10 +1,6 @@
 using System.Data.Entity;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.PedidosVendas.Pedidos;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.PedidosVendas.Pedidos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produtos;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produtos.Entidades;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.DAO.Configuracoes;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using System.Data.Entity;

@@ -2,7 +2,7 @@ using Evvavex.Util;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Adiantamentos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Enumerados;
 using Jalritor.Util;
 using System;
 using System.Collections.Generic;

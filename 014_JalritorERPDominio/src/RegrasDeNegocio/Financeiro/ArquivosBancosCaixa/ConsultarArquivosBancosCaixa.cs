@@ -7,7 +7,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Jalritor.Util.UI.Security;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ArquivosBancosCaixa
 {

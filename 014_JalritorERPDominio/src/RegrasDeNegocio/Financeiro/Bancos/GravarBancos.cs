@@ -4,11 +4,9 @@ using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 using System.Data.Entity.Migrations;
 using Jalritor.Util.UI;
-using Jalritor.Integracoes.PortadorBoleto.Boleto_Net;
 using Boleto.Net.Exceptions;
 using Jalritor.Util.UI.Mensagens;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Evvavex.Util.UI;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos
 {

@@ -5,8 +5,7 @@ using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.Boleto.Cobranca;
-using Jalritor.Integracoes.APIBanco.Banrisul;
-using Jalritor.Integracoes.ConciliacaoBancaria.Enumerados;
+using static Jalritor.Integracoes.ConciliacaoBancaria.Enumerados;
 using Evvavex.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos

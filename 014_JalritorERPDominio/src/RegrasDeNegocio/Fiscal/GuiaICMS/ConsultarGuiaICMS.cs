@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using System.Data.Entity;
 using LinqKit;

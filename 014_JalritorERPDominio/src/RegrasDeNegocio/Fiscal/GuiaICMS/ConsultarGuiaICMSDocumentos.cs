@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using System.Collections.Generic;
 using System.Linq;

@@ -1,6 +1,4 @@
 using Evvavex.Util;
-using Evvavex.Util.Exceptions;
-using Jalritor.ERP.Dominio.Relatorios.ReportDataSets;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util;
 using Jalritor.Util.Report;

@@ -1,9 +1,6 @@
 using Evvavex.Util;
-using Evvavex.Util.Exceptions;
-using Evvavex.Util.UI;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCentrosCusto.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaICMS;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaICMS.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento.Entidades;
@@ -12,7 +9,6 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento.Impressao.Mod
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Integracoes.GuiaRecolhimento.Entidades;
-using Jalritor.Util.Finalizador;
 using System;
 using System.Collections.Generic;
 using System.Diagnostics.Eventing.Reader;

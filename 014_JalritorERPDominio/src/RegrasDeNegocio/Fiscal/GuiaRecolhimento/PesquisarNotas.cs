@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.Integracoes.GuiaRecolhimento.DataBase.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento 
 {

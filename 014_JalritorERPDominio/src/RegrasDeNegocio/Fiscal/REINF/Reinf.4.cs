@@ -1,7 +1,3 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF.Enumeradores;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Gerais;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Gerais.Resumidas;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Vendas.FaturamentoDiverso.Enumeradores;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util;
 using Jalritor.Util.Report;
@@ -13,7 +9,6 @@ using System.Linq;
 using System.Web;
 using Jalritor.EFDReinf.Entidade;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Gerais.Enumeradores;
 using IndicativoAberturaFechamento = Jalritor.EFDReinf.Entidade.IndicativoAberturaFechamento;
 using ConversorHelper = Evvavex.Util.ConversorHelper;
 using EnumHelper = Evvavex.Util.EnumHelper;

@@ -1,7 +1,5 @@
 using Jalritor.EFDReinf.Entidade;
-using Jalritor.EFDReinf.Metodos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF.Entidades;
-using Jalritor.ERP.DominioBase;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Collections.Generic;

@@ -4,7 +4,6 @@ using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Repositorio.Mapeamento;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
 {

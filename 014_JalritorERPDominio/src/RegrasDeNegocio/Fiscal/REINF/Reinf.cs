@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using System.Data.Entity;
-using Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
 {

@@ -1,4 +1,3 @@
-using Jalritor.Dominio.RegrasDeNegocio.Gestao.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Funcionarios.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -4,9 +4,6 @@ using System.Web.UI.WebControls;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NFe.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Social.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Subsistema.Entidades;
 using Jalritor.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.MedidorUmidade

@@ -1,7 +1,6 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Social.Entidades;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 

@@ -1,14 +1,12 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
-using Jalritor.ERP.Dominio.Repositorio.ModelVendasProducao;
 using Jalritor.Integracoes.Agrotoxicos;
 using Jalritor.Integracoes.Agrotoxicos.Entidades;
 using Jalritor.Util;
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Entidade;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Notas.Entidades;
 using Newtonsoft.Json;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,9 +1,7 @@
 using Newtonsoft.Json;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Entidade;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Receitas.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.ModelVendasProducao;
 using Jalritor.Integracoes.Agrotoxicos;
 using Jalritor.Integracoes.Agrotoxicos.Entidades;
 using Jalritor.Util;

@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using Jalritor.Dominio.RegrasDeNegocio.BASE.UsuariosAdministradores.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;

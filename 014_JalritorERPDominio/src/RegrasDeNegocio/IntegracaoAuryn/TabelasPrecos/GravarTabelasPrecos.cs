@@ -3,7 +3,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Jalritor.Dominio.RegrasDeNegocio.BASE.UsuariosAdministradores.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAuryn.TabelasPrecos
 {

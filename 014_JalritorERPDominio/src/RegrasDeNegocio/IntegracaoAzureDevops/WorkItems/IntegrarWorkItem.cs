@@ -1,8 +1,6 @@
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.ModelAnexos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Anexos.AjustaImagens;
 using Jalritor.Integracoes.AzureDevops;
-using Jalritor.Integracoes.AzureDevops.Template.Enum;
 using Jalritor.Integracoes.AzureDevops.WorkItem.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
@@ -13,7 +11,6 @@ using System.Web;
 using Jalritor.Util.UI;
 using System.IO;
 using Telerik.Web.UI;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.SuporteCSU.Atividade2;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.Integracoes.AzureDevops.Entidades;
 using Jalritor.Integracoes.AzureDevops.Template.Model;

@@ -11,7 +11,6 @@ using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Integracoes.ECommerces;
 using Jalritor.Integracoes.ECommerces.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Jalritor.Util.UI.Ui.Interface;
 using System;
 using System.Collections.Generic;
 using System.Data.Entity;

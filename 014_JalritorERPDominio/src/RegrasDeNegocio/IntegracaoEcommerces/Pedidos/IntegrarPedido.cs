@@ -8,11 +8,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Pedidos
     using Evvavex.Serialization.Json;
     using Evvavex.Util;
     using Entidades;
-    using Integracoes.ECommerces;
-    using Integracoes.ECommerces.Entidades;
     using Repositorio;
     using Repositorio.ModelERP;
-    using Repositorio.ModelERP.Documentos;
     using Util;
     using Util.API;
     using Util.API.Entidades;

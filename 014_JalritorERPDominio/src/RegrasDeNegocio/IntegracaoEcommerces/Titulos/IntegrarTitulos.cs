@@ -1,6 +1,5 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosECommerce;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosECommerce.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Titulos.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

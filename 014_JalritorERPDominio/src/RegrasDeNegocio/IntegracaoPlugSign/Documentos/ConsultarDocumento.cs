@@ -1,4 +1,4 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Documentos.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;

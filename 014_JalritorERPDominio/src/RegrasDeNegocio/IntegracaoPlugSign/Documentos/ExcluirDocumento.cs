@@ -1,5 +1,5 @@
 using Jalritor.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,5 +1,5 @@
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Solicitacoes.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Integracoes.PlugSign;

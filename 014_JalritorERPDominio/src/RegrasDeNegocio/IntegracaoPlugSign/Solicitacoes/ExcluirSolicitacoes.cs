@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.DataBaseEntitiesName;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 

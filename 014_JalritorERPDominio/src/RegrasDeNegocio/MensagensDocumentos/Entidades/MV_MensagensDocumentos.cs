@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Jalritor.Util.UI.ModelValidationRules;
 using System.ComponentModel.DataAnnotations;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.MensagensDocumentos.Entidades

@@ -4,16 +4,10 @@ using System.Data.Entity;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Banco_DePara_Tipos_Pagamento;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Movimentacao;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.EntradaSaidaEstoqueFisico;
-using Jalritor.ERP.Dominio.Util;
-using Jalritor.Util.UI.Modelos;
 using Evvavex.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.Pagamento.Entidades;
-using Jalritor.Util.Validacao;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.Pagamento
 {

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

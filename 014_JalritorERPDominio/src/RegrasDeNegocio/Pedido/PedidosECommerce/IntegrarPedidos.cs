@@ -1,7 +1,5 @@
 using LinqKit;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.ECommerce;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.ECommerce.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce.Entidades;

@@ -1,11 +1,8 @@
-using MD.DAL;
 using System.Linq;
 using System.Web.Http;
 using System.Data.Entity;
 using System.Data.Common;
 using System.Data.SqlClient;
-using Jalritor.ERP.BLL.Atualizacao.DAL.MD;
-using Jalritor.ERP.Dominio.Contexto;
 using EstoqueDisponivelEntidade = Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades.EstoqueDisponivel;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque

@@ -1,17 +1,9 @@
 using LinqKit;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.History;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.IDE;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NF_e;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Historico;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Historico.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ResultadosDeMetodos;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Venda;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Venda.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RepositorioORM;
-using Jalritor.ERP.Dominio.Util;
 using Jalritor.Util;
 using Jalritor.Util.API.Entidades;
 using System;

@@ -1,7 +1,6 @@
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
 {    
     using Jalritor.ERP.Dominio.Repositorio;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.NFe.Entidades;    
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;    
     using System.Linq;
     using System.Text;

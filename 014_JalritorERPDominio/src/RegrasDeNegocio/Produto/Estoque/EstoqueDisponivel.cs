@@ -1,5 +1,4 @@
 using Evvavex.RegrasPromocoes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Enums;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;

@@ -2,7 +2,6 @@ using Evvavex.Serialization.Json;
 using Evvavex.Util;
 using System.Collections.Generic;
 using System.Linq;
-using Evvavex.Util.UI.Notificacoes.Mensagens;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegras;

@@ -1,13 +1,10 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Tributacao.NF_e.Entidades;
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
-using Jalritor.ERP.Dominio.Repositorio.ModelPortal;
 using Jalritor.Util.Mensagens;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Administrativo.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
 {

@@ -1,7 +1,6 @@
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Imagens
 {
     using Evvavex.Util;
-    using Evvavex.Util.WebWidgets;
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Imagens.Entidades;
     using Jalritor.ERP.Dominio.Repositorio;
     using Jalritor.ERP.Dominio.Repositorio.ModelERP;

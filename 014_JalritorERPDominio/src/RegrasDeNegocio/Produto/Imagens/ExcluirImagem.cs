@@ -4,7 +4,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Imagens
     using Jalritor.ERP.Dominio.Repositorio.ModelERP;
     using Jalritor.Util;
     using Jalritor.Util.UI.Mensagens.Exception;
-    using Jalritor.Util.UI.Mensagens.Response;
     using System;
     using System.IO;
     using System.Linq;

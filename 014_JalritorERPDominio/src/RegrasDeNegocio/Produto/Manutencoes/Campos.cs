@@ -1,7 +1,7 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 using Jalritor.Util;
 using System.ComponentModel;
-using AtualizacaoDataBase.Enumerados.ModuloMenuEnum;
+using static AtualizacaoDataBase.Enumerados.ModuloMenuEnum;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Manutencoes
 {

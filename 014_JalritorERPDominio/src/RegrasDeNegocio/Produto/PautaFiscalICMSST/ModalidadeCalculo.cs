@@ -1,4 +1,3 @@
-using Jalritor.InterfaceSistema.Grids.Target;
 using System.ComponentModel;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.PautaFiscalICMSST

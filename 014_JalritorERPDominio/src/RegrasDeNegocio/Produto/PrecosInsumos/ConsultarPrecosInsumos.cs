@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.AcessoRepositorios;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.PrecosInsumos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Sementes.IntegracoesEstaduais.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;

@@ -1,9 +1,6 @@
 using LinqKit;
-using Jalritor.ERP.Dominio.ModelerEntidadesBanco;
-using Jalritor.ERP.Dominio.Modules.Produtos.Produtos;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.GerarFinanceiroNotaFiscal;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegras.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;

@@ -1,13 +1,3 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Categorias.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Categorias.Regras;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Empresas.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Marcas.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosGrupos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosGrupos.Regras;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosEmpresas.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosEmpresas.Regras;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecosTipos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecosTipos.Regras;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegras.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
@@ -15,7 +5,6 @@ using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Collections.Generic;
 using System.Linq;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Marcas.Regras;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegras
 {

@@ -1,7 +1,6 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasAtribuicaoTabelas.Clientes.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using System.Linq;
-using Jalritor.Util.ExtensionMethods;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasAtribuicaoTabelas.Clientes
 {

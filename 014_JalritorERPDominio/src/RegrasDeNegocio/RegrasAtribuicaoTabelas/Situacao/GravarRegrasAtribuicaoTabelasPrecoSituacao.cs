@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.Entidades.CategoriaCliente;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;

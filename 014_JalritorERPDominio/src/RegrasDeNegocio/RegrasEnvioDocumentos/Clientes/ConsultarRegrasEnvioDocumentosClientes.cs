@@ -5,7 +5,6 @@ using System.Data.Entity;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos.Clientes.Entidades;
-using Jalritor.Util.Report.Reports;
 using System.Linq.Expressions;
 using LinqKit;
 

@@ -2,7 +2,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos.Produtos
 {
     using Jalritor.ERP.Dominio.Repositorio;
     using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-    using Jalritor.Util.Extensoes;
     using Jalritor.Util;
     using Jalritor.Util.UI.Mensagens;
     using Jalritor.Util.UI.Mensagens.Exception;

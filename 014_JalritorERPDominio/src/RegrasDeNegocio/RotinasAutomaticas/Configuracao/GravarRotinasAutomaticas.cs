@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Configuracao.Entidades;
-using Jalritor.ERP.Dominio.Services.Regracao.Exceptions;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;

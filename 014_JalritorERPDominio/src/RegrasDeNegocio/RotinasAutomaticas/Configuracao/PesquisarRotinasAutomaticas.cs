@@ -2,7 +2,6 @@ using System.Linq;
 
 using Jalritor.ERP.Dominio.Repositorio;
 using System.Data.Entity;
-using Jalritor.ERP.Dominio.Services.Regracao.Exceptions;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 

@@ -1,7 +1,6 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Services.Regracao.Exceptions;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Collections.Generic;

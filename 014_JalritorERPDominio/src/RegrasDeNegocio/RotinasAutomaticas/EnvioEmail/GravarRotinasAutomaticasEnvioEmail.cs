@@ -2,7 +2,6 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.EnvioEmail.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Services.Regracao.Exceptions;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Evvavex.Serialization.Json;

@@ -1,7 +1,6 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.Util.Importacao;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Linq;
 

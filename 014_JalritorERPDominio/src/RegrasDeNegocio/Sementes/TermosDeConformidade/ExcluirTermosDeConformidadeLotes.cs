@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.Util.DominioEF;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Collections.Generic;
 

@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Sementes.Enderecamento.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Sementes.TratamentoSementes
 {

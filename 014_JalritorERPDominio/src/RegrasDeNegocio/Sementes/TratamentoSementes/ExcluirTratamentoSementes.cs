@@ -1,7 +1,6 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using System.Collections.Generic;
 using Evvavex.Util;
-using Jalritor.Util.DominioEF;
 using Jalritor.Util;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,8 +1,7 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Auditoria;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Auditoria;
 using Jalritor.Util;
-using Jalritor.Util.DominioEF;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Collections.Generic;
 

@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.SenhaLiberacao;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.SenhasLiberacao.Entidades
 {

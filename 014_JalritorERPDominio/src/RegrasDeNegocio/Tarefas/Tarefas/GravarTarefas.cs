@@ -3,8 +3,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.TarefasTempos;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.TarefasTempos.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Linq;

@@ -1,7 +1,6 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.TarefasTempos;
 using System;
 using System.Data.Entity;
 using System.Linq;

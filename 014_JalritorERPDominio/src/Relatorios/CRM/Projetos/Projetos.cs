@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.Relatorios.CRM.Projetos.ModelView;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;

@@ -2,13 +2,9 @@ using System.Collections.Generic;
 using System.Linq;
 using Jalritor.Util.AppPortal;
 using Jalritor.Util;
-using Jalritor.ERP.Auxiliar;
 using static Jalritor.Util.Funcoes;
 using Entity = Jalritor.ERP.Entidades;
 using ModelView = Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView;
-using Jalritor.ERP.Entidades.TypesID;
-using Jalritor.ERP.Dominio.Configuracoes;
-using Jalritor.ERP.Auxiliar.DataBase;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes
 {

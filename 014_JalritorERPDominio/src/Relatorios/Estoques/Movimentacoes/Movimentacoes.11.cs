@@ -1,35 +1,18 @@
 using System;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Estoque;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView;
 using Jalritor.Util.Report;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Cadastros;
 using System.Collections.Generic;
 using System.Linq;
 using System.Linq.Expressions;
 using LinqKit;
 using System.Web.UI;
-using Jalritor.ERP.Dominio.RegrasDeNegocio._Combos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.MovimentacaoEstoque;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NotasDeEntradaSaida.CTe;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NotasDeEntradaSaida.NFCe;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NotasDeEntradaSaida.NFe;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Relatorios.Estoque;
-using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ClassesSuporte;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CentrosCusto.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NotasDeEntradaSaida.NotasEntrada;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ClassesSuporte;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Cadastros.Entidades;
 using Jalritor.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Relatorios.ClassesSuporte;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Geral.Enum;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Geral;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NotasDeEntradaSaida.DevolucoesVendas;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NotasDeEntradaSaida.NotasServicos;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes
 {

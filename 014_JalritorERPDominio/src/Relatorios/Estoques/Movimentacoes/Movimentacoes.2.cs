@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.Negocio.TAB;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

@@ -1,8 +1,4 @@
-using Jalritor.ERP.Dominio.Modelo;
-using Jalritor.ERP.Dominio.Modelo.CGOGenericas;
-using Jalritor.ERP.Dominio.Modelo.Estoques;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView;
-using Jalritor.ERP.Persistencia;
 using Jalritor.Util;
 using Jalritor.Util.Report;
 using System.Collections.Generic;

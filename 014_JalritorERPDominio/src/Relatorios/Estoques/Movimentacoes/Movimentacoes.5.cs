@@ -1,9 +1,6 @@
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Estoque.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Seguranca.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Util;
 using Jalritor.Util;
 using System;
 using System.Collections.Generic;
@@ -11,16 +8,10 @@ using System.Data;
 using System.Data.Entity;
 using System.Data.SqlClient;
 using System.Linq;
-using Jalritor.ERP.Dominio.Properties;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;
 using LinqKit;
 using Microsoft.Reporting.WebForms;
-using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.RDLC;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Aplicacao.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Aplicacao.ServicosIntegracoes.Entidades.Coalize;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Nfe.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Promocao.Entidades;
 using static Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Clientes;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes

@@ -3,7 +3,6 @@
 using System;
 using System.Linq;
 using System.Collections.Generic;
-using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.Contratos;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView;
 using Jalritor.Util.Report;
 using System.Data;

@@ -1,11 +1,6 @@
 using System.Collections.Generic;
 using System.Linq;
-using Evvavex.BLL;
-using Jalritor.ERP.Dominio.Comum.UI.Componentes;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView;
-using Jalritor.ERP.Infra.Entidades;
-using Jalritor.ERP.Parametros;
-using Jalritor.ERP.Parametros.Constantes;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes
 {

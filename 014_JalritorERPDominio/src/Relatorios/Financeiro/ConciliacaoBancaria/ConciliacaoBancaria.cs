@@ -1,9 +1,6 @@
-using Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.ModelView;
-using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Repositorio.ModelERP.CustomExtentions;
 using Jalritor.Util.Report;
 using System;
 using System.Collections.Generic;

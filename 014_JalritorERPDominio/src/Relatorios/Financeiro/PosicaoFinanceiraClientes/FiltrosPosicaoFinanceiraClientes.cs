@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CentrosCusto.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NaturezasDeOperacao.Entidades;
 using Jalritor.Util;
 using System;
 using System.Collections.Generic;

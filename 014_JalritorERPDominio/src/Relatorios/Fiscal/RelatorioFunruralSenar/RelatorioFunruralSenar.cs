@@ -8,7 +8,6 @@ using System.Web.UI.WebControls;
 
 using Evvavex.Util;
 using Jalritor.EFDReinf;
-using Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFunruralSenar.ModelView;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util;
 

@@ -1,5 +1,3 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.LivroCaixaDigitalProdutorRural;
-using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.Repositorio;
 using System;

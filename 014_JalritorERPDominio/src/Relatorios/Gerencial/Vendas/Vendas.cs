@@ -5,9 +5,7 @@ using System;
 using System.Collections.Generic;
 using System.Globalization;
 using System.Linq;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 using static Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Enumerados;
-using Jalritor.ERP.Dominio.Relatorios.Filtros;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas
 {

@@ -5,33 +5,9 @@ using System.Data.SqlClient;
 using System.Transactions;
 using Telerik.Web.UI;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produtos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produtos.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Filiais.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Filiais.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.UsuarioCliente.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.UsuarioCliente.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.UsuarioFornecedor.Repositorio;
-using Jalritor.Util.NetWork;
-using Jalritor.Util.IO;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produtos.Servicos;
 using System.Web.UI;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.TranspUfPlacaCarreta.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NatOperacao.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Util;
-using Jalritor.Util.VB;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Repositorio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.NatOperacao.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.TransferenciaEstoque.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.TransferenciaEstoque.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.CalculosFiscais;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produtos.ModelView;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.CalculosFiscais.Modelo;
-using Jalritor.ERP.Dominio.Relatorios.Filtros;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendedores.ModelView;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Financeiro.ModelView;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendedores
 {

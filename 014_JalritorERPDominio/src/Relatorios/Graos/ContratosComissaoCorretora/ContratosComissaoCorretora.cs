@@ -1,7 +1,6 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
-using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Rec_FiltroRelatorios = Jalritor.ERP.Dominio.Relatorios.Filtros.Rec_Filtro;
 using System.Collections.Generic;
 using Jalritor.ERP.Dominio.Relatorios.Graos.ContratosComissaoCorretora.ModelView;

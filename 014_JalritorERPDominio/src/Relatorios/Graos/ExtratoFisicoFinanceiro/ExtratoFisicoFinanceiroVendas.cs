@@ -15,8 +15,6 @@ using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Notification;
 using Jalritor.Util.UI.Mensagens;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Relatorios.Filtros;
-using Jalritor.ERP.Dominio.Relatorios.Graos.ExtratoFisicoFinanceiro.ModelView;
 using System.Data;
 
 

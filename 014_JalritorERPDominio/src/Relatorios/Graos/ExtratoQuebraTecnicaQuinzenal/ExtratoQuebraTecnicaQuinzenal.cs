@@ -8,10 +8,8 @@ using System.Collections.Generic;
 using System.Linq;
 using Evvavex.Util;
 using System.Web.UI;
-using Jalritor.ERP.Dominio.Utilitarios;
 using Jalritor.Util;
 using System.Data.Entity;
-using Jalritor.ERP.Dominio.Repositorio.ViewModel;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Graos.ExtratoQuebraTecnicaQuinzenal

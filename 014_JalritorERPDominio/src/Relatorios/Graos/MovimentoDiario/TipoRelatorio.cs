@@ -1,4 +1,3 @@
-using Jalritor.InterfaceSistema.Grids.Target;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Graos.MovimentoDiario
 {

@@ -1,7 +1,6 @@
 using Evvavex.Util;
 using LinqKit;
 using Microsoft.Reporting.WebForms;
-using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Notas.RelacaoNotas.ModelView;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

@@ -1,6 +1,4 @@
-using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
-using Jalritor.ERP.Dominio.Relatorios.SellOut.AcompanhamentoEstoquesClientes.ModelView;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelSellOut;
 using System;

@@ -1,5 +1,4 @@
 using System.Data.Entity;
-using Jalritor.ERP.Dominio.DTO.CRM.Atividades.Vinculos;
 using Jalritor.ERP.Dominio.Repositorio;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades.Vinculos

@@ -5,7 +5,6 @@ using System.Web;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Evvavex.Serialization.Entity;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 

@@ -1,6 +1,6 @@
 using System.Collections.Generic;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
-using Jalritor.Util.UI.ArquivosHelper;
+using static Jalritor.Util.UI.ArquivosHelper;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades
 {

@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades.Previsao.Entidades;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;

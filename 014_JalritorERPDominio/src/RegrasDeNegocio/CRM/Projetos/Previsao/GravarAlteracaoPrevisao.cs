@@ -2,7 +2,6 @@ using System.Data.Entity;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades.Previsao.Entidades;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 

@@ -1,5 +1,5 @@
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.LocaisAplicacao.Entidades
 {

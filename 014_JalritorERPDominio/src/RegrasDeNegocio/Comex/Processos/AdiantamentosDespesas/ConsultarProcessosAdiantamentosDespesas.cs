@@ -2,12 +2,8 @@ using System.Linq;
 
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Cadastros.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.AdiantamentosDespesas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Integracoes.Comex.ProcessosIntegracoes.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Integracoes.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ModelERP;
 using Jalritor.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.AdiantamentosDespesas

@@ -3,7 +3,6 @@ using System.Data.Entity.Core;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.FinanceiroDespesas.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 

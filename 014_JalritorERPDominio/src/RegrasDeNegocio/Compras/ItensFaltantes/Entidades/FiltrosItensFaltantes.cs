@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Compras.PedidosCompras.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Compras.ItensFaltantes.Entidades
 {

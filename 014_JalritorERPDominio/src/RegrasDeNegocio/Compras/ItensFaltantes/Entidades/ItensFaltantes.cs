@@ -1,7 +1,6 @@
 using System;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
-using Jalritor.Util.UI.Mensagens.Configuracoes;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Compras.ItensFaltantes.Entidades
 {

@@ -2,7 +2,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.LogDeAuditoria;
 using System.Collections.Generic;
 using Jalritor.Util.UI.Mensagens;
 

@@ -1,5 +1,4 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Enumerados;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.LivroCaixaDigitalProdutorRural.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Enumerados;
 using Jalritor.Util;
 using System.Data;
 using System.Web.UI;

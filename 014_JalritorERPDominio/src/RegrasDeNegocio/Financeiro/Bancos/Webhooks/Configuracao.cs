@@ -1,7 +1,6 @@
 using System;
 using System.Linq;
 using Jalritor.Integracoes.Bancos.Entidades;
-using Jalritor.Integracoes.Banco;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos.Webhooks
 {

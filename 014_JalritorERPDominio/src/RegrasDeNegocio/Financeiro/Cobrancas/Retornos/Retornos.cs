@@ -2,7 +2,7 @@ using Evvavex.Util;
 using Jalritor.Boleto.Cobranca.Retorno;
 using Jalritor.Boleto.Cobranca.Retorno.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Titulos;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI;

@@ -1,14 +1,11 @@
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
+using static Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Certificado;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoBancaria.Importacao.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.PAF.Entidades;
 using Jalritor.Integracoes.ConciliacaoBancaria;
 using Jalritor.Integracoes.ConciliacaoBancaria.Entidades;
-using Jalritor.Integracoes.ConciliacaoBancaria.Enumerados;
+using static Jalritor.Integracoes.ConciliacaoBancaria.Enumerados;
 using Jalritor.Util;
 using Jalritor.Util.API;
 using System.Collections.Generic;

@@ -1,13 +1,6 @@
 using LinqKit;
-using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
-using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoesExtratos.Administrativo.Conversoes;
-using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoesExtratos.Administrativo.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Administrativo.Pessoa.FormasPagamentoPessoas;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Administrativo.TabelasAuxiliares;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Administrativo.TabelasAuxiliares.FormasPagamento;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Contabilizacao.PlanoContasSped;
+using static Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.ConciliadorasCartoesExtratos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ExtratoBancario;
 using Jalritor.Util;
 using System;
 using System.Collections.Generic;

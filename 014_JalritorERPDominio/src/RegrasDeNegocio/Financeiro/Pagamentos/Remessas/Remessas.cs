@@ -10,8 +10,6 @@ using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Entidades;
 using System.Text;
 using Jalritor.Util.Report;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.Remessas;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.Remessas.ModelView;
 using Jalritor.Boleto.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Remessas

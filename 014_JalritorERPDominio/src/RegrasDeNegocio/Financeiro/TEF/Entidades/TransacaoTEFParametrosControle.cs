@@ -1,4 +1,4 @@
-using Jalritor.TEF.Enumerados;
+using static Jalritor.TEF.Enumerados;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Entidades
 {

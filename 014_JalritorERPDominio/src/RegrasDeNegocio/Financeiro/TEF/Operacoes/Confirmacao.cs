@@ -1,7 +1,6 @@
 #region Using
 using System.Collections.Generic;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.SignalR;
 #endregion
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Operacoes
 {

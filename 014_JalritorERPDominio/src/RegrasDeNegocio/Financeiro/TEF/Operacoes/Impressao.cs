@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Web.UI;
 using Microsoft.Reporting.WebForms;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.SignalR;
 using Jalritor.NF_e;
 using Jalritor.Util;
 using Jalritor.Util.Report;

@@ -1,6 +1,5 @@
 #region Using
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.SignalR;
 using Jalritor.Util.UI.Mensagens.Exception;
 #endregion
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Operacoes

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Text;
 using System.Web.UI;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.SignalR;
 using Jalritor.Util.UI.Mensagens.Exception;
 #endregion
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Operacoes

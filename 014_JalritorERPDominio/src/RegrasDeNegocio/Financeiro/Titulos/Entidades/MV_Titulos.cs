@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCentrosCusto.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 using System.Collections.Generic;

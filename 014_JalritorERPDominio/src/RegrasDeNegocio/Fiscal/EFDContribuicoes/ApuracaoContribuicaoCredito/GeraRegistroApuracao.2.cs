@@ -7,7 +7,6 @@ using System.Linq;
 using System.Data.Entity;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito.Entidades;
 using static Jalritor.ERP.Dominio.Repositorio.ModelERP.DominiosModuloFiscalEletronico;
-using Jalritor.Util.Logger;
 
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito

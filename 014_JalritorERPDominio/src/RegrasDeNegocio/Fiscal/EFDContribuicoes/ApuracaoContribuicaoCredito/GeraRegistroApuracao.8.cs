@@ -1,9 +1,6 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.EstruturaDeTabelasDasContribuicoes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.BaixaPagamento;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Repositorio.ModelEXTERNAL;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -3,7 +3,6 @@ using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System.Collections.Generic;
 using U = Jalritor.Util;
 using System.Data.Entity;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Administracao.Empresas;
 using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ValoresRetidosFonte

@@ -2,7 +2,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI.Registro1601.Entidades;
 using Jalritor.Util;
-using Jalritor.Util.Base;
 using System.Data;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI.Registro1601

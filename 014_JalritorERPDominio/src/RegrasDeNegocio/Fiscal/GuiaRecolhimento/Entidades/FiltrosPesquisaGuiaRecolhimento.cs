@@ -1,5 +1,4 @@
-using Jalritor.ERP.Dominio.Common.Base;
-using Jalritor.Integracoes.GuiaRecolhimento.Enumerados;
+using static Jalritor.Integracoes.GuiaRecolhimento.Enumerados;
 using System;
 using System.Collections.Generic;
 

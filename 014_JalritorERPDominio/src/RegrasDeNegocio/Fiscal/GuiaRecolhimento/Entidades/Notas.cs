@@ -1,7 +1,4 @@
-using Jalritor.ERP.Dominio.Common.Base;
-using Jalritor.Integracoes.GuiaRecolhimento.Enumerados;
-using Jalritor.Util.Nota.Entradas;
-using Jalritor.Util.Nota.Enumerados;
+using static Jalritor.Integracoes.GuiaRecolhimento.Enumerados;
 using System;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento.Entidades

@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.Relatorios.GeradorRelatorios;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.Report;

@@ -1,7 +1,6 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Versoes.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ObjetoDeValor;
 using System.Data.Entity;
 using System.Linq;
 using LinqKit;

@@ -1,7 +1,6 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.ContratosGraos.ContratoGraosArquivos.Entidades;
-using Jalritor.Util.Filtros.Entidade;
 using Jalritor.Util.UI;
 using System.Collections.Generic;
 using System.Linq;

@@ -3,7 +3,6 @@ using Jalritor.Util;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.NF_e.Modelo.Ambiente;
 using A = Jalritor.NF_e.ModeloGeral.A;
 using B = Jalritor.NF_e.ModeloGeral.B;
 using C = Jalritor.NF_e.ModeloGeral.C;

@@ -1,5 +1,4 @@
 using AtualizacaoDataBase.Enumerados;
-using Jalritor.ERP.Dominio.Integracoes.Cameras.Entities;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Romaneio.Imagens.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

@@ -1,9 +1,7 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Entidade;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
 using Jalritor.Util;
-using Jalritor.Util.Criptografia;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Receitas.Entidades
 {

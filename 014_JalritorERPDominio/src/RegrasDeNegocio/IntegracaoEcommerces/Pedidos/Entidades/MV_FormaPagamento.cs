@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Repositorio.NotaFiscalModel;
 using Jalritor.Util;
 using System;
 

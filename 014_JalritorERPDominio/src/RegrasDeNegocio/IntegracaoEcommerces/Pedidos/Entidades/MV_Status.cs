@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Repositorio.NotaFiscalModel;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Pedidos.Entidades
 {

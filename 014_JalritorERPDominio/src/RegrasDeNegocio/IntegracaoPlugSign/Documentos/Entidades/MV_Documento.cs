@@ -1,4 +1,4 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
 using System;
 

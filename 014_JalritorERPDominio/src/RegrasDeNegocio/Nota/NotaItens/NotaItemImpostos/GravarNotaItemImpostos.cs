@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Jalritor.ERP.Dominio.Repositorio.Repository;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

@@ -1,11 +1,8 @@
-using Jalritor.ERP.Dominio.Repositorio.Repository;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Collections.Generic;
 using System.Linq;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.FaturamentoDiario;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Lote.LotesDetalhes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Lote.LotesDetalhes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.VeiculoDetalhes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.VeiculoDetalhes.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

@@ -5,20 +5,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce.Entidades
     using Evvavex.Util;
     using Jalritor.Integracoes.ECommerces.Entidades;
     using Jalritor.Util.UI.Mensagens.Exception;
-    using Jalritor.Util.UI.Modelos;
-    using Evvavex.Util.Mobile;
-    using Jalritor.ERP.Dominio.Util;
     using Jalritor.ERP.Dominio.Repositorio;
     using Jalritor.ERP.Dominio.Repositorio.ModelERP;
     using Jalritor.Integracoes.ECommerces;
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce.Entidades;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Endereco;
-    using Evvavex.Util.Data;
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Cliente;
     using Jalritor.Integracoes;
-    using Jalritor.Integracoes.ECommerces.Entidades.Request;
-    using Jalritor.Util.Validacao;
 
     /// <summary>
     /// Internal, so visible only inside this assembly, unlike MV_Cidades and PedidosECommerce,

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Web.UI.WebControls;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes.Interfaces;
 using Jalritor.ERP.Dominio.Repositorio;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosItens.PedidosItensComponentes

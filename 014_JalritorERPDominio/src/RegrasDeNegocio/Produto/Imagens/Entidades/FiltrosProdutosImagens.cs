@@ -1,4 +1,4 @@
-using Jalritor.Util.UI.ArquivosHelper;
+using static Jalritor.Util.UI.ArquivosHelper;
 using System.Collections.Generic;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Imagens.Entidades

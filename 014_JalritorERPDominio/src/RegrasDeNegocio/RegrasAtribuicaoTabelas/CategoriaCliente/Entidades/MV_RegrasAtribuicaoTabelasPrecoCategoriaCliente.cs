@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio;
-using Jalritor.ERP.Dominio.Entidades.CategoriaCliente;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasAtribuicaoTabelas.CategoriaCliente.Entidades
 {

@@ -1,4 +1,3 @@
-using Jalritor.Util.Entidades;
 using System.ComponentModel.DataAnnotations;
 using System.ComponentModel.DataAnnotations.Schema;
 

@@ -1,4 +1,4 @@
-using Jalritor.Util.UI.ArquivosHelper;
+using static Jalritor.Util.UI.ArquivosHelper;
 using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasICMS.Arquivos.Entidades

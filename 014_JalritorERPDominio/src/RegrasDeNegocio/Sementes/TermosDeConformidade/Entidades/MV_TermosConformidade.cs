@@ -2,7 +2,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.NumeracaoDocumentos;
 using Jalritor.Util;
-using Jalritor.Util.DominioEF;
 using System;
 using System.Collections.Generic;
 

@@ -1,8 +1,6 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Sequenciais;
 using Jalritor.Util;
-using Jalritor.Util.DominioEF;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Sementes.TermosDeConformidade.Entidades
 {

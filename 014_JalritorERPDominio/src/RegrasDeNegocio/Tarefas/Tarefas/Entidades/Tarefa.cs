@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.ConfiguracoesSprints.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 

@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.Funrural.Processador;
 using System;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFiscalSaidasMS.ModelView

@@ -7,7 +7,6 @@ using System.Linq;
 using Evvavex.Util;
 
 using Jalritor.Util.UI.Mensagens.Exception;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Planejamento.Entidades;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.ModelView;
 using Jalritor.ERP.Dominio.Repositorio;
 using static Evvavex.Util.ConversorHelper;

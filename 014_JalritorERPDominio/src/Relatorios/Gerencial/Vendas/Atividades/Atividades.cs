@@ -4,7 +4,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Evvavex.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Atividades.ModelView;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Clientes;
 using Agrupamento = Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Enumerados.Agrupamento;

@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.CategoriasProdutos.ModelView;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.CategoriasProdutos

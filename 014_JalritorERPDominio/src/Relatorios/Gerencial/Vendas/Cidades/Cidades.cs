@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Data;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Cidades.ModelView;
 using Evvavex.Util;
 using System;

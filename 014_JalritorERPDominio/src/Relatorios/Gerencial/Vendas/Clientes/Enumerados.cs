@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Clientes
 {

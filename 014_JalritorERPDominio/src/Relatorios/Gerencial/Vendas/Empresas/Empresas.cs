@@ -1,7 +1,6 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Empresas.ModelView;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Collections.Generic;

@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Grafico.ModelView;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Collections.Generic;

@@ -2,7 +2,6 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Cidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GoogleMaps;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GoogleMaps.Entidades;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Mapa.ModelView;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.AppPortal;

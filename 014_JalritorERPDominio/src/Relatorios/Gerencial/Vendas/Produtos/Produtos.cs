@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Produtos.ModelView;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;
@@ -7,7 +6,6 @@ using System.Collections.Generic;
 using System.Linq;
 using Evvavex.Util;
 using System.Data.SqlClient;
-using Jalritor.ERP.Dominio.Enumerados;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Produtos {
     /// <summary>

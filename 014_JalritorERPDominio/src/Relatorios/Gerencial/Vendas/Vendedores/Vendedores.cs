@@ -1,5 +1,4 @@
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 using Jalritor.ERP.Dominio.Repositorio;
 using System.Collections.Generic;
 using System.Linq;

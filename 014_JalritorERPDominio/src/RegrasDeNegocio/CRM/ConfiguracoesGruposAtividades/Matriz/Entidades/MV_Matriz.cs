@@ -4,7 +4,6 @@ using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.Util;
 using System.CodeDom;
 using System.ComponentModel.DataAnnotations;
-using Jalritor.Util.EntityFramework;
 using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.ConfiguracoesGruposAtividades.Matriz.Entidades

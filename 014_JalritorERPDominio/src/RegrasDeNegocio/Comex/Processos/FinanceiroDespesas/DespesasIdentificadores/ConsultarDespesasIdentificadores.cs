@@ -1,9 +1,6 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.FinanceiroDespesas.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Cadastros.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.FinanceiroDespesas.DespesasIdentificadores
 {

@@ -1,7 +1,6 @@
 using System.Data.Entity;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 

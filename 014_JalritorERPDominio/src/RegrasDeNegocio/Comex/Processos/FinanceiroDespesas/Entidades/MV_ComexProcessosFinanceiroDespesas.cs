@@ -2,9 +2,6 @@ using System;
 using System.Data.Entity;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Cadastros.Entidades;
 using Jalritor.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.FinanceiroDespesas.Entidades

@@ -2,8 +2,6 @@ using System.Data.Entity;
 
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Cadastros.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.Produtos.Entidades
 {

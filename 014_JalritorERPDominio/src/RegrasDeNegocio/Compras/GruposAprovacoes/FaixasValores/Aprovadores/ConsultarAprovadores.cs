@@ -2,7 +2,6 @@
 
 using System.Linq;
 using System.Web.UI.WebControls;
-using Evvavex.Util.Extensions;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Compras.GruposAprovacoes.FaixasValores.Aprovadores.Entidades;
 

@@ -1,7 +1,6 @@
 using System.Linq;
 using System.Web.UI.WebControls;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.ConfiguracoesViews.CFOP.Entidades
 {

@@ -5,7 +5,6 @@ using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Impressao.CobrancaPix.ModelView;
-using Jalritor.Integracoes.CobrancaPix.Entidades;
 using Jalritor.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Impressao.CobrancaPix

@@ -1,7 +1,6 @@
 using Evvavex.Util;
 using Jalritor.Boleto.Cobranca.Retorno;
 using Jalritor.Boleto.Cobranca.Retorno.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Certificado;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;

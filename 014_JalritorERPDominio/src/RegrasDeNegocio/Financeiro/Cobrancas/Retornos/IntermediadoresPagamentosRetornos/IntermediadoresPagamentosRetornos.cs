@@ -1,8 +1,6 @@
 using Evvavex.Util;
 using Jalritor.Boleto.Cobranca.Retorno.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.CobrancaPix.PixConfirmadoWebhook;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.CobrancaPix.PixConfirmadoWebhook.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

@@ -8,7 +8,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Tit
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos.Entidades;
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Entidades;
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Entidades;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
+    using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;
     using Jalritor.Util.API;

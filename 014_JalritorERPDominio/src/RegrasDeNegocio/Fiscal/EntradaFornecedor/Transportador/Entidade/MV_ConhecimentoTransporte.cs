@@ -3,30 +3,10 @@ using System.Collections.Generic;
 using System.Data;
 using System.Data.Sql;
 using System.Data.SqlClient;
-using Jalritor.ERP.Dominio.Common.Extensions;
-using Jalritor.ERP.Dominio.Common.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Common.Parametros;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util;
-using Jalritor.Util.Base;
-using Jalritor.Util.Facilidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.EntradaFornecedor.Titulo;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.EntradaFornecedor.Titulo.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ContasPagar.Cheque;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.CentrosCusto;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ContasPagar.Cheque.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EntradaFornecedor.Titulo.Entidades;
 using Microsoft.AspNet.SignalR;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Tesouraria.EntradaFornecedor.Transportador.Entidade;
-using Jalritor.ERP.Dominio.Common.Base;
 using System.IO.Compression;
-using Jalritor.ERP.Dominio.Common.Constantes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Anexo;
-using Jalritor.ERP.Dominio.Common;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.ValesCtrcs.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.EntradaFornecedor.Transportador;
-using Jalritor.Integracoes.SEFAZBahia;
-using Jalritor.NFS_e.Retorno;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EntradaFornecedor.Transportador.Entidade
 {

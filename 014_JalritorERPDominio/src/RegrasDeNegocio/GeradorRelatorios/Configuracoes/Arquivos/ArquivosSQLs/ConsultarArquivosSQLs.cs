@@ -1,7 +1,6 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System.Linq;
-using Jalritor.Util.UI.Colunas;
 using System.Web.UI.WebControls;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Arquivos.ArquivosSQLs.Entidades;
 

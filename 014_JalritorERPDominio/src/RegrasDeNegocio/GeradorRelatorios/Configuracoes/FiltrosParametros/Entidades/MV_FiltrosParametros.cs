@@ -14,8 +14,6 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 using System.Web.UI.HtmlControls;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Repositorio.ContaPagar.Impostos.Rendimento;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.Rendimento.TiposRetencao.Entidades;
 using System.Data.Entity;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.FiltrosParametros.Entidades

@@ -1,5 +1,5 @@
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.Util.UI.ArquivosHelper;
+using static Jalritor.Util.UI.ArquivosHelper;
 using System.Collections.Generic;
 
 

@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Pessoa.Pessoas.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
 using System.Collections.Generic;
 

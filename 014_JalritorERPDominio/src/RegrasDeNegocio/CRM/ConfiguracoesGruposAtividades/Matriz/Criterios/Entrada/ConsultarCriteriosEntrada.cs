@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.ConfiguracoesGruposAtividades.Matriz.Criterios.Entrada.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Prospects.Prospects.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.Util.UI.Mensagens.Exception;
