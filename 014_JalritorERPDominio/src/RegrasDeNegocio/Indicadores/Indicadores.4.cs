@@ -86,7 +86,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 
                     if (permissaoFuncionarios.PermiteVisualizarRegistros != PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios)
                     {
-                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.SomenteDosFuncionariosPermitidos && permissaoFuncionarios.CodFuncionarios.Count > 0)
+                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados && permissaoFuncionarios.CodFuncionarios.Count > 0)
                         {
                             builder.AppendLine(" AND nt.CodVendedor IN (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ") ");
                         }
@@ -160,7 +160,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 
                     if (permissaoFuncionarios.PermiteVisualizarRegistros != PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios)
                     {
-                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.SomenteDosFuncionariosPermitidos && permissaoFuncionarios.CodFuncionarios.Count > 0)
+                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados && permissaoFuncionarios.CodFuncionarios.Count > 0)
                         {
                             builder.AppendLine(" AND nt.CodVendedor IN (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ") ");
                         }
@@ -306,7 +306,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 
                     if (permissaoFuncionarios.PermiteVisualizarRegistros != PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios)
                     {
-                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.SomenteDosFuncionariosPermitidos && permissaoFuncionarios.CodFuncionarios.Count > 0)
+                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados && permissaoFuncionarios.CodFuncionarios.Count > 0)
                         {
                             builder.AppendLine(" AND ((ped.CodVendedores in (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ")) or (ped.CodVendedoresAuxiliar in (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ")) )");
                         }
@@ -367,7 +367,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 
                     if (permissaoFuncionarios.PermiteVisualizarRegistros != PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios)
                     {
-                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.SomenteDosFuncionariosPermitidos && permissaoFuncionarios.CodFuncionarios.Count > 0)
+                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados && permissaoFuncionarios.CodFuncionarios.Count > 0)
                         {
                             builder.AppendLine(" AND ((ped.CodVendedores in (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ")) or (ped.CodVendedoresAuxiliar in (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ")) )");
                         }

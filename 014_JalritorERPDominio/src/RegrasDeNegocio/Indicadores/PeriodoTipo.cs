@@ -7,6 +7,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
     /// </summary>
     public enum PeriodoTipo
     {
+        [Description("Nenhum")]
+        Nenhum = 0,
         [Description("Fixo")]
         Fixo = 1,
         [Description("Intervalo")]

@@ -9,6 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	{
 		public int Cod { get; set; }
 		public int CodIndicadoresNew { get; set; }
+		public int Chave { get; set; }
 
 		public virtual TAB_IndicadoresNew TAB_IndicadoresNew { get; set; }
 	}

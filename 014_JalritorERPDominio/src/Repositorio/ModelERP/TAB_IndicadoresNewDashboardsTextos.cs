@@ -9,6 +9,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	{
 		public int Cod { get; set; }
 		public int CodIndicadoresNewDashboards { get; set; }
+		public string Texto { get; set; }
+		public string Tamanho { get; set; }
+		public string Fonte { get; set; }
 
 		public virtual TAB_IndicadoresNewDashboards TAB_IndicadoresNewDashboards { get; set; }
 	}

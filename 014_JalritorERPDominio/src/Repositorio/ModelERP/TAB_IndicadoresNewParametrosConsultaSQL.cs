@@ -11,6 +11,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public string EnderecoLink { get; set; }
 		public int? CodIndicadoresNew { get; set; }
 		public int? CodUsuarios { get; set; }
+		public int OrdemColuna { get; set; }
 
 		public virtual TAB_IndicadoresNew TAB_IndicadoresNew { get; set; }
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
