@@ -149,6 +149,56 @@ namespace Jalritor.ERP.Dominio.Repositorio
         }
 
         /// <summary>
+        /// The column campo of the first row, as text ("" when there is no row or the value is
+        /// null): of consultaSQL when one is given, else of "SELECT campo FROM tabela" followed by
+        /// filtroAdicional or, without it, by "WHERE campoChave = chave" (chave as a parameter).
+        /// A failing query gives "Erro: " and its message.
+        /// </summary>
+        public string PegaCampo(string tabela, string campo, string chave, string filtroAdicional = "", string campoChave = "Cod", string consultaSQL = "")
+        {
+            var conexao = Database.Connection;
+            bool abrir = conexao.State != System.Data.ConnectionState.Open;
+            try
+            {
+                if (abrir)
+                    conexao.Open();
+                using (var comando = conexao.CreateCommand())
+                {
+                    if (!string.IsNullOrEmpty(consultaSQL))
+                        comando.CommandText = consultaSQL;
+                    else if (!string.IsNullOrEmpty(filtroAdicional))
+                        comando.CommandText = " Set dateformat dmy; SELECT " + campo + " FROM " + tabela + " " + filtroAdicional;
+                    else
+                    {
+                        comando.CommandText = " Set dateformat dmy; SELECT " + campo + " FROM " + tabela + " WHERE " + campoChave + " = @Chave";
+                        var parametro = comando.CreateParameter();
+                        parametro.ParameterName = "@Chave";
+                        parametro.Value = chave ?? string.Empty;
+                        comando.Parameters.Add(parametro);
+                    }
+                    if (Database.CurrentTransaction != null)
+                        comando.Transaction = Database.CurrentTransaction.UnderlyingTransaction;
+                    using (var leitor = comando.ExecuteReader())
+                    {
+                        if (!leitor.Read())
+                            return string.Empty;
+                        var valor = leitor[campo];
+                        return valor == null || valor is System.DBNull ? string.Empty : System.Convert.ToString(valor);
+                    }
+                }
+            }
+            catch (System.Exception ex)
+            {
+                return "Erro: " + ex.Message;
+            }
+            finally
+            {
+                if (abrir)
+                    conexao.Close();
+            }
+        }
+
+        /// <summary>
         /// Saves this context, then the audit entries of the audit context.
         /// </summary>
         public override int SaveChanges()

@@ -2,7 +2,6 @@ using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.DTOs;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.Util.UI.DialogoPopup;
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;

@@ -21,6 +21,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? UtilizaEFDPisCofins { get; set; }
 		public string VersaoAtual { get; set; }
 		public int? UsarMeiosPagamentos { get; set; }
+		public int? UsarControleValorComercial { get; set; }
 		public bool HabilitaAssociacaoProdutosPorEmpresa { get; set; }
 		public ControleAprovacaoAlcadasOrdemCompra ControleAprovacaoAlcadasOrdemCompra { get; set; }
 		public bool HabilitarGeracaoArquivosRemessaRetornoBancarioNovoFormato { get; set; }
