@@ -1,5 +1,4 @@
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.DTOs;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
