@@ -1,4 +1,5 @@
 using Evvavex.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.DTOs;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;

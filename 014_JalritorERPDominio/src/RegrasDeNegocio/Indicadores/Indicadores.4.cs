@@ -1,6 +1,7 @@
 using Evvavex.RegrasPromocoes;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.Entidades.Vinculos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
