@@ -1,6 +1,7 @@
 using Evvavex.RegrasPromocoes;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.Entidades.Vinculos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -85,7 +86,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 
                     if (permissaoFuncionarios.PermiteVisualizarRegistros != PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios)
                     {
-                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.SomenteDosFuncionariosPermitidos && permissaoFuncionarios.CodFuncionarios.Count > 0)
+                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados && permissaoFuncionarios.CodFuncionarios.Count > 0)
                         {
                             builder.AppendLine(" AND nt.CodVendedor IN (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ") ");
                         }
@@ -159,7 +160,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 
                     if (permissaoFuncionarios.PermiteVisualizarRegistros != PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios)
                     {
-                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.SomenteDosFuncionariosPermitidos && permissaoFuncionarios.CodFuncionarios.Count > 0)
+                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados && permissaoFuncionarios.CodFuncionarios.Count > 0)
                         {
                             builder.AppendLine(" AND nt.CodVendedor IN (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ") ");
                         }
@@ -305,7 +306,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 
                     if (permissaoFuncionarios.PermiteVisualizarRegistros != PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios)
                     {
-                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.SomenteDosFuncionariosPermitidos && permissaoFuncionarios.CodFuncionarios.Count > 0)
+                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados && permissaoFuncionarios.CodFuncionarios.Count > 0)
                         {
                             builder.AppendLine(" AND ((ped.CodVendedores in (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ")) or (ped.CodVendedoresAuxiliar in (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ")) )");
                         }
@@ -366,7 +367,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 
                     if (permissaoFuncionarios.PermiteVisualizarRegistros != PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios)
                     {
-                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.SomenteDosFuncionariosPermitidos && permissaoFuncionarios.CodFuncionarios.Count > 0)
+                        if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados && permissaoFuncionarios.CodFuncionarios.Count > 0)
                         {
                             builder.AppendLine(" AND ((ped.CodVendedores in (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ")) or (ped.CodVendedoresAuxiliar in (" + string.Join(",", permissaoFuncionarios.CodFuncionarios) + ")) )");
                         }
