@@ -7,7 +7,7 @@ namespace Jalritor.CT_e.Entidade
     /// The transport document (CT-e, model 57, or CT-e OS, model 67) as the ERP fills it:
     /// identification (Ide_), issuer (Emit_), service taker (Toma_), values (PresServ_), taxes
     /// (Icms_, IcmsCons_, OS_Icms_), complement (Compl_), the OS groups (OS_, ModalRodoviarioOS) and
-    /// the results the services write back. Codes are kept as numbers and are turned into the
+    /// the CT-e groups (Rem_, Dest_, Carga_, Doc_, Rodo_), the results the services write back. Codes are kept as numbers and are turned into the
     /// layout's enums by their "Item" names.
     /// </summary>
     public class CTe : IEntidade
@@ -54,6 +54,10 @@ namespace Jalritor.CT_e.Entidade
         public int Ide_TipoServico { get; set; }
         /// <summary>Indicador da IE do tomador: 1 contribuinte, 2 isento, 9 não contribuinte.</summary>
         public int Ide_TomadorPapel { get; set; }
+        /// <summary>CT-e: who takes the service, 0 remetente, 1 expedidor, 2 recebedor, 3 destinatário, 4 outros (the Toma_ party).</summary>
+        public int Ide_TipoTomador { get; set; }
+        /// <summary>CT-e: whether the recipient picks the cargo up, 0 sim, 1 não.</summary>
+        public int Ide_Retira { get; set; } = 1;
         public int Ide_CodigoMunicipioInicio { get; set; }
         public string Ide_NomeMunicipioInicio { get; set; }
         public string Ide_SiglaUFInicio { get; set; }
@@ -113,7 +117,35 @@ namespace Jalritor.CT_e.Entidade
         public int Toma_CodPais { get; set; }
         public string Toma_NomePais { get; set; }
 
+        public string Rem_CNPJ { get; set; }
+        public string Rem_CPF { get; set; }
+        public string Rem_InscricaoEstadual { get; set; }
+        public string Rem_NomeRazaoSocial { get; set; }
+        public string Rem_NomeFantasia { get; set; }
+        public string Rem_Telefone { get; set; }
+        public string Rem_Email { get; set; }
+        public string Rem_Logradouro { get; set; }
+        public string Rem_Numero { get; set; }
+        public string Rem_Complemento { get; set; }
+        public string Rem_Bairro { get; set; }
+        public int Rem_CodMunicipio { get; set; }
+        public string Rem_NomeMunicipio { get; set; }
+        public string Rem_CEP { get; set; }
         public string Rem_SiglaUF { get; set; }
+
+        public string Dest_CNPJ { get; set; }
+        public string Dest_CPF { get; set; }
+        public string Dest_InscricaoEstadual { get; set; }
+        public string Dest_NomeRazaoSocial { get; set; }
+        public string Dest_Telefone { get; set; }
+        public string Dest_Email { get; set; }
+        public string Dest_Logradouro { get; set; }
+        public string Dest_Numero { get; set; }
+        public string Dest_Complemento { get; set; }
+        public string Dest_Bairro { get; set; }
+        public int Dest_CodMunicipio { get; set; }
+        public string Dest_NomeMunicipio { get; set; }
+        public string Dest_CEP { get; set; }
         public bool Dest_ConsumidorFinal { get; set; }
         public string Dest_SiglaUF { get; set; }
         #endregion
@@ -161,6 +193,17 @@ namespace Jalritor.CT_e.Entidade
         public CTeOSRodo ModalRodoviarioOS { get; set; }
         #endregion
 
+        #region CT-e
+        public decimal Carga_ValorTotal { get; set; }
+        public string Carga_ProdutoPredominante { get; set; }
+        public string Carga_OutrasCaracteristicas { get; set; }
+        public List<CTeCargaQuantidade> Carga_Quantidades { get; set; } = new List<CTeCargaQuantidade>();
+        /// <summary>The NF-e the cargo travels with (infDoc/infNFe).</summary>
+        public List<CTeDocumentoNFe> Doc_NFe { get; set; } = new List<CTeDocumentoNFe>();
+        /// <summary>The carrier's RNTRC registration (road modal).</summary>
+        public string Rodo_RNTRC { get; set; }
+        #endregion
+
         public List<CTeAutorizadosDownload> Down_Autorizados { get; set; } = new List<CTeAutorizadosDownload>();
 
         #region Retorno
@@ -197,6 +240,20 @@ namespace Jalritor.CT_e.Entidade
     {
         public string Nome { get; set; }
         public decimal Valor { get; set; }
+    }
+
+    /// <summary>A quantity of the cargo: unit code (00 M3, 01 KG, 02 TON, 03 unidade, 04 litros, 05 MMBTU), kind of measure and amount.</summary>
+    public class CTeCargaQuantidade : IEntidade
+    {
+        public string CodigoUnidade { get; set; }
+        public string TipoMedida { get; set; }
+        public decimal Quantidade { get; set; }
+    }
+
+    public class CTeDocumentoNFe : IEntidade
+    {
+        public string Chave { get; set; }
+        public string PIN { get; set; }
     }
 
     public class CTeOSPercurso : IEntidade

@@ -398,7 +398,7 @@ namespace Jalritor.CT_e.EnvioCTeOS_4_00
         /// Returns null when no complement field is filled, so no empty compl tag is sent.
         /// Over-long texts are cut to their schema size and written back to the entity.
         /// </summary>
-        private TCTeOSInfCteCompl CriarTag_TCTeOSInfCteCompl(CTe entCte)
+        internal TCTeOSInfCteCompl CriarTag_TCTeOSInfCteCompl(CTe entCte)
         {
             bool enviaTag = false;
             TCTeOSInfCteCompl compl = new TCTeOSInfCteCompl();
@@ -470,7 +470,7 @@ namespace Jalritor.CT_e.EnvioCTeOS_4_00
             return enviaTag ? compl : null;
         }
 
-        private TCTeOSInfCteEmit CriarTag_TCTeOSInfCteEmit(CTe entCte)
+        internal TCTeOSInfCteEmit CriarTag_TCTeOSInfCteEmit(CTe entCte)
         {
             TCTeOSInfCteEmit emit = new TCTeOSInfCteEmit();
             emit.CNPJ = entCte.Emit_CNPJ.ToString().PadLeft(14, '0');
@@ -597,7 +597,7 @@ namespace Jalritor.CT_e.EnvioCTeOS_4_00
             return toma;
         }
 
-        private TCTeOSInfCteVPrest CriarTag_TCTeOSInfCteVPrest(CTe entCte)
+        internal TCTeOSInfCteVPrest CriarTag_TCTeOSInfCteVPrest(CTe entCte)
         {
             TCTeOSInfCteVPrest vPrest = new TCTeOSInfCteVPrest();
 
@@ -623,7 +623,7 @@ namespace Jalritor.CT_e.EnvioCTeOS_4_00
             return vPrest;
         }
 
-        private TCTeOSInfCteImp CriarTag_TCTeOSInfCteImp(CTe entCte)
+        internal TCTeOSInfCteImp CriarTag_TCTeOSInfCteImp(CTe entCte)
         {
             TCTeOSInfCteImp imp = new TCTeOSInfCteImp();
 
@@ -1120,7 +1120,7 @@ namespace Jalritor.CT_e.EnvioCTeOS_4_00
         /// Returns null for no authorized parties; each one is sent by CNPJ when present, otherwise
         /// by CPF.
         /// </summary>
-        private TCTeOSInfCteAutXML[] CriarTag_TCTeOSInfCteAutXML(CTe entCte)
+        internal TCTeOSInfCteAutXML[] CriarTag_TCTeOSInfCteAutXML(CTe entCte)
         {
             if (entCte.Down_Autorizados.Count == 0)
                 return null;
@@ -1148,7 +1148,7 @@ namespace Jalritor.CT_e.EnvioCTeOS_4_00
             return listaAut.ToArray();
         }
 
-        private TRespTec CriarTag_TinfRespTec(CTe entCte)
+        internal TRespTec CriarTag_TinfRespTec(CTe entCte)
         {
             TRespTec infpRespTec = new TRespTec();
             ResponsavelTecnico respTecnico = new ResponsavelTecnico(entCte);
