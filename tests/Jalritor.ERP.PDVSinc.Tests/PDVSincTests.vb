@@ -518,6 +518,35 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub SigiXmlFileIsPostedToTheERPAndMovedToXMLsImportados()
+        Dim porta As Integer = PortaLivre()
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.SigiAuryn, .Diretorio = Pasta, .UrlSistema = "http://127.0.0.1:" & porta & "/", .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
+        File.WriteAllText(Pasta & "venda.xml", "<venda><numero>7</numero></venda>")
+
+        Dim pedido = RespondeUmaVez(porta, "application/json", """ok""")
+        Using start As New frmStart
+            GetType(frmStart).GetMethod("AbreTela", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(start, Nothing)
+            Dim frm As frmSigiAuryn = Application.OpenForms.OfType(Of frmSigiAuryn)().Single()
+            Try
+                ' The screen opens with both jobs stopped; the button starts Sigi and the timer runs it.
+                CType(frm.Controls.Find("btnStatusSIGI", True).Single(), Button).PerformClick()
+                Dim limite As DateTime = DateTime.Now.AddSeconds(30)
+                While File.Exists(Pasta & "venda.xml") AndAlso DateTime.Now < limite
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                End While
+            Finally
+                frm.Hide()
+                frm.Dispose()
+            End Try
+        End Using
+
+        Assert.True(pedido.Wait(TimeSpan.FromSeconds(5)))
+        Assert.Equal({"/api/sigiimportacaoxml", "Bearer tk1", "<venda><numero>7</numero></venda>"}, pedido.Result)
+        Assert.Matches("^venda_[0-9]{17}\.xml$", Path.GetFileName(Directory.GetFiles(Pasta & "XMLsImportados").Single()))
+    End Sub
+
+    <Fact>
     Public Sub ModuleCheckRefusesWhenTheERPCannotAnswer()
         Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & PortaLivre(), .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
 
