@@ -518,20 +518,35 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
-    Public Sub SigiXmlFileIsPostedToTheERPAndMovedToXMLsImportados()
+    Public Sub SigiPostsTheXmlFilesAndAurynTriggersItsImportThroughTheERPAPI()
         Dim porta As Integer = PortaLivre()
-        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.SigiAuryn, .Diretorio = Pasta, .UrlSistema = "http://127.0.0.1:" & porta & "/", .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
+        Dim portaAuryn As Integer = PortaLivre()
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.SigiAuryn, .Diretorio = Pasta,
+            .UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .UrlSistemaAuryn = "http://127.0.0.1:" & portaAuryn, .TokenApiAuryn = "tk2", .IntervaloMinutos = "0"}, Enumerados.pathArquivo.Configuracao)
         File.WriteAllText(Pasta & "venda.xml", "<venda><numero>7</numero></venda>")
 
         Dim pedido = RespondeUmaVez(porta, "application/json", """ok""")
+        Dim pedidoAuryn = RespondeUmaVez(portaAuryn, "application/json", """ok""")
         Using start As New frmStart
             GetType(frmStart).GetMethod("AbreTela", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(start, Nothing)
             Dim frm As frmSigiAuryn = Application.OpenForms.OfType(Of frmSigiAuryn)().Single()
             Try
-                ' The screen opens with both jobs stopped; the button starts Sigi and the timer runs it.
+                ' The screen opens with both jobs stopped; the buttons start them and the timer runs them.
                 CType(frm.Controls.Find("btnStatusSIGI", True).Single(), Button).PerformClick()
+                CType(frm.Controls.Find("btnStatusAURYN", True).Single(), Button).PerformClick()
                 Dim limite As DateTime = DateTime.Now.AddSeconds(30)
-                While File.Exists(Pasta & "venda.xml") AndAlso DateTime.Now < limite
+                While (File.Exists(Pasta & "venda.xml") OrElse Not pedidoAuryn.IsCompleted) AndAlso DateTime.Now < limite
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                End While
+                ' Stopped again, the jobs end their last pass (which reports through the screen) before it goes.
+                CType(frm.Controls.Find("btnStatusSIGI", True).Single(), Button).PerformClick()
+                CType(frm.Controls.Find("btnStatusAURYN", True).Single(), Button).PerformClick()
+                Dim ativa = Function(campo As String) As Boolean
+                                Dim tarefa = CType(GetType(frmSigiAuryn).GetField(campo, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), Threading.Thread)
+                                Return tarefa IsNot Nothing AndAlso tarefa.IsAlive
+                            End Function
+                While (ativa("threadSigi") OrElse ativa("threadAuryn")) AndAlso DateTime.Now < limite
                     Application.DoEvents()
                     Threading.Thread.Sleep(20)
                 End While
@@ -544,6 +559,8 @@ Public Class PDVSincTests
         Assert.True(pedido.Wait(TimeSpan.FromSeconds(5)))
         Assert.Equal({"/api/sigiimportacaoxml", "Bearer tk1", "<venda><numero>7</numero></venda>"}, pedido.Result)
         Assert.Matches("^venda_[0-9]{17}\.xml$", Path.GetFileName(Directory.GetFiles(Pasta & "XMLsImportados").Single()))
+        Assert.True(pedidoAuryn.Wait(TimeSpan.FromSeconds(5)))
+        Assert.Equal({"/api/aurynimportacao", "Bearer tk2", """"""}, pedidoAuryn.Result)
     End Sub
 
     <Fact>
