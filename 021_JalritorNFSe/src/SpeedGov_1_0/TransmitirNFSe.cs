@@ -9,7 +9,6 @@ namespace Jalritor.NFS_e.SpeedGov_1_0
     using System.Xml;
     using Jalritor.NFS_e.Entidade;
     using Jalritor.NFS_e.SpeedGov_1_0.Serializacao.enviar_lote_rps_envio_v1;
-    using Jalritor.NFS_e.Util.Message;
     using Jalritor.NFS_e.UtilNfse;
     using ConversorHelper = Jalritor.NFS_e.ConversorHelper;
     using System.Xml.Serialization;
