@@ -26,13 +26,13 @@ namespace Jalritor.NFS_e.Tecnos_1_0
         internal override void Transmitir_NFSe(CAD_NFSe nfse, X509Certificate2 certificado, Path_Arquivos path_Arquivos)
         {
             //Gera XML do lote de RPS a serem transmitidos
-            EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio ptcLoteEnvio = GeraLote(nfse);
+            Serializacao.EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio ptcLoteEnvio = GeraLote(nfse);
 
             //Serializacao dos dados para gerar o XML
             string NomeArquivo = string.Format("nfse_lote_{0}_{1}.xml", nfse.NumeroNota, nfse.CodEmpresas);
             string CaminhoArq = path_Arquivos.NFSe_Lote + @"\" + NomeArquivo;
 
-            XmlSerializer x = new XmlSerializer(typeof(EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio));
+            XmlSerializer x = new XmlSerializer(typeof(Serializacao.EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio));
 
             // FileMode.Create overwrites any earlier lot file for the same note and company. The
             // serializer writes straight to the FileStream.
@@ -155,12 +155,12 @@ namespace Jalritor.NFS_e.Tecnos_1_0
             }
         }
 
-        private EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio GeraLote(CAD_NFSe nfse)
+        private Serializacao.EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio GeraLote(CAD_NFSe nfse)
         {
             // The order is needed. The lot must exist before the RPS list is attached to it, and
             // Servico, Prestador and Tomador all hang off the InfRps that Gerar_Lista_tcRps
             // returns.
-            EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio enviarLoteRps = new EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio();
+            Serializacao.EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio enviarLoteRps = new Serializacao.EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio();
 
             var LoteRps = Gerar_tcLoteRps(enviarLoteRps, nfse);
             var Servico = Gerar_Lista_tcRps(LoteRps, nfse);
@@ -178,7 +178,7 @@ namespace Jalritor.NFS_e.Tecnos_1_0
         /// <param name="enviarLoteRps"></param>
         /// <param name="nfse"></param>
         /// <returns></returns>
-        private EnviarLoteRpsSincronoEnvioLoteRps Gerar_tcLoteRps(EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio enviarLoteRps, CAD_NFSe nfse)
+        private EnviarLoteRpsSincronoEnvioLoteRps Gerar_tcLoteRps(Serializacao.EnviarLoteRpsSincronoEnvio.EnviarLoteRpsSincronoEnvio enviarLoteRps, CAD_NFSe nfse)
         {
             enviarLoteRps.LoteRps = new EnviarLoteRpsSincronoEnvioLoteRps();
 
