@@ -4,7 +4,7 @@ using System.IO;
 using System.Security.Cryptography.X509Certificates;
 using Jalritor.NFS_e.Entidade;
 using Jalritor.NFS_e.IssNet_1_0.Serializacao;
-using Jalritor.NFS_e.Xsd;
+using servico_cancelar_nfse_envio = Jalritor.NFS_e.IssNet_1_0.Serializacao.servico_cancelar_nfse_envio;
 using Jalritor.NFS_e.UtilNfse;
 using Evvavex.Util;
 using System.Collections.Generic;

@@ -1,8 +1,6 @@
 using Jalritor.NFS_e.IssNet_1_0.Serializacao.servico_enviar_lote_rps_envio;
 using Jalritor.NFS_e.IssNet_1_0.Serializacao.servico_consultar_lote_rps_envio;
-using Jalritor.NFS_e.IssNet_1_0.Serializacao.servico_consultar_loterps;
 using Jalritor.NFS_e.IssNet_1_0.Serializacao.servico_consultar_nfse_rps_envio;
-using Jalritor.NFS_e.IssNet_1_0.Serializacao.servico_cancelar_nfse;
 using Jalritor.NFS_e.NFSe_Services_IssNet_1_0;
 using System;
 using System.Xml;

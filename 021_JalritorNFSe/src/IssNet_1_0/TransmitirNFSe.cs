@@ -1,5 +1,4 @@
 using Jalritor.NFS_e.Entidade;
-using Jalritor.NFS_e.IssNet_1_0.Serializacao.servico_consultar_loterps;
 using Jalritor.NFS_e.UtilNfse;
 using System;
 using System.Collections.Generic;
