@@ -8,7 +8,6 @@ using Evvavex.Util;
 using Jalritor.NFS_e.Entidade;
 using Jalritor.NFS_e.NFSe_Services_IMA_2_03;
 using Jalritor.NFS_e.UtilNfse;
-using Jalritor.NFS_e.v2;
 
 namespace Jalritor.NFS_e.IMA_2_03
 {
@@ -98,20 +97,20 @@ namespace Jalritor.NFS_e.IMA_2_03
                         Nfse.SituacaoInfo = "4 – Processado com Sucesso;";
                         Nfse.Situacao = TipoSituacaoNFSe.Processado_Com_Sucesso;
                         // A successful or cancelled lot immediately triggers an invoice lookup by
-                        // receipt through the shared v2 query.
-                        var consulta = new v2.ConsultaNFSe();
+                        // receipt through the shared query (ConsultaNFSe).
+                        var consulta = new ConsultaNFSe();
                         consulta.Consultar(Nfse, Certificado, TipoServicoNFSe.Servico_consultar_nfse_rps);
                         break;
                     case 5: // Nfse Cancelada
                         Nfse.SituacaoInfo = "5 – Nfse cancelada;";
                         Nfse.Situacao = TipoSituacaoNFSe.Processado_Com_Sucesso;
-                        var consulta1 = new v2.ConsultaNFSe();
+                        var consulta1 = new ConsultaNFSe();
                         consulta1.Consultar(Nfse, Certificado, TipoServicoNFSe.Servico_consultar_nfse_rps);
                         break;
                 }
 
                 // An empty message list downgrades the status to nonconforming and repeats a lot
-                // query through the v2 path.
+                // query through ConsultaNFSe.
                 ConsultaNFSe consultaNFSe = new ConsultaNFSe();
 
                 if (!consultarLoteRpsResposta.ListaMensagemRetorno.Any())

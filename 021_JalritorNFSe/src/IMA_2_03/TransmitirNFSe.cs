@@ -14,7 +14,6 @@ using Evvavex.Serialization.Xml;
 
 
 using Convert = System.Convert;
-using Jalritor.NFS_e.UtilNfse.XML;
 
 namespace Jalritor.NFS_e.IMA_2_03
 {

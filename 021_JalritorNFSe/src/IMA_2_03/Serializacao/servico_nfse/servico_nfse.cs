@@ -1,3 +1,4 @@
+using tcCompNfse = Jalritor.NFS_e.NFSe_Services_IMA_2_03.tcCompNfse;
 namespace Jalritor.NFS_e.IMA_2_03.Serializacao.servico_nfse {
     using System.Xml.Serialization;
 
