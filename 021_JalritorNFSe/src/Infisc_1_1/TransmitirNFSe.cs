@@ -1,5 +1,4 @@
 using Evvavex.Util;
-using Evvavex.Util.Json;
 using Jalritor.NFS_e.Entidade;
 using Jalritor.NFS_e.Infisc_1_1.Serializacao.servico_nfse;
 using Jalritor.NFS_e.UtilNfse;
