@@ -73,5 +73,55 @@ namespace Jalritor.NFS_e.IssWeb_2_02
             XmlDocument xmlResposta = XmlHelper.Serialize(response, null);
             return xmlResposta.InnerXml;
         }
+
+        internal string ConsultarLoteRPSEnvio(XmlDocument xmlDoc)
+        {
+            BasicHttpBinding binding = new BasicHttpBinding();
+            var https = _servicoNFSe.URLRecepcionarLoteRPS.Contains("https");
+            if (https)
+            {
+                binding.Security.Mode = BasicHttpSecurityMode.Transport;
+                binding.Security.Transport.ClientCredentialType = HttpClientCredentialType.Certificate;
+            }
+
+            System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12;
+
+            EndpointAddress endpoint = new EndpointAddress(_servicoNFSe.URLRecepcionarLoteRPS);
+            IssWebWSClient IssWeb = new IssWebWSClient(binding, endpoint);
+            if (https)
+                IssWeb.ClientCredentials.ClientCertificate.Certificate = _certificado;
+
+            ConsultarLoteRpsEnvio Envio = XmlHelper.Deserialize<ConsultarLoteRpsEnvio>(xmlDoc);
+            ConsultarLoteRpsResposta response = IssWeb.consultarLoteRps(Envio, _servicoNFSe.Username, _servicoNFSe.Password);
+            IssWeb.Close();
+
+            XmlDocument xmlResposta = XmlHelper.Serialize(response, null);
+            return xmlResposta.InnerXml;
+        }
+
+        internal string ConsultarNFSeRpsEnvio(XmlDocument xmlDoc)
+        {
+            BasicHttpBinding binding = new BasicHttpBinding();
+            var https = _servicoNFSe.URLRecepcionarLoteRPS.Contains("https");
+            if (https)
+            {
+                binding.Security.Mode = BasicHttpSecurityMode.Transport;
+                binding.Security.Transport.ClientCredentialType = HttpClientCredentialType.Certificate;
+            }
+
+            System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12;
+
+            EndpointAddress endpoint = new EndpointAddress(_servicoNFSe.URLRecepcionarLoteRPS);
+            IssWebWSClient IssWeb = new IssWebWSClient(binding, endpoint);
+            if (https)
+                IssWeb.ClientCredentials.ClientCertificate.Certificate = _certificado;
+
+            ConsultarNfseRpsEnvio Envio = XmlHelper.Deserialize<ConsultarNfseRpsEnvio>(xmlDoc);
+            ConsultarNfseRpsResposta response = IssWeb.consultarNfsePorRps(Envio, _servicoNFSe.Username, _servicoNFSe.Password);
+            IssWeb.Close();
+
+            XmlDocument xmlResposta = XmlHelper.Serialize(response, null);
+            return xmlResposta.InnerXml;
+        }
     }
 }

@@ -49,6 +49,58 @@ namespace Jalritor.NFS_e.Pronim_2_03
         }
 
         /// <summary>
+        /// ConsultarLoteRps, at the batch query URL, with the same header and security rules.
+        /// </summary>
+        internal string ConsultarLoteRPSEnvio(XmlDocument xmlDoc)
+        {
+            BasicHttpBinding parametrosBinding = new BasicHttpBinding();
+            var https = _servicoNFSe.URLConsultarLoteRPS.Contains("https");
+            if (https)
+            {
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
+                parametrosBinding.Security.Mode = BasicHttpSecurityMode.Transport;
+                parametrosBinding.Security.Transport.ClientCredentialType = HttpClientCredentialType.Certificate;
+            }
+            EndpointAddress enderecoWebService = new EndpointAddress(_servicoNFSe.URLConsultarLoteRPS);
+
+            Cabecalho cabec = new Cabecalho { versao = "2.03" };
+
+            NFSEConsultasClient WSGeracao = new NFSEConsultasClient(parametrosBinding, enderecoWebService);
+            if (https)
+                WSGeracao.ClientCredentials.ClientCertificate.Certificate = _certificado;
+
+            string retorno = WSGeracao.ConsultarLoteRps(ref cabec, xmlDoc.InnerXml);
+            WSGeracao.Close();
+            return retorno;
+        }
+
+        /// <summary>
+        /// ConsultarNfsePorRps, at the by-RPS query URL, with the same header and security rules.
+        /// </summary>
+        internal string ConsultarNFSeRpsEnvio(XmlDocument xmlDoc)
+        {
+            BasicHttpBinding parametrosBinding = new BasicHttpBinding();
+            var https = _servicoNFSe.URLConsultarNfsePorRPS.Contains("https");
+            if (https)
+            {
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
+                parametrosBinding.Security.Mode = BasicHttpSecurityMode.Transport;
+                parametrosBinding.Security.Transport.ClientCredentialType = HttpClientCredentialType.Certificate;
+            }
+            EndpointAddress enderecoWebService = new EndpointAddress(_servicoNFSe.URLConsultarNfsePorRPS);
+
+            Cabecalho cabec = new Cabecalho { versao = "2.03" };
+
+            NFSEConsultasClient WSGeracao = new NFSEConsultasClient(parametrosBinding, enderecoWebService);
+            if (https)
+                WSGeracao.ClientCredentials.ClientCertificate.Certificate = _certificado;
+
+            string retorno = WSGeracao.ConsultarNfsePorRps(ref cabec, xmlDoc.InnerXml);
+            WSGeracao.Close();
+            return retorno;
+        }
+
+        /// <summary>
         /// CancelarNfse, at the cancellation URL, with the same header and security rules.
         /// </summary>
         internal string Cancelar(XmlDocument xmlDoc)

@@ -237,6 +237,15 @@ namespace Jalritor.NFS_e.IssOnline_4R_2_0.Serializacao
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    public partial class ConsultarNfseRpsEnvio
+    {
+        public tcIdentificacaoRps IdentificacaoRps { get; set; }
+        public tcIdentificacaoPrestador Prestador { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
     public partial class CancelarNfseEnvio
     {
         public tcPedidoCancelamento Pedido { get; set; }

@@ -142,6 +142,24 @@ namespace Jalritor.NFS_e.DBSeller_1_0.Serializacao.Servico_nfse
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd", IsNullable = false)]
+    public partial class ConsultarLoteRpsEnvio
+    {
+        public tcIdentificacaoPrestador Prestador { get; set; }
+        public string Protocolo { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd", IsNullable = false)]
+    public partial class ConsultarNfseRpsEnvio
+    {
+        public tcIdentificacaoRps IdentificacaoRps { get; set; }
+        public tcIdentificacaoPrestador Prestador { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")]
     public partial class tcValores
     {
         public decimal ValorServicos { get; set; }

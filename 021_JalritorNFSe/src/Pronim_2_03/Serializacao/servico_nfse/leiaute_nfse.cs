@@ -239,6 +239,24 @@ namespace Jalritor.NFS_e.Pronim_2_03.Serializacao.servico_nfse
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    public partial class ConsultarLoteRpsEnvio
+    {
+        public tcIdentificacaoPrestador Prestador { get; set; }
+        public string Protocolo { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    public partial class ConsultarNfseRpsEnvio
+    {
+        public tcIdentificacaoRps IdentificacaoRps { get; set; }
+        public tcIdentificacaoPrestador Prestador { get; set; }
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
     public partial class EnviarLoteRpsEnvio
     {
         public tcLoteRps LoteRps { get; set; }
