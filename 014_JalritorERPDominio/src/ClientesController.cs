@@ -1,8 +1,6 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.ApiControllers.Clientes.Entidades;
-using Jalritor.ERP.Dominio.ApiControllers.Enderecos.Entidades;
 using Jalritor.ERP.Dominio.ApiControllers.Helpers;
-using Jalritor.ERP.Dominio.ApiControllers.V2.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Email.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;

@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.ApiControllers.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;

@@ -1,6 +1,4 @@
 using Jalritor.ERP.Dominio.Integracoes.Auryn;
-using Jalritor.ERP.Dominio.Integracoes.Auryn.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAuryn.Configuracoes;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Net.Http;

@@ -1,11 +1,6 @@
-using Jalritor.ERP.Dominio.ApiControllers.Filters.ConfigureProcesso;
 using Jalritor.ERP.Dominio.ApiControllers.Calterio.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.PAF.Evidencias;
-using Jalritor.ERP.Dominio.Util;
-using Jalritor.ERP.Dominio.Util.Extensoes;
-using Jalritor.ERP.Dominio.Util.GeraNotaComponente;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;

@@ -5,7 +5,6 @@ using System.Web;
 using System.Web.UI;
 using Jalritor.ERP.Dominio.Aplicacao;
 using Jalritor.Util;
-using Jalritor.Util.Report.Repositorio;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Entidades
 {

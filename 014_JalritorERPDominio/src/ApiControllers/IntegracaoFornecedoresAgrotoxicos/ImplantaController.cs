@@ -9,8 +9,6 @@ using System.Web.Http;
 using System.Web.Http.Results;
 using Evvavex.Serialization.Json;
 using Evvavex.Util;
-using Evvavex.Util.Dados;
-using Evvavex.Util.Dados.Attributes;
 using Jalritor.ERP.Dominio.ApiControllers.IntegracaoFornecedoresAgrotoxicos;
 using Jalritor.ERP.Dominio.Integracoes.Implanta;
 using Jalritor.ERP.Dominio.Repositorio;

@@ -5,7 +5,6 @@ using Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades;
 using Jalritor.ERP.Dominio.Aplicacao;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Certificado;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Linq;

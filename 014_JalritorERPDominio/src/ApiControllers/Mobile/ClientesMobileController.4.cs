@@ -9,7 +9,6 @@ using System.Data.Entity;
 using System.Linq;
 using System.Net.Http;
 using System.Web.Http;
-using Jalritor.ERP.Dominio.Api;
 using Jalritor.ERP.Dominio.Aplicacao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 

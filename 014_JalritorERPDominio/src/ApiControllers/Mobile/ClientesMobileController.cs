@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.ApiControllers.Mobile.Dto;
 using Jalritor.Util.API;
 using System;
 using System.Linq.Dynamic;

@@ -9,7 +9,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using System.Data;
 using Evvavex.Util;
 using System.Linq;
-using Jalritor.ERP.Dominio.Repositorio.Persistencia;
 using Telerik.Web.UI;
 using System.Data.Entity;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

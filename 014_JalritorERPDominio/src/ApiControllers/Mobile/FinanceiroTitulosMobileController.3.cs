@@ -10,7 +10,6 @@ using Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades;
 using Jalritor.ERP.Dominio.Aplicacao;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Util;
 using Jalritor.Util.AppPortal;
 using Jalritor.Util.UI.Mensagens.Exception;
 

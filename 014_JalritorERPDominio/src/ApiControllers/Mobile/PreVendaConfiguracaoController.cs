@@ -1,12 +1,10 @@
 using Jalritor.ERP.Dominio.Aplicacao;
 using Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Configurador;
 using Jalritor.Util.AppPortal;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Web.Http;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Configurador.Entidades;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 {

@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.Aplicacao;
 using Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosRegra.Processos;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.AppPortal;
 using Jalritor.Util.UI.Mensagens.Exception;

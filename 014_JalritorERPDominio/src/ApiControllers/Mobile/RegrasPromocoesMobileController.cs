@@ -1,14 +1,11 @@
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Aplicacao.Model;
 using Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Linq;
 using System.Net.Http;
 using System.Web.Http;
-using Jalritor.Util.Extension;
 using Jalritor.ERP.Dominio.Aplicacao;
-using Jalritor.ERP.Dominio.Controles;
 using System.Data.Entity;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.AppPortal;

@@ -1,4 +1,3 @@
-using Jalritor.ERP.Dominio.Aplicacao.Model;
 using Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;

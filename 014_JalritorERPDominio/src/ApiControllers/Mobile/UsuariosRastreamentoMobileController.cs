@@ -1,6 +1,5 @@
 using Jalritor.ERP.Dominio.Aplicacao;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Gestao.Faturamento;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.Report;
 using Jalritor.Util.UI;

@@ -8,18 +8,11 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
     using System.Transactions;
     using System.Web.Http;
     using Jalritor.Util.UI.Mensagens;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Cte.Mobile;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Cidade.Mobile;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Cliente.Mobile;
     using Jalritor.Util.UI.Mensagens.Exception;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.Mobile;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Cliente;
     using Jalritor;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Cliente.Visita;
     using Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades;
     using System.Web.Http.Results;
     using Hangfire;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.EmailJobs;
 
     public partial class VisitasMobileController : ApiController
     {

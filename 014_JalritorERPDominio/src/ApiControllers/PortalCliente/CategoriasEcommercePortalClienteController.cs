@@ -4,7 +4,6 @@ using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.Categorias;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.Categorias.Entidades;
-using Jalritor.Util.Base;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Collections.Generic;

@@ -1,13 +1,7 @@
 using Jalritor.ERP.Dominio;
-using Jalritor.ERP.Dominio.APIModel.Models;
-using Jalritor.ERP.Dominio.APIModel.Models.PortalCliente;
-using Jalritor.ERP.Dominio.CachingHelper;
-using Jalritor.ERP.Dominio.ModelDTO;
 using Jalritor.Util.API;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.Repositorio.Utilidades;
-using Jalritor.ERP.Dominio.Utilidades;
 using System.Collections.Generic;
 using System.Data.Entity;
 using System.Data.Entity.SqlServer;

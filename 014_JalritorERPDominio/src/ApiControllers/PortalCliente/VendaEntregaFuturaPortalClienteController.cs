@@ -5,7 +5,6 @@ using System.Web.Http;
 using Jalritor.ERP.Dominio.ApiControllers.PortalCliente.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.VendaCompraFutura;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Nota;
 using Jalritor.Util.UI.Mensagens.Exception;
 

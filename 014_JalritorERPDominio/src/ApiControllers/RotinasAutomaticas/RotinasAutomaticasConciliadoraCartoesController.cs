@@ -6,7 +6,6 @@ using System.Web.Http;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.BoaVista;
 using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Conciltec;
-using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
 using Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Stone;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

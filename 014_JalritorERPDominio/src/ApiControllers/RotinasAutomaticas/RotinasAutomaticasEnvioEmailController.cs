@@ -3,8 +3,6 @@ using Evvavex.Serialization.Json;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Email;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCobranca;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCobranca.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.AlertaFinanceiro;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.EnvioEmail;

@@ -1,8 +1,6 @@
 using System;
 using System.Web.Http;
-using Jalritor.ERP.Dominio.Integracoes.Botrix;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.Util.PesquisaPersonalizada;
 using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas

@@ -13,7 +13,6 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Titulos
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Remessas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Remessas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Remessas;

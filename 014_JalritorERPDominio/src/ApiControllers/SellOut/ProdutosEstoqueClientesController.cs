@@ -1,12 +1,7 @@
-using Jalritor.ERP.Dominio.ApiControllers.SellOut.Entidades;
 using Jalritor.ERP.Dominio.Relatorios.SellOut.AcompanhamentoEstoquesClientes;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.Repositorio.ModelSellOut;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.SellOut;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.SellOut.ProdutosEstoqueClientes;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.SellOut.ProdutosEstoqueClientes.Entidades;
-using Jalritor.Util.Database.Model;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -1,8 +1,6 @@
 using System;
 using System.Net.Http;
 using System.Web.Http;
-using Jalritor.ERP.Dominio.Core.ApiControllers;
-using Jalritor.ERP.Rotinas.Core.ApiControllers;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 

@@ -7,7 +7,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.AzureDevops.Entidades {
 	/// Representa uma Story
 	/// https://docs.microsoft.com/en-us/azure/devops/service-hooks/events?view=azure-devops#workitem.updated
 	/// </summary>
-	[JsonConverter(typeof( JsonPathConverterHelper ))]
+	[JsonConverter(typeof(Evvavex.Serialization.Json.JsonConverterHelper))]
 	public class WorkItemStory_Updated {
 		#region Propriedades
 
@@ -31,7 +31,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.AzureDevops.Entidades {
 
 		/// <summary>
 		/// Each property name is a slash-separated path into the nested webhook payload, read
-		/// through JsonPathConverterHelper; the segment after "fields/" is the field's reference
+		/// through JsonConverterHelper; the segment after "fields/" is the field's reference
 		/// name, so a dot in it is part of the key, not a nesting level.
 		/// </summary>
 		[JsonProperty(PropertyName = "resource/revision/fields/System.State")]

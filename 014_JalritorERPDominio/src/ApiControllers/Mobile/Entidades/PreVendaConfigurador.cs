@@ -1,5 +1,4 @@
 using System.Linq;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Configurador.Entidades;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades
 {

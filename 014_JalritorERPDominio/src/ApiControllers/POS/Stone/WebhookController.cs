@@ -3,7 +3,6 @@ using Jalritor.ERP.Dominio.ApiControllers.POS.Stone.Entidades;
 using Jalritor.Integracoes.POS.Entidades;
 using Jalritor.Util.UI;
 using Jalritor.Util.UI.SignalR;
-using Jalritor.Util.UI.Vendas;
 using System;
 using System.Threading.Tasks;
 using System.Web;
