@@ -2,6 +2,9 @@
 # Starts the web host of 014's Web API controllers on this machine: Mono's ASP.NET FastCGI server
 # (fastcgi-mono-server4) behind nginx, both on 127.0.0.1. Build Jalritor.ERP.Web.csproj first.
 # Usage: start.sh [http-port (8080)] [fastcgi-port (9000)]. Ctrl-C or SIGTERM stops both.
+# ERP_DATA_SOURCE=127.0.0.1,<port> runs it on another SQL Server (stand-in) than the Web.config's
+# 127.0.0.1,1433: the application is then served from a temporary folder holding a copy of the
+# Web.config with that Data Source, beside links to Global.asax and bin/.
 set -euo pipefail
 web="$(cd "$(dirname "$0")" && pwd)"
 port="${1:-8080}"
@@ -9,6 +12,15 @@ fcgi="${2:-9000}"
 tmp="$(mktemp -d)"
 mkdir -p "$tmp/logs"
 chmod 755 "$tmp"
+
+app="$web"
+if [ -n "${ERP_DATA_SOURCE:-}" ]; then
+    app="$tmp/app"
+    mkdir -p "$app"
+    ln -s "$web/bin" "$app/bin"
+    ln -s "$web/Global.asax" "$app/Global.asax"
+    sed "s/Data Source=127\.0\.0\.1,1433;/Data Source=$ERP_DATA_SOURCE;/" "$web/Web.config" > "$app/Web.config"
+fi
 
 cat > "$tmp/nginx.conf" <<CONF
 worker_processes 1;
@@ -23,7 +35,7 @@ http {
     proxy_temp_path $tmp/proxy;
     server {
         listen 127.0.0.1:$port;
-        root $web;
+        root $app;
         location / {
             include /etc/nginx/fastcgi_params;
             fastcgi_param PATH_INFO "";
@@ -43,7 +55,7 @@ stop() {
 }
 trap stop EXIT INT TERM
 
-fastcgi-mono-server4 --applications="/:$web" --socket="tcp:127.0.0.1:$fcgi" --printlog --loglevels=Error,Warning &
+fastcgi-mono-server4 --applications="/:$app" --socket="tcp:127.0.0.1:$fcgi" --printlog --loglevels=Error,Warning &
 pids+=($!)
 nginx -p "$tmp" -c "$tmp/nginx.conf" -e "$tmp/logs/error.log" &
 pids+=($!)
