@@ -21,7 +21,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers
         /// is already registered.
         /// </summary>
         [HttpPost]
-        public IHttpActionResult PostClientes([FromBody] Clientes cliente)
+        public IHttpActionResult PostClientes([FromBody] Entidades.Clientes cliente)
         {
             try
             {
@@ -76,7 +76,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers
         /// </summary>
         [HttpPut]
         [Route("Clientes/{id}")]
-        public IHttpActionResult PutClientes(int id, [FromBody] Clientes cliente)
+        public IHttpActionResult PutClientes(int id, [FromBody] Entidades.Clientes cliente)
         {
             try
             {
@@ -123,7 +123,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers
                 // most one record, and an unknown code gives an empty list, not an error.
                 var clientes = from cli in db.TAB_Clientes
                                where (codClientes == 0 ? true : cli.Cod == codClientes)
-                               select new Clientes
+                               select new Entidades.Clientes
                                {
                                    // Each row builds its e-mail and phone list with further
                                    // database lookups inside the same query, so listing everyone

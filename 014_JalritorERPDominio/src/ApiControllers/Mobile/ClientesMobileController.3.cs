@@ -3,7 +3,6 @@ using System.Web.Http;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Mobile;
 
-[RoutePrefix("api")]
 public partial class ClientesMobileController : ApiController
 {
     /// <summary>

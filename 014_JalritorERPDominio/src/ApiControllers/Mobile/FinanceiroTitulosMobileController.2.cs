@@ -16,7 +16,6 @@ using LinqKit;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 {
-    [RoutePrefix("api")]
     public partial class FinanceiroTitulosMobileController : ApiController
     {
         [System.Web.Http.Route("FinanceiroTitulosMobile")]

@@ -26,7 +26,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente{
                 new ValidaRequisicaoApi().Validar(this.Request, TipoAPI.PortalCliente);
                 
                 db = new DataBaseEntities();
-                IQueryable<Clientes> queryClientes =  GetQueryClientes(db, listaCodClientes);
+                IQueryable<Entidades.Clientes> queryClientes =  GetQueryClientes(db, listaCodClientes);
                 return Ok(queryClientes.ToList());
             } catch (RegraDeNegocioException rr) {
                 return BadRequest(rr.Message);
@@ -53,7 +53,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente{
         }
 
         #region Métodos Privados
-        private IQueryable<Clientes> GetQueryClientes(DataBaseEntities db, List<int> codClientes){                               
+        private IQueryable<Entidades.Clientes> GetQueryClientes(DataBaseEntities db, List<int> codClientes){                               
 
             // Takes only the first e-mail by Tipo per customer; DefaultIfEmpty keeps customers
             // without e-mail with Email null. The inner join on cities drops customers whose
@@ -65,7 +65,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente{
                                 .OrderBy(x => x.Tipo)
                                 .Take(1)
                                 .DefaultIfEmpty()
-                        select new Clientes{
+                        select new Entidades.Clientes{
                             Cod = cli.Cod,
                             Descricao = cli.Descricao,
                             CNPJ = cli.CNPJ,
@@ -77,7 +77,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente{
                         }
                       );
             
-            var queryData = PredicateBuilder.True<Clientes>();                        
+            var queryData = PredicateBuilder.True<Entidades.Clientes>();                        
             
             // An empty list adds no condition, so the query would return every customer.
             if (codClientes.Count > 0)
@@ -96,13 +96,13 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente{
             var page = numeroItens / tamanhoPagina;
 
             var query = db.TAB_Clientes.Where(cli => cli.Ativo == true)
-                        .Select(cli => new Clientes() {
+                        .Select(cli => new Entidades.Clientes() {
                             Cod = cli.Cod,
                             Descricao = cli.Descricao,
                             NomeFantasia = cli.NomeFantasia
                         });
 
-            var queryData = PredicateBuilder.True<Clientes>();            
+            var queryData = PredicateBuilder.True<Entidades.Clientes>();            
             
             // An empty filter keeps all active customers.
             if (!string.IsNullOrEmpty(filtro))
