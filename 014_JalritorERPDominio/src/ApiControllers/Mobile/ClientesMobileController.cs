@@ -1,8 +1,6 @@
 using Jalritor.Util.API;
 using System;
-using System.Linq.Dynamic;
 using System.Web.Http;
-using Util;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 {
