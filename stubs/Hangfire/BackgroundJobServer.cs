@@ -20,7 +20,10 @@ namespace Hangfire
             lock (_lock)
             {
                 if (_servidores++ == 0)
+                {
+                    RecurringJobStorage.Carregar();
                     _relogio = new Timer(_ => Executar(), null, TimeSpan.FromSeconds(1), TimeSpan.FromSeconds(1));
+                }
             }
         }
 

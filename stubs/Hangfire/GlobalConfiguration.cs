@@ -1,6 +1,5 @@
 // Plain stand-in for Hangfire.Core and Hangfire.SqlServer (Hangfire.Core does not restore on net48
-// here): the global configuration and its SQL Server storage setting. The stand-in keeps the
-// recurring jobs in the memory of this process; the connection string is only kept.
+// here): the global configuration and its SQL Server storage setting (see SqlServerStorage).
 using System;
 using Hangfire.SqlServer;
 
@@ -13,11 +12,6 @@ namespace Hangfire
     public class GlobalConfiguration : IGlobalConfiguration
     {
         public static IGlobalConfiguration Configuration { get; } = new GlobalConfiguration();
-
-        /// <summary>
-        /// Connection string of the storage, as last given to UseSqlServerStorage.
-        /// </summary>
-        internal string ConnectionString { get; set; }
     }
 
     public static class SqlServerStorageExtensions
@@ -28,7 +22,7 @@ namespace Hangfire
             if (string.IsNullOrEmpty(nameOrConnectionString)) throw new ArgumentNullException(nameof(nameOrConnectionString));
             if (options == null) throw new ArgumentNullException(nameof(options));
 
-            ((GlobalConfiguration)configuration).ConnectionString = nameOrConnectionString;
+            SqlServerStorage.Usar(nameOrConnectionString);
             return configuration;
         }
     }

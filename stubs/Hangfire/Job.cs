@@ -15,6 +15,24 @@ namespace Hangfire
         public MethodInfo Method { get; private set; }
         private string[] _argumentos;
 
+        /// <summary>
+        /// The arguments as stored (one JSON text each).
+        /// </summary>
+        public string[] Argumentos => _argumentos;
+
+        /// <summary>
+        /// The job as read back from the storage: the class by its assembly-qualified name and the
+        /// method by its name and parameter types.
+        /// </summary>
+        public static Job FromStorage(string tipo, string metodo, string[] tiposParametros, string[] argumentos)
+        {
+            var type = Type.GetType(tipo, true);
+            var parametros = tiposParametros.Select(p => Type.GetType(p, true)).ToArray();
+            var method = type.GetMethod(metodo, BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Static, null, parametros, null)
+                ?? throw new MissingMethodException(tipo, metodo);
+            return new Job { Type = type, Method = method, _argumentos = argumentos };
+        }
+
         public static Job FromExpression(Expression<Action> methodCall)
         {
             var chamada = methodCall.Body as MethodCallExpression;

@@ -1,7 +1,8 @@
 // Plain stand-in for Hangfire.Core (does not restore on net48 here): registration of recurring
 // jobs. A job is a method call whose arguments are evaluated and stored when it is registered;
 // each run creates a new instance of the method's class and calls it with those arguments.
-// Jobs are kept in memory, by id, for the background job server of this process.
+// Jobs are kept by id for the background job server of this process, and in the SQL Server
+// storage when one is configured.
 using System;
 using System.Linq.Expressions;
 using NCrontab;
@@ -46,7 +47,7 @@ namespace Hangfire
         /// <summary>
         /// Five fields (minute to day of week), or six with the seconds first.
         /// </summary>
-        private static CrontabSchedule Agenda(string cronExpression)
+        internal static CrontabSchedule Agenda(string cronExpression)
         {
             if (cronExpression == null) throw new CrontabException("The cron expression is empty.");
             int campos = cronExpression.Split(new[] { ' ', '\t' }, StringSplitOptions.RemoveEmptyEntries).Length;

@@ -1,5 +1,6 @@
 // Plain stand-in for Hangfire.Core (does not restore on net48 here): the recurring jobs of this
-// process, by id, each with the next time it is due.
+// process, by id, each with the next time it is due; each change also goes to the SQL Server
+// storage, from which the first server of the process reads them back.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -51,12 +52,26 @@ namespace Hangfire
         public static void AddOrUpdate(RecurringJob job)
         {
             lock (_jobs) _jobs[job.Id] = job;
+            SqlServerStorage.Gravar(job);
         }
 
         public static void Remove(string id)
         {
             if (id == null) return;
             lock (_jobs) _jobs.Remove(id);
+            SqlServerStorage.Remover(id);
+        }
+
+        /// <summary>
+        /// Takes in the jobs of the storage that this process has not registered itself.
+        /// </summary>
+        public static void Carregar()
+        {
+            var gravados = SqlServerStorage.Ler();
+            lock (_jobs)
+                foreach (var job in gravados)
+                    if (!_jobs.ContainsKey(job.Id))
+                        _jobs[job.Id] = job;
         }
 
         /// <summary>

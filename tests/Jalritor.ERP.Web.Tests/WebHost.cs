@@ -1,5 +1,6 @@
 // Starts the web host (014_JalritorERPDominio/web/start.sh: FastCGI server behind nginx) on free
-// 127.0.0.1 ports for the tests, and stops it with SIGTERM so the script stops both servers.
+// 127.0.0.1 ports for the tests, on the SQL Server stand-in at dataSource when one is given, and
+// stops it with SIGTERM so the script stops both servers.
 using System;
 using System.Diagnostics;
 using System.IO;
@@ -15,7 +16,9 @@ namespace Jalritor.ERP.Web.Tests
         readonly Process process;
         public HttpClient Client { get; }
 
-        public WebHost()
+        public WebHost() : this(null) { }
+
+        public WebHost(string dataSource)
         {
             string script = FindScript();
             int port = FreePort(), fcgi = FreePort();
@@ -25,6 +28,8 @@ namespace Jalritor.ERP.Web.Tests
                 RedirectStandardOutput = true,
                 RedirectStandardError = true,
             };
+            if (dataSource != null)
+                psi.EnvironmentVariables["ERP_DATA_SOURCE"] = dataSource;
             process = Process.Start(psi);
             process.OutputDataReceived += (s, e) => { };
             process.ErrorDataReceived += (s, e) => { };
