@@ -12,7 +12,6 @@ using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.Util.Report;
 using Jalritor.ERP.Dominio.Repositorio;
-using MD = Jalritor.ERP.Dominio.Analytics.Model;
 using System.Web.UI;
 using ReportViewer = Jalritor.ERP.Dominio.Relatorios.Impressao.ReportViewer;
 using ReportDataSource = Jalritor.Util.Report.ReportDataSource;
