@@ -7,6 +7,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Expedicao;
 using System.Web.UI;
 using System.Data.Common;
 using System.Data;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Expedicao.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;

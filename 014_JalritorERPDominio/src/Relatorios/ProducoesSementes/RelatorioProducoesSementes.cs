@@ -3,6 +3,7 @@ using System.Linq;
 using Jalritor.Util;
 using System.Web.UI;
 using Jalritor.ERP.Dominio.Relatorios.ProducoesSementes.ModelView;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Repositorio;
 using Microsoft.Reporting.WebForms;
 using System;

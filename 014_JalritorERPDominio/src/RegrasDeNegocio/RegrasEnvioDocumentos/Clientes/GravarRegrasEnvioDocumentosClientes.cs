@@ -1,5 +1,4 @@
 using RR = Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using PG = Jalritor.Paginacao;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Data.Entity;
 using Jalritor.ERP.Dominio.Repositorio;

@@ -6,6 +6,7 @@ using System.Text;
 using System.Web.UI;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Relatorios.Comex.EstoqueImportacao.ModelView;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens;

@@ -2,6 +2,7 @@ using Evvavex.Cryptography;
 using Evvavex.Util;
 using LinqKit;
 using Microsoft.Reporting.WebForms;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;

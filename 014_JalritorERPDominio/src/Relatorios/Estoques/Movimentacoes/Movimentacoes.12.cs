@@ -2,6 +2,7 @@ using Microsoft.Reporting.WebForms;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Evvavex.Util;
 using System;
 using System.Collections.Generic;

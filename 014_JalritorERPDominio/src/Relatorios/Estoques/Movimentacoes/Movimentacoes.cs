@@ -10,6 +10,7 @@ using Evvavex.Util;
 using System.Data;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.Util.Report;
 using Jalritor.ERP.Dominio.Repositorio;
 using System.Web.UI;

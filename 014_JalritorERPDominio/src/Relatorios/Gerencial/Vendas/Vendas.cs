@@ -6,6 +6,7 @@ using System.Collections.Generic;
 using System.Globalization;
 using System.Linq;
 using static Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Enumerados;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas
 {

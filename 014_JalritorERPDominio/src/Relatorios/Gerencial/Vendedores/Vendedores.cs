@@ -8,6 +8,7 @@ using Jalritor.ERP.Dominio.Repositorio;
 using System.Web.UI;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendedores
 {

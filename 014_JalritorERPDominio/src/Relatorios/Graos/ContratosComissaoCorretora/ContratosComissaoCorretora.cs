@@ -1,6 +1,7 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Rec_FiltroRelatorios = Jalritor.ERP.Dominio.Relatorios.Filtros.Rec_Filtro;
 using System.Collections.Generic;
 using Jalritor.ERP.Dominio.Relatorios.Graos.ContratosComissaoCorretora.ModelView;

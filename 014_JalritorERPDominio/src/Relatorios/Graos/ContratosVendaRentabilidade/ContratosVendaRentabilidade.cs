@@ -1,5 +1,6 @@
 using Evvavex.Util;
 using LinqKit;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Graos.ContratosVendaRentabilidade.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.Repositorio;

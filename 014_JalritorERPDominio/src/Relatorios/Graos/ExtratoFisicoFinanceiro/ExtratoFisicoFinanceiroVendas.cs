@@ -15,6 +15,7 @@ using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Notification;
 using Jalritor.Util.UI.Mensagens;
 using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using System.Data;
 
 

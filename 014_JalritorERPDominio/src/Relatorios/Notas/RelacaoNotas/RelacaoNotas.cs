@@ -1,6 +1,7 @@
 using Evvavex.Util;
 using LinqKit;
 using Microsoft.Reporting.WebForms;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Notas.RelacaoNotas.ModelView;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

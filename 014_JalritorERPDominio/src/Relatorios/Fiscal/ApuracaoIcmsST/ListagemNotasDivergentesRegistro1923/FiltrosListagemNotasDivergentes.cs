@@ -1,5 +1,6 @@
 using System.Collections.Generic;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.ListagemNotasDivergentesRegistro1923.ModelView;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.ListagemNotasDivergentesRegistro1923
 {

@@ -5,6 +5,7 @@ using Microsoft.Reporting.WebForms;
 using Telerik.Web.UI;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Evvavex.Util;
