@@ -2,7 +2,7 @@ using Evvavex.Util;
 using System;
 using System.Text;
 
-using static Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 
 namespace Jalritor.ERP.Dominio.Integracoes.Implanta
 {

@@ -17,6 +17,7 @@ using System.Web.UI;
 
 namespace Jalritor.ERP.Dominio.Relatorios.ContratosModelos
 {
+    using ReportViewer = Jalritor.ERP.Dominio.Relatorios.Impressao.ReportViewer;
     /// <summary>
     /// Fills one stored template from TAB_ContratosModelos with the data of one contract, grain
     /// CPR, power of attorney, order or invoice. This is done either by replacing bracketed tags in

@@ -4,6 +4,7 @@ using Jalritor.Integracoes.Mensagens.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores
 {
+    using ConfiguracoesEnvioMensagem = Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades.ConfiguracoesEnvioMensagem;
     /// <summary>
     /// Only plain sends are overridden; documents and default replies fall back to the base
     /// history-only versions.

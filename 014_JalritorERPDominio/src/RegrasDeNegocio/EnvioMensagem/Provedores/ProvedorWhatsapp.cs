@@ -16,6 +16,7 @@ using Evvavex.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores
 {
+    using ConfiguracoesEnvioMensagem = Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades.ConfiguracoesEnvioMensagem;
     /// <summary>
     /// Sends WhatsApp messages through the integration client. The destination number is registered
     /// as a contact first, and the base Provedor handling runs only after a successful send.

@@ -4,6 +4,7 @@ using Jalritor.Integracoes.Mensagens.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores
 {
+    using ConfiguracoesEnvioMensagem = Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades.ConfiguracoesEnvioMensagem;
     /// <summary>
     /// Only plain sends are overridden; other operations use the base versions.
     /// </summary>

@@ -13,6 +13,7 @@ using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Notas
 {
+    using Nota = Jalritor.Integracoes.Agrotoxicos.Entidades.Nota;
     /// <summary>
     /// Records the state system's answer for one product lot on a nota in
     /// agrotoxico_TAB_NotasIntegracoes.

@@ -7,6 +7,7 @@ using System.Collections.Generic;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Produtos
 {
+    using Produto = Jalritor.Integracoes.Agrotoxicos.Entidades.Produto;
     /// <summary>
     /// Looks up registered products by their MAPA registration number through the configured
     /// integration.

@@ -6,7 +6,6 @@ using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Anexos = Jalritor.Integracoes.AzureDevops.WorkItem.Entidades.Anexos;
 using System.Web;
 using Jalritor.Util.UI;
 using System.IO;
@@ -17,6 +16,7 @@ using Jalritor.Integracoes.AzureDevops.Template.Model;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAzureDevops.WorkItems
 {
+    using Anexos = Jalritor.Integracoes.AzureDevops.WorkItem.Entidades.Anexos;
     /// <summary>
     /// Sends CRM activities to Azure DevOps as stories or bugs, with optional chained tasks, and
     /// reads epics, features and activity codes back.

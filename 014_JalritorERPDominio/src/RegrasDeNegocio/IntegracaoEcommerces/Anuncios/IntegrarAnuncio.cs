@@ -18,6 +18,7 @@ using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Anuncios
 {
+    using Produto = Jalritor.Integracoes.ECommerces.Entidades.Produto;
     /// <summary>
     /// Sends a store's listings to the marketplace one at a time and writes the returned codes,
     /// deletions and integration status back through a single database context.

@@ -1,5 +1,6 @@
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Pedidos
 {
+    using Pedido = Jalritor.Integracoes.ECommerces.Entidades.Pedido;
     using System;
     using System.Collections.Generic;
     using System.Linq;

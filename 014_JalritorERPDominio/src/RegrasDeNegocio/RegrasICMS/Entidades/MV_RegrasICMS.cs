@@ -10,6 +10,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasICMS.Clientes.Entidades;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasICMS.Entidades
 {
+    using TipoCalculoDIFAL = Jalritor.ERP.Dominio.Repositorio.ModelERP.TipoCalculoDIFAL;
     /// <summary>
     /// View model for one ICMS rule. It holds the rule's settings together with the lists of
     /// companies, natures of operation, NCM/CEST, fiscal categories, adjustment codes and customers

@@ -5,7 +5,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Web.UI;
-using static Jalritor.Util.UI.Mensagens.Exception;
+using Jalritor.Util.UI.Mensagens.Exception;
 using static Evvavex.Util.ConversorHelper;
 using static Evvavex.Util.FormatHelper;
 using Microsoft.Reporting.WebForms;

@@ -6,7 +6,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Web.UI;
-using static Jalritor.Util.UI.Mensagens.Exception;
+using Jalritor.Util.UI.Mensagens.Exception;
 namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.Royalties
 {
     public partial class Royalties

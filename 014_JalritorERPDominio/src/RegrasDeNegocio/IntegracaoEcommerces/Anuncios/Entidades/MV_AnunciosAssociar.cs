@@ -1,4 +1,4 @@
-using static Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Anuncios.Entidades
 {

@@ -15,6 +15,7 @@ using System.Web.UI.WebControls;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Sementes.TermoAditivo.Componentes
 {
+    using Page = System.Web.UI.Page;
     /// <summary>
     /// Grid of seed lots for an amendment term, with the lot list kept in session through
     /// GridViewSession so edits survive postbacks.

@@ -9,6 +9,7 @@ using System.Web.UI.WebControls;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates.Entidades
 {
+    using TipoProvedor = Jalritor.ERP.Dominio.Repositorio.ModelERP.TipoProvedor;
     public class MV_TemplateCombo
     {
         public int Cod { get; set; }
