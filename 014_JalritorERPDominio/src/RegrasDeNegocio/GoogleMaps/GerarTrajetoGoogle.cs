@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.Drawing.Imaging;
 using System.Security.Cryptography;
-using static Evvavex.Util.ParametroHelper;
 using static Evvavex.Util.ConversorHelper;
 using Evvavex.Util;
 using Evvavex.Serialization.Json;

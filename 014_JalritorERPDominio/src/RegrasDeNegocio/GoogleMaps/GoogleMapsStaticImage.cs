@@ -4,7 +4,6 @@ using System.Linq;
 using System.Text;
 using System.Drawing.Imaging;
 using System.Security.Cryptography;
-using static Evvavex.Util.ParametroHelper;
 using static Evvavex.Util.ConversorHelper;
 using Evvavex.Util;
 using Evvavex.Serialization.Json;
@@ -14,6 +13,8 @@ using static Jalritor.Util.AppPortal.GoogleHelper;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GoogleMaps
 {
+    // ConversorHelper, imported whole, has a method named String
+    using String = System.String;
     /// <summary>
     /// Only builds a Static Maps URL. No request is made here.
     /// </summary>
