@@ -1,36 +1,56 @@
 using System;
-using System.Data.SqlClient;
+using System.Configuration;
+using System.Diagnostics;
+using Evvavex.Serialization.Json;
 using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.Util.API;
 using Jalritor.Util.AppPortal;
 
 namespace Jalritor.ERP.Dominio.Aplicacao
 {
     /// <summary>
-    /// Records an error an API or application met in the ERP's error table (TAB_Erros), with the
-    /// application's name, its stack trace, the time and the active user.
+    /// Reports an error of the API to the App Portal (path in the setting UrlErro under the portal's
+    /// address), with the database it came from. The report never throws: it is made from the callers' catch blocks, where the
+    /// context may still be null, and a portal that can't be reached leaves it in the trace log.
     /// </summary>
-    public class ApplicationError
+    public class ApplicationError : UrlAppPortal
     {
-        /// <summary>
-        /// Called from the callers' catch blocks: the row is written straight on the context's
-        /// connection, leaving any change the failed work left pending unsaved, and a failure to
-        /// record is not raised, so the caller still answers with the error it met.
-        /// </summary>
-        public void EnviarErroPortal(DataBaseEntities db, string mensagem, string stackTrace, Aplicativo aplicativo = Aplicativo._ERP)
+        public ApplicationError() : base(true)
+        {
+        }
+
+        private string UrlErro
+        {
+            get
+            {
+                var valor = ConfigurationManager.AppSettings["UrlErro"];
+                return string.IsNullOrEmpty(valor) ? "api/Erro" : valor;
+            }
+        }
+
+        public void EnviarErroPortal(DataBaseEntities db, string mensagem, string stackTrace, Aplicativo aplicativo)
         {
             try
             {
-                var contexto = db ?? new DataBaseEntities(true);
-                int codUsuarios = contexto.CodUsuarioAuditoria();
-                contexto.Database.ExecuteSqlCommand(
-                    "INSERT INTO TAB_Erros (Descricao, StackTrace, Data, CodUsuarios) VALUES (@Descricao, @StackTrace, @Data, @CodUsuarios)",
-                    new SqlParameter("@Descricao", string.Format("[{0}] {1}", aplicativo, mensagem)),
-                    new SqlParameter("@StackTrace", (object)stackTrace ?? DBNull.Value),
-                    new SqlParameter("@Data", DateTime.Now),
-                    new SqlParameter("@CodUsuarios", codUsuarios > 0 ? (object)codUsuarios : DBNull.Value));
+                Trace.TraceError("{0}: {1}{2}{3}", aplicativo, mensagem, Environment.NewLine, stackTrace);
+
+                var dados = new
+                {
+                    Aplicativo = (int)aplicativo,
+                    Banco = db?.Database.Connection.Database,
+                    Mensagem = mensagem,
+                    StackTrace = stackTrace,
+                    Data = DateTime.Now
+                };
+
+                new Comunicacao(UrlApiAppPortal, UrlErro)
+                    .asAuthenticationHeaderBasic(new TokenInterno().GerarTokenPortal(0))
+                    .asTimeOut(5)
+                    .PostJsonAsync(JsonHelper.SerializeObject(dados));
             }
-            catch
+            catch (Exception ex)
             {
+                Trace.TraceWarning("The error report did not reach the App Portal: {0}", ex.Message);
             }
         }
     }
