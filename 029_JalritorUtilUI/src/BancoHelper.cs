@@ -731,7 +731,36 @@ namespace Jalritor.Util.UI
             [Banco(Numero = "460", Descricao = "460 - UNAVANTI SOCIEDADE DE CREDITO DIRETO S/A")]
             UNAVANTI = 239,
             [Banco(Numero = "461", Descricao = "461 - ASAAS")]
-            ASAAS = 240
+            ASAAS = 240,
+            [Banco(Numero = "151", Descricao = "151 - Nossa Caixa Nosso Banco")]
+            Nossa_Caixa_Nosso_Banco = 241,
+            [Banco(Numero = "275", Descricao = "275 - Banco Real S.A.")]
+            Banco_Real_S_A = 242,
+            // The members below name a bank or a bank's variant for which no code is known here.
+            // Their Numero is their own name, so codes stay unique and no lookup by code returns
+            // them.
+            [Banco(Numero = "OpenBank", Descricao = "OpenBank")]
+            OpenBank = 243,
+            [Banco(Numero = "MinasCaixa", Descricao = "MinasCaixa")]
+            MinasCaixa = 244,
+            [Banco(Numero = "BUDGET", Descricao = "Budget")]
+            BUDGET = 245,
+            [Banco(Numero = "CFUI", Descricao = "CFUI")]
+            CFUI = 246,
+            [Banco(Numero = "104-SR-080", Descricao = "104 - Caixa Econômica Federal SR 080")]
+            Caixa_Econ_mica_Federal_SR_080 = 247,
+            [Banco(Numero = "104-SR-137", Descricao = "104 - Caixa Econômica Federal SR 137")]
+            Caixa_Econ_mica_Federal_SR_137 = 248,
+            [Banco(Numero = "341-SR-133", Descricao = "341 - Itaú SR 133")]
+            Itau_SR_133 = 249,
+            [Banco(Numero = "341-SR-211", Descricao = "341 - Itaú SR 211")]
+            Itau_SR_211 = 250,
+            [Banco(Numero = "033-SR-238", Descricao = "033 - Santander SR 238")]
+            Sa_238 = 251,
+            [Banco(Numero = "033-SR-239", Descricao = "033 - Santander SR 239")]
+            Sa_239 = 252,
+            [Banco(Numero = "136-SC-PR", Descricao = "136 - Unicred SC/PR")]
+            Unicred_Sc_Pr = 253
         }
         #endregion
 

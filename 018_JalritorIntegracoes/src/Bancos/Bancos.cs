@@ -30,67 +30,67 @@ namespace Jalritor.Integracoes.Bancos
         {
             switch (this.configuracao.Banco)
             {
-                case BancoHelper.NumeroBanco.BancoDoBrasil:
+                case BancoHelper.NumeroBanco.BCODOBRASIL:
 
                     boleto = new BB.BB(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Sicredi:
+                case BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI:
 
                     boleto = new Sicredi.Sicredi(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Cresol:
+                case BancoHelper.NumeroBanco.CRESOLCONFEDERACAO:
 
                     boleto = new Cresol.Cresol(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Sicoob:
+                case BancoHelper.NumeroBanco.BANCOOB:
 
                     boleto = new Sicoob.Sicoob(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Credisis:
+                case BancoHelper.NumeroBanco.CREDISISCENTRALDECOOPERATIVASDECREDITO:
 
                     boleto = new Credisis.Credisis(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Unicred:
+                case BancoHelper.NumeroBanco.UNICRED:
 
                     boleto = new Unicred.Unicred(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Santander:
+                case BancoHelper.NumeroBanco.BCONTANDERBRASIL:
 
                     boleto = new Santander.Santander(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Itau:
+                case BancoHelper.NumeroBanco.ITAUUNIBANCO:
 
                     boleto = new Itau.Itau(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Safra:
+                case BancoHelper.NumeroBanco.BCOFRA:
 
                     boleto = new Safra.Safra(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Bradesco:
+                case BancoHelper.NumeroBanco.BCOBRADESCO:
 
                     boleto = new Bradesco.Bradesco(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Banrisul:
+                case BancoHelper.NumeroBanco.BCODOESTADODORS:
 
                     boleto = new Banrisul.Banrisul(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Asaas:
+                case BancoHelper.NumeroBanco.ASAAS:
 
                     boleto = new Asaas.Asaas(this.configuracao).GerarBoleto(boleto);
                     break;
 
-                case BancoHelper.NumeroBanco.Caixa:
+                case BancoHelper.NumeroBanco.CAIXAECONOMICAFEDERAL:
 
                     boleto = new Caixa.Caixa(this.configuracao).GerarBoleto(boleto);
                     break;
@@ -109,47 +109,47 @@ namespace Jalritor.Integracoes.Bancos
         {
             switch (this.configuracao.Banco)
             {
-                case BancoHelper.NumeroBanco.BancoDoBrasil:
+                case BancoHelper.NumeroBanco.BCODOBRASIL:
 
                     return new BB.BB(this.configuracao).CancelarBoleto(boletoCancelamento);
 
-                case BancoHelper.NumeroBanco.Sicredi:
+                case BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI:
 
                     return new Sicredi.Sicredi(this.configuracao).CancelarBoleto(boletoCancelamento);
 
-                case BancoHelper.NumeroBanco.Cresol:
+                case BancoHelper.NumeroBanco.CRESOLCONFEDERACAO:
 
                     return new Cresol.Cresol(this.configuracao).CancelarBoleto(boletoCancelamento);
 
-                case BancoHelper.NumeroBanco.Sicoob:
+                case BancoHelper.NumeroBanco.BANCOOB:
 
                     return new Sicoob.Sicoob(this.configuracao).CancelarBoleto(boletoCancelamento);
 
-                case BancoHelper.NumeroBanco.Credisis:
+                case BancoHelper.NumeroBanco.CREDISISCENTRALDECOOPERATIVASDECREDITO:
 
                     return new Credisis.Credisis(this.configuracao).CancelarBoleto(boletoCancelamento);
 
-                case BancoHelper.NumeroBanco.Santander:
+                case BancoHelper.NumeroBanco.BCONTANDERBRASIL:
 
                     return new Santander.Santander(this.configuracao).CancelarBoleto(boletoCancelamento);
 
-                case BancoHelper.NumeroBanco.Itau:
+                case BancoHelper.NumeroBanco.ITAUUNIBANCO:
 
                     return new Itau.Itau(this.configuracao).CancelarBoleto(boletoCancelamento);
 
-                case BancoHelper.NumeroBanco.Bradesco:
+                case BancoHelper.NumeroBanco.BCOBRADESCO:
 
                     return new Bradesco.Bradesco(this.configuracao).CancelarBoleto(boletoCancelamento);
 
                 // Unicred has no case here, so cancelling with it returns an empty string.
-                case BancoHelper.NumeroBanco.Banrisul:
+                case BancoHelper.NumeroBanco.BCODOESTADODORS:
 
                     return new Banrisul.Banrisul(this.configuracao).CancelarBoleto(boletoCancelamento);
-                case BancoHelper.NumeroBanco.Asaas:
+                case BancoHelper.NumeroBanco.ASAAS:
 
                     return new Asaas.Asaas(this.configuracao).CancelarBoleto(boletoCancelamento);
 
-                case BancoHelper.NumeroBanco.Caixa:
+                case BancoHelper.NumeroBanco.CAIXAECONOMICAFEDERAL:
 
                     return new Caixa.Caixa(this.configuracao).CancelarBoleto(boletoCancelamento);
 
@@ -168,56 +168,56 @@ namespace Jalritor.Integracoes.Bancos
 
             switch (this.configuracao.Banco)
             {
-                case BancoHelper.NumeroBanco.BancoDoBrasil:
+                case BancoHelper.NumeroBanco.BCODOBRASIL:
 
                     boletos = new BB.BB(this.configuracao).ConsultarBoleto(filtros);
                     break;
 
-                case BancoHelper.NumeroBanco.Sicredi:
+                case BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI:
 
                     boletos = new Sicredi.Sicredi(this.configuracao).ConsultarBoleto(filtros);
                     break;
 
-                case BancoHelper.NumeroBanco.Cresol:
+                case BancoHelper.NumeroBanco.CRESOLCONFEDERACAO:
 
                     boletos = new Cresol.Cresol(this.configuracao).ConsultarBoleto(filtros);
                     break;
 
-                case BancoHelper.NumeroBanco.Sicoob:
+                case BancoHelper.NumeroBanco.BANCOOB:
 
                     boletos = new Sicoob.Sicoob(this.configuracao).ConsultarBoleto(filtros);
                     break;
 
-                case BancoHelper.NumeroBanco.Credisis:
+                case BancoHelper.NumeroBanco.CREDISISCENTRALDECOOPERATIVASDECREDITO:
 
                     boletos = new Credisis.Credisis(this.configuracao).ConsultarBoleto(filtros);
                     break;
 
-                case BancoHelper.NumeroBanco.Santander:
+                case BancoHelper.NumeroBanco.BCONTANDERBRASIL:
 
                     boletos = new Santander.Santander(this.configuracao).ConsultarBoleto(filtros);
                     break;
 
-                case BancoHelper.NumeroBanco.Safra:
+                case BancoHelper.NumeroBanco.BCOFRA:
 
                     boletos = new Safra.Safra(this.configuracao).ConsultarBoleto(filtros);
                     break;
 
-                case BancoHelper.NumeroBanco.Itau:
+                case BancoHelper.NumeroBanco.ITAUUNIBANCO:
 
                     boletos = new Itau.Itau(this.configuracao).ConsultarBoleto(filtros);
                     break;
 
                 // Bradesco's query takes no filters, so any filters passed in are ignored for it.
-                case BancoHelper.NumeroBanco.Bradesco:
+                case BancoHelper.NumeroBanco.BCOBRADESCO:
                     boletos = new Bradesco.Bradesco(this.configuracao).ConsultarBoleto();
                     break;
-                case BancoHelper.NumeroBanco.Asaas:
+                case BancoHelper.NumeroBanco.ASAAS:
 
                     boletos = new Asaas.Asaas(this.configuracao).ConsultarBoleto(filtros);
                     break;
 
-                case BancoHelper.NumeroBanco.Caixa:
+                case BancoHelper.NumeroBanco.CAIXAECONOMICAFEDERAL:
 
                     boletos = new Caixa.Caixa(this.configuracao).ConsultarBoleto(filtros);
                     break;
@@ -238,7 +238,7 @@ namespace Jalritor.Integracoes.Bancos
 
             switch (this.configuracao.Banco)
             {
-                case BancoHelper.NumeroBanco.Sicredi:
+                case BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI:
 
                     // Sicredi has two token flows, chosen by the configured API version.
                     if (this.configuracao.VersaoAPISicredi == VersaoAPISicredi.APIEcomm)
@@ -246,35 +246,35 @@ namespace Jalritor.Integracoes.Bancos
                     else
                         return new Sicredi.Login(this.configuracao).GerarChaveTransacaoAPICobranca();
 
-                case BancoHelper.NumeroBanco.Cresol:
+                case BancoHelper.NumeroBanco.CRESOLCONFEDERACAO:
 
                     return new Cresol.Login(this.configuracao).GerarChaveTransacao();
 
-                case BancoHelper.NumeroBanco.Sicoob:
+                case BancoHelper.NumeroBanco.BANCOOB:
 
                     return new Sicoob.Login(this.configuracao).GerarChaveTransacao();
 
-                case BancoHelper.NumeroBanco.Unicred:
+                case BancoHelper.NumeroBanco.UNICRED:
 
                     return new Unicred.Login(this.configuracao).GerarChaveTransacao();
 
-                case BancoHelper.NumeroBanco.Santander:
+                case BancoHelper.NumeroBanco.BCONTANDERBRASIL:
 
                     return new Santander.Login(this.configuracao).GerarChaveTransacao();
 
-                case BancoHelper.NumeroBanco.Itau:
+                case BancoHelper.NumeroBanco.ITAUUNIBANCO:
 
                     return new Itau.Login(this.configuracao).GerarChaveTransacao();
 
-                case BancoHelper.NumeroBanco.Safra:
+                case BancoHelper.NumeroBanco.BCOFRA:
 
                     return new Safra.Login(this.configuracao).GerarChaveTransacao();
 
-                case BancoHelper.NumeroBanco.Bradesco:
+                case BancoHelper.NumeroBanco.BCOBRADESCO:
 
                     return new Bradesco.Login(this.configuracao).GerarChaveTransacaoBoleto();
 
-                case BancoHelper.NumeroBanco.Caixa:
+                case BancoHelper.NumeroBanco.CAIXAECONOMICAFEDERAL:
 
                     return new Caixa.Login(this.configuracao).GerarChaveTransacao();
 
@@ -293,7 +293,7 @@ namespace Jalritor.Integracoes.Bancos
 
             switch (this.configuracao.Banco)
             {
-                case BancoHelper.NumeroBanco.Itau:
+                case BancoHelper.NumeroBanco.ITAUUNIBANCO:
 
                     return new Itau.Certificado(this.configuracao).GerarCertificado(certificateSignRequest);
 
@@ -312,7 +312,7 @@ namespace Jalritor.Integracoes.Bancos
 
             switch (this.configuracao.Banco)
             {
-                case BancoHelper.NumeroBanco.Itau:
+                case BancoHelper.NumeroBanco.ITAUUNIBANCO:
 
                     return new Itau.Certificado(this.configuracao).RenovarCertificado(certificateSignRequest);
 
@@ -331,7 +331,7 @@ namespace Jalritor.Integracoes.Bancos
 
             switch(this.configuracao.Banco)
             {
-                case BancoHelper.NumeroBanco.Itau:
+                case BancoHelper.NumeroBanco.ITAUUNIBANCO:
 
                     return new Itau.Certificado(this.configuracao).RevogarCertificado();
 
@@ -348,7 +348,7 @@ namespace Jalritor.Integracoes.Bancos
         public CobrancaPixRetorno CriarCobrancaPix(CobrancaPix cobrancaPix)
         {
             // Only Nenhum is rejected; every other bank value goes to the shared Pix client.
-            if (this.configuracao.Banco == BancoHelper.NumeroBanco.Nenhum) throw new Exception("Número do Banco não informado para transacionar PIX.");
+            if (this.configuracao.Banco == BancoHelper.NumeroBanco.Indefinido) throw new Exception("Número do Banco não informado para transacionar PIX.");
 
             cobrancaPix.TXID = this.GerarTXID();
 

@@ -193,7 +193,7 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
             List<ParametrosTiposDesconto> r = new List<ParametrosTiposDesconto>();
 
             //Banco do Brasil
-            BancoHelper.NumeroBanco bancoBrasil = BancoHelper.NumeroBanco.Banco_do_Brasil;
+            BancoHelper.NumeroBanco bancoBrasil = BancoHelper.NumeroBanco.BCODOBRASIL;
             r.Add(new ParametrosTiposDesconto(bancoBrasil, Layout.CNAB_400, 1, TiposDesconto.PontualidadeValor));
             r.Add(new ParametrosTiposDesconto(bancoBrasil, Layout.CNAB_400, 2, TiposDesconto.PontualidadePercentual));
             r.Add(new ParametrosTiposDesconto(bancoBrasil, Layout.CNAB_400, 3, TiposDesconto.AntecipacaoValorDiaCorrido));
@@ -208,7 +208,7 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
             r.Add(new ParametrosTiposDesconto(bancoBrasil, Layout.API_2, 3, TiposDesconto.AntecipacaoValorDiaCorrido));
 
             //Banco Santander
-            BancoHelper.NumeroBanco bancoSantander = BancoHelper.NumeroBanco.Banco_Santander;
+            BancoHelper.NumeroBanco bancoSantander = BancoHelper.NumeroBanco.BCONTANDERBRASIL;
             // Single Indefinido row: this bank and layout have no discount, but the row keeps the
             // fallback table from applying.
             r.Add(new ParametrosTiposDesconto(bancoSantander, Layout.CNAB_400, 0, TiposDesconto.Indefinido));
@@ -216,7 +216,7 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
             r.Add(new ParametrosTiposDesconto(bancoSantander, Layout.API, 2, TiposDesconto.PontualidadePercentual));
 
             //Caixa Econômica
-            BancoHelper.NumeroBanco bancoCaixaEconomica = BancoHelper.NumeroBanco.Caixa_Econ_mica_Federal;
+            BancoHelper.NumeroBanco bancoCaixaEconomica = BancoHelper.NumeroBanco.CAIXAECONOMICAFEDERAL;
             r.Add(new ParametrosTiposDesconto(bancoCaixaEconomica, Layout.CNAB_240, 1, TiposDesconto.PontualidadeValor));
             r.Add(new ParametrosTiposDesconto(bancoCaixaEconomica, Layout.CNAB_240, 2, TiposDesconto.PontualidadePercentual));
             r.Add(new ParametrosTiposDesconto(bancoCaixaEconomica, Layout.API, 0, TiposDesconto.Indefinido));
@@ -227,7 +227,7 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
             r.Add(new ParametrosTiposDesconto(bancoCaixaEconomica, Layout.API, 5, TiposDesconto.AntecipacaoPercentualDia));
 
             //Banestes
-            BancoHelper.NumeroBanco banestes = BancoHelper.NumeroBanco.Banco_Banestes_S_A;
+            BancoHelper.NumeroBanco banestes = BancoHelper.NumeroBanco.BCOBANESTES;
             r.Add(new ParametrosTiposDesconto(banestes, Layout.CNAB_400, 1, TiposDesconto.PontualidadeValor));
             r.Add(new ParametrosTiposDesconto(banestes, Layout.CNAB_400, 2, TiposDesconto.PontualidadePercentual));
 
@@ -238,18 +238,18 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
             r.Add(new ParametrosTiposDesconto(brado, Layout.CNAB_240, 3, TiposDesconto.AntecipacaoValorDiaCorrido));
 
             //BRB
-            BancoHelper.NumeroBanco brb = BancoHelper.NumeroBanco.Banco_de_Bras_lia_S_A;
+            BancoHelper.NumeroBanco brb = BancoHelper.NumeroBanco.BRBBCODEBRASILIA;
             r.Add(new ParametrosTiposDesconto(brb, Layout.CNAB_400, 0, TiposDesconto.Indefinido));
             //Bradesco
-            BancoHelper.NumeroBanco bradesco = BancoHelper.NumeroBanco.Banco_Bradesco_S_A;
+            BancoHelper.NumeroBanco bradesco = BancoHelper.NumeroBanco.BCOBRADESCO;
             r.Add(new ParametrosTiposDesconto(bradesco, Layout.CNAB_400, 0, TiposDesconto.Indefinido));
 
             //Banco do Nordeste
-            BancoHelper.NumeroBanco bancoNordeste = BancoHelper.NumeroBanco.Banco_do_Nordeste;
+            BancoHelper.NumeroBanco bancoNordeste = BancoHelper.NumeroBanco.BCODONORDESTEDOBRASIL;
             r.Add(new ParametrosTiposDesconto(bancoNordeste, Layout.CNAB_240, 5, TiposDesconto.AntecipacaoPercentualDia));
 
             //Itau
-            BancoHelper.NumeroBanco itau = BancoHelper.NumeroBanco.Itau;
+            BancoHelper.NumeroBanco itau = BancoHelper.NumeroBanco.ITAUUNIBANCO;
             r.Add(new ParametrosTiposDesconto(itau, Layout.CNAB_240, 1, TiposDesconto.PontualidadeValor));
             r.Add(new ParametrosTiposDesconto(itau, Layout.CNAB_240, 2, TiposDesconto.PontualidadePercentual));
             r.Add(new ParametrosTiposDesconto(itau, Layout.API, 1, TiposDesconto.PontualidadeValor));
@@ -288,13 +288,13 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
             r.Add(new ParametrosTiposDesconto(santanderSR, Layout.CNAB_240, 1, TiposDesconto.PontualidadeValor));
             r.Add(new ParametrosTiposDesconto(santanderSR, Layout.CNAB_240, 2, TiposDesconto.PontualidadePercentual));
             r.Add(new ParametrosTiposDesconto(santanderSR, Layout.CNAB_240, 3, TiposDesconto.AntecipacaoValorDiaCorrido));
-            santanderSR = BancoHelper.NumeroBanco.Sicoob;
+            santanderSR = BancoHelper.NumeroBanco.BANCOOB;
             r.Add(new ParametrosTiposDesconto(santanderSR, Layout.CNAB_240, 1, TiposDesconto.PontualidadeValor));
             r.Add(new ParametrosTiposDesconto(santanderSR, Layout.CNAB_240, 2, TiposDesconto.PontualidadePercentual));
             r.Add(new ParametrosTiposDesconto(santanderSR, Layout.CNAB_240, 3, TiposDesconto.AntecipacaoValorDiaCorrido));
 
             //Sofisa
-            BancoHelper.NumeroBanco sofisa = BancoHelper.NumeroBanco.Banco_Sofisa_S_A;
+            BancoHelper.NumeroBanco sofisa = BancoHelper.NumeroBanco.BCOSOFI;
             r.Add(new ParametrosTiposDesconto(sofisa, Layout.CNAB_240, 1, TiposDesconto.PontualidadeValor));
             r.Add(new ParametrosTiposDesconto(sofisa, Layout.CNAB_240, 2, TiposDesconto.PontualidadePercentual));
             r.Add(new ParametrosTiposDesconto(sofisa, Layout.CNAB_240, 5, TiposDesconto.AntecipacaoPercentualDia));
@@ -313,7 +313,7 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
             r.Add(new ParametrosTiposDesconto(unicredSc_Pr, Layout.CNAB_400, 0, TiposDesconto.Indefinido));
 
             //UnicredRS
-            BancoHelper.NumeroBanco unicredRs = BancoHelper.NumeroBanco.Unicred_Rs;
+            BancoHelper.NumeroBanco unicredRs = BancoHelper.NumeroBanco.CCCMUNICREDCENTRALRS;
             r.Add(new ParametrosTiposDesconto(unicredRs, Layout.CNAB_400, 0, TiposDesconto.Indefinido));
 
             //Budget
@@ -321,11 +321,11 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
             r.Add(new ParametrosTiposDesconto(budget, Layout.CNAB_240, 1, TiposDesconto.PontualidadeValor));
 
             //Cresol
-            BancoHelper.NumeroBanco cresol = BancoHelper.NumeroBanco.Cresol;
+            BancoHelper.NumeroBanco cresol = BancoHelper.NumeroBanco.CRESOLCONFEDERACAO;
             r.Add(new ParametrosTiposDesconto(cresol, Layout.CNAB_240, 1, TiposDesconto.PontualidadeValor));
 
             //Pine
-            BancoHelper.NumeroBanco pine = BancoHelper.NumeroBanco.PINE;
+            BancoHelper.NumeroBanco pine = BancoHelper.NumeroBanco.BCOPINE;
             r.Add(new ParametrosTiposDesconto(pine, Layout.CNAB_240, 1, TiposDesconto.PontualidadeValor));
             r.Add(new ParametrosTiposDesconto(pine, Layout.CNAB_240, 2, TiposDesconto.PontualidadePercentual));
             r.Add(new ParametrosTiposDesconto(pine, Layout.CNAB_240, 3, TiposDesconto.AntecipacaoValorDiaCorrido));
@@ -346,26 +346,26 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
             r.Add(new ParametrosTiposDesconto(BancoHelper.NumeroBanco.Itau_SR_211, Layout.CNAB_400, 0, TiposDesconto.Indefinido));
 
             //Mercantil e Desconto
-            BancoHelper.NumeroBanco merDesconto = BancoHelper.NumeroBanco.Mercantil_do_Brasil_S_A;
+            BancoHelper.NumeroBanco merDesconto = BancoHelper.NumeroBanco.BCOMERCANTILDOBRASIL;
             r.Add(new ParametrosTiposDesconto(merDesconto, Layout.CNAB_240, 1, TiposDesconto.PontualidadeValor));
             r.Add(new ParametrosTiposDesconto(merDesconto, Layout.CNAB_240, 2, TiposDesconto.PontualidadePercentual));
             r.Add(new ParametrosTiposDesconto(merDesconto, Layout.CNAB_240, 3, TiposDesconto.AntecipacaoValorDiaCorrido));
 
             //Votorantim
-            BancoHelper.NumeroBanco votorantim = BancoHelper.NumeroBanco.VOTORANTIM;
+            BancoHelper.NumeroBanco votorantim = BancoHelper.NumeroBanco.BCOVOTORANTIM;
             r.Add(new ParametrosTiposDesconto(votorantim, Layout.CNAB_400, 1, TiposDesconto.PontualidadeValor));
 
             //Bicbanco
-            BancoHelper.NumeroBanco bicbanco = BancoHelper.NumeroBanco.Bic_Banco;
+            BancoHelper.NumeroBanco bicbanco = BancoHelper.NumeroBanco.BCOCCBBRASIL;
             r.Add(new ParametrosTiposDesconto(bicbanco, Layout.CNAB_400, 1, TiposDesconto.PontualidadeValor));
 
             //Citibank
-            BancoHelper.NumeroBanco citibank = BancoHelper.NumeroBanco.Citibank;
+            BancoHelper.NumeroBanco citibank = BancoHelper.NumeroBanco.BCOCITIBANK;
             r.Add(new ParametrosTiposDesconto(citibank, Layout.API, 1, TiposDesconto.PontualidadeValor));
             r.Add(new ParametrosTiposDesconto(citibank, Layout.API, 2, TiposDesconto.PontualidadePercentual));
 
             //Ailos
-            BancoHelper.NumeroBanco ailos = BancoHelper.NumeroBanco.AILOS;
+            BancoHelper.NumeroBanco ailos = BancoHelper.NumeroBanco.COOPCENTRALAILOS;
             r.Add(new ParametrosTiposDesconto(ailos, Layout.CNAB_400, 1, TiposDesconto.PontualidadeValor));
 
             //Default

@@ -381,7 +381,8 @@ namespace Jalritor.Integracoes.Bancos.Bradesco
         public static string ExportPrivateKeyPFX(byte[] certificadoBytes, string senha)
         {
             MemoryStream memorystream = new MemoryStream(certificadoBytes);
-            Pkcs12Store pkcs12 = new Pkcs12Store(memorystream, senha.ToCharArray());
+            Pkcs12Store pkcs12 = new Pkcs12StoreBuilder().Build();
+            pkcs12.Load(memorystream, senha.ToCharArray());
 
             string privateKeyAlias = null;
             foreach (string alias in pkcs12.Aliases)

@@ -40,16 +40,16 @@ namespace Jalritor.Integracoes.Bancos.Entidades
                 {
                     switch (Banco)
                     {
-                        case BancoHelper.NumeroBanco.BancoBrasil:
+                        case BancoHelper.NumeroBanco.BCODOBRASIL:
                             return "https://oauth.hm.bb.com.br/oauth";                           
 
                         case BancoHelper.NumeroBanco.OpenBank:
                             return "https://auth-dev.governarti.com.br";
 
-                        case BancoHelper.NumeroBanco.Sicoob:
+                        case BancoHelper.NumeroBanco.BANCOOB:
                             return "https://sandbox.sicoob.com.br/sicoob/sandbox/cobranca-bancaria/v2";
 
-                        case BancoHelper.NumeroBanco.Sicredi:
+                        case BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI:
                             // The Sicredi e-commerce API has no OAuth address in test, so an empty
                             // string is returned.
                             if (VersaoAPISicredi == VersaoAPISicredi.APIEcomm)
@@ -57,25 +57,25 @@ namespace Jalritor.Integracoes.Bancos.Entidades
                             else
                                 return "https://api-parceiro.sicredi.com.br/sb/auth/openapi";                            
 
-                        case BancoHelper.NumeroBanco.Unicred:
+                        case BancoHelper.NumeroBanco.UNICRED:
                             return "https://api.e-unicred.com.br/homolog";                          
 
-                        case BancoHelper.NumeroBanco.Santander:
+                        case BancoHelper.NumeroBanco.BCONTANDERBRASIL:
                             return "https://trust-open.api.santander.com.br";                            
 
-                        case BancoHelper.NumeroBanco.Itau:
+                        case BancoHelper.NumeroBanco.ITAUUNIBANCO:
                             return "https://sts.itau.com.br/api/oauth";
 
-                        case BancoHelper.NumeroBanco.Safra:
+                        case BancoHelper.NumeroBanco.BCOFRA:
                             return "https://api-hml.safranegocios.com.br/gateway/v1/oauth2";
 
-                        case BancoHelper.NumeroBanco.CaixaEconomica:
+                        case BancoHelper.NumeroBanco.CAIXAECONOMICAFEDERAL:
                             return "https://logindes.caixa.gov.br/auth/realms/internet/protocol/openid-connect";
 
-                        case BancoHelper.NumeroBanco.Prebanco:
+                        case BancoHelper.NumeroBanco.BCOBRADESCO:
                             return "https://proxy.api.prebanco.com.br/auth/server/v1.1";
 
-                        case BancoHelper.NumeroBanco.Banrisul:
+                        case BancoHelper.NumeroBanco.BCODOESTADODORS:
                             // For Banrisul the stored value still matters outside production: an
                             // address containing "apidev" selects the development host, anything
                             // else the production host. A null stored value throws here.
@@ -121,10 +121,10 @@ namespace Jalritor.Integracoes.Bancos.Entidades
                 {
                     switch (Banco)
                     {
-                        case BancoHelper.NumeroBanco.BancoBrasil:
+                        case BancoHelper.NumeroBanco.BCODOBRASIL:
                             return "https://api.hm.bb.com.br/cobrancas/v2";                            
 
-                        case BancoHelper.NumeroBanco.Sicredi:
+                        case BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI:
                             // The Sicredi e-commerce API uses the configured address even in test,
                             // trimmed the same way as in production.
                             if (VersaoAPISicredi == VersaoAPISicredi.APIEcomm)
@@ -143,31 +143,31 @@ namespace Jalritor.Integracoes.Bancos.Entidades
                         case BancoHelper.NumeroBanco.OpenBank:
                             return "https://api-dev.governarti.com.br";                            
 
-                        case BancoHelper.NumeroBanco.Sicoob:
+                        case BancoHelper.NumeroBanco.BANCOOB:
                             return "https://api-homol.sicoob.com.br/cooperado/cobranca-bancaria/v2";                            
 
-                        case BancoHelper.NumeroBanco.Unicred:
+                        case BancoHelper.NumeroBanco.UNICRED:
                             return "https://api.e-unicred.com.br/homolog/cobranca/v2";                            
 
-                        case BancoHelper.NumeroBanco.Santander:
+                        case BancoHelper.NumeroBanco.BCONTANDERBRASIL:
                             return "https://trust-open.api.santander.com.br";                            
 
-                        case BancoHelper.NumeroBanco.Itau:
+                        case BancoHelper.NumeroBanco.ITAUUNIBANCO:
                             return "https://api.itau.com.br/cash_management/v2";
 
-                        case BancoHelper.NumeroBanco.Safra:
+                        case BancoHelper.NumeroBanco.BCOFRA:
                             return "https://api-hml.safranegocios.com.br/gateway/cobrancas/v1";
 
-                        case BancoHelper.NumeroBanco.Asaas:
+                        case BancoHelper.NumeroBanco.ASAAS:
                             return "https://sandbox.asaas.com/api/v3";
 
-                        case BancoHelper.NumeroBanco.CaixaEconomica:
+                        case BancoHelper.NumeroBanco.CAIXAECONOMICAFEDERAL:
                             return "https://api.caixa.gov.br:8443/sandbox";
 
-                        case BancoHelper.NumeroBanco.Prebanco:
+                        case BancoHelper.NumeroBanco.BCOBRADESCO:
                             return "https://proxy.api.prebanco.com.br/v1/boleto";
 
-                        case BancoHelper.NumeroBanco.Banrisul:
+                        case BancoHelper.NumeroBanco.BCODOESTADODORS:
                             // Banrisul's boleto host is chosen from the OAuth address, not from
                             // _URLAPIBoletos, so both URLs follow the same environment.
                             if (_URLAPIOAuth.Contains("apidev"))
@@ -207,7 +207,7 @@ namespace Jalritor.Integracoes.Bancos.Entidades
                     // string.
                     switch (Banco)
                     {
-                        case BancoHelper.NumeroBanco.Itau:
+                        case BancoHelper.NumeroBanco.ITAUUNIBANCO:
                             return "https://sts.itau.com.br/seguranca/v1/certificado";                            
 
                         default:
@@ -234,7 +234,7 @@ namespace Jalritor.Integracoes.Bancos.Entidades
                 {
                     switch (Banco)
                     {
-                        case BancoHelper.NumeroBanco.Itau:
+                        case BancoHelper.NumeroBanco.ITAUUNIBANCO:
                             return "https://sts.itau.com.br/seguranca/v1/certificados";                            
 
                         default:

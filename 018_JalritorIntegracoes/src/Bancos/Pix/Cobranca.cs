@@ -14,11 +14,11 @@ namespace Jalritor.Integracoes.Bancos.Pix
     /// Issues, queries and refunds Pix charges. The endpoint path and the response field holding
     /// the copy-paste code depend on the configured bank and, for BB, on the API version.
     /// </summary>
-    public class Cobranca
+    public class Pix
     {
         private Configuracao configuracao;
 
-        public Cobranca(Configuracao configuracao)
+        public Pix(Configuracao configuracao)
         {
             this.configuracao = configuracao;
         }
@@ -28,7 +28,7 @@ namespace Jalritor.Integracoes.Bancos.Pix
         /// TXID. Returns with Falha true only in developer mode on an unrecognised error; otherwise
         /// such errors are thrown.
         /// </summary>
-        public CobrancaPixRetorno CobrancaPix(Entidades.CobrancaPix cobrancaPix)
+        public CobrancaPixRetorno CriarCobrancaPix(Entidades.CobrancaPix cobrancaPix)
         {
             CobrancaPixRetorno RetornoRequisicao = new CobrancaPixRetorno();
             RetornoRequisicao.Falha = false;
@@ -61,18 +61,18 @@ namespace Jalritor.Integracoes.Bancos.Pix
             string api = "";
             // If the bank matches none of these branches, api stays empty and the request goes to
             // the bare base URL.
-            if (configuracao.Banco == BancoHelper.NumeroBanco.Banrisul)
+            if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOESTADODORS)
                 api = "/v2/cob-emv/" + cobrancaPix.TXID;
-            else if (configuracao.Banco == BancoHelper.NumeroBanco.BB)
+            else if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOBRASIL)
             {
                 if (configuracao.VersaoAPIPixBB == VersaoAPIPixBB.v1)
                     api = "/pix/v1/cobqrcode/" + cobrancaPix.TXID + "?gw-dev-app-key=" + configuracao.DeveloperApplicationKeyPix;
                 else
                     api = "/pix/v2/cob/" + cobrancaPix.TXID + "?gw-dev-app-key=" + configuracao.DeveloperApplicationKeyPix;
             }
-            else if (configuracao.Banco == BancoHelper.NumeroBanco.Ourinvest)
+            else if (configuracao.Banco == BancoHelper.NumeroBanco.BCOOURINVEST)
                 api = "/api/v2/cob/" + cobrancaPix.TXID;
-            else if (configuracao.Banco == BancoHelper.NumeroBanco.Pefisa)
+            else if (configuracao.Banco == BancoHelper.NumeroBanco.PERNAMBUCANASFINANCCFI)
                 api = "/cob/" + cobrancaPix.TXID;
 
             Comunicacao comunicacao = new Comunicacao(configuracao.BaseURLPix, api, "");
@@ -88,7 +88,7 @@ namespace Jalritor.Integracoes.Bancos.Pix
 
                 // For this bank, devedor and txid are nulled and null fields are left out of the
                 // JSON. The other banks receive every field, including nulls.
-                if (configuracao.Banco == BancoHelper.NumeroBanco.Pefisa)
+                if (configuracao.Banco == BancoHelper.NumeroBanco.PERNAMBUCANASFINANCCFI)
                 {
                     cobranca.devedor = null;
                     cobranca.txid = null;
@@ -119,7 +119,7 @@ namespace Jalritor.Integracoes.Bancos.Pix
                     }
 
 
-                    if (configuracao.Banco == BancoHelper.NumeroBanco.Banrisul)
+                    if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOESTADODORS)
                     {
                         // Banrisul wraps the charge in a cob object and returns the QR text as a
                         // separate emv field.
@@ -130,7 +130,7 @@ namespace Jalritor.Integracoes.Bancos.Pix
                         RetornoRequisicao.TempoValidadePix = cobrancaResponse.calendario.expiracao;
                         RetornoRequisicao.PixCopiaCola = cobrancaResponse.pixCopiaECola;
                     }
-                    else if (configuracao.Banco == BancoHelper.NumeroBanco.BB)
+                    else if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOBRASIL)
                     {
                         cobrancaResponse = JsonHelper.DeserializeObject<CobrancaResponse>(jsonRetorno);
                         // BB v1 returns the code in textoImagemQRcode while v2 uses pixCopiaECola.
@@ -148,7 +148,7 @@ namespace Jalritor.Integracoes.Bancos.Pix
                         RetornoRequisicao.Txid = cobrancaResponse.txid;
                         RetornoRequisicao.TempoValidadePix = cobrancaResponse.calendario.expiracao;
                     }
-                    else if (configuracao.Banco == BancoHelper.NumeroBanco.Ourinvest)
+                    else if (configuracao.Banco == BancoHelper.NumeroBanco.BCOOURINVEST)
                     {
                         cobrancaResponse = JsonHelper.DeserializeObject<CobrancaResponse>(jsonRetorno);
                         RetornoRequisicao.TextoImagemQRCode = cobrancaResponse.pixCopiaECola;
@@ -156,7 +156,7 @@ namespace Jalritor.Integracoes.Bancos.Pix
                         RetornoRequisicao.PixCopiaCola = cobrancaResponse.pixCopiaECola;
                         RetornoRequisicao.TempoValidadePix = cobrancaResponse.calendario.expiracao;
                     }
-                    else if (configuracao.Banco == BancoHelper.NumeroBanco.Pefisa)
+                    else if (configuracao.Banco == BancoHelper.NumeroBanco.PERNAMBUCANASFINANCCFI)
                     {
                         cobrancaResponse = JsonHelper.DeserializeObject<CobrancaResponse>(jsonRetorno);
                         RetornoRequisicao.TextoImagemQRCode = cobrancaResponse.brcode;
@@ -181,7 +181,7 @@ namespace Jalritor.Integracoes.Bancos.Pix
                         Ex.Message.ToLower().Contains("requisicaoinvalida") ||
                         Ex.Message.ToLower().Contains("credentials must be provided") ||
                         Ex.Message.ToLower().Contains("bad credentials") ||
-                        (string.IsNullOrWhiteSpace(Ex.Message) && configuracao.Banco == BancoHelper.NumeroBanco.Ourinvest) ||
+                        (string.IsNullOrWhiteSpace(Ex.Message) && configuracao.Banco == BancoHelper.NumeroBanco.BCOOURINVEST) ||
                         Ex.Message.ToLower().Contains("acesso negado") ||
                         Ex.Message.ToLower().Contains("cannot convert access token to json") ||
                         Ex.Message.ToLower().Contains("unauthorized") ||
@@ -224,16 +224,16 @@ namespace Jalritor.Integracoes.Bancos.Pix
             string jsonRetorno;
             string api = "";
 
-            if (configuracao.Banco == BancoHelper.NumeroBanco.Banrisul)
+            if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOESTADODORS)
                 api = "/v2/cob/" + txId;
-            else if (configuracao.Banco == BancoHelper.NumeroBanco.BB)
+            else if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOBRASIL)
                 if (configuracao.VersaoAPIPixBB == VersaoAPIPixBB.v1)
                     api = "/pix/v1/cob/" + txId + "?gw-dev-app-key=" + configuracao.DeveloperApplicationKeyPix;
                 else
                     api = "/pix/v2/cob/" + txId + "?gw-dev-app-key=" + configuracao.DeveloperApplicationKeyPix;
-            else if (configuracao.Banco == BancoHelper.NumeroBanco.Ourinvest)
+            else if (configuracao.Banco == BancoHelper.NumeroBanco.BCOOURINVEST)
                 api = "/api/v2/cob/" + txId;
-            else if (configuracao.Banco == BancoHelper.NumeroBanco.Pefisa)
+            else if (configuracao.Banco == BancoHelper.NumeroBanco.PERNAMBUCANASFINANCCFI)
                 api = "/cob/" + txId;
 
             Comunicacao comunicacao = new Comunicacao(configuracao.BaseURLPix, api, "");
@@ -269,7 +269,7 @@ namespace Jalritor.Integracoes.Bancos.Pix
                         Ex.Message.ToLower().Contains("requisicaoinvalida") ||
                         Ex.Message.ToLower().Contains("credentials must be provided") ||
                         Ex.Message.ToLower().Contains("bad credentials") ||
-                        (string.IsNullOrWhiteSpace(Ex.Message) && configuracao.Banco == BancoHelper.NumeroBanco.Ourinvest) ||
+                        (string.IsNullOrWhiteSpace(Ex.Message) && configuracao.Banco == BancoHelper.NumeroBanco.BCOOURINVEST) ||
                         Ex.Message.ToLower().Contains("acesso negado") ||
                         Ex.Message.ToLower().Contains("cannot convert access token to json") ||
                         Ex.Message.ToLower().Contains("unauthorized") ||
@@ -307,16 +307,16 @@ namespace Jalritor.Integracoes.Bancos.Pix
             string host = configuracao.BaseURLPix;
             string api = "";
 
-            if (configuracao.Banco == BancoHelper.NumeroBanco.Banrisul)
+            if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOESTADODORS)
                 api = "/v2/pix/" + e2eId + "/devolucao/" + txId;
-            else if (configuracao.Banco == BancoHelper.NumeroBanco.BB)
+            else if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOBRASIL)
                 if (configuracao.VersaoAPIPixBB == VersaoAPIPixBB.v1)
                     api = "/pix/v1/pix/" + e2eId + "/devolucao/" + txId + "?gw-dev-app-key=" + configuracao.DeveloperApplicationKeyPix;
                 else
                     api = "/pix/v2/pix/" + e2eId + "/devolucao/" + txId + "?gw-dev-app-key=" + configuracao.DeveloperApplicationKeyPix;
-            else if (configuracao.Banco == BancoHelper.NumeroBanco.Ourinvest)
+            else if (configuracao.Banco == BancoHelper.NumeroBanco.BCOOURINVEST)
                 api = "/api/v2/pix/" + e2eId + "/devolucao/" + txId;
-            else if (configuracao.Banco == BancoHelper.NumeroBanco.Pefisa)
+            else if (configuracao.Banco == BancoHelper.NumeroBanco.PERNAMBUCANASFINANCCFI)
                 api = "/pix/" + e2eId + "/devolucao/" + txId;
 
             Comunicacao comunicacao = new Comunicacao(host, api, "");
@@ -342,7 +342,7 @@ namespace Jalritor.Integracoes.Bancos.Pix
                         Ex.Message.ToLower().Contains("requisicaoinvalida") ||
                         Ex.Message.ToLower().Contains("credentials must be provided") ||
                         Ex.Message.ToLower().Contains("bad credentials") ||
-                        (string.IsNullOrWhiteSpace(Ex.Message) && configuracao.Banco == BancoHelper.NumeroBanco.Ourinvest) ||
+                        (string.IsNullOrWhiteSpace(Ex.Message) && configuracao.Banco == BancoHelper.NumeroBanco.BCOOURINVEST) ||
                         Ex.Message.ToLower().Contains("acesso negado") ||
                         Ex.Message.ToLower().Contains("cannot convert access token to json") ||
                         Ex.Message.ToLower().Contains("unauthorized") ||
@@ -354,7 +354,7 @@ namespace Jalritor.Integracoes.Bancos.Pix
                     {
                         // devolucaoResponse starts out as a new object and is only replaced on
                         // success, so here this condition comes down to the bank check.
-                        if (devolucaoResponse != null && configuracao.Banco == BancoHelper.NumeroBanco.Banrisul)
+                        if (devolucaoResponse != null && configuracao.Banco == BancoHelper.NumeroBanco.BCODOESTADODORS)
                         {
                             RetornoRequizicao.MensagemRetorno += ErrosHelper.DesserializarErro(Ex.Message);
                         }
@@ -378,6 +378,43 @@ namespace Jalritor.Integracoes.Bancos.Pix
             while (!devolucaoPix && tentativas <= 1);
 
             return RetornoRequizicao;
+        }
+
+        /// <summary>
+        /// Renews the Pix token and stores it in configuracao.TokenAPIPix, where the retries above
+        /// read it. Banks with a Pix login of their own use it; the others ask the Pix base URL
+        /// for a client-credentials token. Returns the error text, or an empty string.
+        /// </summary>
+        public string SolicitarTokenAcesso()
+        {
+            switch (configuracao.Banco)
+            {
+                case BancoHelper.NumeroBanco.BCODOBRASIL:
+                    return new BB.Login(configuracao).SolicitarTokenAcessoPix();
+                case BancoHelper.NumeroBanco.BANCOOB:
+                    return new Sicoob.Login(configuracao).SolicitarTokenAcessoPix();
+                case BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI:
+                    return new Sicredi.Login(configuracao).SolicitarTokenAcessoPix();
+                case BancoHelper.NumeroBanco.BCOBRADESCO:
+                    return new Bradesco.Login(configuracao).SolicitarTokenAcesso();
+            }
+
+            try
+            {
+                byte[] clientIdSecret = System.Text.Encoding.ASCII.GetBytes(configuracao.ClientIDPix + ":" + configuracao.ClientSecretPix);
+                Comunicacao comunicacao = new Comunicacao(configuracao.BaseURLPix, "/oauth/token", "").asAuthenticationHeaderBasic(Convert.ToBase64String(clientIdSecret));
+                comunicacao = comunicacao.asCertificado(configuracao.Certificado);
+
+                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
+                string retorno = comunicacao.asMediaType("application/x-www-form-urlencoded").PostJsonAsync("grant_type=client_credentials&scope=cob.read cob.write pix.read pix.write webhook.read webhook.write");
+                configuracao.TokenAPIPix = ConversorHelper.String(Newtonsoft.Json.Linq.JObject.Parse(retorno)["access_token"]);
+            }
+            catch (Exception ex)
+            {
+                return ErrosHelper.DesserializarErro(ex.Message);
+            }
+
+            return string.Empty;
         }
     }
 }

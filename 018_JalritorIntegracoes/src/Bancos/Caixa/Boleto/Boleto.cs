@@ -26,7 +26,7 @@ namespace Jalritor.Integracoes.Bancos.Caixa.Boleto
         {
             // Starts the audit trail empty so a reused entity never carries text from an earlier
             // attempt; every later step appends to it, including the error paths.
-            boleto.DadosRequisicaoAPI = String.Empty;
+            boleto.DadosRequisicaoAPI = string.Empty;
 
             try
             {
@@ -163,7 +163,7 @@ namespace Jalritor.Integracoes.Bancos.Caixa.Boleto
                     data_vencimento = boleto.DataVencimento.ToString("yyyy-MM-dd"),
                     valor = boleto.Valor,
                     tipo_especie = 2,
-                    flag_aceite = String.IsNullOrWhiteSpace(boleto.CodigoAceite) ? 'N' : boleto.CodigoAceite.First(),
+                    flag_aceite = string.IsNullOrWhiteSpace(boleto.CodigoAceite) ? 'N' : boleto.CodigoAceite.First(),
                     data_emissao = boleto.DataEmissao.ToString("yyyy-MM-dd"),
                     valor_abatimento = boleto.ValorAbatimento,
                     codigo_moeda = 9,
@@ -383,10 +383,10 @@ namespace Jalritor.Integracoes.Bancos.Caixa.Boleto
         /// </summary>
         private string RemoveCaracteres(string texto, int tamanho)
         {
-            var resultado = String.Empty;
+            var resultado = string.Empty;
 
             if (texto == null)
-                texto = String.Empty;
+                texto = string.Empty;
 
             resultado = RemoveAcentos(texto);
             resultado = TextoHelperBancos.RemoveCaracteresEspeciaisSubstring(resultado, 0, tamanho);
@@ -520,7 +520,7 @@ namespace Jalritor.Integracoes.Bancos.Caixa.Boleto
         public String mensagem = "Ocorreu um erro indeterminado ao gerar o boleto.";
         public BoletoResponseErrorIndefinido(String mensagem)
         {
-            this.mensagem = String.IsNullOrWhiteSpace(mensagem) ? this.mensagem : mensagem;
+            this.mensagem = string.IsNullOrWhiteSpace(mensagem) ? this.mensagem : mensagem;
         }
 
         public string GeraMensagemErro()

@@ -53,14 +53,14 @@ namespace Jalritor.Integracoes.Bancos.Pix.Webhook
                 api = "/api/v2/webhook/" + configuracao.ChavePix;
 
 
-                if (configuracao.Banco == BancoHelper.NumeroBanco.BB)
+                if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOBRASIL)
                 {
                     api = "/pix/v2/webhook/" + configuracao.ChavePix;
                     api += "?gw-dev-app-key=" + configuracao.DeveloperApplicationKeyPix;
                 }
-                else if (configuracao.Banco == BancoHelper.NumeroBanco.Banrisul)
+                else if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOESTADODORS)
                     api = "/v2/webhook/" + configuracao.ChavePix;
-                else if (configuracao.Banco == BancoHelper.NumeroBanco.Pefisa)
+                else if (configuracao.Banco == BancoHelper.NumeroBanco.PERNAMBUCANASFINANCCFI)
                     api = "/webhook/" + configuracao.ChavePix;
 
                 Comunicacao comunicacao = new Comunicacao(configuracao.BaseURLPix, api, "");
@@ -88,7 +88,7 @@ namespace Jalritor.Integracoes.Bancos.Pix.Webhook
                             Ex.Message.ToLower().Contains("requisicaoinvalida") ||
                             Ex.Message.ToLower().Contains("credentials must be provided") ||
                             Ex.Message.ToLower().Contains("bad credentials") ||
-                            (string.IsNullOrWhiteSpace(Ex.Message) && configuracao.Banco == BancoHelper.NumeroBanco.Ourinvest) ||
+                            (string.IsNullOrWhiteSpace(Ex.Message) && configuracao.Banco == BancoHelper.NumeroBanco.BCOOURINVEST) ||
                             Ex.Message.ToLower().Contains("acesso negado") ||
                             Ex.Message.ToLower().Contains("cannot convert access token to json") ||
                             Ex.Message.ToLower().Contains("unauthorized"))
@@ -156,14 +156,14 @@ namespace Jalritor.Integracoes.Bancos.Pix.Webhook
 
             }else
             {
-                if (configuracao.Banco == BancoHelper.NumeroBanco.BB)
+                if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOBRASIL)
                 {
                     api = "/pix/v2/webhook/" + configuracao.ChavePix;
                     api += "?gw-dev-app-key=" + configuracao.DeveloperApplicationKeyPix;
                 }
-                else if (configuracao.Banco == BancoHelper.NumeroBanco.Banrisul)
+                else if (configuracao.Banco == BancoHelper.NumeroBanco.BCODOESTADODORS)
                     api = "/v2/webhook/" + configuracao.ChavePix;
-                else if (configuracao.Banco == BancoHelper.NumeroBanco.Pefisa)
+                else if (configuracao.Banco == BancoHelper.NumeroBanco.PERNAMBUCANASFINANCCFI)
                     api = "/webhook/" + configuracao.ChavePix;
 
                 Comunicacao comunicacao = new Comunicacao(configuracao.BaseURLPix, api, "");
@@ -186,7 +186,7 @@ namespace Jalritor.Integracoes.Bancos.Pix.Webhook
                             Ex.Message.ToLower().Contains("requisicaoinvalida") ||
                               Ex.Message.ToLower().Contains("credentials must be provided") ||
                             Ex.Message.ToLower().Contains("bad credentials") ||
-                            (string.IsNullOrWhiteSpace(Ex.Message) && configuracao.Banco == BancoHelper.NumeroBanco.Ourinvest) ||
+                            (string.IsNullOrWhiteSpace(Ex.Message) && configuracao.Banco == BancoHelper.NumeroBanco.BCOOURINVEST) ||
                             Ex.Message.ToLower().Contains("acesso negado") ||
                             Ex.Message.ToLower().Contains("cannot convert access token to json") ||
                             Ex.Message.ToLower().Contains("unauthorized"))
