@@ -168,6 +168,135 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal(string.Empty, FuncoesHelper.CalcularLinhaDigitavel(errado));
         }
 
+        [Fact]
+        public void RemessaCobrancaCnab400DoBradescoPoeCadaCampoNaSuaPosicao()
+        {
+            var b = NovoBoleto(237);
+            b.Emitente = Emitente.Cedente;
+            b.NossoNumero = "12345678901P";
+            b.Cli_CEP = "90000-000";
+
+            var arquivo = new Cobranca.Remessa.Remessa().Gerar(new MV_RemessaBoleto
+            {
+                Layout = Layout.CNAB_400, TipoArquivo = TipoArquivo.Sistema, GravarArquivo = false,
+                SequenciaArquivo = 3, Boletos = { b }
+            });
+
+            var l = Linhas(arquivo.Conteudo);
+            Assert.Equal(3, l.Length);
+            Assert.All(l, x => Assert.Equal(400, x.Length));
+            var h = l[0];
+            Assert.Equal("01REMESSA01COBRANCA       ", h.Substring(0, 26));
+            Assert.Equal("00000000000000123456", h.Substring(26, 20));
+            Assert.Equal("EMPRESA TESTE LTDA", h.Substring(46, 30).TrimEnd().ToUpper());
+            Assert.Equal("237BRADESCO       ", h.Substring(76, 18));
+            Assert.Equal("MX0000003", h.Substring(108, 9));
+            var d = l[1];
+            Assert.Equal("1", d.Substring(0, 1));
+            // Company id: zero, wallet (3), agency (5), account (7) and its digit.
+            Assert.Equal("0" + "017" + "03069" + "0123456" + "7", d.Substring(20, 17));
+            Assert.Equal("NF123", d.Substring(37, 25).TrimEnd());
+            Assert.Equal("12345678901P", d.Substring(70, 12));
+            Assert.Equal("01", d.Substring(108, 2));
+            Assert.Equal("NF123     ", d.Substring(110, 10));
+            Assert.Equal("140725", d.Substring(120, 6));
+            Assert.Equal("0000000015075", d.Substring(126, 13));
+            Assert.Equal("01N140625", d.Substring(147, 9));
+            Assert.Equal("01" + "00012345678909", d.Substring(218, 16));
+            Assert.Equal("CLIENTE TESTE", d.Substring(234, 40).TrimEnd());
+            Assert.Equal("90000000", d.Substring(326, 8));
+            Assert.Equal("9", l[2].Substring(0, 1));
+            Assert.Equal(new[] { "000001", "000002", "000003" }, l.Select(x => x.Substring(394, 6)));
+        }
+
+        static string Linha400(params (int pos, string valor)[] campos)
+        {
+            var sb = new StringBuilder(new string('0', 400));
+            foreach (var c in campos) { sb.Remove(c.pos - 1, c.valor.Length); sb.Insert(c.pos - 1, c.valor); }
+            return sb.ToString();
+        }
+
+        [Fact]
+        public void RetornoCnab400DoBancoDoBrasilBaixaSoOsTitulosLiquidados()
+        {
+            string caminho = Path.GetTempFileName();
+            File.WriteAllLines(caminho, new[]
+            {
+                Linha400((1, "02RETORNO01COBRANCA")),
+                // Settled (command 06): paid on 15/07/25, credited on 16/07/25, fee 2.50, interest 1.00.
+                Linha400((1, "7"), (64, "12345670000000123"), (109, "06"), (111, "150725"), (117, "NF123     "),
+                         (147, "140725"), (153, "0000000015075"), (176, "160725"), (182, "0000250"),
+                         (254, "0000000015175"), (267, "0000000000100")),
+                // Entry confirmed (command 02): listed, but not written off.
+                Linha400((1, "7"), (64, "12345670000000124"), (109, "02"), (111, "100725"), (117, "NF124     "),
+                         (147, "140825"), (153, "0000000020000"), (182, "0000120")),
+                Linha400((1, "9"))
+            });
+
+            var lista = new Cobranca.Retorno.Retorno().CarregarRetorno(new Cobranca.Retorno.Entidades.MV_FiltrosParametros
+            {
+                TipoRetorno = Cobranca.Retorno.TipoRetorno.Arquivo, NumeroBanco = 1, DiretorioArquivo = caminho
+            });
+            File.Delete(caminho);
+
+            Assert.Equal(2, lista.Count);
+            var pago = lista[0];
+            Assert.Equal("12345670000000123", pago.NossoNumero);
+            Assert.Equal("NF123", pago.Numero);
+            Assert.Equal(150.75m, pago.Valor);
+            Assert.Equal(Vencimento, pago.DataVencimento);
+            Assert.Equal(1.00m, pago.Juros);
+            Assert.Equal(2.50m, pago.ValorTarifa);
+            Assert.True(pago.Baixa);
+            Assert.Equal(151.75m, pago.ValorPago);
+            Assert.Equal("Liquidação", pago.TipoRetorno);
+            Assert.Equal(new DateTime(2025, 7, 15), pago.DataPagamento);
+            Assert.Equal(new DateTime(2025, 7, 16), pago.DataCredito);
+            var entrada = lista[1];
+            Assert.Equal("02", entrada.OcorrenciaCodigoRetorno);
+            Assert.False(entrada.Baixa);
+            Assert.Null(entrada.DataPagamento);
+            Assert.Equal(1.20m, entrada.ValorTarifa);
+        }
+
+        [Fact]
+        public void RetornoDeBancoSemLeitorEhRecusado()
+        {
+            var filtros = new Cobranca.Retorno.Entidades.MV_FiltrosParametros
+            {
+                TipoRetorno = Cobranca.Retorno.TipoRetorno.Arquivo, NumeroBanco = 999, DiretorioArquivo = "nenhum.ret"
+            };
+            var erro = Assert.ThrowsAny<Exception>(() => new Cobranca.Retorno.Retorno().CarregarRetorno(filtros));
+            Assert.Contains("Banco não habilitado", erro.Message);
+        }
+
+        [Fact]
+        public void DescontoSegueATabelaDoBancoAchadoPeloNumero()
+        {
+            // The bank comes from its number, as the remittance screen looks it up.
+            var bb = new ParametrosCalculaDesconto
+            {
+                CodigoBanco = Util.UI.BancoHelper.PegaCodigoBancoEnumerado(1), Layout = Layout.CNAB_400,
+                ValorBoleto = 250m, DescontoBanco = 4m, TipoDescontoPadrao = TiposDesconto.PontualidadeValor
+            };
+            var r = new FuncoesDesconto().CalculaDesconto(bb);
+            Assert.Equal(1, r.CodigoDesconto);
+            Assert.Equal(10.00m, r.DescontoPontualidadeValor);
+            Assert.StartsWith("Desconto de R$ 10", r.MensagemDesconto);
+
+            // Santander's 400 layout takes no discount: the asked value is dropped and none is given.
+            var santander = new ParametrosCalculaDesconto
+            {
+                CodigoBanco = Util.UI.BancoHelper.PegaCodigoBancoEnumerado(33), Layout = Layout.CNAB_400,
+                ValorBoleto = 250m, DescontoPontualidadeValor = 5m
+            };
+            r = new FuncoesDesconto().CalculaDesconto(santander);
+            Assert.Equal(0, r.CodigoDesconto);
+            Assert.Equal(0m, r.DescontoPontualidadeValor);
+            Assert.Equal(0m, santander.DescontoPontualidadeValor);
+            Assert.Null(r.MensagemDesconto);
+        }
+
         static MV_Titulo NovoTitulo() => new MV_Titulo
         {
             CodigoBarras = ("34191" + "1153" + "0000020000" + "1090000012345678901234500").Substring(0, 44),
