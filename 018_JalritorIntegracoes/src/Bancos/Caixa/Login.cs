@@ -34,7 +34,6 @@ namespace Jalritor.Integracoes.Bancos.Caixa
                 autenticacao.ChaveTransacao = ConversorHelper.String(resposta["access_token"]);
                 autenticacao.DataExpiracaoChaveTransacao = DateTime.Now.AddSeconds(ConversorHelper.Int(resposta["expires_in"]));
                 autenticacao.AtualizacaoChaveTransacao = ConversorHelper.String(resposta["refresh_token"]);
-                configuracao.Autenticacao = autenticacao;
                 return autenticacao;
             }
             catch (Exception ex)

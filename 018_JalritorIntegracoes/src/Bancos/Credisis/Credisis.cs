@@ -1,3 +1,4 @@
+// Stand-in for the Credisis API client, which the repository does not hold: every call fails with a message saying the integration is not available.
 using System.Collections.Generic;
 using Jalritor.Integracoes.Bancos.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
@@ -35,6 +36,24 @@ namespace Jalritor.Integracoes.Bancos.Credisis
         internal static RegraDeNegocioException Indisponivel()
         {
             return new RegraDeNegocioException("A integração por API com o banco Credisis não está disponível.");
+        }
+    }
+
+    /// <summary>
+    /// Stand-in, like Credisis: the slip status check has no client here either.
+    /// </summary>
+    public class Boleto
+    {
+        public Configuracao configuracao { get; private set; }
+
+        public Boleto(Configuracao configuracao)
+        {
+            this.configuracao = configuracao;
+        }
+
+        public void VerificarStatusBoletos()
+        {
+            throw Credisis.Indisponivel();
         }
     }
 }

@@ -1,3 +1,4 @@
+// Stand-in for the Cresol API client, which the repository does not hold: every call fails with a message saying the integration is not available.
 using System.Collections.Generic;
 using Jalritor.Integracoes.Bancos.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -14,5 +14,10 @@ namespace Jalritor.Integracoes.Bancos.Entidades
         public string AtualizacaoChaveTransacao { get; set; }
         public string Jti { get; set; }
         public string Timestamp { get; set; }
+
+        /// <summary>
+        /// True while there is a token and its expiry, when given, is still ahead.
+        /// </summary>
+        public bool ChaveValida => !string.IsNullOrWhiteSpace(ChaveTransacao) && (DataExpiracaoChaveTransacao == null || DataExpiracaoChaveTransacao > DateTime.Now);
     }
 }
