@@ -209,6 +209,45 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal(new[] { "000001", "000002", "000003" }, l.Select(x => x.Substring(394, 6)));
         }
 
+        [Fact]
+        public void RemessaCobrancaCnab240DoSicrediPoeCadaCampoDoSegmentoPNaSuaPosicao()
+        {
+            var b = NovoBoleto(748);
+            b.Emitente = Emitente.Cedente;
+            b.NossoNumero = "251000017";
+            // Interest code 1 (value per day) turns the monthly percentage into money: 2% of 150.75.
+            b.CodigoJurosMora = 1; b.JurosMora = 2m;
+
+            var arquivo = new Cobranca.Remessa.Remessa().Gerar(new MV_RemessaBoleto
+            {
+                Layout = Layout.CNAB_240, TipoArquivo = TipoArquivo.Sistema, GravarArquivo = false,
+                SequenciaArquivo = 4, Boletos = { b }
+            });
+
+            var l = Linhas(arquivo.Conteudo);
+            // File header, batch header, segments P and Q, batch trailer, file trailer.
+            Assert.Equal(6, l.Length);
+            Assert.All(l, x => Assert.Equal(240, x.Length));
+            Assert.Equal("74800000", l[0].Substring(0, 8));
+            Assert.Equal("74800011", l[1].Substring(0, 8));
+            var p = l[2];
+            Assert.Equal("7480001300001P 01", p.Substring(0, 17));
+            Assert.Equal("03069" + "5" + "000000123456" + "7", p.Substring(17, 19));
+            Assert.Equal("251000017           ", p.Substring(37, 20));
+            Assert.Equal("NF123          ", p.Substring(62, 15));
+            Assert.Equal("14072025", p.Substring(77, 8));
+            Assert.Equal("000000000015075", p.Substring(85, 15));
+            Assert.Equal("14062025", p.Substring(109, 8));
+            Assert.Equal("1", p.Substring(117, 1));
+            Assert.Equal("000000000000302", p.Substring(126, 15));
+            // Segment Q: the payer's CPF (type 1) in 15 digits, then the name.
+            Assert.Equal("7480001300002Q", l[3].Substring(0, 14));
+            Assert.Equal("1" + "000012345678909", l[3].Substring(17, 16));
+            Assert.Equal("CLIENTE TESTE", l[3].Substring(33, 40).TrimEnd().ToUpper());
+            Assert.Equal("5", l[4].Substring(7, 1));
+            Assert.Equal("9", l[5].Substring(7, 1));
+        }
+
         static string Linha400(params (int pos, string valor)[] campos)
         {
             var sb = new StringBuilder(new string('0', 400));
