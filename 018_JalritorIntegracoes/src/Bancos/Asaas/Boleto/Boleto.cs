@@ -45,7 +45,7 @@ namespace Jalritor.Integracoes.Bancos.Asaas.Boleto
                     {
                         value = boleto.TipoDesconto == TipoDeDesconto.Percentual ? boleto.PorcentagemDesconto : boleto.ValorDesconto,
                         type = boleto.TipoDesconto == TipoDeDesconto.Percentual ? "PERCENTAGE" : "FIXED",
-                        dueDateLimitDays = Math.Max(0, (boleto.DataVencimento.Date - boleto.DataExpiracaoDesconto.Date).Days)
+                        dueDateLimitDays = boleto.DataExpiracaoDesconto == DateTime.MinValue ? 0 : Math.Max(0, (boleto.DataVencimento.Date - boleto.DataExpiracaoDesconto.Date).Days)
                     });
                 if (boleto.PorcentagemJurosMora > 0)
                     pagamento.Add("interest", new Interest { value = boleto.PorcentagemJurosMora });
@@ -58,12 +58,12 @@ namespace Jalritor.Integracoes.Bancos.Asaas.Boleto
 
                 string json = JsonHelper.SerializeObject(pagamento);
                 boleto.DadosRequisicaoAPI += "Request: " + json + Environment.NewLine;
-                string resposta = Comunicacao("/payments").PostJsonAsync(json);
+                string resposta = Conexao("/payments").PostJsonAsync(json);
                 boleto.DadosRequisicaoAPI += "Response: " + resposta + Environment.NewLine;
 
                 boleto.IDBoletoAPI = ConversorHelper.String(JObject.Parse(resposta)["id"]);
 
-                var detalhes = JsonHelper.DeserializeObject<DetalhesBoletoResponse>(Comunicacao("/payments/" + boleto.IDBoletoAPI + "/identificationField").GetAsync());
+                var detalhes = JsonHelper.DeserializeObject<DetalhesBoletoResponse>(Conexao("/payments/" + boleto.IDBoletoAPI + "/identificationField").GetAsync());
                 boleto.LinhaDigitavel = detalhes.identificationField;
                 boleto.CodigoBarras = detalhes.barCode;
                 boleto.NossoNumero = detalhes.nossoNumero;
@@ -91,7 +91,7 @@ namespace Jalritor.Integracoes.Bancos.Asaas.Boleto
         {
             try
             {
-                var resposta = JsonHelper.DeserializeObject<DeletaBoletoResponse>(Comunicacao("/payments/" + boletoCancelamento.IDBoletoAPI).DeleteAsync());
+                var resposta = JsonHelper.DeserializeObject<DeletaBoletoResponse>(Conexao("/payments/" + boletoCancelamento.IDBoletoAPI).DeleteAsync());
                 return resposta.deleted ? string.Empty : "O boleto " + boletoCancelamento.NossoNumero + " não foi excluído no Asaas.";
             }
             catch (RequestException re)
@@ -118,7 +118,7 @@ namespace Jalritor.Integracoes.Bancos.Asaas.Boleto
                 do
                 {
                     parametros["offset"] = offset;
-                    pagina = JsonHelper.DeserializeObject<ConsultaBoletoResponse>(Comunicacao("/payments").GetAsync(parametros));
+                    pagina = JsonHelper.DeserializeObject<ConsultaBoletoResponse>(Conexao("/payments").GetAsync(parametros));
                     foreach (var item in pagina.Data ?? new List<BoletoConsulta>())
                     {
                         retorno.Add(new ConsultarBoletoResponse
@@ -155,7 +155,7 @@ namespace Jalritor.Integracoes.Bancos.Asaas.Boleto
         {
             string documento = TextoHelper.SomenteNumeros(string.IsNullOrWhiteSpace(cliente.CPF) ? cliente.CNPJ : cliente.CPF);
             var parametros = new Dictionary<string, object> { { "cpfCnpj", documento } };
-            var encontrados = JsonHelper.DeserializeObject<ClienteResponse>(Comunicacao("/customers").GetAsync(parametros));
+            var encontrados = JsonHelper.DeserializeObject<ClienteResponse>(Conexao("/customers").GetAsync(parametros));
             if (encontrados.data != null && encontrados.data.Any())
                 return encontrados.data.First().id;
 
@@ -172,10 +172,10 @@ namespace Jalritor.Integracoes.Bancos.Asaas.Boleto
                 postalCode = TextoHelper.SomenteNumeros(cliente.CEP),
                 externalReference = ConversorHelper.String(cliente.Cod)
             };
-            return JsonHelper.DeserializeObject<Model.Cliente>(Comunicacao("/customers").PostJsonAsync(JsonHelper.SerializeObject(novo))).id;
+            return JsonHelper.DeserializeObject<Model.Cliente>(Conexao("/customers").PostJsonAsync(JsonHelper.SerializeObject(novo))).id;
         }
 
-        private Comunicacao Comunicacao(string api)
+        private Comunicacao Conexao(string api)
         {
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
             return new Comunicacao(_configuracao.URLAPIBoletos, api, "")
