@@ -9,7 +9,6 @@ using Jalritor.ERP.Dominio.Repositorio;
 using System.Data;
 using Evvavex.Util;
 using System.Linq;
-using Jalritor.ERP.Dominio.Repositorio.Persistencia;
 using Telerik.Web.UI;
 using System.Data.Entity;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
@@ -17,7 +16,6 @@ using LinqKit;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 {
-    [RoutePrefix("api")]
     public partial class FinanceiroTitulosMobileController : ApiController
     {
         [System.Web.Http.Route("FinanceiroTitulosMobile")]
