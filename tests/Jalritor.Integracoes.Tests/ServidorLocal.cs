@@ -7,6 +7,9 @@ using System.Net.Sockets;
 using System.Text;
 using System.Threading;
 
+// One test at a time: run in parallel, these tests now and then bring the Mono test host down.
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
+
 namespace Jalritor.Integracoes.Tests
 {
     /// <summary>
