@@ -86,8 +86,9 @@ Public Class formStart
 
         End Try
         ' Also reached when there is no connection or when the update check throws, so the
-        ' terminal still opens.
-        AbreTerminal()
+        ' terminal still opens. It runs once Load has finished: AbreTerminal takes this form off the
+        ' taskbar, which recreates its window, and under Mono that waits forever inside Load.
+        Me.BeginInvoke(New MethodInvoker(AddressOf AbreTerminal))
     End Sub
 
     Private Sub AbreTerminal()
@@ -112,7 +113,9 @@ Public Class formStart
                             MessageBox.Show(mensagem, "Atenção!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End If
 
-                        Kill(Entidades.Serializacao(Of DatasAtualizacao).CarregaPathArquivo(Entidades.Enumerados.pathArquivo.DatasAtualizacao))
+                        ' A terminal that never synchronised has no such file.
+                        Dim arquivoDatas As String = Entidades.Serializacao(Of DatasAtualizacao).CarregaPathArquivo(Entidades.Enumerados.pathArquivo.DatasAtualizacao)
+                        If IO.File.Exists(arquivoDatas) Then Kill(arquivoDatas)
                         AuxCriBase = True
                     End If
                 End If

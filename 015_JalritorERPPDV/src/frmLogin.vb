@@ -73,6 +73,8 @@ Public Class frmLogin
                     ' ShowDialog blocks until the sales screen closes, and only then is the login
                     ' closed.
                     frmVenda.ShowDialog()
+                    ' Mono ignores Close on a disabled form, which would leave the login open.
+                    modiPDV.HabilitaForm(Me)
                     Me.Close()
                 End If
             End If
