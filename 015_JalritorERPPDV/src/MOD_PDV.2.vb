@@ -108,6 +108,13 @@ Partial Public Class MOD_PDV
 
                 End If
 
+                ' The reference field's search, which the web service takes as Referencia.
+                Dim Parametros As New List(Of SqlClient.SqlParameter)
+                If Referencia <> "" Then
+                    SQL += " And prod.Referencia = @Referencia "
+                    Parametros.Add(New SqlClient.SqlParameter("@Referencia", Referencia))
+                End If
+
                 Dim listBarra As List(Of ProdutoCodigoBarras) = Nothing
                 ' The barcode narrows the search only when the lookup finds products. An unknown
                 ' or non-numeric barcode adds no filter, so the other filters decide the result.
@@ -128,7 +135,7 @@ Partial Public Class MOD_PDV
                 'quando houver a descrição do produto, mostra os produtos de acordo com a similaridade na prioridade de cima para baixo.
                 If Descricao <> "" Then SQL += " Order By PATINDEX('" & Descricao.Split(" ")(0) & "%', prod.Descricao) Desc, prod.Descricao "
 
-                ds = modiDB.ConsultaSQLDataSet(SQL)
+                ds = modiDB.ConsultaSQLDataSet(SQL, Parametros.ToArray)
                 ' With exactly one product found and exactly one barcode match for it, the
                 ' barcode's grade type is copied into LoteSelecionar.
                 If ds.Tables(0).Rows.Count = 1 Then

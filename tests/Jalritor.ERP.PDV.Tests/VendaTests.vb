@@ -1,0 +1,147 @@
+Imports System.Reflection
+Imports Jalritor.ERP.PDV
+
+''' <summary>
+''' The jobs of the sale screen (frmVenda) after login, on the local database: its handlers are
+''' called as the controls raise them.
+''' </summary>
+Public Class VendaTests
+    Implements IClassFixture(Of TerminalComBanco)
+
+    Private ReadOnly Banco As TerminalComBanco
+
+    Public Sub New(Banco As TerminalComBanco)
+        Me.Banco = Banco
+    End Sub
+
+    Private Shared Sub Chama(Tela As Form, Metodo As String, Optional e As EventArgs = Nothing)
+        Tela.GetType().GetMethod(Metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Tela, {Tela, If(e, EventArgs.Empty)})
+    End Sub
+
+    Private Shared Sub Tecla(Tela As Form, Caixa As String, Texto As String)
+        Campo(Of TextBox)(Tela, Caixa).Text = Texto
+        Chama(Tela, Caixa & "_KeyPress", New KeyPressEventArgs(ChrW(Keys.Enter)))
+    End Sub
+
+    Private Shared Function Itens(Tela As frmVenda) As List(Of DataGridViewRow)
+        Return Campo(Of DataGridView)(Tela, "dgwVenda").Rows.Cast(Of DataGridViewRow).ToList
+    End Function
+
+    Private Shared Function Texto(Tela As Form, Rotulo As String) As String
+        Return Campo(Of Label)(Tela, Rotulo).Text
+    End Function
+
+    ''' <summary>
+    ''' Product by code, quantity and price as typed, then Add: one line on the grid and the totals.
+    ''' </summary>
+    Private Shared Sub Adiciona(Tela As frmVenda, Codigo As String, Quantidade As String, Optional DescontoAcrescimo As String = "")
+        Tecla(Tela, "txtProduto", Codigo)
+        Campo(Of TextBox)(Tela, "txtQuantidade").Text = Quantidade
+        Campo(Of TextBox)(Tela, "txtDescontoAcrescimo").Text = DescontoAcrescimo
+        Campo(Of Button)(Tela, "btnAdicionar").PerformClick()
+    End Sub
+
+    Private Function AbreVenda(Respostas As Dialogos) As frmVenda
+        Banco.Entra()
+        Dim Tela As New frmVenda
+        Tela.Show()
+        Return Tela
+    End Function
+
+    <Fact>
+    Public Sub ItemPorCodigo_EntraNaVendaComQuantidadeEPreco()
+        Using Respostas As New Dialogos, Tela = AbreVenda(Respostas)
+            Tecla(Tela, "txtProduto", "10")
+            Assert.Equal("Arroz 5kg", Texto(Tela, "lblDescricaoProdutos"))
+            Assert.Equal("25,50", Campo(Of TextBox)(Tela, "txtPreco").Text)
+            Campo(Of TextBox)(Tela, "txtQuantidade").Text = "2"
+            Campo(Of Button)(Tela, "btnAdicionar").PerformClick()
+
+            Assert.Equal(1, Itens(Tela).Count)
+            Assert.Equal("51,00", Texto(Tela, "lblValorTotalVenda"))
+            Assert.Empty(Respostas.Mensagens)
+            Assert.Empty(Respostas.Erros)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ItemPorReferencia_SelecionaOProduto()
+        Using Respostas As New Dialogos, Tela = AbreVenda(Respostas)
+            Tecla(Tela, "txtReferencia", "FJ1")
+            Assert.Equal("11", Texto(Tela, "lblCodProdutos"))
+            Assert.Equal("8,00", Campo(Of TextBox)(Tela, "txtPreco").Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DescricaoComVariosProdutos_MostraALista()
+        Using Respostas As New Dialogos, Tela = AbreVenda(Respostas)
+            Tecla(Tela, "txtProduto", "o")
+            Dim Lista = Campo(Of DataGridView)(Tela, "dgwProdutos")
+            Assert.True(Lista.Visible)
+            Assert.Equal(2, Lista.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+            Lista.CurrentCell = Lista.Rows(1).Cells(0)
+            Chama(Tela, "dgwProdutos_KeyDown", New KeyEventArgs(Keys.Enter))
+            Assert.False(Lista.Visible)
+            Assert.Equal(CStr(Lista.Rows(1).Cells("cod").Value), Texto(Tela, "lblCodProdutos"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EntradasErradas_DaoAsMensagensDoPrograma()
+        Using Respostas As New Dialogos, Tela = AbreVenda(Respostas)
+            Tecla(Tela, "txtProduto", "")
+            Tecla(Tela, "txtProduto", "999")
+            Adiciona(Tela, "10", "0")
+            Campo(Of Button)(Tela, "btnFinalizaVenda").PerformClick()
+
+            Assert.Equal({"Informe o código, o código de barras ou a descrição do produto.", "Produto não encontrado! Verifique.",
+                          "Quantidade inválida! Verifique.", "Nenhum produto na venda! Verifique."}, Respostas.Mensagens)
+            Assert.Empty(Itens(Tela))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CancelaItem_TiraALinhaERenumera()
+        Using Respostas As New Dialogos, Tela = AbreVenda(Respostas)
+            Adiciona(Tela, "10", "1")
+            Adiciona(Tela, "11", "3")
+            Campo(Of DataGridView)(Tela, "dgwVenda").CurrentCell = Itens(Tela)(0).Cells(0)
+            Campo(Of Button)(Tela, "btnCancelaItem").PerformClick()
+
+            Assert.Equal(1, Itens(Tela).Count)
+            Assert.Equal(1, CInt(Itens(Tela)(0).Cells("Item").Value))
+            Assert.Equal(11, CInt(Itens(Tela)(0).Cells("Codigo").Value))
+            Assert.Equal("24,00", Texto(Tela, "lblValorTotalVenda"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DescontoEAcrescimo_NoItemENaVenda()
+        Using Respostas As New Dialogos, Tela = AbreVenda(Respostas)
+            Adiciona(Tela, "10", "2", "-10")
+            Adiciona(Tela, "11", "1", "10")
+            ' 2 x 25,50 less 10% and 8,00 plus 10%
+            Assert.Equal("54,70", Texto(Tela, "lblValorTotalVenda"))
+
+            Campo(Of TextBox)(Tela, "txtDescontoGeral").Text = "10"
+            Assert.Equal("49,23", Texto(Tela, "lblValorTotalVendaLiquido"))
+            Assert.Empty(Respostas.Mensagens)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NovaVenda_DescartaOsItensDepoisDaConfirmacao()
+        Using Respostas As New Dialogos, Tela = AbreVenda(Respostas)
+            Adiciona(Tela, "10", "1")
+            Campo(Of TextBox)(Tela, "txtDescontoGeral").Text = "5"
+            Campo(Of Button)(Tela, "btnNovaVenda").PerformClick()
+
+            Assert.Equal({"Descartar a venda atual e iniciar uma nova?"}, Respostas.Mensagens)
+            Assert.Empty(Itens(Tela))
+            Assert.Equal("", Campo(Of TextBox)(Tela, "txtDescontoGeral").Text)
+            Assert.Equal("0,00", Texto(Tela, "lblValorTotalVenda"))
+        End Using
+    End Sub
+
+End Class
