@@ -302,7 +302,10 @@ Partial Public Class frmVenda
         ' The salesperson offered first is the employee of the logged user.
         Dim funcionarioLogado As Integer = CInt(modiPDV.RetornaZero(modiPDV.PegaCampo("TAB_Usuarios", "CodFuncionarios", modiPDV.Configuracao.CodUsuarioLogado)))
         Using fechamento As New frmVendaFechamento(funcionarioLogado, modiPDV.RetornaZero(txtDescontoGeral.Text))
-            If fechamento.ShowDialog(Me) = DialogResult.Yes Then NovaVenda() Else CarregaItensVenda()
+            ' FinalizaVenda closes with OK once the sale is recorded (Yes when its fiscal document
+            ' failed after that); leaving with Esc keeps the sale.
+            Dim resultado = fechamento.ShowDialog(Me)
+            If resultado = DialogResult.OK OrElse resultado = DialogResult.Yes Then NovaVenda() Else CarregaItensVenda()
         End Using
     End Sub
 

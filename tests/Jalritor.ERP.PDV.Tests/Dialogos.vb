@@ -37,7 +37,13 @@ Friend NotInheritable Class Dialogos
         Regras.Add(Function(f)
                        If Not TypeOf f Is T OrElse (Titulo IsNot Nothing AndAlso f.Text <> Titulo) Then Return False
                        ' Run from the message loop, so a window the action opens gets ticks too.
-                       f.BeginInvoke(Sub() Acao(CType(f, T)))
+                       f.BeginInvoke(Sub()
+                                         Try
+                                             Acao(CType(f, T))
+                                         Catch ex As Exception
+                                             Erros.Add(ex)
+                                         End Try
+                                     End Sub)
                        Return True
                    End Function)
     End Sub

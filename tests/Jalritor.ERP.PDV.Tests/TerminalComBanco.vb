@@ -22,7 +22,14 @@ Public NotInheritable Class TerminalComBanco
                          "Insert Into TAB_ProdutosPrecos (Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (1, 1, 10, 1, 25.50)",
                          "Insert Into TAB_ProdutosPrecos (Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (2, 1, 11, 1, 8)",
                          "Insert Into TAB_ProdutosEstoque (CodEmpresas, CodProdutos, EstoqueAtual) Values (1, 10, 100)",
-                         "Insert Into TAB_ProdutosEstoque (CodEmpresas, CodProdutos, EstoqueAtual) Values (1, 11, 40)"}
+                         "Insert Into TAB_ProdutosEstoque (CodEmpresas, CodProdutos, EstoqueAtual) Values (1, 11, 40)",
+                         "Insert Into TAB_Cidades (Cod, Descricao, Estado, CEP) Values (1, 'Curitiba', 'PR', '80000000')",
+                         "Insert Into TAB_Empresas (Cod, Descricao, CodCidades, RazaoSocial, CNPJ, InscricaoEstadual) Values (1, 'Loja', 1, 'Loja Ltda', '11222333000181', '1234567890')",
+                         "Insert Into TAB_Clientes (Cod, Descricao, TipoPessoa, CodCidades) Values (1, 'Consumidor Final', 0, 1)",
+                         "Insert Into TAB_Clientes (Cod, Descricao, TipoPessoa, CPF, LimiteCredito, CodCidades) Values (2, 'Maria Souza', 0, '52998224725', 1000, 1)",
+                         "Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, CodEmpresas) Values (1, 'Ana Vendedora', 1, 1)",
+                         "Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, CodEmpresas) Values (2, 'Rui Auxiliar', 1, 1)",
+                         "Insert Into TAB_NaturezaOperacao (Cod, Tipo, Descricao, ContasReceber, FormaPagamentoDinheiro, FormaPagamentoCheque, FormaPagamentoCartao, FormaPagamentoBoleto, FormaPagamentoAprazo) Values (1, 1, 'Venda', 1, 1, 1, 1, 1, 1)"}
             Assert.Equal("", Db.ExecutaSQLDBLocal(Comando))
         Next
     End Sub
@@ -34,6 +41,10 @@ Public NotInheritable Class TerminalComBanco
     Public Sub Entra(Optional Ajuste As Action(Of Entidades.Configuracoes) = Nothing)
         Terminal.Configura(Servidor, BaseDados, Sub(c)
                                                      c.CodTabelaPreco = 1
+                                                     c.CodClientesConsumidorFinal = 1
+                                                     c.CodVendedorPadrao = 1
+                                                     c.CodNaturezaOperacaoPadrao = 1
+                                                     c.Serie = "1"
                                                      If Ajuste IsNot Nothing Then Ajuste(c)
                                                  End Sub)
         For Each Arquivo In [Enum].GetValues(GetType(Entidades.Enumerados.pathArquivo)).Cast(Of Entidades.Enumerados.pathArquivo)

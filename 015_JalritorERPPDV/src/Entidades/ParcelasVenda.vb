@@ -55,9 +55,10 @@ Public Class ParcelasVenda
         Public Property Troco As Decimal
         ''' <summary>
         ''' An enum from the POS integration. XmlSerializer writes its member name, so renaming a
-        ''' member breaks files already saved.
+        ''' member breaks files already saved. Empty on a parcel not paid at a POS: the enum has no
+        ''' zero member, which XmlSerializer refuses to write.
         ''' </summary>
-        Public Property TipoPosTransacao As Integracoes.POS.Entidades.TipoPOS
+        Public Property TipoPosTransacao As Integracoes.POS.Entidades.TipoPOS?
         Public Property DataTransacaoPOS As String
         Public Property HoraTransacaoPOS As String
         Public Property TransacaoTEF As Boolean
