@@ -191,9 +191,12 @@ Partial Public Class frmVendaFechamento
     Private Sub txtVendedorAuxiliar_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtVendedorAuxiliar.KeyPress
         If e.KeyChar <> ChrW(Keys.Enter) Then Exit Sub
         e.Handled = True
-        modiPDV.MostraCombo(cmbVendedoresAuxiliar, txtVendedorAuxiliar.Text)
-        If modiPDV.RetornaBranco(cmbVendedoresAuxiliar.SelectedValue) <> txtVendedorAuxiliar.Text Then
+        ' The search walks the combo, whose SelectedIndexChanged rewrites the code typed here.
+        Dim codigo As String = txtVendedorAuxiliar.Text
+        modiPDV.MostraCombo(cmbVendedoresAuxiliar, codigo)
+        If modiPDV.RetornaBranco(cmbVendedoresAuxiliar.SelectedValue) <> codigo Then
             cmbVendedoresAuxiliar.SelectedIndex = -1
+            txtVendedorAuxiliar.Text = codigo
             lblErrosVenda.Text = "Atenção! Vendedor auxiliar não encontrado."
         Else
             cmbVendedoresAuxiliar.Select()

@@ -82,4 +82,112 @@ Public Class FechamentoTests
         Assert.Equal({(1, 51D)}, Gravada.Titulos.Rows.Cast(Of DataRow).Select(Function(r) (CInt(r("CodFormasPagamento")), CDec(r("Valor")))))
     End Sub
 
+    Private Shared Function Rotulo(Tela As Form, Nome As String) As String
+        Return Campo(Of Label)(Tela, Nome).Text
+    End Function
+
+    ''' <summary>
+    ''' Card (F7) pays what is missing as one card parcel; the sale is recorded with it.
+    ''' </summary>
+    <Fact>
+    Public Sub Cartao_GravaAParcelaDeCartao()
+        Using Respostas As New Dialogos
+            Using Venda = Fecha(Respostas, Sub(f)
+                                               Tecla(f, Keys.F7)
+                                               Tecla(f, Keys.F2)
+                                           End Sub, Sub(c) c.PreVenda = 1)
+                Assert.Empty(Respostas.Erros)
+                Assert.Empty(Respostas.Mensagens)
+            End Using
+        End Using
+        Assert.Equal({(3, 51D)}, PreVenda().Titulos.Rows.Cast(Of DataRow).Select(Function(r) (CInt(r("CodFormasPagamento")), CDec(r("Valor")))))
+    End Sub
+
+    ''' <summary>
+    ''' Instalments (F8) without a payment condition: one parcel in 30 days, which the consumer may
+    ''' not have.
+    ''' </summary>
+    <Fact>
+    Public Sub APrazo_UmaParcelaEm30DiasRecusadaAoConsumidor()
+        Using Respostas As New Dialogos
+            Dim Parcelas As String = ""
+            Using Venda = Fecha(Respostas, Sub(f)
+                                               Tecla(f, Keys.F8)
+                                               Parcelas = String.Join(";", Campo(Of DataGridView)(f, "dgwParcelas").Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("Data").Value & " " & r.Cells("Valor").Value))
+                                               Tecla(f, Keys.F2)
+                                           End Sub)
+                Assert.Equal(Today.AddDays(30).ToString("dd/MM/yyyy") & " 51,00", Parcelas)
+                Assert.Equal({"Atenção! Venda a Prazo não é permitida para consumidor final, verifique!"}, Respostas.Mensagens)
+                Assert.Empty(Respostas.Erros)
+                Assert.Single(Campo(Of DataGridView)(Venda, "dgwVenda").Rows)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Gift voucher (F12): the first press asks for the voucher code, an empty code is refused,
+    ''' a code pays what is missing.
+    ''' </summary>
+    <Fact>
+    Public Sub ValePresente_PedeOCodigoEPagaOQueFalta()
+        Using Respostas As New Dialogos
+            Dim Erro As String = "", Falta As String = ""
+            Using Venda = Fecha(Respostas, Sub(f)
+                                               Tecla(f, Keys.F12)
+                                               Tecla(f, Keys.F12)
+                                               Erro = Rotulo(f, "lblErrosVenda")
+                                               Campo(Of TextBox)(f, "txtIDValePresente").Text = "7"
+                                               Tecla(f, Keys.F12)
+                                               Falta = Rotulo(f, "lblFalta")
+                                           End Sub)
+                Assert.Equal("Atenção! Informe o código do vale presente.", Erro)
+                Assert.Equal("0,00", Falta)
+            End Using
+        End Using
+        Dim Parcelas As New List(Of Entidades.ParcelasVenda)
+        Entidades.Serializacao(Of Entidades.ParcelasVenda).Deserialize(Parcelas, Entidades.Enumerados.pathArquivo.ParcelasVenda)
+        Assert.Equal({(7, 51D, 7)}, Parcelas.Select(Function(p) (p.CodFormasPagamento, p.Valor, p.CodValesPresente)))
+    End Sub
+
+    ''' <summary>
+    ''' Totals of the closing screen: the sale screen's general discount, freight typed here, and
+    ''' the auxiliary salesperson picked by code (an unknown code is refused).
+    ''' </summary>
+    <Fact>
+    Public Sub DescontoGeralFreteEVendedorAuxiliar_EntramNoFechamento()
+        Using Respostas As New Dialogos
+            Dim Totais As String = "", Auxiliar As Object = Nothing, Erro As String = ""
+            Banco.Entra(Sub(c) c.SolicitarVendedorAuxiliar = True)
+            Using Venda As New frmVenda
+                Venda.Show()
+                Campo(Of TextBox)(Venda, "txtProduto").Text = "10"
+                Chama(Venda, "txtProduto_KeyPress", New KeyPressEventArgs(ChrW(Keys.Enter)))
+                Campo(Of TextBox)(Venda, "txtQuantidade").Text = "2"
+                Campo(Of Button)(Venda, "btnAdicionar").PerformClick()
+                Campo(Of TextBox)(Venda, "txtDescontoGeral").Text = "10"
+                Respostas.Quando(Of frmVendaFechamento)(Sub(f)
+                                                            Campo(Of TextBox)(f, "txtValorFrete").Text = "5"
+                                                            Chama(f, "txtValorFrete_KeyPress", New KeyPressEventArgs(ChrW(Keys.Enter)))
+                                                            Totais = Rotulo(f, "lblTotalDescontos") & " " & Rotulo(f, "lblTotalFrete") & " " & Rotulo(f, "lblValorLiquido")
+                                                            Campo(Of TextBox)(f, "txtVendedorAuxiliar").Text = "9"
+                                                            Chama(f, "txtVendedorAuxiliar_KeyPress", New KeyPressEventArgs(ChrW(Keys.Enter)))
+                                                            Erro = Rotulo(f, "lblErrosVenda")
+                                                            Campo(Of TextBox)(f, "txtVendedorAuxiliar").Text = "2"
+                                                            Chama(f, "txtVendedorAuxiliar_KeyPress", New KeyPressEventArgs(ChrW(Keys.Enter)))
+                                                            Auxiliar = Campo(Of ComboBox)(f, "cmbVendedoresAuxiliar").SelectedValue
+                                                            f.Close()
+                                                        End Sub)
+                Campo(Of Button)(Venda, "btnFinalizaVenda").PerformClick()
+            End Using
+            Assert.Empty(Respostas.Erros)
+            Assert.Equal("5,10 5,00 50,90", Totais)
+            Assert.Equal("Atenção! Vendedor auxiliar não encontrado.", Erro)
+            Assert.Equal(2, CInt(Auxiliar))
+        End Using
+        ' Left without finishing: the header keeps what was typed.
+        Dim Venda2 As New Entidades.Venda
+        Entidades.Serializacao(Of Entidades.Venda).Deserialize(Venda2, Entidades.Enumerados.pathArquivo.Venda)
+        Assert.Equal((5D, 2), (Venda2.ValorFrete, Venda2.CodFuncionariosAuxiliar))
+    End Sub
+
 End Class
