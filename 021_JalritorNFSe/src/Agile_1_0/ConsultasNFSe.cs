@@ -4,7 +4,7 @@ using Jalritor.NFS_e.UtilNfse;
 using System.Xml.Serialization;
 using System.Security.Cryptography.X509Certificates;
 using System.IO;
-using Jalritor.NFS_e.Agile_1_0.Serializacao;
+using servico_nfse = Jalritor.NFS_e.Agile_1_0.Serializacao.servico_nfse;
 using System;
 using System.Text;
 using Evvavex.Util;
