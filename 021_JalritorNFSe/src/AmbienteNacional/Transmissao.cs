@@ -49,7 +49,7 @@ namespace Jalritor.NFS_e.AmbienteNacional
             System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12;
             try
             {
-                Util.API.Comunicacao objComunicacao = new Util.API.Comunicacao(_servicoNFSe.URLRecepcionarLoteRPS, "/nfse", "");
+                Jalritor.Util.API.Comunicacao objComunicacao = new Jalritor.Util.API.Comunicacao(_servicoNFSe.URLRecepcionarLoteRPS, "/nfse", "");
                 objComunicacao.asCertificado(_certificado);
                 var strXmlRetorno = objComunicacao.PostJsonAsync(json, null);
 
@@ -82,7 +82,7 @@ namespace Jalritor.NFS_e.AmbienteNacional
             {
                 // The event path includes the access key, so chaveAcesso must be the same key the
                 // signed infPedReg refers to.
-                Util.API.Comunicacao objComunicacao = new Util.API.Comunicacao(_servicoNFSe.URLRecepcionarLoteRPS, "/nfse/" + chaveAcesso + "/eventos", "");
+                Jalritor.Util.API.Comunicacao objComunicacao = new Jalritor.Util.API.Comunicacao(_servicoNFSe.URLRecepcionarLoteRPS, "/nfse/" + chaveAcesso + "/eventos", "");
                 objComunicacao.asCertificado(_certificado);
 
                 var strJsonRetorno = objComunicacao.PostJsonAsync(json, null);
@@ -112,7 +112,7 @@ namespace Jalritor.NFS_e.AmbienteNacional
             string strXmlRetorno = string.Empty;
             try
             {
-                Util.API.Comunicacao objComunicacao = new Util.API.Comunicacao(_servicoNFSe.URLRecepcionarLoteRPS, "/nfse/" + chaveAcesso, "");
+                Jalritor.Util.API.Comunicacao objComunicacao = new Jalritor.Util.API.Comunicacao(_servicoNFSe.URLRecepcionarLoteRPS, "/nfse/" + chaveAcesso, "");
                 objComunicacao.asCertificado(_certificado);
                 strXmlRetorno = objComunicacao.GetAsync();
 
