@@ -6,6 +6,7 @@ using Xunit;
 
 namespace Jalritor.NFS_e.Tests
 {
+    [Collection("Fabrica")]
     public class ServicosNFSeTests
     {
         [Fact]

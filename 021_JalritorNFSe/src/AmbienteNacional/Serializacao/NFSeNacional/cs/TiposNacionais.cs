@@ -710,4 +710,32 @@ namespace Jalritor.NFS_e.AmbienteNacional.Serializacao.NFSeNacional.cs
         [XmlEnum("9")]
         Item9
     }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.sped.fazenda.gov.br/nfse")]
+    public enum TE101103XDesc
+    {
+        [XmlEnum("Solicitação de Análise Fiscal para Cancelamento de NFS-e")]
+        SolicitacaodeAnaliseFiscalparaCancelamentodeNFSe
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.sped.fazenda.gov.br/nfse")]
+    public enum TSCodJustAnaliseFiscalCanc
+    {
+        [XmlEnum("1")]
+        Item1,
+        [XmlEnum("2")]
+        Item2,
+        [XmlEnum("9")]
+        Item9
+    }
+
+    [Serializable]
+    [XmlType(Namespace = "http://www.sped.fazenda.gov.br/nfse")]
+    public enum TE105102XDesc
+    {
+        [XmlEnum("Cancelamento de NFS-e por Substituição")]
+        CancelamentodeNFSeporSubstituicao
+    }
 }
