@@ -69,181 +69,133 @@ namespace Jalritor.NFS_e.IssOnline_4R_2_0
         }
 
         /// <summary>
-        /// Starts from error with empty info, so every path that does not reach success leaves the
-        /// record marked as an error.
+        /// Faz o tratamento do Retorno(XML), para processar os resultados da consulta NFSe por RPS.
         /// </summary>
+        /// <param name="xmlRetorno">XML de retorno</param>
+        /// <param name="nfse">Entidade com a nota fiscal</param>
         private void ProcessaRetorno_NFSePorRPS(string xmlRetorno, CAD_NFSe nfse, Path_Arquivos path_Arquivos)
         {
-            xmlRetorno = Jalritor.NFS_e.UtilNfse.AjustaRetorno.RemoveCaracteresEspeciaisXML(xmlRetorno);
+            xmlRetorno = AjustaRetorno.RemoveCaracteresEspeciaisXML(xmlRetorno);
 
-            XmlDocument xmlDoc = new XmlDocument();
-            xmlDoc.LoadXml(xmlRetorno);
+            XmlDocument xmlRetornoDoc = new XmlDocument();
+            xmlRetornoDoc.LoadXml(xmlRetorno.ToString());
 
+            // Starts as an error with empty info. Success is set only once an InfNfse is found.
             nfse.Situacao = TipoSituacaoNFSe.Processado_Com_Erro;
             nfse.SituacaoInfo = "";
 
-            if (xmlDoc.GetElementsByTagName("ii:InfNfse").Count > 0)
+            if (xmlRetornoDoc.GetElementsByTagName("InfNfse").Count > 0)
             {
-                XmlNode inf_nfse = Jalritor.NFS_e.UtilNfse.XMLHelper.FindNode(xmlDoc.ChildNodes, "ii:InfNfse");
-                if (inf_nfse != null)
+                // FindNode walks the children of the document node, which contains the root
+                // element.
+                XmlNode infNfse = UtilNfse.XMLHelper.FindNode(((XmlNode)xmlRetornoDoc).ChildNodes, "InfNfse");
+
+                if (infNfse != null)
                 {
-                    // Guards against the case where a receipt with a zero customer document
-                    // returns another customer's invoice with the same number. A customer document
-                    // that does not match the one stored on the record aborts with a
-                    // duplicate-numbering error.
-                    XmlNode identTomador = Jalritor.NFS_e.UtilNfse.XMLHelper.FindNode(inf_nfse.ChildNodes, "ii:IdentificacaoTomador");
+                    XmlNode identificacaoTomador = UtilNfse.XMLHelper.FindNode(infNfse.ChildNodes, "IdentificacaoTomador");
 
-                    //Existe um caso onde caso o RPS esteja com o CNPJ do cliente como 0 (zero) o webservice pega a nota de outro cliente utilizansdo como critério o número da nota,
-                    //Porém no retorno no identificador do tomador tem o CNPJ do Tomador, então foi criado essa validação
-                    if (identTomador != null)
+                    if (identificacaoTomador != null)
                     {
-                        XmlNode id_cpf_cnpj = Jalritor.NFS_e.UtilNfse.XMLHelper.FindNode(identTomador.ChildNodes, "ii:CpfCnpj");
+                        XmlNode cpfCnpj = UtilNfse.XMLHelper.FindNode(identificacaoTomador.ChildNodes, "CpfCnpj");
 
-                        if (id_cpf_cnpj != null)
-                        {                            
-                            string cpfCNPJ_Tomador = string.Empty;
+                        if (cpfCnpj != null)
+                        {
+                            string cpfCnpjRetorno = string.Empty;
 
-                            XmlNode id_cpf = Jalritor.NFS_e.UtilNfse.XMLHelper.FindNode(id_cpf_cnpj.ChildNodes, "ii:Cpf");
-                            if (id_cpf != null)
+                            XmlNode cpf = UtilNfse.XMLHelper.FindNode(cpfCnpj.ChildNodes, "Cpf");
+                            if (cpf != null)
                             {
-                                if (!string.IsNullOrEmpty(id_cpf.InnerText))
-                                    cpfCNPJ_Tomador = id_cpf.InnerText;
+                                if (!string.IsNullOrEmpty(cpf.InnerText))
+                                    cpfCnpjRetorno = cpf.InnerText;
                             }
 
-                            XmlNode id_cnpj = Jalritor.NFS_e.UtilNfse.XMLHelper.FindNode(id_cpf_cnpj.ChildNodes, "ii:Cnpj");
-                            if (id_cnpj != null)
+                            XmlNode cnpj = UtilNfse.XMLHelper.FindNode(cpfCnpj.ChildNodes, "Cnpj");
+                            if (cnpj != null)
                             {
-                                // When both Cpf and Cnpj are present, Cnpj wins because it is read
-                                // last.
-                                if (!string.IsNullOrEmpty(id_cnpj.InnerText))
-                                    cpfCNPJ_Tomador = id_cnpj.InnerText;
+                                if (!string.IsNullOrEmpty(cnpj.InnerText))
+                                    cpfCnpjRetorno = cnpj.InnerText;
                             }
 
-                            if (!string.IsNullOrEmpty(cpfCNPJ_Tomador))
+                            if (!string.IsNullOrEmpty(cpfCnpjRetorno))
                             {
-                                if (!cpfCNPJ_Tomador.Equals(nfse.Cli_CPF_CNPJ))
-                                    throw new NFSeCustomException(String.Format("Número de RPS: {0}, Série: {1} já utilizado. Verifique a configuração de numeração da nota!", nfse.NumeroNota, nfse.SerieRPS));
+                                // A returned taker whose CPF/CNPJ differs from this invoice's
+                                // client means this RPS number and series already belong to
+                                // another invoice.
+                                if (!cpfCnpjRetorno.Equals(nfse.Cli_CPF_CNPJ))
+                                    throw new NFSeCustomException("Número de RPS: " + nfse.NumeroNota + ", Série: " + nfse.SerieRPS + " já utilizado. Verifique a configuração de numeração da nota!");
                             }
                         }
                     }
 
+                    // Numero is expected under InfNfse, because InnerText is read without a null
+                    // check.
+                    string numeroNota = UtilNfse.XMLHelper.FindNode(infNfse.ChildNodes, "Numero").InnerText;
 
-                    // Assumes every InfNfse holds a Numero, and FindNode returning null here
-                    // throws. An empty number keeps the previous NumeroNFSe.
-                    string numero = Jalritor.NFS_e.UtilNfse.XMLHelper.FindNode(inf_nfse.ChildNodes, "ii:Numero").InnerText;
-                    if (!string.IsNullOrEmpty(numero))
-                        nfse.NumeroNFSe = numero;
+                    if (!string.IsNullOrEmpty(numeroNota))
+                        nfse.NumeroNFSe = numeroNota;
                 }
-
                 nfse.Situacao = TipoSituacaoNFSe.Processado_Com_Sucesso;
                 nfse.SituacaoInfo = "4 - Processado com Sucesso;";
                 nfse.RetornoXML = xmlRetorno;
-
-                if (xmlDoc.GetElementsByTagName("ii:CodigoVerificacao").Count > 0)
-                    nfse.Codigo_Verificacao = xmlDoc.GetElementsByTagName("ii:CodigoVerificacao")[0].InnerText;
-
-                if (xmlDoc.GetElementsByTagName("ii:OutrasInformacoes").Count > 0)
+                if (xmlRetornoDoc.GetElementsByTagName("CodigoVerificacao").Count > 0)
+                    nfse.Codigo_Verificacao = xmlRetornoDoc.GetElementsByTagName("CodigoVerificacao")[0].InnerText;
+                if (xmlRetornoDoc.GetElementsByTagName("OutrasInformacoes").Count > 0)
                 {
-                    string outrasInfo = xmlDoc.GetElementsByTagName("ii:OutrasInformacoes")[0].InnerText;
+                    string valorOutrasInformacoes = xmlRetornoDoc.GetElementsByTagName("OutrasInformacoes")[0].InnerText;
 
-                    // Contains throws if MensagemAdicional is null. The text is appended only
-                    // once, so repeated queries do not duplicate it.
-                    if (!nfse.MensagemAdicional.Contains(outrasInfo))   
-                        nfse.MensagemAdicional += String.Format(" {0}", outrasInfo);
+                    // The check keeps repeated queries from appending the same text twice.
+                    // MensagemAdicional must not be null here.
+                    if (!nfse.MensagemAdicional.Contains(valorOutrasInformacoes))
+                        nfse.MensagemAdicional += string.Format(" {0}", valorOutrasInformacoes);
 
-                    nfse.OutrasInformacoes = outrasInfo;
-                    nfse.LinkNfse = outrasInfo;
+                    nfse.OutrasInformacoes = valorOutrasInformacoes;
+
+                    // OutrasInformacoes is stored as the invoice link as well.
+                    nfse.LinkNfse = valorOutrasInformacoes;
                 }
 
-                // Named from the issued number. If no number was returned, the name uses whatever
-                // NumeroNFSe already held.
-                string nomeArquivo = String.Format("NFSe_{0}_{1}.xml", nfse.NumeroNFSe, nfse.CodEmpresas);
+                // The file name uses NumeroNFSe as set above, or its earlier value when Numero
+                // came back empty.
+                string arquivo = string.Format("NFSe_{0}_{1}.xml", nfse.NumeroNFSe, nfse.CodEmpresas);
+                string pathDestino = path_Arquivos.NFSe_Distribuicao + @"\" + arquivo;
 
-                string path = path_Arquivos.NFSe_Distribuicao + @"\" + nomeArquivo;
+                string VAL_XML_EXTRAIDO = string.Empty;
+                if (xmlRetornoDoc.GetElementsByTagName("Nfse").Count > 0)
+                    VAL_XML_EXTRAIDO = xmlRetornoDoc.GetElementsByTagName("Nfse").Item(0).OuterXml;
 
-                string xmlNFSe = string.Empty;
-                if (xmlDoc.GetElementsByTagName("ii:Nfse").Count > 0)
-                    xmlNFSe = xmlDoc.GetElementsByTagName("ii:Nfse").Item(0).OuterXml;
-
-                if (!string.IsNullOrEmpty(xmlNFSe))
+                if (!string.IsNullOrEmpty(VAL_XML_EXTRAIDO))
                 {
-                    // From this point xmlDoc holds only the Nfse element, so the tax values below
-                    // are read from it. If there is no Nfse element, they are read from the full
-                    // reply instead.
-                    xmlDoc.LoadXml(xmlNFSe);
-                    xmlDoc.Save(path);
+                    // Reloads the document with only the Nfse element, so the tax values below are
+                    // read from inside that element alone.
+                    xmlRetornoDoc.LoadXml(VAL_XML_EXTRAIDO);
+                    xmlRetornoDoc.Save(pathDestino);
                 }
 
-                //Dados finais da Nota
-                if (xmlDoc.GetElementsByTagName("ii:Aliquota").Count > 0)
+                #region Ajustando Retorno.
+
+                if (xmlRetornoDoc.GetElementsByTagName("Aliquota").Count > 0)
                 {
-                    nfse.Ret_Aliquota = Jalritor.NFS_e.UtilNfse.ConversorHelper.RetornaValorDecimal(xmlDoc.GetElementsByTagName("ii:Aliquota")[0].InnerText);
+                    nfse.Ret_Aliquota = ConversorHelper.RetornaValorDecimal(xmlRetornoDoc.GetElementsByTagName("Aliquota")[0].InnerText);
                 }
-                if (xmlDoc.GetElementsByTagName("ii:ValorIss").Count > 0)
+                if (xmlRetornoDoc.GetElementsByTagName("ValorIss").Count > 0)
                 {
-                    nfse.Ret_ValorIss = Jalritor.NFS_e.UtilNfse.ConversorHelper.RetornaValorDecimal(xmlDoc.GetElementsByTagName("ii:ValorIss")[0].InnerText);
+                    nfse.Ret_ValorIss = ConversorHelper.RetornaValorDecimal(xmlRetornoDoc.GetElementsByTagName("ValorIss")[0].InnerText);
                 }
-                if (xmlDoc.GetElementsByTagName("ii:BaseCalculo").Count > 0)
+                if (xmlRetornoDoc.GetElementsByTagName("BaseCalculo").Count > 0)
                 {
-                    nfse.Ret_BaseCalculo = Jalritor.NFS_e.UtilNfse.ConversorHelper.RetornaValorDecimal(xmlDoc.GetElementsByTagName("ii:BaseCalculo")[0].InnerText);
+                    nfse.Ret_BaseCalculo = ConversorHelper.RetornaValorDecimal(xmlRetornoDoc.GetElementsByTagName("BaseCalculo")[0].InnerText);
                 }
-
-                if (xmlDoc.GetElementsByTagName("ii:ValorLiquidoNfse").Count > 0)
+                if (xmlRetornoDoc.GetElementsByTagName("ValorLiquidoNfse").Count > 0)
                 {
-                    nfse.Ret_ValorTotalLiquido = Jalritor.NFS_e.UtilNfse.ConversorHelper.RetornaValorDecimal(xmlDoc.GetElementsByTagName("ii:ValorLiquidoNfse")[0].InnerText);
+                    nfse.Ret_ValorTotalLiquido = ConversorHelper.RetornaValorDecimal(xmlRetornoDoc.GetElementsByTagName("ValorLiquidoNfse")[0].InnerText);
                 }
-
-            }
-            else if (xmlDoc.GetElementsByTagName("ii:Codigo").Count > 0)
-            {
-                #region Tratamento "Código - Mensagem - Correção"
-
-                string cod = string.Empty;
-                string msg = string.Empty;
-                string corr = string.Empty;
-
-                for (int i = xmlDoc.GetElementsByTagName("ii:Codigo").Count, ix = 0; ix < i; ix++)
-                {
-                    cod = xmlDoc.GetElementsByTagName("ii:Codigo")[ix].InnerText;
-                    msg = xmlDoc.GetElementsByTagName("ii:Mensagem")[ix].InnerText;
-
-                    corr = string.Empty;
-
-                    if (xmlDoc.GetElementsByTagName("ii:Correcao").Count > 0)
-                        corr = xmlDoc.GetElementsByTagName("ii:Correcao")[ix].InnerText;
-
-                    if (ix > 0)
-                        nfse.SituacaoInfo += Environment.NewLine;
-
-                    nfse.SituacaoInfo += String.Format("Erro:{0} | Mensagem:{1} | Correção:{2}", cod, msg, corr);
-                }
-
-                // As in the batch reply, only the last code decides. Here E92 or E178 sets the
-                // record to waiting.
-                if (cod.Equals("E92") || cod.Equals("E178"))
-                {
-                    //Gerou RPS
-                    //Situacao 1 - Gerado com Sucesso hora de CONVERTER
-                    nfse.Situacao = TipoSituacaoNFSe.Aguardando;
-                    nfse.SituacaoInfo = "RPS gerado com sucesso, aguardando a conversão da NFSe.";
-                }
-
-                if (cod.Equals("E10") || cod.Equals("E010"))
-                {
-                    // Only the message changes for these codes, so the status stays as an error,
-                    // unlike the batch path.
-                    nfse.SituacaoInfo = "4 – Processado com Sucesso;";
-                }
-
                 #endregion
             }
             else
             {
-                // A reply with neither an invoice nor error codes cannot be matched to the
-                // receipt, so it is raised instead of being stored.
-                throw new NFSeCustomException(String.Format("O serviço municipal requisitado não retornou a NFSe solicitada. RPs(Número NF): {0}, Série: {1}. Contate o Suporte!", nfse.NumeroNota, nfse.SerieRPS));
+                // Thrown when the reply has no InfNfse. Situacao is left as Processado_Com_Erro.
+                throw new NFSeCustomException("O serviço municipal requisitado não retornou a NFSe solicitada. RPs(Número NF): " + nfse.NumeroNota + ", Série: " + nfse.SerieRPS + ". Contate o Suporte!");
             }
-
         }
 
         private Jalritor.NFS_e.IssOnline_4R_2_0.Serializacao.ConsultarNfseRpsEnvio Gera_NFSePorRPS(CAD_NFSe nfse)
