@@ -43,6 +43,7 @@ namespace Jalritor.NFS_e.Tests
                 Cod_Servico = "01.07",
                 Cod_TributacaoMunicipio = "0107",
                 IncidenciaISSQN = "D",
+                ResponsavelRetencaoISSQN = "T",
                 Valor_Total_Servicos = 1000m,
                 Base_Calculo = 1000m,
                 AliquotaISS = 2m,
