@@ -112,7 +112,7 @@ namespace Jalritor.NFS_e.AmbienteNacional
             };
             serv.cServ = new TCCServ
             {
-                cTribNac = SomenteNumeros(nfse.Cod_Servico).PadLeft(6, '0'),
+                cTribNac = CodigoTributacaoNacional(nfse.Cod_Servico),
                 cTribMun = string.IsNullOrWhiteSpace(nfse.Cod_TributacaoMunicipio) ? null : nfse.Cod_TributacaoMunicipio,
                 xDescServ = MontarDescricaoProdutosHelper.MontaDescricao(nfse, false)
             };
@@ -142,6 +142,17 @@ namespace Jalritor.NFS_e.AmbienteNacional
                 case "9": return TSRegEspTrib.Item9;
                 default: return TSRegEspTrib.Item0;
             }
+        }
+
+        /// <summary>
+        /// The national code has six digits: item and subitem of the LC 116 list and the
+        /// desdobramento. A list code with item and subitem only ("01.07") takes the first
+        /// desdobramento ("010701").
+        /// </summary>
+        private static string CodigoTributacaoNacional(string codigoServico)
+        {
+            string digitos = SomenteNumeros(codigoServico);
+            return digitos.Length >= 6 ? digitos.Substring(0, 6) : digitos.PadLeft(4, '0') + "01";
         }
 
         private static string Valor(decimal valor)
