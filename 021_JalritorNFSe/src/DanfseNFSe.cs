@@ -363,7 +363,7 @@ namespace Jalritor.NFS_e
                 codigoBarra.GenerateChecksum = true;
                 codigoBarra.StartStopText = true;
                 codigoBarra.Code = _nfse.Codigo_Verificacao;
-                Bitmap bm = new Bitmap(codigoBarra.CreateDrawingImage(Color.Black, Color.White));
+                Bitmap bm = new Bitmap(new MemoryStream(SkiaSharp.SKImage.FromBitmap(codigoBarra.CreateDrawingImage(Color.Black, Color.White)).Encode(SkiaSharp.SKEncodedImageFormat.Png, 100).ToArray()));
 
                 MemoryStream msBarCode = new MemoryStream();
                 bm.Save(msBarCode, ImageFormat.Jpeg);

@@ -15,5 +15,7 @@ namespace Jalritor.NFS_e.Entidade
         public virtual decimal Valor { get; set; }
         public virtual int TipoFormaPagamento { get; set; }
         public virtual int TipoCartao { get; set; }
+        /// <summary>The down payment (paid at sight), which the DANFSe prints apart from the dated installments.</summary>
+        public virtual bool Entrada { get; set; }
     }
 }
