@@ -1,6 +1,7 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.ConfiguracoesSprints.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Linq;

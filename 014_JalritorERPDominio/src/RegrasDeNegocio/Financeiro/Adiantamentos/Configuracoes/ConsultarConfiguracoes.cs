@@ -1,6 +1,7 @@
 using LinqKit;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Adiantamentos.Configuracoes.Entidades;
 using System;
 using System.Linq;
 using System.Linq.Expressions;

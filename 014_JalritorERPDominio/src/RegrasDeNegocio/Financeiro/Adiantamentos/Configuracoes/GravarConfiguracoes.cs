@@ -1,5 +1,6 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Adiantamentos.Configuracoes.Entidades;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Data;

@@ -1,3 +1,4 @@
+using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.ConfiguracoesSprints.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 
