@@ -1,6 +1,7 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCentrosCusto;
 using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos

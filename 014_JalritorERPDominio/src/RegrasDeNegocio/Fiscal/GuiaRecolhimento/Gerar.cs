@@ -1,6 +1,7 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCentrosCusto.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaICMS;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaICMS.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento.Entidades;

@@ -1,3 +1,4 @@
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCentrosCusto.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 using System.Collections.Generic;
