@@ -150,8 +150,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades
                             formacaoCusto += "(+)Valor Unitário: " + FormatHelper.Valor(EstoqueKardexHistoricoCusto.ValorUnitario, 2, 4) + "<br />";
                     }
 
-                    if (EstoqueKardexHistoricoCusto.ValorUnitario > 0)
-                        formacaoCusto += "(+)Valor Unitário: " + FormatHelper.Valor(EstoqueKardexHistoricoCusto.ValorUnitario, 2, 4) + "<br />";
                     if (EstoqueKardexHistoricoCusto.ValorFrete > 0)
                         formacaoCusto += "(+)Valor Frete: " + FormatHelper.Valor(EstoqueKardexHistoricoCusto.ValorFrete, 2, 4) + "<br />";
                     if (EstoqueKardexHistoricoCusto.ValorFreteCTE > 0)
