@@ -1,9 +1,9 @@
-namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto
+namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
 {
     using System;
     using System.Collections.Generic;
     using System.Linq;
-    using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Entidades;
+    using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;
     using Jalritor.ERP.Dominio.Repositorio;
     using Jalritor.ERP.Dominio.Repositorio.ModelERP;
     using Jalritor.Util.UI.Mensagens.Exception;
