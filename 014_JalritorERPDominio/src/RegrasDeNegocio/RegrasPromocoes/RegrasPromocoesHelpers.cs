@@ -110,6 +110,20 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
             return grupos;
         }
 
+        /// <summary>
+        /// Units already sold under a promotion rule: the order, pre-sale and service-order items
+        /// that carry it, less the items of the sale being priced (given per source), whose
+        /// quantities the engine counts itself.
+        /// </summary>
+        public int RetornaQuantidadeItensVendidos(int codRegrasPromocoes, List<int> codPedidosItens, List<int> codPreVendaItens, List<int> codOrdensServicosItens)
+        {
+            decimal pedidos = _db.TAB_PedidosItens.Where(it => it.CodRegrasPromocoes == codRegrasPromocoes && !codPedidosItens.Contains(it.Cod)).Sum(it => it.Quantidade) ?? 0;
+            decimal preVendas = _db.TAB_PreVendaItens.Where(it => it.CodRegrasPromocoes == codRegrasPromocoes && !codPreVendaItens.Contains(it.Cod)).Sum(it => it.Quantidade) ?? 0;
+            decimal ordensServicos = _db.TAB_OrdensServicosNewProdutos.Where(it => it.CodRegrasPromocoes == codRegrasPromocoes && !codOrdensServicosItens.Contains(it.Cod)).Sum(it => it.Quantidade) ?? 0;
+
+            return (int)(pedidos + preVendas + ordensServicos);
+        }
+
         public decimal CalculaValorTotal(decimal quantidade, decimal? valorUnitario, decimal? percentualDesconto, decimal? valorDescontoUnitario, decimal? valorDescontoPromocaoUnitario, decimal? valorAcrescimoUnitario)
         {
             // Each step is rounded to 2 places on its own, and null amounts count as zero.
