@@ -9,6 +9,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
     using Jalritor.Util.UI.Mensagens.Exception;
     using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro;
     using Jalritor.Util;
+    using Evvavex.Util;
     using System.Data.Entity;
     public class Estoque
     {
@@ -259,7 +260,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
                 db.SaveChanges();
             return ret;
         }
-        private void AtualizaKardex(int CodEmpresas, byte TipoEstoque, int CodProdutos, string Lote, decimal Quantidade, decimal EstoqueAtual, decimal Custo, decimal CustoMedio, DateTime Data, int CodClientes, int CodNotas, int NumeroNota, TipoAcertoEstoque TipoAcertoEstoque, String Motivo, Boolean Cancelamento = false, int CodPacking = 0, int CodProducoesSementes = 0, int CodProducoes = 0, int CodProducao = 0, int CodAgroAtividades = 0, bool DescarteProducaoSemente = false)
+        private void AtualizaKardex(int CodEmpresas, byte TipoEstoque, int CodProdutos, string Lote, decimal Quantidade, decimal EstoqueAtual, decimal Custo, decimal CustoMedio, DateTime Data, int CodClientes, int CodNotas, long NumeroNota, TipoAcertoEstoque TipoAcertoEstoque, String Motivo, Boolean Cancelamento = false, int CodPacking = 0, int CodProducoesSementes = 0, int CodProducoes = 0, int CodProducao = 0, int CodAgroAtividades = 0, bool DescarteProducaoSemente = false)
         {
             TAB_Kardex kar = new TAB_Kardex();
             kar.CodEmpresas = CodEmpresas;

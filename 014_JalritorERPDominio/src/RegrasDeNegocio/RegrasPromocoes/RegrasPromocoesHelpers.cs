@@ -124,7 +124,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
             return (int)(pedidos + preVendas + ordensServicos);
         }
 
-        public decimal CalculaValorTotal(decimal quantidade, decimal? valorUnitario, decimal? percentualDesconto, decimal? valorDescontoUnitario, decimal? valorDescontoPromocaoUnitario, decimal? valorAcrescimoUnitario)
+        public decimal CalculaValorTotal(decimal quantidade, decimal? valorUnitario, decimal? percentualDesconto, decimal? valorDescontoUnitario, decimal? valorDescontoPromocaoUnitario, decimal? valorAcrescimoUnitario = null)
         {
             // Each step is rounded to 2 places on its own, and null amounts count as zero.
             decimal valorTotal = ConversorHelper.Round(quantidade * (valorUnitario ?? 0), 2);

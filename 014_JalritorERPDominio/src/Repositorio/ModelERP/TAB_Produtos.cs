@@ -121,7 +121,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int CodProdutosCategoriaFiscal { get; set; }
 		public int? CodProdutoPai { get; set; }
 		public string Descricao { get; set; }
-		public bool Ativo { get; set; }
+		public bool? Ativo { get; set; }
 		public int? PermiteVendaFracionada { get; set; }
 
 		public virtual TAB_CamposEspecificosConfigurador TAB_CamposEspecificosConfigurador_Venda { get; set; }

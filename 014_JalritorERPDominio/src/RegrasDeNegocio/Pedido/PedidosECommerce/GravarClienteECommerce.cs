@@ -27,7 +27,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce
                 this.db = db;
         }
 
-        public TAB_Clientes Gravar(Integracoes.ECommerces.Entidades.Pedido pedido, int? codEcommerce = null, Int32 codClientes = 0)
+        public TAB_Clientes Gravar(Jalritor.Integracoes.ECommerces.Entidades.Pedido pedido, int? codEcommerce = null, Int32 codClientes = 0)
         {
             MV_Clientes cliente = new MV_Clientes();
 
@@ -278,7 +278,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce
         /// throws. For the billing address only the street, complement and district are
         /// upper-cased.
         /// </summary>
-        private void ConverteMaiusculas(Integracoes.ECommerces.Entidades.Pedido pedido)
+        private void ConverteMaiusculas(Jalritor.Integracoes.ECommerces.Entidades.Pedido pedido)
         {
             pedido.Comprador.Nome = pedido.Comprador.Nome.ToUpper();
             pedido.Comprador.EnderecoDefault.Logradouro = pedido.Comprador.EnderecoDefault.Logradouro.ToUpper();

@@ -1,7 +1,5 @@
 using LinqKit;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Historico;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Historico.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
@@ -11,7 +9,6 @@ using System.Collections.Generic;
 using System.Data.Entity;
 using System.Data.Entity.Core.Objects;
 using System.Linq;
-using static Jalritor.ERP.Dominio.RepositorioORM.Dao;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
 {

@@ -5,6 +5,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegras.E
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;
+using Evvavex.Util;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -5,6 +5,7 @@ using Jalritor.Util.UI.Mensagens;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.ComponentModel.DataAnnotations;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.Entidades;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegras.Entidades
 {
