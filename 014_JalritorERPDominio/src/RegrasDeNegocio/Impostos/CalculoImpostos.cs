@@ -12,6 +12,8 @@ using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
 {
+    using ItemVenda = Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.Entidades.ItemVenda;
+
     public partial class CalculoImpostos
     {
         protected DataBaseEntities db;
@@ -20,7 +22,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
         private Jalritor.Impostos.Impostos.Venda Venda;
 
 
-        private Graos.Graos graos = new Graos.Graos(null);
+       private Graos.Graos graos = new Graos.Graos(null);
         public CalculoImpostos(DataBaseEntities db)
         {
             this.db = db;

@@ -14,6 +14,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		}
 
 		public int Cod { get; set; }
+		public string Descricao { get; set; }
+		public DateTime DataInicio { get; set; }
+		public DateTime DataFim { get; set; }
 
 		public virtual ICollection<Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Tarefas> TAB_Tarefas { get; set; }
 		public virtual ICollection<crm_TAB_Atividades> crm_TAB_Atividades { get; set; }

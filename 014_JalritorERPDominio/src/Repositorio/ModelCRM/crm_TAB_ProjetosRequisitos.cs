@@ -9,7 +9,25 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 	{
 		public int Cod { get; set; }
 		public int CodProjetos { get; set; }
+		public string Descricao { get; set; }
+		public Prioridades Prioridade { get; set; }
+		public string Texto { get; set; }
 
 		public virtual crm_TAB_Projetos crm_TAB_Projetos { get; set; }
+
+		/// <summary>
+		/// Priority of a project requirement, on the scale of the model's Prioridade (1 = lowest).
+		/// </summary>
+		public enum Prioridades
+		{
+			[System.ComponentModel.Description("Baixa")]
+			Baixa = 1,
+
+			[System.ComponentModel.Description("Média")]
+			Media = 2,
+
+			[System.ComponentModel.Description("Alta")]
+			Alta = 3
+		}
 	}
 }

@@ -17,7 +17,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaICMS.Entidades
 
         public DateTime? DataFinal { get; set; }
 
-        public Integracoes.GuiaRecolhimento.Enumerados.TipoICMS TipoApuracao { get; set; }
+        public Jalritor.Integracoes.GuiaRecolhimento.Enumerados.TipoICMS TipoApuracao { get; set; }
 
         public string Estado { get; set; }
 

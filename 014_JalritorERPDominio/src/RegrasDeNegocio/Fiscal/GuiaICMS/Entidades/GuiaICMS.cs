@@ -20,7 +20,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaICMS.Entidades
         /// </summary>
         public int? CodFinanceiroTitulos { get; set; }
 
-        public Integracoes.GuiaRecolhimento.Enumerados.TipoICMS Tipo { get; set; }
+        public Jalritor.Integracoes.GuiaRecolhimento.Enumerados.TipoICMS Tipo { get; set; }
 
         public DateTime? Data { get; set; }
 
