@@ -1,11 +1,14 @@
 // Entity class written from its map (crm_TAB_AtividadesMap.cs) and its users.
 using System;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades.Entidades;
+using Jalritor.Util;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public partial class crm_TAB_Atividades
+	public partial class crm_TAB_Atividades : EntidadeRN
 	{
 		public crm_TAB_Atividades()
 		{
@@ -34,6 +37,16 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		public int? CodAtividadesTipos { get; set; }
 		public int? CodAtividadesPrioridades { get; set; }
 		public int? CodProjetosEtapas { get; set; }
+		public string Descricao { get; set; }
+		public string DescricaoInterna { get; set; }
+		public string Analise { get; set; }
+		public string Solucao { get; set; }
+		public bool? Finalizada { get; set; }
+		public int? IdIntegracaoAzureDevops { get; set; }
+		public int? CodProdutos { get; set; }
+		public int? CodProdutosItem { get; set; }
+		public int? CodProdutosSubItem { get; set; }
+		public int? CodProdutosQuartoNivel { get; set; }
 
 		public virtual crm_TAB_AtividadesGrupos crm_TAB_AtividadesGrupos { get; set; }
 		public virtual crm_TAB_AtividadesPrioridades crm_TAB_AtividadesPrioridades { get; set; }
@@ -56,5 +69,16 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		public virtual ICollection<crm_TAB_AtividadesParticipantes> crm_TAB_AtividadesParticipantes { get; set; }
 		public virtual ICollection<crm_TAB_AtividadesProdutos> crm_TAB_AtividadesProdutos { get; set; }
 		public virtual ICollection<crm_TAB_AtividadesVinculos> crm_TAB_AtividadesVinculos { get; set; }
+
+		/// <summary>
+		/// Runs the activity's validation for the operation before the caller saves it; origem tells
+		/// the screen or integration the change came from.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db, Origem origem)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

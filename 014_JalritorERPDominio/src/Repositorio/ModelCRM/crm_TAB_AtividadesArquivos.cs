@@ -1,15 +1,30 @@
 // Entity class written from its map (crm_TAB_AtividadesArquivosMap.cs) and its users.
 using System;
+using Jalritor.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public partial class crm_TAB_AtividadesArquivos
+	public partial class crm_TAB_AtividadesArquivos : EntidadeRN
 	{
 		public int Cod { get; set; }
 		public int? CodAtividades { get; set; }
+		public int? CodUsuarios { get; set; }
+		public string Descricao { get; set; }
+		public string NomeArquivo { get; set; }
 
 		public virtual crm_TAB_Atividades crm_TAB_Atividades { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

@@ -9,6 +9,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 	{
 		public int Cod { get; set; }
 		public int CodBibliotecaConteudo { get; set; }
+		public int? CodUsuarios { get; set; }
+		public int? CodAtividades { get; set; }
 
 		public virtual crm_TAB_BibliotecaConteudo crm_TAB_BibliotecaConteudo { get; set; }
 	}

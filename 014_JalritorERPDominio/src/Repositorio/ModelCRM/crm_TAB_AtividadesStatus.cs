@@ -21,6 +21,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 
 		public int Cod { get; set; }
 		public int CodAtividadesGrupos { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual crm_TAB_AtividadesGrupos TAB_AtividadesGrupos { get; set; }
 		public virtual ICollection<crm_TAB_AtividadesGrupos> crm_TAB_AtividadesGrupos_AtividadeAberta { get; set; }

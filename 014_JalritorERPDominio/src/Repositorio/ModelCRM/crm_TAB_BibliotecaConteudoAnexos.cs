@@ -1,15 +1,29 @@
 // Entity class written from its map (crm_TAB_BibliotecaConteudoAnexosMap.cs) and its users.
 using System;
+using Jalritor.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public partial class crm_TAB_BibliotecaConteudoAnexos
+	public partial class crm_TAB_BibliotecaConteudoAnexos : EntidadeRN
 	{
 		public int Cod { get; set; }
 		public int CodBibliotecaConteudo { get; set; }
+		public string Descricao { get; set; }
+		public string Arquivo { get; set; }
 
 		public virtual crm_TAB_BibliotecaConteudo crm_TAB_BibliotecaConteudo { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

@@ -1,11 +1,13 @@
 // Entity class written from its map (crm_TAB_BibliotecaConteudoRelacionadasMap.cs) and its users.
 using System;
+using Jalritor.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public partial class crm_TAB_BibliotecaConteudoRelacionadas
+	public partial class crm_TAB_BibliotecaConteudoRelacionadas : EntidadeRN
 	{
 		public int Cod { get; set; }
 		public int CodBibliotecaConteudo { get; set; }
@@ -13,5 +15,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 
 		public virtual crm_TAB_BibliotecaConteudo crm_TAB_BibliotecaConteudo { get; set; }
 		public virtual crm_TAB_BibliotecaConteudo crm_TAB_BibliotecaConteudo_Relacionada { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

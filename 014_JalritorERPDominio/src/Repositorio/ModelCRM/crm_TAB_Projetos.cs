@@ -1,11 +1,13 @@
 // Entity class written from its map (crm_TAB_ProjetosMap.cs) and its users.
 using System;
+using Jalritor.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public partial class crm_TAB_Projetos
+	public partial class crm_TAB_Projetos : EntidadeRN
 	{
 		public crm_TAB_Projetos()
 		{
@@ -28,6 +30,13 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		public int CodProjetosStatus { get; set; }
 		public int? HorasPrevista { get; set; }
 		public string Descricao { get; set; }
+		public int CodUsuariosResponsavel { get; set; }
+		public int? CodContatosPatrocinador { get; set; }
+		public int? CodContatosResponsavelTecnico { get; set; }
+		public DateTime DataCriacao { get; set; }
+		public DateTime? DataFinalizacao { get; set; }
+		public DateTime? DataPrevisaoEntrega { get; set; }
+		public string Texto { get; set; }
 
 		public virtual Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Clientes TAB_Clientes { get; set; }
 		public virtual crm_TAB_AtividadesGrupos crm_TAB_AtividadesGrupos { get; set; }
@@ -43,5 +52,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		public virtual ICollection<crm_TAB_ProjetosRecursos> crm_TAB_ProjetosRecursos { get; set; }
 		public virtual ICollection<crm_TAB_ProjetosRequisitos> crm_TAB_ProjetosRequisitos { get; set; }
 		public virtual ICollection<crm_TAB_ProjetosRiscos> crm_TAB_ProjetosRiscos { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

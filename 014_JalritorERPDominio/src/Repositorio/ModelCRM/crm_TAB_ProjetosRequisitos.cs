@@ -1,11 +1,13 @@
 // Entity class written from its map (crm_TAB_ProjetosRequisitosMap.cs) and its users.
 using System;
+using Jalritor.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public partial class crm_TAB_ProjetosRequisitos
+	public partial class crm_TAB_ProjetosRequisitos : EntidadeRN
 	{
 		public int Cod { get; set; }
 		public int CodProjetos { get; set; }
@@ -28,6 +30,16 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 
 			[System.ComponentModel.Description("Alta")]
 			Alta = 3
+		}
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
 		}
 	}
 }

@@ -1,11 +1,13 @@
 // Entity class written from its map (crm_TAB_ProjetosRiscosTiposMap.cs) and its users.
 using System;
+using Jalritor.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
-	public partial class crm_TAB_ProjetosRiscosTipos
+	public partial class crm_TAB_ProjetosRiscosTipos : EntidadeRN
 	{
 		public crm_TAB_ProjetosRiscosTipos()
 		{
@@ -13,7 +15,20 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		}
 
 		public int Cod { get; set; }
+		public string Descricao { get; set; }
+		public string Cor { get; set; }
+		public int Nivel { get; set; }
 
 		public virtual ICollection<crm_TAB_ProjetosRiscos> crm_TAB_ProjetosRiscos { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

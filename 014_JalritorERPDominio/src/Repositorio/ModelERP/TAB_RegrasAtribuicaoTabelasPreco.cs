@@ -1,11 +1,13 @@
 // Entity class written from its map (Dominio.ModelERP.partial.RegrasTabelasPreco.cs) and its users.
 using System;
+using Jalritor.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public partial class TAB_RegrasAtribuicaoTabelasPreco
+	public partial class TAB_RegrasAtribuicaoTabelasPreco : EntidadeRN
 	{
 		public TAB_RegrasAtribuicaoTabelasPreco()
 		{
@@ -18,6 +20,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		}
 
 		public int Cod { get; set; }
+		public string Descricao { get; set; }
+		public int TipoPessoa { get; set; }
 
 		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoAtividadeFiscal> TAB_RegrasAtribuicaoTabelasPrecoAtividadeFiscal { get; set; }
 		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoCategoriaCliente> TAB_RegrasAtribuicaoTabelasPrecoCategoriaCliente { get; set; }
@@ -25,5 +29,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos> TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos { get; set; }
 		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoSituacao> TAB_RegrasAtribuicaoTabelasPrecoSituacao { get; set; }
 		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoUF> TAB_RegrasAtribuicaoTabelasPrecoUF { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

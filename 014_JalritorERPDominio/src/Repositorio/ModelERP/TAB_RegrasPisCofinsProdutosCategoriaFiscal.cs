@@ -1,11 +1,13 @@
 // Entity class written from its map (Dominio.ModelERP.partial.RegrasTributarias.cs) and its users.
 using System;
+using Jalritor.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public partial class TAB_RegrasPisCofinsProdutosCategoriaFiscal
+	public partial class TAB_RegrasPisCofinsProdutosCategoriaFiscal : EntidadeRN
 	{
 		public int Cod { get; set; }
 		public int CodProdutosCategoriaFiscal { get; set; }
@@ -13,5 +15,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
 		public virtual TAB_ProdutosCategoriaFiscal TAB_ProdutosCategoriaFiscal { get; set; }
 		public virtual TAB_RegrasPisCofins TAB_RegrasPisCofins { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

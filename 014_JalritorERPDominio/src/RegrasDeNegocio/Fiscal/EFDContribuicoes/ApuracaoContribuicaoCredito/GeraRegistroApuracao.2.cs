@@ -6,7 +6,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Data.Entity;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito.Entidades;
-using static Jalritor.ERP.Dominio.Repositorio.ModelERP.DominiosModuloFiscalEletronico;
 
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito
