@@ -45,7 +45,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota
                 numeroNota.Modelo = configurador.Modelo ?? string.Empty;
                 // The stored value is the last number used, so the next one is that value plus
                 // one. For example, stored 150 gives 151, and a null stored value gives 1.
-                numeroNota.Numero = configurador.Numero.GetValueOrDefault() + 1;
+                numeroNota.Numero = (int)configurador.Numero.GetValueOrDefault() + 1;
             }
             else
             {

@@ -27,11 +27,12 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		public int? CodProdutosQuartoNivel { get; set; }
 		public int? CodBibliotecaConteudoSubCategorias { get; set; }
 		public string Titulo { get; set; }
-		public string TempoTotalVideo { get; set; }
+		public int? TempoTotalVideo { get; set; }
 		public string UrlVideoDropbox { get; set; }
 		public string CaminhoVideoDropbox { get; set; }
 		public string UrlCapaVideoDropbox { get; set; }
 		public string CaminhoCapaVideoDropbox { get; set; }
+		public string Texto { get; set; }
 
 		public virtual Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Clientes TAB_Clientes { get; set; }
 		public virtual crm_TAB_BibliotecaConteudoCategorias crm_TAB_BibliotecaConteudoCategorias { get; set; }

@@ -17,6 +17,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		public DateTime DataCriacao { get; set; }
 
 		public virtual crm_TAB_Projetos crm_TAB_Projetos { get; set; }
+		[System.ComponentModel.DataAnnotations.Schema.ForeignKey("CodContatos")]
+		public virtual Jalritor.ERP.Dominio.Repositorio.ModelERP.TAB_Contatos TAB_Contatos { get; set; }
 
 		/// <summary>
 		/// Runs the entity's validation for the operation before the caller saves it.

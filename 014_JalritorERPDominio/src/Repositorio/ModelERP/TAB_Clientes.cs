@@ -90,6 +90,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodClientesAtividadeFiscal { get; set; }
 		public int? CodClientesSituacao { get; set; }
 		public int? TipoAssociacaoProduto { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual TAB_ClientesAtividadeFiscal TAB_ClientesAtividadeFiscal { get; set; }
 		public virtual TAB_ClientesSituacao TAB_ClientesSituacao { get; set; }

@@ -16,6 +16,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		}
 
 		public int Cod { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual ICollection<TAB_Clientes> TAB_Clientes { get; set; }
 		public virtual ICollection<TAB_RegrasAtribuicaoTabelasPrecoAtividadeFiscal> TAB_RegrasAtribuicaoTabelasPrecoAtividadeFiscal { get; set; }

@@ -69,6 +69,11 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodMotivoCancelamento { get; set; }
 		public int? CodECF { get; set; }
 		public DateTime? DataControleSincronizacao { get; set; }
+		public long NumeroNota { get; set; }
+		public DateTime DataEmissao { get; set; }
+		public string Situacao { get; set; }
+		public string EmissaoPropria { get; set; }
+		public string NFeID { get; set; }
 
 		public virtual TAB_Clientes TAB_Clientes { get; set; }
 		public virtual TAB_ClientesEnderecos TAB_ClientesEnderecos { get; set; }

@@ -15,6 +15,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		}
 
 		public int Cod { get; set; }
+		public string Descricao { get; set; }
 
 		public virtual ICollection<TAB_Produtos> TAB_Produtos { get; set; }
 		public virtual ICollection<TAB_RegrasICMSProdutosCategoriaFiscal> TAB_RegrasICMSProdutosCategoriaFiscal { get; set; }

@@ -48,11 +48,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota.NotasDestinadas
                 destinada.NFeID = notaDestinada.NFeID;
                 destinada.Emitente = notaDestinada.Emitente;
                 destinada.EmitenteCNPJ = notaDestinada.EmitenteCNPJ;
-                // Only Cancelada is stored as "N"; every other status is stored as "C".
-                destinada.Situacao = notaDestinada.Situacao == Situacao_NFE.Cancelada ? "N" : "C";
+                // A cancelled invoice is stored as "C"; every other status as "N" (active), the
+                // situation the received-notes query lists.
+                destinada.Situacao = notaDestinada.Situacao == Situacao_NFE.Uso_Cancelado ? "C" : "N";
                 // The stored XML is never null: it is cleared to an empty string when cancelled or
                 // when none was supplied.
-                destinada.XMLNFe = ((notaDestinada.Situacao != Situacao_NFE.Cancelada) && (notaDestinada.XMLNFe != null)) ? notaDestinada.XMLNFe : "";
+                destinada.XMLNFe = ((notaDestinada.Situacao != Situacao_NFE.Uso_Cancelado) && (notaDestinada.XMLNFe != null)) ? notaDestinada.XMLNFe : "";
 
                 // StatusDocumento is assigned after this call, so validation sees the record's
                 // previous status, or the default for a new record.

@@ -23,7 +23,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI.Registro1601
         /// On an edit the found entity is already tracked, so its copied fields stay changed in the
         /// context even when validation throws.
         /// </summary>
-        public TAB_EFDICMS_1601 Gravar(Registro1601 efd1601, bool PersisteEntidade)
+        public TAB_EFDICMS_1601 Gravar(Entidades.Registro1601 efd1601, bool PersisteEntidade)
         {
             try
             {
