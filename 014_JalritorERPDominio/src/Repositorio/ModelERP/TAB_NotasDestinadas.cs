@@ -10,7 +10,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	public partial class TAB_NotasDestinadas : EntidadeRN
 	{
 		public int Cod { get; set; }
-		public decimal? ValorTotal { get; set; }
+		public decimal ValorTotal { get; set; }
 		public int CodEmpresas { get; set; }
 		public string NFeID { get; set; }
 		public int Numero { get; set; }

@@ -80,7 +80,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                     listCreditosAnteriores = _db.TAB_EFDContribuicoesSaldosCreditos
                     .Where(ca => ca.CodEmpresasMatriz == _codEmpresasMatriz
                     && ca.AnoMes < _anoMes
-                    && ca.Tipo == (int)piscofins
+                    && ca.Tipo == piscofins
 
                     && (ca.ValorCredito - ca.ValorCreditoUsado) > (decimal?)0)
                     .Select(ca => new MV_CreditosAnteriores
@@ -237,7 +237,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                             .ToList();
                         var filtroSaveEFD2 = filtroSaveEFD.Where(x => x.CodEmpresasMatriz == _codEmpresasMatriz
                             && x.AnoMes < _anoMes
-                            && x.Tipo == (int)piscofins).ToList();
+                            && x.Tipo == piscofins).ToList();
 
                         var codigosExcluir = filtroSaveEFD2.Select(y => y.Cod).ToList();
 
