@@ -15,6 +15,8 @@ using System.Web;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota
 {
+    using ConversorHelper = Evvavex.Util.ConversorHelper;
+
     public partial class EmailNota
     {
         private DataBaseEntities db;
@@ -340,7 +342,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota
                         destinatariosNota.Add(new DestinatarioEmail(nota.EmailCliente));
 
                     if (!string.IsNullOrWhiteSpace(email.ConfiguracaoEmail.EmailCopia))
-                        destinatariosNota.Add(new DestinatarioEmail(email.ConfiguracaoEmail.EmailCopia, TipoDestinatario.ComCopia));
+                        destinatariosNota.Add(new DestinatarioEmail(email.ConfiguracaoEmail.EmailCopia, TipoDestinatario.CopiaPara));
 
                     email.EnviarEmail(assuntoEmail, destinatariosNota, string.Empty, textoEmail, confirmarLeituraEmail, anexosRar);
                     if (!string.IsNullOrEmpty(nota.EmailCliente))
@@ -618,14 +620,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota
                     if (!cancelamento)
                     {
                         pathNFe = new Patch_Arquivos(nota.DataEmissao, "");
-                        arquivo_xml = string.Format(@"{0}{1}.xml", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.Autorizado_Distribuicao, true));
+                        arquivo_xml = string.Format(@"{0}{1}.xml", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.Autorizado, true));
                         arquivo_xml = string.Format(@"{0}\{1}", pathNFe.NFe_Distribuicao, arquivo_xml);
                         arquivo_pdf = string.Format(@"{0}\{1}.pdf", pathNFe.NFeDanfe_Patch, nota.NFeId);
                     }
                     else
                     {
                         pathNFe = new Patch_Arquivos(nota.DataEmissao, "");
-                        arquivo_xml = string.Format(@"{0}{1}.xml", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.Cancelado_EnvioCancelamento, true));
+                        arquivo_xml = string.Format(@"{0}{1}.xml", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.Cancelamento, true));
                         arquivo_xml = string.Format(@"{0}\{1}", pathNFe.NFe_DistribuicaoCanceladas, arquivo_xml);
                     }
                     break;
@@ -648,13 +650,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota
                     if (!cancelamento)
                     {
                         pathNFe = new Patch_Arquivos(nota.DataEmissao, "");
-                        arquivo_xml = string.Format(@"{0}{1}.xml", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.Autorizado_Distribuicao, true));
+                        arquivo_xml = string.Format(@"{0}{1}.xml", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.Autorizado, true));
                         arquivo_xml = string.Format(@"{0}\{1}", pathNFe.NFCe_Distribuicao, arquivo_xml);
                     }
                     else
                     {
                         pathNFe = new Patch_Arquivos(nota.DataEmissao, "");
-                        arquivo_xml = string.Format(@"{0}{1}.xml", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.Cancelado_EnvioCancelamento, true));
+                        arquivo_xml = string.Format(@"{0}{1}.xml", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.Cancelamento, true));
                         arquivo_xml = string.Format(@"{0}\{1}", pathNFe.NFCe_DistribuicaoCanceladas, arquivo_xml);
                     }
                     break;
@@ -754,7 +756,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota
                     destinatariosNota.Add(new DestinatarioEmail(nota.EmailCliente));
 
                 if (!string.IsNullOrWhiteSpace(email.ConfiguracaoEmail.EmailCopia))
-                    destinatariosNota.Add(new DestinatarioEmail(email.ConfiguracaoEmail.EmailCopia, TipoDestinatario.ComCopia));
+                    destinatariosNota.Add(new DestinatarioEmail(email.ConfiguracaoEmail.EmailCopia, TipoDestinatario.CopiaPara));
 
                 // Send failures are not caught here, and nothing is written to the database.
                 email.EnviarEmail(assuntoEmail, destinatariosNota, string.Empty, textoEmail, anexos);

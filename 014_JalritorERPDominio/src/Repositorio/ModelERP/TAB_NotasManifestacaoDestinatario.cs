@@ -10,6 +10,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int Cod { get; set; }
 		public int CodUsuarios { get; set; }
 		public string NFeID { get; set; }
+		public DateTime Data { get; set; }
+		public TipoDeManifestacao? TipoManifestacao { get; set; }
 
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
 	}
