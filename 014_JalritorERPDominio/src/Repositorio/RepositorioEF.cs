@@ -1,13 +1,14 @@
 using System;
+using System.Data.Entity;
 using System.Linq;
 using System.Linq.Expressions;
 
 namespace Jalritor.ERP.Dominio.Repositorio
 {
     /// <summary>
-    /// Entity Framework access to one table of the context, as the rules call it: the next free
-    /// code of a key. Context is the context the rule works on; without one a new context is
-    /// opened.
+    /// Entity Framework access to one table of the model. The rules set Context to the context they
+    /// work in, so the next key is read inside their own transaction; without it the repository
+    /// opens its own DataBaseEntities.
     /// </summary>
     public class RepositorioEF<T> where T : class
     {
@@ -20,36 +21,55 @@ namespace Jalritor.ERP.Dominio.Repositorio
         }
 
         /// <summary>
-        /// The highest key plus one, among the rows the predicate keeps (1 on an empty table).
-        /// With digitoVerificador the keys end in a check digit: the number before it is
-        /// incremented and given its modulo 11 digit (weights 2 to 9 from the right; a remainder
-        /// of 0 or 1 gives 0), so after 1236 (123 and 6) comes 1244 (124 and 4).
+        /// The next value of the selected key: the highest one stored (among the rows the predicate
+        /// keeps) plus one, or 1 on an empty table. With digitoVerificador the stored keys end in a
+        /// check digit (modulo 11): it is dropped before counting on and computed for the new key.
+        /// </summary>
+        public long GetNext(Expression<Func<T, long>> selector, Expression<Func<T, bool>> predicate = null, bool digitoVerificador = false)
+        {
+            IQueryable<T> query = Context.Set<T>();
+            if (predicate != null)
+                query = query.Where(predicate);
+
+            long maximo = query.Select(selector).DefaultIfEmpty(0).Max();
+
+            if (!digitoVerificador)
+                return maximo + 1;
+
+            long proximo = maximo / 10 + 1;
+            return proximo * 10 + DigitoModulo11(proximo);
+        }
+
+        /// <summary>
+        /// The int form of GetNext, with the same filter and check digit.
         /// </summary>
         public int GetNext(Expression<Func<T, int>> selector, Expression<Func<T, bool>> predicate = null, bool digitoVerificador = false)
         {
-            IQueryable<T> consulta = Context.Set<T>();
+            IQueryable<T> query = Context.Set<T>();
             if (predicate != null)
-                consulta = consulta.Where(predicate);
+                query = query.Where(predicate);
 
-            int maior = consulta.OrderByDescending(selector).Select(selector).FirstOrDefault();
+            int maximo = query.Select(selector).DefaultIfEmpty(0).Max();
 
             if (!digitoVerificador)
-                return maior + 1;
+                return maximo + 1;
 
-            int numero = maior / 10 + 1;
-            return numero * 10 + DigitoModulo11(numero);
+            int proximo = maximo / 10 + 1;
+            return proximo * 10 + (int)DigitoModulo11(proximo);
         }
 
-        private static int DigitoModulo11(int numero)
+        private static long DigitoModulo11(long numero)
         {
-            int soma = 0, peso = 2;
-            for (int resto = numero; resto > 0; resto /= 10)
+            long soma = 0;
+            int peso = 2;
+            for (long n = numero; n > 0; n /= 10)
             {
-                soma += (resto % 10) * peso;
+                soma += (n % 10) * peso;
                 peso = peso == 9 ? 2 : peso + 1;
             }
-            int r = soma % 11;
-            return r < 2 ? 0 : 11 - r;
+
+            long digito = 11 - (soma % 11);
+            return digito >= 10 ? 0 : digito;
         }
     }
 }
