@@ -760,7 +760,9 @@ namespace Jalritor.Util.UI
             [Banco(Numero = "033-SR-239", Descricao = "033 - Santander SR 239")]
             Sa_239 = 252,
             [Banco(Numero = "136-SC-PR", Descricao = "136 - Unicred SC/PR")]
-            Unicred_Sc_Pr = 253
+            Unicred_Sc_Pr = 253,
+            [Banco(Numero = "341-OpenFinance", Descricao = "341 - Itaú Open Finance")]
+            BancoItauOpenFinance = 254
         }
         #endregion
 

@@ -51,8 +51,10 @@ namespace Jalritor.ERP.Dominio.Tests
         {
             var ssdl = ModeloDoBanco();
 
-            var contas = ssdl.Descendants().Single(e => e.Name.LocalName == "EntitySet" && (string)e.Attribute("Table") == "TAB_Contas");
-            Assert.Equal("crm", (string)contas.Attribute("Schema"));
+            // CRM and fleet accounts share the table name, each in its own schema.
+            var contas = ssdl.Descendants().Where(e => e.Name.LocalName == "EntitySet" && (string)e.Attribute("Table") == "TAB_Contas")
+                .Select(e => (string)e.Attribute("Schema")).OrderBy(s => s);
+            Assert.Equal(new[] { "crm", "frota" }, contas);
 
             var tipologia = ssdl.Descendants().Where(e => e.Name.LocalName == "ReferentialConstraint")
                 .Single(r => r.Elements().Any(e => e.Name.LocalName == "Principal" && e.Descendants().Any(p => (string)p.Attribute("Name") == "Cod"))

@@ -11,7 +11,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		{
 			this.TAB_CamposEspecificosLista = new HashSet<TAB_CamposEspecificosLista>();
 			this.TAB_ContratosGraosCPRCamposEspecificos = new HashSet<TAB_ContratosGraosCPRCamposEspecificos>();
-			this.TAB_ContratosGraosCamposEspecificos = new HashSet<TAB_ContratosGraosCPRCamposEspecificos>();
+			this.TAB_ContratosGraosCamposEspecificos = new HashSet<TAB_ContratosGraosCamposEspecificos>();
 			this.TAB_OrdensServicosNewProdutosCamposEspecificos = new HashSet<TAB_OrdensServicosNewProdutosCamposEspecificos>();
 			this.TAB_PreVendaItensCamposEspecificos = new HashSet<TAB_PreVendaItensCamposEspecificos>();
 			this.TAB_UsuariosPermissoesCRMAtividadesTiposCamposEspecificos = new HashSet<TAB_UsuariosPermissoesCRMAtividadesTiposCamposEspecificos>();
@@ -24,7 +24,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public virtual TAB_CamposEspecificosConfigurador TAB_CamposEspecificosConfigurador { get; set; }
 		public virtual ICollection<TAB_CamposEspecificosLista> TAB_CamposEspecificosLista { get; set; }
 		public virtual ICollection<TAB_ContratosGraosCPRCamposEspecificos> TAB_ContratosGraosCPRCamposEspecificos { get; set; }
-		public virtual ICollection<TAB_ContratosGraosCPRCamposEspecificos> TAB_ContratosGraosCamposEspecificos { get; set; }
+		public virtual ICollection<TAB_ContratosGraosCamposEspecificos> TAB_ContratosGraosCamposEspecificos { get; set; }
 		public virtual ICollection<TAB_OrdensServicosNewProdutosCamposEspecificos> TAB_OrdensServicosNewProdutosCamposEspecificos { get; set; }
 		public virtual ICollection<TAB_PreVendaItensCamposEspecificos> TAB_PreVendaItensCamposEspecificos { get; set; }
 		public virtual ICollection<TAB_UsuariosPermissoesCRMAtividadesTiposCamposEspecificos> TAB_UsuariosPermissoesCRMAtividadesTiposCamposEspecificos { get; set; }

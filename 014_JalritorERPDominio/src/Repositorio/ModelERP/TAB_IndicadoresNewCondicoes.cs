@@ -10,6 +10,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int Cod { get; set; }
 		public int CodIndicadoresNew { get; set; }
 		public int Chave { get; set; }
+		public string Valor { get; set; }
 
 		public virtual TAB_IndicadoresNew TAB_IndicadoresNew { get; set; }
 	}

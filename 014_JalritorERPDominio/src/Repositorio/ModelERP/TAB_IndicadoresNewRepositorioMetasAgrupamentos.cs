@@ -14,6 +14,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
 		public int Cod { get; set; }
 		public int CodIndicadoresNewRepositorioMetas { get; set; }
+		public int TipoAgrupamento { get; set; }
 
 		public virtual TAB_IndicadoresNewRepositorioMetas TAB_IndicadoresNewRepositorioMetas { get; set; }
 		public virtual ICollection<TAB_IndicadoresNewRepositorioMetasValores> TAB_IndicadoresNewRepositorioMetasValores { get; set; }

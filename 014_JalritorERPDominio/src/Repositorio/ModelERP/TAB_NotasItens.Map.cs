@@ -197,7 +197,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 .WillCascadeOnDelete(false);
 
             this.HasMany(e => e.TAB_NotasItensRessarcimentoICMSST1)
-                .WithRequired(e => e.TAB_NotasItens)
+                .WithRequired(e => e.TAB_NotasItens1)
                 .HasForeignKey(e => e.CodNotasItensCompra)
                 .WillCascadeOnDelete(false);
 

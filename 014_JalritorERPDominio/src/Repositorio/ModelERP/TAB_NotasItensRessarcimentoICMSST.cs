@@ -15,5 +15,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
 		public virtual TAB_Notas TAB_Notas { get; set; }
 		public virtual TAB_NotasItens TAB_NotasItens { get; set; }
+		public virtual TAB_NotasItens TAB_NotasItens1 { get; set; }
 	}
 }
