@@ -1,4 +1,5 @@
 using System;
+using System.Data.Entity;
 using System.Data.SqlClient;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -74,6 +75,43 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(TipoDAV.Orcamento, log.TipoDAV);
                 Assert.Equal(2.5m, log.Quantidade);
                 Assert.Equal(new DateTime(2024, 5, 2, 10, 30, 0), log.DataHora);
+            }
+        }
+
+        [Fact]
+        public void MetaGravadaComSeuAgrupamentoVoltaPelasRelacoesDoMapa()
+        {
+            int cod;
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_IndicadoresNewRepositorioMetas') IS NULL CREATE TABLE TAB_IndicadoresNewRepositorioMetas (Cod int IDENTITY(1,1) PRIMARY KEY)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_IndicadoresNewRepositorioMetasAgrupamentos') IS NULL CREATE TABLE TAB_IndicadoresNewRepositorioMetasAgrupamentos (Cod int IDENTITY(1,1) PRIMARY KEY, CodIndicadoresNewRepositorioMetas int NOT NULL, TipoAgrupamento int NOT NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_IndicadoresNewRepositorioMetasValores') IS NULL CREATE TABLE TAB_IndicadoresNewRepositorioMetasValores (Cod int IDENTITY(1,1) PRIMARY KEY, ValorMeta decimal(15,4) NULL, CodIndicadoresNewRepositorioMetasAgrupamentos int NULL, CodIndicadoresNewRepositorioMetas int NOT NULL, CodAgrupamentosValores int NULL, CodAgrupamento varchar(50) NULL, DescricaoAgrupamento varchar(200) NULL, DataInicial datetime NULL, DataFinal datetime NULL)");
+
+                var repositorio = new TAB_IndicadoresNewRepositorioMetas();
+                var porCliente = new TAB_IndicadoresNewRepositorioMetasAgrupamentos { TAB_IndicadoresNewRepositorioMetas = repositorio, TipoAgrupamento = 9 };
+                var meta = new TAB_IndicadoresNewRepositorioMetasValores
+                {
+                    TAB_IndicadoresNewRepositorioMetas = repositorio,
+                    TAB_IndicadoresNewRepositorioMetasAgrupamentos = porCliente,
+                    CodAgrupamento = "15",
+                    DescricaoAgrupamento = "Cooperativa Central",
+                    ValorMeta = 1250.3333m,
+                    DataInicial = new DateTime(2024, 1, 1),
+                    DataFinal = new DateTime(2024, 1, 31)
+                };
+                db.Set<TAB_IndicadoresNewRepositorioMetasValores>().Add(meta);
+                db.SaveChanges();
+                cod = meta.Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                var meta = db.Set<TAB_IndicadoresNewRepositorioMetasValores>().Include(v => v.TAB_IndicadoresNewRepositorioMetasAgrupamentos).Single(v => v.Cod == cod);
+                Assert.Equal(1250.3333m, meta.ValorMeta);
+                Assert.Equal(9, meta.TAB_IndicadoresNewRepositorioMetasAgrupamentos.TipoAgrupamento);
+                Assert.Equal(meta.CodIndicadoresNewRepositorioMetas, meta.TAB_IndicadoresNewRepositorioMetasAgrupamentos.CodIndicadoresNewRepositorioMetas);
+                Assert.Equal(new DateTime(2024, 1, 31), meta.DataFinal);
             }
         }
 

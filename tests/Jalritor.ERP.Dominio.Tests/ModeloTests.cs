@@ -64,6 +64,21 @@ namespace Jalritor.ERP.Dominio.Tests
     
 
         [Fact]
+        public void LigacoesAoFuncionarioUsamAsColunasQueOsDependentesTem()
+        {
+            var restricoes = ModeloDoBanco().Descendants().Where(e => e.Name.LocalName == "ReferentialConstraint")
+                .Where(r => (string)r.Elements().Single(e => e.Name.LocalName == "Principal").Attribute("Role") == "TAB_Funcionarios")
+                .Select(r => r.Elements().Single(e => e.Name.LocalName == "Dependent"))
+                .Select(d => (string)d.Attribute("Role") + "." + (string)d.Elements().Single().Attribute("Name"))
+                .ToList();
+
+            Assert.Contains("TAB_RequisicoesCompras.CodFuncionarios", restricoes);
+            Assert.Contains("TAB_Usuarios.CodFuncionarios", restricoes);
+            Assert.Contains("TAB_FuncionariosGerentesAuxiliares.CodFuncionariosGerentesAuxiliares", restricoes);
+            Assert.Empty(restricoes.Where(c => c.StartsWith("TAB_RequisicoesCompras.") && c != "TAB_RequisicoesCompras.CodFuncionarios"));
+        }
+
+        [Fact]
         public void FuncoesDoBancoViramChamadasNoSql()
         {
             using (var db = ContextoSemServidor.Abrir())
