@@ -18,7 +18,7 @@ namespace Jalritor.ERP.Web.Tests
 
         public WebHost() : this(null) { }
 
-        public WebHost(string dataSource)
+        internal WebHost(string dataSource)
         {
             string script = FindScript();
             int port = FreePort(), fcgi = FreePort();

@@ -1,0 +1,70 @@
+using System.Linq;
+using System.Net;
+using System.Net.Http;
+using System.Net.Http.Headers;
+using Jalritor.ERP.Dominio.ApiControllers.PortalCliente.Entidades;
+using Newtonsoft.Json.Linq;
+using Xunit;
+
+namespace Jalritor.ERP.Web.Tests
+{
+    /// <summary>
+    /// Through the started host over HTTP, on the ERP's database: the actions with good input and
+    /// with a request the code rejects (no token, a token of another kind of API).
+    /// </summary>
+    public class ApiTests : IClassFixture<ServidorApi>
+    {
+        readonly HttpClient client;
+
+        public ApiTests(ServidorApi servidor) { client = servidor.Host.Client; }
+
+        HttpResponseMessage Get(string url, string token = null)
+        {
+            var pedido = new HttpRequestMessage(HttpMethod.Get, url);
+            if (token != null)
+                pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", token);
+            return client.SendAsync(pedido).Result;
+        }
+
+        static string Corpo(HttpResponseMessage r) => r.Content.ReadAsStringAsync().Result;
+
+        [Fact]
+        public void PortalCliente_ServicesOffered_WithItsToken()
+        {
+            var r = Get("api/APIsDisponiveisPortalCliente", ServidorApi.TokenPortalCliente);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var codigos = JArray.Parse(Corpo(r)).Select(c => (int)c).ToList();
+            Assert.Equal(12, codigos.Count);
+            Assert.Equal((int)ServicosDisponiveis.Inicio, codigos.First());
+            Assert.Contains((int)ServicosDisponiveis.SaldoGraos, codigos);
+        }
+
+        [Fact]
+        public void PortalCliente_WithoutToken_IsUnauthorized()
+        {
+            var r = Get("api/APIsDisponiveisPortalCliente");
+
+            Assert.Equal(HttpStatusCode.Unauthorized, r.StatusCode);
+            Assert.Equal("Token de acesso não informado.", (string)JObject.Parse(Corpo(r))["Message"]);
+        }
+
+        [Fact]
+        public void PortalCliente_TokenOfTheMobileApi_IsUnauthorized()
+        {
+            var r = Get("api/APIsDisponiveisPortalCliente", ServidorApi.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.Unauthorized, r.StatusCode);
+            Assert.Equal("Token de acesso sem permissão para esta API.", (string)JObject.Parse(Corpo(r))["Message"]);
+        }
+
+        [Fact]
+        public void PortalCliente_UnknownToken_IsUnauthorized()
+        {
+            var r = Get("api/APIsDisponiveisPortalCliente", "token-que-nao-existe");
+
+            Assert.Equal(HttpStatusCode.Unauthorized, r.StatusCode);
+            Assert.Equal("Token de acesso inválido.", (string)JObject.Parse(Corpo(r))["Message"]);
+        }
+    }
+}
