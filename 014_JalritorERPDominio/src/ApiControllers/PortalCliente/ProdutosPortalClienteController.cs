@@ -10,7 +10,7 @@ using System.Linq;
 using System.Web;
 using System.Web.Http;
 using Evvavex.Util;
-using static Jalritor.ERP.Dominio.ApiControllers.Enumerados;
+using static Jalritor.ERP.Dominio.ApiControllers.PortalCliente.Enumerados;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente
 {
