@@ -42,7 +42,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                 // --------------------------------------------------------
 
                 LicencaHelper.Verificar(db);
-                var keyBearer = new Token().TokenBearer(Request.Headers);
+                var keyBearer = new Jalritor.Util.API.Token().TokenBearer(Request.Headers);
 
                 if (string.IsNullOrEmpty(keyBearer))
                     throw new Exception("Chave informada é inválida.");
