@@ -17,6 +17,14 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodUsuarios { get; set; }
 		public bool BloquearAlteracaoTitulos { get; set; }
 		public PermiteVisualizarRegistrosFuncionarios PermiteVisualizarRegistrosFuncionarios { get; set; }
+		public bool? PermiteRealizarLiberacaoRemota { get; set; }
+		public int? PermiteCadastrarSenhaLiberacaoBaixaTitulos { get; set; }
+		public int? PermiteCadastrarSenhaLiberacaoCancExcluDocumentos { get; set; }
+		public int? PermiteCadastrarSenhaLiberacaoClientesDevedores { get; set; }
+		public int? PermiteCadastrarSenhaLiberacaoExclItensOS { get; set; }
+		public int? PermiteCadastrarSenhaLiberacaoLimiteCredito { get; set; }
+		public int? PermiteCadastrarSenhaLiberacaoNFNaturezaBloqueada { get; set; }
+		public int? PermiteCadastrarSenhaLiberacaoPrecoMinimo { get; set; }
 
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
 		public virtual TAB_UsuariosGrupos TAB_UsuariosGrupos { get; set; }
