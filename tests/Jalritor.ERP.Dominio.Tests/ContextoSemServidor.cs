@@ -3,6 +3,9 @@ using System.Data.Entity.Infrastructure;
 using System.Data.Entity.SqlServer;
 using Jalritor.ERP.Dominio.Repositorio;
 
+// One test at a time: building the whole model in parallel contexts now and then brings the Mono test host down.
+[assembly: Xunit.CollectionBehavior(DisableTestParallelization = true)]
+
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>

@@ -51,6 +51,25 @@ namespace Jalritor.ERP.Dominio.Repositorio
             }
         }
 
+        private TAB_UsuariosPermissoesCRM _usuarioPermissoesCRM;
+
+        /// <summary>
+        /// The CRM permissions row of the active user, read once per context; a user without one
+        /// (or no user) gets an empty row: no channel limit and no view of other CRM users' records.
+        /// </summary>
+        public TAB_UsuariosPermissoesCRM UsuarioPermissoesCRM
+        {
+            get
+            {
+                if (_usuarioPermissoesCRM == null)
+                {
+                    var codUsuarios = UsuarioAtivo?.Cod ?? 0;
+                    _usuarioPermissoesCRM = TAB_UsuariosPermissoesCRM.FirstOrDefault(p => p.CodUsuarios == codUsuarios) ?? new TAB_UsuariosPermissoesCRM();
+                }
+                return _usuarioPermissoesCRM;
+            }
+        }
+
         partial void UsuarioAuditoria(ref int codUsuarios)
         {
             if (UsuarioAtivo != null)

@@ -26,5 +26,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public ControleAprovacaoAlcadasOrdemCompra ControleAprovacaoAlcadasOrdemCompra { get; set; }
 		public bool HabilitarGeracaoArquivosRemessaRetornoBancarioNovoFormato { get; set; }
 		public string PlanoContratado { get; set; }
+		public bool SistemaFranquiasLicenca { get; set; }
 	}
 }

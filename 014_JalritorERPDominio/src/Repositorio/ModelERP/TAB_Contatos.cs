@@ -11,6 +11,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int Cod { get; set; }
 		public int? CodClientes { get; set; }
 		public string Descricao { get; set; }
+		public bool? Ativo { get; set; }
 
 		public virtual TAB_Clientes TAB_Clientes { get; set; }
 	}

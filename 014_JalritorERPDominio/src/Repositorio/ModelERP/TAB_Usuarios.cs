@@ -130,6 +130,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodGerenciadoresComunicacaoWeb { get; set; }
 		public string Descricao { get; set; }
 		public bool Ativo { get; set; }
+		public int CodContatos { get; set; }
 
 		public virtual TAB_Clientes TAB_Clientes_ContaCRM { get; set; }
 		public virtual TAB_Empresas TAB_Empresas { get; set; }

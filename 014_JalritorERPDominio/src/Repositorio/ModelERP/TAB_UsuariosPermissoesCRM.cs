@@ -10,6 +10,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int Cod { get; set; }
 		public int? CodUsuariosGrupos { get; set; }
 		public int CodUsuarios { get; set; }
+		public bool MostrarApenasDadosCanal { get; set; }
+		public bool PermiteVisualizarRegistrosUsuariosCRM { get; set; }
 
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
 		public virtual TAB_UsuariosGrupos TAB_UsuariosGrupos { get; set; }
