@@ -1,5 +1,6 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros.FiltrosParametrosItens;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros.FiltrosParametrosItens.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System.Data.Entity;

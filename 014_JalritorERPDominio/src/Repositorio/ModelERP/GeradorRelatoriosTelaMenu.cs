@@ -8,6 +8,11 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     /// </summary>
     public enum GeradorRelatoriosTelaMenu
     {
+        /// <summary>
+        /// No screen: the search choice that keeps every report (the screens start at 1).
+        /// </summary>
+        [Description("Todos")]
+        Todos = 0,
         [Description("Impressão Pedidos")]
         Pedido = 1,
         [Description("Impressão Pré-Vendas")]

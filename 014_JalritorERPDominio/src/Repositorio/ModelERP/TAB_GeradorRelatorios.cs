@@ -19,6 +19,14 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodMenuSubTipos { get; set; }
 		public GeradorRelatoriosFinalidade? Finalidade { get; set; }
 		public bool ImprimirFiltrosRelatorio { get; set; }
+		public string Titulo { get; set; }
+		public string Descricao { get; set; }
+		public GeradorRelatoriosTelaMenu? TelaMenu { get; set; }
+		public bool RelatorioPadrao { get; set; }
+		public int PaginasPorFolha { get; set; }
+		public int QuantidadeDeVias { get; set; }
+		public bool GerarUmCodigoPorDocumento { get; set; }
+		public Jalritor.Util.ModoImpressao? FormatoPadrao { get; set; }
 
 		public virtual TAB_MenuSubTipo TAB_MenuSubTipo { get; set; }
 		public virtual TAB_MenuTipo TAB_MenuTipo { get; set; }

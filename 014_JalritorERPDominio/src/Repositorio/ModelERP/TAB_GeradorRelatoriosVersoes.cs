@@ -18,6 +18,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int CodUsuariosCriacao { get; set; }
 		public int? CodGeradorRelatorios { get; set; }
 		public StatusVersaoGeradorRelatorios Status { get; set; }
+		public int Versao { get; set; }
+		public string Texto { get; set; }
 
 		public virtual TAB_GeradorRelatorios TAB_GeradorRelatorios { get; set; }
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }

@@ -1,3 +1,4 @@
+using Evvavex.Util;
 using System;
 using System.Collections.Generic;
 using System.Web;
