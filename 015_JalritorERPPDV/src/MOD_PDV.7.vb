@@ -107,13 +107,16 @@ Partial Public Class MOD_PDV
     Public Function RetornaClientes(ByVal CodClientes As Integer, ByVal Descricao As String, ByVal Qualquer As String) As DataTable
         If Configuracao.Rede = 0 Then Return Tabela(WS.RetornaClientes(CodClientes, Descricao, Qualquer))
 
-        Dim sql = "SELECT Cod, Descricao, isnull(CPF, '') AS CPF, isnull(CNPJ, '') AS CNPJ, isnull(Telefone, '') AS Telefone FROM TAB_Clientes WHERE isnull(Ativo, 1) = 1"
+        ' The customer pop-up lays out Endereco, Cidade and UF as well.
+        Dim sql = "SELECT cli.Cod, cli.Descricao, isnull(cli.Endereco, '') AS Endereco, isnull(cid.Descricao, '') AS Cidade, isnull(cid.Estado, '') AS UF, " &
+                  "isnull(cli.CPF, '') AS CPF, isnull(cli.CNPJ, '') AS CNPJ, isnull(cli.Telefone, '') AS Telefone " &
+                  "FROM TAB_Clientes cli LEFT JOIN TAB_Cidades cid ON cid.Cod = cli.CodCidades WHERE isnull(cli.Ativo, 1) = 1"
         If CodClientes > 0 Then
-            sql &= " AND Cod = @Cod"
+            sql &= " AND cli.Cod = @Cod"
         Else
-            sql &= " AND (Descricao LIKE @Qualquer OR CPF LIKE @Qualquer OR CNPJ LIKE @Qualquer)"
+            sql &= " AND (cli.Descricao LIKE @Qualquer OR cli.CPF LIKE @Qualquer OR cli.CNPJ LIKE @Qualquer)"
         End If
-        Return Tabela(modiDB.ConsultaSQLDataSet(sql & " ORDER BY Descricao", New SqlClient.SqlParameter("@Cod", CodClientes), New SqlClient.SqlParameter("@Qualquer", "%" & Descricao & Qualquer & "%")))
+        Return Tabela(modiDB.ConsultaSQLDataSet(sql & " ORDER BY cli.Descricao", New SqlClient.SqlParameter("@Cod", CodClientes), New SqlClient.SqlParameter("@Qualquer", "%" & Descricao & Qualquer & "%")))
     End Function
 
     Public Function RetornaCondicoes(ByVal Cod As Integer) As DataSet

@@ -19,6 +19,7 @@ Public NotInheritable Class TerminalComBanco
         For Each Comando In {"Insert Into TAB_Usuarios (Cod, Login, Senha, Ativo) Values (1, 'caixa', '123', 1)",
                          "Insert Into TAB_Produtos (Cod, Descricao, UnidadeVenda, Ativo, Referencia, Marca) Values (10, 'Arroz 5kg', 'UN', 1, 'ARZ5', 'Tio')",
                          "Insert Into TAB_Produtos (Cod, Descricao, UnidadeVenda, Ativo, Referencia, Marca) Values (11, 'Feijao 1kg', 'UN', 1, 'FJ1', 'Tio')",
+                         "Update TAB_Produtos Set UsarPesoBalanca = 1 Where Cod = 11",
                          "Insert Into TAB_ProdutosPrecos (Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (1, 1, 10, 1, 25.50)",
                          "Insert Into TAB_ProdutosPrecos (Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (2, 1, 11, 1, 8)",
                          "Insert Into TAB_ProdutosEstoque (CodEmpresas, CodProdutos, EstoqueAtual) Values (1, 10, 100)",

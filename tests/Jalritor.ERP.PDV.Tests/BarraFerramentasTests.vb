@@ -1,0 +1,150 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports Jalritor.ERP.PDV
+
+''' <summary>
+''' The sale screen's toolbar after login: each button opens its screen, which is driven through
+''' its handlers.
+''' </summary>
+Public Class BarraFerramentasTests
+    Implements IClassFixture(Of TerminalComBanco)
+
+    Private ReadOnly Banco As TerminalComBanco
+
+    Public Sub New(Banco As TerminalComBanco)
+        Me.Banco = Banco
+    End Sub
+
+    ''' <summary>
+    ''' A handler called as its control raises it (a button on a tab page not shown ignores
+    ''' PerformClick).
+    ''' </summary>
+    Private Shared Sub Chama(Tela As Form, Metodo As String, Optional e As EventArgs = Nothing)
+        Tela.GetType().GetMethod(Metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Tela, {Tela, If(e, EventArgs.Empty)})
+    End Sub
+
+    Private Shared ReadOnly Enter As New KeyPressEventArgs(ChrW(Keys.Enter))
+
+    ''' <summary>
+    ''' Logs in, opens the sale screen and presses the toolbar button; Acao runs on the screen of
+    ''' type T it opens, which is closed afterwards if Acao left it open.
+    ''' </summary>
+    Private Function Botao(Of T As Form)(Respostas As Dialogos, Nome As String, Acao As Action(Of T), Optional Ajuste As Action(Of Entidades.Configuracoes) = Nothing) As frmVenda
+        Banco.Entra(Ajuste)
+        Dim Venda As New frmVenda
+        Venda.Show()
+        Respostas.Quando(Of T)(Sub(f)
+                                   Try
+                                       Acao(f)
+                                   Finally
+                                       If Not f.IsDisposed AndAlso f.Visible Then f.Close()
+                                   End Try
+                               End Sub)
+        Campo(Of ToolStripButton)(Venda, Nome).PerformClick()
+        Return Venda
+    End Function
+
+    ''' <summary>
+    ''' F10: the customer pop-up searches by name, a click picks the customer for the sale; an
+    ''' unknown name gives the pop-up's message.
+    ''' </summary>
+    <Fact>
+    Public Sub Clientes_EscolheOClienteDaVenda()
+        Using Respostas As New Dialogos
+            Using Venda = Botao(Of frmPopUpClientes)(Respostas, "tsbClientes", Sub(f)
+                                                                                   Campo(Of TextBox)(f, "txtDescricao").Text = "Ninguem"
+                                                                                   Chama(f, "txtDescricao_KeyPress", Enter)
+                                                                                   Campo(Of TextBox)(f, "txtDescricao").Text = "Maria"
+                                                                                   Chama(f, "txtDescricao_KeyPress", Enter)
+                                                                                   Chama(f, "dgwClientes_CellClick", New DataGridViewCellEventArgs(0, 0))
+                                                                               End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.Equal({"Erro: Cliente Não Encontrado!, Verifique."}, Respostas.Mensagens)
+                Assert.Equal("2", Campo(Of Label)(Venda, "lblCodCliente").Text)
+                Assert.Equal("Maria Souza", Campo(Of Label)(Venda, "lblCliente").Text)
+            End Using
+        End Using
+        Dim Venda2 As New Entidades.Venda
+        Entidades.Serializacao(Of Entidades.Venda).Deserialize(Venda2, Entidades.Enumerados.pathArquivo.Venda)
+        Assert.Equal(2, Venda2.CodClientes)
+    End Sub
+
+    ''' <summary>
+    ''' Settings: a colour picked shows in its sample and, once saved, on the sale screen; the TEF
+    ''' type and the message are written to Configuracao.xml.
+    ''' </summary>
+    <Fact>
+    Public Sub Configuracoes_GravaCorTEFEMensagem()
+        Using Respostas As New Dialogos
+            Dim Amostra As Color, PainelLinx As Boolean
+            Using Venda = Botao(Of frmConfiguracoes)(Respostas, "tsbConfig", Sub(f)
+                                                                                 Campo(Of ComboBox)(f, "cmbCor1").SelectedItem = "LightYellow"
+                                                                                 Amostra = Campo(Of PictureBox)(f, "picCor1").BackColor
+                                                                                 Campo(Of RadioButton)(f, "rbtTipoTEFLinx").Checked = True
+                                                                                 PainelLinx = Campo(Of TextBox)(f, "txtIPServidorTEF").Enabled AndAlso Not Campo(Of TextBox)(f, "txtDiretorioTEF").Enabled
+                                                                                 Campo(Of TextBox)(f, "txtMensagemPDV").Text = "Boas compras"
+                                                                                 Campo(Of Button)(f, "btnOK").PerformClick()
+                                                                             End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.Equal({"Configurações gravadas com sucesso!"}, Respostas.Mensagens)
+                Assert.Equal(Color.LightYellow.ToArgb, Amostra.ToArgb)
+                Assert.True(PainelLinx)
+                Assert.Equal(Color.LightYellow.ToArgb, Venda.BackColor.ToArgb)
+            End Using
+        End Using
+        Dim Conf = New MOD_PDV().Configuracao
+        Assert.Equal(("LightYellow", 4, "Boas compras"), (Conf.Cor1, Conf.TipoTEF, Conf.MensagemPDV))
+        Assert.Equal(Banco.BaseDados, Conf.BaseDados)
+    End Sub
+
+    ''' <summary>
+    ''' Settings, numbering grid: a numbering needs company, model and series; one added shows in
+    ''' the grid and is kept in the database.
+    ''' </summary>
+    <Fact>
+    Public Sub Configuracoes_NumeracaoDasNotas()
+        Using Respostas As New Dialogos
+            Dim Linhas As Integer
+            Using Venda = Botao(Of frmConfiguracoes)(Respostas, "tsbConfig", Sub(f)
+                                                                                 Chama(f, "btnAdicionarNumeracoes_Click")
+                                                                                 Campo(Of TextBox)(f, "txtNumeracoesCodEmpresas").Text = "1"
+                                                                                 Campo(Of TextBox)(f, "txtNumeracoesModelo").Text = "65"
+                                                                                 Campo(Of TextBox)(f, "txtNumeracoesSerie").Text = "2"
+                                                                                 Chama(f, "btnAdicionarNumeracoes_Click")
+                                                                                 Linhas = Campo(Of DataGridView)(f, "dgwNumeracoes").Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow)
+                                                                             End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.Equal({"Informe a empresa, o modelo e a série da numeração."}, Respostas.Mensagens)
+                Assert.Equal(1, Linhas)
+            End Using
+        End Using
+        Assert.Equal("2", Banco.Db().PegaCampo("", "Serie", 0, "", "SELECT Serie FROM TAB_ConfiguradorNumeracoes WHERE CodEmpresas = 1 AND Modelo = '65'", "Cod"))
+    End Sub
+
+    ''' <summary>
+    ''' Settings, scale file: the products sold by weight go to ITENSMGV.TXT in the folder given; no
+    ''' folder gives the screen's message.
+    ''' </summary>
+    <Fact>
+    Public Sub Configuracoes_ArquivoDaBalanca()
+        Dim Pasta = IO.Path.Combine(IO.Path.GetTempPath(), "balanca-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(Pasta)
+        Try
+            Using Respostas As New Dialogos
+                Using Venda = Botao(Of frmConfiguracoes)(Respostas, "tsbConfig", Sub(f)
+                                                                                     Campo(Of TextBox)(f, "txtBalancaCaminhoArquivo").Text = ""
+                                                                                     Chama(f, "btnGeraArquivoBalanca_Click")
+                                                                                     Campo(Of TextBox)(f, "txtBalancaCaminhoArquivo").Text = Pasta
+                                                                                     Chama(f, "btnGeraArquivoBalanca_Click")
+                                                                                 End Sub)
+                    Assert.Empty(Respostas.Erros)
+                    Assert.Equal({"Informe a pasta do arquivo da balança.", "1 produto(s) gravado(s) em " & IO.Path.Combine(Pasta, "ITENSMGV.TXT")}, Respostas.Mensagens)
+                End Using
+            End Using
+            Assert.Equal({"010000011000800000Feijao 1kg               "}, IO.File.ReadAllLines(IO.Path.Combine(Pasta, "ITENSMGV.TXT")))
+        Finally
+            IO.Directory.Delete(Pasta, True)
+        End Try
+    End Sub
+
+End Class
