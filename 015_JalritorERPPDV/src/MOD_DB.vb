@@ -177,6 +177,9 @@ Public Class MOD_DB
     Private Function ConverteValor(ByVal valor As Object, ByVal tipo As Type) As Object
         If IsNothing(valor) OrElse IsDBNull(valor) OrElse UCase(valor.ToString) = "NULL" Then Return Nothing
         If tipo Is GetType(String) Then Return valor.ToString
+        ' A batch refers to a row inserted before it through the SQL variable holding its identity
+        ' (MOD_Caixa passes "@CodFinanceiroBancosCaixaFechamento" as the till's code).
+        If TypeOf valor Is String AndAlso System.Text.RegularExpressions.Regex.IsMatch(valor, "^@\w+$") Then Return New VariavelSql With {.Nome = valor}
         If valor.ToString = "" Then Return If(tipo Is GetType(Decimal), CObj(0D), Nothing)
         If tipo Is GetType(Boolean) Then Return valor.ToString = "1" OrElse UCase(valor.ToString) = "TRUE" OrElse UCase(valor.ToString) = "S"
         If tipo Is GetType(DateTime) Then Return If(TypeOf valor Is DateTime, valor, DateTime.Parse(valor.ToString, New Globalization.CultureInfo("pt-BR")))
@@ -184,8 +187,13 @@ Public Class MOD_DB
         Return Convert.ChangeType(valor, tipo, Globalization.CultureInfo.InvariantCulture)
     End Function
 
+    Private Class VariavelSql
+        Public Nome As String
+    End Class
+
     Private Function Literal(ByVal valor As Object) As String
         If IsNothing(valor) Then Return "null"
+        If TypeOf valor Is VariavelSql Then Return CType(valor, VariavelSql).Nome
         If TypeOf valor Is String Then Return "'" & Replace(valor, "'", "''") & "'"
         If TypeOf valor Is Boolean Then Return If(valor, "1", "0")
         If TypeOf valor Is DateTime Then Return "convert(datetime,'" & CDate(valor).ToString("dd/MM/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "',103)"

@@ -147,4 +147,29 @@ Public Class BarraFerramentasTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Till: with the till control the button opens the till screen; the till is opened with its
+    ''' starting value and then closed, in the local database.
+    ''' </summary>
+    <Fact>
+    Public Sub Caixa_AbreEFechaOCaixa()
+        Using Respostas As New Dialogos
+            Respostas.Quando(Of frmCaixaValores)(Sub(f)
+                                                     Campo(Of TextBox)(f, "txtValor").Text = "100,00"
+                                                     Chama(f, "btnAdicionar_Click")
+                                                 End Sub)
+            Dim Aberto As Integer
+            Using Venda = Botao(Of frmCaixa)(Respostas, "tsbFechamentoCaixa", Sub(f)
+                                                                                  Chama(f, "btnAbrirCaixa_Click")
+                                                                                  Aberto = New MOD_PDV().Configuracao.CodBancosCaixaAberto
+                                                                                  Chama(f, "btnFecharCaixa_Click")
+                                                                              End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.Equal({"Caixa aberto com sucesso!", "Confirma o fechamento do caixa?", "Caixa fechado com sucesso!"}, Respostas.Mensagens)
+                Assert.True(Aberto > 0)
+                Assert.Equal(0, New MOD_PDV().Configuracao.CodBancosCaixaAberto)
+            End Using
+        End Using
+    End Sub
+
 End Class

@@ -30,8 +30,12 @@ Public NotInheritable Class TerminalComBanco
                          "Insert Into TAB_Clientes (Cod, Descricao, TipoPessoa, CPF, LimiteCredito, CodCidades) Values (2, 'Maria Souza', 0, '52998224725', 1000, 1)",
                          "Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, CodEmpresas) Values (1, 'Ana Vendedora', 1, 1)",
                          "Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, CodEmpresas) Values (2, 'Rui Auxiliar', 1, 1)",
+                         "Insert Into TAB_Bancos (Cod, Descricao, ControlarFechamentoCaixa) Values (3, 'Caixa PDV', 1)",
+                         "Insert Into TAB_UsuariosBancos (CodUsuarios, CodBancos) Values (1, 3)",
+                         "Insert Into TAB_UsuariosPermissoes (Cod, CodUsuarios, UsarControleFechamentoCaixa, UsarControleFechamentoCaixaPDVOffline) Values (1, 1, 1, 1)",
                          "Insert Into TAB_NaturezaOperacao (Cod, Tipo, Descricao, ContasReceber, FormaPagamentoDinheiro, FormaPagamentoCheque, FormaPagamentoCartao, FormaPagamentoBoleto, FormaPagamentoAprazo) Values (1, 1, 'Venda', 1, 1, 1, 1, 1, 1)"}
-            Assert.Equal("", Db.ExecutaSQLDBLocal(Comando))
+            Dim Retorno = Db.ExecutaSQLDBLocal(Comando)
+            Assert.True(Retorno = "", Comando & ": " & Retorno)
         Next
     End Sub
 
