@@ -122,17 +122,18 @@ Public Class frmEntrega
         End If
 
         ' Column lookup by name ignores case, so "Cod" finds the "cod" column.
+        ' Columns are named as the query names them: Mono finds a grid column by its exact name.
         If dgwCupons.Rows.Count > 0 Then
             dgwCupons.Columns.Item("Origem").HeaderText = "Origem"
             dgwCupons.Columns.Item("Origem").Width = 43
             dgwCupons.Columns.Item("NumeroControle").HeaderText = "ID"
             dgwCupons.Columns.Item("NumeroControle").Width = 40
-            dgwCupons.Columns.Item("Cod").HeaderText = "Cod"
-            dgwCupons.Columns.Item("Cod").Width = 40
+            dgwCupons.Columns.Item("cod").HeaderText = "Cod"
+            dgwCupons.Columns.Item("cod").Width = 40
             dgwCupons.Columns.Item("CodNaturezaOperacao").HeaderText = "Nat"
             dgwCupons.Columns.Item("CodNaturezaOperacao").Width = 40
-            dgwCupons.Columns.Item("CodClientes").HeaderText = ""
-            dgwCupons.Columns.Item("CodClientes").Width = 40
+            dgwCupons.Columns.Item("codClientes").HeaderText = ""
+            dgwCupons.Columns.Item("codClientes").Width = 40
             dgwCupons.Columns.Item("Cliente").HeaderText = "Cliente"
             dgwCupons.Columns.Item("Cliente").Width = 250
             dgwCupons.Columns.Item("TotalVenda").HeaderText = "Valor"
@@ -140,8 +141,8 @@ Public Class frmEntrega
             dgwCupons.Columns.Item("TotalVenda").DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopRight
             dgwCupons.Columns.Item("Vendedor").HeaderText = "Vendedor"
             dgwCupons.Columns.Item("Vendedor").Width = 60
-            dgwCupons.Columns.Item("Obs").HeaderText = "OBS"
-            dgwCupons.Columns.Item("Obs").Width = 174
+            dgwCupons.Columns.Item("OBS").HeaderText = "OBS"
+            dgwCupons.Columns.Item("OBS").Width = 174
         End If
     End Sub
 
@@ -174,8 +175,8 @@ Public Class frmEntrega
         If dgwItens.Rows.Count > 0 Then
             dgwItens.Columns.Item("cod").HeaderText = "Cod"
             dgwItens.Columns.Item("cod").Width = 43
-            dgwItens.Columns.Item("codigoBarra").HeaderText = "CodigoBarras"
-            dgwItens.Columns.Item("codigoBarra").Width = 100
+            dgwItens.Columns.Item("CodigoBarra").HeaderText = "CodigoBarras"
+            dgwItens.Columns.Item("CodigoBarra").Width = 100
             dgwItens.Columns.Item("Descricao").HeaderText = "Produto"
             dgwItens.Columns.Item("Descricao").Width = 150
             dgwItens.Columns.Item("Grade").HeaderText = "Grade"
@@ -189,7 +190,7 @@ Public Class frmEntrega
             dgwItens.Columns.Item("Preco").DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopRight
 
             dgwItens.Columns.Item("Conferido").Visible = False
-            dgwItens.Columns.Item("Cod").Visible = False
+            dgwItens.Columns.Item("cod").Visible = False
             dgwItens.Columns.Item("Grade").Visible = False
             dgwItens.Columns.Item("CodProdutosGradeTipo").Visible = False
 
@@ -276,7 +277,7 @@ Public Class frmEntrega
         ' When service numbers are used, clicking a row does nothing, and items load only through
         ' the typed number.
         If modiPDV.Configuracao.UsarNumeroAtendimento = False AndAlso e.RowIndex >= 0 Then
-            Dim codSelecionado As Integer = dgwCupons.Rows(e.RowIndex).Cells("Cod").Value()
+            Dim codSelecionado As Integer = dgwCupons.Rows(e.RowIndex).Cells("cod").Value()
             MontaGridItens(codSelecionado)
         End If
     End Sub

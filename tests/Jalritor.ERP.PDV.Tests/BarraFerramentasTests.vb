@@ -172,4 +172,73 @@ Public Class BarraFerramentasTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Delivery: the one emitted sale not yet delivered is picked with its items when the screen
+    ''' opens; confirming marks it delivered, and confirming again, with none left, gives the
+    ''' screen's message.
+    ''' </summary>
+    <Fact>
+    Public Sub Entrega_MarcaAVendaEntregue()
+        Dim Db = Banco.Db()
+        For Each Comando In {"Insert Into TAB_PreVenda (Cod, CodNaturezaOperacao, CodClientes, CodFuncionarios, Emitido, NumeroControle, CodEmpresas, CodTerminal) Values (900, 1, 2, 1, 1, 77, 1, 1)",
+                             "Insert Into TAB_PreVendaItens (Cod, CodProdutos, Quantidade, Preco, CodPreVenda, Total) Values (900, 11, 1, 8, 900, 8)"}
+            Dim Retorno = Db.ExecutaSQLDBLocal(Comando)
+            Assert.True(Retorno = "", Retorno)
+        Next
+        Using Respostas As New Dialogos
+            Dim Cupons, Itens As Integer
+            Using Venda = Botao(Of frmEntrega)(Respostas, "tsbEntrega", Sub(f)
+                                                                            Cupons = Campo(Of DataGridView)(f, "dgwCupons").Rows.Count
+                                                                            Itens = Campo(Of DataGridView)(f, "dgwItens").Rows.Count
+                                                                            Chama(f, "btnConfirmar_Click")
+                                                                            Chama(f, "btnConfirmar_Click")
+                                                                        End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.Equal({"Entrega registrada com sucesso!", "Erro: Nenhuma venda selecionada! Verifique."}, Respostas.Mensagens)
+                Assert.Equal((1, 1), (Cupons, Itens))
+            End Using
+        End Using
+        Assert.Equal("S", Db.PegaCampo("TAB_PreVenda", "Entregue", "900"))
+    End Sub
+
+    ''' <summary>
+    ''' Pending NFC-e: the screen lists the terminal's notes not yet authorised (none here).
+    ''' </summary>
+    <Fact>
+    Public Sub NFCePendentes_ListaAsNotasDoTerminal()
+        Using Respostas As New Dialogos
+            Dim Mensagem As String = ""
+            Using Venda = Botao(Of frmNFCePendentes)(Respostas, "tsbNFCePendentes", Sub(f) Mensagem = f.Controls.OfType(Of Panel).Single().Controls.OfType(Of Label).Single().Text)
+                Assert.Empty(Respostas.Erros)
+                Assert.Empty(Respostas.Mensagens)
+                Assert.Equal("Nenhuma NFC-e pendente.", Mensagem)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Cash drawer: the drawer command goes to the configured receipt printer (the Bematech
+    ''' MP-2032 stand-in writes what it receives to IMPRESSORA_ARQUIVO).
+    ''' </summary>
+    <Fact>
+    Public Sub Gaveta_AbrePelaImpressora()
+        Dim Spool = IO.Path.Combine(IO.Path.GetTempPath(), "gaveta-" & Guid.NewGuid().ToString("N") & ".txt")
+        Environment.SetEnvironmentVariable("IMPRESSORA_ARQUIVO", Spool)
+        Try
+            Using Respostas As New Dialogos
+                Banco.Entra(Sub(c) c.ModeloImpressora = CType(1, Jalritor.NF_e.ModeloImpressora_NFCE))
+                Using Venda As New frmVenda
+                    Venda.Show()
+                    Campo(Of ToolStripButton)(Venda, "tsbAbreGaveta").PerformClick()
+                    Assert.Empty(Respostas.Erros)
+                    Assert.True(Respostas.Mensagens.Count = 0, String.Join("|", Respostas.Mensagens))
+                End Using
+            End Using
+            Assert.Contains("[comando 3 bytes]", IO.File.ReadAllText(Spool))
+        Finally
+            Environment.SetEnvironmentVariable("IMPRESSORA_ARQUIVO", Nothing)
+            IO.File.Delete(Spool)
+        End Try
+    End Sub
+
 End Class
