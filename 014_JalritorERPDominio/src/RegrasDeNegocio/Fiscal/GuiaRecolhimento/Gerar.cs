@@ -1,6 +1,4 @@
 using Evvavex.Util;
-using Evvavex.Util.Exceptions;
-using Evvavex.Util.UI;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCentrosCusto.Entidades;
@@ -12,7 +10,6 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento.Impressao.Mod
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Integracoes.GuiaRecolhimento.Entidades;
-using Jalritor.Util.Finalizador;
 using System;
 using System.Collections.Generic;
 using System.Diagnostics.Eventing.Reader;

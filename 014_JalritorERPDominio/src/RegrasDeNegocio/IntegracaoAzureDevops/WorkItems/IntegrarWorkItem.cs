@@ -1,25 +1,22 @@
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.ModelAnexos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Anexos.AjustaImagens;
 using Jalritor.Integracoes.AzureDevops;
-using Jalritor.Integracoes.AzureDevops.Template.Enum;
 using Jalritor.Integracoes.AzureDevops.WorkItem.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Anexos = Jalritor.Integracoes.AzureDevops.WorkItem.Entidades.Anexos;
 using System.Web;
 using Jalritor.Util.UI;
 using System.IO;
 using Telerik.Web.UI;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.SuporteCSU.Atividade2;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.Integracoes.AzureDevops.Entidades;
 using Jalritor.Integracoes.AzureDevops.Template.Model;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAzureDevops.WorkItems
 {
+    using Anexos = Jalritor.Integracoes.AzureDevops.WorkItem.Entidades.Anexos;
     /// <summary>
     /// Sends CRM activities to Azure DevOps as stories or bugs, with optional chained tasks, and
     /// reads epics, features and activity codes back.

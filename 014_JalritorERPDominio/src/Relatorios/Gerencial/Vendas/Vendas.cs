@@ -5,7 +5,6 @@ using System;
 using System.Collections.Generic;
 using System.Globalization;
 using System.Linq;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 using static Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Enumerados;
 using Jalritor.ERP.Dominio.Relatorios.Filtros;
 

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Web.UI;
 using Microsoft.Reporting.WebForms;
 using Telerik.Web.UI;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Relatorios.Filtros;
