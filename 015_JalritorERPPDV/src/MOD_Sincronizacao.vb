@@ -192,7 +192,7 @@ Public Class MOD_Sincronizacao
             Dim coluna = Function(nome As String) If(venda.Table.Columns.Contains(nome), venda(nome), DBNull.Value)
             Dim retorno = ws.GravaSinvVenda(venda("CodEmpresas"), venda("CodClientes"), Texto(coluna("DescricaoCliente")), Texto(coluna("CNPJCPFCliente")), venda("CodFuncionarios"), Texto(venda("Data")),
                                             Texto(venda("NumeroCupom")), Texto(venda("Serie")), Texto(coluna("Modelo")), Texto(coluna("Especie")), venda("CodNaturezaOperacao"),
-                                            Texto(venda("TotalVenda")), Texto(coluna("ValorTotalServicos")), Texto(coluna("ValorContabil")), Texto(venda("DescontoValor")), Texto(venda("DescontoPercentual")),
+                                            Texto(venda("ValorTotalProdutos")), Texto(coluna("ValorTotalServicos")), Texto(coluna("ValorContabil")), Texto(venda("DescontoValor")), Texto(venda("DescontoPercentual")),
                                             Texto(venda("AcrescimoValor")), Texto(venda("AcrescimoPercentual")), Texto(coluna("ValorBaseICM")), Texto(coluna("ValorICM")), Texto(coluna("ValorICMIsento")),
                                             Texto(coluna("ValorICMOutras")), Texto(coluna("ValorISSQN")), Texto(venda("Observacoes")), venda("CodTerminal"), Texto(venda("DataHoraVenda")),
                                             Texto(venda("DataHoraFaturamento")), Texto(venda("DataHoraEntrega")), Texto(venda("IDVenda")), Texto(coluna("NFeID")), Texto(coluna("NFeProtocoloEnvio")),
