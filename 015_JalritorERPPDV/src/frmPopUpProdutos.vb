@@ -83,6 +83,7 @@ Public Class frmPopUpProdutos
             Exit Sub
         End If
 
+        ' Columns are named as RetornaProdutos names them: Mono finds a grid column by its exact name.
         dgwProdutos.DefaultCellStyle.Alignment = DataGridViewContentAlignment.TopLeft
         dgwProdutos.AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.AllCells
 
@@ -91,7 +92,7 @@ Public Class frmPopUpProdutos
         ' - 60 = 577.
         Dim intTamanhoGrid As Integer = (Me.Width - 38)
 
-        dgwProdutos.Columns("Cod").Width = 50
+        dgwProdutos.Columns("cod").Width = 50
         intTamanhoGrid = intTamanhoGrid - 50
 
         dgwProdutos.Columns("UN").Width = 25
@@ -166,8 +167,8 @@ Public Class frmPopUpProdutos
             intTamanhoGrid = intTamanhoGrid - 80
         End If
 
-        dgwProdutos.Columns("Descricao").Width = intTamanhoGrid
-        dgwProdutos.Columns("Descricao").DefaultCellStyle.WrapMode = DataGridViewTriState.True
+        dgwProdutos.Columns("descricao").Width = intTamanhoGrid
+        dgwProdutos.Columns("descricao").DefaultCellStyle.WrapMode = DataGridViewTriState.True
 
         ' These columns are returned by RetornaProdutos but hidden. A name that is not in the
         ' result gives Nothing, and setting Visible on it throws.
@@ -191,11 +192,11 @@ Public Class frmPopUpProdutos
     ''' Requires a selected row, because SelectedRows(0) throws when none is selected.
     ''' </summary>
     Public Function PegarCodigoProdutoSelecionado() As Integer
-        Return dgwProdutos.Rows(dgwProdutos.SelectedRows(0).Index).Cells("Cod").Value
+        Return dgwProdutos.Rows(dgwProdutos.SelectedRows(0).Index).Cells("cod").Value
     End Function
 
     Public Function PegarDescricaoProdutoSelecionado() As String
-        Return dgwProdutos.Rows(dgwProdutos.SelectedRows(0).Index).Cells("Descricao").Value
+        Return dgwProdutos.Rows(dgwProdutos.SelectedRows(0).Index).Cells("descricao").Value
     End Function
 
     ''' <summary>

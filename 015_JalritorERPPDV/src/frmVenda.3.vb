@@ -155,6 +155,37 @@ Partial Public Class frmVenda
         End If
     End Sub
 
+    ''' <summary>
+    ''' The product pop-up (F9): the product picked there is selected as if its code were typed.
+    ''' </summary>
+    Private Sub ListaProdutos()
+        Using frm As New frmPopUpProdutos
+            If frm.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+            txtProduto.Text = frm.PegarCodigoProdutoSelecionado()
+        End Using
+        PesquisaProduto(CInt(txtProduto.Text), "", "", "")
+    End Sub
+
+    ''' <summary>
+    ''' The keys the screen shows on its captions.
+    ''' </summary>
+    Private Sub frmVenda_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        Select Case e.KeyCode
+            Case Keys.F1 : txtProduto.Select()
+            Case Keys.F2 : txtQuantidade.Select()
+            Case Keys.F3 : txtPreco.Select()
+            Case Keys.F4 : btnAdicionar.PerformClick()
+            Case Keys.F5 : btnCancelaItem.PerformClick()
+            Case Keys.F6 : btnNovaVenda.PerformClick()
+            Case Keys.F7 : btnFinalizaVenda.PerformClick()
+            Case Keys.F8 : dgwVenda.Select()
+            Case Keys.F9 : ListaProdutos()
+            Case Keys.F10 : tsbClientes.PerformClick()
+            Case Else : Exit Sub
+        End Select
+        e.Handled = True
+    End Sub
+
     Private Sub txtReferencia_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtReferencia.KeyPress
         If e.KeyChar <> ChrW(Keys.Enter) OrElse txtReferencia.Text.Trim = "" Then Exit Sub
         e.Handled = True

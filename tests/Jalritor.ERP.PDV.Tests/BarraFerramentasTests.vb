@@ -271,4 +271,25 @@ Public Class BarraFerramentasTests
         Assert.Equal("1", Db.PegaCampo("TAB_PreVenda", "Integrado", "950"))
     End Sub
 
+    ''' <summary>
+    ''' Settings, SAT signature: generating it needs the ERP's service (unreachable here), and
+    ''' associating it needs a terminal that uses the SAT (a SAT model set); each refusal is the
+    ''' code's message.
+    ''' </summary>
+    <Fact>
+    Public Sub Configuracoes_AssinaturaSAT()
+        Using Respostas As New Dialogos
+            Using Venda = Botao(Of frmConfiguracoes)(Respostas, "tsbConfig", Sub(f)
+                                                                                 Chama(f, "btnGerarAssinaturaAC_Click")
+                                                                                 Dim Conf = New MOD_PDV().Configuracao
+                                                                                 Conf.ModeloSat = ""
+                                                                                 Call New MOD_PDV().SalvaConfiguracao(Conf)
+                                                                                 Chama(f, "btnAssociarAssinaturaAC_Click")
+                                                                             End Sub, Sub(c) c.ModeloSat = "Emulador")
+                Assert.Empty(Respostas.Erros)
+                Assert.Equal({"Erro: Não foi possível efetuar a conexão com o servidor", "Erro: PDV não configurado para usar o SAT"}, Respostas.Mensagens)
+            End Using
+        End Using
+    End Sub
+
 End Class

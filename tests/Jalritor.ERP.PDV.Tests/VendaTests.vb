@@ -144,4 +144,33 @@ Public Class VendaTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' F9: the product pop-up searches by description; the product picked there is selected on
+    ''' the sale screen and added with the quantity typed.
+    ''' </summary>
+    <Fact>
+    Public Sub ItemPelaListaDeProdutos_F9()
+        Using Respostas As New Dialogos, Tela = AbreVenda(Respostas)
+            Dim Linhas As Integer
+            Respostas.Quando(Of frmPopUpProdutos)(Sub(f)
+                                                      Campo(Of TextBox)(f, "txtPesquisa").Text = "kg"
+                                                      Chama(f, "txtPesquisa_KeyPress", New KeyPressEventArgs(ChrW(Keys.Enter)))
+                                                      Dim Grade = Campo(Of DataGridView)(f, "dgwProdutos")
+                                                      Linhas = Grade.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow)
+                                                      Dim Feijao = Grade.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("cod").Value) = 11)
+                                                      Grade.ClearSelection()
+                                                      Feijao.Selected = True
+                                                      Chama(f, "btnAdicionar_Click")
+                                                  End Sub)
+            Chama(Tela, "frmVenda_KeyDown", New KeyEventArgs(Keys.F9))
+            Assert.Equal(2, Linhas)
+            Assert.Equal("Feijao 1kg", Texto(Tela, "lblDescricaoProdutos"))
+            Campo(Of TextBox)(Tela, "txtQuantidade").Text = "3"
+            Chama(Tela, "frmVenda_KeyDown", New KeyEventArgs(Keys.F4))
+            Assert.Equal("24,00", Texto(Tela, "lblValorTotalVenda"))
+            Assert.Empty(Respostas.Erros)
+            Assert.Empty(Respostas.Mensagens)
+        End Using
+    End Sub
+
 End Class
