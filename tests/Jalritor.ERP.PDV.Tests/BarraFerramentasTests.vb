@@ -71,29 +71,32 @@ Public Class BarraFerramentasTests
 
     ''' <summary>
     ''' Settings: a colour picked shows in its sample and, once saved, on the sale screen; the TEF
-    ''' type and the message are written to Configuracao.xml.
+    ''' type, a Windows printer (its list enabled) and the message are written to Configuracao.xml.
     ''' </summary>
     <Fact>
     Public Sub Configuracoes_GravaCorTEFEMensagem()
         Using Respostas As New Dialogos
-            Dim Amostra As Color, PainelLinx As Boolean
+            Dim Amostra As Color, PainelLinx, ListaImpressoras As Boolean
             Using Venda = Botao(Of frmConfiguracoes)(Respostas, "tsbConfig", Sub(f)
                                                                                  Campo(Of ComboBox)(f, "cmbCor1").SelectedItem = "LightYellow"
                                                                                  Amostra = Campo(Of PictureBox)(f, "picCor1").BackColor
                                                                                  Campo(Of RadioButton)(f, "rbtTipoTEFLinx").Checked = True
                                                                                  PainelLinx = Campo(Of TextBox)(f, "txtIPServidorTEF").Enabled AndAlso Not Campo(Of TextBox)(f, "txtDiretorioTEF").Enabled
                                                                                  Campo(Of TextBox)(f, "txtMensagemPDV").Text = "Boas compras"
+                                                                                 Campo(Of RadioButton)(f, "rbtImpressoraWindows").Checked = True
+                                                                                 ListaImpressoras = Campo(Of ComboBox)(f, "cmbImpressoraNFCe").Enabled
                                                                                  Campo(Of Button)(f, "btnOK").PerformClick()
                                                                              End Sub)
                 Assert.Empty(Respostas.Erros)
                 Assert.Equal({"Configurações gravadas com sucesso!"}, Respostas.Mensagens)
                 Assert.Equal(Color.LightYellow.ToArgb, Amostra.ToArgb)
                 Assert.True(PainelLinx)
+                Assert.True(ListaImpressoras)
                 Assert.Equal(Color.LightYellow.ToArgb, Venda.BackColor.ToArgb)
             End Using
         End Using
         Dim Conf = New MOD_PDV().Configuracao
-        Assert.Equal(("LightYellow", 4, "Boas compras"), (Conf.Cor1, Conf.TipoTEF, Conf.MensagemPDV))
+        Assert.Equal(("LightYellow", 4, "Boas compras", Jalritor.NF_e.ModeloImpressora_NFCE.ImpressoraTermicaWindows), (Conf.Cor1, Conf.TipoTEF, Conf.MensagemPDV, Conf.ModeloImpressora))
         Assert.Equal(Banco.BaseDados, Conf.BaseDados)
     End Sub
 
