@@ -45,13 +45,20 @@ namespace Jalritor.NFS_e.Tests
             var raiz = Path.Combine(Path.GetTempPath(), "nfse_fabrica_" + Guid.NewGuid().ToString("N"));
             var site = Path.Combine(raiz, "site");
             PastaNFSe = Path.Combine(raiz, "NFSe");
-            var anoMes = DateTime.Now.ToString("yyyyMM");
-            foreach (var pasta in new[] { Path.Combine("Assinadas", "Lotes", anoMes), Path.Combine("Assinadas", "Consulta"), Path.Combine("Distribuicao", anoMes, "Canceladas") })
-                Directory.CreateDirectory(Path.Combine(PastaNFSe, pasta));
             Directory.CreateDirectory(site);
             AppDomain.CurrentDomain.SetData(".appPath", site + Path.DirectorySeparatorChar);
             AppDomain.CurrentDomain.SetData(".appVPath", "/");
             HttpContext.Current = new HttpContext(new Requisicao(site));
+
+            // The program expects its folders to be there: every physical folder the program's
+            // paths name, for this month and the test invoice's month.
+            foreach (var data in new DateTime?[] { null, NotaTeste.Nota().DataEmissao })
+            {
+                var pastas = new Path_Arquivos(data, "");
+                foreach (var propriedade in typeof(Path_Arquivos).GetProperties())
+                    if (propriedade.PropertyType == typeof(string) && !propriedade.Name.EndsWith("_Virtual"))
+                        Directory.CreateDirectory(((string)propriedade.GetValue(pastas)).Replace('\\', '/'));
+            }
         }
 
         private void Atender(string contentType)

@@ -73,7 +73,8 @@ namespace Jalritor.NFS_e.Tecnos_1_0.Serializacao.EnviarLoteRpsSincronoEnvio
         public byte FormaPagamento { get; set; }
         public byte NumeroParcelas { get; set; }
         public EnviarLoteRpsSincronoEnvioLoteRpsListaRpsRpsTcDeclaracaoPrestacaoServicoInfDeclaracaoPrestacaoServicoParcelamento Parcelamento { get; set; }
-        [XmlAttribute]
+        // The declaration is signed by its lowercase "id" attribute (the transmission signs with the default attribute name).
+        [XmlAttribute("id")]
         public string Id { get; set; }
     }
 
