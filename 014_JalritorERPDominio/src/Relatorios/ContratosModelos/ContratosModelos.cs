@@ -1,9 +1,6 @@
 using Evvavex.Util;
-using Jalritor.ERP.Dominio.Notas;
-using Jalritor.ERP.Dominio.Relatorios.ContratosModelos.Entidades;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos;
-using Jalritor.ERP.Dominio.Repositorio.Helpers;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.Report;
@@ -20,6 +17,7 @@ using System.Web.UI;
 
 namespace Jalritor.ERP.Dominio.Relatorios.ContratosModelos
 {
+    using ReportViewer = Jalritor.ERP.Dominio.Relatorios.Impressao.ReportViewer;
     /// <summary>
     /// Fills one stored template from TAB_ContratosModelos with the data of one contract, grain
     /// CPR, power of attorney, order or invoice. This is done either by replacing bracketed tags in

@@ -4,23 +4,19 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.ConfiguracoesEnvioMensa
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Entidades.MVs;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
-using Jalritor.ERP.Dominio.Repositorio.EFCollection;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Integracoes.MensagemInstantanea;
 using Jalritor.Integracoes.MensagemInstantanea.Entidades;
-using Jalritor.Integracoes.MensagemInstantanea.EnvioMensagem;
-using Jalritor.Integracoes.MensagemInstantanea.Enumerados;
-using Jalritor.Integracoes.MensagemInstantanea.Sender.SenderSMS;
+using static Jalritor.Integracoes.MensagemInstantanea.Enumerados;
 using Jalritor.Integracoes.Mensagens;
 using Jalritor.Integracoes.Mensagens.Entidades;
-using Jalritor.Integracoes.Mensagens.EnvioMensagem;
-using Jalritor.Integracoes.Mensagens.EnvioMensagem.Entidades;
 using System;
 using System.Collections.Generic;
 using System.Runtime.CompilerServices;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas
 {
+  using Pedido = Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Entidades.Pedido;
   /// <summary>
   /// Fills message templates by plain text substitution of bracketed tags, with one method per
   /// document type. It also maps provider settings into the integration configuration.

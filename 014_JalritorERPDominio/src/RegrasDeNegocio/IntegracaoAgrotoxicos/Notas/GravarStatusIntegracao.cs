@@ -1,20 +1,19 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
-using Jalritor.ERP.Dominio.Repositorio.ModelVendasProducao;
 using Jalritor.Integracoes.Agrotoxicos;
 using Jalritor.Integracoes.Agrotoxicos.Entidades;
 using Jalritor.Util;
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Entidade;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Notas.Entidades;
 using Newtonsoft.Json;
 using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Notas
 {
+    using Nota = Jalritor.Integracoes.Agrotoxicos.Entidades.Nota;
     /// <summary>
     /// Records the state system's answer for one product lot on a nota in
     /// agrotoxico_TAB_NotasIntegracoes.

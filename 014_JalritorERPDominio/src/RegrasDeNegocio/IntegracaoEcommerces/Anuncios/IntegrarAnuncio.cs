@@ -11,7 +11,6 @@ using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Integracoes.ECommerces;
 using Jalritor.Integracoes.ECommerces.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
-using Jalritor.Util.UI.Ui.Interface;
 using System;
 using System.Collections.Generic;
 using System.Data.Entity;
@@ -19,6 +18,7 @@ using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Anuncios
 {
+    using Produto = Jalritor.Integracoes.ECommerces.Entidades.Produto;
     /// <summary>
     /// Sends a store's listings to the marketplace one at a time and writes the returned codes,
     /// deletions and integration status back through a single database context.

@@ -1,5 +1,6 @@
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Pedidos
 {
+    using Pedido = Jalritor.Integracoes.ECommerces.Entidades.Pedido;
     using System;
     using System.Collections.Generic;
     using System.Linq;
@@ -8,11 +9,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Pedidos
     using Evvavex.Serialization.Json;
     using Evvavex.Util;
     using Entidades;
-    using Integracoes.ECommerces;
-    using Integracoes.ECommerces.Entidades;
     using Repositorio;
     using Repositorio.ModelERP;
-    using Repositorio.ModelERP.Documentos;
     using Util;
     using Util.API;
     using Util.API.Entidades;

@@ -1,11 +1,9 @@
 using RR = Jalritor.ERP.Dominio.Repositorio.ModelERP;
-using PG = Jalritor.Paginacao;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Data.Entity;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos.Clientes.Entidades;
-using Jalritor.Util.Report.Reports;
 using System.Linq.Expressions;
 using LinqKit;
 

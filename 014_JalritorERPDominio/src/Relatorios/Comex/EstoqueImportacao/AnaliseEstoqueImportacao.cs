@@ -9,7 +9,6 @@ using Jalritor.ERP.Dominio.Relatorios.Comex.EstoqueImportacao.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Relatorios;
 using Jalritor.Util.UI.Mensagens;
 using Jalritor.Util;
 using Evvavex.Util;
