@@ -48,6 +48,8 @@ namespace Jalritor.NFS_e.IssNet_1_0.Serializacao.servico_consultar_nfse_rps_envi
     public enum ItemChoiceType
     {
         Cnpj,
+        // The code names it CPF; the element it stands for is Cpf.
+        [XmlEnum("Cpf")]
         CPF
     }
 }

@@ -39,6 +39,8 @@ namespace Jalritor.NFS_e.IssNet_1_0.Serializacao.servico_consultar_situacao_lote
     public enum ItemChoiceType
     {
         Cnpj,
+        // The code names it CPF; the element it stands for is Cpf.
+        [XmlEnum("Cpf")]
         CPF
     }
 }

@@ -162,6 +162,8 @@ namespace Jalritor.NFS_e.IssNet_1_0.Serializacao.servico_enviar_lote_rps_envio
     public enum ItemChoiceType
     {
         Cnpj,
+        // The code names it CPF; the element it stands for is Cpf.
+        [XmlEnum("Cpf")]
         CPF
     }
 
