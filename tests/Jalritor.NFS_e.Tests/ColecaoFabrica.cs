@@ -1,5 +1,9 @@
 using Xunit;
 
+// Under Mono the test host was seen to crash now and then while classes ran side by side (the
+// factory tests' web request and services file, the DANFSe's native drawing); all run in turn.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace Jalritor.NFS_e.Tests
 {
     /// <summary>
