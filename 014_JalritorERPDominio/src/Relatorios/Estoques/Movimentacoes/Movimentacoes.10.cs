@@ -2,8 +2,6 @@ using System.Collections.Generic;
 using System.Linq;
 using Jalritor.Util.AppPortal;
 using Jalritor.Util;
-using static Jalritor.Util.Funcoes;
-using Entity = Jalritor.ERP.Entidades;
 using ModelView = Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes

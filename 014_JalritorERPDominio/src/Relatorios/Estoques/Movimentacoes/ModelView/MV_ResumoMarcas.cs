@@ -1,0 +1,17 @@
+using System;
+
+namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes.ModelView
+{
+    /// <summary>
+    /// Entries and exits summed per brand.
+    /// </summary>
+    [Serializable]
+    public class MV_ResumoMarcas
+    {
+        public string Marca { get; set; }
+        public decimal QuantidadeEntrada { get; set; }
+        public decimal QuantidadeSaida { get; set; }
+        public decimal ValorEntrada { get; set; }
+        public decimal ValorSaida { get; set; }
+    }
+}
