@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using Evvavex.Util;
 using Jalritor.Util;
 using Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoCartoes.ConferenciaExtratoEletronico.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;

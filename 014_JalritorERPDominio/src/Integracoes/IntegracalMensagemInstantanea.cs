@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Evvavex.Util;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 

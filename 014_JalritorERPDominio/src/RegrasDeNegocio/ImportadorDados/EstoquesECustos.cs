@@ -15,6 +15,7 @@ using System.Web;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
 {
+    using Mensagens = Jalritor.Util.UI.Mensagens;
     /// <summary>
     /// Imports stock and cost rows from the user's uploaded CSV. Each data row is validated on its
     /// own, and a failing row is logged in the progress status without stopping the rest.

@@ -15,6 +15,7 @@ using System.Web;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota
 {
+    using ConversorHelper = Evvavex.Util.ConversorHelper;
     public partial class EmailNota
     {
         private DataBaseEntities db;

@@ -1,6 +1,7 @@
 using LinqKit;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
+using Evvavex.Util;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;

@@ -2,6 +2,7 @@ using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoApuracaoIcmsST.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.Repositorio;
+using Evvavex.Util;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens;
 using Jalritor.Util.UI.Mensagens.Exception;
