@@ -3,6 +3,7 @@ using System.Globalization;
 using System.Text;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.Repositorio;
+using ModelERP = Jalritor.ERP.Dominio.Repositorio.ModelERP;
 
 namespace Jalritor.ERP.Dominio.Integracoes.Implanta {
     /// <summary>
