@@ -760,7 +760,15 @@ namespace Jalritor.Util.UI
             [Banco(Numero = "033-SR-239", Descricao = "033 - Santander SR 239")]
             Sa_239 = 252,
             [Banco(Numero = "136-SC-PR", Descricao = "136 - Unicred SC/PR")]
-            Unicred_Sc_Pr = 253
+            Unicred_Sc_Pr = 253,
+            [Banco(Numero = "SulCredi", Descricao = "SulCredi")]
+            SulCredi = 254,
+            [Banco(Numero = "CrediSystem", Descricao = "CrediSystem")]
+            CrediSystem = 255,
+            [Banco(Numero = "SicrediClassica", Descricao = "Sicredi Clássica")]
+            SicrediClassica = 256,
+            [Banco(Numero = "V8_SoftheBanker", Descricao = "V8 Softhe Banker")]
+            V8_SoftheBanker = 257
         }
         #endregion
 

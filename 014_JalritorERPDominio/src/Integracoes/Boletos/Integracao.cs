@@ -36,7 +36,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Boletos
 
             switch (boleto.Banco)
             {
-                case BancoHelper.NumeroBanco.BancoBrasil:
+                case BancoHelper.NumeroBanco.BCODOBRASIL:
                     new Jalritor.Integracoes.Bancos.BB.Login(boleto).SolicitarTokenAcesso();
                     break;
 
@@ -44,15 +44,15 @@ namespace Jalritor.ERP.Dominio.Integracoes.Boletos
                     new Jalritor.Integracoes.Bancos.Credisis.Boleto(boleto).VerificarStatusBoletos();
                     break;
 
-                case BancoHelper.NumeroBanco.Banrisul:
+                case BancoHelper.NumeroBanco.BCODOESTADODORS:
                     new Jalritor.Integracoes.Bancos.Banrisul.Login(boleto).SolicitarAccessToken();
                     break;
 
-                case BancoHelper.NumeroBanco.CEF:
-                case BancoHelper.NumeroBanco.Itau:
-                case BancoHelper.NumeroBanco.BTGPactual:
+                case BancoHelper.NumeroBanco.CAIXAECONOMICAFEDERAL:
+                case BancoHelper.NumeroBanco.ITAUUNIBANCO:
+                case BancoHelper.NumeroBanco.BANCOBTGPACTUAL:
                 case BancoHelper.NumeroBanco.CrediSystem:
-                case BancoHelper.NumeroBanco.Inter:
+                case BancoHelper.NumeroBanco.BANCOINTER:
                 case BancoHelper.NumeroBanco.SicrediClassica:
                     new Jalritor.Integracoes.Bancos.Bancos(boleto).GerarChaveTransacao();
                     break;
@@ -103,12 +103,12 @@ namespace Jalritor.ERP.Dominio.Integracoes.Boletos
             // Itau and BTGPactual use the company's own certificate and its stored password. Inter
             // instead uses the bank's active certificate, loaded below. Other banks get no
             // certificate.
-            if (boleto.Banco == BancoHelper.NumeroBanco.Itau || boleto.Banco == BancoHelper.NumeroBanco.BTGPactual)
+            if (boleto.Banco == BancoHelper.NumeroBanco.ITAUUNIBANCO || boleto.Banco == BancoHelper.NumeroBanco.BANCOBTGPACTUAL)
             {
                 string SenhaCertificadoDigital = _db.TAB_Empresas.Where(emp => emp.Cod == _codEmpresas).Select(emp => emp.SenhaCertificadoDigital).FirstOrDefault();
                 boleto.Certificado = CertificadoDigitalHelper.Retorna(_codEmpresas, SenhaCertificadoDigital, true, false);
             }
-            if (boleto.Banco == BancoHelper.NumeroBanco.Inter)
+            if (boleto.Banco == BancoHelper.NumeroBanco.BANCOINTER)
             {
                 byte[] certificado = _db.TAB_BancosCertificados.Where(bc => bc.CodBancos == codBancos && bc.Ativo == true)
                     .Select(bc => bc.CertificadoDigital).FirstOrDefault();

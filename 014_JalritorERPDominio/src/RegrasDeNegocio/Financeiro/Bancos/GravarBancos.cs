@@ -4,7 +4,6 @@ using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 using System.Data.Entity.Migrations;
 using Jalritor.Util.UI;
-using Boleto.Net.Exceptions;
 using Jalritor.Util.UI.Mensagens;
 using Jalritor.Util.UI.Mensagens.Exception;
 
@@ -46,16 +45,16 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos
             }
         }
 
-        public Integracoes.Bancos.Entidades.Autenticacao AtualizarChaveTransacao(int codBancos, Integracoes.Bancos.Entidades.Configuracao configuracao, bool origemCadastroBancos = false)
+        public Jalritor.Integracoes.Bancos.Entidades.Autenticacao AtualizarChaveTransacao(int codBancos, Jalritor.Integracoes.Bancos.Entidades.Configuracao configuracao, bool origemCadastroBancos = false)
         {
-            Integracoes.Bancos.Entidades.Autenticacao retorno;
+            Jalritor.Integracoes.Bancos.Entidades.Autenticacao retorno;
 
             try
             {
 
                 // The key is requested from the bank before the record is looked up, so when no
                 // record matches, the new key is still returned but never saved.
-                retorno = new Integracoes.Bancos.Bancos(configuracao).GerarChaveTransacao();
+                retorno = new Jalritor.Integracoes.Bancos.Bancos(configuracao).GerarChaveTransacao();
 
                 TAB_Bancos banco;
 

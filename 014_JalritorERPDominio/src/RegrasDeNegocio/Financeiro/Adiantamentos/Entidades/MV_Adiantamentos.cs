@@ -1,5 +1,6 @@
 using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Enumerados;
 using Jalritor.Util;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System.Data;
 using System.Web.UI;
 

@@ -17,7 +17,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos.Entidades
 
         public decimal PercentualDesconto { get; set; }
 
-        public UtilBoleto.TiposDesconto TipoDescontoPadrao { get; set; }
+        public Jalritor.Boleto.Cobranca.UtilBoleto.TiposDesconto TipoDescontoPadrao { get; set; }
 
         public int CodigoJuros { get; set; }
 

@@ -26,7 +26,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos.Webhooks
             var configuracaoBancoSicrediExemplo = new Jalritor.Integracoes.Bancos.Entidades.Configuracao();
 
             //empresas cadastradas ERP
-            var empresasCadastradas = _db.TAB_Empresas.Where(x => x.Ativo ?? false).Select(x => x.Cod).ToList();
+            var empresasCadastradas = _db.TAB_Empresas.Where(x => x.Ativo).Select(x => x.Cod).ToList();
 
             var obj = _db.TAB_Bancos.Where(ban => ban.Cod == codBanco)
                 .Select(ban => new

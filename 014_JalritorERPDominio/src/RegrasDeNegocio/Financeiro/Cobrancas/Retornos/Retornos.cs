@@ -60,7 +60,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
                 tipoDeIntermediadorPagamento = _filtros.TAB_Bancos.IntermediadorPagamento.ToInt().RetornaEnum<TipoDeIntermediadorPagamento>();
                 // These two bank codes are always handled as CNAB files, even when the bank record
                 // is set to API.
-                if (numeroBanco == BancoHelper.NumeroBanco.CAIXA || (int)numeroBanco == 184) tipoComunicacao = TipoComunicacao.ArquivoCNAB; else tipoComunicacao = _filtros.TAB_Bancos.TipoComunicacao;
+                if (numeroBanco == BancoHelper.NumeroBanco.CAIXAECONOMICAFEDERAL || (int)numeroBanco == 184) tipoComunicacao = TipoComunicacao.ArquivoCNAB; else tipoComunicacao = _filtros.TAB_Bancos.TipoComunicacao;
                 // This value is written back into the filters and later drives the ModoBank and
                 // PulsarPay branches and the Pix filter. On the file path the caller's value is
                 // kept.
@@ -147,7 +147,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
             // returned nosso número is used as it is.
             switch (numeroBanco)
             {
-                case BancoHelper.NumeroBanco.SICREDI:
+                case BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI:
                     tipoPesquisaTitulos = TipoPesquisaTitulos.TitulosAPIItau;
                     dtTitulos = RetornaTitulos(titulos, tipoPesquisaTitulos);
                     break;
@@ -405,12 +405,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
             switch (BancoHelper.PegaCodigoBancoEnumerado(numeroBanco))
             {
                 case BancoHelper.NumeroBanco.PRIMAXIS:
-                case BancoHelper.NumeroBanco.SICREDI:
+                case BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI:
                 case (BancoHelper.NumeroBanco)184: //Caixa API
                     // The last character is dropped and a prefix match is used. For example,
                     // "12345678" becomes LIKE '1234567%'.
                     return $" {alias}NossoNumero {collateBin} Like '"+ EscaparAspas(TextoHelper.Substring(nossoNumero, 0, nossoNumero.Length - 1)) + "%' ";
-                case BancoHelper.NumeroBanco.DAYCOVAL:
+                case BancoHelper.NumeroBanco.BCODAYCOVAL:
                     // This is a contains match, so any stored value that includes the returned
                     // number is found.
                     return $" {alias}NossoNumero {collateBin} Like '%" + EscaparAspas(nossoNumero) + "%' ";
@@ -424,11 +424,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
                     }
                     return $" {alias}NossoNumero Like '" + EscaparAspas(TextoHelper.Substring(nossoNumero, 1)) + "%' ";
                 //nesse banco o nosso número pode variar do oficializado no aquivo, como acrescentar zeros a esquerda
-                case BancoHelper.NumeroBanco.BANCO_DO_BRASIL:
+                case BancoHelper.NumeroBanco.BCODOBRASIL:
                     // For example, "123" also matches "00000000000000000123", padded to 20
                     // characters.
                     return $" ({alias}NossoNumero = '{EscaparAspas(nossoNumero)}' Or {alias}NossoNumero = '{EscaparAspas(nossoNumero.PadLeft(20, '0'))}') ";
-                case BancoHelper.NumeroBanco.CRESOL:
+                case BancoHelper.NumeroBanco.CRESOLCONFEDERACAO:
                     if (_db.ConfGeral.CodigoCliente.GetValueOrDefault() == 132)
                     {
                         return $" {alias}NossoNumero = '" + EscaparAspas(nossoNumero) + "' ";
@@ -554,7 +554,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
             {
                 case BancoHelper.NumeroBanco.BANCOOB:
                 case (BancoHelper.NumeroBanco)174:
-                case BancoHelper.NumeroBanco.SICREDI:
+                case BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI:
                 case (BancoHelper.NumeroBanco)184: //Caixa API
                     // For these banks the last character is dropped and a prefix match is used.
                     return $" {alias}NossoNumero Like '" + EscaparAspas(TextoHelper.Substring(titulo.NossoNumero, 0, titulo.NossoNumero.Length - 1)) + "%' ";

@@ -103,11 +103,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.API
 
             switch (configuracao.Banco)
             {
-                case Util.UI.BancoHelper.NumeroBanco.Brasil:
-                    listaFiltrosAPI.Add("agenciaBeneficiario", _filtros.TAB_Bancos.Agencia);
-                    listaFiltrosAPI.Add("contaBeneficiario", _filtros.TAB_Bancos.Conta);
-                    break;
-                case Util.UI.BancoHelper.NumeroBanco.BancoBrasil:
+                case Util.UI.BancoHelper.NumeroBanco.BCODOBRASIL:
                     configuracao.Convenio = ConversorHelper.Int(usaCampoGenerico ? _filtros.TAB_Bancos.CobrancaConvenio : _filtros.TAB_Bancos.BBConvenio);
                     listaFiltrosAPI.Add("agenciaBeneficiario", _filtros.TAB_Bancos.Agencia);
                     listaFiltrosAPI.Add("contaBeneficiario", _filtros.TAB_Bancos.Conta);
@@ -116,7 +112,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.API
                     listaFiltrosAPI.Add("dataFimMovimento", _filtros.DataFinal.Replace("/", "."));
                     configuracao.DeveloperApplicationKey = _filtros.TAB_Bancos.DeveloperApplicationKey;
                     break;
-                case Util.UI.BancoHelper.NumeroBanco.Sicredi:
+                case Util.UI.BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI:
 
                     string codigoCedente = (usaCampoGenerico ? _filtros.TAB_Bancos.CobrancaCodigoCedente : _filtros.TAB_Bancos.SicrediCodigoCedente);
                     int versaoAPI = ConversorHelper.Int(usaCampoGenerico ? _filtros.TAB_Bancos.CobrancaVersaoAPI : _filtros.TAB_Bancos.SicrediVersaoAPI);
@@ -153,7 +149,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.API
                         listaFiltrosAPI.Add("dia", dataInicial.ToString("dd/MM/yyyy"));
                     }
                     break;
-                case Util.UI.BancoHelper.NumeroBanco.Inter:
+                case Util.UI.BancoHelper.NumeroBanco.BANCOINTER:
                     configuracao.Login = _filtros.TAB_Bancos.LoginAPI;
                     configuracao.Senha = _filtros.TAB_Bancos.SenhaAPI;
 
@@ -167,7 +163,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.API
                     listaFiltrosAPI.Add("page", "0");
                     listaFiltrosAPI.Add("size", "99999999");
                     break;
-                case Util.UI.BancoHelper.NumeroBanco.Sicoob:
+                case Util.UI.BancoHelper.NumeroBanco.BANCOOB:
                     {
                         // DataDiff counts whole days between the dates. Example: 01 to 03 gives 2
                         // and is accepted, while 01 to 04 gives 3 and is rejected.
@@ -219,18 +215,18 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.API
                         listaFiltrosAPI.Add("dataFim", dataFinal.ToString("yyyy-MM-dd"));
                     }
                     break;
-                case Util.UI.BancoHelper.NumeroBanco.Credisis:
+                case Util.UI.BancoHelper.NumeroBanco.CREDISISCENTRALDECOOPERATIVASDECREDITO:
                     listaFiltrosAPI.Add("dataInicio", _filtros.DataInicial);
                     listaFiltrosAPI.Add("dataFim", _filtros.DataFinal);
                     configuracao.Convenio = ConversorHelper.Int(usaCampoGenerico ? _filtros.TAB_Bancos.CobrancaConvenio : _filtros.TAB_Bancos.CredisisConvenio);
                     break;
                 // These banks have no batch payment query API. The warning points the user to CNAB
                 // files instead.
-                case Util.UI.BancoHelper.NumeroBanco.Itau:
+                case Util.UI.BancoHelper.NumeroBanco.ITAUUNIBANCO:
 
                     throw (new RegraDeNegocioException("O Banco Itaú não disponibiliza uma API para consulta de pagamentos de boletos em lote, dessa forma esse recurso não está disponível. Realize o procedimento via arquivo CNAB.").asWarning());
 
-                case Util.UI.BancoHelper.NumeroBanco.Banrisul:
+                case Util.UI.BancoHelper.NumeroBanco.BCODOESTADODORS:
                     throw (new RegraDeNegocioException("O Banco Banrisul não disponibiliza uma API para consulta de pagamentos de boletos em lote, dessa forma esse recurso não está disponível. Realize o procedimento via arquivo CNAB.").asWarning());
 
                 default:

@@ -101,7 +101,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Tit
                                            ContaBancoSistema = banc.Conta,
                                            IDGuid = r.IDGuid.ToString(),
                                            Layout = r.Layout,
-                                           DataFiltro = r.Layout == 2
+                                           DataFiltro = r.Layout == Jalritor.Boleto.Layout.API
                                                ? (r.DataOcorrencia ?? r.DataPagamentoBoleto ?? r.DataCredito ?? r.DataPagamento ?? r.DataTarifa)
                                                : ((r.Baixa || r.Tarifa)
                                                  ? (r.DataOcorrencia ?? r.DataCredito ?? r.DataPagamento ?? r.DataTarifa)

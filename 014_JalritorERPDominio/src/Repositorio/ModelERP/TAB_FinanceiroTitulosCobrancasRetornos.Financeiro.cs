@@ -1,0 +1,38 @@
+// Members of TAB_FinanceiroTitulosCobrancasRetornos that the financial rules (titles, bank remittances and returns, card
+// reconciliation, bank webhooks) read and write, written from those users; the map leaves them to EF's
+// conventions (a column of the same name). Validar runs the rules' validation of the base class.
+using System;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
+using Jalritor.Util;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_FinanceiroTitulosCobrancasRetornos : EntidadeRN
+    {
+        public bool Baixa { get; set; }
+        public DateTime? DataCredito { get; set; }
+        public DateTime? DataEmissao { get; set; }
+        public DateTime DataImportacao { get; set; }
+        public DateTime? DataOcorrencia { get; set; }
+        public DateTime? DataPagamento { get; set; }
+        public DateTime? DataPagamentoBoleto { get; set; }
+        public DateTime? DataTarifa { get; set; }
+        public DateTime? DataVencimento { get; set; }
+        public Guid IDGuid { get; set; }
+        public int? IntermediadorPagamentoIDTransacao { get; set; }
+        public Jalritor.Boleto.Layout Layout { get; set; }
+        public string NomeArquivo { get; set; }
+        public int NumeroBancoArquivo { get; set; }
+        public bool Tarifa { get; set; }
+
+        /// <summary>
+        /// Runs the entity's validation for the operation before the caller saves it.
+        /// </summary>
+        public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+        {
+            _tipoDeValidacao = tipoDeValidacao;
+            _db = db;
+            Validar();
+        }
+    }
+}

@@ -1,0 +1,12 @@
+// Members of TAB_Notas that the financial rules (titles, bank remittances and returns, card
+// reconciliation, bank webhooks) read and write, written from those users; the map leaves them to EF's
+// conventions (a column of the same name).
+using System;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_Notas
+    {
+        public bool IntegradaConciliadorasCartoes { get; set; }
+    }
+}
