@@ -5,6 +5,7 @@ using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.Boleto.Cobranca;
+using UtilBoleto = Jalritor.Boleto.Cobranca.UtilBoleto;
 using static Jalritor.Integracoes.ConciliacaoBancaria.Enumerados;
 using Evvavex.Util;
 
@@ -137,12 +138,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos
         /// </summary>
         public MV_DadosBanco PegaDadosBanco(TAB_Bancos tabBancos)
         {
-            // TipoDescontoPadrao starts as SemDesconto, and only the Sicredi 400 and Safra API
+            // TipoDescontoPadrao starts as Indefinido (no discount), and only the Sicredi 400 and Safra API
             // branches change it. The protest flag, bank fee and nomenclature fields are filled
             // the same way for every bank.
             MV_DadosBanco mv_DadosBanco = new MV_DadosBanco
             {
-                TipoDescontoPadrao = UtilBoleto.TiposDesconto.SemDesconto,
+                TipoDescontoPadrao = UtilBoleto.TiposDesconto.Indefinido,
                 EmissaoProtesto = ConversorHelper.Bool(tabBancos.EmissaoProtesto),
                 TaxaBanco = ConversorHelper.Decimal(tabBancos.TaxaBanco),
                 IntermediadorNumeroBancoNomenclatura = ConversorHelper.Int((object)tabBancos.IntermediadorPagamentoNumeroBancoNomenclatura),
@@ -224,7 +225,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos
 
                     // In layout 400 with a percentage set, discount code 0 is normalised to 1.
                     // Codes 2 and 3 keep their number and only choose the default type, and any
-                    // other code leaves TipoDescontoPadrao as SemDesconto. PadraoJuros is then
+                    // other code leaves TipoDescontoPadrao as Indefinido. PadraoJuros is then
                     // fixed at 1 regardless of the juros code.
                     if (Layout == "400")
                     {
@@ -233,12 +234,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos
                             if (mv_DadosBanco.CodigoDesconto == 0 || mv_DadosBanco.CodigoDesconto == 1)
                             {
                                 mv_DadosBanco.CodigoDesconto = 1;
-                                mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.SomenteAteDataDesconto;
+                                mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.PontualidadeValor;
                             }
                             else if (mv_DadosBanco.CodigoDesconto == 2)
-                                mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.PercentualAteDataInformada;
+                                mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.PontualidadePercentual;
                             else if (mv_DadosBanco.CodigoDesconto == 3)
-                                mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.ValorAntecipacaoDiaCorrido;
+                                mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.AntecipacaoValorDiaCorrido;
                         }
                         else if (ConversorHelper.Decimal(tabBancos.SicrediDescontoAntecipacao) > 0)
                         {
@@ -248,7 +249,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos
                             // is scaled by 30 and rounded to two places: 0.0333 gives 0.999,
                             // stored as 1.00.
                             mv_DadosBanco.PercentualDesconto = ConversorHelper.Round(ConversorHelper.Decimal(tabBancos.SicrediDescontoAntecipacao) * 30, 2);
-                            mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.ValorAntecipacaoDiaCorrido;
+                            mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.AntecipacaoValorDiaCorrido;
                         }
                         mv_DadosBanco.PadraoJuros = 1;
                     }
@@ -500,19 +501,19 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos
 
                     // Under the API the juros code is forced to 2. Discount codes 1, 2, 3 and 5
                     // choose the default discount type, and any other code, including 0 and 4,
-                    // leaves SemDesconto.
+                    // leaves Indefinido.
                     if (Layout == "API")
                     {
                         mv_DadosBanco.CodigoJuros = 2;
 
                         if (mv_DadosBanco.CodigoDesconto == 1)
-                            mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.SomenteAteDataDesconto;
+                            mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.PontualidadeValor;
                         else if (mv_DadosBanco.CodigoDesconto == 2)
-                            mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.PercentualAteDataInformada;
+                            mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.PontualidadePercentual;
                         else if (mv_DadosBanco.CodigoDesconto == 3)
-                            mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.ValorAntecipacaoDiaCorrido;
+                            mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.AntecipacaoValorDiaCorrido;
                         else if (mv_DadosBanco.CodigoDesconto == 5)
-                            mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.ValorFixoAteDataInformada;
+                            mv_DadosBanco.TipoDescontoPadrao = UtilBoleto.TiposDesconto.PontualidadeValor;
                     }
                     else if (Layout == "400")
                     {

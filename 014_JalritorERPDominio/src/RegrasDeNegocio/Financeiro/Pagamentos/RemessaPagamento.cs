@@ -160,7 +160,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos
                     titulo.DataPagamento =
                         listaTitulos.FirstOrDefault(x => x.CodFinanceiroTitulos == titulo.Cod).DataPagamento;
                 var sb = new StringBuilder();
-                var rotinaRemessa = new Remessa
+                var rotinaRemessa = new PagamentoRemessa
                 ();
                 try
                 {
@@ -179,11 +179,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos
                     var nomeArquivo = string.Empty;
 
                     // An extension not listed here keeps the TXT format.
-                    if (rotinaRemessa.ExtensaoArquivo == Extensao.TXT)
+                    if (rotinaRemessa.ExtensaoArquivo == Jalritor.Boleto.Extencion.TXT)
                         formato = GerarReport.Format.TXT;
-                    else if (rotinaRemessa.ExtensaoArquivo == Extensao.REM)
+                    else if (rotinaRemessa.ExtensaoArquivo == Jalritor.Boleto.Extencion.REM)
                         formato = GerarReport.Format.REM;
-                    else if (rotinaRemessa.ExtensaoArquivo == Extensao.CSV)
+                    else if (rotinaRemessa.ExtensaoArquivo == Jalritor.Boleto.Extencion.CSV)
                         formato = GerarReport.Format.CSV;
 
                     var arquivo = new FileInfo(rotinaRemessa.NomeArquivo);
@@ -201,7 +201,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos
 
                 // The summary report runs only after the file has been sent, and it uses the same
                 // titles, so it shows exactly what went into the file.
-                var remessaPagamento = titulos.Select(rp => new MV_RemessaPagamento
+                var remessaPagamento = titulos.Select(rp => new Impressao.Remessa.ModelView.MV_RemessaPagamento
                 {
                     CodigoBarras = rp.CodigoBarras,
                     DataAgendamento = rp.DataPagamento,

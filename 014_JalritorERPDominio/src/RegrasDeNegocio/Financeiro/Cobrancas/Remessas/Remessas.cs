@@ -175,7 +175,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Remessas
                 boleto.JurosMora = ConversorHelper.Decimal(_dtTitulos.Rows[i]["JurosMora"]);
                 // Emitente 2 means the bank issues the boleto. RetornaTitulos turns a null
                 // tit.boleto into 2, so untagged titles are treated as bank-issued.
-                boleto.Emitente = ConversorHelper.Int(_dtTitulos.Rows[i]["Emitente"]) == 2 ? Emitente.EMITENTEBANCO : Emitente.EMITENTECLIENTE;
+                boleto.Emitente = ConversorHelper.Int(_dtTitulos.Rows[i]["Emitente"]) == 2 ? Emitente.Banco : Emitente.Cedente;
                 boleto.ValorAbatimento = ConversorHelper.Decimal(_dtTitulos.Rows[i]["BoletoAbatimento"]);
                 boleto.NFeID = ConversorHelper.String(_dtTitulos.Rows[i]["NFeID"]);
                 boleto.DataEmissaoNota = ConversorHelper.Date(_dtTitulos.Rows[i]["DataEmissaoNota"]);
@@ -704,9 +704,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Remessas
                     // CaixaLayout is a yes/no column that selects between the two Caixa file
                     // variants. It is applied whether or not the generic fields are used.
                     if (ConversorHelper.Bool(tabBancos.CaixaLayout))
-                        boleto.CaixaLayout = CaixaLayout.GraniteSICOB;
+                        boleto.CaixaLayout = CaixaLayout.SICOB;
                     else
-                        boleto.CaixaLayout = CaixaLayout.RJCSBancoNET;
+                        boleto.CaixaLayout = CaixaLayout.SIGCB;
 
                     if (!string.IsNullOrWhiteSpace(_filtros.Carteira))
                         boleto.Carteira = _filtros.Carteira;

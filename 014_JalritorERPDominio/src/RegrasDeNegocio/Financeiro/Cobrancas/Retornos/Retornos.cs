@@ -41,7 +41,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
                 {
                     titulos = new Jalritor.Boleto.Cobranca.Retorno.Retorno().CarregarRetorno(new MV_FiltrosParametros()
                     {
-                        TipoRetorno = TipoRetorno.Automatico,
+                        TipoRetorno = TipoRetorno.Arquivo,
                         DiretorioArquivo = _filtros.DiretorioArquivo,
                         EmpresaAtiva = _db.ConfGeral.CodigoCliente.GetValueOrDefault(),
                         NumeroBanco = _filtros.TAB_Bancos.NumeroBanco.GetValueOrDefault(),
@@ -70,7 +70,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
                 {
                     titulos = new API.API(_filtros, _db).CarregarRetornosAPI();
                 }
-                else if (_filtros.TipoDeIntermediadorPagamento != TipoDeIntermediadorPagamento.Nenuma)
+                else if (_filtros.TipoDeIntermediadorPagamento != TipoDeIntermediadorPagamento.NaoUtiliza)
                 {
                     IntermediadoresPagamentosRetornos.IntermediadoresPagamentosRetornos intermediadoresPagamentos = new IntermediadoresPagamentosRetornos.IntermediadoresPagamentosRetornos(_filtros, _db);
                     // Any other intermediary leaves titulos null, and nothing is saved.
@@ -240,7 +240,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
                     DataRow[] drLinhas = dtRetornoTitulos.Select(AplicarFiltroTitulos(titulo.NossoNumero, titulo.IDTransacaoPix) ?? "");
                     if (drLinhas.Any())
                     {
-                        dataTitulo = drLinhas[0]["DataEmissao"].ToDate().ToString();
+                        dataTitulo = drLinhas[0]["DataEmissao"].Date().ToString();
                         // This holds "Numero-Sequencia" built in SQL with nulls as 0, for example
                         // "1234-2".
                         numeroAux = drLinhas[0]["NumeroSequencia"].ToString();
@@ -263,12 +263,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
                         else if (titulo.Desconto <= 0) titulo.Desconto = drLinhas[0]["Desconto"].ToDecimal();
                         // Dates are overwritten only when the receivable has one; otherwise the
                         // date from the return is kept.
-                        if (drLinhas[0]["DataVencimento"] != null && drLinhas[0]["DataVencimento"] != DBNull.Value) titulo.DataVencimento = drLinhas[0]["DataVencimento"].ToDate();
-                        if (drLinhas[0]["DataPagamento"] != null && drLinhas[0]["DataPagamento"] != DBNull.Value) titulo.DataPagamento = drLinhas[0]["DataPagamento"].ToDate();
+                        if (drLinhas[0]["DataVencimento"] != null && drLinhas[0]["DataVencimento"] != DBNull.Value) titulo.DataVencimento = drLinhas[0]["DataVencimento"].Date();
+                        if (drLinhas[0]["DataPagamento"] != null && drLinhas[0]["DataPagamento"] != DBNull.Value) titulo.DataPagamento = drLinhas[0]["DataPagamento"].Date();
                     }
                 }
                 if (string.IsNullOrWhiteSpace(titulo.Numero)) titulo.Numero = numeroAux;
-                titulo.DataEmissao = dataTitulo.ToDate();
+                titulo.DataEmissao = dataTitulo.Date();
                 // For PulsarPay the number is always replaced, even when the return had one. The
                 // grouping number is preferred, then "Numero-Sequencia", and a title with no match
                 // gets an empty number.

@@ -46,9 +46,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoBancaria.Im
             // Client code 1000 sends the import to the development environment. Every other client
             // goes to production.
             if (_db.SessionUser.CodigoCliente == 1000)
-                conciliacaoBancariaConfiguracao.Ambiente = Ambiente.Dev;
+                conciliacaoBancariaConfiguracao.Ambiente = Ambiente.Homologacao;
             else
-                conciliacaoBancariaConfiguracao.Ambiente = Ambiente.Prd;
+                conciliacaoBancariaConfiguracao.Ambiente = Ambiente.Producao;
 
             conciliacaoBancariaConfiguracao.DataInicial = ConversorHelper.Date(conciliacaoBancariaAPIFiltros.DataInicial);
             conciliacaoBancariaConfiguracao.DataFinal = ConversorHelper.Date(conciliacaoBancariaAPIFiltros.DataFinal);
@@ -69,7 +69,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoBancaria.Im
 
                 // The certificate is loaded only in production and only for Sicoob. Otherwise
                 // Certificado is left unset.
-                if (conciliacaoBancariaConfiguracao.Ambiente == Ambiente.Prd)
+                if (conciliacaoBancariaConfiguracao.Ambiente == Ambiente.Producao)
                 {
                     string senhaCertificadoDigital = string.Empty;
 

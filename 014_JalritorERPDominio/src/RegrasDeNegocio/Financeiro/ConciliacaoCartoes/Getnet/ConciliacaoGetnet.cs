@@ -1,3 +1,4 @@
+using Evvavex.Util;
 using LinqKit;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;

@@ -236,9 +236,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Remessas
                 // the agreed payment date as the scheduling date.
                 if (!remessaPagamento.RotinasAutomaticas)
                 {
-                    List<RegrasDeNegocio.Financeiro.Pagamentos.Impressao.Remessas.ModelView.MV_RemessaPagamento> remessas =
+                    List<RegrasDeNegocio.Financeiro.Pagamentos.Impressao.ModelView.MV_RemessaPagamento> remessas =
                     titulos.Select(rp =>
-                        new RegrasDeNegocio.Financeiro.Pagamentos.Impressao.Remessas.ModelView.MV_RemessaPagamento
+                        new RegrasDeNegocio.Financeiro.Pagamentos.Impressao.ModelView.MV_RemessaPagamento
                         {
                             CodigoBarras = rp.CodigoBarras,
                             DataAgendamento = rp.DataPagamento,
@@ -249,7 +249,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Remessas
                             Valor = rp.ValorPagamento
                         }).ToList();
 
-                    new RegrasDeNegocio.Financeiro.Pagamentos.Impressao.Remessas.Remessas(remessaPagamento.UpdatePanel, _db).Gerar(new FiltrosRemessaPagamento()
+                    new RegrasDeNegocio.Financeiro.Pagamentos.Impressao.RemessaPagamento(remessaPagamento.UpdatePanel, _db).Gerar(new RegrasDeNegocio.Financeiro.Pagamentos.Impressao.FiltrosRemessaPagamento()
                     {
                         Banco = remessaPagamento.Banco.Descricao,
                         CodEmpresas = empresa.Cod,

@@ -75,7 +75,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Int
                     Boleto.Cobranca.Retorno.Retorno retornoBoleto = new Jalritor.Boleto.Cobranca.Retorno.Retorno();
                     retorno = retornoBoleto.CarregarRetorno(new MV_FiltrosParametros
                     {
-                        TipoRetorno = Jalritor.Boleto.Cobranca.Retorno.TipoRetorno.IntermediadorPagamento,
+                        TipoRetorno = Jalritor.Boleto.Cobranca.Retorno.TipoRetorno.IntermediadorPagamentos,
                         UpdatePanel = _filtros.UpdatePanel,
                         ConfiguracaoIntermediadorPagamentos = configuracao,
                         FiltrosIntermediadorPagamentos = filtros,
