@@ -139,6 +139,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public int? CaixaNumeroDiasProtesto { get; set; }
         public int? CaixaSequenciaArquivo { get; set; }
         public decimal? CaixaValorJurosMoraDia { get; set; }
+        public string ChavePIX { get; set; }
         public string ChaveTransacao { get; set; }
         public string CitiBankAceite { get; set; }
         public string CitiBankCarteira { get; set; }
@@ -151,6 +152,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public int? CitiBankNumeroDiasProtesto { get; set; }
         public int? CitiBankSequenciaArquivo { get; set; }
         public decimal? CitiBankValorJurosMoraDia { get; set; }
+        public string ClientIDPIX { get; set; }
+        public string ClientSecretPIX { get; set; }
         public string CNPJCedente { get; set; }
         public string CobrancaAbreviaturaArquivo { get; set; }
         public string CobrancaAceite { get; set; }
@@ -219,6 +222,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public decimal? DaycovalValorJurosMoraDia { get; set; }
         public string DescricaoCedente { get; set; }
         public string DeveloperApplicationKey { get; set; }
+        public string DeveloperApplicationKeyPix { get; set; }
         public string DigitoAgencia { get; set; }
         public string DigitoBanco { get; set; }
         public string DigitoConta { get; set; }
@@ -238,12 +242,17 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public decimal? HSBCValorJurosMoraDia { get; set; }
         public TipoDeIntermediadorPagamento? IntermediadorPagamento { get; set; }
         public string IntermediadorPagamentoCaixaPostal { get; set; }
+        public byte[] IntermediadorPagamentoCertificadoDigitalBytes { get; set; }
+        public string IntermediadorPagamentoChavePix { get; set; }
+        public string IntermediadorPagamentoClientID { get; set; }
+        public string IntermediadorPagamentoClientSecret { get; set; }
         public string IntermediadorPagamentoContaCedenteNomenclatura { get; set; }
         public int? IntermediadorPagamentoNumeroBancoNomenclatura { get; set; }
         public string IntermediadorPagamentoSenha { get; set; }
+        public string IntermediadorPagamentoSenhaCertificadoDigital { get; set; }
         public int? IntermediadorPagamentoSequencialCobranca { get; set; }
         public int? IntermediadorPagamentoSequencialPagamentos { get; set; }
-        public int? IntermediadorPagamentoTipoAmbiente { get; set; }
+        public bool? IntermediadorPagamentoTipoAmbiente { get; set; }
         public string IntermediadorPagamentoToken { get; set; }
         public string IntermediadorPagamentoTokenAPI { get; set; }
         public string IntermediadorPagamentoUrl { get; set; }
@@ -352,10 +361,12 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public int? SofisaSequenciaArquivo { get; set; }
         public decimal? SofisaValorJurosMoraDia { get; set; }
         public decimal? TaxaBanco { get; set; }
+        public decimal? TempoDuracaoQRCodePix { get; set; }
         public string Texto { get; set; }
         public TipoComunicacao TipoComunicacao { get; set; }
         public int? TipoDataLancamentoTarifa { get; set; }
         public byte? TipoNossoNumero { get; set; }
+        public string TokenAPIPIX { get; set; }
         public string TokenBasic { get; set; }
         public string UnicredAceite { get; set; }
         public string UnicredCarteira { get; set; }
@@ -375,6 +386,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string URLAPIBoletos { get; set; }
         public string URLAPIExtratoBancario { get; set; }
         public string URLAPIOAuth { get; set; }
+        public string URLAPIPIX { get; set; }
+        public int? VersaoAPIPixBB { get; set; }
         public string VotorantimAceite { get; set; }
         public string VotorantimCarteira { get; set; }
         public string VotorantimCodigoCedente { get; set; }

@@ -24,10 +24,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes
         /// Only Getnet files are read. Any other type returns an empty reconciliation, never null,
         /// so callers cannot tell it from a file with no titles.
         /// </summary>
-        public Entidades.ConciliacaoCartoes InterpretarArquivo(Stream Arquivo, Enumerados TipoDeArquivo)
+        public Entidades.ConciliacaoCartoes InterpretarArquivo(Stream Arquivo, Entidades.Enumerados TipoDeArquivo)
         {
             Entidades.ConciliacaoCartoes Conciliacao = new Entidades.ConciliacaoCartoes();
-            if (TipoDeArquivo == Enumerados.Getnet)
+            if (TipoDeArquivo == Entidades.Enumerados.Getnet)
             {
                 ConciliacaoGetnet ConciliacaoGetnet = new ConciliacaoGetnet(db);
                 // Replaces the empty instance with the titles read from the stream.

@@ -111,7 +111,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos
                 }
 
 
-                var emiBanco = new EmitenteBanco
+                var emiBanco = new MV_EmitenteBanco
                 {
                     Agencia = banco.Agencia,
                     DigitoAgencia = banco.DigitoAgencia,
@@ -138,7 +138,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos
                 // record, so the file can hold fewer titles than were selected.
                 var titulos = (from tit in db.TAB_FinanceiroTitulos join cli in db.TAB_Clientes on tit.CodClientes equals cli.Cod
                               where listaCodTitulos.Contains(tit.Cod)
-                              select new Titulo
+                              select new MV_Titulo
                               {
                                   Cod = tit.Cod,
 

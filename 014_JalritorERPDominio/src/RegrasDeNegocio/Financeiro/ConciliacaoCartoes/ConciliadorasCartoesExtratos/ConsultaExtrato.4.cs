@@ -21,7 +21,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.Con
             // An empty company list means every company the session user may access. This
             // overwrites the caller's filter object, and CodEmpresas must not be null.
             if (!filtros.CodEmpresas.Any())
-                filtros.CodEmpresas = new Permissao(_db).Empresas(Code.Session.SessaoUsuario.TOKEN.CodUsu);
+                filtros.CodEmpresas = new Permissao(_db).Empresas(_db.SessionUser.Cod);
             // This query stays deferred, so it becomes part of the statement query below instead
             // of being loaded separately.
             var cnpjEmpresas = _db.TAB_Empresas.Where(emp => filtros.CodEmpresas.Contains(emp.Cod)).Select(emp => new { emp.Cod, emp.CNPJ });
@@ -35,7 +35,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.Con
                                               .Select(ext => new DadosGrid
                                               {
                                                   Cod = ext.Cod,
-                                                  TipoCartao = ext.TipoOperacao == 1 ? "Crédito" : "Débito",
+                                                  TipoCartao = (int)ext.TipoOperacao == 1 ? "Crédito" : "Débito",
                                                   IDTransacaoCartao = ext.IDTransacaoCartao ?? "",
                                                   NSUCartao = ext.NSUCartao ?? "",
                                                   CodEmpresas = cnpjEmpresas.Where(emp => emp.CNPJ == ext.CNPJEmpresa).Select(emp => emp.Cod).ToList(),

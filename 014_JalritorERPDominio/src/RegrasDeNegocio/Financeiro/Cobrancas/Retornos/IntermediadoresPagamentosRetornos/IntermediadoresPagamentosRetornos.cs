@@ -57,7 +57,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Int
                 {
                     Configuracao configuracao = new Configuracao
                     {
-                        IntermediadorPagamento = TipoDeIntermediadorPagamento.PulsarPay,
+                        IntermediadorPagamento = Jalritor.Integracoes.IntermediadorPagamento.Entidades.TipoDeIntermediadorPagamento.PulsarPay,
                         TokenAPI = ConversorHelper.String(_filtros.TAB_Bancos.IntermediadorPagamentoTokenAPI),
                         Token = ConversorHelper.String(_filtros.TAB_Bancos.IntermediadorPagamentoToken),
                         Senha = ConversorHelper.String(_filtros.TAB_Bancos.IntermediadorPagamentoSenha),
