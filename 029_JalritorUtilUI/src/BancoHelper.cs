@@ -762,13 +762,13 @@ namespace Jalritor.Util.UI
             [Banco(Numero = "136-SC-PR", Descricao = "136 - Unicred SC/PR")]
             Unicred_Sc_Pr = 253,
             [Banco(Numero = "SulCredi", Descricao = "SulCredi")]
-            SulCredi = 254,
+            SulCredi = 255,
             [Banco(Numero = "CrediSystem", Descricao = "CrediSystem")]
-            CrediSystem = 255,
+            CrediSystem = 256,
             [Banco(Numero = "SicrediClassica", Descricao = "Sicredi Clássica")]
-            SicrediClassica = 256,
+            SicrediClassica = 257,
             [Banco(Numero = "V8_SoftheBanker", Descricao = "V8 Softhe Banker")]
-            V8_SoftheBanker = 257
+            V8_SoftheBanker = 258
         }
         #endregion
 
