@@ -768,7 +768,9 @@ namespace Jalritor.Util.UI
             [Banco(Numero = "SicrediClassica", Descricao = "Sicredi Clássica")]
             SicrediClassica = 257,
             [Banco(Numero = "V8_SoftheBanker", Descricao = "V8 Softhe Banker")]
-            V8_SoftheBanker = 258
+            V8_SoftheBanker = 258,
+            [Banco(Numero = "PRIMAXIS", Descricao = "Primaxis")]
+            PRIMAXIS = 259
         }
         #endregion
 

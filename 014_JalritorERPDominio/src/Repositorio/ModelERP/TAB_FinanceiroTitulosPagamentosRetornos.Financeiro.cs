@@ -1,7 +1,9 @@
 // Members of TAB_FinanceiroTitulosPagamentosRetornos that the financial rules (titles, bank remittances and returns, card
 // reconciliation, bank webhooks) read and write, written from those users; the map leaves them to EF's
-// conventions (a column of the same name). Validar runs the rules' validation of the base class.
+// conventions (a column of the same name). Validar runs the rules' validation of the base class; a
+// payment return another file already brought in is refused.
 using System;
+using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;
 
@@ -16,6 +18,21 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string NomeArquivo { get; set; }
         public int NumeroBancoArquivo { get; set; }
         public int TipoRetorno { get; set; }
+
+        /// <summary>
+        /// A return record equal in bank, bar code, number, reason code, bill value and paid value
+        /// to one another file already brought in is refused, so the same payment is recorded once.
+        /// </summary>
+        protected override void ValidarAoIncluir()
+        {
+            bool importadoPorOutroArquivo = _db.TAB_FinanceiroTitulosPagamentosRetornos.Any(x =>
+                x.CodBancos == CodBancos && x.CodigoBarras == CodigoBarras && x.Numero == Numero &&
+                x.OcorrenciaCodigoMotivo == OcorrenciaCodigoMotivo && x.ValorTitulo == ValorTitulo &&
+                x.ValorPago == ValorPago && x.IDGuid != IDGuid);
+
+            if (importadoPorOutroArquivo)
+                _inconformidades.Add(new RegraInvalida("Retorno de pagamento já importado por outro arquivo.", "CodigoBarras"));
+        }
 
         /// <summary>
         /// Runs the entity's validation for the operation before the caller saves it.
