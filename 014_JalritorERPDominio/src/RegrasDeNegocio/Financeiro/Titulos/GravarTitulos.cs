@@ -26,7 +26,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos
         {
             try
             {
-                var repositorio = new RepositorioEF<TAB_FinanceiroTitulos>();
+                var repositorio = new RepositorioEF<TAB_FinanceiroTitulos> { Context = _db };
                 var titulo = new TAB_FinanceiroTitulos();
 
                 // The assigned code is written back into the model as well, so the caller can read
