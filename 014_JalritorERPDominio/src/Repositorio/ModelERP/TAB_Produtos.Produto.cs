@@ -1,10 +1,13 @@
 // Members of TAB_Produtos that the product, price, sale and purchase rules read and write, written from
 // those users; the map leaves them to EF's conventions (a column of the same name).
 using System;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
+using Jalritor.Util;
+using Jalritor.Util.UI;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-    public partial class TAB_Produtos
+    public partial class TAB_Produtos : EntidadeRN, IEntidade
     {
         public decimal? AliquotaImpostoImportacao { get; set; }
         public string CertificadoInmetro { get; set; }
@@ -27,5 +30,16 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string UnidadeCompra { get; set; }
         public string UnidadeVenda { get; set; }
         public DateTime? ValidadeCertificadoInmetro { get; set; }
+
+        /// <summary>
+        /// Runs the validation of the given kind through the rule base (EntidadeRN). The product
+        /// screen passes a third flag; no rule of the product's own that reads it is known.
+        /// </summary>
+        public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db, bool validarCadastro = true)
+        {
+            _tipoDeValidacao = tipoDeValidacao;
+            _db = db;
+            Validar();
+        }
     }
 }

@@ -40,11 +40,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Compras.GruposAprovacoes
                 .GroupJoin(_db.TAB_CentrosCusto, ga => ga.ga.ga.CodCentrosCusto, x => (int?)x.Cod, (ga, cc) => new { ga, cc })
                 .SelectMany(ga => ga.cc.DefaultIfEmpty(), (ga, cc) => new MV_GruposAprovacoes()
                 {
-                    Cod = ga.ga.ga.Cod,
-                    Descricao = ga.ga.ga.Descricao,
-                    CodProdutosGrupos = ga.ga.ga.CodProdutosGrupos ?? 0,
+                    Cod = ga.ga.ga.ga.Cod,
+                    Descricao = ga.ga.ga.ga.Descricao,
+                    CodProdutosGrupos = ga.ga.ga.ga.CodProdutosGrupos ?? 0,
                     Grupo = ga.ga.g == null ? String.Empty : ga.ga.g.Descricao,
-                    CodCentrosCusto = ga.ga.ga.CodCentrosCusto ?? 0,
+                    CodCentrosCusto = ga.ga.ga.ga.CodCentrosCusto ?? 0,
                     CentroCusto = cc == null ? String.Empty : cc.Descricao
                 }
                 );

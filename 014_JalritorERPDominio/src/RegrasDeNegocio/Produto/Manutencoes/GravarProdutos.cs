@@ -42,7 +42,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Manutencoes
                 TAB_Produtos produto = this._db.TAB_Produtos.Find(mvProdutos.Cod);
                 if(produto != null)
                 {
-                    produto.CodProdutosCategoriaFiscal = mvProdutos.CodProdutosCategoriasFiscal;
+                    produto.CodProdutosCategoriaFiscal = mvProdutos.CodProdutosCategoriasFiscal.GetValueOrDefault();
                     produto.CodCategorias = mvProdutos.CodProdutosCategorias;
                     produto.GrupoSimilaridade = mvProdutos.GrupoSimilaridade;
                     produto.CodProdutosGrupos = mvProdutos.CodProdutosGrupos;

@@ -32,7 +32,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.OrigemEmpresa
 
             // Validation runs before Remove and SaveChanges, so its checks see the row still
             // present.
-            origemOld.Validar(Util.TipoDeValidacao.ModelDelente, db);
+            origemOld.Validar(Util.TipoDeValidacao.AoExcluir, db);
             db.TAB_ProdutosOrigemEmpresa.Remove(origemOld);
             db.SaveChanges();
         }

@@ -39,9 +39,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.VeiculoDetalhes
                 select new MV_ProdutoVeiculoDetalhes
                 {
                     Cod = v.Cod,
-                    CodEmpresas = e.CodEmpresas ?? 0,
+                    CodEmpresas = e.CodEmpresas,
                     CodProdutosEstoque = v.CodProdutosEstoque ?? 0,
-                    CodProdutos = e.CodProdutos ?? 0,
+                    CodProdutos = e.CodProdutos,
                     Lote = e.Lote,
                     TipoEstoque = e.TipoEstoque,
 

@@ -1,0 +1,13 @@
+// Members of TAB_PedidosItensLote that the product, price, sale and purchase rules read and write, written from
+// those users; the map leaves them to EF's conventions (a column of the same name).
+using System;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_PedidosItensLote
+    {
+        public string Lote { get; set; }
+        public DateTime? Fabricacao { get; set; }
+        public DateTime? Validade { get; set; }
+    }
+}

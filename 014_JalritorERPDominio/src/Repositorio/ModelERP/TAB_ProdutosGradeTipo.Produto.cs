@@ -1,0 +1,12 @@
+// Members of TAB_ProdutosGradeTipo that the product, price, sale and purchase rules read and write, written from
+// those users; the map leaves them to EF's conventions (a column of the same name).
+using System;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_ProdutosGradeTipo
+    {
+        public string Linha { get; set; }
+        public string Coluna { get; set; }
+    }
+}
