@@ -266,10 +266,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegr
 
             var codProdutos = produtos2.Select(p => p.CodProdutos).Distinct().ToList();
 
-            var precos = _db.TAB_ProdutosPrecos.Where(x => x.CodProdutos.HasValue && codProdutos.Contains(x.CodProdutos.Value)).Select(x => new
+            var precos = _db.TAB_ProdutosPrecos.Where(x => codProdutos.Contains(x.CodProdutos)).Select(x => new
             {
-                CodProdutos = x.CodProdutos.Value,
-                CodProdutosPrecosTipos = x.CodProdutosPrecosTipos ?? 0
+                CodProdutos = x.CodProdutos,
+                CodProdutosPrecosTipos = x.CodProdutosPrecosTipos
             }).ToList();
 
             foreach (var item in produtos2)

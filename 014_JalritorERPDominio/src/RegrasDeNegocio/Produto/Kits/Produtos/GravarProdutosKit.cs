@@ -164,15 +164,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Kits.Produtos
                 }
 
                 // Tables no longer informed are zeroed rather than deleted. Rows already at 0 are
-                // skipped so they are not rewritten, and a null type counts as 0, which is never
-                // in the list.
-                List<TAB_ProdutosPrecos> precosAExcluir = _db.TAB_ProdutosPrecos.Where(x => codProdutosPrecosTipoInformados.Contains(x.CodProdutosPrecosTipos ?? 0) == false
+                // skipped so they are not rewritten.
+                List<TAB_ProdutosPrecos> precosAExcluir = _db.TAB_ProdutosPrecos.Where(x => codProdutosPrecosTipoInformados.Contains(x.CodProdutosPrecosTipos) == false
                                                                                              && x.CodProdutos == codProdutosKitPai
                                                                                              && x.Preco != 0).ToList();
 
                 foreach (TAB_ProdutosPrecos item in precosAExcluir)
                 {
-                    precoBLL.Gravar(true, item.Cod, item.CodProdutos ?? 0, item.CodProdutosPrecosTipos ?? 0, 0.00M, false, null, null, 4, null, true);
+                    precoBLL.Gravar(true, item.Cod, item.CodProdutos, item.CodProdutosPrecosTipos, 0.00M, false, null, null, 4, null, true);
                 }
 
                 //salva o produto e preco pai do kit
