@@ -1,5 +1,4 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.PrecosInsumos.Entidades;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Sementes.IntegracoesEstaduais.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using System;
 using System.Data.Entity;
