@@ -1,10 +1,10 @@
 using System;
 
-namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.ConfiguracoesSprints.Entidades
 {
     /// <summary>
-    /// A sprint as the task and activity rules hand it on (read from crm.TAB_ConfiguracoesSprint):
-    /// its key and the dates that bound it. Not a table of its own.
+    /// A CRM sprint (crm_TAB_ConfiguracoesSprint) as an activity is pointed at it: its code and
+    /// the days it runs.
     /// </summary>
     public class ConfiguracoesSprint
     {

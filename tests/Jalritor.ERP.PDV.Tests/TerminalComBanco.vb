@@ -1,0 +1,66 @@
+Imports AtualizacaoDataBase
+Imports Jalritor.ERP.PDV
+
+''' <summary>
+''' The SQL Server stand-in with a PDV database as formStart leaves it (created and updated by
+''' 001), a till user, and two products; the tests log in as that user.
+''' </summary>
+Public NotInheritable Class TerminalComBanco
+    Implements IDisposable
+
+    Public ReadOnly Servidor As New SqlServerStub
+    Public ReadOnly BaseDados As String = "PDV" & Guid.NewGuid().ToString("N").Substring(0, 8)
+
+    Public Sub New()
+        Dim Db As New MOD_DB With {.StrSql = Servidor.StrSQL("master")}
+        Assert.Equal(String.Empty, New RealizaAtualizacao().CriarDataBasePDV(Db.StrSql, BaseDados))
+        Db.StrSql = Servidor.StrSQL(BaseDados)
+        Assert.Equal(String.Empty, New RealizaAtualizacao().AtualizarPDV(Db.StrSql))
+        For Each Comando In {"Insert Into TAB_Usuarios (Cod, Login, Senha, Ativo) Values (1, 'caixa', '123', 1)",
+                         "Insert Into TAB_Produtos (Cod, Descricao, UnidadeVenda, Ativo, Referencia, Marca) Values (10, 'Arroz 5kg', 'UN', 1, 'ARZ5', 'Tio')",
+                         "Insert Into TAB_Produtos (Cod, Descricao, UnidadeVenda, Ativo, Referencia, Marca) Values (11, 'Feijao 1kg', 'UN', 1, 'FJ1', 'Tio')",
+                         "Insert Into TAB_ProdutosPrecos (Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (1, 1, 10, 1, 25.50)",
+                         "Insert Into TAB_ProdutosPrecos (Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (2, 1, 11, 1, 8)",
+                         "Insert Into TAB_ProdutosEstoque (CodEmpresas, CodProdutos, EstoqueAtual) Values (1, 10, 100)",
+                         "Insert Into TAB_ProdutosEstoque (CodEmpresas, CodProdutos, EstoqueAtual) Values (1, 11, 40)",
+                         "Insert Into TAB_Cidades (Cod, Descricao, Estado, CEP) Values (1, 'Curitiba', 'PR', '80000000')",
+                         "Insert Into TAB_Empresas (Cod, Descricao, CodCidades, RazaoSocial, CNPJ, InscricaoEstadual) Values (1, 'Loja', 1, 'Loja Ltda', '11222333000181', '1234567890')",
+                         "Insert Into TAB_Clientes (Cod, Descricao, TipoPessoa, CodCidades) Values (1, 'Consumidor Final', 0, 1)",
+                         "Insert Into TAB_Clientes (Cod, Descricao, TipoPessoa, CPF, LimiteCredito, CodCidades) Values (2, 'Maria Souza', 0, '52998224725', 1000, 1)",
+                         "Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, CodEmpresas) Values (1, 'Ana Vendedora', 1, 1)",
+                         "Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, CodEmpresas) Values (2, 'Rui Auxiliar', 1, 1)",
+                         "Insert Into TAB_NaturezaOperacao (Cod, Tipo, Descricao, ContasReceber, FormaPagamentoDinheiro, FormaPagamentoCheque, FormaPagamentoCartao, FormaPagamentoBoleto, FormaPagamentoAprazo) Values (1, 1, 'Venda', 1, 1, 1, 1, 1, 1)"}
+            Assert.Equal("", Db.ExecutaSQLDBLocal(Comando))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Configuracao.xml for this database, the sale files of a previous test gone, and the user
+    ''' logged in through MOD_PDV.VerificaUsuario, as frmLogin does.
+    ''' </summary>
+    Public Sub Entra(Optional Ajuste As Action(Of Entidades.Configuracoes) = Nothing)
+        Terminal.Configura(Servidor, BaseDados, Sub(c)
+                                                     c.CodTabelaPreco = 1
+                                                     c.CodClientesConsumidorFinal = 1
+                                                     c.CodVendedorPadrao = 1
+                                                     c.CodNaturezaOperacaoPadrao = 1
+                                                     c.Serie = "1"
+                                                     If Ajuste IsNot Nothing Then Ajuste(c)
+                                                 End Sub)
+        For Each Arquivo In [Enum].GetValues(GetType(Entidades.Enumerados.pathArquivo)).Cast(Of Entidades.Enumerados.pathArquivo)
+            If Arquivo = Entidades.Enumerados.pathArquivo.Configuracao Then Continue For
+            Dim Caminho As String = Entidades.Serializacao(Of Object).CarregaPathArquivo(Arquivo)
+            If Caminho <> "" AndAlso IO.File.Exists(Caminho) Then IO.File.Delete(Caminho)
+        Next
+        Assert.Equal("", New MOD_PDV().VerificaUsuario("caixa", "123"))
+    End Sub
+
+    Public Function Db() As MOD_DB
+        Return New MOD_DB With {.StrSql = Servidor.StrSQL(BaseDados)}
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Servidor.Dispose()
+    End Sub
+
+End Class
