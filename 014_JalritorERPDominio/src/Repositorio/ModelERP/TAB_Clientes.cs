@@ -91,7 +91,12 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodClientesSituacao { get; set; }
 		public int? TipoAssociacaoProduto { get; set; }
 		public string Descricao { get; set; }
+		public bool? TipoPessoa { get; set; }
+		public int? CodCidades { get; set; }
+		public int? CodClientesCategoria { get; set; }
 
+		[System.ComponentModel.DataAnnotations.Schema.ForeignKey("CodCidades")]
+		public virtual TAB_Cidades TAB_Cidades { get; set; }
 		public virtual TAB_ClientesAtividadeFiscal TAB_ClientesAtividadeFiscal { get; set; }
 		public virtual TAB_ClientesSituacao TAB_ClientesSituacao { get; set; }
 		public virtual TAB_ECommerce TAB_Ecommerce_CodEcommerceUltimaAlteracao { get; set; }
