@@ -325,8 +325,9 @@ namespace Jalritor.NFS_e.IMA_2_03
             if (tipoServicoNFSe == TipoServicoNFSe.Servico_consultar_lote_rps)
             {
                 // The lot query signs the root request element, while the receipt query signs the
-                // Prestador element.
-                xmlAssinado.Assinar(xml, new System.Collections.Generic.List<string> { nameof(ConsultarLoteRpsConsultarLoteRpsEnvio) });
+                // Prestador element; neither carries an id, so the signature references the whole
+                // document.
+                xmlAssinado.Assinar(xml, new System.Collections.Generic.List<string> { "ConsultarLoteRpsEnvio" }, "");
                 // Deserializing the signed XML carries the signature into the object that is
                 // actually transmitted. If deserialization fails, the unsigned object is kept.
                 if (XMLHelper.TryDeserializeXml<ConsultarLoteRpsConsultarLoteRpsEnvio>(xml.OuterXml, out var enviarLoteRpsEnvio))
@@ -336,7 +337,7 @@ namespace Jalritor.NFS_e.IMA_2_03
             }
             else if (tipoServicoNFSe == TipoServicoNFSe.Servico_consultar_nfse_rps)
             {
-                xmlAssinado.Assinar(xml, new System.Collections.Generic.List<string> { "Prestador" });
+                xmlAssinado.Assinar(xml, new System.Collections.Generic.List<string> { "Prestador" }, "");
                 if (XMLHelper.TryDeserializeXml<ConsultarNfsePorRpsConsultarNfseRpsEnvio>(xml.OuterXml, out var consultarNfseRps))
                 {
                     _consultarNfseRpsEnvio = consultarNfseRps;

@@ -1,5 +1,5 @@
 // Operation messages and ABRASF 2.03 documents of the provider's NotaFiscal service (wsdl.exe style, like Service_ConsultarNfse.cs),
-// with the members this provider's code fills and reads. A signature the request gets when signed is kept whole on read-back.
+// with the members this provider's code fills and reads. A signature the request gets when signed is kept whole on read-back (SignatureType).
 using System;
 using System.Xml.Schema;
 using System.Xml.Serialization;
@@ -121,8 +121,8 @@ namespace Jalritor.NFS_e.NFSe_Services_IMA_2_03
     {
         [XmlElement(Form = XmlSchemaForm.Unqualified)]
         public tcInfDeclaracaoPrestacaoServico InfDeclaracaoPrestacaoServico { get; set; }
-        [XmlAnyElement("Signature", Namespace = "http://www.w3.org/2000/09/xmldsig#")]
-        public System.Xml.XmlElement Signature { get; set; }
+        [XmlElement(Namespace = "http://www.w3.org/2000/09/xmldsig#")]
+        public SignatureType Signature { get; set; }
     }
 
     [Serializable]
@@ -311,8 +311,8 @@ namespace Jalritor.NFS_e.NFSe_Services_IMA_2_03
     {
         [XmlElement(Form = XmlSchemaForm.Unqualified)]
         public tcInfPedidoCancelamento InfPedidoCancelamento { get; set; }
-        [XmlAnyElement("Signature", Namespace = "http://www.w3.org/2000/09/xmldsig#")]
-        public System.Xml.XmlElement Signature { get; set; }
+        [XmlElement(Namespace = "http://www.w3.org/2000/09/xmldsig#")]
+        public SignatureType Signature { get; set; }
     }
 
     [Serializable]
