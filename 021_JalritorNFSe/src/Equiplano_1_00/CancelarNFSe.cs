@@ -145,7 +145,7 @@ namespace Jalritor.NFS_e.Equiplano_1_00
             // The send-batch service type is used for signing here as well.
             var assinatura = new AssinarNFSe(certificado, TipoServicoNFSe.Servico_enviar_lote_rps);
 
-            return assinatura.Assinar(xml, tags);
+            return assinatura.Assinar(xml, tags, "");
         }
 
 

@@ -304,7 +304,7 @@ namespace Jalritor.NFS_e.Equiplano_1_00
             var assinatura = new AssinarNFSe(certificado, TipoServicoNFSe.Servico_enviar_lote_rps);
             var tags = new List<string>() { tagAssinar };
 
-            return assinatura.Assinar(xml, tags);
+            return assinatura.Assinar(xml, tags, "");
         }
 
         /// <summary>

@@ -355,11 +355,11 @@ namespace Jalritor.NFS_e.Ginfes_1_0
 
             if (consultaEnvio is ConsultarSituacaoLoteRpsEnvio || consultaEnvio is ConsultarLoteRpsEnvio)
             {
-                assinar.Assinar(consultaEnvioXml, new System.Collections.Generic.List<string> { "Protocolo" });
+                assinar.Assinar(consultaEnvioXml, new System.Collections.Generic.List<string> { "Protocolo" }, string.Empty);
             }
             else if (consultaEnvio is ConsultarNfseRpsEnvio)
             {
-                assinar.Assinar(consultaEnvioXml, new System.Collections.Generic.List<string> { "Prestador" });
+                assinar.Assinar(consultaEnvioXml, new System.Collections.Generic.List<string> { "Prestador" }, string.Empty);
             }
 
             if (XMLHelper.TryDeserializeXml(consultaEnvioXml.OuterXml, out T consultaEnvioAssinada))
