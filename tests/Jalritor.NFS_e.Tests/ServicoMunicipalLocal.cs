@@ -15,7 +15,8 @@ namespace Jalritor.NFS_e.Tests
     /// A municipal web service on this machine for the factory tests: every request is recorded and
     /// answered by the function the test gives (request body in, answer body out). The city's
     /// service entry (ServicosNFSe.xml beside the program) points every operation at it, and the
-    /// program's NFS-e folders are mapped under a temporary site.
+    /// program's NFS-e folders are mapped under a temporary site. A test may add settings to the
+    /// entry (configuracao: more of its elements).
     /// </summary>
     internal sealed class ServicoMunicipalLocal : IDisposable
     {
@@ -29,7 +30,7 @@ namespace Jalritor.NFS_e.Tests
         public readonly string Url;
         public readonly string PastaNFSe;
 
-        public ServicoMunicipalLocal(Provedor provedor, Func<string, string> resposta, string contentType = "text/xml; charset=utf-8")
+        public ServicoMunicipalLocal(Provedor provedor, Func<string, string> resposta, string contentType = "text/xml; charset=utf-8", string configuracao = "")
         {
             _resposta = resposta;
             int porta = PortaLivre();
@@ -40,7 +41,7 @@ namespace Jalritor.NFS_e.Tests
 
             File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ServicosNFSe.ArquivoServicos),
                 $"<ServicosNFSe><ServicoNFSe CodMunicipioIBGE=\"{Municipio}\" Ambiente=\"2\" URLUnica=\"{Url}\"><Provedor>{provedor}</Provedor>" +
-                "<Username>usuario</Username><Password>senha</Password><UnidadeGestora>01</UnidadeGestora></ServicoNFSe></ServicosNFSe>");
+                "<Username>usuario</Username><Password>senha</Password><UnidadeGestora>01</UnidadeGestora>" + configuracao + "</ServicoNFSe></ServicosNFSe>");
 
             var raiz = Path.Combine(Path.GetTempPath(), "nfse_fabrica_" + Guid.NewGuid().ToString("N"));
             var site = Path.Combine(raiz, "site");
