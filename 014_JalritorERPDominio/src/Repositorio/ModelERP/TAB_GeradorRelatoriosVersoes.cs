@@ -20,6 +20,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public StatusVersaoGeradorRelatorios Status { get; set; }
 		public int Versao { get; set; }
 		public string Texto { get; set; }
+		public DateTime DataCriacao { get; set; }
 
 		public virtual TAB_GeradorRelatorios TAB_GeradorRelatorios { get; set; }
 		public virtual TAB_Usuarios TAB_Usuarios { get; set; }
