@@ -16,7 +16,7 @@ namespace Jalritor.NFS_e.Tests
     /// answered by the function the test gives (request body in, answer body out). The city's
     /// service entry (ServicosNFSe.xml beside the program) points every operation at it, and the
     /// program's NFS-e folders are mapped under a temporary site. A test may add settings to the
-    /// entry (configuracao: more of its elements).
+    /// entry (configuracao: more of its elements, {Url} standing for the service's address).
     /// </summary>
     internal sealed class ServicoMunicipalLocal : IDisposable
     {
@@ -41,7 +41,7 @@ namespace Jalritor.NFS_e.Tests
 
             File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ServicosNFSe.ArquivoServicos),
                 $"<ServicosNFSe><ServicoNFSe CodMunicipioIBGE=\"{Municipio}\" Ambiente=\"2\" URLUnica=\"{Url}\"><Provedor>{provedor}</Provedor>" +
-                "<Username>usuario</Username><Password>senha</Password><UnidadeGestora>01</UnidadeGestora>" + configuracao + "</ServicoNFSe></ServicosNFSe>");
+                "<Username>usuario</Username><Password>senha</Password><UnidadeGestora>01</UnidadeGestora>" + configuracao.Replace("{Url}", Url) + "</ServicoNFSe></ServicosNFSe>");
 
             var raiz = Path.Combine(Path.GetTempPath(), "nfse_fabrica_" + Guid.NewGuid().ToString("N"));
             var site = Path.Combine(raiz, "site");

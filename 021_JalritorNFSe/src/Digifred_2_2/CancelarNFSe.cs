@@ -60,7 +60,7 @@ namespace Jalritor.NFS_e.Digifred_2_2
 
 				AssinarNFSe _AssinarNfse = new AssinarNFSe(certificado, Jalritor.NFS_e.UtilNfse.TipoServicoNFSe.Servico_enviar_lote_rps);
 
-				_enviarCancelarNfseEnvioXml = _AssinarNfse.Assinar(_enviarCancelarNfseEnvioXml, _IdTags);
+				_enviarCancelarNfseEnvioXml = _AssinarNfse.Assinar(_enviarCancelarNfseEnvioXml, _IdTags, "Id");
 
 				_enviarCancelarNfseEnvioXml.Save(_arquivoCancelarNFSe);
 

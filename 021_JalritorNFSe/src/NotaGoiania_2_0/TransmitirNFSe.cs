@@ -118,7 +118,7 @@ namespace Jalritor.NFS_e.NotaGoiania_2_0
 
                     AssinarNFSe assinarNFSe = new AssinarNFSe(certificado, TipoServicoNFSe.Servico_enviar_lote_rps);
 
-                    xmlAssinarDocument = assinarNFSe.Assinar(xmlAssinarDocument, tag);
+                    xmlAssinarDocument = assinarNFSe.Assinar(xmlAssinarDocument, tag, "Id");
 
                     // The signed document is saved over the unsigned file, so the batch folder
                     // keeps the version that was sent.

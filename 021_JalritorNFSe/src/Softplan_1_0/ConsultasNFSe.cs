@@ -126,7 +126,7 @@ namespace Jalritor.NFS_e.Softplan_1_0
 
             var tagsAux = new System.Collections.Generic.List<string>() { "valorTotalServicos" };
             var assinaturaNfse = new AssinarNFSe(certificado, TipoServicoNFSe.Servico_enviar_lote_rps, _servicoNfse);
-            return assinaturaNfse.Assinar(xml, tagsAux);
+            return assinaturaNfse.Assinar(xml, tagsAux, "");
         }
     }
 }

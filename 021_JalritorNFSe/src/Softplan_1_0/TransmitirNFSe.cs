@@ -215,7 +215,7 @@ namespace Jalritor.NFS_e.Softplan_1_0
                 return xml;
             var assinaturaNfse = new AssinarNFSe(certificado, TipoServicoNFSe.Servico_enviar_lote_rps, _servicoNfse);
             var tagsAux = new System.Collections.Generic.List<string>() { "valorTotalServicos" };
-            return assinaturaNfse.Assinar(xml, tagsAux);
+            return assinaturaNfse.Assinar(xml, tagsAux, "");
         }
     }
 }
