@@ -40,6 +40,11 @@ namespace Jalritor.NFS_e.IssNet_2_04
             docXML = assinar.Assinar(docXML, new System.Collections.Generic.List<string> { "InfPedidoCancelamento" }, "Id");
             docXML.Save(caminho);
 
+            // The request goes inside the SOAP envelope as bare XML, without the declaration the
+            // serializer wrote (as the batch and the queries send theirs).
+            if (docXML.FirstChild is XmlDeclaration)
+                docXML.RemoveChild(docXML.FirstChild);
+
             var transmissao = new Transmissao(_servicoNfse, certificado);
             ProcessaRetorno(transmissao.Cancelar(docXML), nfse);
         }

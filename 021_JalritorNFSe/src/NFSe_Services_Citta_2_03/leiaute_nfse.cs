@@ -262,7 +262,7 @@ namespace Jalritor.NFS_e.NFSe_Services_Citta_2_03
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
-    [XmlRoot("GerarNfseEnvio", Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
     public partial class gerarNfseEnvio
     {
         public tcDeclaracaoPrestacaoServico Rps { get; set; }
@@ -270,7 +270,7 @@ namespace Jalritor.NFS_e.NFSe_Services_Citta_2_03
 
     [Serializable]
     [XmlType(Namespace = "http://www.abrasf.org.br/nfse.xsd")]
-    [XmlRoot("ConsultarLoteRpsEnvio", Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
+    [XmlRoot(Namespace = "http://www.abrasf.org.br/nfse.xsd", IsNullable = false)]
     public partial class consultarLoteRpsEnvio
     {
         public tcIdentificacaoPrestador Prestador { get; set; }
