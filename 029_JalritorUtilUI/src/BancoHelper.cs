@@ -760,7 +760,19 @@ namespace Jalritor.Util.UI
             [Banco(Numero = "033-SR-239", Descricao = "033 - Santander SR 239")]
             Sa_239 = 252,
             [Banco(Numero = "136-SC-PR", Descricao = "136 - Unicred SC/PR")]
-            Unicred_Sc_Pr = 253
+            Unicred_Sc_Pr = 253,
+            [Banco(Numero = "341-OpenFinance", Descricao = "341 - Itaú Open Finance")]
+            BancoItauOpenFinance = 254,
+            [Banco(Numero = "SulCredi", Descricao = "SulCredi")]
+            SulCredi = 255,
+            [Banco(Numero = "CrediSystem", Descricao = "CrediSystem")]
+            CrediSystem = 256,
+            [Banco(Numero = "SicrediClassica", Descricao = "Sicredi Clássica")]
+            SicrediClassica = 257,
+            [Banco(Numero = "V8_SoftheBanker", Descricao = "V8 Softhe Banker")]
+            V8_SoftheBanker = 258,
+            [Banco(Numero = "PRIMAXIS", Descricao = "Primaxis")]
+            PRIMAXIS = 259
         }
         #endregion
 

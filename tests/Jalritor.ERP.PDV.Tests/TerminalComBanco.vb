@@ -19,6 +19,7 @@ Public NotInheritable Class TerminalComBanco
         For Each Comando In {"Insert Into TAB_Usuarios (Cod, Login, Senha, Ativo) Values (1, 'caixa', '123', 1)",
                          "Insert Into TAB_Produtos (Cod, Descricao, UnidadeVenda, Ativo, Referencia, Marca) Values (10, 'Arroz 5kg', 'UN', 1, 'ARZ5', 'Tio')",
                          "Insert Into TAB_Produtos (Cod, Descricao, UnidadeVenda, Ativo, Referencia, Marca) Values (11, 'Feijao 1kg', 'UN', 1, 'FJ1', 'Tio')",
+                         "Update TAB_Produtos Set UsarPesoBalanca = 1 Where Cod = 11",
                          "Insert Into TAB_ProdutosPrecos (Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (1, 1, 10, 1, 25.50)",
                          "Insert Into TAB_ProdutosPrecos (Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (2, 1, 11, 1, 8)",
                          "Insert Into TAB_ProdutosEstoque (CodEmpresas, CodProdutos, EstoqueAtual) Values (1, 10, 100)",
@@ -29,8 +30,12 @@ Public NotInheritable Class TerminalComBanco
                          "Insert Into TAB_Clientes (Cod, Descricao, TipoPessoa, CPF, LimiteCredito, CodCidades) Values (2, 'Maria Souza', 0, '52998224725', 1000, 1)",
                          "Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, CodEmpresas) Values (1, 'Ana Vendedora', 1, 1)",
                          "Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, CodEmpresas) Values (2, 'Rui Auxiliar', 1, 1)",
+                         "Insert Into TAB_Bancos (Cod, Descricao, ControlarFechamentoCaixa) Values (3, 'Caixa PDV', 1)",
+                         "Insert Into TAB_UsuariosBancos (CodUsuarios, CodBancos) Values (1, 3)",
+                         "Insert Into TAB_UsuariosPermissoes (Cod, CodUsuarios, UsarControleFechamentoCaixa, UsarControleFechamentoCaixaPDVOffline) Values (1, 1, 1, 1)",
                          "Insert Into TAB_NaturezaOperacao (Cod, Tipo, Descricao, ContasReceber, FormaPagamentoDinheiro, FormaPagamentoCheque, FormaPagamentoCartao, FormaPagamentoBoleto, FormaPagamentoAprazo) Values (1, 1, 'Venda', 1, 1, 1, 1, 1, 1)"}
-            Assert.Equal("", Db.ExecutaSQLDBLocal(Comando))
+            Dim Retorno = Db.ExecutaSQLDBLocal(Comando)
+            Assert.True(Retorno = "", Comando & ": " & Retorno)
         Next
     End Sub
 
