@@ -2,6 +2,7 @@ using System.Linq;
 using System.Net;
 using System.Net.Http;
 using System.Net.Http.Headers;
+using Jalritor.ERP.Dominio.ApiControllers;
 using Jalritor.ERP.Dominio.ApiControllers.PortalCliente.Entidades;
 using Newtonsoft.Json.Linq;
 using Xunit;
@@ -31,7 +32,7 @@ namespace Jalritor.ERP.Web.Tests
         [Fact]
         public void PortalCliente_ServicesOffered_WithItsToken()
         {
-            var r = Get("api/APIsDisponiveisPortalCliente", ServidorApi.TokenPortalCliente);
+            var r = Get("api/APIsDisponiveisPortalCliente", BancoERP.TokenPortalCliente);
 
             Assert.Equal(HttpStatusCode.OK, r.StatusCode);
             var codigos = JArray.Parse(Corpo(r)).Select(c => (int)c).ToList();
@@ -52,7 +53,7 @@ namespace Jalritor.ERP.Web.Tests
         [Fact]
         public void PortalCliente_TokenOfTheMobileApi_IsUnauthorized()
         {
-            var r = Get("api/APIsDisponiveisPortalCliente", ServidorApi.TokenMobile);
+            var r = Get("api/APIsDisponiveisPortalCliente", BancoERP.TokenMobile);
 
             Assert.Equal(HttpStatusCode.Unauthorized, r.StatusCode);
             Assert.Equal("Token de acesso sem permissão para esta API.", (string)JObject.Parse(Corpo(r))["Message"]);
@@ -65,6 +66,43 @@ namespace Jalritor.ERP.Web.Tests
 
             Assert.Equal(HttpStatusCode.Unauthorized, r.StatusCode);
             Assert.Equal("Token de acesso inválido.", (string)JObject.Parse(Corpo(r))["Message"]);
+        }
+        [Fact]
+        public void Token_KindThatIssuesNoToken_IsRefused()
+        {
+            var r = Get("api/token/" + (int)TipoAPI.Mobile + "?login=" + BancoERP.LoginApi + "&senha=" + BancoERP.SenhaApi);
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Contains("não se encontra entre as APIs habilitadas para geração de token", Corpo(r));
+        }
+
+        [Fact]
+        public void Token_WrongPassword_IsRefused()
+        {
+            var r = Get("api/token/" + (int)TipoAPI.Integracao_Corteva + "?login=" + BancoERP.LoginApi + "&senha=outra");
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Contains("Login ou senha inválidos.", Corpo(r));
+        }
+
+        [Fact]
+        public void Calterio_Sellers_ActiveOnesWithTheirDocumentDigits()
+        {
+            var r = Get("api/Calterio/Vendedores", BancoERP.TokenCorteva);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var vendedor = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal(1, (int)vendedor["Codigo"]);
+            Assert.Equal("Ana Vendedora", (string)vendedor["Nome"]);
+            Assert.Equal("12345678909", (string)vendedor["CPF_CNPJ"]);
+            // A city code of 0 is sent as null, which the API's JSON leaves out
+            Assert.Null(vendedor["Municipio_Codigo"]);
+        }
+
+        [Fact]
+        public void Calterio_WithoutToken_IsUnauthorized()
+        {
+            Assert.Equal(HttpStatusCode.Unauthorized, Get("api/Calterio/Vendedores").StatusCode);
         }
     }
 }

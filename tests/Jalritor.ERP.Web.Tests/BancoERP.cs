@@ -1,0 +1,77 @@
+// The ERP's database on the SQL Server stand-in: its tables created from the Entity Framework
+// model of Jalritor.ERP.Dominio (the model's create script; the foreign keys, which the stand-in
+// keeps but does not enforce, are left out) and the rows the API tests read, saved through the
+// model: an API user, the API tokens of three kinds and two employees.
+using System;
+using System.Data.Entity;
+using System.Data.Entity.Infrastructure;
+using System.Data.Entity.SqlServer;
+using System.Data.SqlClient;
+using Evvavex.Cryptography.Aes;
+using Jalritor.ERP.Dominio.ApiControllers;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+
+namespace Jalritor.ERP.Web.Tests
+{
+    internal static class BancoERP
+    {
+        public const string TokenPortalCliente = "5b1e0c2a-portal-cliente";
+        public const string TokenMobile = "9f4d7a31-mobile";
+        public const string TokenCorteva = "7c22e9d0-corteva";
+        public const string LoginApi = "integracao";
+        public const string SenhaApi = "s3nha!";
+
+        private class Configuracao : DbConfiguration
+        {
+            public Configuracao()
+            {
+                SetProviderServices(SqlProviderServices.ProviderInvariantName, SqlProviderServices.Instance);
+                SetManifestTokenResolver(new Versao());
+            }
+        }
+
+        private class Versao : IManifestTokenResolver
+        {
+            public string ResolveManifestToken(System.Data.Common.DbConnection connection) => "2008";
+        }
+
+        public static void Criar(string master, string erp)
+        {
+            DbConfiguration.SetConfiguration(new Configuracao());
+
+            using (var c = new SqlConnection(master))
+            {
+                c.Open();
+                new SqlCommand("CREATE DATABASE ERP", c).ExecuteNonQuery();
+            }
+
+            using (var db = new DataBaseEntities(erp))
+            {
+                string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+                using (var c = new SqlConnection(erp))
+                {
+                    c.Open();
+                    foreach (var comando in script.Split(new[] { ";\r\n", ";\n" }, StringSplitOptions.RemoveEmptyEntries))
+                    {
+                        if (comando.Trim().Length == 0 || comando.TrimStart().StartsWith("alter table", StringComparison.OrdinalIgnoreCase))
+                            continue;
+                        try { new SqlCommand(comando, c).ExecuteNonQuery(); }
+                        catch (SqlException ex) when (ex.Number == 2714) { } // a table of another schema under the same name
+                    }
+                }
+
+                var usuario = new TAB_Usuarios { Descricao = "Integração", Login = LoginApi, Senha = AesHelper.EncryptText(SenhaApi), Ativo = true };
+                db.TAB_Usuarios.Add(usuario);
+                db.TAB_Funcionarios.Add(new TAB_Funcionarios { Cod = 1, Descricao = "Ana Vendedora", CPF = "123.456.789-09", CodCidades = 0, Ativo = true });
+                db.TAB_Funcionarios.Add(new TAB_Funcionarios { Cod = 2, Descricao = "Bruno Desligado", CPF = "987.654.321-00", CodCidades = 5, Ativo = false });
+                db.SaveChanges();
+
+                db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.PortalCliente, Token = TokenPortalCliente });
+                db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.Mobile, Token = TokenMobile });
+                db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.Integracao_Corteva, Token = TokenCorteva });
+                db.SaveChanges();
+            }
+        }
+    }
+}
