@@ -104,5 +104,26 @@ namespace Jalritor.ERP.Web.Tests
         {
             Assert.Equal(HttpStatusCode.Unauthorized, Get("api/Calterio/Vendedores").StatusCode);
         }
+        [Fact]
+        public void Mobile_Crops_WithoutKindReadAsZero()
+        {
+            var r = Get("api/CulturasMobile", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var cultura = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal("Soja", (string)cultura["Descricao"]);
+            Assert.Equal(0, (int)cultura["CodCulturaTipo"]);
+        }
+
+        [Fact]
+        public void Mobile_TokenOfAnIntegration_IsRefused()
+        {
+            var r = Get("api/CulturasMobile", BancoERP.TokenCorteva);
+
+            // The check runs inside the action's try, whose last catch answers every exception,
+            // the check's refusal included, as a server error
+            Assert.Equal(HttpStatusCode.InternalServerError, r.StatusCode);
+            Assert.Equal(typeof(System.Web.Http.HttpResponseException).FullName, (string)JObject.Parse(Corpo(r))["ExceptionType"]);
+        }
     }
 }
