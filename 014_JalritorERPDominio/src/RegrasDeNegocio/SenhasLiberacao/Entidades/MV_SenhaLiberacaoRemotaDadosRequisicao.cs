@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.SenhaLiberacao;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.SenhasLiberacao.Entidades
 {
