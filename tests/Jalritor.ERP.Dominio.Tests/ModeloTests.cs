@@ -51,8 +51,10 @@ namespace Jalritor.ERP.Dominio.Tests
         {
             var ssdl = ModeloDoBanco();
 
-            var contas = ssdl.Descendants().Single(e => e.Name.LocalName == "EntitySet" && (string)e.Attribute("Table") == "TAB_Contas");
-            Assert.Equal("crm", (string)contas.Attribute("Schema"));
+            // CRM and fleet accounts share the table name, each in its own schema.
+            var contas = ssdl.Descendants().Where(e => e.Name.LocalName == "EntitySet" && (string)e.Attribute("Table") == "TAB_Contas")
+                .Select(e => (string)e.Attribute("Schema")).OrderBy(s => s);
+            Assert.Equal(new[] { "crm", "frota" }, contas);
 
             var tipologia = ssdl.Descendants().Where(e => e.Name.LocalName == "ReferentialConstraint")
                 .Single(r => r.Elements().Any(e => e.Name.LocalName == "Principal" && e.Descendants().Any(p => (string)p.Attribute("Name") == "Cod"))
@@ -60,6 +62,21 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Equal("TAB_ClientesTipologia", (string)tipologia.Elements().Single(e => e.Name.LocalName == "Principal").Attribute("Role"));
         }
     
+
+        [Fact]
+        public void LigacoesAoFuncionarioUsamAsColunasQueOsDependentesTem()
+        {
+            var restricoes = ModeloDoBanco().Descendants().Where(e => e.Name.LocalName == "ReferentialConstraint")
+                .Where(r => (string)r.Elements().Single(e => e.Name.LocalName == "Principal").Attribute("Role") == "TAB_Funcionarios")
+                .Select(r => r.Elements().Single(e => e.Name.LocalName == "Dependent"))
+                .Select(d => (string)d.Attribute("Role") + "." + (string)d.Elements().Single().Attribute("Name"))
+                .ToList();
+
+            Assert.Contains("TAB_RequisicoesCompras.CodFuncionarios", restricoes);
+            Assert.Contains("TAB_Usuarios.CodFuncionarios", restricoes);
+            Assert.Contains("TAB_FuncionariosGerentesAuxiliares.CodFuncionariosGerentesAuxiliares", restricoes);
+            Assert.Empty(restricoes.Where(c => c.StartsWith("TAB_RequisicoesCompras.") && c != "TAB_RequisicoesCompras.CodFuncionarios"));
+        }
 
         [Fact]
         public void FuncoesDoBancoViramChamadasNoSql()
