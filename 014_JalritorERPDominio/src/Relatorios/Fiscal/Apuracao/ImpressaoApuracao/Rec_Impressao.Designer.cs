@@ -1,4 +1,4 @@
-namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.Apuracao.ImpressaoApuracao {
+namespace Jalritor.ERP.Dominio {
     using System;
     
     
