@@ -1,5 +1,6 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.Repositorio;
+using ModelERP = Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 using System.Collections.Generic;
 using System.IO;
