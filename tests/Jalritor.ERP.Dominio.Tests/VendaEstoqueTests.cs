@@ -5,6 +5,8 @@ using System.Linq;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegras;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -36,7 +38,10 @@ namespace Jalritor.ERP.Dominio.Tests
             using (var db = Abrir())
             {
                 CriarTabelas(db, "TAB_ConfiguradorGeral", "TAB_Produtos", "TAB_ProdutosGrupos", "TAB_ProdutosPrecos", "TAB_ProdutosEstoque", "TAB_Kardex",
-                    "TAB_PeriodoLancamentosDatas", "TAB_PedidosItens", "TAB_PreVendaItens", "TAB_OrdensServicosNewProdutos", "TAB_RegrasPromocoes", "TAB_RegrasPromocoesEmpresas");
+                    "TAB_PeriodoLancamentosDatas", "TAB_PedidosItens", "TAB_PreVendaItens", "TAB_OrdensServicosNewProdutos", "TAB_RegrasPromocoes", "TAB_RegrasPromocoesEmpresas",
+                    "TAB_ProdutosPrecosTipos", "TAB_ProdutosPrecosMovimentacoes", "TAB_ProdutosPrecosRegras", "TAB_ProdutosPrecosRegrasProdutos", "TAB_ProdutosPrecosRegrasEmpresas",
+                    "TAB_ProdutosPrecosRegrasCategorias", "TAB_ProdutosPrecosRegrasGrupoSimilaridade", "TAB_ProdutosPrecosRegrasProdutosGrupos", "TAB_ProdutosPrecosRegrasProdutosMarcas",
+                    "TAB_ProdutosPrecosRegrasProdutosPrecosTipos", "TAB_Categorias", "TAB_Empresas", "TAB_ProdutosMarcas");
                 if (!db.Set<TAB_ConfiguradorGeral>().Any())
                 {
                     db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral());
@@ -187,6 +192,37 @@ namespace Jalritor.ERP.Dominio.Tests
 
             Assert.Equal(0, item.CodRegrasPromocoes ?? 0);
             Assert.Equal(150m, item.ValorTotal);
+        }
+
+        [Fact]
+        public void RegraDePrecoCalculaATabelaComMarkupSobreAOrigem()
+        {
+            int codProduto, codTabelaOrigem, codTabelaVenda, codRegra;
+            using (var db = Abrir())
+            {
+                codProduto = NovoProduto(db, true, 10m);
+                var origem = new TAB_ProdutosPrecosTipos { Descricao = "CUSTO" };
+                var venda = new TAB_ProdutosPrecosTipos { Descricao = "VAREJO" };
+                db.Set<TAB_ProdutosPrecosTipos>().Add(origem);
+                db.Set<TAB_ProdutosPrecosTipos>().Add(venda);
+                db.Set<TAB_ConfiguradorGeral>().First().TipoGeracaoPrecoVenda = TipoGeracaoPrecoVenda.MRK;
+                db.SaveChanges();
+                codTabelaOrigem = origem.Cod;
+                codTabelaVenda = venda.Cod;
+                db.Set<TAB_ProdutosPrecos>().Add(new TAB_ProdutosPrecos { CodProdutos = codProduto, CodEmpresas = 1, CodProdutosPrecosTipos = codTabelaOrigem, Preco = 100m });
+                var regra = new TAB_ProdutosPrecosRegras { CodTiposEstoque = 1, CodProdutosPrecosTipos = codTabelaOrigem, CodProdutosPrecosTiposAtualizar = codTabelaVenda, ValorBaseOrigem = TipoValorBaseOrigem.TabelaPreco, PercentualMargem = 30m };
+                db.Set<TAB_ProdutosPrecosRegras>().Add(regra);
+                db.SaveChanges();
+                codRegra = regra.Cod;
+                db.Set<TAB_ProdutosPrecosRegrasProdutos>().Add(new TAB_ProdutosPrecosRegrasProdutos { CodProdutosPrecoRegras = codRegra, CodProdutos = codProduto });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+                new AtualizaProdutosPreco(db).AtualizaPrecosRegras(new System.Collections.Generic.List<int> { codRegra });
+
+            using (var db = Abrir())
+                Assert.Equal(130m, db.Set<TAB_ProdutosPrecos>().Single(p => p.CodProdutos == codProduto && p.CodProdutosPrecosTipos == codTabelaVenda).Preco);
         }
     }
 }
