@@ -27,7 +27,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasAtribuicaoTabelas.Clientes
             if (smcliente == null)
                 throw new RegraDeNegocioException("Não foi possível remover, cliente da regra não encontrado");
 
-            smcliente.Validar(Util.TipoDeValidacao.QuandoExcluir, _db);
+            smcliente.Validar(Util.TipoDeValidacao.AoExcluir, _db);
 
             _db.TAB_RegrasAtribuicaoTabelasPrecoClientes.Remove(smcliente);
 

@@ -28,7 +28,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasAtribuicaoTabelas.Clientes
             {
                 TAB_RegrasAtribuicaoTabelasPrecoClientes smcliente = new TAB_RegrasAtribuicaoTabelasPrecoClientes();
 
-                Util.TipoDeValidacao validacao = Util.TipoDeValidacao.QuandoIncluir;
+                Util.TipoDeValidacao validacao = Util.TipoDeValidacao.AoIncluir;
 
                 // The navigation takes precedence, which lets a rule still unsaved in the same
                 // context be referenced. Otherwise the code is used.

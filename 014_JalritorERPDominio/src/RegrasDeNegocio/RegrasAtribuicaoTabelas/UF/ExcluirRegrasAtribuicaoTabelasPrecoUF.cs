@@ -28,7 +28,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasAtribuicaoTabelas.UF
             if (smEstado == null)
                 throw new RegraDeNegocioException("Não foi possível remover, Estado não encontrado.");
 
-            smEstado.Validar(Util.TipoDeValidacao.QuandoExcluir, _db);
+            smEstado.Validar(Util.TipoDeValidacao.AoExcluir, _db);
 
             _db.TAB_RegrasAtribuicaoTabelasPrecoUF.Remove(smEstado);
 

@@ -27,7 +27,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasAtribuicaoTabelas.UF
             {
                 TAB_RegrasAtribuicaoTabelasPrecoUF smEstado = new TAB_RegrasAtribuicaoTabelasPrecoUF();
 
-                Util.TipoDeValidacao validacao = Util.TipoDeValidacao.QuandoIncluir;
+                Util.TipoDeValidacao validacao = Util.TipoDeValidacao.AoIncluir;
 
                 // The navigation takes precedence, which lets a rule still unsaved in the same
                 // context be referenced. Otherwise the code is used.
