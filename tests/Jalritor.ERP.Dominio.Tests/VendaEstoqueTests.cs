@@ -16,10 +16,6 @@ using SqlServer.Tests;
 using Xunit;
 using static Evvavex.RegrasPromocoes.Util.Enumerados;
 
-// The classes that start a SQL Server stand-in run one at a time (in parallel they now and then
-// bring the Mono test host down).
-[assembly: CollectionBehavior(DisableTestParallelization = true)]
-
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
