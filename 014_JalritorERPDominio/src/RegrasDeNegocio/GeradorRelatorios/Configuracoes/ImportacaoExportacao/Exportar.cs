@@ -1,6 +1,7 @@
 using Evvavex.Serialization.Json;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.ImportacaoExportacao.Entidades;
 using Jalritor.Util.UI;
 using System.Data.Entity;
 using System.Linq;
