@@ -5,6 +5,8 @@ using System.Linq;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Kits.Produtos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Kits.Produtos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegras;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes;
@@ -45,7 +47,7 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_PeriodoLancamentosDatas", "TAB_PedidosItens", "TAB_PreVendaItens", "TAB_OrdensServicosNewProdutos", "TAB_RegrasPromocoes", "TAB_RegrasPromocoesEmpresas",
                     "TAB_ProdutosPrecosTipos", "TAB_ProdutosPrecosMovimentacoes", "TAB_ProdutosPrecosRegras", "TAB_ProdutosPrecosRegrasProdutos", "TAB_ProdutosPrecosRegrasEmpresas",
                     "TAB_ProdutosPrecosRegrasCategorias", "TAB_ProdutosPrecosRegrasGrupoSimilaridade", "TAB_ProdutosPrecosRegrasProdutosGrupos", "TAB_ProdutosPrecosRegrasProdutosMarcas",
-                    "TAB_ProdutosPrecosRegrasProdutosPrecosTipos", "TAB_Categorias", "TAB_Empresas", "TAB_ProdutosMarcas");
+                    "TAB_ProdutosPrecosRegrasProdutosPrecosTipos", "TAB_Categorias", "TAB_Empresas", "TAB_ProdutosMarcas", "TAB_ProdutosKit", "TAB_ProdutosKitPrecos");
                 if (!db.Set<TAB_ConfiguradorGeral>().Any())
                 {
                     db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral());
@@ -227,6 +229,29 @@ namespace Jalritor.ERP.Dominio.Tests
 
             using (var db = Abrir())
                 Assert.Equal(130m, db.Set<TAB_ProdutosPrecos>().Single(p => p.CodProdutos == codProduto && p.CodProdutosPrecosTipos == codTabelaVenda).Preco);
+        }
+
+        [Fact]
+        public void KitTemNaTabelaASomaDosPrecosDosComponentesPelasQuantidades()
+        {
+            int codKit;
+            using (var db = Abrir())
+            {
+                codKit = NovoProduto(db, true, 0m);
+                int codParafuso = NovoProduto(db, true, 0m);
+                int codPorca = NovoProduto(db, true, 0m);
+                new GravarProdutosKit(db).Gravar(new System.Collections.Generic.List<MV_ProdutosKitsConsulta>
+                {
+                    new MV_ProdutosKitsConsulta { CodProdutosPai = codKit, CodProdutos = codParafuso, Quantidade = 2m, CodProdutosPrecosTipos1 = 3, Precos1 = 10m },
+                    new MV_ProdutosKitsConsulta { CodProdutosPai = codKit, CodProdutos = codPorca, Quantidade = 1m, CodProdutosPrecosTipos1 = 3, Precos1 = 5m }
+                });
+            }
+
+            using (var db = Abrir())
+            {
+                Assert.Equal(2, db.Set<TAB_ProdutosKit>().Count(k => k.CodProdutosPai == codKit));
+                Assert.Equal(25m, db.Set<TAB_ProdutosPrecos>().Single(p => p.CodProdutos == codKit && p.CodProdutosPrecosTipos == 3).Preco);
+            }
         }
     }
 }
