@@ -3,6 +3,7 @@ using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.Linq;
 using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Compras.RequisicoesCompras;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Kits.Produtos;
@@ -25,8 +26,9 @@ using static Evvavex.RegrasPromocoes.Util.Enumerados;
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
-    /// The sale and stock jobs on the SQL Server stand-in: an order item priced at its table price
-    /// and then by the promotion rules, and stock movements with their ledger (kardex) line.
+    /// The product, sale, stock and purchase jobs on the SQL Server stand-in: an order item priced
+    /// at its table price and then by the promotion rules, a price rule and a kit writing table
+    /// prices, stock movements with their ledger (kardex) line, and a purchase requisition cancelled.
     /// </summary>
     public class VendaEstoqueTests : IClassFixture<SqlServerStub>
     {
@@ -47,7 +49,7 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_PeriodoLancamentosDatas", "TAB_PedidosItens", "TAB_PreVendaItens", "TAB_OrdensServicosNewProdutos", "TAB_RegrasPromocoes", "TAB_RegrasPromocoesEmpresas",
                     "TAB_ProdutosPrecosTipos", "TAB_ProdutosPrecosMovimentacoes", "TAB_ProdutosPrecosRegras", "TAB_ProdutosPrecosRegrasProdutos", "TAB_ProdutosPrecosRegrasEmpresas",
                     "TAB_ProdutosPrecosRegrasCategorias", "TAB_ProdutosPrecosRegrasGrupoSimilaridade", "TAB_ProdutosPrecosRegrasProdutosGrupos", "TAB_ProdutosPrecosRegrasProdutosMarcas",
-                    "TAB_ProdutosPrecosRegrasProdutosPrecosTipos", "TAB_Categorias", "TAB_Empresas", "TAB_ProdutosMarcas", "TAB_ProdutosKit", "TAB_ProdutosKitPrecos");
+                    "TAB_ProdutosPrecosRegrasProdutosPrecosTipos", "TAB_Categorias", "TAB_Empresas", "TAB_ProdutosMarcas", "TAB_ProdutosKit", "TAB_ProdutosKitPrecos", "TAB_RequisicoesCompras", "TAB_Auditoria");
                 if (!db.Set<TAB_ConfiguradorGeral>().Any())
                 {
                     db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral());
@@ -252,6 +254,50 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(2, db.Set<TAB_ProdutosKit>().Count(k => k.CodProdutosPai == codKit));
                 Assert.Equal(25m, db.Set<TAB_ProdutosPrecos>().Single(p => p.CodProdutos == codKit && p.CodProdutosPrecosTipos == 3).Preco);
             }
+        }
+
+        private int NovaRequisicao(DataBaseEntities db)
+        {
+            var requisicao = new TAB_RequisicoesCompras { CodEmpresas = 1, CodFuncionarios = 1, CodCentrosCusto = 1, Prioridade = RequisicoesComprasPrioridade.Normal,
+                Status = RequisicoesComprasStatus.AguardandoCotacao, Situacao = RequisicoesComprasSituacao.Normal, DataRequisicao = DateTime.Today, DataDesejada = DateTime.Today.AddDays(7) };
+            db.Set<TAB_RequisicoesCompras>().Add(requisicao);
+            db.SaveChanges();
+            return requisicao.Cod;
+        }
+
+        [Fact]
+        public void RequisicaoDeCompraCanceladaGuardaOMotivo()
+        {
+            int cod;
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                cod = NovaRequisicao(db);
+                new CancelarRequisicoesCompras(db).Cancelar(cod, "Comprado por outra filial");
+            }
+
+            using (var db = Abrir())
+            {
+                var requisicao = db.Set<TAB_RequisicoesCompras>().Single(r => r.Cod == cod);
+                Assert.Equal(RequisicoesComprasSituacao.Cancelada, requisicao.Situacao);
+                Assert.Equal("Comprado por outra filial", requisicao.MotivoCancelamento);
+            }
+        }
+
+        [Fact]
+        public void RequisicaoDeCompraNaoECanceladaSemMotivo()
+        {
+            int cod;
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                cod = NovaRequisicao(db);
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new CancelarRequisicoesCompras(db).Cancelar(cod, " "));
+                Assert.Contains("motivo", erro.Message);
+            }
+
+            using (var db = Abrir())
+                Assert.Equal(RequisicoesComprasSituacao.Normal, db.Set<TAB_RequisicoesCompras>().Single(r => r.Cod == cod).Situacao);
         }
     }
 }
