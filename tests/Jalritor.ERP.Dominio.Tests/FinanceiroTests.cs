@@ -1,0 +1,250 @@
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Core.Metadata.Edm;
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.IO;
+using System.Linq;
+using System.Text;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCentrosCusto.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using SqlServer.Tests;
+using Xunit;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
+using RetornosPagamento = Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Retornos.Retornos;
+using TiposDesconto = Jalritor.Boleto.Cobranca.UtilBoleto.TiposDesconto;
+
+// One test at a time: the test classes each start a SQL Server stand-in, and run in parallel they now and
+// then bring the Mono test host down.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// The financial jobs on the context over the SQL Server stand-in: a bill paid as the bank's
+    /// payment return file reports it, a title saved and removed with its cost-centre split, and the
+    /// bank's collection settings a remittance is written with.
+    /// </summary>
+    public class FinanceiroTests : IClassFixture<SqlServerStub>
+    {
+        private const string Banco = "ERPFinanceiro";
+        private const string CodigoBarras = "34191790010104351004791020150008291070026000";
+
+        private readonly SqlServerStub _servidor;
+
+        public FinanceiroTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = '" + Banco + "') CREATE DATABASE " + Banco, master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                foreach (var tabela in new[] { typeof(TAB_Bancos), typeof(TAB_FinanceiroTitulos), typeof(TAB_FinanceiroOcorrencias),
+                    typeof(TAB_FinanceiroTitulosPagamentosRetornos), typeof(TAB_FinanceiroTitulosCentrosCusto), typeof(TAB_FinanceiroTitulosCobranca), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
+                    CriarTabela(db, tabela);
+            }
+        }
+
+        private DataBaseEntities Abrir()
+        {
+            var db = new DataBaseEntities(_servidor.ConnectionString(Banco));
+            db.SessionUser = new SessionUser { Cod = 1 };
+            return db;
+        }
+
+        [Fact]
+        public void ContaPagaNoRetornoDoBancoFicaRegistradaNoTitulo()
+        {
+            var (codBancos, codTitulo) = NovoTitulo(150m);
+
+            using (var db = Abrir())
+                Importar(db, codBancos, Guid.NewGuid(), ValorCnab(150m), "00");
+
+            using (var db = Abrir())
+            {
+                var retorno = db.TAB_FinanceiroTitulosPagamentosRetornos.Single(r => r.CodFinanceiroTitulos == codTitulo);
+                Assert.Equal(150m, retorno.ValorPago);
+                Assert.Equal(new DateTime(2024, 3, 15), retorno.DataPagamento);
+                Assert.Equal("00", retorno.OcorrenciaCodigoMotivo.Trim());
+
+                var ocorrencia = db.TAB_FinanceiroOcorrencias.Single(o => o.CodFinanceiroTitulos == codTitulo);
+                Assert.StartsWith("00 - ", ocorrencia.Ocorrencia);
+            }
+        }
+
+        [Fact]
+        public void MesmoPagamentoEmOutroArquivoNaoEntraDuasVezes()
+        {
+            var (codBancos, codTitulo) = NovoTitulo(80m);
+
+            using (var db = Abrir())
+                Importar(db, codBancos, Guid.NewGuid(), ValorCnab(80m), "00");
+            using (var db = Abrir())
+                Importar(db, codBancos, Guid.NewGuid(), ValorCnab(80m), "00");
+
+            using (var db = Abrir())
+            {
+                Assert.Equal(1, db.TAB_FinanceiroTitulosPagamentosRetornos.Count(r => r.CodFinanceiroTitulos == codTitulo));
+                Assert.Equal(1, db.TAB_FinanceiroOcorrencias.Count(o => o.CodFinanceiroTitulos == codTitulo));
+            }
+        }
+
+        [Fact]
+        public void TituloGravadoComSeusCentrosDeCustoEExcluidoComEles()
+        {
+            int codTitulo;
+            using (var db = Abrir())
+            {
+                var titulo = new GravarTitulos(db).Gravar(new MV_Titulos
+                {
+                    Tipo = "P",
+                    Numero = "NF 77",
+                    Sequencia = 1,
+                    Valor = 300m,
+                    DataEmissao = new DateTime(2024, 3, 1),
+                    DataVencimento = new DateTime(2024, 3, 31),
+                    TitulosCentrosCusto = new List<MV_TitulosCentrosCusto>
+                    {
+                        new MV_TitulosCentrosCusto { CodCentrosCusto = 1, Valor = 200m },
+                        new MV_TitulosCentrosCusto { CodCentrosCusto = 2, CodSubCentrosCusto = 0, Valor = 100m }
+                    }
+                });
+                codTitulo = titulo.Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                var centros = db.TAB_FinanceiroTitulosCentrosCusto.Where(cc => cc.CodFinanceiroTitulos == codTitulo).OrderBy(cc => cc.CodCentrosCusto).ToList();
+                Assert.Equal(new[] { 200m, 100m }, centros.Select(cc => cc.Valor));
+                Assert.Null(centros[1].CodSubCentrosCusto);
+
+                new ExcluirTitulos(db).Excluir(codTitulo, true);
+            }
+
+            using (var db = Abrir())
+            {
+                Assert.False(db.TAB_FinanceiroTitulos.Any(t => t.Cod == codTitulo));
+                Assert.False(db.TAB_FinanceiroTitulosCentrosCusto.Any(cc => cc.CodFinanceiroTitulos == codTitulo));
+            }
+        }
+
+        [Fact]
+        public void DescontoDoSicrediNoLayout400SemCodigoSaiComoValorAteAData()
+        {
+            var banco = new TAB_Bancos { NumeroBanco = 748, SicrediLayout = "400", SicrediCodigoDesconto = 0, SicrediDesconto = 2.5m, SicrediSequenciaArquivo = 7 };
+
+            var dados = new PesquisarBancos(ContextoSemServidor.Abrir()).PegaDadosBanco(banco);
+
+            Assert.Equal(TiposDesconto.PontualidadeValor, dados.TipoDescontoPadrao);
+            Assert.Equal(1, dados.CodigoDesconto);
+            Assert.Equal(2.5m, dados.PercentualDesconto);
+            Assert.Equal(7, dados.SequenciaArquivo);
+            Assert.Equal(1, dados.PadraoJuros);
+            Assert.Equal(Jalritor.Boleto.Layout.CNAB400, dados.Layout);
+        }
+
+        /// <summary>
+        /// A bank of code 341 and a bill to pay through it, with a bar code of its own.
+        /// </summary>
+        private (int codBancos, int codTitulo) NovoTitulo(decimal valor)
+        {
+            using (var db = Abrir())
+            {
+                var banco = new TAB_Bancos { Descricao = "Itaú", NumeroBanco = 341 };
+                db.TAB_Bancos.Add(banco);
+                db.SaveChanges();
+                var titulo = new TAB_FinanceiroTitulos { Tipo = "P", Numero = "D" + banco.Cod, Sequencia = 1, CodBancos = banco.Cod, CodigoBarras = CodigoBarras.Substring(0, 40) + banco.Cod.ToString("0000"), Valor = valor, ValorPago = 0m };
+                db.TAB_FinanceiroTitulos.Add(titulo);
+                db.SaveChanges();
+                return (banco.Cod, titulo.Cod);
+            }
+        }
+
+        /// <summary>
+        /// A CNAB 240 payment return of bank 341 with one J segment (the title's bar code, due on
+        /// 10/03/2024, paid on 15/03/2024) carrying the given occurrence code.
+        /// </summary>
+        private void Importar(DataBaseEntities db, int codBancos, Guid arquivo, string valor, string ocorrencia)
+        {
+            var banco = db.TAB_Bancos.Find(codBancos);
+            var titulo = db.TAB_FinanceiroTitulos.Single(t => t.CodBancos == codBancos);
+            string caminho = Path.Combine(Path.GetTempPath(), arquivo.ToString("N") + ".ret");
+
+            var header = new StringBuilder(new string(' ', 240));
+            header.Remove(0, 3).Insert(0, "341");
+            header.Remove(142, 1).Insert(142, "2");
+            header.Remove(143, 8).Insert(143, "16032024");
+
+            var j = new StringBuilder(new string(' ', 240));
+            j.Remove(0, 3).Insert(0, "341");
+            j.Remove(13, 1).Insert(13, "J");
+            j.Remove(17, 44).Insert(17, titulo.CodigoBarras);
+            j.Remove(61, 30).Insert(61, "FORNECEDOR".PadRight(30));
+            j.Remove(91, 8).Insert(91, "10032024");
+            j.Remove(99, 15).Insert(99, valor);
+            j.Remove(144, 8).Insert(144, "15032024");
+            j.Remove(152, 15).Insert(152, valor);
+            j.Remove(182, 20).Insert(182, titulo.Numero.PadRight(20));
+            j.Remove(230, 10).Insert(230, ocorrencia.PadRight(10));
+
+            File.WriteAllText(caminho, header + Environment.NewLine + j + Environment.NewLine);
+            try
+            {
+                var titulos = new List<Jalritor.Boleto.Pagamento.Entidades.Retorno>();
+                new RetornosPagamento(new MV_Filtros
+                {
+                    TAB_Bancos = banco,
+                    DiretorioArquivo = caminho,
+                    NomeArquivo = Path.GetFileName(caminho),
+                    NumeroBancoArquivo = 341,
+                    IDGuid = arquivo,
+                    TipoImportacao = TipoImportacao.IntegracoesBancariasCNAB
+                }, db).CarregarArquivoNovoFormato(ref titulos);
+            }
+            finally
+            {
+                File.Delete(caminho);
+            }
+        }
+
+        private static string ValorCnab(decimal valor) => ((long)(valor * 100)).ToString().PadLeft(15, '0');
+
+        /// <summary>
+        /// Creates the table an entity is mapped to, with the columns, types and key the model gives
+        /// it, when it does not exist yet.
+        /// </summary>
+        private static void CriarTabela(DataBaseEntities db, Type entidade)
+        {
+            var metadados = ((IObjectContextAdapter)db).ObjectContext.MetadataWorkspace;
+            var conjunto = metadados.GetItems<EntityContainer>(DataSpace.SSpace).Single().BaseEntitySets.OfType<EntitySet>()
+                .Single(s => s.ElementType.Name == entidade.Name || s.Table == entidade.Name);
+            string tabela = "[" + (conjunto.Schema ?? "dbo") + "].[" + (conjunto.Table ?? conjunto.Name) + "]";
+            var chave = conjunto.ElementType.KeyMembers.Select(k => k.Name).ToList();
+
+            var colunas = conjunto.ElementType.Properties.Select(p =>
+            {
+                string tipo = p.TypeName;
+                if (tipo.EndsWith("(max)")) { }
+                else if (p.MaxLength.HasValue) tipo += "(" + p.MaxLength + ")";
+                else if (p.IsMaxLength) tipo += "(max)";
+                else if (tipo == "decimal" || tipo == "numeric") tipo += "(" + (p.Precision ?? 18) + "," + (p.Scale ?? 2) + ")";
+                string identidade = p.IsStoreGeneratedIdentity ? " IDENTITY(1,1)" : "";
+                return "[" + p.Name + "] " + tipo + identidade + (p.Nullable ? " NULL" : " NOT NULL");
+            });
+
+            string sql = "IF OBJECT_ID('" + tabela + "') IS NULL CREATE TABLE " + tabela + " (" + string.Join(", ", colunas) +
+                ", PRIMARY KEY (" + string.Join(", ", chave.Select(c => "[" + c + "]")) + "))";
+            db.Database.ExecuteSqlCommand(sql);
+        }
+    }
+}
