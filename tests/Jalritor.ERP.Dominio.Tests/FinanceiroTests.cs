@@ -7,6 +7,9 @@ using System.IO;
 using System.Linq;
 using System.Text;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Remessas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Titulos.Entidades;
@@ -14,6 +17,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCentrosCusto.Entida
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Util.UI.Mensagens.Exception;
 using SqlServer.Tests;
 using Xunit;
 using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
@@ -151,6 +155,27 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Equal(7, dados.SequenciaArquivo);
             Assert.Equal(1, dados.PadraoJuros);
             Assert.Equal(Jalritor.Boleto.Layout.CNAB400, dados.Layout);
+        }
+
+        [Fact]
+        public void RemessaDePagamentoRecusaTitulosComDataDePagamentoPassada()
+        {
+            var remessa = new MV_RemessaPagamento
+            {
+                Banco = new MV_Banco { NumeroBanco = 341 },
+                SequenciaArquivo = 1,
+                RotinasAutomaticas = true,
+                Titulos = new List<MV_ConsultaTitulos>
+                {
+                    new MV_ConsultaTitulos { NumeroSequencia = "120-1", DataPagamento = DateTime.Today.AddDays(-1), CodEmpresas = 1 },
+                    new MV_ConsultaTitulos { NumeroSequencia = "131-2", DataPagamento = DateTime.Today, CodEmpresas = 1 }
+                }
+            };
+
+            var erro = Assert.Throws<RegraDeNegocioException>(() => new Remessas(ContextoSemServidor.Abrir()).Gerar(remessa));
+
+            Assert.Contains("120-1", erro.Message);
+            Assert.DoesNotContain("131-2", erro.Message);
         }
 
         /// <summary>

@@ -150,8 +150,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Remessas
                                                FornecedorNome = cli.Descricao,
                                                FornecedorCNPJCPF = (cli.CPF ?? "") == "" ? (cli.CNPJ ?? "") : (cli.CPF),
                                                NumeroSequencia = tit.Numero + "-" + (tit.Sequencia.ToString() ?? "") + "",
-                                               FormatoPagamento = tit.FormatoPagamento != null ? tit.FormatoPagamento : FormatoPagamento.DOC,
-                                               TipoCodigoBarrasPagamento = tit.TipoCodigoBarrasPagamento != null ? tit.TipoCodigoBarrasPagamento : TipoCodigoBarrasPagamento.CodigoBarras,
+                                               FormatoPagamento = tit.FormatoPagamento != null ? tit.FormatoPagamento : FormatoPagamento.CodigoBarras,
+                                               TipoCodigoBarrasPagamento = tit.TipoCodigoBarrasPagamento != null ? tit.TipoCodigoBarrasPagamento : TipoCodigoBarrasPagamento.Boleto,
                                                PixPagamento = tit.PixPagamento,
                                                FormaLancamento = tit.FormaLancamento,
                                                TipoChavePIX = tit.TipoChavePIX
