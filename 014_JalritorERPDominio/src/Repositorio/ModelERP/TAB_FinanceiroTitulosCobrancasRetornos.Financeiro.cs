@@ -1,7 +1,9 @@
 // Members of TAB_FinanceiroTitulosCobrancasRetornos that the financial rules (titles, bank remittances and returns, card
 // reconciliation, bank webhooks) read and write, written from those users; the map leaves them to EF's
-// conventions (a column of the same name). Validar runs the rules' validation of the base class.
+// conventions (a column of the same name). Validar runs the rules' validation of the base class; a
+// collection return another file already brought in is refused.
 using System;
+using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;
 
@@ -24,6 +26,22 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string NomeArquivo { get; set; }
         public int NumeroBancoArquivo { get; set; }
         public bool Tarifa { get; set; }
+
+        /// <summary>
+        /// A collection return entry equal in bank, nosso número, number, return and reason codes,
+        /// return kind, value and fee to one another file already brought in is refused, so the
+        /// same settlement is recorded once.
+        /// </summary>
+        protected override void ValidarAoIncluir()
+        {
+            bool importadoPorOutroArquivo = _db.TAB_FinanceiroTitulosCobrancasRetornos.Any(x =>
+                x.CodBancos == CodBancos && x.NossoNumero == NossoNumero && x.Numero == Numero &&
+                x.OcorrenciaCodigoRetorno == OcorrenciaCodigoRetorno && x.OcorrenciaCodigoMotivo == OcorrenciaCodigoMotivo &&
+                x.TipoRetorno == TipoRetorno && x.Valor == Valor && x.ValorTarifa == ValorTarifa && x.IDGuid != IDGuid);
+
+            if (importadoPorOutroArquivo)
+                _inconformidades.Add(new RegraInvalida("Retorno de cobrança já importado por outro arquivo.", "NossoNumero"));
+        }
 
         /// <summary>
         /// Runs the entity's validation for the operation before the caller saves it.
