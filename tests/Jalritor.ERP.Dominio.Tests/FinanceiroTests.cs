@@ -24,10 +24,6 @@ using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancaria
 using RetornosPagamento = Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Retornos.Retornos;
 using TiposDesconto = Jalritor.Boleto.Cobranca.UtilBoleto.TiposDesconto;
 
-// One test at a time: the test classes each start a SQL Server stand-in, and run in parallel they now and
-// then bring the Mono test host down.
-[assembly: CollectionBehavior(DisableTestParallelization = true)]
-
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
