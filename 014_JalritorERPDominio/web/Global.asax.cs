@@ -1,24 +1,36 @@
 using System;
+using System.Collections.Generic;
 using System.Configuration;
 using System.Data.SqlClient;
 using System.Web.Http;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire;
+using Owin;
 
 namespace Jalritor.ERP.Web
 {
     /// <summary>
     /// The web application of the ERP's Web API: on start it registers the routes of the
-    /// ApiController classes of Jalritor.ERP.Dominio and starts the background job server of the
-    /// automatic routines on the ERP's database; on end it stops the server.
+    /// ApiController classes of Jalritor.ERP.Dominio, starts the background job server of the
+    /// automatic routines on the ERP's database and runs the domain's OWIN start-up (job server and
+    /// SignalR as the settings say); on end it stops the server.
     /// </summary>
     public class WebApiApplication : System.Web.HttpApplication
     {
+        /// <summary>
+        /// The application builder handed to the OWIN start-up.
+        /// </summary>
+        private class AppBuilder : IAppBuilder
+        {
+            public IDictionary<string, object> Properties { get; } = new Dictionary<string, object>();
+        }
+
         protected void Application_Start()
         {
             GlobalConfiguration.Configure(WebApiConfig.Register);
 
             var conexao = new SqlConnectionStringBuilder(ConfigurationManager.ConnectionStrings["DataBaseEntities"].ConnectionString);
             HangfireBootstrapper.Instance.Start(conexao.DataSource, conexao.InitialCatalog);
+            new HangfireStartup().Configuration(new AppBuilder());
         }
 
         protected void Application_End(object sender, EventArgs e)
