@@ -13,7 +13,8 @@ namespace Jalritor.ERP.Web.Tests
     /// Through the started host over HTTP, on the ERP's database: the actions with good input and
     /// with a request the code rejects (no token, a token of another kind of API).
     /// </summary>
-    public class ApiTests : IClassFixture<ServidorApi>
+    [Collection(ServidorApi.Colecao)]
+    public class ApiTests
     {
         readonly HttpClient client;
 

@@ -3,11 +3,17 @@
 // pointed at it.
 using System;
 using SqlServer.Tests;
+using Xunit;
 
 namespace Jalritor.ERP.Web.Tests
 {
+    [CollectionDefinition(ServidorApi.Colecao)]
+    public class ColecaoServidorApi : ICollectionFixture<ServidorApi> { }
+
     public sealed class ServidorApi : IDisposable
     {
+        public const string Colecao = "web host on the ERP database";
+
         readonly SqlServerStub sql;
         public WebHost Host { get; }
 

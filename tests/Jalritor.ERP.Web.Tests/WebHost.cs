@@ -16,9 +16,7 @@ namespace Jalritor.ERP.Web.Tests
         readonly Process process;
         public HttpClient Client { get; }
 
-        public WebHost() : this(null) { }
-
-        internal WebHost(string dataSource)
+        public WebHost(string dataSource)
         {
             string script = FindScript();
             int port = FreePort(), fcgi = FreePort();

@@ -8,11 +8,12 @@ namespace Jalritor.ERP.Web.Tests
     /// Through the started host over HTTP: Global.asax registers Web API's routes and the host finds
     /// the ApiController classes of Jalritor.ERP.Dominio.
     /// </summary>
-    public class WebHostTests : IClassFixture<WebHost>
+    [Collection(ServidorApi.Colecao)]
+    public class WebHostTests
     {
         readonly WebHost host;
 
-        public WebHostTests(WebHost host) { this.host = host; }
+        public WebHostTests(ServidorApi servidor) { host = servidor.Host; }
 
         JObject Get(string url, out HttpStatusCode status)
         {
