@@ -3,6 +3,7 @@ using Newtonsoft.Json;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
+using Evvavex.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Linq;

@@ -3,6 +3,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.ECF;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECF.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util;
+using Evvavex.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Linq;

@@ -1,6 +1,7 @@
 using System;
 using Newtonsoft.Json;
 using Jalritor.Util;
+using Evvavex.Util;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Calterio.Entidades
 {

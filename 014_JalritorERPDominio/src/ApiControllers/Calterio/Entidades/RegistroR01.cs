@@ -1,5 +1,6 @@
 using Newtonsoft.Json;
 using Jalritor.Util;
+using Evvavex.Util;
 using System;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Calterio.Entidades
