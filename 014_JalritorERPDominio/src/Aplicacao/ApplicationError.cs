@@ -28,7 +28,8 @@ namespace Jalritor.ERP.Dominio.Aplicacao
             }
         }
 
-        public void EnviarErroPortal(DataBaseEntities db, string mensagem, string stackTrace, Aplicativo aplicativo)
+        /// <param name="aplicativo">the application the error came from; the web ERP's API unless named</param>
+        public void EnviarErroPortal(DataBaseEntities db, string mensagem, string stackTrace, Aplicativo aplicativo = Aplicativo.ERP_JALRITOR_API)
         {
             try
             {
