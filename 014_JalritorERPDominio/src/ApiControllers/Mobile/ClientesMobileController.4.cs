@@ -19,7 +19,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
         [Route("v2/ClientesMobile")]
         public IHttpActionResult Get_V2([FromUri]string dataUltimaSincronizacao)
         {
-            ContextERP db = null;
+            DataBaseEntities db = null;
 
             try
             {

@@ -22,7 +22,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
         {
             // Declared outside the try so both catch blocks can pass it. It is still null when
             // Validar throws.
-            ContextERP db = null;
+            DataBaseEntities db = null;
             try
             {
                 new ValidaRequisicaoApi().Validar(Request, TipoAPI.Mobile);

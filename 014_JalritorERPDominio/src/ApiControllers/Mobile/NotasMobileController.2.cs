@@ -18,7 +18,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
         public IHttpActionResult Get_V2([FromUri] int diasPermanencia = 0)
         {
             // Declared outside the try so the error handlers can pass it on, possibly still null.
-            ContextERP db = null;
+            DataBaseEntities db = null;
             try
             {
                 new ValidaRequisicaoApi().Validar(Request, TipoAPI.Mobile);
