@@ -126,5 +126,32 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Equal(HttpStatusCode.InternalServerError, r.StatusCode);
             Assert.Equal(typeof(System.Web.Http.HttpResponseException).FullName, (string)JObject.Parse(Corpo(r))["ExceptionType"]);
         }
+        HttpResponseMessage Entrar(string senha)
+        {
+            var pedido = new HttpRequestMessage(HttpMethod.Post, "api/LoginMobile")
+            {
+                Content = new StringContent(new JObject { ["Usuario"] = BancoERP.LoginApi, ["Senha"] = senha }.ToString(), System.Text.Encoding.UTF8, "application/json")
+            };
+            pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", "chave-do-dispositivo");
+            return client.SendAsync(pedido).Result;
+        }
+
+        [Fact]
+        public void MobileLogin_WithoutThePlansMobileModule_IsRefused()
+        {
+            var r = Entrar(BancoERP.SenhaApi);
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Contains("Cliente sem permissão para utilizar o aplicativo Mobile!", Corpo(r));
+        }
+
+        [Fact]
+        public void MobileLogin_WrongPassword_IsRefused()
+        {
+            var r = Entrar("errada");
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Contains("Login ou senha inválidos.", Corpo(r));
+        }
     }
 }

@@ -1,7 +1,7 @@
 // The ERP's database on the SQL Server stand-in: its tables created from the Entity Framework
 // model of Jalritor.ERP.Dominio (the model's create script; the foreign keys, which the stand-in
 // keeps but does not enforce, are left out) and the rows the API tests read, saved through the
-// model: an API user, the API tokens of three kinds, two employees and a crop.
+// model: the general settings (no plan), an API user, the API tokens of three kinds, two employees and a crop.
 using System;
 using System.Data.Entity;
 using System.Data.Entity.Infrastructure;
@@ -66,6 +66,8 @@ namespace Jalritor.ERP.Web.Tests
                 db.TAB_Funcionarios.Add(new TAB_Funcionarios { Cod = 1, Descricao = "Ana Vendedora", CPF = "123.456.789-09", CodCidades = 0, Ativo = true });
                 db.TAB_Funcionarios.Add(new TAB_Funcionarios { Cod = 2, Descricao = "Bruno Desligado", CPF = "987.654.321-00", CodCidades = 5, Ativo = false });
                 db.TAB_Culturas.Add(new TAB_Culturas { Descricao = "Soja" });
+                // The general settings, with no contracted plan
+                db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral());
                 db.SaveChanges();
 
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.PortalCliente, Token = TokenPortalCliente });

@@ -10,6 +10,18 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
     {
         public SessionUser() { }
 
+        /// <summary>
+        /// The session of a signed-in user (as ValidarUsuario.ValidarLogin gives it).
+        /// </summary>
+        public SessionUser(SessionUser usuario)
+        {
+            Cod = usuario.Cod;
+            CodigoCliente = usuario.CodigoCliente;
+            CodEmpresa = usuario.CodEmpresa;
+            CodContatos = usuario.CodContatos;
+            TipoDeUsuario = usuario.TipoDeUsuario;
+        }
+
         public int Cod { get; set; }
         public int CodigoCliente { get; set; }
         public int CodEmpresa { get; set; }

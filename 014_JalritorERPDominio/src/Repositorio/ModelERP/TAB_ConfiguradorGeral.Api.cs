@@ -1,4 +1,5 @@
-// Members of TAB_ConfiguradorGeral that the web host's start-up reads, written from those users;
+// Members of TAB_ConfiguradorGeral that the web host's start-up and the mobile sign-in read,
+// written from those users;
 // the map leaves them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
@@ -8,5 +9,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         /// Whether the web communication manager (printing and TEF through SignalR) is used.
         /// </summary>
         public bool? UtilizarGerenciadorComunicacaoWeb { get; set; }
+
+        /// <summary>
+        /// Serial of the installation's licence.
+        /// </summary>
+        public string Serial { get; set; }
     }
 }
