@@ -13,7 +13,8 @@ namespace Jalritor.ERP.Web.Tests
     /// Through the started host over HTTP, on the ERP's database: the actions with good input and
     /// with a request the code rejects (no token, a token of another kind of API).
     /// </summary>
-    public class ApiTests : IClassFixture<ServidorApi>
+    [Collection(ServidorApi.Colecao)]
+    public class ApiTests
     {
         readonly HttpClient client;
 
@@ -124,6 +125,33 @@ namespace Jalritor.ERP.Web.Tests
             // the check's refusal included, as a server error
             Assert.Equal(HttpStatusCode.InternalServerError, r.StatusCode);
             Assert.Equal(typeof(System.Web.Http.HttpResponseException).FullName, (string)JObject.Parse(Corpo(r))["ExceptionType"]);
+        }
+        HttpResponseMessage Entrar(string senha)
+        {
+            var pedido = new HttpRequestMessage(HttpMethod.Post, "api/LoginMobile")
+            {
+                Content = new StringContent(new JObject { ["Usuario"] = BancoERP.LoginApi, ["Senha"] = senha }.ToString(), System.Text.Encoding.UTF8, "application/json")
+            };
+            pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", "chave-do-dispositivo");
+            return client.SendAsync(pedido).Result;
+        }
+
+        [Fact]
+        public void MobileLogin_WithoutThePlansMobileModule_IsRefused()
+        {
+            var r = Entrar(BancoERP.SenhaApi);
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Contains("Cliente sem permissão para utilizar o aplicativo Mobile!", Corpo(r));
+        }
+
+        [Fact]
+        public void MobileLogin_WrongPassword_IsRefused()
+        {
+            var r = Entrar("errada");
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Contains("Login ou senha inválidos.", Corpo(r));
         }
     }
 }
