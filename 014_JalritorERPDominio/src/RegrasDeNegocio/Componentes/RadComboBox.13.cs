@@ -20,6 +20,7 @@ using Telerik.Web.UI;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
 {
+    using Integracoes = Jalritor.Integracoes;
     public partial class RadComboBox
     {
         public void MontaComboAgroTalhoesEmpreendimentos(Telerik.Web.UI.RadComboBox radComboBox, int codEmpreendimentos, bool mostraCheckBox = true, bool primeiraLinhaEmBranco = false)

@@ -5,6 +5,7 @@ using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos
 {
+    using Integracoes = Jalritor.Integracoes;
     /// <summary>
     /// Classe auxiliar para configurações querys EntityFramework
     /// </summary>

@@ -1,5 +1,6 @@
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces
 {
+    using Integracoes = Jalritor.Integracoes;
     using Evvavex.Util;
     using Jalritor.ERP.Dominio.Repositorio;
     using Jalritor.ERP.Dominio.Repositorio.ModelERP;

@@ -16,6 +16,7 @@ using System.Runtime.CompilerServices;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas
 {
+  using Integracoes = Jalritor.Integracoes;
   using Pedido = Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Entidades.Pedido;
   /// <summary>
   /// Fills message templates by plain text substitution of bracketed tags, with one method per

@@ -7,6 +7,7 @@ using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.AutorizacaoFaturamento
 {
+    using Integracoes = Jalritor.Integracoes;
     public class CancelaBaixaCreditosRoyaltiesRalsarexAutorizacaoFaturamento
     {
         private DataBaseEntities _db;

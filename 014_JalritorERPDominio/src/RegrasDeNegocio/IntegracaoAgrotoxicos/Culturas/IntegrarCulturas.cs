@@ -8,6 +8,7 @@ using System.Collections.Generic;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Culturas
 {
+    using Integracoes = Jalritor.Integracoes;
     /// <summary>
     /// Fetches the crop list from the integration service for one integration type.
     /// </summary>

@@ -7,6 +7,7 @@ using System.Collections.Generic;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Diagnosticos
 {
+    using Integracoes = Jalritor.Integracoes;
     /// <summary>
     /// Fetches the diagnoses list from the state integration selected by the integration type.
     /// </summary>

@@ -7,6 +7,7 @@ using System.Collections.Generic;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Sementes
 {
+    using Integracoes = Jalritor.Integracoes;
     /// <summary>
     /// Seed lookups from the state integration. Both methods load settings with the same extra
     /// argument 5, so keep them matching.

@@ -7,6 +7,7 @@ using System.Collections.Generic;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.TiposAplicacoes
 {
+    using Integracoes = Jalritor.Integracoes;
     /// <summary>
     /// No access modifier, so this class is internal and usable only inside this assembly.
     /// </summary>

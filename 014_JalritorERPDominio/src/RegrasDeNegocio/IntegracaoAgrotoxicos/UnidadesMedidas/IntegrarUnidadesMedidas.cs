@@ -8,6 +8,7 @@ using System.Collections.Generic;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.UnidadesMedidas
 {
+    using Integracoes = Jalritor.Integracoes;
     /// <summary>
     /// Fetches packaging volumes and measurement units from the integration service for one
     /// integration type.

@@ -16,6 +16,7 @@ using Jalritor.Integracoes.AzureDevops.Template.Model;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAzureDevops.WorkItems
 {
+    using Integracoes = Jalritor.Integracoes;
     using Anexos = Jalritor.Integracoes.AzureDevops.WorkItem.Entidades.Anexos;
     /// <summary>
     /// Sends CRM activities to Azure DevOps as stories or bugs, with optional chained tasks, and

@@ -7,6 +7,7 @@ using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos
 {
+    using Integracoes = Jalritor.Integracoes;
     /// <summary>
     /// Class para alterar o status do anúncio do produto
     /// </summary>

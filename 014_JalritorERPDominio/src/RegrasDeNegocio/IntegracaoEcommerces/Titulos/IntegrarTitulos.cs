@@ -16,6 +16,7 @@ using System.Web;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Titulos
 {
+    using Integracoes = Jalritor.Integracoes;
     /// <summary>
     /// Sends bills to one store per Integrar call, at most 25 distinct bills per call, and records
     /// each result.

@@ -4,6 +4,7 @@ using Jalritor.Integracoes.PlugSign.Solicitacoes.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Documentos
 {
+    using Integracoes = Jalritor.Integracoes;
     public class BaixarDocumento
     {
         private DataBaseEntities db;

@@ -8,6 +8,7 @@ using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Solicitacoes
 {
+    using Integracoes = Jalritor.Integracoes;
     /// <summary>
     /// Sends signature requests to the signing service and notifies each request's recipients over
     /// WhatsApp with the signing link.

@@ -6,6 +6,7 @@ using Jalritor.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates
 {
+    using Integracoes = Jalritor.Integracoes;
     public class ExcluirTemplate
     {
         private readonly DataBaseEntities _db;

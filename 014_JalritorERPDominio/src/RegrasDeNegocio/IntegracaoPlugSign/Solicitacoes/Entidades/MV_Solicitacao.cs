@@ -1,5 +1,6 @@
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Solicitacoes.Entidades
 {
+    using Integracoes = Jalritor.Integracoes;
     /// <summary>
     /// The dates arrive as text and GravarSolicitacao parses them. DataVencimento may be null, but
     /// DataEnvio and DataUltimaAlteracao must parse.
