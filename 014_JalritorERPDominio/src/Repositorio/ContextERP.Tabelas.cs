@@ -699,7 +699,7 @@ namespace Jalritor.ERP.Dominio.Repositorio
         public virtual DbSet<ModelERP.TAB_Telefones> TAB_Telefones { get; set; }
         public virtual DbSet<ModelERP.TAB_TelefonesTipos> TAB_TelefonesTipos { get; set; }
         public virtual DbSet<ModelERP.TAB_TemplatesMensagens> TAB_TemplatesMensagens { get; set; }
-        public virtual DbSet<ModelERP.TAB_TemplatesMensagensComponentes> TAB_TemplatesMensagensComponentes { get; set; }
+        public virtual DbSet<ModelERP.TAB_TemplatesMensagensComponentes> TAB_TemplateMensagensComponentes { get; set; }
         public virtual DbSet<ModelERP.TAB_TemplatesMensagensProvedores> TAB_TemplatesMensagensProvedores { get; set; }
         public virtual DbSet<ModelERP.TAB_TiposAplicacaoAgrotoxicos> TAB_TiposAplicacaoAgrotoxicos { get; set; }
         public virtual DbSet<ModelERP.TAB_TokenAPI> TAB_TokenAPI { get; set; }

@@ -1,11 +1,13 @@
 // Entity class written from its map (TAB_ConfiguradorEnvioMensagemMap.cs) and its users.
 using System;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
+using Jalritor.Util;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public partial class TAB_ConfiguradorEnvioMensagem
+	public partial class TAB_ConfiguradorEnvioMensagem : EntidadeRN
 	{
 		public TAB_ConfiguradorEnvioMensagem()
 		{
@@ -14,6 +16,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		}
 
 		public int Cod { get; set; }
+		public string TextoMensagem { get; set; }
+		public TipoConteudoMensagem TipoConteudoMensagem { get; set; }
+		public string ConsultaSQLTemplate { get; set; }
+		public FonteDadosTemplate FonteDados { get; set; }
+		public int? CodStatusFinalidade { get; set; }
+		public bool EnviarDanfeNota { get; set; }
+		public bool EnviarBoletosNota { get; set; }
+		public bool EnviarOrdemEntregaNota { get; set; }
+		public bool EnviarImpressaoPersonalizada { get; set; }
 		public int? CodEmpresas { get; set; }
 		public int? CodImpressaoGeradorRelatorioArquivos { get; set; }
 		public int? CodTemplatesMensagens { get; set; }
@@ -25,5 +36,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public virtual TAB_TemplatesMensagens TAB_TemplatesMensagens { get; set; }
 		public virtual ICollection<TAB_Alertas> TAB_Alertas { get; set; }
 		public virtual ICollection<TAB_ConfiguradorEnvioMensagemDeParaTemplate> TAB_ConfiguradorEnvioMensagemDeParaTemplate { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db = null)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

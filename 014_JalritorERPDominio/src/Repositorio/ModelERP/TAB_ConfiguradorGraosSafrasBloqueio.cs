@@ -1,15 +1,28 @@
 // Entity class written from its map (TAB_ConfiguradorGraosSafrasBloqueioMap.cs) and its users.
 using System;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
+using Jalritor.Util;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public partial class TAB_ConfiguradorGraosSafrasBloqueio
+	public partial class TAB_ConfiguradorGraosSafrasBloqueio : EntidadeRN
 	{
 		public int Cod { get; set; }
+		public int Safra { get; set; }
 		public int? CodEmpresas { get; set; }
 
 		public virtual TAB_Empresas TAB_Empresas { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db = null)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

@@ -8,6 +8,13 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	public partial class TAB_MensagensProvedores
 	{
 		public int Cod { get; set; }
+		public string IdMensagemMeta { get; set; }
+		public string ConteudoMensagem { get; set; }
+		public string Erro { get; set; }
+		public bool MensagemRecebida { get; set; }
+		public string CaminhoArquivo { get; set; }
+		public DateTime DataEnvio { get; set; }
+		public string NomeArquivo { get; set; }
 		public int? CodUsuarios { get; set; }
 		public int? CodProvedoresContatos { get; set; }
 		public int? CodTemplatesMensagens { get; set; }

@@ -8,5 +8,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	public partial class TAB_MensagensProvedoresErros
 	{
 		public int Cod { get; set; }
+		public string Descricao { get; set; }
+		public DateTime Data { get; set; }
 	}
 }

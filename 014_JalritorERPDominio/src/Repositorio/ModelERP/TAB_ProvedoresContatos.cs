@@ -13,6 +13,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		}
 
 		public int Cod { get; set; }
+		public string Descricao { get; set; }
+		public string Numero { get; set; }
+		public Jalritor.Util.OrigemContato OrigemContato { get; set; }
+		public int? CodFuncionarios { get; set; }
 		public int? CodTelefones { get; set; }
 		public int? CodClientes { get; set; }
 		public int? CodUsuarios { get; set; }

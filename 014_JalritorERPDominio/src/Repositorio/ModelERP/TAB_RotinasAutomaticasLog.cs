@@ -1,12 +1,27 @@
 // Entity class written from its map (TAB_RotinasAutomaticasLogMap.cs) and its users.
 using System;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
+using Jalritor.Util;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public partial class TAB_RotinasAutomaticasLog
+	public partial class TAB_RotinasAutomaticasLog : EntidadeRN
 	{
 		public int Cod { get; set; }
+		public RotinaRotinasAutomaticas Rotina { get; set; }
+		public DateTime Data { get; set; }
+		public string Descricao { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db = null)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

@@ -16,6 +16,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		}
 
 		public int Cod { get; set; }
+		public string Nome { get; set; }
+		public Jalritor.Util.TipoComponenteTemplate TipoComponente { get; set; }
 		public int CodTemplatesMensagens { get; set; }
 		public string Valor { get; set; }
 

@@ -107,8 +107,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.ProvedoresContatos
                                                             .Select(x => x.Descricao)
                                                             .FirstOrDefault();
                         break;
-                    case OrigemContato.Outros:
-                        // Only Outros takes the given Descricao as is.
+                    case OrigemContato.Avulso:
+                        // Only Avulso takes the given Descricao as is.
                         contato.Descricao = mvProvedoresContatos.Descricao;
                         break;
                 }
