@@ -19,12 +19,12 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public string TextoMensagem { get; set; }
 		public TipoConteudoMensagem TipoConteudoMensagem { get; set; }
 		public string ConsultaSQLTemplate { get; set; }
-		public FonteDadosTemplate FonteDados { get; set; }
+		public FonteDadosTemplate? FonteDados { get; set; }
 		public int? CodStatusFinalidade { get; set; }
-		public bool EnviarDanfeNota { get; set; }
-		public bool EnviarBoletosNota { get; set; }
-		public bool EnviarOrdemEntregaNota { get; set; }
-		public bool EnviarImpressaoPersonalizada { get; set; }
+		public bool? EnviarDanfeNota { get; set; }
+		public bool? EnviarBoletosNota { get; set; }
+		public bool? EnviarOrdemEntregaNota { get; set; }
+		public bool? EnviarImpressaoPersonalizada { get; set; }
 		public int? CodEmpresas { get; set; }
 		public int? CodImpressaoGeradorRelatorioArquivos { get; set; }
 		public int? CodTemplatesMensagens { get; set; }

@@ -1,11 +1,13 @@
 // Entity class written from its map (Dominio.ModelERP.partial.RegrasEnvioDocumentos.cs) and its users.
 using System;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
+using Jalritor.Util;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public partial class TAB_RegrasEnvioDocumentosProdutos
+	public partial class TAB_RegrasEnvioDocumentosProdutos : EntidadeRN
 	{
 		public int Cod { get; set; }
 		public int? CodRegrasEnvioDocumentos { get; set; }
@@ -13,5 +15,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
 		public virtual TAB_Produtos TAB_Produtos { get; set; }
 		public virtual TAB_RegrasEnvioDocumentos TAB_RegrasEnvioDocumentos { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db = null)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

@@ -1,11 +1,13 @@
 // Entity class written from the maps that relate to it and its users (it has no map of its own).
 using System;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
+using Jalritor.Util;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
-	public partial class TAB_RegrasEnvioDocumentosProdutosGrupos
+	public partial class TAB_RegrasEnvioDocumentosProdutosGrupos : EntidadeRN
 	{
 		[System.ComponentModel.DataAnnotations.Key]
 		public int Cod { get; set; }
@@ -14,5 +16,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
 		public virtual TAB_ProdutosGrupos TAB_ProdutosGrupos { get; set; }
 		public virtual TAB_RegrasEnvioDocumentos TAB_RegrasEnvioDocumentos { get; set; }
+
+		/// <summary>
+		/// Runs the entity's validation for the operation before the caller saves it.
+		/// </summary>
+		public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db = null)
+		{
+			_tipoDeValidacao = tipoDeValidacao;
+			_db = db;
+			Validar();
+		}
 	}
 }

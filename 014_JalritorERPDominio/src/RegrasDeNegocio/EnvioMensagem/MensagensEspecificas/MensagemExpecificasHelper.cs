@@ -17,6 +17,8 @@ using System.Runtime.CompilerServices;
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas
 {
   using Pedido = Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Entidades.Pedido;
+  using TipoDeAmbiente = Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeAmbiente;
+  using TipoDeProvedor = Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeProvedor;
   /// <summary>
   /// Fills message templates by plain text substitution of bracketed tags, with one method per
   /// document type. It also maps provider settings into the integration configuration.
@@ -60,14 +62,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecifica
     {
       return new Provedores.Entidades.ConfiguracoesEnvioMensagem(0)
       {
-        ConfigWhatsapp = new Integracoes.Mensagens.Whatsapp.Entidades.ParametrosWhatsapp()
+        ConfigWhatsapp = new Jalritor.Integracoes.Mensagens.Whatsapp.Entidades.ParametrosWhatsapp()
         {
           AccessToken = mv.AccessToken,
           WhatsAppBusinessAccountId = mv.AccountId,
           WhatsAppBusinessId = mv.WhatsappBusinessId,
           WhatsAppBusinessPhoneNumberId = mv.PhoneNumberId
         },
-        ConfigSMS = new Integracoes.MensagemInstantanea.Entidades.Configuracao()
+        ConfigSMS = new Jalritor.Integracoes.MensagemInstantanea.Entidades.Configuracao()
         {
           Ambiente = EnumHelper.RetornaEnum<TipoDeAmbiente>(EnumHelper.RetornaIdDoEnumerado<TipoAmbienteProvedor>(mv.TipoAmbiente)),
           Usuario = mv.Usuario,
