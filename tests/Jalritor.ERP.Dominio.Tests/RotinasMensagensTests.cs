@@ -1,0 +1,142 @@
+using System;
+using System.Data.SqlClient;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading.Tasks;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.NCMFundoReformaRS;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.NCMFundoReformaRS.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Logs;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Logs.Entidades;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Integracoes.MensagemInstantanea.Entidades;
+using Jalritor.Integracoes.Mensagens.Entidades;
+using Jalritor.Util.UI.Mensagens.Exception;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// Automatic routines, general settings and messages: a routine's log line and a setting saved
+    /// on the context over the SQL Server stand-in and read back, and an SMS sent through its
+    /// provider to a listener on this machine.
+    /// </summary>
+    public class RotinasMensagensTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public RotinasMensagensTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RotinasAutomaticasLog') IS NULL CREATE TABLE TAB_RotinasAutomaticasLog (Cod int IDENTITY(1,1) PRIMARY KEY, Rotina int NOT NULL, Data datetime NOT NULL, Descricao varchar(max) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_ConfiguradorGeralNCMFundoReformaRS') IS NULL CREATE TABLE TAB_ConfiguradorGeralNCMFundoReformaRS (Cod int IDENTITY(1,1) PRIMARY KEY, NCM varchar(10) NULL, CST varchar(3) NULL)");
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        [Fact]
+        public void LogDaRotinaGravadoVemPrimeiroNaConsulta()
+        {
+            var rotina = Enum.GetValues(typeof(RotinaRotinasAutomaticas)).Cast<RotinaRotinasAutomaticas>().First();
+            using (var db = Abrir())
+            {
+                new GravarRotinasAutomaticasLog(db).Gravar(new MV_RotinasAutomaticasLog { Rotina = rotina, Data = new DateTime(2024, 3, 1, 8, 0, 0), Descricao = "primeira execução" }, true);
+                new GravarRotinasAutomaticasLog(db).Gravar(new MV_RotinasAutomaticasLog { Rotina = rotina, Data = new DateTime(2024, 3, 1, 9, 0, 0), Descricao = "falha na execução" }, true);
+            }
+
+            using (var db = Abrir())
+            {
+                var log = new ConsultarRotinasAutomaticasLog(db).CarregarDados().First();
+                Assert.Equal("falha na execução", log.Descricao);
+                Assert.Equal(rotina, log.Rotina);
+                Assert.Equal(new DateTime(2024, 3, 1, 9, 0, 0), log.Data);
+            }
+        }
+
+        [Fact]
+        public void NCMDoFundoGravadoEAlteradoVoltaDoBanco()
+        {
+            int cod;
+            using (var db = Abrir())
+                cod = new GravarNCMFundoReformaRS(db).Gravar(new MV_NCMFundoReformaRS { NCM = "31021010", CST = "000" }, true).Cod;
+
+            using (var db = Abrir())
+                new GravarNCMFundoReformaRS(db).Gravar(new MV_NCMFundoReformaRS { Edit = true, Cod = cod, NCM = "31021010", CST = "010" }, true);
+
+            using (var db = Abrir())
+            {
+                var ncm = new PesquisarNCMFundoReformaRS(db).Pesquisar(cod);
+                Assert.Equal("31021010", ncm.NCM);
+                Assert.Equal("010", ncm.CST);
+
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarNCMFundoReformaRS(db).Gravar(new MV_NCMFundoReformaRS { Edit = true, Cod = cod + 1000, NCM = "1", CST = "000" }, true));
+                Assert.Contains("não encontrando", erro.Message);
+            }
+        }
+
+        [Fact]
+        public void SmsSaiPeloProvedorComNumeroEAutenticacao()
+        {
+            var porta = PortaLivre();
+            var ouvinte = new HttpListener();
+            ouvinte.Prefixes.Add($"http://127.0.0.1:{porta}/");
+            ouvinte.Start();
+            try
+            {
+                string caminho = null, corpo = null, autorizacao = null;
+                var atendimento = Task.Run(() =>
+                {
+                    var contexto = ouvinte.GetContext();
+                    caminho = contexto.Request.Url.AbsolutePath;
+                    autorizacao = contexto.Request.Headers["Authorization"];
+                    using (var leitor = new StreamReader(contexto.Request.InputStream, Encoding.UTF8))
+                        corpo = leitor.ReadToEnd();
+                    var resposta = Encoding.UTF8.GetBytes("{\"sendSmsResponse\":{\"statusCode\":\"00\",\"statusDescription\":\"Ok\"}}");
+                    contexto.Response.ContentType = "application/json";
+                    contexto.Response.OutputStream.Write(resposta, 0, resposta.Length);
+                    contexto.Response.Close();
+                });
+
+                var configuracao = new ConfiguracoesEnvioMensagem
+                {
+                    ConfigSMS = new Configuracao { BaseURL = $"http://127.0.0.1:{porta}", Usuario = "erp", Senha = "segredo" }
+                };
+                new ProvedorZenvia(configuracao).EnviarMensagem(new ParametrosEnvioMensagem { TelefoneDestinatario = "(11) 98765-4321", ConteudoMensagem = "Seu pedido foi faturado" });
+
+                Assert.True(atendimento.Wait(TimeSpan.FromSeconds(30)));
+                Assert.Equal("/send-sms", caminho);
+                Assert.Equal("Basic " + Convert.ToBase64String(Encoding.ASCII.GetBytes("erp:segredo")), autorizacao);
+                Assert.Contains("5511987654321", corpo);
+                Assert.Contains("Seu pedido foi faturado", corpo);
+            }
+            finally
+            {
+                ouvinte.Close();
+            }
+        }
+
+        private static int PortaLivre()
+        {
+            var l = new TcpListener(IPAddress.Loopback, 0);
+            l.Start();
+            var porta = ((IPEndPoint)l.LocalEndpoint).Port;
+            l.Stop();
+            return porta;
+        }
+    }
+}
