@@ -1,0 +1,24 @@
+// Members of TAB_EcommerceStatusAtualizacao that the e-commerce rules (RegrasDeNegocio/ECommerce) read and write, written from those
+// users; the map leaves them to EF's conventions (a column of the same name).
+using System;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
+using Jalritor.Util;
+using Jalritor.Util.UI;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_EcommerceStatusAtualizacao : EntidadeRN, IEntidade
+    {
+        public int CodStatusERP { get; set; }
+        public int CodStatusEcommerce { get; set; }
+        public string StatusEcommerce { get; set; }
+        public TipoAtualizacaoDocumento TipoAtualizacaoDocumento { get; set; }
+
+        public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
+        {
+            _tipoDeValidacao = tipoDeValidacao;
+            _db = db;
+            Validar();
+        }
+    }
+}
