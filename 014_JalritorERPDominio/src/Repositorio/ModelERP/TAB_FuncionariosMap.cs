@@ -49,6 +49,11 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 .HasForeignKey(e => e.CodFuncionarios)
                 .WillCascadeOnDelete(false);
 
+            this.HasMany(e => e.TAB_AgendamentoFeriasFuncionarios)
+                .WithRequired()
+                .HasForeignKey(e => e.CodFuncionarios)
+                .WillCascadeOnDelete(false);
+
             this.HasMany(e => e.TAB_UsuariosFuncionarios)
                 .WithRequired()
                 .HasForeignKey(e => e.CodFuncionarios)

@@ -1,0 +1,110 @@
+using System.Data.SqlClient;
+using System.Linq;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.StatusAtualizacao;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.StatusAtualizacao.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.UsuariosTeste;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.UsuariosTeste.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Funcionarios;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Funcionarios.Entidades;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Util.UI.Mensagens.Exception;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// E-commerce set-up rules and employee vacation schedules on the context over the SQL Server
+    /// stand-in: a store's test users, the map of order statuses, and an employee's schedule.
+    /// </summary>
+    public class ECommerceTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public ECommerceTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_ECommerceUsuariosTeste') IS NULL CREATE TABLE TAB_ECommerceUsuariosTeste (Cod int IDENTITY(1,1) PRIMARY KEY, CodECommerce int NOT NULL, Usuario varchar(100) NULL, Senha varchar(100) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_EcommerceStatusAtualizacao') IS NULL CREATE TABLE TAB_EcommerceStatusAtualizacao (Cod int IDENTITY(1,1) PRIMARY KEY, CodEcommerce int NOT NULL, CodStatusERP int NOT NULL, CodStatusEcommerce int NOT NULL, StatusEcommerce varchar(100) NULL, TipoAtualizacaoDocumento tinyint NOT NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_AgendamentoFeriasFuncionarios') IS NULL CREATE TABLE TAB_AgendamentoFeriasFuncionarios (Cod int IDENTITY(1,1) PRIMARY KEY, CodFuncionarios int NOT NULL, DataInicioAgendamentoFerias datetime NOT NULL, DataFinalAgendamentoFerias datetime NOT NULL)");
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        [Fact]
+        public void UsuarioDeTesteFicaSoNaSuaLojaEAteSerExcluido()
+        {
+            int cod;
+            using (var db = Abrir())
+            {
+                cod = new GravarUsuariosTeste(db).Gravar(new MV_UsuariosTeste { CodECommerce = 41, Usuario = "comprador", Senha = "s3nh4" }, true).Cod;
+                new GravarUsuariosTeste(db).Gravar(new MV_UsuariosTeste { CodECommerce = 42, Usuario = "outra", Senha = "x" }, true);
+            }
+
+            using (var db = Abrir())
+            {
+                var daLoja = new ConsultarUsuariosTeste(db).CarregarDados(41).ToList();
+                Assert.Single(daLoja);
+                Assert.Equal("comprador", daLoja[0].Usuario);
+                Assert.Equal("s3nh4", daLoja[0].Senha);
+
+                new ExcluirUsuariosTeste(db).Excluir(cod);
+            }
+
+            using (var db = Abrir())
+            {
+                Assert.Empty(new ConsultarUsuariosTeste(db).CarregarDados(41));
+                Assert.Single(new ConsultarUsuariosTeste(db).CarregarDados(42));
+                Assert.Throws<RegraDeNegocioException>(() => new ExcluirUsuariosTeste(db).Excluir(cod));
+            }
+        }
+
+        [Fact]
+        public void StatusDaLojaComCodigoAlteraALinhaExistente()
+        {
+            int cod;
+            using (var db = Abrir())
+                cod = new GravarStatusAtualizacao(db).Gravar(new MV_EcommerceStatusAtualizacao { CodEcommerce = 51, CodStatusERP = 2, CodStatusEcommerce = 7, StatusEcommerce = "pago" }, true).Cod;
+
+            using (var db = Abrir())
+                new GravarStatusAtualizacao(db).Gravar(new MV_EcommerceStatusAtualizacao { Cod = cod, CodEcommerce = 51, CodStatusERP = 3, CodStatusEcommerce = 8, StatusEcommerce = "enviado" }, true);
+
+            using (var db = Abrir())
+            {
+                var linhas = db.TAB_EcommerceStatusAtualizacao.Where(s => s.CodEcommerce == 51).ToList();
+                Assert.Single(linhas);
+                Assert.Equal(3, linhas[0].CodStatusERP);
+                Assert.Equal("enviado", linhas[0].StatusEcommerce);
+
+                Assert.Throws<RegraDeNegocioException>(() => new GravarStatusAtualizacao(db).Gravar(new MV_EcommerceStatusAtualizacao { Cod = cod + 100, CodEcommerce = 51 }, true));
+            }
+        }
+
+        [Fact]
+        public void FeriasAgendadasSaoListadasSoDoFuncionario()
+        {
+            using (var db = Abrir())
+            {
+                new GravarAgendamentoFeriasFuncionarios(db).Gravar(new MV_AgendamentoFeriasFuncionarios { CodFuncionarios = 61, DataInicioAgendamentoFerias = new System.DateTime(2025, 1, 6), DataFinalAgendamentoFerias = new System.DateTime(2025, 1, 20) }, true);
+                new GravarAgendamentoFeriasFuncionarios(db).Gravar(new MV_AgendamentoFeriasFuncionarios { CodFuncionarios = 62, DataInicioAgendamentoFerias = new System.DateTime(2025, 2, 3), DataFinalAgendamentoFerias = new System.DateTime(2025, 2, 17) }, true);
+            }
+
+            using (var db = Abrir())
+            {
+                var agendamentos = new ConsultarAgendamentoFerias(db).CarregarDados(61).ToList();
+                Assert.Single(agendamentos);
+                Assert.Equal(new System.DateTime(2025, 1, 20), agendamentos[0].DataFinalAgendamentoFerias);
+            }
+        }
+    }
+}
