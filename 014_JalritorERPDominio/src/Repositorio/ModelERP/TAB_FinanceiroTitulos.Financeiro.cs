@@ -22,7 +22,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string CodigoBarras { get; set; }
         public int? CodNaturezaOperacao { get; set; }
         public int? CodPlanoContas { get; set; }
-        public int CodPlanoContasTaxaCartao { get; set; }
+        public int? CodPlanoContasTaxaCartao { get; set; }
         public int? CodUsuarios { get; set; }
         public int? CodUsuariosCriacao { get; set; }
         public int? CodVendedores { get; set; }
