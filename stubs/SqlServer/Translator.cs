@@ -26,6 +26,7 @@ namespace SqlServerStandIn
         readonly Session s;
         readonly Dictionary<string, TableDef> scope = new Dictionary<string, TableDef>(StringComparer.OrdinalIgnoreCase);
         readonly List<TableDef> scopeTables = new List<TableDef>();
+        readonly Dictionary<string, QueryExpression> derived = new Dictionary<string, QueryExpression>(StringComparer.OrdinalIgnoreCase);
         readonly Dictionary<TSqlFragment, SqlType> types = new Dictionary<TSqlFragment, SqlType>();
         readonly Dictionary<TSqlFragment, SqlType[]> operandTypes = new Dictionary<TSqlFragment, SqlType[]>();
         readonly HashSet<string> vars = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
@@ -105,6 +106,7 @@ namespace SqlServerStandIn
                 var def = name == null ? null : s.TableDef(name);
                 if (def != null && !scopeTables.Contains(def)) { scopeTables.Add(def); scope[name] = def; }
             }
+            foreach (var d in Descendants(f).OfType<QueryDerivedTable>()) if (d.Alias != null) derived[d.Alias.Value] = d.QueryExpression;
         }
 
         public SqlType ColumnType(ColumnReferenceExpression c)
@@ -115,7 +117,7 @@ namespace SqlServerStandIn
             if (ids.Count >= 2)
             {
                 if (scope.TryGetValue(ids[ids.Count - 2].Value, out var def)) return def.Column(col)?.SqlType;
-                return null;
+                return derived.TryGetValue(ids[ids.Count - 2].Value, out var dq) ? DerivedColumnType(ids[ids.Count - 2].Value, dq, col) : null;
             }
             SqlType found = null;
             foreach (var def in scopeTables)
@@ -127,6 +129,17 @@ namespace SqlServerStandIn
             }
             if (found == null && s.TryGetVariableType(col, out var vt)) return vt;
             return found;
+        }
+
+        /// <summary>The type of a derived table's column: that of the select item of its (first) query named so.</summary>
+        SqlType DerivedColumnType(string alias, QueryExpression q, string col)
+        {
+            while (q is BinaryQueryExpression b) q = b.FirstQueryExpression;
+            while (q is QueryParenthesisExpression qp) q = qp.QueryExpression;
+            var item = (q as QuerySpecification)?.SelectElements.OfType<SelectScalarExpression>().FirstOrDefault(e => string.Equals(col,
+                e.ColumnName?.Value ?? (e.Expression as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers.Last().Value, StringComparison.OrdinalIgnoreCase));
+            derived.Remove(alias);   // inside, the alias names no more this table (nor loops back to it)
+            try { return Infer(item?.Expression); } finally { derived[alias] = q; }
         }
 
         void DescribeResult(QueryExpression q, Prepared p)
@@ -234,13 +247,21 @@ namespace SqlServerStandIn
         SqlType Highest(IEnumerable<ScalarExpression> es)
         {
             SqlType best = null;
+            int whole = 0, scale = 0;   // digits before and after the point a decimal result must hold
             foreach (var e in es)
             {
                 var t = Infer(e);
                 if (t == null) continue;
+                if (t.IsExactNumeric || t.IsInteger || t.Name == "bit")
+                {
+                    int sc = t.Name == "decimal" || t.Name == "numeric" ? t.Scale : t.Name.EndsWith("money") ? 4 : 0;
+                    int pr = t.Name == "decimal" || t.Name == "numeric" ? t.Precision : t.Name == "money" || t.Name == "bigint" ? 19 : t.Name == "smallint" ? 5 : t.Name == "tinyint" ? 3 : t.Name == "bit" ? 1 : 10;
+                    whole = Math.Max(whole, pr - sc); scale = Math.Max(scale, sc);
+                }
                 if (best == null || t.Precedence > best.Precedence) best = t;
                 else if (t.Precedence == best.Precedence && t.IsString && (t.Length < 0 || (best.Length >= 0 && t.Length > best.Length))) best = t;
             }
+            if (best != null && (best.Name == "decimal" || best.Name == "numeric")) return SqlType.Decimal(Math.Min(38, whole + scale), scale);
             return best;
         }
 

@@ -132,6 +132,37 @@ namespace SqlServer.Tests
         }
 
         [Fact]
+        public void DerivedTableKeepsTheTypeOfItsComputedColumn()
+        {
+            using (var c = Open())
+            {
+                Exec(c, "CREATE TABLE TAB_Derivada (Cod int NOT NULL, Ativo bit NULL)");
+                Exec(c, "INSERT INTO TAB_Derivada VALUES (1, 1)");
+                // as Entity Framework sends FirstOrDefault
+                using (var cmd = new SqlCommand("SELECT TOP (1) [Limit1].[Cod] AS [Cod], [Limit1].[C1] AS [C1] FROM (SELECT TOP (1) [Extent1].[Cod] AS [Cod], " +
+                                                "CASE WHEN ([Extent1].[Ativo] = 1) THEN cast(1 as bit) ELSE cast(0 as bit) END AS [C1] FROM [dbo].[TAB_Derivada] AS [Extent1]) AS [Limit1]", c))
+                using (var r = cmd.ExecuteReader())
+                {
+                    Assert.True(r.Read());
+                    Assert.Equal("bit", r.GetDataTypeName(1));
+                    Assert.True(r.GetBoolean(1));
+                }
+            }
+        }
+
+        [Fact]
+        public void CaseOfDecimalsHoldsTheLargestScaleOfItsBranches()
+        {
+            using (var c = Open())
+            {
+                Exec(c, "CREATE TABLE TAB_Precos (Cod int NOT NULL, Preco decimal(18,2) NULL)");
+                Exec(c, "INSERT INTO TAB_Precos VALUES (1, 12.35)");
+                // Entity Framework's Preco ?? 0m
+                Assert.Equal(12.35m, Scalar(c, "SELECT CASE WHEN ([Extent1].[Preco] IS NULL) THEN cast(0 as decimal(18)) ELSE [Extent1].[Preco] END AS [C1] FROM [dbo].[TAB_Precos] AS [Extent1]"));
+            }
+        }
+
+        [Fact]
         public void RolledBackTransactionLeavesNoRows()
         {
             using (var c = Open())
