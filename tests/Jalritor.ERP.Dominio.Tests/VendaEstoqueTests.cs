@@ -54,13 +54,6 @@ namespace Jalritor.ERP.Dominio.Tests
             }
         }
 
-        /// <summary>
-        /// The stock adjustment reads the product through FirstOrDefault, which SQL Server's
-        /// provider sends as a derived table; the stand-in gives that table's computed column
-        /// (Ativo ?? false) as int instead of bit, so the row cannot be read until it keeps the type.
-        /// </summary>
-        private const string SemTipoNaSubconsulta = "stubs/SqlServer types a derived table's computed bit column as int";
-
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
 
         /// <summary>
@@ -91,7 +84,7 @@ namespace Jalritor.ERP.Dominio.Tests
             return produto.Cod;
         }
 
-        [Fact(Skip = SemTipoNaSubconsulta)]
+        [Fact]
         public void EntradaSomaAoEstoqueELancaNoKardex()
         {
             int codProduto;
@@ -114,7 +107,7 @@ namespace Jalritor.ERP.Dominio.Tests
             }
         }
 
-        [Fact(Skip = SemTipoNaSubconsulta)]
+        [Fact]
         public void AcertoParaMenosLancaADiferencaENomeiaODirecao()
         {
             int codProduto;
@@ -134,7 +127,7 @@ namespace Jalritor.ERP.Dominio.Tests
             }
         }
 
-        [Fact(Skip = SemTipoNaSubconsulta)]
+        [Fact]
         public void ProdutoInativoNaoMovimentaEstoque()
         {
             using (var db = Abrir())
