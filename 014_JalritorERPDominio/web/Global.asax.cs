@@ -11,8 +11,9 @@ namespace Jalritor.ERP.Web
     /// <summary>
     /// The web application of the ERP's Web API: on start it registers the routes of the
     /// ApiController classes of Jalritor.ERP.Dominio, starts the background job server of the
-    /// automatic routines on the ERP's database and runs the domain's OWIN start-up (job server and
-    /// SignalR as the settings say); on end it stops the server.
+    /// automatic routines on the ERP's database, runs the domain's OWIN start-up (job server and
+    /// SignalR as the settings say) and schedules the routines the database holds; on end it stops
+    /// the server.
     /// </summary>
     public class WebApiApplication : System.Web.HttpApplication
     {
@@ -31,6 +32,17 @@ namespace Jalritor.ERP.Web
             var conexao = new SqlConnectionStringBuilder(ConfigurationManager.ConnectionStrings["DataBaseEntities"].ConnectionString);
             HangfireBootstrapper.Instance.Start(conexao.DataSource, conexao.InitialCatalog);
             new HangfireStartup().Configuration(new AppBuilder());
+
+            // Schedules again every automatic routine the database holds (each as its plan module
+            // allows); the API serves even when that fails
+            try
+            {
+                new Jobs().CreateJobs();
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Trace.TraceError("The automatic routines were not scheduled: {0}", ex);
+            }
         }
 
         protected void Application_End(object sender, EventArgs e)
