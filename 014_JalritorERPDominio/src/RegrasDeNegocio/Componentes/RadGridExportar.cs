@@ -10,7 +10,7 @@ using RadGrid = Jalritor.Util.UI.Controls.RadGrid;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
 {
-    using Page = System.Web.UI.Page;
+    using Page = Jalritor.Util.UI.Controls.Page;
     /// <summary>
     /// Exports a copy of a grid so export settings and the temporary column never reach the grid on
     /// the page.

@@ -8,7 +8,7 @@ using RadTreeList = Jalritor.Util.UI.Controls.RadTreeList;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
 {
-    using Page = System.Web.UI.Page;
+    using Page = Jalritor.Util.UI.Controls.Page;
     /// <summary>
     /// Exports a copy of a tree list, so expanding, collapsing and column changes for export never
     /// touch the control on the page.
