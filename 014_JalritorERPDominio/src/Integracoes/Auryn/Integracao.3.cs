@@ -5,7 +5,6 @@ using Evvavex.RegrasPromocoes;
 using Evvavex.Serialization.Json;
 using Evvavex.Util;
 using Hangfire;
-using Hangfire.Common;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAuryn;
