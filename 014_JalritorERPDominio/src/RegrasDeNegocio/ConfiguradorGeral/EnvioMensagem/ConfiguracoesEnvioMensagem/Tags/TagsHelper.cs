@@ -22,7 +22,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
         /// Returns the first enum member whose TagMensagem name equals tagMensagem exactly, with
         /// case counted.
         /// </summary>
-        public static TTag RetornaTag<TTag>(string tagMensagem) where TTag : System.Enum
+        public static TTag RetornaTag<TTag>(this string tagMensagem) where TTag : System.Enum
         {
             foreach (TTag tag in System.Enum.GetValues(typeof(TTag)))
             {
