@@ -9,6 +9,8 @@ using System.Threading.Tasks;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.NCMFundoReformaRS;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.NCMFundoReformaRS.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.MensagensDocumentos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.MensagensDocumentos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Logs;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Logs.Entidades;
@@ -43,6 +45,8 @@ namespace Jalritor.ERP.Dominio.Tests
             using (var db = Abrir())
             {
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RotinasAutomaticasLog') IS NULL CREATE TABLE TAB_RotinasAutomaticasLog (Cod int IDENTITY(1,1) PRIMARY KEY, Rotina int NOT NULL, Data datetime NOT NULL, Descricao varchar(max) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_MensagensDocumentos') IS NULL CREATE TABLE TAB_MensagensDocumentos (Cod int IDENTITY(1,1) PRIMARY KEY, Finalidade int NOT NULL, Descricao varchar(500) NULL, CodigoGiaVA varchar(10) NULL, CodigoGiaVB varchar(10) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_ConfiguradorGeralNCMFundoReformaRS') IS NULL CREATE TABLE TAB_ConfiguradorGeralNCMFundoReformaRS (Cod int IDENTITY(1,1) PRIMARY KEY, NCM varchar(10) NULL, CST varchar(3) NULL)");
             }
         }
@@ -86,6 +90,29 @@ namespace Jalritor.ERP.Dominio.Tests
 
                 var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarNCMFundoReformaRS(db).Gravar(new MV_NCMFundoReformaRS { Edit = true, Cod = cod + 1000, NCM = "1", CST = "000" }, true));
                 Assert.Contains("não encontrando", erro.Message);
+            }
+        }
+
+        [Fact]
+        public void MensagemDeDocumentoRepetidaNaMesmaFinalidadeERecusada()
+        {
+            int cod;
+            using (var db = Abrir())
+            {
+                var mensagem = new GravarMensagensDocumentos(db).Gravar(new MV_MensagensDocumentos { Descricao = "Produto isento conforme regulamento", Finalidade = MensagensDocumentosFinalidade.EmissaoNotaFiscal, CodigoGiaVA = "123", CodigoGiaVB = "456" }, true);
+                cod = mensagem.Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                // The tax-return codes are kept only for the fiscal settings' messages.
+                var gravada = db.TAB_MensagensDocumentos.Single(m => m.Cod == cod);
+                Assert.Equal(string.Empty, gravada.CodigoGiaVA);
+                Assert.Equal(string.Empty, gravada.CodigoGiaVB);
+
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarMensagensDocumentos(db).Gravar(new MV_MensagensDocumentos { Descricao = "Produto isento conforme regulamento", Finalidade = MensagensDocumentosFinalidade.EmissaoNotaFiscal }, true));
+                Assert.Contains("já cadastrada", erro.Message);
+                Assert.Equal(1, db.TAB_MensagensDocumentos.Count(m => m.Descricao == "Produto isento conforme regulamento"));
             }
         }
 
