@@ -64,6 +64,7 @@ namespace Jalritor.Util
         Create = AoIncluir,
         Add = AoIncluir,
         Adicionar = AoIncluir,
+        ADICIONAR = AoIncluir,
         INCLUI = AoIncluir,
         INCLUIR = AoIncluir,
         INCLUSAO = AoIncluir,
