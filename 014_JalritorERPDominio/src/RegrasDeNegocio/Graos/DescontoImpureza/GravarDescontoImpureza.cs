@@ -41,7 +41,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.DescontoImpureza
             tabDescontoImpureza.TipoImpureza = mvDescontoImpureza.TipoImpureza;
             tabDescontoImpureza.CodCulturasTipos = mvDescontoImpureza.CodCulturasTipos;
             
-            tabDescontoImpureza.Validar();
+            tabDescontoImpureza.Validar(tipoValidacao, _db);
 
             // Marks every column modified, so the update writes all fields, not just the changed
             // ones.

@@ -47,7 +47,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.DescontoImpureza.DescontoIm
 
             // For an insert, a failing Validar leaves nothing added to the context. For an update,
             // the row found above is already tracked with the new values.
-            tabDescontosImpurezasFaixaPesos.Validar();
+            tabDescontosImpurezasFaixaPesos.Validar(tipoValidacao, _db);
             if (tipoValidacao.Equals(TipoDeValidacao.Alteracao))
                 _db.Entry(tabDescontosImpurezasFaixaPesos).State = EntityState.Modified;
             else
