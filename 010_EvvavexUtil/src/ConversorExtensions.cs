@@ -1,4 +1,6 @@
 using System;
+using System.Linq.Expressions;
+using LinqKit;
 
 namespace Evvavex.Util
 {
@@ -42,6 +44,26 @@ namespace Evvavex.Util
         public static string CNPJ(this string cnpj) => FormatHelper.CNPJ(cnpj);
         public static string CNPJ_CPF(this string documento) => FormatHelper.CPF_CNPJ(documento);
         public static string CEP(this string cep) => FormatHelper.CEP(cep);
+
+        public static string Telefone(this string telefone) => FormatHelper.Telefone(telefone);
+        public static string RemoveZerosEsquerda(this string texto) => FormatHelper.RemoveZerosEsquerda(texto);
+
+        /// <summary>
+        /// The value or, when null, the type's default or the value given. Called inside Entity
+        /// Framework projections: AsExpandable swaps each call for its ?? expression below.
+        /// </summary>
+        [Expandable(nameof(CoalesceInt))]
+        public static int Coalesce(this int? valor) => valor ?? 0;
+        [Expandable(nameof(CoalesceIntPadrao))]
+        public static int Coalesce(this int? valor, int padrao) => valor ?? padrao;
+        [Expandable(nameof(CoalesceBool))]
+        public static bool Coalesce(this bool? valor) => valor ?? false;
+        [Expandable(nameof(CoalesceBoolPadrao))]
+        public static bool Coalesce(this bool? valor, bool padrao) => valor ?? padrao;
+        private static Expression<Func<int?, int>> CoalesceInt() => valor => valor ?? 0;
+        private static Expression<Func<int?, int, int>> CoalesceIntPadrao() => (valor, padrao) => valor ?? padrao;
+        private static Expression<Func<bool?, bool>> CoalesceBool() => valor => valor ?? false;
+        private static Expression<Func<bool?, bool, bool>> CoalesceBoolPadrao() => (valor, padrao) => valor ?? padrao;
 
         public static string SomenteNumeros(this string texto) => TextoHelper.SomenteNumeros(texto);
         public static string RemoveAcentos(this string texto) => TextoHelper.RemoveAcentos(texto);

@@ -36,6 +36,16 @@ namespace Evvavex.Util
         }
 
         /// <summary>
+        /// The description of a value held as object (a nullable enum, an enum or its number) read
+        /// as a member of tipoEnum; null gives the empty string.
+        /// </summary>
+        public static string RetornaDescricaoDoEnumerado(object valor, Type tipoEnum, bool descriptionAttribute)
+        {
+            if (valor == null) return string.Empty;
+            return RetornaDescricaoDoEnumerado((Enum)Enum.ToObject(tipoEnum, valor), descriptionAttribute);
+        }
+
+        /// <summary>
         /// Gets the description for a given enum value, using the Parameterized descriptionAttribute attribute.
         /// </summary>
         /// <typeparam name="TEnum"></typeparam>

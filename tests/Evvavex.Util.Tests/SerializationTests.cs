@@ -12,6 +12,12 @@ namespace Evvavex.Util.Tests
         public string Serie { get; set; }
     }
 
+    [System.Xml.Serialization.XmlRoot(Namespace = "http://exemplo/lote")]
+    public class Lote
+    {
+        public int Numero { get; set; }
+    }
+
     [JsonConverter(typeof(JsonConverterHelper))]
     public class Evento
     {
@@ -42,6 +48,15 @@ namespace Evvavex.Util.Tests
             var xml = new Nota { Numero = 12, Serie = "1" }.Serialize();
             Assert.Equal("<?xml version=\"1.0\" encoding=\"utf-8\"?><Nota><Numero>12</Numero><Serie>1</Serie></Nota>", xml.OuterXml);
             Assert.Equal("1", XmlHelper.Deserialize<Nota>(xml).Serie);
+        }
+    
+        [Fact]
+        public void XmlRaizComNamespaceSemPrefixo()
+        {
+            var xml = new Lote { Numero = 3 }.Serialize();
+            Assert.Equal("Lote", xml.DocumentElement.Name);
+            Assert.Equal("Numero", xml.DocumentElement.FirstChild.Name);
+            Assert.Equal("http://exemplo/lote", xml.DocumentElement.NamespaceURI);
         }
     }
 }
