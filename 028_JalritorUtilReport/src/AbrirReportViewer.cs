@@ -140,6 +140,10 @@ namespace Jalritor.Util.Report
                     extensao = "pfx";
                     mimeType = "application/x-pkcs12";
                     break;
+                case GerarReport.Format.EXCEL:
+                    extensao = "xls";
+                    mimeType = "application/vnd.ms-excel";
+                    break;
                 default:
                     break;
             }

@@ -192,7 +192,7 @@ namespace Jalritor.Util.Report
 
                 report = strHTML;
             }
-            else if (format == Format.TXT || format == Format.HTML || format == Format.CSV || format == Format.CRM || format == Format.REM || format == Format.RDLC || format == Format.PFX)
+            else if (format == Format.TXT || format == Format.HTML || format == Format.CSV || format == Format.CRM || format == Format.REM || format == Format.RDLC || format == Format.PFX || format == Format.EXCEL)
             {
                 report = obj;
             }
@@ -316,7 +316,8 @@ namespace Jalritor.Util.Report
             CRM = 5,
             REM = 6,
             RDLC = 7,
-            PFX = 8
+            PFX = 8,
+            EXCEL = 9
         }
     }
 }

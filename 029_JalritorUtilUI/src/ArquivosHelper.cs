@@ -248,6 +248,15 @@ namespace Jalritor.Util.UI
             }
         }
 
+        /// <summary>
+        /// The file at a virtual path that holds folder and name together, deleted as the form above.
+        /// </summary>
+        public static void DeletarArquivo(string caminho)
+        {
+            int barra = caminho.LastIndexOf('/') + 1;
+            DeletarArquivo(caminho.Substring(0, barra), caminho.Substring(barra));
+        }
+
         public static void MoverArquivo(string caminhoOrigem, string caminhoDestino)
         {
             try

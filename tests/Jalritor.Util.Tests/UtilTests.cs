@@ -24,5 +24,26 @@ namespace Jalritor.Util.Tests
             }
             Assert.Null(QRCodeHelper.GerarQRCode(""));
         }
+
+        [Fact]
+        public void MargePaginasPorFolha_PutsTwoPagesOnEachLandscapeSheet()
+        {
+            var saida = new MemoryStream();
+            var documento = new iTextSharp.text.Document(iTextSharp.text.PageSize.A4);
+            iTextSharp.text.pdf.PdfWriter.GetInstance(documento, saida);
+            documento.Open();
+            for (int pagina = 1; pagina <= 3; pagina++)
+            {
+                if (pagina > 1) documento.NewPage();
+                documento.Add(new iTextSharp.text.Paragraph("Pagina " + pagina));
+            }
+            documento.Close();
+
+            var merge = new PDFMerge();
+            merge.Add(saida.ToArray());
+            var leitor = new iTextSharp.text.pdf.PdfReader(merge.MargePaginasPorFolha().ToArray());
+            Assert.Equal(2, leitor.NumberOfPages);
+            Assert.True(leitor.GetPageSize(1).Width > leitor.GetPageSize(1).Height);
+        }
     }
 }
