@@ -144,7 +144,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
             // When promotions are not applied to items without stock and no rule came back, only
             // items already flagged without stock are rewritten. They keep that rule code and have
             // their promotion discount cleared; other items are not touched.
-            if (validarQuantidadeItens == ValidarQuantidadeItens.SIM_NAO_PROMOCAO_SEM_ESTOQUE && regrasRetorno.Count == 0)
+            if (validarQuantidadeItens == ValidarQuantidadeItens.Validar && regrasRetorno.Count == 0)
             {
                 var itensPromocaoSemSaldo = itensVenda.Where(x => x.CodRegrasPromocoesItemSemSaldo > 0).ToList();
                 if (itensPromocaoSemSaldo.Count > 0)
@@ -318,7 +318,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
 
             // The remaining items of the order are evaluated again and may raise the out-of-stock
             // exception after the removal is already saved.
-            AplicarRegras(ValidarQuantidadeItens.SIM, codEmpresas, dataVencimentoMaximo, codOS);
+            AplicarRegras(ValidarQuantidadeItens.Validar, codEmpresas, dataVencimentoMaximo, codOS);
         }
 
         /// <summary>

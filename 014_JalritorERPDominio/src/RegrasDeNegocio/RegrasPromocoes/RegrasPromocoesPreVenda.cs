@@ -152,7 +152,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
         private void GravaRegrasPromocoes(List<Evvavex.RegrasPromocoes.Entidades.RegrasRetorno> regrasRetorno, List<Itens> itensVenda,Evvavex.RegrasPromocoes.Util.Enumerados.ValidarQuantidadeItens validarQuantidadeItens)
         {
             //Limpar itens que nao são mais aptos pelas regras
-            if (validarQuantidadeItens == Evvavex.RegrasPromocoes.Util.Enumerados.ValidarQuantidadeItens.NaoConsideraIntegralmente && regrasRetorno.Count == 0)
+            if (validarQuantidadeItens == Evvavex.RegrasPromocoes.Util.Enumerados.ValidarQuantidadeItens.NaoValidarQuantidadeItensPromocao && regrasRetorno.Count == 0)
             {
                 // In this case only items holding a no-stock rule code are written. The new object
                 // copies just the key and that code, and the other flagged columns take the
@@ -325,7 +325,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
             // query in RetornaProdutosPreVenda would still return this item and reapply the
             // promotion.
             _db.SaveChanges();
-            AplicarRegras(Evvavex.RegrasPromocoes.Util.Enumerados.ValidarQuantidadeItens.ConsideraIntegralmente, codEmpresas, dataVencimentoMaximo, codPreVenda);
+            AplicarRegras(Evvavex.RegrasPromocoes.Util.Enumerados.ValidarQuantidadeItens.Validar, codEmpresas, dataVencimentoMaximo, codPreVenda);
         }
         
         #endregion
