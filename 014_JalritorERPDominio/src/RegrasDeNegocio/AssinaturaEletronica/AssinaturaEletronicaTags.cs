@@ -1,3 +1,4 @@
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracoesEnvioMensagem.Tags;
 using System.ComponentModel;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica

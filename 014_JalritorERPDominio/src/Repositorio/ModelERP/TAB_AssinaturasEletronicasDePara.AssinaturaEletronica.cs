@@ -9,6 +9,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_AssinaturasEletronicasDePara : EntidadeRN, IEntidade
     {
+        public string NomeComponente { get; set; }
+        public string ValorTag { get; set; }
         public RegrasDeNegocio.AssinaturaEletronica.Enumerados.TipoDocumentoIntegrar TipoDocumentoIntegrar { get; set; }
 
         public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)

@@ -1,4 +1,5 @@
 using Evvavex.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracoesEnvioMensagem.Tags;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 
