@@ -67,21 +67,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica
             ContratosCompraCPR = 7,
             [System.ComponentModel.Description("Pré-Venda")]
             [ModulosHelper(AtualizacaoDataBase.Enumerados.ModuloMenuEnum.ModuloMenu.AssinaturaEletronica)]
-            PreVenda = 8
-        }
-        /// <summary>
-        /// Where a signing request stands; stored on TAB_AssinaturasEletronicasDocumentosSolicitacoes.
-        /// </summary>
-        public enum StatusAssinatura
-        {
-            [System.ComponentModel.Description("Pendente de Envio")]
-            PendenteEnvio = 1,
-            [System.ComponentModel.Description("Enviado")]
-            Enviado = 2,
-            [System.ComponentModel.Description("Assinado")]
-            Assinado = 3,
-            [System.ComponentModel.Description("Requer Atenção")]
-            RequerAtencao = 4
+            PreVenda = 8,
+            // Other names of the prescription documents, as the signature requests' query calls them:
+            // the one of an invoice item (ReceituariosNF) and the prescription itself (Receituarios).
+            [System.ComponentModel.Description("Receituários NF")]
+            NotaFiscalItem = ReceituariosNF,
+            [System.ComponentModel.Description("Receituários")]
+            ReceitaAgronomica = Receituarios
         }
     }
 }

@@ -60,7 +60,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string ChaveSolicitacaoAssinatura { get; set; }
         public string ChaveDocumento { get; set; }
         public string Destinatarios { get; set; }
-        public RegrasDeNegocio.AssinaturaEletronica.Enumerados.StatusAssinatura Status { get; set; }
+        public Jalritor.Integracoes.PlugSign.StatusAssinatura Status { get; set; }
         public Nullable<DateTime> DataVencimento { get; set; }
         public Nullable<DateTime> DataEnvio { get; set; }
         public Nullable<DateTime> DataUltimaAlteracao { get; set; }
