@@ -6,8 +6,12 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.UsuariosTeste;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.UsuariosTeste.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Funcionarios;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Funcionarios.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Solicitacoes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Solicitacoes.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Integracoes.PlugSign;
+using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using SqlServer.Tests;
 using Xunit;
@@ -15,8 +19,9 @@ using Xunit;
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
-    /// E-commerce set-up rules and employee vacation schedules on the context over the SQL Server
-    /// stand-in: a store's test users, the map of order statuses, and an employee's schedule.
+    /// E-commerce set-up rules, employee vacation schedules and e-signature requests on the context
+    /// over the SQL Server stand-in: a store's test users, the map of order statuses, an employee's
+    /// schedule, and a signature request whose status PlugSign later changes.
     /// </summary>
     public class ECommerceTests : IClassFixture<SqlServerStub>
     {
@@ -35,6 +40,8 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_ECommerceUsuariosTeste') IS NULL CREATE TABLE TAB_ECommerceUsuariosTeste (Cod int IDENTITY(1,1) PRIMARY KEY, CodECommerce int NOT NULL, Usuario varchar(100) NULL, Senha varchar(100) NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_EcommerceStatusAtualizacao') IS NULL CREATE TABLE TAB_EcommerceStatusAtualizacao (Cod int IDENTITY(1,1) PRIMARY KEY, CodEcommerce int NOT NULL, CodStatusERP int NOT NULL, CodStatusEcommerce int NOT NULL, StatusEcommerce varchar(100) NULL, TipoAtualizacaoDocumento tinyint NOT NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_AssinaturasEletronicasDocumentosSolicitacoes') IS NULL CREATE TABLE TAB_AssinaturasEletronicasDocumentosSolicitacoes (Cod int IDENTITY(1,1) PRIMARY KEY, IdSolicitacaoAssinatura int NOT NULL, ChaveSolicitacaoAssinatura varchar(100) NULL, ChaveDocumento varchar(100) NULL, Destinatarios varchar(500) NULL, Status int NOT NULL, DataVencimento datetime NULL, DataEnvio datetime NULL, DataUltimaAlteracao datetime NULL, NumSolicitacao varchar(50) NULL, Situacao varchar(50) NULL, XML varchar(max) NULL, CodAssinaturasEletronicasDocumentos int NULL, TipoDocumentoOrigem int NULL, CodAssinaturasEletronicasDePara int NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_AgendamentoFeriasFuncionarios') IS NULL CREATE TABLE TAB_AgendamentoFeriasFuncionarios (Cod int IDENTITY(1,1) PRIMARY KEY, CodFuncionarios int NOT NULL, DataInicioAgendamentoFerias datetime NOT NULL, DataFinalAgendamentoFerias datetime NOT NULL)");
             }
         }
@@ -104,6 +111,26 @@ namespace Jalritor.ERP.Dominio.Tests
                 var agendamentos = new ConsultarAgendamentoFerias(db).CarregarDados(61).ToList();
                 Assert.Single(agendamentos);
                 Assert.Equal(new System.DateTime(2025, 1, 20), agendamentos[0].DataFinalAgendamentoFerias);
+            }
+        }
+
+        [Fact]
+        public void SolicitacaoDeAssinaturaMudaSoDeStatusNaEdicao()
+        {
+            using (var db = Abrir())
+                new GravarSolicitacao(db).Gravar(new MV_Solicitacao { IdSolicitacaoAssinatura = 901, ChaveSolicitacaoAssinatura = "sol-901", ChaveDocumento = "doc-77", Destinatarios = "cliente@exemplo.com", Status = StatusAssinatura.Enviado, DataEnvio = "2025-03-01 10:00:00", DataUltimaAlteracao = "2025-03-01 10:00:00" }, TipoDeValidacao.Incluir);
+
+            using (var db = Abrir())
+                new GravarSolicitacao(db).Gravar(new MV_Solicitacao { ChaveSolicitacaoAssinatura = "sol-901", Status = StatusAssinatura.Signed, Destinatarios = "outro@exemplo.com" }, TipoDeValidacao.Edicao);
+
+            using (var db = Abrir())
+            {
+                var solicitacao = db.TAB_AssinaturasEletronicasDocumentosSolicitacoes.Single(s => s.ChaveSolicitacaoAssinatura == "sol-901");
+                Assert.Equal(StatusAssinatura.Assinado, solicitacao.Status);
+                Assert.Equal("cliente@exemplo.com", solicitacao.Destinatarios);
+                Assert.Equal("doc-77", solicitacao.ChaveDocumento);
+
+                Assert.Throws<RegraDeNegocioException>(() => new GravarSolicitacao(db).Gravar(new MV_Solicitacao { ChaveSolicitacaoAssinatura = "sol-000", Status = StatusAssinatura.Signed }, TipoDeValidacao.Edicao));
             }
         }
     }
