@@ -13,6 +13,8 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.MensagensDocumentos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.MensagensDocumentos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Logs;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.RotinasSQL;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.RotinasSQL.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Logs.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
@@ -69,6 +71,18 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal("falha na execução", log.Descricao);
                 Assert.Equal(rotina, log.Rotina);
                 Assert.Equal(new DateTime(2024, 3, 1, 9, 0, 0), log.Data);
+            }
+        }
+
+        [Fact]
+        public void RotinaSQLComCronInvalidoESemAvisoDeFalhaERecusada()
+        {
+            using (var db = ContextoSemServidor.Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarRotinasAutomaticasRotinasSQL(db).Gravar(new RotinasAutomaticasRotinasSQL { Descricao = "Limpa pré-vendas antigas", ExpressaoCrontab = "0 25 * * *", SQLExecutar = "DELETE FROM TAB_PreVenda WHERE 1 = 0" }, true));
+                Assert.Contains("Expressão Crontab inválida.", erro.Message);
+                Assert.Contains("Forma de aviso de falha não selecionado", erro.Message);
+                Assert.Empty(db.ChangeTracker.Entries<TAB_RotinasAutomaticasRotinasSQL>());
             }
         }
 
