@@ -1,0 +1,11 @@
+// Members of agrotoxico_TAB_ART (the responsible technician) that the state pesticide integrations
+// (RegrasDeNegocio/IntegracaoAgrotoxicos) read, written from those users; the map leaves the columns
+// to EF's conventions.
+namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
+{
+    public partial class agrotoxico_TAB_ART
+    {
+        public string UsuarioIntegracoesEstaduais { get; set; }
+        public string SenhaIntegracoesEstaduais { get; set; }
+    }
+}

@@ -1,0 +1,9 @@
+// Member of TAB_ConfiguradorGeral that the seed packaging rule (RegrasDeNegocio/Sementes/Embalagens)
+// and the stock/sales reports read (1: lot details are kept per company), written from those users.
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_ConfiguradorGeral
+    {
+        public byte? ControlarProdutosLotesDetalhesEmpresas { get; set; }
+    }
+}
