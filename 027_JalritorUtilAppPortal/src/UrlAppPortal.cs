@@ -25,6 +25,7 @@ namespace Jalritor.Util.AppPortal
         protected string UrlVersaoAplicativoBuild => Configuracao(nameof(UrlVersaoAplicativoBuild), "api/Versao/AplicativoBuild");
         protected string UrlVersaoV5 => Configuracao(nameof(UrlVersaoV5), "api/Versao/V5");
         protected string UrlTributacao_ClassificacaoTributaria => Configuracao(nameof(UrlTributacao_ClassificacaoTributaria), "api/Tributacao/ClassificacaoTributaria");
+        protected string UrlTributacao_NCM => Configuracao(nameof(UrlTributacao_NCM), "api/Tributacao/NCM");
         protected string UrlAgrotoxicos_Cultura => Configuracao(nameof(UrlAgrotoxicos_Cultura), "api/Agrotoxicos/Cultura");
         protected string UrlAgrotoxicos_Diagnostico => Configuracao(nameof(UrlAgrotoxicos_Diagnostico), "api/Agrotoxicos/Diagnostico");
         protected string UrlAgrotoxicos_Produto => Configuracao(nameof(UrlAgrotoxicos_Produto), "api/Agrotoxicos/Produto");

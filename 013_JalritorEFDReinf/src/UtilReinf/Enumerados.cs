@@ -42,4 +42,25 @@ namespace Jalritor.EFDReinf.UtilReinf
         [Description("-R9000-env")] ev9000_env,
         [Description("-R9000-ret")] ev9000_env_ret
     }
+
+    /// <summary>What the R-1000 screen asks for the taxpayer: register, remove (classification
+    /// 00) or send and consult the batch.</summary>
+    public enum TipoInformacaoContribuinte
+    {
+        CadastrarContribuinte = 1,
+        RemoverContribuinte = 2,
+        ConsultarContribuinte = 3
+    }
+
+    /// <summary>The periodic events by their number, as the Evento column of the stored batches
+    /// holds it.</summary>
+    public enum Eventos
+    {
+        ServicosTomados = 2010,
+        ServicosPrestados = 2020,
+        ComercializacaoPJ = 2050,
+        AquisicaoProdutorRural = 2055,
+        BeneficiarioPessoaFisica = 4010,
+        BeneficiarioPessoaJuridica = 4020
+    }
 }

@@ -345,7 +345,7 @@ namespace Jalritor.Integracoes.Bancos
         /// Overwrites any TXID on the charge with a fresh random one, so callers cannot choose
         /// their own.
         /// </summary>
-        public CobrancaPixRetorno CriarCobrancaPix(CobrancaPix cobrancaPix)
+        public CobrancaPixRetorno CriarCobrancaPix(Entidades.CobrancaPix cobrancaPix)
         {
             // Only Nenhum is rejected; every other bank value goes to the shared Pix client.
             if (this.configuracao.Banco == BancoHelper.NumeroBanco.Indefinido) throw new Exception("Número do Banco não informado para transacionar PIX.");

@@ -635,13 +635,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota
                     if (!cancelamento)
                     {
                         pathNFe = new Patch_Arquivos(nota.DataEmissao, "");
-                        arquivo_xml = string.Format(@"{0}{1}{2}.xml", "CFe", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.Documento_Distribuicao, true));
+                        arquivo_xml = string.Format(@"{0}{1}{2}.xml", "CFe", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.dist_, true));
                         arquivo_xml = string.Format(@"{0}\{1}", pathNFe.CFe_Distribuicao, arquivo_xml);
                     }
                     else
                     {
                         pathNFe = new Patch_Arquivos(nota.DataEmissao, "");
-                        arquivo_xml = string.Format(@"{0}{1}{2}.xml", "CFe", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.Documento_Distribuicao, true));
+                        arquivo_xml = string.Format(@"{0}{1}{2}.xml", "CFe", nota.NFeId, EnumHelper.RetornaDescricaoDoEnumerado(Tipo_Prefixo_Arquivo_NFE.dist_, true));
                         arquivo_xml = string.Format(@"{0}\{1}", pathNFe.CFe_DistribuicaoCanceladas, arquivo_xml);
 
                     }

@@ -110,14 +110,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento
               guiaICMS.XMLConsultaGuia = guiaRecolhimento.XMLGuia;
 
 
-            // The PDF is stored only for slips in the Normal situation, so other slips can never
+            // The PDF is stored only for slips processed successfully, so other slips can never
             // be opened as PDF.
-            if (guiaRecolhimento.PDFGuia != null && guiaRecolhimento.Situacao == Jalritor.Integracoes.GuiaRecolhimento.Enumerados.SituacaoGNRE.Normal)
+            if (guiaRecolhimento.PDFGuia != null && guiaRecolhimento.Situacao == Jalritor.Integracoes.GuiaRecolhimento.Enumerados.SituacaoGNRE.ProcessadaComSucesso)
                 guiaICMS.PDFGuia = guiaRecolhimento.PDFGuia;
 
             // The payable is created before the guide is saved so its title code is stored on the
-            // guide. It is created only when requested and only for Normal slips.
-            if (parametrosGerarGuiaRecolhimento.GerarFinanceiro && guiaRecolhimento.Situacao == Jalritor.Integracoes.GuiaRecolhimento.Enumerados.SituacaoGNRE.Normal)
+            // guide. It is created only when requested and only for slips processed successfully.
+            if (parametrosGerarGuiaRecolhimento.GerarFinanceiro && guiaRecolhimento.Situacao == Jalritor.Integracoes.GuiaRecolhimento.Enumerados.SituacaoGNRE.ProcessadaComSucesso)
             {
                 guiaICMS.CodFinanceiroTitulos = GerarFinanceiro(guiaRecolhimento, parametrosGerarGuiaRecolhimento);
             }

@@ -48,15 +48,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             VL_CONT_PER = (from x in registroM610 select x.VL_CONT_PER).Sum();
 
             VL_TOT_CONT_NC_PER = 0M;
-            // The total contribution and the amount due stay 0 unless the regime is a cooperative
-            // society.
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.SociedadeCooperativa)
+            // The total contribution and the amount due stay 0 unless the regime is
+            // non-cumulative, as in M200.
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo)
             {
                 VL_TOT_CONT_NC_PER = VL_CONT_PER;
             }
 
             VL_TOT_CONT_NC_DEV = 0M;
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.SociedadeCooperativa)
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo)
             {
                 // This is not floored at zero, so credits above the contribution give a negative
                 // amount due.
@@ -67,7 +67,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             VL_RET_NC = 0M;
             // Withholdings are looked up only when something is due. For example, 1000 due minus
             // 300 credit leaves 700; with a 200 withholding, 500 is left to pay.
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.SociedadeCooperativa &&
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo &&
                 VL_TOT_CONT_NC_DEV > 0)
             {
                 VL_RET_NC = PegaValorSaldoRetencoes(TipoPISCOFINS.COFINS, VL_TOT_CONT_NC_DEV, persiste);

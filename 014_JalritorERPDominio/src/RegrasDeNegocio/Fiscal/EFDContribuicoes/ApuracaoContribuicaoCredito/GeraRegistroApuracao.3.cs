@@ -86,8 +86,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             string campoTag = string.Empty;
             decimal valorMovimento;
             PropertyInfo campoPropriedade;
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.Regime_Tributacao_Misto ||
-                _regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.Regime_Tributacao_OutraCondicao)
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo ||
+                _regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo)
             {
                 campoPropriedade = tipoTornaGCN.GetProperty("VL_CONT_NC_REC");
                 valorMovimento = ConversorHelper.Decimal(tipoTornaGCN.GetProperty(campoPropriedade.Name).GetValue(registro));
@@ -271,7 +271,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             
             // Only the mixed regime reads the non-cumulative totals. Every other regime reads the
             // cumulative ones.
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.Regime_Tributacao_Misto)
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo)
             {
                 contribuicaoApurada = totalContribuicaoNaoCumulativo;
                 retencaoApurada = totalReducaoNaoCumulativo;
@@ -298,7 +298,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             PropertyInfo campoPropriedade = registroApuracaoContribuicao.GetProperty("VL_TOT_CRED_DESC");
             // The credit total is only stored under the mixed regime and is stored as zero
             // otherwise. It is still subtracted from the contribution in both cases.
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.Regime_Tributacao_Misto)
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo)
             {
                 campoPropriedade.SetValue(contribuicao, Convert.ChangeType(totalApurado, campoPropriedade.PropertyType));                
             }
@@ -321,7 +321,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                 valorContribuicaoApurada = valorContribuicaoApurada - totalCreditoAnterior;
 
             //Ajusta registro de ajustes a deduzir
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.Regime_Tributacao_Misto)
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo)
             {
                 campoPropriedade = registroApuracaoContribuicao.GetProperty("VL_TOT_CONT_NC_DEV");
                 campoPropriedade.SetValue(contribuicao, Convert.ChangeType(valorContribuicaoApurada, campoPropriedade.PropertyType));

@@ -28,13 +28,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             // the regime is non-cumulative.
             var valorContribPeriodo = registroM210.Sum(x => x.VL_CONT_PER);
             decimal valorTotalContNc = 0;
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.NaoCumulativo)
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo)
                 valorTotalContNc = valorContribPeriodo;
 
             // When the period's credits exceed the contribution, this is negative. No withholding
             // is then consumed, and VL_CONT_NC_REC below is negative as well.
             decimal valorTotContNcDev = 0;
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.NaoCumulativo)
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo)
                 valorTotContNcDev = valorContribPeriodo - totalCreditoPeriodoPIS;
 
             // Withholding is consumed only when something is owed, so PegaValorSaldoRetencoes
@@ -42,7 +42,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             // credit 300 give 700 owed. With 500 of withholding available, VL_RET_NC is 500 and
             // VL_CONT_NC_REC is 200.
             decimal valorRetencao = 0;
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.NaoCumulativo && valorTotContNcDev > 0)
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo && valorTotContNcDev > 0)
                 valorRetencao = PegaValorSaldoRetencoes(TipoPISCOFINS.PIS, valorTotContNcDev, persiste);
 
             registroM200 = new MV_M200()

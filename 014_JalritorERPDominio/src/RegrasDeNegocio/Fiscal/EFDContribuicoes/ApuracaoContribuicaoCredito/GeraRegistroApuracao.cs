@@ -104,8 +104,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                 GeraApuracaoContribuicao(ref vlRecTotal, ref vlTotContDev, vlSaldo, vlTotCredApurado, false);
 
                 if (
-                    _regimeApuracaoContribuicao == Util.RegimeApuracaoContribuicoes.alicotaBasica ||
-                    _regimeApuracaoContribuicao == Util.RegimeApuracaoContribuicoes.naoCumulativa
+                    _regimeApuracaoContribuicao == Util.RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo
                 )
                 {
                     AjustaCreditosPISCOFINS(vlRecTotal, vlSaldo, vlTotContDev, vlTotCredApurado);
