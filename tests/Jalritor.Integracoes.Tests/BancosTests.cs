@@ -31,7 +31,7 @@ namespace Jalritor.Integracoes.Tests
                     ClientIDPix = "cliente", ClientSecretPix = "segredo", TokenAPIPix = "vencido", TempoDuracaoQRCodePix = 5
                 };
 
-                var retorno = new Bancos.Bancos(configuracao).CriarCobrancaPix(new CobrancaPix { Valor = 10m });
+                var retorno = new Bancos.Bancos(configuracao).CriarCobrancaPix(new Bancos.Entidades.CobrancaPix { Valor = 10m });
 
                 Assert.Equal("000201emv", retorno.TextoImagemQRCode);
                 Assert.Equal("000201copia", retorno.PixCopiaCola);

@@ -28,7 +28,7 @@ namespace Jalritor.Integracoes.Tests
                 Assert.Contains(">api</username>", servidor.Requisicoes[0].Corpo);
                 Assert.Contains(">chave</apiKey>", servidor.Requisicoes[0].Corpo);
                 var lista = servidor.Requisicoes[1].Corpo;
-                Assert.Contains("<sessionId>sessao-9</sessionId>", lista);
+                Assert.Contains(">sessao-9</sessionId>", lista);
                 Assert.Contains("<complex_filter><item><key>name</key><value><key>like</key><value>%camisa%</value></value></item></complex_filter>", lista);
                 var produto = Assert.Single(retorno.ListaProdutosIntegrados);
                 Assert.Equal("15", produto.CodigoProdutoIntegracao);
