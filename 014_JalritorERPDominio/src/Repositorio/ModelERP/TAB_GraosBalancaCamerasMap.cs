@@ -20,7 +20,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             // images fails.
             this.HasMany(e => e.TAB_RomaneiosImagens)
                 .WithOptional(e => e.TAB_GraosBalancaCameras)
-                .HasForeignKey(e => e.CodRomaneio)
+                .HasForeignKey(e => e.CodGraosBalancaCameras)
                 .WillCascadeOnDelete(false);
         }
     }

@@ -10,7 +10,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Romaneio.Imagens.Entidades
     {
         public int Cod { get; set; }
 
-        public int CodGraosBalancaCameras { get; set; }
+        public int? CodGraosBalancaCameras { get; set; }
 
         public TipoImagemRomaneio TipoImagemRomaneio { get; set; }
 
