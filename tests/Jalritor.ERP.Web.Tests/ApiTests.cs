@@ -117,6 +117,16 @@ namespace Jalritor.ERP.Web.Tests
         }
 
         [Fact]
+        public void Mobile_UserPriceTypes_OfTheTokensUser()
+        {
+            var r = Get("api/UsuarioProdutoPrecoTipoMobile", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var tipo = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal(3, (int)tipo["CodProdutosPrecosTipo"]);
+        }
+
+        [Fact]
         public void Mobile_TokenOfAnIntegration_IsRefused()
         {
             var r = Get("api/CulturasMobile", BancoERP.TokenCorteva);

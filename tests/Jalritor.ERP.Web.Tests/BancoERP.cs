@@ -1,7 +1,8 @@
 // The ERP's database on the SQL Server stand-in: its tables created from the Entity Framework
 // model of Jalritor.ERP.Dominio (the model's create script; the foreign keys, which the stand-in
 // keeps but does not enforce, are left out) and the rows the API tests read, saved through the
-// model: the general settings (no plan), an API user, the API tokens of three kinds, two employees and a crop.
+// model: the general settings (no plan), an API user, the API tokens of three kinds, two employees, a crop and the
+// API user's and another user's price types.
 using System;
 using System.Data.Entity;
 using System.Data.Entity.Infrastructure;
@@ -70,6 +71,9 @@ namespace Jalritor.ERP.Web.Tests
                 db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral());
                 db.SaveChanges();
 
+                // A price type of the API user and one of another user
+                db.TAB_UsuariosProdutosPrecosTipos.Add(new TAB_UsuariosProdutosPrecosTipos { CodUsuarios = usuario.Cod, CodProdutosPrecosTipos = 3 });
+                db.TAB_UsuariosProdutosPrecosTipos.Add(new TAB_UsuariosProdutosPrecosTipos { CodUsuarios = usuario.Cod + 1, CodProdutosPrecosTipos = 4 });
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.PortalCliente, Token = TokenPortalCliente });
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.Mobile, Token = TokenMobile });
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.Integracao_Corteva, Token = TokenCorteva });

@@ -10,7 +10,8 @@ namespace Jalritor.ERP.Dominio.ApiControllers
     /// <summary>
     /// Checks the caller of an API action: the request must carry, as "Authorization: Bearer
     /// &lt;token&gt;", a token registered in TAB_TokenAPI and, when kinds are given, one issued for
-    /// one of those kinds of API. A refused request ends with 401 Unauthorized.
+    /// one of those kinds of API. A refused request ends with 401 Unauthorized; an accepted one
+    /// records the token's user as the request's active user.
     /// </summary>
     public class ValidaRequisicaoApi
     {
@@ -31,6 +32,11 @@ namespace Jalritor.ERP.Dominio.ApiControllers
 
             if (tiposAPI != null && tiposAPI.Length > 0 && !tiposToken.Any(t => t.HasValue && tiposAPI.Contains((TipoAPI)t.Value)))
                 throw NaoAutorizado(request, "Token de acesso sem permissão para esta API.");
+
+            // The token's user is the active user of the contexts this request creates
+            if (System.Web.HttpContext.Current != null)
+                using (var db = new DataBaseEntities())
+                    System.Web.HttpContext.Current.Items[DataBaseEntities.ChaveUsuarioApi] = db.Database.SqlQuery<int?>("SELECT CodUsuarios FROM TAB_TokenAPI WHERE Token = @token", new SqlParameter("@token", token)).FirstOrDefault();
         }
 
         private static HttpResponseException NaoAutorizado(HttpRequestMessage request, string mensagem)

@@ -6,9 +6,26 @@ namespace Jalritor.ERP.Dominio.Repositorio
     public partial class DataBaseEntities
     {
         /// <summary>
-        /// The user the current work is done for.
+        /// Key under which an API request holds the code of its token's user (ValidaRequisicaoApi).
         /// </summary>
-        public TAB_Usuarios UsuarioAtivo { get; set; }
+        public const string ChaveUsuarioApi = "Jalritor.UsuarioApi";
+
+        private TAB_Usuarios _usuarioAtivo;
+
+        /// <summary>
+        /// The user the current work is done for: the one given by the host, else, in an API
+        /// request, the user of its validated token.
+        /// </summary>
+        public TAB_Usuarios UsuarioAtivo
+        {
+            get
+            {
+                if (_usuarioAtivo == null && System.Web.HttpContext.Current?.Items[ChaveUsuarioApi] is int codUsuarios)
+                    _usuarioAtivo = TAB_Usuarios.Find(codUsuarios);
+                return _usuarioAtivo;
+            }
+            set { _usuarioAtivo = value; }
+        }
 
         private RegrasDeNegocio.Usuario.SessionUser _sessionUser;
 
