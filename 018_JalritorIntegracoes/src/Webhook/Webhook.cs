@@ -1,6 +1,5 @@
 using System;
 using System.Net;
-using Evvavex.Util;
 using Jalritor.Integracoes.Bancos.Pix;
 using Jalritor.Integracoes.CobrancaPix.Entidades;
 using Jalritor.Util.API;
@@ -60,13 +59,8 @@ namespace Jalritor.Integracoes.Webhook
 
         private string SolicitarToken()
         {
-            byte[] clientIdSecret = System.Text.Encoding.ASCII.GetBytes(configuracao.ClientID + ":" + configuracao.ClientSecret);
-            string retorno = new Comunicacao(configuracao.URL, "/oauth/token", "")
-                .asAuthenticationHeaderBasic(Convert.ToBase64String(clientIdSecret))
-                .asCertificado(configuracao.Certificado)
-                .asMediaType("application/x-www-form-urlencoded")
-                .PostJsonAsync("grant_type=client_credentials&scope=webhook.read webhook.write");
-            return ConversorHelper.String(Newtonsoft.Json.Linq.JObject.Parse(retorno)["access_token"]);
+            return Pix.TokenClientCredentials(configuracao.URL, configuracao.ClientID, configuracao.ClientSecret,
+                configuracao.Certificado, "webhook.read webhook.write");
         }
     }
 }

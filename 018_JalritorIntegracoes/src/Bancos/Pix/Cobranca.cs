@@ -7,6 +7,7 @@ using Evvavex.Serialization.Json;
 using Evvavex.Util;
 using Jalritor.Util;
 using Jalritor.Util.UI;
+using System.Security.Cryptography.X509Certificates;
 
 namespace Jalritor.Integracoes.Bancos.Pix
 {
@@ -401,13 +402,8 @@ namespace Jalritor.Integracoes.Bancos.Pix
 
             try
             {
-                byte[] clientIdSecret = System.Text.Encoding.ASCII.GetBytes(configuracao.ClientIDPix + ":" + configuracao.ClientSecretPix);
-                Comunicacao comunicacao = new Comunicacao(configuracao.BaseURLPix, "/oauth/token", "").asAuthenticationHeaderBasic(Convert.ToBase64String(clientIdSecret));
-                comunicacao = comunicacao.asCertificado(configuracao.Certificado);
-
-                ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
-                string retorno = comunicacao.asMediaType("application/x-www-form-urlencoded").PostJsonAsync("grant_type=client_credentials&scope=cob.read cob.write pix.read pix.write webhook.read webhook.write");
-                configuracao.TokenAPIPix = ConversorHelper.String(Newtonsoft.Json.Linq.JObject.Parse(retorno)["access_token"]);
+                configuracao.TokenAPIPix = TokenClientCredentials(configuracao.BaseURLPix, configuracao.ClientIDPix, configuracao.ClientSecretPix,
+                    configuracao.Certificado, "cob.read cob.write pix.read pix.write webhook.read webhook.write");
             }
             catch (Exception ex)
             {
@@ -415,6 +411,22 @@ namespace Jalritor.Integracoes.Bancos.Pix
             }
 
             return string.Empty;
+        }
+
+        /// <summary>
+        /// A client-credentials token of the given scope from {url}/oauth/token (client id and
+        /// secret as basic authentication, the certificate on the connection).
+        /// </summary>
+        internal static string TokenClientCredentials(string url, string clientId, string clientSecret, X509Certificate2 certificado, string escopo)
+        {
+            byte[] clientIdSecret = System.Text.Encoding.ASCII.GetBytes(clientId + ":" + clientSecret);
+            ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
+            string retorno = new Comunicacao(url, "/oauth/token", "")
+                .asAuthenticationHeaderBasic(Convert.ToBase64String(clientIdSecret))
+                .asCertificado(certificado)
+                .asMediaType("application/x-www-form-urlencoded")
+                .PostJsonAsync("grant_type=client_credentials&scope=" + escopo);
+            return ConversorHelper.String(Newtonsoft.Json.Linq.JObject.Parse(retorno)["access_token"]);
         }
     }
 }
