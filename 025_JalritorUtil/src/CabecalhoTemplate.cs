@@ -11,6 +11,8 @@ namespace Jalritor.Util
         Nenhum = 0,
 
         [Description("Mídia")]
-        Midia = 1
+        Midia = 1,
+        [Description("Texto")]
+        Texto = 2
     }
 }

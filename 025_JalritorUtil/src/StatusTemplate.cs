@@ -36,6 +36,10 @@ namespace Jalritor.Util
         ApelacaoSolicitada = 9,
 
         [Description("Inativo")]
-        Inativo = 10
+        Inativo = 10,
+        [Description("Excluído")]
+        Excluido = 11,
+        [Description("Erro")]
+        Erro = 12
     }
 }

@@ -15,5 +15,7 @@ namespace Jalritor.Util
 
         [Description("Documento")]
         DOCUMENT = 3,
+        [Description("Variável")]
+        Variavel = 4,
     }
 }

@@ -15,5 +15,17 @@ namespace Jalritor.Util
 
         [Description("Whatsapp")]
         Whatsapp = 3,
+
+        [Description("TotalVoice")]
+        TotalVoice = 4,
+
+        [Description("SMS Barato")]
+        SMS_Barato = 5,
+
+        [Description("Gateway")]
+        Gateway = 6,
+
+        [Description("Protocolo")]
+        Protocolo = 7,
     }
 }

@@ -131,11 +131,11 @@ namespace Jalritor.ERP.Dominio.Integracoes
                 {
                     // The stored ambient and provider values are turned into ids and then into the
                     // integration library's own enums, so both enum sets must keep matching ids.
-                    provedor.Ambiente = EnumHelper.RetornaEnum<Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeAmbiente>(EnumHelper.RetornaIdDoEnumerado(mvConfiguracaoEnvioMensagemProvedores.TipoAmbiente, typeof(TipoAmbienteProvedor)));
+                    provedor.Ambiente = EnumHelper.RetornaEnum<Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeAmbiente>(EnumHelper.RetornaIdDoEnumeradoInt(mvConfiguracaoEnvioMensagemProvedores.TipoAmbiente, typeof(TipoAmbienteProvedor)));
 
                     provedor.Usuario = mvConfiguracaoEnvioMensagemProvedores.Usuario;
 
-                    provedor.Provedor = EnumHelper.RetornaEnum<Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeProvedor>(EnumHelper.RetornaIdDoEnumerado(mvConfiguracaoEnvioMensagemProvedores.TipoProvedor, typeof(Jalritor.ERP.Dominio.Repositorio.ModelERP.TipoProvedor)));
+                    provedor.Provedor = EnumHelper.RetornaEnum<Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeProvedor>(EnumHelper.RetornaIdDoEnumeradoInt(mvConfiguracaoEnvioMensagemProvedores.TipoProvedor, typeof(Jalritor.Util.TipoProvedor)));
 
                     provedor.Senha = mvConfiguracaoEnvioMensagemProvedores.Senha;
                     provedor.EnviarSMSLongo = mvConfiguracaoEnvioMensagemProvedores.HabilitarEnvioSMSLongo;

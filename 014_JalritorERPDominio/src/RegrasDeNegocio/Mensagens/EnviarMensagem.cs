@@ -193,7 +193,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Mensagens
 
                 if (!string.IsNullOrEmpty(parametrosMensagemEspecifica.ParametrosEnvioMensagem.TelefoneDestinatario))
                 {
-                    new ERP.Dominio.RegrasDeNegocio.EnvioMensagem.EnvioMensagem(TipoProvedor.TodosProvedoresAtivos, parametrosMensagemEspecifica.EnvioMensagem.MontaConfiguracao(), db).EnviarMensagem(parametrosMensagemEspecifica.ParametrosEnvioMensagem);
+                    new ERP.Dominio.RegrasDeNegocio.EnvioMensagem.EnvioMensagem(parametrosMensagemEspecifica.EnvioMensagem.TipoProvedor, parametrosMensagemEspecifica.EnvioMensagem.MontaConfiguracao(), db).EnviarMensagem(parametrosMensagemEspecifica.ParametrosEnvioMensagem);
                 }
             }
 

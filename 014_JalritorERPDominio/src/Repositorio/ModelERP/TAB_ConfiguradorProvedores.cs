@@ -21,7 +21,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		}
 
 		public int Cod { get; set; }
-		public TipoProvedor TipoProvedor { get; set; }
+		public Jalritor.Util.TipoProvedor TipoProvedor { get; set; }
 		public bool HabilitarEnvioSMSLongo { get; set; }
 		public string Descricao { get; set; }
 		public TipoAmbienteProvedor TipoAmbiente { get; set; }

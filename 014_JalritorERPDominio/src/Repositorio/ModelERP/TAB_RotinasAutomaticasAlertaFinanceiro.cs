@@ -137,11 +137,11 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                         // when the provider has long SMS enabled.
                         switch (provedorSms.TipoProvedor)
                         {
-                            case TipoProvedor.TotalVoice:
+                            case Jalritor.Util.TipoProvedor.TotalVoice:
                                 if (RetornaTamanhoTextoEnvioSms() > 160)
                                     _inconformidades.Add(new RegraInvalida("Texto não pode conter mais que 160 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasAlertaFinanceiro>(x => x.TextoEnvio)));
                                 break;
-                            case TipoProvedor.SMS_Barato:
+                            case Jalritor.Util.TipoProvedor.SMS_Barato:
                                 if (!provedorSms.HabilitarEnvioSMSLongo && RetornaTamanhoTextoEnvioSms() > 160)
                                     _inconformidades.Add(new RegraInvalida("Texto não pode conter mais que 160 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasAlertaFinanceiro>(x => x.TextoEnvio)));
                                 break;

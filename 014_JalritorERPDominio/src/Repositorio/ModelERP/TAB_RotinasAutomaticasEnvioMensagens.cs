@@ -163,7 +163,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                         var configuradorProvedor = new PesquisarConfiguracaoProvedores(_db).Pesquisar(codConfiguradorProvedor);
                         switch (configuradorProvedor.TipoProvedor)
                         {
-                            case TipoProvedor.Gateway:
+                            case Jalritor.Util.TipoProvedor.Gateway:
                                 // Gateway providers always cap the text at 160 characters.
                                 // Protocolo providers cap it only when long SMS is disabled. Other
                                 // provider types get no length check.
@@ -171,7 +171,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                                     _inconformidades.Add(new RegraInvalida("Texto não pode conter mais que 160 caracteres.",
                                         ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasEnvioMensagens>(x => x.TextoEnvio)));
                                 break;
-                            case TipoProvedor.Protocolo:
+                            case Jalritor.Util.TipoProvedor.Protocolo:
                                 if (!configuradorProvedor.HabilitarEnvioSMSLongo && RetornaTamanhoTextoEnvioSms() > 160)
                                     _inconformidades.Add(new RegraInvalida("Texto não pode conter mais que 160 caracteres.",
                                         ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasEnvioMensagens>(x => x.TextoEnvio)));

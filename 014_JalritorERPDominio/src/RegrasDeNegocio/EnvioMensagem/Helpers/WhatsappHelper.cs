@@ -3,7 +3,6 @@ using System;
 using System.Linq;
 using System.Web;
 using Jalritor.ERP.Dominio.Repositorio;
-using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates;
 using Jalritor.Util.UI.Mensagens.Exception;
@@ -67,7 +66,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Helpers
                 ConteudoMensagem = respostaPadrao,
                 TelefoneDestinatario = telefoneDestinatario.SomenteNumeros(),
                 TipoProvedor = TipoProvedor.Whatsapp,
-                OrigemContato = OrigemContato.MontaContato,
+                OrigemContato = OrigemContato.Avulso,
                 CodProvedoresContatos = codProvedoresContatos,
                 Whatsapp = new ConfiguracoesWhatsapp
                 {

@@ -59,7 +59,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecifica
     /// numeric id. Matching members must keep the same ids in both, or the sender gets a different
     /// environment or provider.
     /// </summary>
-    public static Provedores.Entidades.ConfiguracoesEnvioMensagem MontaConfiguracao(MV_ConfiguracaoEnvioMensagemProvedores mv)
+    public static Provedores.Entidades.ConfiguracoesEnvioMensagem MontaConfiguracao(this MV_ConfiguracaoEnvioMensagemProvedores mv)
     {
       return new Provedores.Entidades.ConfiguracoesEnvioMensagem(0)
       {

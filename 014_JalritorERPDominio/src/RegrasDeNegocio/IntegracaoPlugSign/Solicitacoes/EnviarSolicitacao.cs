@@ -87,12 +87,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Solicitacoes
                 // request's values.
                 parametros.Whatsapp.ComponentesTemplate = consultaDePara.Select(x => MontaMensagemWhatsApp(x.ValorTag)).ToList();
 
-                parametros.OrigemContato = Util.OrigemContato.Automaticos;
+                parametros.OrigemContato = Util.OrigemContato.Avulso;
                 parametros.TelefoneDestinatario = sol.Destinatarios;
 
                 try
                 {
-                    var envioMensagem = new ConfiguradorGeral.EnvioMensagem.EnvioMensagem(Util.TipoProvedor.WhatsApp, new ConfiguradorGeral.EnvioMensagem.Provedores.Entidades.ConfiguracoesEnvioMensagem(configuracao.CodConfiguradorProvedores.GetValueOrDefault()), null);
+                    var envioMensagem = new EnvioMensagem.EnvioMensagem(Util.TipoProvedor.Whatsapp, new EnvioMensagem.Provedores.Entidades.ConfiguracoesEnvioMensagem(configuracao.CodConfiguradorProvedores.GetValueOrDefault()), null);
                     envioMensagem.EnviarMensagem(parametros);
                 }
                 catch (RegraDeNegocioException)

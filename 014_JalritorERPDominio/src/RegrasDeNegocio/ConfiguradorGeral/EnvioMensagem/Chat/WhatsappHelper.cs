@@ -13,13 +13,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
             switch (status)
             {
                 case "PENDING":
-                    return Util.StatusTemplate.Pendente;
+                    return Util.StatusTemplate.EmAnalise;
                 case "REJECTED":
                     return Util.StatusTemplate.Rejeitado;
                 case "APPROVED":
-                    return Util.StatusTemplate.Aprovado;
+                    return Util.StatusTemplate.AtivoQualidadePendente;
                 default:
-                    return Util.StatusTemplate.Pendente;
+                    return Util.StatusTemplate.EmAnalise;
             }
         }
 
@@ -59,9 +59,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
                 case "MARKETING":
                     return Util.CategoriaTemplate.Marketing;
                 case "AUTHENTICATION":
-                    return Util.CategoriaTemplate.Autenticacao;
+                    return Util.CategoriaTemplate.Authentication;
                 case "UTILITY":
-                    return Util.CategoriaTemplate.Utilitario;
+                    return Util.CategoriaTemplate.Utility;
                 default:
                     return Util.CategoriaTemplate.Marketing;
             }

@@ -28,10 +28,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
         {
              var consulta = _db.TAB_TemplatesMensagens.AsNoTracking().AsQueryable();
 
-            // SomenteAtivos filters on status, not on the Ativo flag. These four statuses count as
-            // active.
+            // SomenteAtivos filters on status, not on the Ativo flag. The active statuses (each quality
+            // level), paused and disabled count as active.
             if(filtros.SomenteAtivos)
-                consulta = consulta.Where(x => x.Status == StatusTemplate.Aprovado || x.Status == StatusTemplate.PausadoQualidade || x.Status == StatusTemplate.Desabilitado || x.Status == StatusTemplate.Enviado);
+                consulta = consulta.Where(x => x.Status == StatusTemplate.AtivoQualidadePendente || x.Status == StatusTemplate.Pausado || x.Status == StatusTemplate.Desabilitado || x.Status == StatusTemplate.AtivoAltaQualidade || x.Status == StatusTemplate.AtivoQualidadeMedia || x.Status == StatusTemplate.AtivoQualidadeBaixa);
 
             // Zero or a negative value means no provider filter.
             if(filtros.CodConfiguradorProvedores > 0)
@@ -95,19 +95,21 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
 
         /// <summary>
         /// Combo source for one provider. Unlike Consultar, it also requires the Ativo flag besides
-        /// one of the four active statuses.
+        /// one of the active statuses.
         /// </summary>
         public IQueryable<MV_TemplateCombo> ConsultarTemplatesProvedor(int codConfiguradorProvedores)
         {
             var consulta = _db.TAB_TemplatesMensagens.AsNoTracking().AsQueryable();
             
             var statusAtivos = new List<StatusTemplate>();
-            statusAtivos.Add(StatusTemplate.Enviado);
-            statusAtivos.Add(StatusTemplate.PausadoQualidade);
+            statusAtivos.Add(StatusTemplate.AtivoAltaQualidade);
+            statusAtivos.Add(StatusTemplate.AtivoQualidadeMedia);
+            statusAtivos.Add(StatusTemplate.AtivoQualidadeBaixa);
+            statusAtivos.Add(StatusTemplate.Pausado);
             statusAtivos.Add(StatusTemplate.Desabilitado);
-            statusAtivos.Add(StatusTemplate.Aprovado);
+            statusAtivos.Add(StatusTemplate.AtivoQualidadePendente);
             
-            // Contains on the local list becomes an IN over the four statuses in the query.
+            // Contains on the local list becomes an IN over these statuses in the query.
             consulta = consulta.Where(x => x.CodConfiguradorProvedores == codConfiguradorProvedores && x.Ativo == true && statusAtivos.Contains(x.Status));
                 
             return consulta.Select(x => new MV_TemplateCombo {Cod = x.Cod, Descricao = x.Nome});

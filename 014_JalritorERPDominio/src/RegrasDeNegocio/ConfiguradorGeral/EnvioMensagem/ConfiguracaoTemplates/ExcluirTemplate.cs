@@ -25,7 +25,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
                 throw new RegraDeNegocioException("Template não encontrado.");
             template.Validar(TipoDeValidacao.Excluir, _db);
 
-            var envioMensagem = new RegrasDeNegocio.EnvioMensagem.EnvioMensagem(TipoProvedor.WhatsappCloudApi, new RegrasDeNegocio.EnvioMensagem.Provedores.Entidades.ConfiguracoesEnvioMensagem(template.CodConfiguradorProvedores), null);
+            var envioMensagem = new RegrasDeNegocio.EnvioMensagem.EnvioMensagem(TipoProvedor.Whatsapp, new RegrasDeNegocio.EnvioMensagem.Provedores.Entidades.ConfiguracoesEnvioMensagem(template.CodConfiguradorProvedores), null);
             try
             {               
                 envioMensagem.ExcluirTemplate(new Integracoes.Mensagens.Whatsapp.Entidades.MV_ExcluirTemplate

@@ -13,6 +13,7 @@ using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates
 {
+    using ConfiguracoesEnvioMensagem = Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades.ConfiguracoesEnvioMensagem;
     /// <summary>
     /// Saves a template locally and, unless importing, registers the creation or edit with the
     /// messaging provider first.
@@ -57,7 +58,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
                 envioMensagem = new RegrasDeNegocio.EnvioMensagem.EnvioMensagem(mvTemplatesMensagens.TipoProvedor, new ConfiguracoesEnvioMensagem(mvTemplatesMensagens.CodConfiguradorProvedores));
                 // An image header needs a sample file. An edit only needs the ArquivoCarregado
                 // flag; a creation needs non-empty bytes, and a null Arquivo counts as empty.
-                if(mvTemplatesMensagens.Cabecalho == CabecalhoTemplate.Imagem)
+                if(mvTemplatesMensagens.Cabecalho == CabecalhoTemplate.Midia)
                 {
                     if(mvTemplatesMensagens.Cod > 0)
                     {    
@@ -78,7 +79,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
                 // entity is reset. The branch below therefore tests the status the template had
                 // before this save.
                 mvTemplatesMensagens.Status = entidade.Status;
-                entidade.Status = StatusTemplate.AguardandoAprovacao;
+                entidade.Status = StatusTemplate.EmAnalise;
             }
             else
                 entidade.Status = mvTemplatesMensagens.Status;

@@ -1,7 +1,7 @@
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
-using TipoProvedor = Jalritor.ERP.Dominio.Repositorio.ModelERP.TipoProvedor;
+using TipoProvedor = Jalritor.Util.TipoProvedor;
 using System;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.ConfiguracoesProvedores.Entidades

@@ -9,7 +9,7 @@ using System.Web.UI.WebControls;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates.Entidades
 {
-    using TipoProvedor = Jalritor.ERP.Dominio.Repositorio.ModelERP.TipoProvedor;
+    using TipoProvedor = Jalritor.Util.TipoProvedor;
     public class MV_TemplateCombo
     {
         public int Cod { get; set; }
@@ -54,7 +54,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
         /// <summary>
         /// Editing is offered in every status except Pendente.
         /// </summary>
-        public bool MostrarEdicao { get => Status != StatusTemplate.Pendente; }
+        public bool MostrarEdicao { get => Status != StatusTemplate.EmAnalise; }
 
         /// <summary>
         /// Builds a badge whose hover popover carries the status description. Aprovado,
@@ -67,8 +67,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
                 string status = string.Empty;
                 string hover = string.Empty;
                 switch (Status) {
-                    case StatusTemplate.Pendente:
-                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.Pendente, true);
+                    case StatusTemplate.EmAnalise:
+                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.EmAnalise, true);
                         hover = $"<div><strong>{status}</strong> <br /> A análise pode levar até 24 horas.</div>";
                         return "<span class='badge bg-warning text-white' data-toggle='popover' data-placement='left' data-trigger='hover' data-content='" + hover + "'>Em Análise</span>";
                     case StatusTemplate.Rejeitado:
@@ -77,28 +77,28 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
                         // is encoded again below when it is placed in the attribute.
                         hover = $"<div><strong>{status}</strong> <br /> {HttpUtility.HtmlEncode(Motivo)}</div>";
                         return "<span class='badge bg-danger text-white' data-toggle='popover' data-placement='left' data-trigger='hover' data-content='" + HttpUtility.HtmlEncode(hover) + "'>Rejeitado</span>";
-                    case StatusTemplate.Aprovado:
-                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.Aprovado, true);
+                    case StatusTemplate.AtivoQualidadePendente:
+                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.AtivoQualidadePendente, true);
                         hover = $"<div><strong>{status}</strong> <br /> O modelo de mensagem ainda precisa receber feedback dos clientes em relação à qualidade.</div>";
                         return "<span class='badge bg-success text-white' data-toggle='popover' data-placement='left' data-trigger='hover' data-content='" + hover + "'>Ativo</span>";
-                    case StatusTemplate.PendenteAlta:
-                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.PendenteAlta, true);
+                    case StatusTemplate.AtivoAltaQualidade:
+                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.AtivoAltaQualidade, true);
                         hover = $"<div><strong>{status}</strong> <br /> O modelo recebeu pouco ou nenhum feedback negativo dos clientes.</div>";
                         return "<span class='badge bg-success text-white' data-toggle='popover' data-placement='left' data-trigger='hover' data-content='" + hover + "'>Ativo</span>";
-                    case StatusTemplate.PendenteMedia:
-                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.PendenteMedia, true);
+                    case StatusTemplate.AtivoQualidadeMedia:
+                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.AtivoQualidadeMedia, true);
                         hover = $"<div><strong>{status}</strong> <br /> o modelo recebeu feedback negativo de diversos clientes e pode ser pausado ou desabilitado em breve.";
                         return "<span class='badge bg-success text-white' data-toggle='popover' data-placement='left' data-trigger='hover' data-content='" + hover + "'>Ativo</span>";
-                    case StatusTemplate.PendenteBaixa:
-                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.PendenteBaixa, true);
+                    case StatusTemplate.AtivoQualidadeBaixa:
+                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.AtivoQualidadeBaixa, true);
                         hover = $"<div><strong>{status}</strong> <br /> O modelo recebeu feedback negativo de diversos clientes e poderá ser pausado ou desabilitado em breve. ";
                         return "<span class='badge bg-success text-white' data-toggle='popover' data-placement='left' data-trigger='hover' data-content='" + hover + "'>Ativo</span>";
                     case StatusTemplate.Pausado:
                         status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.Pausado, true);
                         hover = $"<div><strong>{status}</strong> <br /> O modelo foi pausado devido a feedback negativo recorrente dos clientes.  ";
                         return "<span class='badge bg-info text-white' data-toggle='popover' data-placement='left' data-trigger='hover' data-content='" + hover + "'>Pausado</span>";
-                    case StatusTemplate.Desativado:
-                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.Desativado, true);
+                    case StatusTemplate.Desabilitado:
+                        status = EnumHelper.RetornaDescricaoDoEnumerado(StatusTemplate.Desabilitado, true);
                         hover = $"<div><strong>{status}</strong> <br /> O modelo foi desabilitado devido a feedback negativo recorrente dos clientes.";
                         return "<span class='badge bg-dark text-white' data-toggle='popover' data-placement='left' data-trigger='hover' data-content='" + hover + "'>Desabilitado</span>";
                     case StatusTemplate.Excluido:
