@@ -63,6 +63,11 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 .WithOptional()
                 .HasForeignKey(e => e.CodFuncionarios)
                 .WillCascadeOnDelete(false);
+
+            this.HasMany(e => e.TAB_ProvedoresContatos)
+                .WithOptional()
+                .HasForeignKey(e => e.CodFuncionarios)
+                .WillCascadeOnDelete(false);
         }
     }
 }

@@ -29,9 +29,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores
         /// <summary>
         /// When config has no WhatsApp parameters, they are built from CodConfiguradorProvedores
         /// and written back onto the caller's config object. Without a db, a new context is
-        /// created.
+        /// created. The given context also records the history, with its session user.
         /// </summary>
-        public ProvedorWhatsapp(ConfiguracoesEnvioMensagem config, DataBaseEntities db = null) : base(null)
+        public ProvedorWhatsapp(ConfiguracoesEnvioMensagem config, DataBaseEntities db = null) : base(db)
         {
             _db = db ?? new DataBaseEntities();
 
