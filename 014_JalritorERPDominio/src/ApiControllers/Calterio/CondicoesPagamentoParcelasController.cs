@@ -4,6 +4,7 @@ using System.Linq;
 using System.Net.Http;
 using System.Web.Http;
 using Jalritor.ERP.Dominio.Repositorio;
+using Evvavex.Util;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 

@@ -1,5 +1,6 @@
 using Newtonsoft.Json;
 using Jalritor.ERP.Dominio.Repositorio.ModelPAF;
+using Evvavex.Util;
 using Jalritor.Util;
 using System;
 

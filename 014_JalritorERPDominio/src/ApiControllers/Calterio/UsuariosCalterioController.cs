@@ -2,6 +2,7 @@ using System;
 using System.Linq;
 using System.Web.Http;
 using Jalritor.ERP.Dominio.Repositorio;
+using Evvavex.Cryptography.Aes;
 using Jalritor.Util;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Calterio
@@ -35,7 +36,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Calterio
                         Usuario_Codigo = list.Usuario_Codigo,
                         Nome = list.Nome,
                         Login = list.Login,
-                        Senha = CriptografiaHelper.DecryptText_AES(list.Senha),
+                        Senha = AesHelper.DecryptText(list.Senha),
                         Vendedor_Codigo = (list.Vendedor_Codigo == 0) ? null : list.Vendedor_Codigo,
                     };
                 }).ToList();

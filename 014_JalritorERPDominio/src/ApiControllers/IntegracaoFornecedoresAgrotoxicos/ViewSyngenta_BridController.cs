@@ -35,7 +35,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.IntegracaoFornecedoresAgrotoxicos
                 requisicaoApi.Validar(this.Request, _tipoAPI);
 
                 // Verifica se os dados informados estão válidos.
-                string msgRetorno = ValidaParametros(Jalritor.ERP.Dominio.ApiControllers.ImplantaController.ApiConsulta.sendStock, codiRev, dataIni, dataFim);
+                string msgRetorno = ValidaParametros(ImplantaController.ApiConsulta.sendStock, codiRev, dataIni, dataFim);
                 if (!string.IsNullOrEmpty(msgRetorno))
                 {
                     throw new RegraDeNegocioException(msgRetorno);

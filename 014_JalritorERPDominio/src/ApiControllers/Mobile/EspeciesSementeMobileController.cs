@@ -4,6 +4,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
     using Jalritor.ERP.Dominio.Repositorio;
     using Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades;
     using System;
+    using System.Data.Entity;
     using System.Linq;
     using System.Web.Http;
     using Util.UI.Mensagens.Exception;

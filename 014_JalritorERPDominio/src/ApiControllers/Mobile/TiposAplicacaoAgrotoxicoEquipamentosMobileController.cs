@@ -1,5 +1,6 @@
 using Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Aplicacao;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
 using Jalritor.Util.AppPortal;
 using Jalritor.Util.UI.Mensagens.Exception;

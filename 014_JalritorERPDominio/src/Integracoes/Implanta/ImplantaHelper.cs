@@ -12,7 +12,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
 {
     static class ImplantaHelper
     {
-        public static object Json(string sql)
+        public static object Json(this string sql)
         {
             DataBaseEntities d = new DataBaseEntities();
             DataTable dt = d.GerarTabela(sql, "tab");

@@ -52,6 +52,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades
         public bool PossuiAcesso { get; set; }
     }
 
+#if PRODUTOPRECOTIPOEMPRESA_REPEAT // repeat of the class in ProdutoPrecoTipoEmpresa.cs, which builds
     /// <summary>
     /// Link row between a price table and a company, joined by their codes.
     /// </summary>
@@ -61,4 +62,5 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades
         public int CodProdutoPrecoTipo { get; set; }
         public int CodEmpresa { get; set; }
     }
+#endif
 }

@@ -1,0 +1,11 @@
+// Members of TAB_PreVendaConfiguradorStatus that the PDV (Calterio) API's document statuses read, written from those users;
+// the map leaves them to EF's conventions (a column of the same name).
+using System;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_PreVendaConfiguradorStatus
+    {
+        public string Descricao { get; set; }
+    }
+}
