@@ -1,7 +1,8 @@
 // The ERP's database on the SQL Server stand-in: its tables created from the Entity Framework
 // model of Jalritor.ERP.Dominio (the model's create script; the foreign keys, which the stand-in
 // keeps but does not enforce, are left out) and the rows the API tests read, saved through the
-// model: the general settings (no plan), an API user, the API tokens of three kinds, two employees, a crop and the
+// model: the general settings (no plan, two stock types), an API user, the API tokens of four kinds, a company and its
+// city, a sale document of it, two employees, a crop and the
 // API user's and another user's price types.
 using System;
 using System.Data.Entity;
@@ -20,8 +21,12 @@ namespace Jalritor.ERP.Web.Tests
         public const string TokenPortalCliente = "5b1e0c2a-portal-cliente";
         public const string TokenMobile = "9f4d7a31-mobile";
         public const string TokenCorteva = "7c22e9d0-corteva";
+        public const string TokenIhara = "3a90b6e1-ihara";
         public const string LoginApi = "integracao";
         public const string SenhaApi = "s3nha!";
+
+        public static int CodEmpresa { get; private set; }
+        public static int CodDavOS { get; private set; }
 
         private class Configuracao : DbConfiguration
         {
@@ -67,9 +72,24 @@ namespace Jalritor.ERP.Web.Tests
                 db.TAB_Funcionarios.Add(new TAB_Funcionarios { Cod = 1, Descricao = "Ana Vendedora", CPF = "123.456.789-09", CodCidades = 0, Ativo = true });
                 db.TAB_Funcionarios.Add(new TAB_Funcionarios { Cod = 2, Descricao = "Bruno Desligado", CPF = "987.654.321-00", CodCidades = 5, Ativo = false });
                 db.TAB_Culturas.Add(new TAB_Culturas { Descricao = "Soja" });
-                // The general settings, with no contracted plan
-                db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral());
+                // The general settings, with no contracted plan, and stock types in slots 1 and 3
+                db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral
+                {
+                    TipoEstoque1 = "Próprio", TipoEstoque1Cli = "N",
+                    TipoEstoque3 = "Em poder de terceiros", TipoEstoque3Cli = "S", TipoEstoque3ControlarGradeLote = true
+                });
+                // A company in its city, and an auxiliary sale document (DAV-OS) of it not printed yet
+                var cidade = new TAB_Cidades { Descricao = "Passo Fundo", Estado = "RS", CodCidadeIBGE = 4314100, CodEstadoIBGE = 43 };
+                db.TAB_Cidades.Add(cidade);
                 db.SaveChanges();
+                var empresa = new TAB_Empresas { Descricao = "Agro Loja", RazaoSocial = "Agro Loja Comercio de Insumos Ltda", CNPJ = "12345678000195", CodCidades = cidade.Cod, Ativo = true };
+                db.TAB_Empresas.Add(empresa);
+                db.SaveChanges();
+                CodEmpresa = empresa.Cod;
+                var dav = new TAB_OrdensServicosNew { CodEmpresas = empresa.Cod, NumeroDAV = 1 };
+                db.TAB_OrdensServicosNew.Add(dav);
+                db.SaveChanges();
+                CodDavOS = dav.Cod;
 
                 // A price type of the API user and one of another user
                 db.TAB_UsuariosProdutosPrecosTipos.Add(new TAB_UsuariosProdutosPrecosTipos { CodUsuarios = usuario.Cod, CodProdutosPrecosTipos = 3 });
@@ -77,6 +97,7 @@ namespace Jalritor.ERP.Web.Tests
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.PortalCliente, Token = TokenPortalCliente });
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.Mobile, Token = TokenMobile });
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.Integracao_Corteva, Token = TokenCorteva });
+                db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.Integracao_Ihara, Token = TokenIhara });
                 db.SaveChanges();
             }
         }
