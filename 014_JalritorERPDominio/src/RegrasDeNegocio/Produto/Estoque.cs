@@ -11,7 +11,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
     using Jalritor.Util;
     using Evvavex.Util;
     using System.Data.Entity;
-    public class Estoque
+    public partial class Estoque
     {
         private DataBaseEntities db = null;
         private Boolean ExecutaTransacao = false;

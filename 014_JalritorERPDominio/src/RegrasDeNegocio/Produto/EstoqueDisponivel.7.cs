@@ -3,9 +3,9 @@ using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
-using Entidades = Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Entidades;
+using Entidades = Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;
 
-namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto
+namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
 {
     public partial class EstoqueDisponivel
     {
@@ -34,83 +34,83 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto
                     LoteGrade = string.Empty,
 
                     EstoqueAtual1 = 0,
-                    OperadorEstoqueAtual1 = OperadorTipoEstoque1,
+                    OperadorEstoqueAtual1 = _mvFormulaEstoqueDisponivel.Estoque1Operador,
 
                     EstoqueAtual2 = 0,
-                    OperadorEstoqueAtual2 = OperadorTipoEstoque2,
+                    OperadorEstoqueAtual2 = _mvFormulaEstoqueDisponivel.Estoque2Operador,
 
                     EstoqueAtual3 = 0,
-                    OperadorEstoqueAtual3 = OperadorTipoEstoque3,
+                    OperadorEstoqueAtual3 = _mvFormulaEstoqueDisponivel.Estoque3Operador,
 
                     EstoqueAtual4 = 0,
-                    OperadorEstoqueAtual4 = OperadorTipoEstoque4,
+                    OperadorEstoqueAtual4 = _mvFormulaEstoqueDisponivel.Estoque4Operador,
 
                     EstoqueAtual5 = 0,
-                    OperadorEstoqueAtual5 = OperadorTipoEstoque5,
+                    OperadorEstoqueAtual5 = _mvFormulaEstoqueDisponivel.Estoque5Operador,
 
                     EstoqueAtual6 = 0,
-                    OperadorEstoqueAtual6 = OperadorTipoEstoque6,
+                    OperadorEstoqueAtual6 = _mvFormulaEstoqueDisponivel.Estoque6Operador,
 
                     EstoqueAtual7 = 0,
-                    OperadorEstoqueAtual7 = OperadorTipoEstoque7,
+                    OperadorEstoqueAtual7 = _mvFormulaEstoqueDisponivel.Estoque7Operador,
 
                     EstoqueAtual8 = 0,
-                    OperadorEstoqueAtual8 = OperadorTipoEstoque8,
+                    OperadorEstoqueAtual8 = _mvFormulaEstoqueDisponivel.Estoque8Operador,
 
                     EstoqueAtual9 = 0,
-                    OperadorEstoqueAtual9 = OperadorTipoEstoque9,
+                    OperadorEstoqueAtual9 = _mvFormulaEstoqueDisponivel.Estoque9Operador,
 
                     EstoqueAtual10 = 0,
-                    OperadorEstoqueAtual10 = OperadorTipoEstoque10,
+                    OperadorEstoqueAtual10 = _mvFormulaEstoqueDisponivel.Estoque10Operador,
 
                     EstoqueAtual11 = 0,
-                    OperadorEstoqueAtual11 = OperadorTipoEstoque11,
+                    OperadorEstoqueAtual11 = _mvFormulaEstoqueDisponivel.Estoque11Operador,
 
                     EstoqueAtual12 = 0,
-                    OperadorEstoqueAtual12 = OperadorTipoEstoque12,
+                    OperadorEstoqueAtual12 = _mvFormulaEstoqueDisponivel.Estoque12Operador,
 
                     EstoqueAtual13 = 0,
-                    OperadorEstoqueAtual13 = OperadorTipoEstoque13,
+                    OperadorEstoqueAtual13 = _mvFormulaEstoqueDisponivel.Estoque13Operador,
 
                     EstoqueAtual14 = 0,
-                    OperadorEstoqueAtual14 = OperadorTipoEstoque14,
+                    OperadorEstoqueAtual14 = _mvFormulaEstoqueDisponivel.Estoque14Operador,
 
                     EstoqueAtual15 = 0,
-                    OperadorEstoqueAtual15 = OperadorTipoEstoque15,
+                    OperadorEstoqueAtual15 = _mvFormulaEstoqueDisponivel.Estoque15Operador,
 
                     CodOrdensServicosNew = 0,
                     OrdensServicos = 0,
-                    OperadorOrdensServicos = OperadorOrdensServicos,
+                    OperadorOrdensServicos = _mvFormulaEstoqueDisponivel.OrdensServicosOperador,
 
                     CodPreVenda = 0,
                     PreVenda = 0,
-                    OperadorPreVenda = OperadorPreVenda,
+                    OperadorPreVenda = _mvFormulaEstoqueDisponivel.PreVendaOperador,
 
                     CodPedidosItensCompra = 0,
                     PedidosCompra = 0,
-                    OperadorPedidosCompra = OperadorPedidosCompra,
+                    OperadorPedidosCompra = _mvFormulaEstoqueDisponivel.PedidosCompraOperador,
 
                     CodPedidosItensVenda = 0,
                     PedidosVenda = 0,
-                    OperadorPedidosVenda = OperadorPedidosVenda,
+                    OperadorPedidosVenda = _mvFormulaEstoqueDisponivel.PedidosVendaOperador,
 
                     VendaEntregaFutura = vf.Quantidade,
-                    OperadorVendaEntregaFutura = OperadorVendaEntregaFutura,
+                    OperadorVendaEntregaFutura = _mvFormulaEstoqueDisponivel.VendaEntregaFuturaOperador,
 
                     CompraEntregaFutura = 0,
-                    OperadorCompraEntregaFutura = OperadorCompraEntregaFutura,
+                    OperadorCompraEntregaFutura = _mvFormulaEstoqueDisponivel.CompraEntregaFuturaOperador,
 
                     Producao = 0,
-                    OperadorProducao = OperadorProducao,
+                    OperadorProducao = _mvFormulaEstoqueDisponivel.ProducaoOperador,
 
                     Producoes = 0,
-                    OperadorProducoes = OperadorProducoes,
+                    OperadorProducoes = _mvFormulaEstoqueDisponivel.ProducoesOperador,
 
                     ProducoesComponentes = 0,
-                    OperadorProducoesComponentes = OperadorProducoesComponentes,
+                    OperadorProducoesComponentes = _mvFormulaEstoqueDisponivel.ProducoesComponentesOperador,
 
                     ProducoesSementesEtapas = 0,
-                    OperadorProducoesSementesEtapas = OperadorProducoesSementesEtapas,
+                    OperadorProducoesSementesEtapas = _mvFormulaEstoqueDisponivel.ProducoesSementesEtapasOperador,
 
                     Saldo = 0
                 });

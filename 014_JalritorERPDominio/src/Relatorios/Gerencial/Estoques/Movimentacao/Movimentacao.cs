@@ -211,7 +211,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.Movimentacao
             }
 
             if (!string.IsNullOrWhiteSpace(_filtros.FiltroPesquisa))
-                new Estoque.Estoques(_db).MontaFiltroPesquisaQualquer(ref _sqlGeral, _filtros, "prod", "marca");
+                new Estoques(_db).MontaFiltroPesquisaQualquer(ref _sqlGeral, _filtros, "prod", "marca");
 
             // Keeps only products whose net quantity is above zero in at least one month. The
             // expression repeats the same per-month sales-minus-returns logic as the columns

@@ -1,0 +1,11 @@
+// Members of TAB_PreVenda that the stock rules (available stock, stock reports) read, written from their SQL and
+// users; the map leaves them to EF's conventions (a column of the same name).
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_PreVenda
+    {
+        public int? CodEmpresas { get; set; }
+        public int? Status { get; set; }
+        public string Situacao { get; set; }
+    }
+}

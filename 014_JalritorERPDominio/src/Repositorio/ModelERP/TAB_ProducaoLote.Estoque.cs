@@ -1,0 +1,10 @@
+// Members of TAB_ProducaoLote that the available stock reads by lot, written from that user; the map
+// leaves them to EF's conventions (a column of the same name).
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_ProducaoLote
+    {
+        public string Lote { get; set; }
+        public decimal? Quantidade { get; set; }
+    }
+}
