@@ -22,10 +22,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
         private Jalritor.Impostos.Impostos.Venda Venda;
 
 
-       private Graos.Graos graos = new Graos.Graos(null);
+       private Graos.Graos graos;
         public CalculoImpostos(DataBaseEntities db)
         {
             this.db = db;
+            this.graos = new Graos.Graos(db);
             this.Venda = new Jalritor.Impostos.Impostos.Venda();
         }
 

@@ -102,7 +102,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
                 foreach (var estado in estados)
                 {
                     // When the state has no rows this is DateTime.MinValue.
-                    DateTime dataUltimaConsulta = db.TAB_NCM.Where(x => x.UF.Equals(estado.UF)).Select(x => x.DataUltimaAlteracao).FirstOrDefault();
+                    DateTime dataUltimaConsulta = db.TAB_NCM.Where(x => x.UF.Equals(estado.UF)).Select(x => x.DataUltimaAlteracao).FirstOrDefault().GetValueOrDefault();
 
                     //Consulta os NCM  ser atualizados
                     List<IntegrarNCMIBPT.NCMIBPT> atualizacoesNCM = new IntegrarNCMIBPT().Buscar(this.db.SessionUser.CodigoCliente, estado.UF, dataUltimaConsulta);

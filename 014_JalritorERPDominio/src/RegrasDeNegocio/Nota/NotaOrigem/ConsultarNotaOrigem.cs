@@ -44,7 +44,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota.NotaOrigem
                             TipoNota = nt.Tipo ?? false,
                             Quantidade = db.TAB_NotasItens.Where(ntit => ntit.CodNotas == nt.Cod && 
                                                                             (filtros.Safra > 0 ? filtros.Safra == ntit.Safra : true) && 
-                                                                            (filtros.Produtos.Count > 0 ? filtros.Produtos.Contains(ntit.CodProdutos ?? 0) : true)).Sum(x => x.QuantidadeLiquida) ?? 0
+                                                                            (filtros.Produtos.Count > 0 ? filtros.Produtos.Contains(ntit.CodProdutos ?? 0) : true)).Sum(x => (decimal?)x.QuantidadeLiquida) ?? 0
                         };
 
             var predicado = PredicateBuilder.True<MV_ConsultaNotaOrigem>();
@@ -93,7 +93,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota.NotaOrigem
             else
             {
                 if (!filtros.Tipo.Equals((int)TipoTodosOuSaidaOuEntrada.Todos))
-                    predicado = predicado = predicado.And(x=> x.TipoNota == (filtros.Tipo == (int)TipoTodosOuSaidaOuEntrada.Entrada));
+                    predicado = predicado = predicado.And(x=> x.TipoNota == (filtros.Tipo == (int)TipoTodosOuSaidaOuEntrada.Saida));
             }
 
             if (filtros.Safra > 0)
