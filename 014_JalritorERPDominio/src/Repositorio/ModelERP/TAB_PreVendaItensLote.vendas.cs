@@ -1,0 +1,7 @@
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_PreVendaItensLote
+    {
+        public string Lote { get; set; }
+    }
+}
