@@ -70,13 +70,24 @@ namespace Jalritor.ERP.Dominio.SignalR
             }
         }
 
-        public async Task<Retorno> TransacaoTef(string Conteudo, string Token, string Caminho)
+        /// <summary>
+        /// Prints a receipt report as PDF on the receipt printer of the TEF settings through the
+        /// manager. Returns an empty string on success and the error message otherwise.
+        /// </summary>
+        public string Imprimir(RegrasDeNegocio.Financeiro.TEF.Entidades.TransacaoTEFParametrosControle parametros, Microsoft.Reporting.WebForms.ReportViewer reportViewer)
+        {
+            var conteudo = reportViewer.LocalReport.Render("PDF");
+            return Imprimir(conteudo, parametros.Token, parametros.NomeImpressoraCupom, TipoComunicacao.Cupom).GetAwaiter().GetResult().Erro;
+        }
+
+        public async Task<Retorno> TransacaoTef(string Conteudo, string Token, string Caminho, int codUsuarios = 0)
         {
             try
             {
                 var Conexao = new Util.UI.SignalR.GerenciadorComunicacaoWeb(
                     Token, TipoComunicacao.TEF, Conteudo, Caminho, null, null);
-                var Retorno = await Conexao.Conecta();
+                // The user's code only names the TEF log lines; 0 writes none.
+                var Retorno = await Conexao.Conecta(codUsuarios);
                 if (Retorno.TipoComunicacao == TipoComunicacao.Erro)
                     return new Retorno { Erro = Retorno.Mensagem, Conteudo = string.Empty };
                 else

@@ -1,6 +1,7 @@
 #region Using
 using System.Collections.Generic;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Entidades;
+using Jalritor.ERP.Dominio.SignalR;
 #endregion
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Operacoes
 {

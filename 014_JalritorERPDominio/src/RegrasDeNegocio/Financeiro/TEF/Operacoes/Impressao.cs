@@ -3,6 +3,8 @@ using System.Collections.Generic;
 using System.Web.UI;
 using Microsoft.Reporting.WebForms;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Entidades;
+using Jalritor.ERP.Dominio.SignalR;
+using ReportViewer = Microsoft.Reporting.WebForms.ReportViewer;
 using Jalritor.NF_e;
 using Jalritor.Util;
 using Jalritor.Util.Report;

@@ -1,5 +1,6 @@
 #region Using
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Entidades;
+using Jalritor.ERP.Dominio.SignalR;
 using Jalritor.Util.UI.Mensagens.Exception;
 #endregion
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.Operacoes
