@@ -23,6 +23,7 @@ using Xunit;
 using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
 using RetornosPagamento = Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Retornos.Retornos;
 using TiposDesconto = Jalritor.Boleto.Cobranca.UtilBoleto.TiposDesconto;
+using Situacao = Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.SituacaoLancamento;
 
 namespace Jalritor.ERP.Dominio.Tests
 {
@@ -50,7 +51,8 @@ namespace Jalritor.ERP.Dominio.Tests
             using (var db = Abrir())
             {
                 foreach (var tabela in new[] { typeof(TAB_Bancos), typeof(TAB_FinanceiroTitulos), typeof(TAB_FinanceiroOcorrencias),
-                    typeof(TAB_FinanceiroTitulosPagamentosRetornos), typeof(TAB_FinanceiroTitulosCentrosCusto), typeof(TAB_FinanceiroTitulosCobranca), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
+                    typeof(TAB_FinanceiroTitulosPagamentosRetornos), typeof(TAB_FinanceiroTitulosCentrosCusto), typeof(TAB_FinanceiroTitulosCobranca), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria),
+                    typeof(TAB_FinanceiroBancosCaixa), typeof(TAB_FinanceiroBancosCaixaExtratos), typeof(TAB_FinanceiroBancosCaixaExtratosConciliacao), typeof(TAB_ContabilidadePlanoContas), typeof(TAB_FinanceiroTitulosPagamentos) })
                     CriarTabela(db, tabela);
             }
         }
@@ -172,6 +174,52 @@ namespace Jalritor.ERP.Dominio.Tests
 
             Assert.Contains("120-1", erro.Message);
             Assert.DoesNotContain("131-2", erro.Message);
+        }
+
+        [Fact]
+        public void ConciliacaoBancariaDoPeriodoMostraConciliadoSugestaoESaldoDoDia()
+        {
+            var dia = new DateTime(2024, 5, 6);
+            int codBancos, codExtratoPago, codBancoPago, codExtratoRecebido, codBancoRecebido;
+            using (var db = Abrir())
+            {
+                var banco = new TAB_Bancos { Descricao = "Conta movimento", NumeroBanco = 1 };
+                db.TAB_Bancos.Add(banco);
+                db.SaveChanges();
+                codBancos = banco.Cod;
+
+                var extratoPago = new TAB_FinanceiroBancosCaixaExtratos { CodBancos = codBancos, Data = dia, Historico = "PAGTO FORNECEDOR", Documento = "991", Valor = -150m };
+                var extratoRecebido = new TAB_FinanceiroBancosCaixaExtratos { CodBancos = codBancos, Data = dia, Historico = "TED RECEBIDA", Documento = "992", Valor = 80m };
+                var bancoPago = new TAB_FinanceiroBancosCaixa { CodBancos = codBancos, Data = dia, Tipo = false, Numero = "NF 10", Historico = "Pagamento NF 10", Valor = 150m };
+                var bancoRecebido = new TAB_FinanceiroBancosCaixa { CodBancos = codBancos, Data = dia, Tipo = true, Numero = "REC 5", Historico = "Recebimento cliente", Valor = 80m };
+                db.TAB_FinanceiroBancosCaixaExtratos.Add(extratoPago);
+                db.TAB_FinanceiroBancosCaixaExtratos.Add(extratoRecebido);
+                db.TAB_FinanceiroBancosCaixa.Add(bancoPago);
+                db.TAB_FinanceiroBancosCaixa.Add(bancoRecebido);
+                db.SaveChanges();
+                codExtratoPago = extratoPago.Cod; codBancoPago = bancoPago.Cod; codExtratoRecebido = extratoRecebido.Cod; codBancoRecebido = bancoRecebido.Cod;
+
+                db.TAB_FinanceiroBancosCaixaExtratosConciliacao.Add(new TAB_FinanceiroBancosCaixaExtratosConciliacao { CodFinanceiroBancosCaixa = codBancoPago, CodFinanceiroBancosCaixaExtratos = codExtratoPago });
+                db.SaveChanges();
+            }
+
+            List<Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.MV_ConsultaConciliacaoBancaria> linhas;
+            using (var db = Abrir())
+                linhas = new Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.ConciliacaoBancaria(null, db)
+                    .RetornaDadosTela(new Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.FiltrosConciliacaoBancaria { CodBancos = codBancos, DataInicial = dia, DataFinal = dia });
+
+            var conciliado = linhas.Single(l => l.CodLancamentoExtrato == codExtratoPago);
+            Assert.Equal(codBancoPago, conciliado.CodLancamentoBanco);
+            Assert.Equal(Situacao.Conciliado, conciliado.SituacaoLancamento);
+
+            var sugerido = linhas.Single(l => l.CodLancamentoExtrato == codExtratoRecebido);
+            Assert.Equal(codBancoRecebido, sugerido.CodLancamentoBanco);
+            Assert.Equal(Situacao.Recomendacao, sugerido.SituacaoLancamento);
+
+            var saldo = linhas.Last();
+            Assert.Equal("S", saldo.SaldoDia);
+            Assert.Equal(saldo.ValorLancamentoExtrato, saldo.ValorLancamentoBanco);
+            Assert.Equal(Situacao.SaldoDiaIgual, saldo.SituacaoLancamento);
         }
 
         /// <summary>
