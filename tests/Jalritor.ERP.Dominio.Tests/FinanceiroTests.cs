@@ -52,7 +52,8 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 foreach (var tabela in new[] { typeof(TAB_Bancos), typeof(TAB_FinanceiroTitulos), typeof(TAB_FinanceiroOcorrencias),
                     typeof(TAB_FinanceiroTitulosPagamentosRetornos), typeof(TAB_FinanceiroTitulosCentrosCusto), typeof(TAB_FinanceiroTitulosCobranca), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria),
-                    typeof(TAB_FinanceiroBancosCaixa), typeof(TAB_FinanceiroBancosCaixaExtratos), typeof(TAB_FinanceiroBancosCaixaExtratosConciliacao), typeof(TAB_ContabilidadePlanoContas), typeof(TAB_FinanceiroTitulosPagamentos) })
+                    typeof(TAB_FinanceiroBancosCaixa), typeof(TAB_FinanceiroBancosCaixaExtratos), typeof(TAB_FinanceiroBancosCaixaExtratosConciliacao), typeof(TAB_ContabilidadePlanoContas), typeof(TAB_FinanceiroTitulosPagamentos),
+                    typeof(TAB_NotasFormasPagamento), typeof(TAB_BandeirasCartao), typeof(TAB_Usuarios), typeof(TAB_Empresas), typeof(TAB_GerenciadoresComunicacaoWeb) })
                     CriarTabela(db, tabela);
             }
         }
@@ -220,6 +221,42 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Equal("S", saldo.SaldoDia);
             Assert.Equal(saldo.ValorLancamentoExtrato, saldo.ValorLancamentoBanco);
             Assert.Equal(Situacao.SaldoDiaIgual, saldo.SituacaoLancamento);
+        }
+
+        [Fact]
+        public void PagamentoTEFExcluidoDaVendaAbertaLevaTodasAsParcelasDoMesmoNSU()
+        {
+            int parcela1, parcela2, outroCartao;
+            using (var db = Abrir())
+            {
+                var bandeira = new TAB_BandeirasCartao { UtilizaTEF = true };
+                db.TAB_BandeirasCartao.Add(bandeira);
+                db.SaveChanges();
+
+                Func<string, decimal, TAB_NotasFormasPagamento> cartao = (nsu, valor) => new TAB_NotasFormasPagamento
+                {
+                    CodUsuarios = 1, Tipo = (byte)Jalritor.Util.FormaPagamento.Cartao, CodBandeirasCartao = bandeira.Cod, Valor = valor,
+                    TransacaoTEF = true, TEFConfirmado = false, NSUCartao = nsu, TEFRedeAdquirente = "REDE", TEFDataTransacao = new DateTime(2024, 5, 6), TEFHoraTransacao = "101500"
+                };
+                var p1 = cartao("123456", 60m);
+                var p2 = cartao("123456", 40m);
+                var outro = cartao("999001", 25m);
+                db.TAB_NotasFormasPagamento.Add(p1);
+                db.TAB_NotasFormasPagamento.Add(p2);
+                db.TAB_NotasFormasPagamento.Add(outro);
+                db.SaveChanges();
+                parcela1 = p1.Cod; parcela2 = p2.Cod; outroCartao = outro.Cod;
+            }
+
+            using (var db = Abrir())
+                new Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.TEFNota(db, 1).ExcluirTransacao(parcela1, false);
+
+            using (var db = Abrir())
+            {
+                Assert.False(db.TAB_NotasFormasPagamento.Any(f => f.Cod == parcela1 || f.Cod == parcela2));
+                var restante = db.TAB_NotasFormasPagamento.Single(f => f.Cod == outroCartao);
+                Assert.True(restante.TEFConfirmado);
+            }
         }
 
         /// <summary>

@@ -207,7 +207,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF
         private List<TAB_NotasFormasPagamento> ConsultaFormasPagamentoNota(bool transacaoTEF, string NSUCartao)
         {
             var dml = new PesquisaPendentesUsuario(this._db);
-            return dml.RetornaFormasDePagamentoPendenteUsuario(Util.FormaPagamento.CartaoCredito, transacaoTEF, NSUCartao);
+            return dml.RetornaFormasDePagamentoPendenteUsuario(Util.FormaPagamento.Cartao, transacaoTEF, NSUCartao);
         }
 
         private List<TAB_NotasFormasPagamento> PopulaFormasPagamento(List<TAB_NotasFormasPagamento> formasPagamentos)
@@ -219,7 +219,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF
             else
             {
                 // A row with no brand is compared as brand code 0.
-                var idTipoCartao = EnumHelper.RetornaIdDoEnumerado<Util.FormaPagamento>(Util.FormaPagamento.CartaoCredito);
+                var idTipoCartao = EnumHelper.RetornaIdDoEnumerado<Util.FormaPagamento>(Util.FormaPagamento.Cartao);
 
                 formasPagamentos = formasPagamentos.Where(x => (int?)x.Tipo == idTipoCartao).ToList();
 
