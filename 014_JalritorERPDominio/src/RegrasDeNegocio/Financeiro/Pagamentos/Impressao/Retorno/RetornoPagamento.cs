@@ -28,9 +28,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.R
         {
             ReportViewer retorno = new ReportViewer();
             retorno.ReportDefinition = Rec_RetornoPagamento.RetornoPagamento;
-            // Rows are loaded at print time from the stored return for CodBanco, not passed in by
-            // the caller as in the remittance report.
-            retorno.ReportDataSource.Add(new ReportDataSource("MV_RetornoPagamento", new Pagamentos.RetornoPagamento(null).CarregaRetornoImpressao(filtros.CodBanco)));
+            // Rows are loaded at print time from the return loaded for the bank CodBanco, not
+            // passed in by the caller as in the remittance report.
+            retorno.ReportDataSource.Add(new ReportDataSource("MV_RetornoPagamento", new Retornos.Retornos(new IntegracoesBancarias.Entidades.MV_Filtros(), db).CarregaRetornoImpressao(db.TAB_Bancos.Find(filtros.CodBanco))));
             retorno.ReportParameter.Add("Banco", filtros.Banco);
             retorno.CodEmpresaLogo = filtros.CodEmpresas;
             retorno.ModoImpressao = Util.ModoImpressao.PDF;
