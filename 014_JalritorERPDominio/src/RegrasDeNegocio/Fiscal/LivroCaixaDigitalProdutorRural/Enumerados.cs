@@ -1,0 +1,36 @@
+using System.ComponentModel;
+
+namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.LivroCaixaDigitalProdutorRural
+{
+    /// <summary>
+    /// Enums of the rural producer's digital cash book (LCDPR), referenced as Enumerados.Name.
+    /// Each Description attribute holds the display text.
+    /// </summary>
+    public class Enumerados
+    {
+        /// <summary>
+        /// How a rural property is run (record 0040, TIPO_EXPLORACAO); the value is the code the
+        /// book's file carries.
+        /// </summary>
+        public enum TipoExploracao
+        {
+            [Description("Exploração individual")]
+            ExploracaoIndividual = 1,
+
+            [Description("Condomínio")]
+            Condominio = 2,
+
+            [Description("Imóvel arrendado")]
+            ImovelArrendado = 3,
+
+            [Description("Parceria")]
+            Parceria = 4,
+
+            [Description("Comodato")]
+            Comodato = 5,
+
+            [Description("Outros")]
+            Outros = 6
+        }
+    }
+}
