@@ -248,10 +248,12 @@ namespace SqlServerStandIn
         {
             SqlType best = null;
             int whole = 0, scale = 0;   // digits before and after the point a decimal result must hold
+            int texto = 0;              // the longest string branch (-1: max), which a string result holds
             foreach (var e in es)
             {
                 var t = Infer(e);
                 if (t == null) continue;
+                if (t.IsString && texto >= 0) texto = t.Length < 0 ? -1 : Math.Max(texto, t.Length);
                 if (t.IsExactNumeric || t.IsInteger || t.Name == "bit")
                 {
                     int sc = t.Name == "decimal" || t.Name == "numeric" ? t.Scale : t.Name.EndsWith("money") ? 4 : 0;
@@ -262,6 +264,7 @@ namespace SqlServerStandIn
                 else if (t.Precedence == best.Precedence && t.IsString && (t.Length < 0 || (best.Length >= 0 && t.Length > best.Length))) best = t;
             }
             if (best != null && (best.Name == "decimal" || best.Name == "numeric")) return SqlType.Decimal(Math.Min(38, whole + scale), scale);
+            if (best != null && best.IsString && best.Length >= 0 && (texto < 0 || texto > best.Length)) return new SqlType(best.Name, texto);
             return best;
         }
 
