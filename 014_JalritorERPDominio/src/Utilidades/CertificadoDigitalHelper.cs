@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Security.Cryptography;
 using System.Security.Cryptography.X509Certificates;
 using System.Web;
@@ -19,13 +20,27 @@ namespace Jalritor.ERP.Dominio
         /// The certificate of the company, opened with its password; null when the file is missing
         /// or the password does not open it. incluirChave keeps the private key usable for signing
         /// requests (client certificates of bank APIs, signed events). Unless
-        /// ignorarVerificacaoDeValidade is set, an expired certificate is refused.
+        /// ignorarVerificacaoDeValidade is set, an expired certificate is refused. With
+        /// usarCertificadoMatriz the certificate (and password) of the company's head office is
+        /// used, when it has one.
         /// </summary>
-        public static X509Certificate2 Retorna(int codEmpresa, string senha, bool incluirChave = false, bool ignorarVerificacaoDeValidade = false)
+        public static X509Certificate2 Retorna(int codEmpresa, string senha, bool incluirChave = false, bool ignorarVerificacaoDeValidade = false, bool usarCertificadoMatriz = false)
         {
             int codigoCliente;
             using (var db = new DataBaseEntities())
+            {
                 codigoCliente = db.ConfGeral.CodigoCliente.GetValueOrDefault();
+                if (usarCertificadoMatriz)
+                {
+                    var matriz = db.TAB_Empresas.Where(e => e.Cod == codEmpresa && e.CodMatriz != null)
+                                                .Select(e => new { Cod = e.CodMatriz.Value }).FirstOrDefault();
+                    if (matriz != null)
+                    {
+                        codEmpresa = matriz.Cod;
+                        senha = db.TAB_Empresas.Where(e => e.Cod == codEmpresa).Select(e => e.SenhaCertificadoDigital).FirstOrDefault();
+                    }
+                }
+            }
 
             string caminho = CaminhoFisico(new PathCliente(codigoCliente).CertificadoDigital(codEmpresa));
 

@@ -201,7 +201,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento
             codInter25.Code = Cod;
             codInter25.BarHeight = 48f;
             codInter25.N = 3;
-            Bitmap imagem = new Bitmap(codInter25.CreateDrawingImage(Color.Black, Color.White)); //Muda a cor da imagem. No caso, preto e branco
+            Bitmap imagem = new Bitmap(new MemoryStream(SkiaSharp.SKImage.FromBitmap(codInter25.CreateDrawingImage(Color.Black, Color.White)).Encode(SkiaSharp.SKEncodedImageFormat.Png, 100).ToArray())); //Muda a cor da imagem. No caso, preto e branco
             MemoryStream ms = new MemoryStream();
             imagem.Save(ms, ImageFormat.Png);
             byte[] msBytes = ms.ToArray();

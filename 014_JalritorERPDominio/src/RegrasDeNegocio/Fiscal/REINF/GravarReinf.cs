@@ -31,7 +31,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
         /// Unlike Atualizar, nothing is saved here unless persisteEntidade is true, so the caller
         /// must call SaveChanges on the same context.
         /// </summary>
-        public TAB_Reinf Gravar(Reinf reinf, Boolean excluirRegistroComRetornoErro = true, Boolean persisteEntidade = false)
+        public TAB_Reinf Gravar(Entidades.Reinf reinf, Boolean excluirRegistroComRetornoErro = true, Boolean persisteEntidade = false)
         {
             try
             {

@@ -141,7 +141,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                     // removing send normally.
                     var consultarLote = (tipo == TipoInformacaoContribuinte.ConsultarContribuinte) ? true : false;
                     InfoContribuinte infoContribuinte = new InfoContribuinte();
-                    infoContribuinte.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, empresaPasso.UsarCertificadoMatrizReinf), consultarLote);
+                    infoContribuinte.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, usarCertificadoMatriz: empresaPasso.UsarCertificadoMatrizReinf), consultarLote);
 
                     // The protocol is stored after every send. The return is recorded only when a
                     // reason came back, and its flag is true unless the user chose to keep
@@ -243,7 +243,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                         GravarReinf(reinf);
 
                         TomadorServicos tomadorServicos = new TomadorServicos();
-                        tomadorServicos.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, empresaPasso.UsarCertificadoMatrizReinf));
+                        tomadorServicos.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, usarCertificadoMatriz: empresaPasso.UsarCertificadoMatrizReinf));
                         AtualizaProtocoloLoteEnvio(reinf, true);
                         if (!string.IsNullOrEmpty(reinf.Motivo))
                         {
@@ -322,7 +322,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                         GravarReinf(reinf);
 
                         PrestadorServicos prestadorServicos = new PrestadorServicos();
-                        prestadorServicos.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, empresaPasso.UsarCertificadoMatrizReinf));
+                        prestadorServicos.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, usarCertificadoMatriz: empresaPasso.UsarCertificadoMatrizReinf));
                         AtualizaProtocoloLoteEnvio(reinf, true);
                         if (!string.IsNullOrEmpty(reinf.Motivo))
                         {
@@ -372,7 +372,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                     GravarReinf(reinf);
 
                     InfoComercializacaoProdutorRural comercializacaoProdutorRuralInfo = new InfoComercializacaoProdutorRural();
-                    comercializacaoProdutorRuralInfo.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, empresaPasso.UsarCertificadoMatrizReinf));
+                    comercializacaoProdutorRuralInfo.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, usarCertificadoMatriz: empresaPasso.UsarCertificadoMatrizReinf));
 
                     AtualizaProtocoloLoteEnvio(reinf, true);
                     if (!string.IsNullOrEmpty(reinf.Motivo))
@@ -458,7 +458,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
 
                                 // "S" is sent only for payroll-based contribution; every other
                                 // type sends an empty string.
-                                if (item.TipoContribuicaoPrevidenciaria == TipoTributacaoContribuicaoPrevidenciaria.PorFolhaPagamento)
+                                if (item.TipoContribuicaoPrevidenciaria == TipoTributacaoContribuicaoPrevidenciaria.FolhaPagamento)
                                 {
                                     aquisicaoProdutorRural.indicadorContribuicaoFolhaPagamento = "S";
                                 }
@@ -491,7 +491,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                             GravarReinf(reinf2);
 
                             InfoAquisicaoProdutorRural aquisicaoProdutorRuralInfo = new InfoAquisicaoProdutorRural();
-                            aquisicaoProdutorRuralInfo.EnviarEvento(reinf2, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, empresaPasso.UsarCertificadoMatrizReinf));
+                            aquisicaoProdutorRuralInfo.EnviarEvento(reinf2, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, usarCertificadoMatriz: empresaPasso.UsarCertificadoMatrizReinf));
 
                             AtualizaProtocoloLoteEnvio(reinf2, true);
                             if (!string.IsNullOrEmpty(reinf2.Motivo))
@@ -532,7 +532,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                     GravarReinf(reinf);
 
                     Abertura eventoAbertura = new Abertura();
-                    eventoAbertura.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, empresaPasso.UsarCertificadoMatrizReinf));
+                    eventoAbertura.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, usarCertificadoMatriz: empresaPasso.UsarCertificadoMatrizReinf));
 
                     AtualizaProtocoloLoteEnvio(reinf, true);
                     if (!string.IsNullOrEmpty(reinf.Motivo))
@@ -590,7 +590,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                     GravarReinf(reinf);
 
                     Fechamento fechamento = new Fechamento();
-                    fechamento.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, empresaPasso.UsarCertificadoMatrizReinf));
+                    fechamento.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, usarCertificadoMatriz: empresaPasso.UsarCertificadoMatrizReinf));
                     AtualizaProtocoloLoteEnvio(reinf, true);
                     if (!string.IsNullOrEmpty(reinf.Motivo))
                     {
@@ -642,7 +642,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                         GravarReinf(reinf);
 
                         PagamentoBeneficiarioPessoaFisica pagBeneficiarioCpf = new PagamentoBeneficiarioPessoaFisica();
-                        pagBeneficiarioCpf.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, empresaPasso.UsarCertificadoMatrizReinf));
+                        pagBeneficiarioCpf.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, usarCertificadoMatriz: empresaPasso.UsarCertificadoMatrizReinf));
                         AtualizaProtocoloLoteEnvio(reinf, true);
                         if (!string.IsNullOrEmpty(reinf.Motivo))
                         {
@@ -691,7 +691,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                         GravarReinf(reinf);
 
                         PagamentoBeneficiarioPessoaJuridica pagBeneficiarioCnpj = new PagamentoBeneficiarioPessoaJuridica();
-                        pagBeneficiarioCnpj.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, empresaPasso.UsarCertificadoMatrizReinf));
+                        pagBeneficiarioCnpj.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, usarCertificadoMatriz: empresaPasso.UsarCertificadoMatrizReinf));
                         AtualizaProtocoloLoteEnvio(reinf, true);
                         if (!string.IsNullOrEmpty(reinf.Motivo))
                         {
@@ -726,7 +726,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                     GravarReinf(reinf);
 
                     AberturaFechamentoR4000 evento4099 = new AberturaFechamentoR4000();
-                    evento4099.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, empresaPasso.UsarCertificadoMatrizReinf));
+                    evento4099.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, usarCertificadoMatriz: empresaPasso.UsarCertificadoMatrizReinf));
                     AtualizaProtocoloLoteEnvio(reinf, true);
                     if (!string.IsNullOrEmpty(reinf.Motivo))
                     {
@@ -762,7 +762,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                     GravarReinf(reinf);
 
                     Exclusao evento9099 = new Exclusao();
-                    evento9099.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, empresaPasso.UsarCertificadoMatrizReinf));
+                    evento9099.EnviarEvento(reinf, CertificadoDigitalHelper.Retorna(empresaPasso.Cod, empresaPasso.SenhaCertificado, true, usarCertificadoMatriz: empresaPasso.UsarCertificadoMatrizReinf));
                     AtualizaProtocoloLoteEnvio(reinf, true);
                     if (!string.IsNullOrEmpty(reinf.Motivo))
                     {

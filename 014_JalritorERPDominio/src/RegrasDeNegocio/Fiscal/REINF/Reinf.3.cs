@@ -76,11 +76,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                 else if (evtReinf.evento == "2055")
                 {
                     evtReinf.periodoApuracao = tabReinf.PeriodoApuracao;
-                    evtReinf.tipoInscricaoEstabelecimento = ConversorHelper.Byte(emp.TipoPessoa.GetValueOrDefault() ? (int)UtilReinf.TipoInscricaoAdquirente.CNPJ : (int)UtilReinf.TipoInscricaoAdquirente.CAEPF);
+                    evtReinf.tipoInscricaoEstabelecimento = ConversorHelper.Byte(emp.TipoPessoa.GetValueOrDefault() ? (int)TipoInscricaoAdquirente.CNPJ : (int)TipoInscricaoAdquirente.CAEPF);
                     evtReinf.numeroInscricaoEstabelecimento = emp.TipoPessoa.GetValueOrDefault() ? emp.CNPJ : emp.NumeroCAEPF;
                     // A producer number longer than 11 characters is treated as a CNPJ, so 14
                     // digits gives CNPJ and 11 digits gives CPF. A null number throws.
-                    evtReinf.tipoInscricaoProdutor = ConversorHelper.Byte(tabReinf.InscricaoProdutor.Length > 11 ? (int)UtilReinf.TipoInscricaoProdutor.CNPJ : (int)UtilReinf.TipoInscricaoProdutor.CPF);
+                    evtReinf.tipoInscricaoProdutor = ConversorHelper.Byte(tabReinf.InscricaoProdutor.Length > 11 ? (int)TipoInscricaoProdutor.CNPJ : (int)TipoInscricaoProdutor.CPF);
                     evtReinf.numeroInscricaoProdutor = tabReinf.InscricaoProdutor;
                 }
                 else  if (evtReinf.evento == "2098")
