@@ -100,6 +100,17 @@ namespace Jalritor.Integracoes.Agrotoxicos
             }
         }
 
+        /// <summary>
+        /// Only SISDEV keeps a list of application types (its prescriptions send one per diagnosis).
+        /// </summary>
+        public List<TipoAplicacao> RetornaTiposAplicacoes()
+        {
+            if (_configuracoes.TipoIntegracao != Enumerados.TipoIntegracao.SISDEV)
+                throw NaoDisponivel();
+
+            return new SISDEV.TiposAplicacoes.IntegrarTiposAplicacoes(ConfiguracoesSISDEV()).RetornaTiposAplicacoes();
+        }
+
         public List<CategoriaSementes> RetornaCategoriaSementes()
         {
             if (_configuracoes.TipoIntegracao != Enumerados.TipoIntegracao.SISDEV)

@@ -12,7 +12,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int? CodTipologia { get; set; }
 		public string Descricao { get; set; }
 		public string Estado { get; set; }
-		public int CodCidadeIBGE { get; set; }
+		public int? CodCidadeIBGE { get; set; }
 		public int CodEstadoIBGE { get; set; }
 		public string Lat { get; set; }
 		public string Lng { get; set; }
