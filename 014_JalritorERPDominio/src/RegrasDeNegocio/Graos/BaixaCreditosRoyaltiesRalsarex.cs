@@ -51,6 +51,26 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos
                     }).FirstOrDefault();
         }
 
+        /// <summary>
+        /// The CNPJ of the head office of the company holding cnpjEmpresa: the registered company
+        /// with the same CNPJ root (first 8 digits) and branch 0001; the company's own CNPJ when
+        /// none is registered.
+        /// </summary>
+        internal static string CNPJMatriz(DataBaseEntities db, string cnpjEmpresa)
+        {
+            string digitos = new string((cnpjEmpresa ?? "").Where(char.IsDigit).ToArray());
+            if (digitos.Length != 14)
+                return cnpjEmpresa;
+
+            foreach (string cnpj in db.TAB_Empresas.Select(emp => emp.CNPJ).ToList())
+            {
+                string outro = new string((cnpj ?? "").Where(char.IsDigit).ToArray());
+                if (outro.Length == 14 && outro.Substring(0, 8) == digitos.Substring(0, 8) && outro.Substring(8, 4) == "0001")
+                    return cnpj;
+            }
+            return cnpjEmpresa;
+        }
+
         public void VerificarStatusAutorizacaoFaturamentoItem(int codAutorizacaoFaturamentoItem,StatusBaixa statusBaixa, bool cancelarItem = false)
         {
             var verificaStatus = new VerificaStatusBaixaCreditosRoyaltiesRalsarexAutorizacaoFaturamento(_db);

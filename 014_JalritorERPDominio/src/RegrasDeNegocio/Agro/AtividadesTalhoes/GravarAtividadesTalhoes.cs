@@ -47,7 +47,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Agro.AtividadesTalhoes
                     entidadeAtividadeTalhao.CodAtividades = mvAtividadesTalhoes.CodAtividades;
                 }
 
-                entidadeAtividadeTalhao.CodTalhoes = mvAtividadesTalhoes.CodTalhoes;
+                entidadeAtividadeTalhao.CodTalhoes = mvAtividadesTalhoes.CodTalhoes ?? 0;
                 entidadeAtividadeTalhao.Area = mvAtividadesTalhoes.Area;
                
                 // Runs after the fields are copied, so validation sees the new values. For new
