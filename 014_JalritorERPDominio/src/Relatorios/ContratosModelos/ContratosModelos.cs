@@ -18,6 +18,7 @@ using System.Web.UI;
 namespace Jalritor.ERP.Dominio.Relatorios.ContratosModelos
 {
     using ReportViewer = Jalritor.ERP.Dominio.Relatorios.Impressao.ReportViewer;
+    using Graos = Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Graos;
     /// <summary>
     /// Fills one stored template from TAB_ContratosModelos with the data of one contract, grain
     /// CPR, power of attorney, order or invoice. This is done either by replacing bracketed tags in
@@ -142,7 +143,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.ContratosModelos
                 // For Word, the page-break tag becomes a CSS page-break div.
                 TrocaTag("[Quebra_Pagina]", "<div style='page-break-before:always'>&nbsp;</div>");
                 report = new GerarReport(_upp);
-                report.Gerar(_modeloContrato, GerarReport.Format.Word);
+                report.Gerar(_modeloContrato, GerarReport.Format.WORD);
             }
             else if (_modoImpressao.Equals("PDF"))
             {
@@ -161,12 +162,12 @@ namespace Jalritor.ERP.Dominio.Relatorios.ContratosModelos
         /// </summary>
         public byte[] GerarBytes()
         {
-            // Any mode other than WORD or PDF keeps Format.Other, and the template is passed on
-            // without page-break replacement.
-            GerarReport.Format formato = GerarReport.Format.Other;
+            // Any mode other than WORD or PDF keeps Format.HTML (the template as it is), and the
+            // template is passed on without page-break replacement.
+            GerarReport.Format formato = GerarReport.Format.HTML;
             if (_modoImpressao == "WORD")
             {
-                formato = GerarReport.Format.Word;
+                formato = GerarReport.Format.WORD;
                 // Replaces the lower-case spelling [quebra_pagina]. Replace is case-sensitive, so
                 // this and the [Quebra_Pagina] used elsewhere are different tags.
                 TrocaTag("[quebra_pagina]", "<div style='page-break-before:always'>&nbsp;</div>");

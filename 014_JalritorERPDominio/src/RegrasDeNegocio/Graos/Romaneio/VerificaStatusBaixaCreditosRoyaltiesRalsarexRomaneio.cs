@@ -127,7 +127,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Romaneio
         private List<MV_BaixaCreditosRoyaltiesRalsarexRomaneio> BuscaListaRomaneios()
         {
             return (from romaneios in _db.TAB_Romaneios
-                    where (romaneios.Status == (byte)Graos.Romaneio.Entidades.TAB_Status_Romaneios.Aprovado || romaneios.Status == (byte)Graos.Romaneio.Entidades.TAB_Status_Romaneios.Reprovado && romaneios.StatusBaixaCreditosRoyaltiesRalsarex == (byte)Status.SemRegistro || romaneios.StatusBaixaCreditosRoyaltiesRalsarex == (byte)Status.ParaBaixar || romaneios.Status == (byte)Graos.Romaneio.Entidades.TAB_Status_Romaneios.Cancelado && romaneios.StatusBaixaCreditosRoyaltiesRalsarex != (byte)Status.Cancelado) && romaneios.RegistrarBaixaCreditosRoyaltiesRalsarex == true
+                    where (romaneios.Status == (byte)Romaneio.Entidades.TAB_Status_Romaneios.Aprovado || romaneios.Status == (byte)Romaneio.Entidades.TAB_Status_Romaneios.Reprovado && romaneios.StatusBaixaCreditosRoyaltiesRalsarex == (byte)Status.SemRegistro || romaneios.StatusBaixaCreditosRoyaltiesRalsarex == (byte)Status.ParaBaixar || romaneios.Status == (byte)Romaneio.Entidades.TAB_Status_Romaneios.Cancelado && romaneios.StatusBaixaCreditosRoyaltiesRalsarex != (byte)Status.Cancelado) && romaneios.RegistrarBaixaCreditosRoyaltiesRalsarex == true
                     select new MV_BaixaCreditosRoyaltiesRalsarexRomaneio
                     {
                         Cod = romaneios.Cod,

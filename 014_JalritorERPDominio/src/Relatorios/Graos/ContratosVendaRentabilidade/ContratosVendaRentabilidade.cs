@@ -151,9 +151,9 @@ namespace Jalritor.ERP.Dominio.Relatorios.Graos.ContratosVendaRentabilidade
             if (filtros.Safra > 0)
                 p = p.And(x => x.Safra.Equals(filtros.Safra.ToString()));
 
-            // Dates filter only for Lancamento (issue date) or Vencimento (due date), and both
+            // Dates filter only for DataEmissao (issue date) or DataVencimento (due date), and both
             // bounds are inclusive. Any other TipoData ignores the dates.
-            if (filtros.TipoData == TipoData.Lancamento)
+            if (filtros.TipoData == TipoData.DataEmissao)
             {
                 if (filtros.DataInicial != null)
                     p = p.And(x => x.DataEmissao >= filtros.DataInicial);
@@ -162,7 +162,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Graos.ContratosVendaRentabilidade
                     p = p.And(x => x.DataEmissao <= filtros.DataFinal);
             }
 
-            if (filtros.TipoData == TipoData.Vencimento)
+            if (filtros.TipoData == TipoData.DataVencimento)
             {
                 if (filtros.DataInicial != null)
                     p = p.And(x => x.DataVencimento >= filtros.DataInicial);
@@ -210,7 +210,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Graos.ContratosVendaRentabilidade
                 AdicionaFiltro("Período:", string.Format("{0} a {1}", filtros.DataInicial.Data(), filtros.DataFinal.Data()));
 
             // The date type is shown only when a date bound was given.
-            if ((filtros.TipoData == TipoData.Lancamento || filtros.TipoData == TipoData.Vencimento) &&
+            if ((filtros.TipoData == TipoData.DataEmissao || filtros.TipoData == TipoData.DataVencimento) &&
                 (filtros.DataInicial != null || filtros.DataFinal != null))
             {
                 AdicionaFiltro("Tipo de Data:", filtros.TipoData.ToString());
