@@ -1,7 +1,15 @@
+using System;
+using System.Collections.Generic;
 using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
+using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
 using System.Text.RegularExpressions;
+using System.Threading;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Romaneio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Frota.Rotas.Pontos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.DescontoImpureza;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.DescontoImpureza.Entidades;
@@ -38,6 +46,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_DescontosImpurezas') IS NULL CREATE TABLE TAB_DescontosImpurezas (Cod int IDENTITY(1,1) PRIMARY KEY, Descricao varchar(200) NULL, TipoImpureza tinyint NOT NULL, CodCulturasTipos int NOT NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('frota.TAB_Rotas_Pontos') IS NULL CREATE TABLE frota.TAB_Rotas_Pontos (Cod int IDENTITY(1,1) PRIMARY KEY, Latitude numeric(18,4) NULL, Longitude numeric(18,4) NULL, CodRotas int NOT NULL, CodCidades int NULL, Sequencia int NULL)");
                 CriarTabelas(db, "TAB_Produtos", "TAB_ProdutosGrupos", "TAB_Embalagens");
+                CriarTabelas(db, "TAB_Romaneios", "TAB_Empresas", "TAB_Clientes", "TAB_ConfiguradorGraos");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
             }
         }
@@ -121,6 +130,93 @@ namespace Jalritor.ERP.Dominio.Tests
                 var regra = new Embalagens(db);
                 Assert.True(regra.ValidarQuantidadePorIncompativelEmbalagem(codProduto, codEmbalagem, 61m));
                 Assert.False(regra.ValidarQuantidadePorIncompativelEmbalagem(codProduto, codEmbalagem, 75m));
+            }
+        }
+    
+        /// <summary>
+        /// Answers the royalty credit service's calls on 127.0.0.1 (the consumption post and the
+        /// status query), keeping the bodies it got, until disposed.
+        /// </summary>
+        private sealed class ServicoRoyalties : IDisposable
+        {
+            private readonly HttpListener _ouvinte = new HttpListener();
+            public readonly List<string> Requisicoes = new List<string>();
+            public string Url { get; }
+
+            public ServicoRoyalties(Func<string, string> resposta)
+            {
+                var socket = new TcpListener(IPAddress.Loopback, 0);
+                socket.Start();
+                int porta = ((IPEndPoint)socket.LocalEndpoint).Port;
+                socket.Stop();
+                Url = $"http://127.0.0.1:{porta}/";
+                _ouvinte.Prefixes.Add(Url);
+                _ouvinte.Start();
+                new Thread(() =>
+                {
+                    while (_ouvinte.IsListening)
+                    {
+                        HttpListenerContext contexto;
+                        try { contexto = _ouvinte.GetContext(); } catch { return; }
+                        string corpo;
+                        using (var leitor = new StreamReader(contexto.Request.InputStream, Encoding.UTF8)) corpo = leitor.ReadToEnd();
+                        string caminho = contexto.Request.HttpMethod + " " + contexto.Request.Url.AbsolutePath;
+                        lock (Requisicoes) Requisicoes.Add(caminho + " " + corpo);
+                        var bytes = Encoding.UTF8.GetBytes(resposta(caminho));
+                        contexto.Response.ContentType = "application/json";
+                        contexto.Response.ContentLength64 = bytes.Length;
+                        contexto.Response.OutputStream.Write(bytes, 0, bytes.Length);
+                        contexto.Response.Close();
+                    }
+                }) { IsBackground = true }.Start();
+            }
+
+            public void Dispose() => _ouvinte.Close();
+        }
+
+        [Fact]
+        public void RomaneioBaixaCreditosRoyaltiesDaMatrizEGuardaOStatusConfirmado()
+        {
+            using (var servico = new ServicoRoyalties(caminho => caminho.StartsWith("POST /consume")
+                ? "{\"status\":\"SUCCESS\",\"result\":\"BX-77\",\"message\":\"\"}"
+                : "{\"status\":\"SUCCESS\",\"result\":[{\"status\":\"REGISTERED\",\"quantity\":\"30000\",\"creation_date\":\"2026-03-10\"}]}"))
+            {
+                int codRomaneio;
+                using (var db = Abrir())
+                {
+                    db.Database.ExecuteSqlCommand("DELETE FROM TAB_ConfiguradorGraos");
+                    db.Set<TAB_ConfiguradorGraos>().Add(new TAB_ConfiguradorGraos { URLConsumoBaixaCreditosRoyaltiesRalsarex = servico.Url, AccessTokenBaixaCreditosRoyaltiesRalsarex = "token", UsuarioBaixaCreditosRoyaltiesRalsarex = "armazem" });
+                    var matriz = new TAB_Empresas { CNPJ = "44.555.666/0001-28" };
+                    var filial = new TAB_Empresas { CNPJ = "44.555.666/0003-90" };
+                    var produtor = new TAB_Clientes { Descricao = "PRODUTOR RURAL", CPF = "123.456.789-09" };
+                    db.Set<TAB_Empresas>().Add(matriz);
+                    db.Set<TAB_Empresas>().Add(filial);
+                    db.Set<TAB_Clientes>().Add(produtor);
+                    db.SaveChanges();
+                    var romaneio = new TAB_Romaneios { CodEmpresas = filial.Cod, CodClientes = produtor.Cod, CodProdutos = 1, Numero = 501, Safra = 2026, DataEmissao = DateTime.Today, PesoLiquido = 30000 };
+                    db.Set<TAB_Romaneios>().Add(romaneio);
+                    db.SaveChanges();
+                    codRomaneio = romaneio.Cod;
+                }
+
+                using (var db = Abrir())
+                    new BaixaCreditosRoyaltiesRalsarexRomaneio(db).Baixar(codRomaneio);
+
+                string consumo = servico.Requisicoes.First(r => r.StartsWith("POST /consume"));
+                Assert.Contains("\"partnerDocNumber\":\"44.555.666/0003-90\"", consumo);
+                Assert.Contains("\"matrixDocNumber\":\"44.555.666/0001-28\"", consumo);
+                Assert.Contains("\"growerDocNumber\":\"123.456.789-09\"", consumo);
+                Assert.Contains("\"qty\":30000", consumo);
+                Assert.Contains(servico.Requisicoes, r => r.StartsWith("GET /status/BX-77"));
+                using (var db = Abrir())
+                {
+                    var romaneio = db.TAB_Romaneios.Single(r => r.Cod == codRomaneio);
+                    Assert.Equal("BX-77", romaneio.IDBaixaCreditosRoyaltiesRalsarex);
+                    Assert.True(romaneio.RegistrarBaixaCreditosRoyaltiesRalsarex);
+                    Assert.Equal((byte)Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Status.ConfirmadoRegistro, romaneio.StatusBaixaCreditosRoyaltiesRalsarex);
+                    Assert.Equal(30000, romaneio.QuantidadeBaixaCreditosRoyaltiesRalsarex);
+                    Assert.Equal(new DateTime(2026, 3, 10), romaneio.DataBaixaCreditosRoyaltiesRalsarex);
+                }
             }
         }
     }
