@@ -32,7 +32,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros
 
            if (tabGeradorRelatoriosFiltrosParametros != null)
            {
-               var erpEnvioRelatoriosFiltrosParametros = new EnvioRelatoriosFiltrosParametros.ExcluirEnvioRelatoriosFiltrosParametros(_db);
+               var erpEnvioRelatoriosFiltrosParametros = new RotinasAutomaticas.EnvioRelatorios.EnvioRelatoriosFiltrosParametros.ExcluirEnvioRelatoriosFiltrosParametros(_db);
                erpEnvioRelatoriosFiltrosParametros.ExcluirFiltrosParametrosGeradorRelatorios(tabGeradorRelatoriosFiltrosParametros.Cod, true);
            }
 

@@ -66,7 +66,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
                 PDFMerge pdfMerge = new PDFMerge();
 
                 //Impressões sem exportação sempre sairão 1 via e 1 folha
-                if (mvImpressaoTela.ModoImpressao != Repositorio.ModelERP.GeradorRelatoriosModoImpressao.Exportacao)
+                if (mvImpressaoTela.ModoImpressao != ModoImpressao.Download)
                 {
                     QuantidadeDeVias = 1;
                     QuantidadePaginasFolha = 1;
@@ -94,7 +94,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
 
                     //caso não seja exportação ele sempre gerará no relatório 1 via
 
-                    if (mvImpressaoTela.ModoImpressao != Repositorio.ModelERP.GeradorRelatoriosModoImpressao.Exportacao)
+                    if (mvImpressaoTela.ModoImpressao != ModoImpressao.Download)
                     {
                         //aqui caso esteja desejando o retorno.                            
                         if (mvImpressaoTela.RetornarBytes)

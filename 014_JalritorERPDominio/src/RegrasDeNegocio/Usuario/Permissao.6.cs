@@ -71,6 +71,20 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
                    select b.Descricao;
         }
 
+        /// <summary>
+        /// Codes of the banks linked to the user, directly or through one of the user's groups. Zero
+        /// stands for the logged-in user.
+        /// </summary>
+        public List<int> BancosUsuario(int codUsuario = 0)
+        {
+            if (codUsuario == 0) codUsuario = _db.SessionUser.Cod;
+
+            return (from u in _db.TAB_UsuariosBancos
+                    where u.CodUsuarios == codUsuario
+                       || _db.TAB_UsuariosGruposUsuarios.Any(ug => ug.CodUsuarios == codUsuario && ug.CodUsuariosGrupos == u.CodUsuariosGrupos)
+                    select u.CodBancos).Distinct().ToList();
+        }
+
         public List<MV_Banco> BancosPermissoes(MV_BancosFiltros bancosFiltros)
         {
             var codUsuario = _db.SessionUser.Cod;

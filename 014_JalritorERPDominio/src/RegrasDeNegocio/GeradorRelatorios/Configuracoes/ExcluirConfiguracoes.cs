@@ -52,13 +52,16 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes
             /*número necessário para a exclusão do menu caso exista*/
             int codMenu = 1000000 + tabGeradorRelatorios.Cod;
 
+            // caso a finalidade seja gerar uma nova tela no menu na tela de impressões ele exclui o menu caso exista
+            // (read before the validation, which queues the versions for removal with the report)
+            bool possuiMenu = tabGeradorRelatorios.Finalidade == GeradorRelatoriosFinalidade.NovaTelaMenu && tabGeradorRelatorios.TAB_GeradorRelatoriosVersoes.Any(x =>( x.Status == StatusVersaoGeradorRelatorios.Producao || x.Status == StatusVersaoGeradorRelatorios.Homologacao));
+
             // Validation for deletion runs before Remove, so if it throws, nothing has been marked
             // for deletion.
             tabGeradorRelatorios.Validar(TipoDeValidacao.Exclusao, this._db);
             this._db.TAB_GeradorRelatorios.Remove(tabGeradorRelatorios);
 
-            // caso a finalidade seja gerar uma nova tela no menu na tela de impressões ele exclui o menu caso exista
-            if (tabGeradorRelatorios.Finalidade == GeradorRelatoriosFinalidade.NovaTelaMenu && tabGeradorRelatorios.TAB_GeradorRelatoriosVersoes.Any(x =>( x.Status == StatusVersaoGeradorRelatorios.Producao || x.Status == StatusVersaoGeradorRelatorios.Homologacao)))
+            if (possuiMenu)
             {
                 Menu menu = new Menu(this._db);
                 // The menu code uses the same one-million offset as RegistrarMenu, so this removes

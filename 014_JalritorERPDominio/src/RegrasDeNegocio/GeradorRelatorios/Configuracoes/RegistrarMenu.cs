@@ -79,7 +79,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes
                             Icone = string.Empty,
                             Imagem = string.Empty,
                             Mosaico = false,
-                            CodMenuTipo = tabGeradorRelatorios.CodMenuTipos.GetValueOrDefault(),
+                            CodMenuTipo = tabGeradorRelatorios.CodMenuTipos,
                             CodMenuSubTipo = tabGeradorRelatorios.CodMenuSubTipos
 
                         }, true);

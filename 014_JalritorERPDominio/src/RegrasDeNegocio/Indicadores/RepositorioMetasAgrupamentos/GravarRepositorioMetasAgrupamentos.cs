@@ -29,7 +29,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.RepositorioMetasAgrup
             {                
                 TAB_IndicadoresNewRepositorioMetasAgrupamentos repositorioMetasAgrupamentos = new TAB_IndicadoresNewRepositorioMetasAgrupamentos();
                 repositorioMetasAgrupamentos.TipoAgrupamento = novoRepositorioMetasAgrupamentos.TipoAgrupamento;
-                repositorioMetasAgrupamentos.CodIndicadoresNewRepositorioMetas = novoRepositorioMetasAgrupamentos.CodIndicadoresNewRepositorioMetas;
+                repositorioMetasAgrupamentos.CodIndicadoresNewRepositorioMetas = novoRepositorioMetasAgrupamentos.CodIndicadoresNewRepositorioMetas.GetValueOrDefault();
                 repositorioMetasAgrupamentos.FonteDados = novoRepositorioMetasAgrupamentos.FonteDados;
                 repositorioMetasAgrupamentos.Validar(TipoDeValidacao.Inclusao, db);
                 db.TAB_IndicadoresNewRepositorioMetasAgrupamentos.Add(repositorioMetasAgrupamentos);

@@ -1,0 +1,223 @@
+using System;
+using System.Data.Entity.Core.Metadata.Edm;
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.Linq;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Versoes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Versoes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.RepositorioMetasAgrupamentos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.RepositorioMetasAgrupamentos.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Util.UI.Mensagens.Exception;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// The report generator's configurations and versions, the combo box fillers and the grid
+    /// exports on the context over the SQL Server stand-in.
+    /// </summary>
+    public class ComponentesTests : IClassFixture<SqlServerStub>
+    {
+        private const string Banco = "ERPComponentes";
+
+        private readonly SqlServerStub _servidor;
+
+        public ComponentesTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = '" + Banco + "') CREATE DATABASE " + Banco, master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                foreach (var tabela in new[] { typeof(TAB_GeradorRelatorios), typeof(TAB_GeradorRelatoriosVersoes), typeof(TAB_GeradorRelatoriosSQLs),
+                    typeof(TAB_GeradorRelatoriosArquivos), typeof(TAB_GeradorRelatoriosArquivosSQLs), typeof(TAB_FiltrosParametrosPersonalizados),
+                    typeof(TAB_FiltrosParametrosPersonalizadosItens), typeof(TAB_NaturezaOperacaoGeradorRelatorios), typeof(TAB_Menu),
+                    typeof(TAB_UsuariosAcessos), typeof(TAB_IndicadoresNewRepositorioMetas), typeof(TAB_IndicadoresNewRepositorioMetasAgrupamentos), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
+                    CriarTabela(db, tabela);
+            }
+        }
+
+        private DataBaseEntities Abrir(int codUsuario = 1)
+        {
+            var db = new DataBaseEntities(_servidor.ConnectionString(Banco));
+            db.SessionUser = new SessionUser { Cod = codUsuario };
+            return db;
+        }
+
+        private static MV_Configuracoes NovaConfiguracao(string titulo, StatusVersaoGeradorRelatorios status) => new MV_Configuracoes
+        {
+            Titulo = titulo,
+            Descricao = "Vendas do mês por vendedor",
+            CodMenuTipos = 3,
+            Finalidade = GeradorRelatoriosFinalidade.NovaTelaMenu,
+            PaginasPorFolha = 1,
+            QuantidadeDeVias = 1,
+            Versao = new TAB_GeradorRelatoriosVersoes { Versao = 1, Status = status, CodUsuariosCriacao = 1, DataCriacao = new DateTime(2024, 5, 2), Texto = "Primeira" }
+        };
+
+        [Fact]
+        public void ConfiguracaoGravadaComVersaoEmProducaoGanhaSeuMenu()
+        {
+            int cod;
+            using (var db = Abrir())
+                cod = new GravarConfiguracoes(db).Gravar(NovaConfiguracao("Vendas por Vendedor", StatusVersaoGeradorRelatorios.Producao), true).Cod;
+
+            using (var db = Abrir())
+            {
+                var configuracao = db.TAB_GeradorRelatorios.Find(cod);
+                Assert.Equal(1, configuracao.CodUsuarios);
+                Assert.Equal(1, configuracao.TAB_GeradorRelatoriosVersoes.Single().Versao);
+
+                var menu = db.TAB_Menu.Find(1000000 + cod);
+                Assert.Equal("Vendas por Vendedor", menu.Descricao);
+                Assert.Equal("Relatório Vendas por Vendedor", menu.ToolTipTop);
+                Assert.Equal("RL_RelatoriosPersonalizados.aspx?TipoForm=" + cod, menu.PaginaChamar);
+                Assert.Equal(3, menu.CodMenuTipo);
+            }
+
+            using (var db = Abrir())
+                new ExcluirConfiguracoes(db).Excluir(cod);
+
+            using (var db = Abrir())
+            {
+                Assert.Null(db.TAB_GeradorRelatorios.Find(cod));
+                Assert.Null(db.TAB_Menu.Find(1000000 + cod));
+                Assert.False(db.TAB_GeradorRelatoriosVersoes.Any(v => v.CodGeradorRelatorios == cod));
+            }
+        }
+
+        [Fact]
+        public void RelatorioDeTelaExistenteSemTelaNaoEGravado()
+        {
+            var mv = NovaConfiguracao("Ficha", StatusVersaoGeradorRelatorios.Edicao);
+            mv.Finalidade = GeradorRelatoriosFinalidade.TelaMenuExistente;
+
+            using (var db = Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarConfiguracoes(db).Gravar(mv, true));
+                Assert.Contains("Tela/menu existente não informada.", erro.Message);
+            }
+        }
+
+        [Fact]
+        public void VersaoDeProducaoCopiadaComSeusSQLsArquivosEFiltros()
+        {
+            int cod;
+            using (var db = Abrir())
+            {
+                var configuracao = new GravarConfiguracoes(db).Gravar(NovaConfiguracao("Estoque", StatusVersaoGeradorRelatorios.Producao), true);
+                cod = configuracao.Cod;
+                var producao = configuracao.TAB_GeradorRelatoriosVersoes.Single();
+                var sql = new TAB_GeradorRelatoriosSQLs { Nome = "Produtos", SQLConsulta = "SELECT Cod FROM TAB_Produtos" };
+                var arquivo = new TAB_GeradorRelatoriosArquivos { Descricao = "Layout", ArquivoBytes = new byte[] { 1, 2, 3 } };
+                producao.TAB_GeradorRelatoriosSQLs.Add(sql);
+                producao.TAB_GeradorRelatoriosArquivos.Add(arquivo);
+                var filtro = new TAB_FiltrosParametrosPersonalizados { Nome = "$FiltroGrupo()", Descricao = "Grupo", Ordem = 1, Componente = ComponenteFiltrosParametros.Lista };
+                filtro.TAB_FiltrosParametrosPersonalizadosItens.Add(new TAB_FiltrosParametrosPersonalizadosItens { Descricao = "Grãos", Valor = "7" });
+                producao.TAB_FiltrosParametrosPersonalizados.Add(filtro);
+                db.SaveChanges();
+                db.TAB_GeradorRelatoriosArquivosSQLs.Add(new TAB_GeradorRelatoriosArquivosSQLs { CodGeradorRelatoriosSQLs = sql.Cod, CodGeradorRelatoriosArquivos = arquivo.Cod });
+                db.SaveChanges();
+            }
+
+            int codCopia;
+            using (var db = Abrir())
+                codCopia = new CopiarVersao(db).CopiarVersaoProducao(new MV_Versoes { CodGeradorRelatorios = cod }, false).Cod;
+
+            using (var db = Abrir())
+            {
+                var copia = db.TAB_GeradorRelatoriosVersoes.Find(codCopia);
+                Assert.Equal(cod, copia.CodGeradorRelatorios);
+                Assert.Equal(2, copia.Versao);
+                Assert.Equal(StatusVersaoGeradorRelatorios.Edicao, copia.Status);
+                Assert.Equal("Primeira", copia.Texto);
+
+                var sql = copia.TAB_GeradorRelatoriosSQLs.Single();
+                Assert.Equal("SELECT Cod FROM TAB_Produtos", sql.SQLConsulta);
+                var arquivo = copia.TAB_GeradorRelatoriosArquivos.Single();
+                Assert.Equal(new byte[] { 1, 2, 3 }, arquivo.ArquivoBytes);
+                Assert.True(db.TAB_GeradorRelatoriosArquivosSQLs.Any(l => l.CodGeradorRelatoriosSQLs == sql.Cod && l.CodGeradorRelatoriosArquivos == arquivo.Cod));
+                Assert.Equal("7", copia.TAB_FiltrosParametrosPersonalizados.Single().TAB_FiltrosParametrosPersonalizadosItens.Single().Valor);
+
+                // The production version keeps its own rows.
+                Assert.Equal(2, db.TAB_GeradorRelatoriosSQLs.Count(s => s.TAB_GeradorRelatoriosVersoes.CodGeradorRelatorios == cod));
+            }
+        }
+
+        [Fact]
+        public void CopiaPendenteFicaComOUsuarioSemRelatorio()
+        {
+            // Another user, whose pending version no other test's new report adopts.
+            int cod;
+            using (var db = Abrir(2))
+                cod = new GravarConfiguracoes(db).Gravar(NovaConfiguracao("Compras", StatusVersaoGeradorRelatorios.Producao), true).Cod;
+
+            using (var db = Abrir(2))
+            {
+                var copia = new CopiarVersao(db).CopiarVersaoProducao(new MV_Versoes { CodGeradorRelatorios = cod, Texto = "Ajuste" }, true);
+                Assert.Null(copia.CodGeradorRelatorios);
+                Assert.Equal("Ajuste", copia.Texto);
+                Assert.Contains(new PesquisarVersao(db).PesquisarVersoesPendentesUsuario(2), v => v.Cod == copia.Cod);
+            }
+        }
+
+        [Fact]
+        public void AgrupamentoDoRepositorioDeMetasLidoPeloEnumeradoDaSuaFonte()
+        {
+            int codRepositorio;
+            using (var db = Abrir())
+            {
+                var repositorio = new TAB_IndicadoresNewRepositorioMetas();
+                db.TAB_IndicadoresNewRepositorioMetas.Add(repositorio);
+                db.SaveChanges();
+                codRepositorio = repositorio.Cod;
+
+                var mv = new MV_RepositorioMetasAgrupamentos { CodIndicadoresNewRepositorioMetas = codRepositorio, FonteDados = FonteDados.NotasValor, TipoAgrupamento = (int)AgrupamentoIndicadorNotas.DataEmissaoMes };
+                new GravarRepositorioMetasAgrupamentos(db).Gravar(mv, FonteDados.NotasValor);
+                Assert.Throws<RegraDeNegocioException>(() => new GravarRepositorioMetasAgrupamentos(db).Gravar(mv, FonteDados.NotasValor));
+            }
+
+            using (var db = Abrir())
+            {
+                var agrupamento = new ConsultarRepositorioMetasAgrupamentos(db).CarregarDados(codRepositorio).Single();
+                Assert.Equal(FonteDados.NotasValor, agrupamento.FonteDados);
+                Assert.Equal("Data de Emissão - Mês", agrupamento.Descricao);
+            }
+        }
+
+        private static void CriarTabela(DataBaseEntities db, Type entidade)
+        {
+            var metadados = ((IObjectContextAdapter)db).ObjectContext.MetadataWorkspace;
+            var conjunto = metadados.GetItems<EntityContainer>(DataSpace.SSpace).Single().BaseEntitySets.OfType<EntitySet>()
+                .Single(s => s.ElementType.Name == entidade.Name || s.Table == entidade.Name);
+            string tabela = "[" + (conjunto.Schema ?? "dbo") + "].[" + (conjunto.Table ?? conjunto.Name) + "]";
+            var chave = conjunto.ElementType.KeyMembers.Select(k => k.Name).ToList();
+
+            var colunas = conjunto.ElementType.Properties.Select(p =>
+            {
+                string tipo = p.TypeName;
+                if (tipo.EndsWith("(max)")) { }
+                else if (p.MaxLength.HasValue) tipo += "(" + p.MaxLength + ")";
+                else if (p.IsMaxLength) tipo += "(max)";
+                else if (tipo == "decimal" || tipo == "numeric") tipo += "(" + (p.Precision ?? 18) + "," + (p.Scale ?? 2) + ")";
+                string identidade = p.IsStoreGeneratedIdentity ? " IDENTITY(1,1)" : "";
+                return "[" + p.Name + "] " + tipo + identidade + (p.Nullable ? " NULL" : " NOT NULL");
+            });
+
+            string sql = "IF OBJECT_ID('" + tabela + "') IS NULL CREATE TABLE " + tabela + " (" + string.Join(", ", colunas) +
+                ", PRIMARY KEY (" + string.Join(", ", chave.Select(c => "[" + c + "]")) + "))";
+            db.Database.ExecuteSqlCommand(sql);
+        }
+    }
+}
