@@ -9,10 +9,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string InscricaoMunicipal { get; set; }
         public string CNAE { get; set; }
         /// <summary>
-        /// The tax regime code (CRT of the NF-e): 1 and 2 are the Simples Nacional.
-        /// </summary>
-        public int? CRT { get; set; }
-        /// <summary>
         /// "0" industry, "1" services, "2" trade.
         /// </summary>
         public string TipoAtividade { get; set; }

@@ -15,7 +15,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public byte? IncluirIPIBaseCalculoPisCofins { get; set; }
         public bool IncluirDespesasAcessoriasBaseCalculoPISCofins { get; set; }
         public byte? NaoIncluirValorFreteBaseICMS { get; set; }
-        public string CNAE { get; set; }
         public bool? DiminuirValorICMSBaseCalculoPisCofinsEntrada { get; set; }
         public bool? DiminuirValorICMSBaseCalculoPisCofinsSaida { get; set; }
         public bool? DiminuirFCPIcmsBaseCalculoPisCofinsSaida { get; set; }

@@ -5,6 +5,5 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     public partial class TAB_OrdensServicosNew
     {
         public string Situacao { get; set; }
-        public int? CodOrdensServicosNewStatus { get; set; }
     }
 }

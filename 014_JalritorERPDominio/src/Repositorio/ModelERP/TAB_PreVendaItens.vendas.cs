@@ -4,7 +4,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     // (RegrasDeNegocio/Impostos/CalculoImpostosPreVenda) writes on it.
     public partial class TAB_PreVendaItens
     {
-        public int? CodEmpresas { get; set; }
         public string CST { get; set; }
         public string CFOP { get; set; }
         public string CSOSN { get; set; }

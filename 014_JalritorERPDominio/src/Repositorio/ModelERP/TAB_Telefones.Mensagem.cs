@@ -4,8 +4,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public partial class TAB_Telefones
 	{
-		public string Tabela { get; set; }
 		public bool? EnviarSMS { get; set; }
-		public string Descricao { get; set; }
 	}
 }
