@@ -1,5 +1,7 @@
 using System;
 using System.Collections.Generic;
+using System.Data.Entity.Core.Metadata.Edm;
+using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.IO;
 using System.Linq;
@@ -7,6 +9,7 @@ using System.Net;
 using System.Text;
 using System.Threading.Tasks;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -151,6 +154,182 @@ namespace Jalritor.ERP.Dominio.Tests
                 var erro = Assert.Throws<RegraDeNegocioException>(() => new EnvioMensagem(TipoProvedor.Whatsapp, new ConfiguracoesEnvioMensagem(codSms), db));
                 Assert.Contains("Provedor Whatsapp não encontrado", erro.Message);
             }
+        }
+    }
+
+    /// <summary>
+    /// A store's access token renewed through its platform (TrayCommerce, whose address is the
+    /// store's own WebService, here a listener on this machine) and written back to the store.
+    /// </summary>
+    public class RenovacaoTokenTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public RenovacaoTokenTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_ECommerce));
+                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_Empresas));
+                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_ConfiguradorGeral));
+            }
+        }
+
+        private DataBaseEntities Abrir()
+        {
+            var db = new DataBaseEntities(_servidor.ConnectionString("ERP"));
+            db.SessionUser = new SessionUser { Cod = 7, CodigoCliente = 42 };
+            return db;
+        }
+
+        private static int PortaLivre()
+        {
+            var l = new System.Net.Sockets.TcpListener(IPAddress.Loopback, 0);
+            l.Start();
+            var porta = ((IPEndPoint)l.LocalEndpoint).Port;
+            l.Stop();
+            return porta;
+        }
+
+        private int Loja(DataBaseEntities db, string webService, string accessToken, string refreshToken)
+        {
+            var empresa = new Repositorio.ModelERP.TAB_Empresas { Descricao = "Loja Centro", Ativo = true, AbreviaturaEmpresa = "LC", Email = "loja@exemplo.com" };
+            db.TAB_Empresas.Add(empresa);
+            db.SaveChanges();
+            var loja = new Repositorio.ModelERP.TAB_ECommerce
+            {
+                CodEmpresas = empresa.Cod,
+                Descricao = "Loja virtual",
+                Tipo = Repositorio.ModelERP.TipoECommerce.TrayCommerce,
+                WebService = webService,
+                ConsumerKeyTrayCommerce = "ck-1",
+                ConsumerSecretTrayCommerce = "cs-1",
+                Code = "autorizacao-1",
+                AccessTokenTrayCommerce = accessToken,
+                RefreshTokenTrayCommerce = refreshToken
+            };
+            db.TAB_ECommerce.Add(loja);
+            db.SaveChanges();
+            return loja.Cod;
+        }
+
+        private static Task<string> Atender(HttpListener ouvinte, string resposta)
+        {
+            return Task.Run(() =>
+            {
+                var contexto = ouvinte.GetContext();
+                string pedido;
+                using (var leitor = new StreamReader(contexto.Request.InputStream, Encoding.UTF8))
+                    pedido = contexto.Request.HttpMethod + " " + contexto.Request.Url.PathAndQuery + " " + leitor.ReadToEnd();
+                var bytes = Encoding.UTF8.GetBytes(resposta);
+                contexto.Response.ContentType = "application/json";
+                contexto.Response.OutputStream.Write(bytes, 0, bytes.Length);
+                contexto.Response.Close();
+                return pedido;
+            });
+        }
+
+        [Fact]
+        public void LojaSemTokenPedeAutorizacaoEGuardaOsTokens()
+        {
+            var porta = PortaLivre();
+            var ouvinte = new HttpListener();
+            ouvinte.Prefixes.Add($"http://127.0.0.1:{porta}/");
+            ouvinte.Start();
+            try
+            {
+                var atendimento = Atender(ouvinte, "{\"access_token\":\"at-novo\",\"refresh_token\":\"rt-novo\"}");
+                int cod;
+                using (var db = Abrir())
+                {
+                    cod = Loja(db, $"http://127.0.0.1:{porta}", null, null);
+                    new RenovacaoToken(db).GeraTokenEcommerce(cod, "", null);
+                }
+
+                Assert.True(atendimento.Wait(TimeSpan.FromSeconds(30)));
+                Assert.StartsWith("POST /auth/ ", atendimento.Result);
+                Assert.Contains("consumer_key=ck-1", atendimento.Result);
+                Assert.Contains("code=autorizacao-1", atendimento.Result);
+
+                using (var db = Abrir())
+                {
+                    var loja = db.TAB_ECommerce.Find(cod);
+                    Assert.Equal("at-novo", loja.AccessTokenTrayCommerce);
+                    Assert.Equal("rt-novo", loja.RefreshTokenTrayCommerce);
+                }
+            }
+            finally
+            {
+                ouvinte.Close();
+            }
+        }
+
+        [Fact]
+        public void TokenExpiradoSaiERenovaPeloRefreshToken()
+        {
+            var porta = PortaLivre();
+            var ouvinte = new HttpListener();
+            ouvinte.Prefixes.Add($"http://127.0.0.1:{porta}/");
+            ouvinte.Start();
+            try
+            {
+                var atendimento = Atender(ouvinte, "{\"access_token\":\"at-2\",\"refresh_token\":\"rt-2\"}");
+                int cod;
+                using (var db = Abrir())
+                {
+                    cod = Loja(db, $"http://127.0.0.1:{porta}", "at-velho", "rt-1");
+                    new RenovacaoToken(db).RemoveTokenExpirado(cod, "");
+                }
+
+                Assert.True(atendimento.Wait(TimeSpan.FromSeconds(30)));
+                Assert.StartsWith("GET /auth?refresh_token=rt-1 ", atendimento.Result);
+
+                using (var db = Abrir())
+                {
+                    var loja = db.TAB_ECommerce.Find(cod);
+                    Assert.Equal("at-2", loja.AccessTokenTrayCommerce);
+                    Assert.Equal("rt-2", loja.RefreshTokenTrayCommerce);
+                }
+            }
+            finally
+            {
+                ouvinte.Close();
+            }
+        }
+
+        /// <summary>
+        /// Creates the table an entity is mapped to, with the columns, types and key the model gives
+        /// it, when it does not exist yet.
+        /// </summary>
+        private static void CriarTabela(DataBaseEntities db, Type entidade)
+        {
+            var metadados = ((IObjectContextAdapter)db).ObjectContext.MetadataWorkspace;
+            var conjunto = metadados.GetItems<EntityContainer>(DataSpace.SSpace).Single().BaseEntitySets.OfType<EntitySet>()
+                .Single(s => s.ElementType.Name == entidade.Name || s.Table == entidade.Name);
+            string tabela = "[" + (conjunto.Schema ?? "dbo") + "].[" + (conjunto.Table ?? conjunto.Name) + "]";
+            var chave = conjunto.ElementType.KeyMembers.Select(k => k.Name).ToList();
+
+            var colunas = conjunto.ElementType.Properties.Select(p =>
+            {
+                string tipo = p.TypeName;
+                if (tipo.EndsWith("(max)")) { }
+                else if (p.MaxLength.HasValue) tipo += "(" + p.MaxLength + ")";
+                else if (p.IsMaxLength) tipo += "(max)";
+                else if (tipo == "decimal" || tipo == "numeric") tipo += "(" + (p.Precision ?? 18) + "," + (p.Scale ?? 2) + ")";
+                string identidade = p.IsStoreGeneratedIdentity ? " IDENTITY(1,1)" : "";
+                return "[" + p.Name + "] " + tipo + identidade + (p.Nullable ? " NULL" : " NOT NULL");
+            });
+
+            string sql = "IF OBJECT_ID('" + tabela + "') IS NULL CREATE TABLE " + tabela + " (" + string.Join(", ", colunas) +
+                ", PRIMARY KEY (" + string.Join(", ", chave.Select(c => "[" + c + "]")) + "))";
+            db.Database.ExecuteSqlCommand(sql);
         }
     }
 }

@@ -44,7 +44,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces
             {
                 switch (eCommerceConfiguracao.Tipo)
                 {
-                    case Integracoes.ECommerces.Entidades.TipoECommerce.TrayCommerce:
+                    case Integracoes.ECommercesDelivery.Entidades.TipoECommerce.TrayCommerce:
                         // For TrayCommerce, a message containing this text, compared in lowercase,
                         // clears both access and refresh tokens instead of rethrowing.
                         // RemoveTokenExpirado then comes back here through its default branch.
@@ -53,7 +53,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces
                         else
                             throw new Exception(ex.Message, ex);
                         break;
-                    case Integracoes.ECommerces.Entidades.TipoECommerce.MercadoLivre:
+                    case Integracoes.ECommercesDelivery.Entidades.TipoECommerce.MercadoLivre:
                         throw new Exception(ex.Message, ex);
                 }
             }
