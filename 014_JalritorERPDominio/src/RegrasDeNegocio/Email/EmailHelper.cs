@@ -211,8 +211,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Email
             if (!File.Exists(logo))
                 logo = db.Context.Server.MapPath("~/IMG/LogoMenor.jpg");
 
+            // The one recipient, or the several ones when given, each as a blind copy when asked.
+            var tipoDestinatario = EnviarDestinatarioComoCopiaOculta ? TipoDestinatario.CopiaOcultaPara : TipoDestinatario.Para;
+            var destinatarios = (VariosDestinatarios ?? new List<string> { EmailDestinatario })
+                .Select(email => new DestinatarioEmail(email, tipoDestinatario)).ToList();
+
             var mail = new Util.UI.Email.Email(emailPadrao, usuario, senha, smtp, porta, servidorRequerAutenticacao, emailConfirmacaoLeitura, logo);
-            mail.EnviarEmail(Titulo, EmailDestinatario, NomeDestinatario, Texto, Rodape, Anexos, VariosDestinatarios, EnviarDestinatarioComoCopiaOculta, usarAmpLive);
+            mail.EnviarEmail(Titulo, destinatarios, NomeDestinatario, Texto, Rodape, Anexos, usarAmpLive);
         }
 
         /// <summary>
