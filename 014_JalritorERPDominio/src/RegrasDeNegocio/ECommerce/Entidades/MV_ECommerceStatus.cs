@@ -1,0 +1,17 @@
+namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.Entidades
+{
+    /// <summary>
+    /// One system status of the store's orders (written from MV_ECommerce's list and the columns
+    /// of TAB_ECommerceStatus it stands for): the order status or the pre-sale status.
+    /// </summary>
+    public class MV_ECommerceStatus
+    {
+        public int Cod { get; set; }
+
+        public int CodECommerce { get; set; }
+
+        public int? CodPedidosStatus { get; set; }
+
+        public int? CodPreVendaStatus { get; set; }
+    }
+}
