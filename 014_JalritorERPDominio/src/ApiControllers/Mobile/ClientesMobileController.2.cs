@@ -36,8 +36,8 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                 // zero when it is null.
                 var codFuncionario = db.UsuarioAtivo.CodFuncionarios;
                 // Open alerts are every alert plus only those occurrences not yet finished.
-                short tipoAlerta = (short)TipoOcorrencia.Alerta;
-                short tipoOcorrencia = (short)TipoOcorrencia.Ocorrencia;
+                var tipoAlerta = TipoOcorrencia.Alerta;
+                var tipoOcorrencia = TipoOcorrencia.Ocorrencia;
 
                 // Carriers are returned whatever their salesperson, while customers must belong to
                 // the logged-in employee, either as main salesperson or through the

@@ -77,9 +77,9 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 
                                 Observacoes = (from cliOc in db.TAB_ClientesOcorrencias
                                                where
-                                                   (cliOc.Tipo == (int)tipoAlerta
+                                                   (cliOc.Tipo == tipoAlerta
                                                     ||
-                                                    (cliOc.Tipo == (int)tipoOcorrencia)
+                                                    (cliOc.Tipo == tipoOcorrencia)
                                                     &&
                                                     (cliOc.Finalizado == false))
                                                    && cliOc.CodClientes == cli.Cod

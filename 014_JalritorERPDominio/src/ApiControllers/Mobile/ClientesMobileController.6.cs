@@ -49,7 +49,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 				// logged-in employee when that employee is its salesperson or is linked through
 				// TAB_ClientesFuncionarios, and it is also set for the configured final-consumer
 				// customer.
-				int codFuncAtivo = db.UsuarioAtivo.CodFuncionarios;
+				int codFuncAtivo = db.UsuarioAtivo.CodFuncionarios.GetValueOrDefault();
 
 				// When the loyalty module is off, PontosFidelidade is 0 for everyone. When it is
 				// on, the value is the sum of Pontos minus PontosRetirados over the valid rows.

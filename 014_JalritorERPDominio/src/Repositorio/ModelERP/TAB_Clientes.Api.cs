@@ -16,5 +16,30 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string Bairro { get; set; }
         public string CEP { get; set; }
         public int? CodVendedores { get; set; }
+        public bool? Cliente { get; set; }
+        public bool? Fornecedor { get; set; }
+        public bool? Funcionario { get; set; }
+        public bool? Transportador { get; set; }
+        public int? Bloqueado { get; set; }
+        public bool? BloquearAlteracaoTabelaPrecoAPP { get; set; }
+        public string Contato { get; set; }
+        public string CREA { get; set; }
+        public string Renasem { get; set; }
+        public int? OptantePeloSimples { get; set; }
+        public DateTime? DataNascimento { get; set; }
+        public DateTime? DataUltimaAlteracao { get; set; }
+        public int? CodBancos { get; set; }
+        public int? CodCondicoes { get; set; }
+        public int? CodNaturezaOperacao { get; set; }
+        public int? CodProdutosPrecosTipos { get; set; }
+        public int? CodProdutosPrecosTiposMinimo { get; set; }
+        public int? FormasPagamento { get; set; }
+        public int? CodClientesGrupoEconomico { get; set; }
+        public int? CodClientesCanal { get; set; }
+        public int? CodAtividades { get; set; }
+        public DateTime? ValidadeLimiteCredito { get; set; }
+        public int? TipoDiasToleranciaAtrasoTitulos { get; set; }
+        public Jalritor.Util.ModalidadeDeFrete? TipoFrete { get; set; }
+        public int? PrazoMaximo { get; set; }
     }
 }

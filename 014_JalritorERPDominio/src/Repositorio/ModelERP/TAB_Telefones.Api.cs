@@ -8,5 +8,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     {
         public string Tabela { get; set; }
         public string Descricao { get; set; }
+        /// <summary>
+        /// A label of the number (whose phone it is).
+        /// </summary>
+        public string DescricaoTelefone { get; set; }
     }
 }

@@ -9,6 +9,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         /// <summary>
         /// When the device recorded the position.
         /// </summary>
-        public DateTime? Data { get; set; }
+        public DateTime Data { get; set; }
     }
 }

@@ -16,5 +16,9 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades
         public double? Latitude { get; set; }
         public double? Longitude { get; set; }
         public DateTime? DataRegistro { get; set; }
+        /// <summary>
+        /// The image's path on the site (Imagens/ClientesVisitas/visit/file), set once read.
+        /// </summary>
+        public string Source { get; set; }
     }
 }
