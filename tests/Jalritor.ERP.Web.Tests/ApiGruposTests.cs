@@ -45,6 +45,18 @@ namespace Jalritor.ERP.Web.Tests
         }
 
         [Fact]
+        public void Mobile_Customers_FirstSyncSendsTheSellersActiveOnes()
+        {
+            var r = Enviar(HttpMethod.Get, "api/v4/ClientesMobile?dataUltimaSincronizacao=", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var cliente = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal("Fazenda Boa Vista", (string)cliente["Descricao"]);
+            Assert.Equal("11122233344", (string)cliente["CPF_CNPJ"]);
+            Assert.Equal(1, (int)cliente["CodFuncionario"]);
+        }
+
+        [Fact]
         public void Calterio_DavPrint_ConfirmedOnlyOnce()
         {
             string url = "api/Calterio/DAVs/Impressao?codEmpresa=" + BancoERP.CodEmpresa + "&codigoDAV=" + BancoERP.CodDavOS

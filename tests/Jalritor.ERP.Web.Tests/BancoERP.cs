@@ -2,7 +2,7 @@
 // model of Jalritor.ERP.Dominio (the model's create script; the foreign keys, which the stand-in
 // keeps but does not enforce, are left out) and the rows the API tests read, saved through the
 // model: the general settings (no plan, two stock types), an API user, the API tokens of four kinds, a company and its
-// city, a sale document of it, two employees, a crop and the
+// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions, two employees, a crop and the
 // API user's and another user's price types.
 using System;
 using System.Data.Entity;
@@ -67,11 +67,15 @@ namespace Jalritor.ERP.Web.Tests
                     }
                 }
 
-                var usuario = new TAB_Usuarios { Descricao = "Integração", Login = LoginApi, Senha = AesHelper.EncryptText(SenhaApi), Ativo = true };
+                var usuario = new TAB_Usuarios { Descricao = "Integração", Login = LoginApi, Senha = AesHelper.EncryptText(SenhaApi), Ativo = true, CodFuncionarios = 1 };
                 db.TAB_Usuarios.Add(usuario);
                 db.TAB_Funcionarios.Add(new TAB_Funcionarios { Cod = 1, Descricao = "Ana Vendedora", CPF = "123.456.789-09", CodCidades = 0, Ativo = true });
                 db.TAB_Funcionarios.Add(new TAB_Funcionarios { Cod = 2, Descricao = "Bruno Desligado", CPF = "987.654.321-00", CodCidades = 5, Ativo = false });
                 db.TAB_Culturas.Add(new TAB_Culturas { Descricao = "Soja" });
+                // Customers' keys set apart from the users' CRM account (0), which EF would otherwise take for theirs
+                db.TAB_Clientes.Add(new TAB_Clientes { Cod = 101, Descricao = "Fazenda Boa Vista", CPF = "11122233344", TipoPessoa = false, Cliente = true, Ativo = true, CodVendedores = 1 });
+                db.TAB_Clientes.Add(new TAB_Clientes { Cod = 102, Descricao = "Sitio Inativo", CPF = "55566677788", TipoPessoa = false, Cliente = true, Ativo = false, CodVendedores = 1 });
+                db.TAB_Clientes.Add(new TAB_Clientes { Cod = 103, Descricao = "Granja de Outro Vendedor", CPF = "99988877766", TipoPessoa = false, Cliente = true, Ativo = true, CodVendedores = 2 });
                 // The general settings, with no contracted plan, and stock types in slots 1 and 3
                 db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral
                 {
@@ -90,6 +94,9 @@ namespace Jalritor.ERP.Web.Tests
                 db.TAB_OrdensServicosNew.Add(dav);
                 db.SaveChanges();
                 CodDavOS = dav.Cod;
+
+                // The API user (seller 1) sees the records of the sellers enabled for it
+                db.TAB_UsuariosPermissoes.Add(new TAB_UsuariosPermissoes { CodUsuarios = usuario.Cod, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados });
 
                 // A price type of the API user and one of another user
                 db.TAB_UsuariosProdutosPrecosTipos.Add(new TAB_UsuariosProdutosPrecosTipos { CodUsuarios = usuario.Cod, CodProdutosPrecosTipos = 3 });
