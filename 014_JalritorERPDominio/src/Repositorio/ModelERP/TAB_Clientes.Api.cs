@@ -25,7 +25,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string Contato { get; set; }
         public string CREA { get; set; }
         public string Renasem { get; set; }
-        public int? OptantePeloSimples { get; set; }
         public DateTime? DataNascimento { get; set; }
         public DateTime? DataUltimaAlteracao { get; set; }
         public int? CodBancos { get; set; }
