@@ -1,4 +1,5 @@
 using Jalritor.ERP.Dominio.ApiControllers.Entidades;
+using Evvavex.Util;
 using Jalritor.Util;
 using Jalritor.Util.MensagemException;
 using System;

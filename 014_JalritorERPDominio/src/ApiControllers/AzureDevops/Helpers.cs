@@ -50,7 +50,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.AzureDevops
 
             assignedTo = assignedTo.Split('\\').LastOrDefault();
 
-            var codUsu = db.TAB_Usuarios.Where(usu => usu.UsuarioAzureDevops == assignedTo).Select(usu => usu.CodContatos ?? 0).FirstOrDefault();
+            var codUsu = db.TAB_Usuarios.Where(usu => usu.UsuarioAzureDevops == assignedTo).Select(usu => usu.CodContatos).FirstOrDefault();
 
             return codUsu;
         }

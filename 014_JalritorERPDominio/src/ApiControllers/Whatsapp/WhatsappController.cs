@@ -64,18 +64,18 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Whatsapp
             switch (evento)
             {
                 case "APPROVED":
-                    return StatusTemplate.Aprovado;
+                    return StatusTemplate.AtivoQualidadePendente;
                 case "REJECTED":
                     return StatusTemplate.Rejeitado;
                 case "FLAGGED":
-                    return StatusTemplate.Restrito;
+                    return StatusTemplate.AtivoQualidadeBaixa;
                 case "PAUSED":
                     return StatusTemplate.Pausado;
                 case "PENDING_DELETION":
                     break;
             }
 
-            return StatusTemplate.Novo;
+            return StatusTemplate.EmAnalise;
         }
 
         private bool VerificaJanelaAtendimento(string phoneNumberId)
