@@ -20,9 +20,11 @@ namespace Jalritor.ERP.Web.Tests
 
         public ApiGruposTests(ServidorApi servidor) { client = servidor.Host.Client; }
 
-        HttpResponseMessage Enviar(HttpMethod metodo, string url, string token)
+        HttpResponseMessage Enviar(HttpMethod metodo, string url, string token, JObject corpo = null)
         {
             var pedido = new HttpRequestMessage(metodo, url);
+            if (corpo != null)
+                pedido.Content = new StringContent(corpo.ToString(), System.Text.Encoding.UTF8, "application/json");
             pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", token);
             return client.SendAsync(pedido).Result;
         }
@@ -68,6 +70,42 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Equal(HttpStatusCode.OK, primeira.StatusCode);
             Assert.Equal(HttpStatusCode.BadRequest, segunda.StatusCode);
             Assert.Contains("O DAV-OS já teve sua impressão confirmada.", Corpo(segunda));
+        }
+
+        [Fact]
+        public void Calterio_FiscalPrinter_SavedAndItsSerialNotRepeated()
+        {
+            var ecf = new JObject { ["Descricao"] = "ECF do caixa 1", ["CodEmpresas"] = BancoERP.CodEmpresa, ["NumeroSerie"] = "BE091210100011204512", ["CodECFVersoes"] = 1, ["NumeroECF"] = 1 };
+
+            var gravado = Enviar(HttpMethod.Post, "api/Calterio/ECFs", BancoERP.TokenCorteva, ecf);
+            var repetido = Enviar(HttpMethod.Post, "api/Calterio/ECFs", BancoERP.TokenCorteva, ecf);
+
+            Assert.Equal(HttpStatusCode.OK, gravado.StatusCode);
+            Assert.True((int)JObject.Parse(Corpo(gravado))["Cod"] > 0);
+            Assert.Equal(HttpStatusCode.BadRequest, repetido.StatusCode);
+            Assert.Contains("Número de Série 'BE091210100011204512' já cadastrado.", Corpo(repetido));
+        }
+
+        [Fact]
+        public void Cities_AllWithTheirIbgeCode()
+        {
+            var r = Enviar(HttpMethod.Get, "api/Cidades", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var cidade = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal("Passo Fundo", (string)cidade["Descricao"]);
+            Assert.Equal("RS", (string)cidade["UF"]);
+            Assert.Equal(4314100, (int)cidade["CodCidadeIBGE"]);
+        }
+
+        [Fact]
+        public void Cities_WithoutToken_IsRefused()
+        {
+            var r = client.GetAsync("api/Cidades").Result;
+
+            // The check runs inside the action's try, whose catch answers every exception as a
+            // server error
+            Assert.Equal(HttpStatusCode.InternalServerError, r.StatusCode);
         }
 
         [Fact]
