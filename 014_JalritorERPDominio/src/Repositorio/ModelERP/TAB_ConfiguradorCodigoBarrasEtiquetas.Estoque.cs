@@ -1,0 +1,21 @@
+// Members of TAB_ConfiguradorCodigoBarrasEtiquetas that the label barcode search (CodigodeBarras) and the mobile configuration read, written from those users; the map leaves them to EF's
+// conventions (a column of the same name).
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_ConfiguradorCodigoBarrasEtiquetas
+    {
+        public string Descricao { get; set; }
+        public string DigitoInicialCodigoBarras { get; set; }
+        public int? TamanhoCodigoBarras { get; set; }
+        public int? DigitoInicialProduto { get; set; }
+        public int? DigitoFinalProduto { get; set; }
+        public int? DigitoInicialReferencia { get; set; }
+        public int? DigitoFinalReferencia { get; set; }
+        public int? DigitoInicialGradeLote { get; set; }
+        public int? DigitoFinalGradeLote { get; set; }
+        public int? DigitoInicialValor { get; set; }
+        public int? DigitoFinalValor { get; set; }
+        public bool? ConverterGradeCodigoExterno { get; set; }
+        public CodigoBarrasEtiquetasBuscaPor BuscaPor { get; set; }
+    }
+}
