@@ -23,6 +23,7 @@ using Xunit;
 using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
 using RetornosPagamento = Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Retornos.Retornos;
 using TiposDesconto = Jalritor.Boleto.Cobranca.UtilBoleto.TiposDesconto;
+using Situacao = Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.SituacaoLancamento;
 
 namespace Jalritor.ERP.Dominio.Tests
 {
@@ -50,7 +51,9 @@ namespace Jalritor.ERP.Dominio.Tests
             using (var db = Abrir())
             {
                 foreach (var tabela in new[] { typeof(TAB_Bancos), typeof(TAB_FinanceiroTitulos), typeof(TAB_FinanceiroOcorrencias),
-                    typeof(TAB_FinanceiroTitulosPagamentosRetornos), typeof(TAB_FinanceiroTitulosCentrosCusto), typeof(TAB_FinanceiroTitulosCobranca), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
+                    typeof(TAB_FinanceiroTitulosPagamentosRetornos), typeof(TAB_FinanceiroTitulosCentrosCusto), typeof(TAB_FinanceiroTitulosCobranca), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria),
+                    typeof(TAB_FinanceiroBancosCaixa), typeof(TAB_FinanceiroBancosCaixaExtratos), typeof(TAB_FinanceiroBancosCaixaExtratosConciliacao), typeof(TAB_ContabilidadePlanoContas), typeof(TAB_FinanceiroTitulosPagamentos),
+                    typeof(TAB_NotasFormasPagamento), typeof(TAB_BandeirasCartao), typeof(TAB_Usuarios), typeof(TAB_Empresas), typeof(TAB_GerenciadoresComunicacaoWeb) })
                     CriarTabela(db, tabela);
             }
         }
@@ -172,6 +175,88 @@ namespace Jalritor.ERP.Dominio.Tests
 
             Assert.Contains("120-1", erro.Message);
             Assert.DoesNotContain("131-2", erro.Message);
+        }
+
+        [Fact]
+        public void ConciliacaoBancariaDoPeriodoMostraConciliadoSugestaoESaldoDoDia()
+        {
+            var dia = new DateTime(2024, 5, 6);
+            int codBancos, codExtratoPago, codBancoPago, codExtratoRecebido, codBancoRecebido;
+            using (var db = Abrir())
+            {
+                var banco = new TAB_Bancos { Descricao = "Conta movimento", NumeroBanco = 1 };
+                db.TAB_Bancos.Add(banco);
+                db.SaveChanges();
+                codBancos = banco.Cod;
+
+                var extratoPago = new TAB_FinanceiroBancosCaixaExtratos { CodBancos = codBancos, Data = dia, Historico = "PAGTO FORNECEDOR", Documento = "991", Valor = -150m };
+                var extratoRecebido = new TAB_FinanceiroBancosCaixaExtratos { CodBancos = codBancos, Data = dia, Historico = "TED RECEBIDA", Documento = "992", Valor = 80m };
+                var bancoPago = new TAB_FinanceiroBancosCaixa { CodBancos = codBancos, Data = dia, Tipo = false, Numero = "NF 10", Historico = "Pagamento NF 10", Valor = 150m };
+                var bancoRecebido = new TAB_FinanceiroBancosCaixa { CodBancos = codBancos, Data = dia, Tipo = true, Numero = "REC 5", Historico = "Recebimento cliente", Valor = 80m };
+                db.TAB_FinanceiroBancosCaixaExtratos.Add(extratoPago);
+                db.TAB_FinanceiroBancosCaixaExtratos.Add(extratoRecebido);
+                db.TAB_FinanceiroBancosCaixa.Add(bancoPago);
+                db.TAB_FinanceiroBancosCaixa.Add(bancoRecebido);
+                db.SaveChanges();
+                codExtratoPago = extratoPago.Cod; codBancoPago = bancoPago.Cod; codExtratoRecebido = extratoRecebido.Cod; codBancoRecebido = bancoRecebido.Cod;
+
+                db.TAB_FinanceiroBancosCaixaExtratosConciliacao.Add(new TAB_FinanceiroBancosCaixaExtratosConciliacao { CodFinanceiroBancosCaixa = codBancoPago, CodFinanceiroBancosCaixaExtratos = codExtratoPago });
+                db.SaveChanges();
+            }
+
+            List<Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.MV_ConsultaConciliacaoBancaria> linhas;
+            using (var db = Abrir())
+                linhas = new Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.ConciliacaoBancaria(null, db)
+                    .RetornaDadosTela(new Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.FiltrosConciliacaoBancaria { CodBancos = codBancos, DataInicial = dia, DataFinal = dia });
+
+            var conciliado = linhas.Single(l => l.CodLancamentoExtrato == codExtratoPago);
+            Assert.Equal(codBancoPago, conciliado.CodLancamentoBanco);
+            Assert.Equal(Situacao.Conciliado, conciliado.SituacaoLancamento);
+
+            var sugerido = linhas.Single(l => l.CodLancamentoExtrato == codExtratoRecebido);
+            Assert.Equal(codBancoRecebido, sugerido.CodLancamentoBanco);
+            Assert.Equal(Situacao.Recomendacao, sugerido.SituacaoLancamento);
+
+            var saldo = linhas.Last();
+            Assert.Equal("S", saldo.SaldoDia);
+            Assert.Equal(saldo.ValorLancamentoExtrato, saldo.ValorLancamentoBanco);
+            Assert.Equal(Situacao.SaldoDiaIgual, saldo.SituacaoLancamento);
+        }
+
+        [Fact]
+        public void PagamentoTEFExcluidoDaVendaAbertaLevaTodasAsParcelasDoMesmoNSU()
+        {
+            int parcela1, parcela2, outroCartao;
+            using (var db = Abrir())
+            {
+                var bandeira = new TAB_BandeirasCartao { UtilizaTEF = true };
+                db.TAB_BandeirasCartao.Add(bandeira);
+                db.SaveChanges();
+
+                Func<string, decimal, TAB_NotasFormasPagamento> cartao = (nsu, valor) => new TAB_NotasFormasPagamento
+                {
+                    CodUsuarios = 1, Tipo = (byte)Jalritor.Util.FormaPagamento.Cartao, CodBandeirasCartao = bandeira.Cod, Valor = valor,
+                    TransacaoTEF = true, TEFConfirmado = false, NSUCartao = nsu, TEFRedeAdquirente = "REDE", TEFDataTransacao = new DateTime(2024, 5, 6), TEFHoraTransacao = "101500"
+                };
+                var p1 = cartao("123456", 60m);
+                var p2 = cartao("123456", 40m);
+                var outro = cartao("999001", 25m);
+                db.TAB_NotasFormasPagamento.Add(p1);
+                db.TAB_NotasFormasPagamento.Add(p2);
+                db.TAB_NotasFormasPagamento.Add(outro);
+                db.SaveChanges();
+                parcela1 = p1.Cod; parcela2 = p2.Cod; outroCartao = outro.Cod;
+            }
+
+            using (var db = Abrir())
+                new Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.TEFNota(db, 1).ExcluirTransacao(parcela1, false);
+
+            using (var db = Abrir())
+            {
+                Assert.False(db.TAB_NotasFormasPagamento.Any(f => f.Cod == parcela1 || f.Cod == parcela2));
+                var restante = db.TAB_NotasFormasPagamento.Single(f => f.Cod == outroCartao);
+                Assert.True(restante.TEFConfirmado);
+            }
         }
 
         /// <summary>
