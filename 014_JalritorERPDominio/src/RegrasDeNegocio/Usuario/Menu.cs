@@ -1,3 +1,4 @@
+using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
@@ -77,6 +78,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
 
             if (persisteEntidade)
                 _db.SaveChanges();
+        }
+
+        /// <summary>
+        /// Whether the signed-in user has the menu entry among his menus (TAB_UsuariosMenu).
+        /// </summary>
+        public bool VerificaAcesso(int codMenu)
+        {
+            int codUsuario = _db.SessionUser?.Cod ?? 0;
+            return _db.TAB_UsuariosMenu.Any(um => um.CodUsuarios == codUsuario && um.CodMenu == codMenu);
         }
     }
 }

@@ -3,7 +3,7 @@
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
 
-namespace Jalritor.ERP.Dominio.RegrasDeNegocio.NaturezaOperacao
+namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.NaturezaOperacao
 {
     public class TipoEstoque
     {
