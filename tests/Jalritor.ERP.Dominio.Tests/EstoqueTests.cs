@@ -6,7 +6,10 @@ using System.Data.SqlClient;
 using System.Linq;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque;
-using Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes;
+using Origem = Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes.Enumerados.Origem;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes.Entidades;
+using Enumerados = Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.Enumerados;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.Posicao;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -17,8 +20,8 @@ using Xunit;
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
-    /// The stock jobs on the SQL Server stand-in: the available stock by its formula, and the stock
-    /// position report built from its filter.
+    /// The stock jobs on the SQL Server stand-in: the available stock by its formula, an order item's
+    /// components with their available stock, and the stock position report built from its filter.
     /// </summary>
     public class EstoqueTests : IClassFixture<SqlServerStub>
     {
@@ -37,7 +40,7 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
                 foreach (string tabela in new[] { "TAB_ConfiguradorGeral", "TAB_Produtos", "TAB_ProdutosGrupos", "TAB_ProdutosEstoque",
-                    "TAB_PreVenda", "TAB_PreVendaItens", "TAB_PreVendaConfiguradorStatus" })
+                    "TAB_PreVenda", "TAB_PreVendaItens", "TAB_PreVendaConfiguradorStatus", "TAB_PedidosItensComponentes" })
                 {
                     var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                     Assert.True(criar.Success, tabela);
@@ -101,6 +104,26 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(10m, disponivel.Sum(x => x.EstoqueAtual1));
                 Assert.Equal(3m, disponivel.Sum(x => x.PreVenda));
                 Assert.Equal(7m, disponivel.Sum(x => x.Saldo));
+            }
+        }
+
+        [Fact]
+        public void ComponentesDoItemTrazemOEstoqueDisponivel()
+        {
+            using (var db = Abrir())
+            {
+                int codComponente = NovoProduto(db, 10m, 1m);
+                int codItem = new Random().Next(1000, 1000000);
+                new GravarProdutosComponentes(db).Gravar(new MV_ProdutosComponentes { Origem = Origem.PedidosItens, CodItens = codItem, CodProdutos = codComponente, Quantidade = 2m, LoteGrade = "" });
+
+                db.ConfGeral.FormulaEstoqueDisponivel = "+L1";
+                var componentes = new ConsultarProdutosComponentes(db).CarregarDados(
+                    new MV_FiltrosProdutosComponentes { Origem = Origem.PedidosItens, CodItens = codItem, CodEmpresas = 1 }, null);
+
+                var componente = Assert.Single(componentes);
+                Assert.Equal(codComponente, componente.CodProdutos);
+                Assert.Equal(2m, componente.Quantidade);
+                Assert.Equal(10m, componente.EstoqueDisponivel);
             }
         }
 

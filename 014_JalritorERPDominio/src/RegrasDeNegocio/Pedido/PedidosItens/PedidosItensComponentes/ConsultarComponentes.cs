@@ -6,7 +6,7 @@ using Jalritor.ERP.Dominio.Repositorio;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosItens.PedidosItensComponentes
 {
-    internal class ConsultarComponentes
+    internal partial class ConsultarComponentes
     {
         private DataBaseEntities _db;
 
@@ -25,7 +25,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosItens.PedidosItensC
         /// Reassigns the caller's list through ref to a new sorted list, so other references to the
         /// old list keep the old order. A null mvFiltrosOrdenacao throws here.
         /// </summary>
-        private void AplicaOrdenacao(ref List<MV_ProdutosComponentes> produtosComponentes, MV_FiltrosOrdenacaoGridProdutosComponentes mvFiltrosOrdenacao)
+        internal void AplicaOrdenacao(ref List<MV_ProdutosComponentes> produtosComponentes, MV_FiltrosOrdenacaoGridProdutosComponentes mvFiltrosOrdenacao)
         {
             // Keys are matched exactly and case-sensitively; any other value, including null,
             // falls to the default order.
