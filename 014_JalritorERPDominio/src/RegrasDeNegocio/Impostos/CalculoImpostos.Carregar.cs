@@ -423,7 +423,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
                 PercentualFundoReformaRS = regra.PercentualFundoReformaRS,
                 TipoCustoBaseCalculoICMS = regra.TipoCustoBaseCalculoICMS,
                 TipoCustoBaseCalculoIPI = regra.TipoCustoBaseCalculoIPI,
-                BuscaAliquotaInterestadualUF = regra.BuscaAliquotaInterestadualUF
+                // A rule saved before this option existed does not look up the state's rate: its
+                // own rate applies.
+                BuscaAliquotaInterestadualUF = regra.BuscaAliquotaInterestadualUF ?? false
             };
         }
 
@@ -481,8 +483,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
                                     Cofins = regra.Cofins.GetValueOrDefault() ? TipoPisCofins.Tributado : TipoPisCofins.Isento,
                                     CSTCofins = regra.CSTCofins ?? string.Empty,
                                     AliquotaCofins = regra.AliquotaCofins.GetValueOrDefault(),
-                                    TipoCreditoPisCofins = regra.CodTipoCreditoPisCofins.RetornaEnum<TipoCreditoPisCofins>(),
-                                    CodigoContribuicaoSocial = regra.CodigoContribuicaoSocial.RetornaEnum<CodigoContribuicaoSocial>(),
+                                    TipoCreditoPisCofins = (regra.CodTipoCreditoPisCofins ?? "0").RetornaEnum<TipoCreditoPisCofins>(),
+                                    CodigoContribuicaoSocial = (regra.CodigoContribuicaoSocial ?? "0").RetornaEnum<CodigoContribuicaoSocial>(),
                                     NaturezaReceitaPisCofins = regra.NaturezaReceitaPisCofins ?? string.Empty,
                                     BaseCalculoCreditoPisCofins = regra.BaseCalculoCreditoPisCofins.Decimal(),
                                     UtilizarLucroBaseCalculoPisCofins = regra.UtilizarLucroBaseCalculoPisCofins.GetValueOrDefault(),

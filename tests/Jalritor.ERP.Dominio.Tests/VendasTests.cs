@@ -1,0 +1,160 @@
+using System.Collections.Generic;
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.Linq;
+using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Util.UI.Mensagens.Exception;
+using SqlServer.Tests;
+using Xunit;
+using ItemVenda = Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.Entidades.ItemVenda;
+using Venda = Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.Entidades.Venda;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// The sales jobs on the SQL Server stand-in: the taxes of a sale computed from the company,
+    /// customer, product and ICMS rules of the database.
+    /// </summary>
+    public class VendasTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public VendasTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                CriarTabelas(db, "TAB_ConfiguradorGeral", "TAB_ConfiguradorGeralNCMFundoReformaRS", "TAB_ConfiguradorNumeracoes", "TAB_ConfiguracaoFCP",
+                    "TAB_Empresas", "TAB_Cidades", "TAB_Clientes", "TAB_ClientesAtividadeFiscal", "TAB_ClientesInscricoes", "TAB_NaturezaOperacao",
+                    "TAB_Produtos", "TAB_NCM", "TAB_ProdutosEstoque", "TAB_ProdutosCodigosBeneficioFiscal", "TAB_ProdutosICMS", "TAB_ICMMensagem", "TAB_ICMFora",
+                    "TAB_RegrasICMS", "TAB_RegrasICMSEmpresas", "TAB_RegrasICMSNaturezaOperacao", "TAB_RegrasICMSClientes", "TAB_RegrasICMSProdutosCategoriaFiscal", "TAB_RegrasICMSNCM",
+                    "TAB_RegrasPisCofins", "TAB_RegrasPisCofinsEmpresas", "TAB_RegrasPisCofinsNaturezaOperacao", "TAB_RegrasPisCofinsProdutosCategoriaFiscal", "TAB_RegrasPisCofinsNCM",
+                    "TAB_RegrasPisCofinsRetencao");
+                if (!db.Set<TAB_ConfiguradorGeral>().Any())
+                {
+                    db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { NaoConcederDescontoGeralItensPromocao = 0 });
+                    db.SaveChanges();
+                }
+            }
+        }
+
+        private DataBaseEntities Abrir()
+        {
+            var db = new DataBaseEntities(_servidor.ConnectionString("ERP"));
+            db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1, CodigoCliente = 1 };
+            return db;
+        }
+
+        /// <summary>
+        /// Creates the tables as the model describes them (the CREATE TABLE statements of the
+        /// model's own script), leaving out the keys between tables.
+        /// </summary>
+        private static void CriarTabelas(DataBaseEntities db, params string[] tabelas)
+        {
+            string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+            foreach (string tabela in tabelas)
+            {
+                var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                Assert.True(criar.Success, tabela);
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+            }
+        }
+
+        /// <summary>
+        /// Company and customer in the same state, an operation type of sale, and one product
+        /// whose own ICMS inside the state is 17 %. Returns the codes (company, customer,
+        /// operation type, product).
+        /// </summary>
+        private static int[] CadastrosDaVenda(DataBaseEntities db)
+        {
+            var cidade = new TAB_Cidades { Descricao = "PASSO FUNDO", Estado = "RS", CodCidadeIBGE = 4314100 };
+            db.Set<TAB_Cidades>().Add(cidade);
+            db.SaveChanges();
+            var empresa = new TAB_Empresas { Descricao = "AGRO LTDA", CodCidades = cidade.Cod, CRT = 3 };
+            db.Set<TAB_Empresas>().Add(empresa);
+            var cliente = new TAB_Clientes { Descricao = "COOPERATIVA", TipoPessoa = true, CodCidades = cidade.Cod, InscricaoEstadual = "0910000018", ContribuinteICMS = 1 };
+            db.Set<TAB_Clientes>().Add(cliente);
+            var natureza = new TAB_NaturezaOperacao { Descricao = "VENDA", Tipo = true, VendaMercadorias = true, CFOPDentro = "5102", CFOPFora = "6102", CSTDentro = "00", CSTFora = "00", CSOSNDentro = "0", CSOSNFora = "0", CSTPis = "01", CSTCofins = "01", CSTIPI = "53", Serie = "1", CodTipoCreditoPisCofins = "0", CodigoContribuicaoSocial = "0",
+                TipoEstoque1 = "-", TipoEstoque2 = "", TipoEstoque3 = "", TipoEstoque4 = "", TipoEstoque5 = "", TipoEstoque6 = "", TipoEstoque7 = "", TipoEstoque8 = "",
+                TipoEstoque9 = "", TipoEstoque10 = "", TipoEstoque11 = "", TipoEstoque12 = "", TipoEstoque13 = "", TipoEstoque14 = "", TipoEstoque15 = "" };
+            db.Set<TAB_NaturezaOperacao>().Add(natureza);
+            var produto = new TAB_Produtos { Descricao = "ADUBO 20KG", NCM = "31052000", CEST = "", Origem = 0 };
+            db.Set<TAB_Produtos>().Add(produto);
+            db.SaveChanges();
+            db.Set<TAB_ConfiguradorNumeracoes>().Add(new TAB_ConfiguradorNumeracoes { CodEmpresas = empresa.Cod, Serie = "1", Modelo = "55", Numero = 10 });
+            db.Set<TAB_ProdutosICMS>().Add(new TAB_ProdutosICMS { CodProdutos = produto.Cod, Estado = "I", CST = "00", Base = 100m, Aliquota = 17m });
+            db.SaveChanges();
+            return new[] { empresa.Cod, cliente.Cod, natureza.Cod, produto.Cod };
+        }
+
+        private static void RegraICMS(DataBaseEntities db, int cod, decimal aliquota, int codEmpresa)
+        {
+            db.Set<TAB_RegrasICMS>().Add(new TAB_RegrasICMS { Cod = cod, Descricao = "Regra_" + cod, Ativo = true, CST = "00", Base = 100m, Aliquota = aliquota, Regiao = "I", PrecoAbaixoPauta = false });
+            db.Set<TAB_RegrasICMSEmpresas>().Add(new TAB_RegrasICMSEmpresas { CodRegrasICMS = cod, CodEmpresas = codEmpresa });
+            db.SaveChanges();
+        }
+
+        [Fact]
+        public void ImpostosDaVendaSeguemARegraDaEmpresaERateiamODescontoGeral()
+        {
+            int[] cods;
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("DELETE FROM TAB_RegrasICMS; DELETE FROM TAB_RegrasICMSEmpresas");
+                cods = CadastrosDaVenda(db);
+                // A rule of this company at 12 % and one of another company at 7 %.
+                RegraICMS(db, 501, 12m, cods[0]);
+                RegraICMS(db, 502, 7m, cods[0] + 1000);
+            }
+
+            List<Jalritor.Impostos.Impostos.ProdutoImposto> impostos;
+            using (var db = Abrir())
+            {
+                var venda = new Venda
+                {
+                    CodEmpresas = cods[0], CodClientes = cods[1], CodNaturezaOperacao = cods[2],
+                    // 15.00 of discount over items of 100.00 and 50.00: 10.00 and 5.00.
+                    valorDescontoGlobal = 15m,
+                    ItensVenda = new List<ItemVenda>
+                    {
+                        new ItemVenda { CodChave = 1, CodEmpresa = cods[0], CodProduto = cods[3], QuantidadeLiquida = 2m, ValorUnitario = 50m },
+                        new ItemVenda { CodChave = 2, CodEmpresa = cods[0], CodProduto = cods[3], QuantidadeLiquida = 1m, ValorUnitario = 50m },
+                    }
+                };
+                impostos = new CalculoImpostos(db).CalcularImpostos(venda);
+            }
+
+            Assert.Equal(2, impostos.Count);
+            var primeiro = impostos.Single(x => x.CodChave == 1);
+            var segundo = impostos.Single(x => x.CodChave == 2);
+            Assert.Equal(10m, primeiro.ValorDesconto);
+            Assert.Equal(5m, segundo.ValorDesconto);
+            Assert.Equal(12m, primeiro.AliquotaICMS);
+            Assert.Equal(90m, primeiro.BaseCalculoICMS);
+            Assert.Equal(10.80m, primeiro.ValorICMS);
+            Assert.Equal(5.40m, segundo.ValorICMS);
+            Assert.Equal("5102", primeiro.CFOP);
+        }
+
+        [Fact]
+        public void VendaSemNaturezaDeOperacaoNaoCalcula()
+        {
+            using (var db = Abrir())
+            {
+                var venda = new Venda { CodEmpresas = 1, CodClientes = 1, ItensVenda = new List<ItemVenda> { new ItemVenda { CodEmpresa = 1, CodProduto = 1, QuantidadeLiquida = 1m, ValorUnitario = 10m } } };
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new CalculoImpostos(db).CalcularImpostos(venda));
+                Assert.Contains("Natureza de operação", erro.Message);
+            }
+        }
+    }
+}
