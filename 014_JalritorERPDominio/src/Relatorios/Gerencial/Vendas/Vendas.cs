@@ -1,3 +1,4 @@
+using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

@@ -1,7 +1,11 @@
 
 namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Clientes
 {
-    public class Enumerados
+    /// <summary>
+    /// The sales panel's option sets (Agrupamento, AnaliseProdutos ...) with this panel's own grid
+    /// levels.
+    /// </summary>
+    public class Enumerados : global::Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Enumerados
     {
 
         /// <summary>

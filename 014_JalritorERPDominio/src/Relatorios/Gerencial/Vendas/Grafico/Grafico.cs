@@ -81,7 +81,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Grafico
                 if (ConsultaDados.Count > 0)
                     valor = ConsultaDados.Sum(x => x.ValorLiquido);
 
-                painel.DadosPainel.Add(new ERP.Dominio.Relatorios.Gerencial.Vendas.ModelView.MV_DadosPainel()
+                painel.DadosPainel.Add(new MV_DadosPainel()
                 {
                     Descricao = vendasFunc.RetornaPeriodo(filtros.Agrupamento, periodos[y]),
                     Total = valor
