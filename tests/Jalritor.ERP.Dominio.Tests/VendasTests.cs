@@ -4,6 +4,8 @@ using System.Data.SqlClient;
 using System.Linq;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos;
+using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas;
+using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Empresas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
@@ -17,7 +19,8 @@ namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
     /// The sales jobs on the SQL Server stand-in: the taxes of a sale computed from the company,
-    /// customer, product and ICMS rules of the database.
+    /// customer, product and ICMS rules of the database, and the sales panel built from its filter
+    /// over the database's sales view (V_Notas, a table here).
     /// </summary>
     public class VendasTests : IClassFixture<SqlServerStub>
     {
@@ -39,7 +42,14 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_Produtos", "TAB_NCM", "TAB_ProdutosEstoque", "TAB_ProdutosCodigosBeneficioFiscal", "TAB_ProdutosICMS", "TAB_ICMMensagem", "TAB_ICMFora",
                     "TAB_RegrasICMS", "TAB_RegrasICMSEmpresas", "TAB_RegrasICMSNaturezaOperacao", "TAB_RegrasICMSClientes", "TAB_RegrasICMSProdutosCategoriaFiscal", "TAB_RegrasICMSNCM",
                     "TAB_RegrasPisCofins", "TAB_RegrasPisCofinsEmpresas", "TAB_RegrasPisCofinsNaturezaOperacao", "TAB_RegrasPisCofinsProdutosCategoriaFiscal", "TAB_RegrasPisCofinsNCM",
-                    "TAB_RegrasPisCofinsRetencao");
+                    "TAB_RegrasPisCofinsRetencao", "TAB_ProdutosMarcas", "TAB_Funcionarios", "TAB_UsuariosPermissoes");
+                // The sales view of the database, with the columns the sales panel reads.
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('V_Notas') IS NULL CREATE TABLE V_Notas (CodNotasItens int IDENTITY(1,1) PRIMARY KEY, CodEmpresas int NOT NULL, Empresa varchar(60) NULL, CodClientes int NOT NULL, CodProdutos int NOT NULL, CodCidades int NOT NULL, CodVendedor int NULL, CodVendedorAuxiliar int NULL, CodCulturas int NULL, CodProdutosKitPai int NULL, Produto varchar(60) NULL, DataEmissao datetime NOT NULL, Tipo bit NOT NULL, VendaMercadorias bit NOT NULL, PrestacaoServicos bit NOT NULL, DevolucaoNotaOrigem bit NOT NULL, QuantidadeLiquida decimal(19,4) NOT NULL, PesoBrutoProduto decimal(19,4) NOT NULL, PesoLiquidoProduto decimal(19,4) NOT NULL, Valor decimal(19,2) NOT NULL, ValorDevolucao decimal(19,2) NOT NULL, ValorTotalDescontoFinanceiro decimal(19,2) NULL, CustoMedio decimal(19,2) NOT NULL, CustoMedioDevolucao decimal(19,2) NOT NULL, ValorMedioComercial decimal(19,2) NOT NULL, ValorMedioComercialDevolucao decimal(19,2) NOT NULL)");
+                if (!db.Set<TAB_UsuariosPermissoes>().Any(p => p.CodUsuarios == 1))
+                {
+                    db.Set<TAB_UsuariosPermissoes>().Add(new TAB_UsuariosPermissoes { CodUsuarios = 1, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios });
+                    db.SaveChanges();
+                }
                 if (!db.Set<TAB_ConfiguradorGeral>().Any())
                 {
                     db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { NaoConcederDescontoGeralItensPromocao = 0 });
@@ -51,6 +61,7 @@ namespace Jalritor.ERP.Dominio.Tests
         private DataBaseEntities Abrir()
         {
             var db = new DataBaseEntities(_servidor.ConnectionString("ERP"));
+            db.UsuarioAtivo = new TAB_Usuarios { Cod = 1, CodEmpresas = 1 };
             db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1, CodigoCliente = 1 };
             return db;
         }
@@ -154,6 +165,81 @@ namespace Jalritor.ERP.Dominio.Tests
                 var venda = new Venda { CodEmpresas = 1, CodClientes = 1, ItensVenda = new List<ItemVenda> { new ItemVenda { CodEmpresa = 1, CodProduto = 1, QuantidadeLiquida = 1m, ValorUnitario = 10m } } };
                 var erro = Assert.Throws<RegraDeNegocioException>(() => new CalculoImpostos(db).CalcularImpostos(venda));
                 Assert.Contains("Natureza de operação", erro.Message);
+            }
+        }
+    
+        private static void Venda(DataBaseEntities db, int codEmpresa, string empresa, int codCliente, int codProduto, int codCidade, string data, decimal valor, bool devolucao = false, bool vendaMercadorias = true)
+        {
+            db.Database.ExecuteSqlCommand("INSERT INTO V_Notas (CodEmpresas, Empresa, CodClientes, CodProdutos, CodCidades, DataEmissao, Tipo, VendaMercadorias, PrestacaoServicos, DevolucaoNotaOrigem, QuantidadeLiquida, PesoBrutoProduto, PesoLiquidoProduto, Valor, ValorDevolucao, CustoMedio, CustoMedioDevolucao, ValorMedioComercial, ValorMedioComercialDevolucao) " +
+                "VALUES (@p0, @p1, @p2, @p3, @p4, CONVERT(datetime, @p5, 103), @p6, @p7, 0, @p8, 1, 0, 0, @p9, @p10, 0, 0, 0, 0)",
+                codEmpresa, empresa, codCliente, codProduto, codCidade, data, !devolucao, vendaMercadorias, devolucao, devolucao ? 0m : valor, devolucao ? valor : 0m);
+        }
+
+        [Fact]
+        public void PainelDeVendasPorEmpresaSomaOsMesesDoPeriodoMenosAsDevolucoes()
+        {
+            int codCidade, codCliente, codProduto;
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("DELETE FROM V_Notas");
+                var cidade = new TAB_Cidades { Descricao = "CRUZ ALTA", Estado = "RS" };
+                db.Set<TAB_Cidades>().Add(cidade);
+                db.SaveChanges();
+                var cliente = new TAB_Clientes { Descricao = "FAZENDA BOA VISTA", TipoPessoa = false, CodCidades = cidade.Cod };
+                db.Set<TAB_Clientes>().Add(cliente);
+                var produto = new TAB_Produtos { Descricao = "SEMENTE DE SOJA" };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                codCidade = cidade.Cod; codCliente = cliente.Cod; codProduto = produto.Cod;
+
+                Venda(db, 71, "MATRIZ", codCliente, codProduto, codCidade, "10/01/2024", 300m);
+                Venda(db, 71, "MATRIZ", codCliente, codProduto, codCidade, "20/02/2024", 500m);
+                Venda(db, 71, "MATRIZ", codCliente, codProduto, codCidade, "21/02/2024", 100m, devolucao: true);
+                Venda(db, 72, "FILIAL", codCliente, codProduto, codCidade, "15/02/2024", 200m);
+                // Out of the period, of a company not chosen, and not a sale: none counts.
+                Venda(db, 71, "MATRIZ", codCliente, codProduto, codCidade, "01/03/2024", 999m);
+                Venda(db, 73, "OUTRA", codCliente, codProduto, codCidade, "15/01/2024", 999m);
+                Venda(db, 72, "FILIAL", codCliente, codProduto, codCidade, "16/02/2024", 999m, vendaMercadorias: false);
+            }
+
+            MV_PainelVendas painel;
+            using (var db = Abrir())
+            {
+                var filtros = new MV_FiltrosConsultas
+                {
+                    PainelTela = Enumerados.PainelTela.Empresas,
+                    Agrupamento = Enumerados.Agrupamento.Mensal,
+                    AnaliseProdutos = Enumerados.AnaliseProdutos.Valor,
+                    DataInicial = "01/01/2024",
+                    DataFinal = "29/02/2024",
+                    CodEmpresas = "71,72",
+                    ConsiderarDevolucoes = true
+                };
+                painel = new Empresas(db).CarregaDados(filtros);
+            }
+
+            Assert.Equal(2, painel.DadosPainel.Count);
+            var matriz = painel.DadosPainel[0];
+            Assert.Equal("MATRIZ", matriz.Descricao);
+            Assert.Equal(300m, matriz.P0);
+            Assert.Equal(400m, matriz.P1);
+            Assert.Equal(700m, matriz.Total);
+            var filial = painel.DadosPainel[1];
+            Assert.Equal("FILIAL", filial.Descricao);
+            Assert.Equal(0m, filial.P0);
+            Assert.Equal(200m, filial.P1);
+            Assert.Equal(900m, painel.FaturamentoTotal);
+            Assert.Equal(77.78m, matriz.Perc);
+            Assert.Equal(2, painel.CabecalhoTextos.Count);
+        }
+
+        [Fact]
+        public void PainelDeVendasSemPeriodoERecusado()
+        {
+            using (var db = Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new Empresas(db).CarregaDados(new MV_FiltrosConsultas { PainelTela = Enumerados.PainelTela.Empresas, DataInicial = "01/01/2024" }));
+                Assert.Contains("Período", erro.Message);
             }
         }
     }
