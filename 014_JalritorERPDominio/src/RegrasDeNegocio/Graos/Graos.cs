@@ -8,15 +8,25 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos
 {
     /// <summary>
     /// Grain rules shared by the sales tax calculation, the contracts and the inventory: the rural
-    /// contributions (FETHAB, IMAFIR, IAGRO, FUNDEINFRA, FUNDERSUL, FUNDEMS, CDO) of a sale.
+    /// contributions (FETHAB, IMAFIR, IAGRO, FUNDEINFRA, FUNDERSUL, FUNDEMS, CDO) of a sale, and the sack weight the
+    /// contract templates call.
     /// </summary>
     public partial class Graos
     {
         private readonly DataBaseEntities _db;
 
-        public Graos(DataBaseEntities db)
+        public Graos(DataBaseEntities db = null)
         {
-            _db = db;
+            _db = db ?? new DataBaseEntities();
+        }
+
+        /// <summary>
+        /// The product's sack weight in kilograms, whole; 0 when the product has none or does not
+        /// exist.
+        /// </summary>
+        public int PegaPesoSacoProduto(int codProdutos)
+        {
+            return ConversorHelper.Int(_db.TAB_Produtos.Where(x => x.Cod == codProdutos).Select(x => x.PesoSaco).FirstOrDefault());
         }
 
         /// <summary>
