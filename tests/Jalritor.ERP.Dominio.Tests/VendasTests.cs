@@ -4,6 +4,7 @@ using System.Data.SqlClient;
 using System.Linq;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Empresas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
@@ -11,6 +12,7 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;
 using SqlServer.Tests;
+using static Evvavex.RegrasPromocoes.Util.Enumerados;
 using Xunit;
 using ItemVenda = Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.Entidades.ItemVenda;
 using Venda = Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.Entidades.Venda;
@@ -19,8 +21,9 @@ namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
     /// The sales jobs on the SQL Server stand-in: the taxes of a sale computed from the company,
-    /// customer, product and ICMS rules of the database, and the sales panel built from its filter
-    /// over the database's sales view (V_Notas, a table here).
+    /// customer, product and ICMS rules of the database, a pre-sale item's promotion taken off,
+    /// and the sales panel built from its filter over the database's sales view (V_Notas, a table
+    /// here).
     /// </summary>
     public class VendasTests : IClassFixture<SqlServerStub>
     {
@@ -42,7 +45,8 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_Produtos", "TAB_NCM", "TAB_ProdutosEstoque", "TAB_ProdutosCodigosBeneficioFiscal", "TAB_ProdutosICMS", "TAB_ICMMensagem", "TAB_ICMFora",
                     "TAB_RegrasICMS", "TAB_RegrasICMSEmpresas", "TAB_RegrasICMSNaturezaOperacao", "TAB_RegrasICMSClientes", "TAB_RegrasICMSProdutosCategoriaFiscal", "TAB_RegrasICMSNCM",
                     "TAB_RegrasPisCofins", "TAB_RegrasPisCofinsEmpresas", "TAB_RegrasPisCofinsNaturezaOperacao", "TAB_RegrasPisCofinsProdutosCategoriaFiscal", "TAB_RegrasPisCofinsNCM",
-                    "TAB_RegrasPisCofinsRetencao", "TAB_ProdutosMarcas", "TAB_Funcionarios", "TAB_UsuariosPermissoes");
+                    "TAB_RegrasPisCofinsRetencao", "TAB_ProdutosMarcas", "TAB_Funcionarios", "TAB_UsuariosPermissoes",
+                    "TAB_ProdutosGrupos", "TAB_PreVendaItens", "TAB_PreVendaInteracoes", "TAB_PedidosItens", "TAB_OrdensServicosNewProdutos", "TAB_RegrasPromocoes", "TAB_RegrasPromocoesEmpresas");
                 // The sales view of the database, with the columns the sales panel reads.
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('V_Notas') IS NULL CREATE TABLE V_Notas (CodNotasItens int IDENTITY(1,1) PRIMARY KEY, CodEmpresas int NOT NULL, Empresa varchar(60) NULL, CodClientes int NOT NULL, CodProdutos int NOT NULL, CodCidades int NOT NULL, CodVendedor int NULL, CodVendedorAuxiliar int NULL, CodCulturas int NULL, CodProdutosKitPai int NULL, Produto varchar(60) NULL, DataEmissao datetime NOT NULL, Tipo bit NOT NULL, VendaMercadorias bit NOT NULL, PrestacaoServicos bit NOT NULL, DevolucaoNotaOrigem bit NOT NULL, QuantidadeLiquida decimal(19,4) NOT NULL, PesoBrutoProduto decimal(19,4) NOT NULL, PesoLiquidoProduto decimal(19,4) NOT NULL, Valor decimal(19,2) NOT NULL, ValorDevolucao decimal(19,2) NOT NULL, ValorTotalDescontoFinanceiro decimal(19,2) NULL, CustoMedio decimal(19,2) NOT NULL, CustoMedioDevolucao decimal(19,2) NOT NULL, ValorMedioComercial decimal(19,2) NOT NULL, ValorMedioComercialDevolucao decimal(19,2) NOT NULL)");
                 if (!db.Set<TAB_UsuariosPermissoes>().Any(p => p.CodUsuarios == 1))
@@ -240,6 +244,52 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 var erro = Assert.Throws<RegraDeNegocioException>(() => new Empresas(db).CarregaDados(new MV_FiltrosConsultas { PainelTela = Enumerados.PainelTela.Empresas, DataInicial = "01/01/2024" }));
                 Assert.Contains("Período", erro.Message);
+            }
+        }
+    
+        [Fact]
+        public void PromocaoRetiradaDoItemDaPreVendaVoltaAoPrecoERegistraAInteracao()
+        {
+            int codPreVenda = new System.Random().Next(1000, 1000000);
+            int codItem, codRegra;
+            using (var db = Abrir())
+            {
+                var grupo = new TAB_ProdutosGrupos { Descricao = "FERTILIZANTES" };
+                db.Set<TAB_ProdutosGrupos>().Add(grupo);
+                db.SaveChanges();
+                var produto = new TAB_Produtos { Descricao = "UREIA 50KG", CodProdutosGrupos = grupo.Cod };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                var regra = new TAB_RegrasPromocoes { Ativo = true, CodProdutos = produto.Cod, DataInicial = System.DateTime.Today.AddDays(-1), DataFinal = System.DateTime.Today.AddDays(1), QuantidadeMinima = 1, PercentualDescontoUnitario = 10m };
+                db.Set<TAB_RegrasPromocoes>().Add(regra);
+                var item = new TAB_PreVendaItens { CodPreVenda = codPreVenda, CodProdutos = produto.Cod, Quantidade = 3m, Preco = 50m, Total = 150m };
+                db.Set<TAB_PreVendaItens>().Add(item);
+                db.SaveChanges();
+                codItem = item.Cod;
+                codRegra = regra.Cod;
+            }
+
+            using (var db = Abrir())
+                new RegrasPromocoesPreVenda(db, true).AplicarRegras(ValidarQuantidadeItens.Validar, 1, System.DateTime.Today, codPreVenda);
+            using (var db = Abrir())
+            {
+                var promovido = db.Set<TAB_PreVendaItens>().Single(i => i.Cod == codItem);
+                Assert.Equal(codRegra, promovido.CodRegrasPromocoes);
+                Assert.Equal(135m, promovido.Total);
+            }
+
+            using (var db = Abrir())
+                new RegrasPromocoesPreVenda(db, true).RemoveRegrasPromocoes(codItem, 1, codPreVenda, 2, System.DateTime.Today);
+
+            using (var db = Abrir())
+            {
+                var item = db.Set<TAB_PreVendaItens>().Single(i => i.Cod == codItem);
+                Assert.Null(item.CodRegrasPromocoes);
+                Assert.True(item.NaoValidarRegraPromocao);
+                Assert.Equal(150m, item.Total);
+                var interacao = db.Set<TAB_PreVendaInteracoes>().Single(i => i.CodPreVenda == codPreVenda);
+                Assert.Equal(2, interacao.Status);
+                Assert.Contains("Removida Regra de Promoção [" + codRegra + "]", interacao.Texto);
             }
         }
     }

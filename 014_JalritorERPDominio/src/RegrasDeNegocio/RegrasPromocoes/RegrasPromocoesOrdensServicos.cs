@@ -1,5 +1,7 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.OrdensServicosNew.Interacoes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.OrdensServicosNew.Interacoes.Entidades;
 using System;
 using System.Collections.Generic;
 using System.Data.Entity;

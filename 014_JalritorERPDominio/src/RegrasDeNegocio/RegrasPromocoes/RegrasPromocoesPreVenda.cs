@@ -4,6 +4,8 @@ using System.Linq;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Interacoes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Interacoes.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Itens = Evvavex.RegrasPromocoes.Entidades.Itens;
 
