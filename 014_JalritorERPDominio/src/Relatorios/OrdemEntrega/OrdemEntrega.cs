@@ -518,7 +518,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.OrdemEntrega
                 N = 3
             };
 
-            using (var oBmp = new System.Drawing.Bitmap(oBarCode.CreateDrawingImage(System.Drawing.Color.Black, System.Drawing.Color.White)))
+            using (var oBmp = new System.Drawing.Bitmap(new MemoryStream(SkiaSharp.SKImage.FromBitmap(oBarCode.CreateDrawingImage(System.Drawing.Color.Black, System.Drawing.Color.White)).Encode(SkiaSharp.SKEncodedImageFormat.Png, 100).ToArray())))
             using (var ms = new MemoryStream())
             {
                 oBmp.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
