@@ -772,7 +772,22 @@ namespace Jalritor.Util.UI
             [Banco(Numero = "V8_SoftheBanker", Descricao = "V8 Softhe Banker")]
             V8_SoftheBanker = 258,
             [Banco(Numero = "PRIMAXIS", Descricao = "Primaxis")]
-            PRIMAXIS = 259
+            PRIMAXIS = 259,
+            // Banks the bank return reader (014 IntegracoesBancarias) names; only Cora's code is known.
+            [Banco(Numero = "403", Descricao = "403 - Cora SCD S.A.")]
+            Cora = 260,
+            [Banco(Numero = "Afubra", Descricao = "Afubra")]
+            Afubra = 261,
+            [Banco(Numero = "Americanas", Descricao = "Americanas")]
+            Americanas = 262,
+            [Banco(Numero = "Inbank", Descricao = "Inbank")]
+            Inbank = 263,
+            [Banco(Numero = "Considera", Descricao = "Considera")]
+            Considera = 264,
+            [Banco(Numero = "CaixaAZComercial", Descricao = "Caixa AZ Comercial")]
+            CaixaAZComercial = 265,
+            [Banco(Numero = "BancoDoEstadoDoParanaSisbrHsbc", Descricao = "Banco do Estado do Paraná Sisbr HSBC")]
+            BancoDoEstadoDoParanaSisbrHsbc = 266
         }
         #endregion
 

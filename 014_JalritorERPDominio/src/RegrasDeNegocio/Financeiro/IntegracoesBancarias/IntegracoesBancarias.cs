@@ -126,7 +126,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                     // clears the flag, every line is then read to end of file.
                     switch (PegaCodigoBancoEnumerado(codigoBancoRetornado))
                     {
-                        case NumeroBanco.Santander:
+                        case NumeroBanco.BCONTANDERBRASIL:
                             // Every offset below is zero-based. For example, Substring(linha, 53,
                             // 5) covers indices 53 to 57.
                             if (tamanhoArquivoCNAB == 240)
@@ -143,7 +143,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             // whatever the layout.
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Caixa:
+                        case NumeroBanco.CAIXAECONOMICAFEDERAL:
                             // In the 400 layout nothing is filled, but reading still stops after
                             // the first line.
                             if (tamanhoArquivoCNAB == 240)
@@ -153,9 +153,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Bradesco:
-                        case NumeroBanco.BancoBradesco:
-                        case NumeroBanco.BancoBradescoCem:
+                        case NumeroBanco.BCOBRADESCO:
                             if (tamanhoArquivoCNAB == 240)
                             {
                                 retornosCNAB.Agencia = TextoHelper.Substring(linha, 32, 4);
@@ -163,7 +161,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Cecred:
+                        case NumeroBanco.COOPCENTRALAILOS:
                             if (tamanhoArquivoCNAB == 240)
                             {
                                 retornosCNAB.Agencia = TextoHelper.Substring(linha, 54, 3);
@@ -171,7 +169,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Bansicredi:
+                        case NumeroBanco.BCOCOOPERATIVOSICREDI:
                             if (tamanhoArquivoCNAB == 240)
                             {
                                 retornosCNAB.Agencia = TextoHelper.Substring(linha, 53, 5);
@@ -179,13 +177,18 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Sicoob:
-                        case NumeroBanco.BancoCooperativoDoBrasil:
+                        case NumeroBanco.BANCOOB:
+                            // Sicoob (Bancoob, code 756): the 240 layout gives branch and
+                            // account, the 400 layout the account alone.
                             if (tamanhoArquivoCNAB == 240)
                             {
                                 retornosCNAB.Agencia = TextoHelper.Substring(linha, 52, 5);
                                 retornosCNAB.Conta = TextoHelper.Substring(linha, 58, 12);
 
+                            }
+                            else
+                            {
+                                retornosCNAB.Conta = TextoHelper.Substring(linha, 102, 10);
                             }
                             continuaLeiturarCNAB = false;
                             break;
@@ -206,7 +209,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                                 continuaLeiturarCNAB = false;
                             }
                             break;
-                        case NumeroBanco.Banrisul:
+                        case NumeroBanco.BCODOESTADODORS:
                             if (tamanhoArquivoCNAB == 240)
                             {
                                 retornosCNAB.Agencia = TextoHelper.Substring(linha, 52, 5);
@@ -222,14 +225,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Bancoob:
-                            if (tamanhoArquivoCNAB == 400)
-                            {
-                                retornosCNAB.Conta = TextoHelper.Substring(linha, 102, 10);
-                            }
-                            continuaLeiturarCNAB = false;
-                            break;
-                        case NumeroBanco.Unicred:
+                        case NumeroBanco.UNICRED:
                         case NumeroBanco.Inbank:
                             if (tamanhoArquivoCNAB == 240)
                             {
@@ -271,7 +267,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Original:
+                        case NumeroBanco.BANCOORIGINAL:
                             if (tamanhoArquivoCNAB == 400)
                             {
                                 if (TextoHelper.Substring(linha, 0, 1).Int() != 1)
@@ -281,7 +277,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Topazio:
+                        case NumeroBanco.BANCOTOPAZIO:
                             if (tamanhoArquivoCNAB == 240)
                             {
                                 retornosCNAB.Agencia = TextoHelper.Substring(linha, 53, 4);
@@ -294,7 +290,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Bs2:
+                        case NumeroBanco.BCOBS2:
                             if (tamanhoArquivoCNAB == 400)
                             {
                                 // Cedente is taken from every line read, so its final value comes
@@ -314,7 +310,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.C6:
+                        case NumeroBanco.BCOC6:
                             if (tamanhoArquivoCNAB == 240)
                             {
                                 retornosCNAB.Agencia = TextoHelper.Substring(linha, 52, 5);
@@ -327,7 +323,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Inter:
+                        case NumeroBanco.BANCOINTER:
                             if (tamanhoArquivoCNAB == 400)
                             {
                                 if (TextoHelper.Substring(linha, 0, 1).Int() != 1)
@@ -337,7 +333,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Safra:
+                        case NumeroBanco.BCOFRA:
                             if (tamanhoArquivoCNAB == 240)
                             {
                                 retornosCNAB.Agencia = TextoHelper.Substring(linha, 52, 5);
@@ -345,7 +341,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Daycoval:
+                        case NumeroBanco.BCODAYCOVAL:
                             if (tamanhoArquivoCNAB == 240)
                             {
                                 retornosCNAB.Agencia = TextoHelper.Substring(linha, 52, 5);
@@ -353,7 +349,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Woori:
+                        case NumeroBanco.BCOWOORIBANKDOBRASIL:
                             if (tamanhoArquivoCNAB == 400)
                             {
                                 if (TextoHelper.Substring(linha, 0, 1).Int() != 1)
@@ -370,7 +366,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.HsbcBancoMultiplo:
+                        case NumeroBanco.KIRTONBANK:
                             if (tamanhoArquivoCNAB == 400)
                             {
                                 if (TextoHelper.Substring(linha, 0, 1).Int() != 1)
@@ -379,14 +375,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Rodobens:
+                        case NumeroBanco.BCORODOBENS:
                             if (tamanhoArquivoCNAB == 400)
                             {
                                 retornosCNAB.IDEmpresa = TextoHelper.Substring(linha, 26, 20);
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Itau:
+                        case NumeroBanco.ITAUUNIBANCO:
                             if (tamanhoArquivoCNAB == 240)
                             {
                                 retornosCNAB.Agencia = TextoHelper.Substring(linha, 53, 5);
@@ -396,7 +392,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                                 retornosCNAB.Cedente = TextoHelper.Substring(linha, 26, 5);
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Abc:
+                        case NumeroBanco.BCOABCBRASIL:
                             if (tamanhoArquivoCNAB == 240)
                             {
                                 retornosCNAB.Agencia = TextoHelper.Substring(linha, 52, 5);
@@ -411,7 +407,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias
                             }
                             continuaLeiturarCNAB = false;
                             break;
-                        case NumeroBanco.Pagseguro:
+                        case NumeroBanco.PAGSEGURO:
                             // Unlike the other cases, this one does not check the layout. The
                             // first line starting with 1 is used in both 240 and 400 files.
                             if (TextoHelper.Substring(linha, 0, 1).Int() != 1)
