@@ -259,6 +259,32 @@ namespace Jalritor.ERP.Dominio.Tests
             }
         }
 
+        [Fact]
+        public void CancelamentoTEFSemRespostaDoTerminalNaoMarcaOPagamentoComoCancelado()
+        {
+            int codPagamento;
+            using (var db = Abrir())
+            {
+                var pagamento = new TAB_NotasFormasPagamento
+                {
+                    CodUsuarios = 1, Tipo = (byte)Jalritor.Util.FormaPagamento.Cartao, Valor = 70m, TransacaoTEF = true, TEFConfirmado = true,
+                    NSUCartao = "555001", TEFRedeAdquirente = "REDE", TEFDataTransacao = new DateTime(2024, 5, 6), TEFHoraTransacao = "090000"
+                };
+                db.TAB_NotasFormasPagamento.Add(pagamento);
+                db.SaveChanges();
+                codPagamento = pagamento.Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                var pagamentos = db.TAB_NotasFormasPagamento.Where(f => f.Cod == codPagamento).ToList();
+                Assert.ThrowsAny<Exception>(() => new Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF.TEFNota(db, 1).CancelarTransacaoTEF(pagamentos, null, true));
+            }
+
+            using (var db = Abrir())
+                Assert.NotEqual(true, db.TAB_NotasFormasPagamento.Single(f => f.Cod == codPagamento).TEFCancelado);
+        }
+
         /// <summary>
         /// A bank of code 341 and a bill to pay through it, with a bar code of its own.
         /// </summary>
