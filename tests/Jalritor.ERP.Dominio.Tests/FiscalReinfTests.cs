@@ -32,6 +32,11 @@ namespace Jalritor.ERP.Dominio.Tests
             }
             using (var db = Abrir())
             {
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Clientes') IS NULL CREATE TABLE TAB_Clientes (Cod int PRIMARY KEY, Descricao varchar(100) NULL, CNPJ varchar(14) NULL, CPF varchar(11) NULL, TipoPessoa bit NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NaturezaOperacao') IS NULL CREATE TABLE TAB_NaturezaOperacao (Cod int PRIMARY KEY, GerarRegistroR4010 bit NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Notas') IS NULL CREATE TABLE TAB_Notas (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodClientes int NOT NULL, CodNaturezaOperacao int NOT NULL, NumeroNota bigint NOT NULL, Serie varchar(3) NULL, DataEmissao datetime NOT NULL, Situacao varchar(1) NULL, Tipo bit NULL, ValorContabil money NULL, BaseCalculoINSS decimal(20,2) NULL, ValorINSS money NULL, BaseCalculoCSLL money NULL, ValorCSLL money NULL, BaseCalculoIRRF money NULL, ValorIRF money NULL, BaseCalculoPISRetencao money NULL, ValorPISRetencao money NULL, BaseCalculoCOFINSRetencao money NULL, ValorCOFINSRetencao money NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NotasItens') IS NULL CREATE TABLE TAB_NotasItens (Cod int PRIMARY KEY, CodNotas int NOT NULL, CodProdutos int NULL, CodigoNaturezaRendimento varchar(5) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_FinanceiroBancosCaixa') IS NULL CREATE TABLE TAB_FinanceiroBancosCaixa (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, Data datetime NOT NULL, Valor money NULL, CodNotas int NULL, CodFinanceiroTitulosPagamentos int NULL, ValorAdicionalBaixaTitulos tinyint NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Reinf') IS NULL CREATE TABLE TAB_Reinf (Cod int IDENTITY(1,1) PRIMARY KEY, CodEmpresas int NOT NULL, CodEmpresasContribuinte int NOT NULL, Evento varchar(10) NULL, IDEvento varchar(50) NULL, IDLote varchar(50) NULL, IDArquivo varchar(50) NULL, PeriodoApuracao varchar(7) NULL, CodUsuarios int NOT NULL, Situacao varchar(50) NULL, XMLEnvio varchar(max) NULL, XMLRetorno varchar(max) NULL, Hash varchar(100) NULL, NumeroRecibo varchar(50) NULL, DataHoraProcesso datetime NULL, CodRetorno int NULL, NumeroProtocoloEntrada varchar(50) NULL, ProtocoloEnvioLote varchar(50) NULL, CNPJPrestador varchar(14) NULL, InscricaoTomador varchar(14) NULL, InscricaoEstabelecimento varchar(14) NULL, InscricaoProdutor varchar(14) NULL, CNPJBeneficiarioPessoaJuridica varchar(14) NULL, CPFBeneficiarioPessoaFisica varchar(11) NULL, IndicativoAberturaFechamentoR4000 tinyint NOT NULL, EventoExcluido varchar(10) NULL, IDEventoExcluido varchar(50) NULL)");
             }
         }
@@ -76,6 +81,38 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 Assert.False(db.TAB_Reinf.Any(r => r.Cod == cod));
                 Assert.Equal(1, db.TAB_Reinf.Count(r => r.CodEmpresas == 5));
+            }
+        }
+
+        [Fact]
+        public void PagamentoAPessoaJuridicaLevaAParteRetidaDoQueFoiPago()
+        {
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Clientes (Cod, Descricao, CNPJ, CPF, TipoPessoa) VALUES (1, 'Consultoria Alfa', '11222333000181', NULL, 1), (2, 'Joao Prestador', NULL, '12345678909', 0)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_NaturezaOperacao (Cod, GerarRegistroR4010) VALUES (1, 0)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Notas (Cod, CodEmpresas, CodClientes, CodNaturezaOperacao, NumeroNota, Serie, DataEmissao, Situacao, Tipo, ValorContabil, BaseCalculoIRRF, ValorIRF, BaseCalculoCSLL, ValorCSLL, BaseCalculoPISRetencao, ValorPISRetencao, BaseCalculoCOFINSRetencao, ValorCOFINSRetencao) VALUES " +
+                    "(10, 5, 1, 1, 100, '1', '2024-03-05', 'N', 0, 1000, 1000, 15, 1000, 10, 1000, 6.5, 1000, 30), (11, 5, 2, 1, 101, '1', '2024-03-06', 'N', 0, 500, 500, 7.5, 500, 5, 500, 3.25, 500, 15)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_NotasItens (Cod, CodNotas, CodProdutos, CodigoNaturezaRendimento) VALUES (1, 10, 7, '17001')");
+                // Half of the note's net value paid in March; a later payment, an additional value of a
+                // settlement and a payment to an individual stay out of the legal-person event.
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_FinanceiroBancosCaixa (Cod, CodEmpresas, Data, Valor, CodNotas, ValorAdicionalBaixaTitulos) VALUES " +
+                    "(50, 5, '2024-03-20', 469.25, 10, 0), (51, 5, '2024-04-02', 469.25, 10, 0), (52, 5, '2024-03-21', 12, 10, 1), (53, 5, '2024-03-22', 469.25, 11, 0)");
+            }
+
+            using (var db = Abrir())
+            {
+                var filtros = new FiltrosReinf { Evento = "R4020", CodEmpresas = new List<int> { 5 }, DataInicial = new DateTime(2024, 3, 1), DataFinal = new DateTime(2024, 3, 31) };
+                var pagamento = Assert.Single(new Reinf(db).RetornaNotasContribuicoesPrevidenciarias(filtros).ToList());
+
+                Assert.Equal(50, pagamento.CodFinanceiroBancosCaixa);
+                Assert.Equal("11222333000181", pagamento.CNPJCPF);
+                Assert.Equal("17001", pagamento.CodigoNaturezaRendimento);
+                Assert.Equal(938.5m, pagamento.ValorLiquido);
+                Assert.Equal(5m, pagamento.ValorCSLLPgto);
+                Assert.Equal(3.25m, pagamento.ValorPISPgto);
+                Assert.Equal(15m, pagamento.ValorCOFINSPgto);
+                Assert.Equal(15m, pagamento.ValorIRRFPgto);
             }
         }
 

@@ -9,7 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     /// point to it. Inativo and InativoRelatorios are separate flags, so hiding a type in one place
     /// does not hide it in the other.
     /// </summary>
-    public class TAB_NaturezaOperacao
+    public partial class TAB_NaturezaOperacao
     {
         /// <summary>
         /// Every navigation collection starts empty rather than null, so code can add related rows

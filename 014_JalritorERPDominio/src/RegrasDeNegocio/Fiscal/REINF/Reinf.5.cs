@@ -17,9 +17,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
         /// Writes the authority's reply for each event in the batch onto its saved TAB_Reinf row,
         /// matched by IDEvento. Only events whose retEventos is present are processed in the list
         /// loops. Afterwards reinf.Motivo is rewritten into a summary.
-        /// excluirRegistroComRetornoErro is passed unchanged to every GravarReinf call.
+        /// excluirRegistroComRetornoErro is passed unchanged to every GravarReinf call. With
+        /// persisteEntidade false the changes wait for the caller's SaveChanges.
         /// </summary>
-        public void AtualizarRetorno(Jalritor.EFDReinf.Entidade.Reinf reinf, bool excluirRegistroComRetornoErro = true)
+        public void AtualizarRetorno(Jalritor.EFDReinf.Entidade.Reinf reinf, bool excluirRegistroComRetornoErro = true, bool persisteEntidade = true)
         {
             // Motivo is read here, before anything changes it, because the code below overwrites
             // reinf.Motivo and the split at 409 must work on the text as it came in. Motivo must
@@ -444,7 +445,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
 
                 // A single SaveChanges runs after every event type has been handled, so all edits
                 // tracked on _db are written together here.
-                _db.SaveChanges();
+                if (persisteEntidade)
+                    _db.SaveChanges();
 
                 // The split below assumes the incoming Motivo joins per-event messages with '@'.
                 // The outer test looks for "Erro:" with a colon, but each segment is classed by

@@ -367,7 +367,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFunruralSenar
             // Any client with a CAEPF number and the ReceitaBruta tax type stops the whole report.
             // The exception lists the client codes, separated by commas.
             var cnpjComSenarFemR = string.Join(",", notasCompras.Where(x => !string.IsNullOrWhiteSpace(x.NumeroCAEPF)
-                                                                            && x.TipoTributacaoContribuicaoPrevidenciaria == (int)TipoTributacaoContribuicaoPrevidenciaria.ReceitaBruta)
+                                                                            && x.TipoTributacaoContribuicaoPrevidenciaria == (int)TipoTributacaoContribuicaoPrevidenciaria.ComercializacaoProducao)
                                                                 .Select(x => x.CodClientes)
                                                                 .Distinct()
                                                                 .ToList());
@@ -395,7 +395,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFunruralSenar
                                           .Select(g => new
                                           {
                                               CPFCNPJ = g.FirstOrDefault().cli.TipoPessoa == false ? g.Key.CPF : g.Key.CNPJ,
-                                              TipoContribuicaoPrevidenciaria = g.FirstOrDefault().cli.TipoTributacaoContribuicaoPrevidenciaria ?? TipoTributacaoContribuicaoPrevidenciaria.ReceitaBruta
+                                              TipoContribuicaoPrevidenciaria = g.FirstOrDefault().cli.TipoTributacaoContribuicaoPrevidenciaria ?? TipoTributacaoContribuicaoPrevidenciaria.ComercializacaoProducao
                                           }).ToList();
 
             //Esse dicionário server para fazer o join somente uma vez

@@ -129,6 +129,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF.Entidades
 
         public int Cod { get; set; }
         public int CodNotas { get; set; }
+        public int CodClientes { get; set; }
         public int CodNotasBancosCaixa { get; set; }
         public int CodEmpresas { get; set; }
         public string Cliente { get; set; }
@@ -166,5 +167,27 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF.Entidades
         public string Situacao { get; set; }
         public bool? GerarRegistroR4010 { get; set; }
         public byte ValorAdicionalBaixaTitulos { get; set; } = 0;
+
+        // Set by Reinf.RetornaNotas (Reinf.7.cs), a query of an older notes schema that nothing calls.
+        public int? CodFormPag { get; set; }
+        public string DataEmissaoDate { get; set; }
+        public decimal ValorBruto { get; set; }
+        public int? CodPlanoCota { get; set; }
+        public string NFSE { get; set; }
+        public string NomeCli { get; set; }
+        public string CpfCnpjCliente { get; set; }
+        public bool? RetencaoReceita { get; set; }
+        public string TipoTributacaoNFSE { get; set; }
+        public int? CodCFOP { get; set; }
+        public string MunicipioCli { get; set; }
+        public string Uf { get; set; }
+        public string PaisCodigo { get; set; }
+        public string PaisNome { get; set; }
+        public decimal? Valor { get; set; }
+        public DateTime? DataCancelamento { get; set; }
+        public string Status { get; set; }
+        public int CodNatOp { get; set; }
+        public int? NumeroParcelas { get; set; }
+        public string DescricaoFormPag { get; set; }
     }
 }
