@@ -8,7 +8,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string CPF { get; set; }
         public string NumeroCAEPF { get; set; }
         public bool? TipoPessoa { get; set; }
-        public int? CodMatriz { get; set; }
         public string Contador { get; set; }
         public string CPFContador { get; set; }
         public string TelefoneContador { get; set; }

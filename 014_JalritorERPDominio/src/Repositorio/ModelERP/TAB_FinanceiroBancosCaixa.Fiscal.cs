@@ -9,9 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     public partial class TAB_FinanceiroBancosCaixa
     {
         public int CodEmpresas { get; set; }
-        public DateTime Data { get; set; }
         public int? CodNotas { get; set; }
-        public int? CodFinanceiroTitulosPagamentos { get; set; }
         public byte? ValorAdicionalBaixaTitulos { get; set; }
     }
 }

@@ -1,10 +1,9 @@
-// Members of TAB_Notas that the REINF rules read (series, and entry (false) or exit (true)), written from
+// Members of TAB_Notas that the REINF rules read (the series), written from
 // those users; the map leaves them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_Notas
     {
         public string Serie { get; set; }
-        public bool? Tipo { get; set; }
     }
 }
