@@ -4,6 +4,7 @@ using System.Data.SqlClient;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF;
+using Jalritor.ERP.Dominio.Relatorios.Fiscal.Royalties;
 using Jalritor.ERP.Dominio.Repositorio;
 using SqlServer.Tests;
 using Xunit;
@@ -14,14 +15,15 @@ namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
     /// REINF events kept on the context over the SQL Server stand-in: an event recorded, listed for
-    /// its company, period and event code, and dropped when its return is a rejection; and the
+    /// its company, period and event code, and dropped when its return is a rejection; the payments
+    /// to legal persons with the paid share withheld; the notes of the royalties report; and the
     /// interstate payment slip's printed line.
     /// </summary>
-    public class FiscalReinfTests : IClassFixture<SqlServerStub>
+    public class FiscalObrigacoesTests : IClassFixture<SqlServerStub>
     {
         private readonly SqlServerStub _servidor;
 
-        public FiscalReinfTests(SqlServerStub servidor)
+        public FiscalObrigacoesTests(SqlServerStub servidor)
         {
             _servidor = servidor;
             ContextoSemServidor.Abrir().Dispose();
@@ -32,10 +34,11 @@ namespace Jalritor.ERP.Dominio.Tests
             }
             using (var db = Abrir())
             {
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Empresas') IS NULL CREATE TABLE TAB_Empresas (Cod int PRIMARY KEY, Descricao varchar(100) NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Clientes') IS NULL CREATE TABLE TAB_Clientes (Cod int PRIMARY KEY, Descricao varchar(100) NULL, CNPJ varchar(14) NULL, CPF varchar(11) NULL, TipoPessoa bit NULL)");
-                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NaturezaOperacao') IS NULL CREATE TABLE TAB_NaturezaOperacao (Cod int PRIMARY KEY, GerarRegistroR4010 bit NULL)");
-                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Notas') IS NULL CREATE TABLE TAB_Notas (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodClientes int NOT NULL, CodNaturezaOperacao int NOT NULL, NumeroNota bigint NOT NULL, Serie varchar(3) NULL, DataEmissao datetime NOT NULL, Situacao varchar(1) NULL, Tipo bit NULL, ValorContabil money NULL, BaseCalculoINSS decimal(20,2) NULL, ValorINSS money NULL, BaseCalculoCSLL money NULL, ValorCSLL money NULL, BaseCalculoIRRF money NULL, ValorIRF money NULL, BaseCalculoPISRetencao money NULL, ValorPISRetencao money NULL, BaseCalculoCOFINSRetencao money NULL, ValorCOFINSRetencao money NULL)");
-                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NotasItens') IS NULL CREATE TABLE TAB_NotasItens (Cod int PRIMARY KEY, CodNotas int NOT NULL, CodProdutos int NULL, CodigoNaturezaRendimento varchar(5) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NaturezaOperacao') IS NULL CREATE TABLE TAB_NaturezaOperacao (Cod int PRIMARY KEY, Tipo bit NULL, GerarRegistroR4010 bit NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Notas') IS NULL CREATE TABLE TAB_Notas (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodClientes int NOT NULL, CodNaturezaOperacao int NOT NULL, NumeroNota bigint NOT NULL, Serie varchar(3) NULL, DataEmissao datetime NOT NULL, Situacao varchar(1) NULL, Tipo bit NULL, ValorContabil money NULL, ValorTotalProduto money NULL, ValorRoyalties money NULL, BaseCalculoINSS decimal(20,2) NULL, ValorINSS money NULL, BaseCalculoCSLL money NULL, ValorCSLL money NULL, BaseCalculoIRRF money NULL, ValorIRF money NULL, BaseCalculoPISRetencao money NULL, ValorPISRetencao money NULL, BaseCalculoCOFINSRetencao money NULL, ValorCOFINSRetencao money NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NotasItens') IS NULL CREATE TABLE TAB_NotasItens (Cod int PRIMARY KEY, CodNotas int NOT NULL, CodProdutos int NULL, CodigoNaturezaRendimento varchar(5) NULL, QuantidadeLiquida decimal(18,4) NOT NULL DEFAULT 0)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_FinanceiroBancosCaixa') IS NULL CREATE TABLE TAB_FinanceiroBancosCaixa (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, Data datetime NOT NULL, Valor money NULL, CodNotas int NULL, CodFinanceiroTitulosPagamentos int NULL, ValorAdicionalBaixaTitulos tinyint NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Reinf') IS NULL CREATE TABLE TAB_Reinf (Cod int IDENTITY(1,1) PRIMARY KEY, CodEmpresas int NOT NULL, CodEmpresasContribuinte int NOT NULL, Evento varchar(10) NULL, IDEvento varchar(50) NULL, IDLote varchar(50) NULL, IDArquivo varchar(50) NULL, PeriodoApuracao varchar(7) NULL, CodUsuarios int NOT NULL, Situacao varchar(50) NULL, XMLEnvio varchar(max) NULL, XMLRetorno varchar(max) NULL, Hash varchar(100) NULL, NumeroRecibo varchar(50) NULL, DataHoraProcesso datetime NULL, CodRetorno int NULL, NumeroProtocoloEntrada varchar(50) NULL, ProtocoloEnvioLote varchar(50) NULL, CNPJPrestador varchar(14) NULL, InscricaoTomador varchar(14) NULL, InscricaoEstabelecimento varchar(14) NULL, InscricaoProdutor varchar(14) NULL, CNPJBeneficiarioPessoaJuridica varchar(14) NULL, CPFBeneficiarioPessoaFisica varchar(11) NULL, IndicativoAberturaFechamentoR4000 tinyint NOT NULL, EventoExcluido varchar(10) NULL, IDEventoExcluido varchar(50) NULL)");
             }
@@ -113,6 +116,36 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(3.25m, pagamento.ValorPISPgto);
                 Assert.Equal(15m, pagamento.ValorCOFINSPgto);
                 Assert.Equal(15m, pagamento.ValorIRRFPgto);
+            }
+        }
+
+        [Fact]
+        public void RoyaltiesListaAsSaidasNormaisDoPeriodoComSuaQuantidade()
+        {
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Empresas (Cod, Descricao) VALUES (6, 'Sementes Sul')");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Clientes (Cod, Descricao, CNPJ, CPF, TipoPessoa) VALUES (3, 'Fazenda Boa Vista', NULL, '98765432100', 0)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_NaturezaOperacao (Cod, Tipo, GerarRegistroR4010) VALUES (2, 1, 0), (3, 0, 0)");
+                // An exit with royalties; one cancelled, one without royalties, one entry and one of
+                // another month stay out.
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Notas (Cod, CodEmpresas, CodClientes, CodNaturezaOperacao, NumeroNota, Serie, DataEmissao, Situacao, Tipo, ValorTotalProduto, ValorRoyalties) VALUES " +
+                    "(20, 6, 3, 2, 300, '1', '2024-05-10', 'N', 1, 8000, 240), (21, 6, 3, 2, 301, '1', '2024-05-11', 'C', 1, 5000, 150), (22, 6, 3, 2, 302, '1', '2024-05-12', 'N', 1, 4000, 0), " +
+                    "(23, 6, 3, 3, 303, '1', '2024-05-13', 'N', 0, 3000, 90), (24, 6, 3, 2, 304, '1', '2024-06-01', 'N', 1, 1000, 30)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_NotasItens (Cod, CodNotas, CodProdutos, QuantidadeLiquida) VALUES (20, 20, 8, 150), (21, 20, 9, 50)");
+            }
+
+            using (var db = Abrir())
+            {
+                var filtros = new FiltrosRoyalties { CodEmpresas = 6, Tipo = TipoEntradaSaida.Saida, DataInicial = new DateTime(2024, 5, 1), DataFinal = new DateTime(2024, 5, 31) };
+                var nota = Assert.Single(new Royalties(null, db).CarregarDadosRelatorio(filtros).ToList());
+
+                Assert.Equal(300, nota.NumeroNota);
+                Assert.Equal("Sementes Sul", nota.Empresa);
+                Assert.Equal("Fazenda Boa Vista", nota.Emitente);
+                Assert.Equal(240m, nota.ValorRoyalties);
+                Assert.Equal(7760m, nota.ValorLiquido);
+                Assert.Equal(200m, nota.Quantidade);
             }
         }
 
