@@ -4,7 +4,9 @@ using System.Data.SqlClient;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF;
+using Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoRessarcimentoIcmsST;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.Royalties;
+using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio;
 using SqlServer.Tests;
 using Xunit;
@@ -35,10 +37,14 @@ namespace Jalritor.ERP.Dominio.Tests
             using (var db = Abrir())
             {
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Empresas') IS NULL CREATE TABLE TAB_Empresas (Cod int PRIMARY KEY, Descricao varchar(100) NULL)");
-                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Clientes') IS NULL CREATE TABLE TAB_Clientes (Cod int PRIMARY KEY, Descricao varchar(100) NULL, CNPJ varchar(14) NULL, CPF varchar(11) NULL, TipoPessoa bit NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Clientes') IS NULL CREATE TABLE TAB_Clientes (Cod int PRIMARY KEY, Descricao varchar(100) NULL, CNPJ varchar(14) NULL, CPF varchar(11) NULL, TipoPessoa bit NULL, CodCidades int NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NaturezaOperacao') IS NULL CREATE TABLE TAB_NaturezaOperacao (Cod int PRIMARY KEY, Tipo bit NULL, GerarRegistroR4010 bit NULL)");
-                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Notas') IS NULL CREATE TABLE TAB_Notas (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodClientes int NOT NULL, CodNaturezaOperacao int NOT NULL, NumeroNota bigint NOT NULL, Serie varchar(3) NULL, DataEmissao datetime NOT NULL, Situacao varchar(1) NULL, Tipo bit NULL, ValorContabil money NULL, ValorTotalProduto money NULL, ValorRoyalties money NULL, BaseCalculoINSS decimal(20,2) NULL, ValorINSS money NULL, BaseCalculoCSLL money NULL, ValorCSLL money NULL, BaseCalculoIRRF money NULL, ValorIRF money NULL, BaseCalculoPISRetencao money NULL, ValorPISRetencao money NULL, BaseCalculoCOFINSRetencao money NULL, ValorCOFINSRetencao money NULL)");
-                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NotasItens') IS NULL CREATE TABLE TAB_NotasItens (Cod int PRIMARY KEY, CodNotas int NOT NULL, CodProdutos int NULL, CodigoNaturezaRendimento varchar(5) NULL, QuantidadeLiquida decimal(18,4) NOT NULL DEFAULT 0)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Notas') IS NULL CREATE TABLE TAB_Notas (Cod int PRIMARY KEY, NFeID varchar(44) NULL, CodEmpresas int NOT NULL, CodClientes int NOT NULL, CodNaturezaOperacao int NOT NULL, NumeroNota bigint NOT NULL, Serie varchar(3) NULL, DataEmissao datetime NOT NULL, Situacao varchar(1) NULL, Tipo bit NULL, ValorContabil money NULL, ValorTotalProduto money NULL, ValorRoyalties money NULL, BaseCalculoINSS decimal(20,2) NULL, ValorINSS money NULL, BaseCalculoCSLL money NULL, ValorCSLL money NULL, BaseCalculoIRRF money NULL, ValorIRF money NULL, BaseCalculoPISRetencao money NULL, ValorPISRetencao money NULL, BaseCalculoCOFINSRetencao money NULL, ValorCOFINSRetencao money NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NotasItens') IS NULL CREATE TABLE TAB_NotasItens (Cod int PRIMARY KEY, CodNotas int NOT NULL, CodProdutos int NULL, CodigoNaturezaRendimento varchar(5) NULL, QuantidadeLiquida decimal(18,4) NOT NULL DEFAULT 0, ItemSequencia int NULL, DescricaoProduto varchar(100) NULL, CFOP varchar(4) NULL, ValorTotal money NULL, ValorBase money NULL, ValorICM money NULL, PercentualAliquotaICM varchar(10) NULL, BaseCalculoICMSubstituicao money NULL, ValorSubstituicaoTributaria money NULL, PercentualSubstituicaoTributaria decimal(8,4) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Produtos') IS NULL CREATE TABLE TAB_Produtos (Cod int PRIMARY KEY, Descricao varchar(100) NULL, UnidadeVenda varchar(6) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_ProdutosCodigoBarra') IS NULL CREATE TABLE TAB_ProdutosCodigoBarra (Cod int PRIMARY KEY, CodProdutos int NULL, CodigoBarra varchar(20) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Cidades') IS NULL CREATE TABLE TAB_Cidades (Cod int PRIMARY KEY, Descricao varchar(60) NULL, Estado varchar(2) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NotasItensRessarcimentoICMSST') IS NULL CREATE TABLE TAB_NotasItensRessarcimentoICMSST (Cod int PRIMARY KEY, Quantidade decimal(18,4) NULL, CodNotasItensSaida int NOT NULL, CodNotasItensCompra int NOT NULL, CodNotas int NOT NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_FinanceiroBancosCaixa') IS NULL CREATE TABLE TAB_FinanceiroBancosCaixa (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, Data datetime NOT NULL, Valor money NULL, CodNotas int NULL, CodFinanceiroTitulosPagamentos int NULL, ValorAdicionalBaixaTitulos tinyint NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Reinf') IS NULL CREATE TABLE TAB_Reinf (Cod int IDENTITY(1,1) PRIMARY KEY, CodEmpresas int NOT NULL, CodEmpresasContribuinte int NOT NULL, Evento varchar(10) NULL, IDEvento varchar(50) NULL, IDLote varchar(50) NULL, IDArquivo varchar(50) NULL, PeriodoApuracao varchar(7) NULL, CodUsuarios int NOT NULL, Situacao varchar(50) NULL, XMLEnvio varchar(max) NULL, XMLRetorno varchar(max) NULL, Hash varchar(100) NULL, NumeroRecibo varchar(50) NULL, DataHoraProcesso datetime NULL, CodRetorno int NULL, NumeroProtocoloEntrada varchar(50) NULL, ProtocoloEnvioLote varchar(50) NULL, CNPJPrestador varchar(14) NULL, InscricaoTomador varchar(14) NULL, InscricaoEstabelecimento varchar(14) NULL, InscricaoProdutor varchar(14) NULL, CNPJBeneficiarioPessoaJuridica varchar(14) NULL, CPFBeneficiarioPessoaFisica varchar(11) NULL, IndicativoAberturaFechamentoR4000 tinyint NOT NULL, EventoExcluido varchar(10) NULL, IDEventoExcluido varchar(50) NULL)");
             }
@@ -146,6 +152,37 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(240m, nota.ValorRoyalties);
                 Assert.Equal(7760m, nota.ValorLiquido);
                 Assert.Equal(200m, nota.Quantidade);
+            }
+        }
+
+        [Fact]
+        public void RessarcimentoDeIcmsSTSoAchaAsVendasLigadasNoPeriodo()
+        {
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Cidades (Cod, Descricao, Estado) VALUES (1, 'Curitiba', 'PR')");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Clientes (Cod, Descricao, CNPJ, CPF, TipoPessoa, CodCidades) VALUES (4, 'Mercado Central', '55666777000155', NULL, 1, 1)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Produtos (Cod, Descricao, UnidadeVenda) VALUES (9, 'Oleo lubrificante', 'UN')");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_NaturezaOperacao (Cod, Tipo, GerarRegistroR4010) VALUES (4, 1, 0)");
+                // A purchase of 10 with ICMS-ST and a sale of 4 of them in July, linked for the refund.
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Notas (Cod, NFeID, CodEmpresas, CodClientes, CodNaturezaOperacao, NumeroNota, Serie, DataEmissao, Situacao, Tipo) VALUES " +
+                    "(30, 'NFe30', 7, 4, 4, 500, '1', '2024-06-20', 'N', 0), (31, 'NFe31', 7, 4, 4, 501, '1', '2024-07-10', 'N', 1)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_NotasItens (Cod, CodNotas, CodProdutos, QuantidadeLiquida, ItemSequencia, CFOP, ValorBase, PercentualAliquotaICM, BaseCalculoICMSubstituicao, PercentualSubstituicaoTributaria) VALUES " +
+                    "(30, 30, 9, 10, 1, '1403', 1000, '12', 1500, 18), (31, 31, 9, 4, 1, '5405', 0, '0', 0, 0)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_NotasItensRessarcimentoICMSST (Cod, Quantidade, CodNotasItensSaida, CodNotasItensCompra, CodNotas) VALUES (1, 4, 31, 30, 31)");
+            }
+
+            using (var db = Abrir())
+            {
+                var agosto = new FiltrosDemonstrativoRessarcimentoIcmsST { CodEmpresas = 7, Empresa = "Loja", TipoMovimento = TipoMovimento.Saidas, DataInicial = new DateTime(2024, 8, 1), DataFinal = new DateTime(2024, 8, 31) };
+                var semDocumentos = Assert.Throws<RegraDeNegocioException>(() => new DemonstrativoRessarcimentoIcmsST(null, db).GerarBytes(agosto));
+                Assert.Contains("Não encontrado documentos", semDocumentos.Message);
+
+                // In July the linked sale is found, so the statement goes past the document check to
+                // its layout, which only the site's resources hold.
+                var julho = new FiltrosDemonstrativoRessarcimentoIcmsST { CodEmpresas = 7, Empresa = "Loja", TipoMovimento = TipoMovimento.Saidas, DataInicial = new DateTime(2024, 7, 1), DataFinal = new DateTime(2024, 7, 31) };
+                var erro = Record.Exception(() => new DemonstrativoRessarcimentoIcmsST(null, db).GerarBytes(julho));
+                Assert.True(erro == null || erro is System.Resources.MissingManifestResourceException, erro?.Message);
             }
         }
 

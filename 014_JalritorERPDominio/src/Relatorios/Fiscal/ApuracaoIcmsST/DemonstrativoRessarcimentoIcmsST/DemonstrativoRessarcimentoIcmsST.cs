@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Linq.Expressions;
 using System.Web.UI;
+using Evvavex.Util;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoRessarcimentoIcmsST.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
@@ -13,7 +14,7 @@ using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoRessarcimentoIcmsST
 {
-    public class DemonstrativoRessarcimentoIcmsST
+    public partial class DemonstrativoRessarcimentoIcmsST
     {
         private DataBaseEntities db = null;
         private UpdatePanel upp;
@@ -78,7 +79,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoRes
             reportViewer.SubreportProcessing = LocalReport_SubreportProcessing;
             reportViewer.CodEmpresaLogo = ConversorHelper.Int(filtros.CodEmpresas);
             // The movement type is passed to the report as its enum id, not its name.
-            reportViewer.ReportParameter.Add(nameof(filtros.TipoMovimento), EnumHelper.RetornaIdDoEnumerado(filtros.TipoMovimento, typeof(TipoMovimento)));
+            reportViewer.ReportParameter.Add(nameof(filtros.TipoMovimento), EnumHelper.RetornaIdDoEnumerado(filtros.TipoMovimento).ToString());
             reportViewer.ModoImpressao = filtros.ModoImpressao;
 
             return reportViewer;
@@ -220,9 +221,9 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoRes
                             // ValorBase of 500 over 10 units with 3 units linked gives 150. A null
                             // base counts as 0.
                             CodNotasItens = ressar.CodNotasItensSaida,
-                            BaseCalculoICMSCompra = ((itCompra.ValorBase ?? 0) / itCompra.QuantidadeLiquida) * ressar.Quantidade,
+                            BaseCalculoICMSCompra = ((itCompra.ValorBase ?? 0) / itCompra.QuantidadeLiquida) * (ressar.Quantidade ?? 0),
                             PercentualAliquotaICMSCompra = itCompra.PercentualAliquotaICM,
-                            BaseCalculoICMSTCompra = ((itCompra.BaseCalculoICMSubstituicao ?? 0) / itCompra.QuantidadeLiquida) * ressar.Quantidade,
+                            BaseCalculoICMSTCompra = ((itCompra.BaseCalculoICMSubstituicao ?? 0) / itCompra.QuantidadeLiquida) * (ressar.Quantidade ?? 0),
                             PercentualAliquotaICMSSTCompra = itCompra.PercentualSubstituicaoTributaria.ToString()
                         };
             }
