@@ -1,0 +1,335 @@
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Core.Metadata.Edm;
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Text;
+using System.Threading.Tasks;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.Integracoes.Mensagens.Entidades;
+using Jalritor.Integracoes.Mensagens.Whatsapp.Entidades;
+using Jalritor.Util;
+using Jalritor.Util.UI.Mensagens.Exception;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// Message sending: a WhatsApp provider configured in the database, a template message sent
+    /// through EnvioMensagem to the Cloud API stand-in's address on this machine (App.config), the
+    /// contact and the history written back.
+    /// </summary>
+    public class MensagemTests : IClassFixture<SqlServerStub>
+    {
+        private const int PortaWhatsapp = 47814;
+        private readonly SqlServerStub _servidor;
+
+        public MensagemTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_ConfiguradorProvedores') IS NULL CREATE TABLE TAB_ConfiguradorProvedores (Cod int IDENTITY(1,1) PRIMARY KEY, TipoProvedor int NOT NULL, HabilitarEnvioSMSLongo bit NOT NULL, Descricao varchar(100) NULL, TipoAmbiente int NOT NULL, Token varchar(500) NULL, Usuario varchar(100) NULL, Senha varchar(100) NULL, PhoneNumberId varchar(100) NULL, WhatsappBusinessId varchar(100) NULL, AccessToken varchar(500) NULL, IdAplicativo varchar(100) NULL, RespostaPadrao varchar(1000) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_ProvedoresContatos') IS NULL CREATE TABLE TAB_ProvedoresContatos (Cod int IDENTITY(1,1) PRIMARY KEY, Descricao varchar(100) NULL, Numero varchar(20) NULL, OrigemContato tinyint NOT NULL, CodFuncionarios int NULL, CodTelefones int NULL, CodClientes int NULL, CodUsuarios int NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_MensagensProvedores') IS NULL CREATE TABLE TAB_MensagensProvedores (Cod int IDENTITY(1,1) PRIMARY KEY, IdMensagemMeta varchar(200) NULL, ConteudoMensagem varchar(max) NULL, Erro varchar(max) NULL, MensagemRecebida bit NOT NULL, CaminhoArquivo varchar(500) NULL, DataEnvio datetime NOT NULL, NomeArquivo varchar(200) NULL, CodUsuarios int NULL, CodProvedoresContatos int NULL, CodTemplatesMensagens int NULL, CodConfiguradorProvedores int NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_MensagensProvedoresErros') IS NULL CREATE TABLE TAB_MensagensProvedoresErros (Cod int IDENTITY(1,1) PRIMARY KEY, Descricao varchar(max) NULL, Data datetime NOT NULL)");
+            }
+        }
+
+        private DataBaseEntities Abrir()
+        {
+            var db = new DataBaseEntities(_servidor.ConnectionString("ERP"));
+            db.SessionUser = new SessionUser { Cod = 7, CodigoCliente = 42 };
+            return db;
+        }
+
+        private int ProvedorWhatsapp(DataBaseEntities db)
+        {
+            db.Database.ExecuteSqlCommand("INSERT INTO TAB_ConfiguradorProvedores (TipoProvedor, HabilitarEnvioSMSLongo, Descricao, TipoAmbiente, PhoneNumberId, WhatsappBusinessId, AccessToken) VALUES (@p0, 0, 'WhatsApp da loja', @p1, '5511', 'waba-1', 'tk-loja')",
+                (int)TipoProvedor.Whatsapp, (int)Repositorio.ModelERP.TipoAmbienteProvedor.Producao);
+            return db.TAB_ConfiguradorProvedores.Max(p => p.Cod);
+        }
+
+        private static ParametrosEnvioMensagem Mensagem(int codProvedor, string telefone)
+        {
+            return new ParametrosEnvioMensagem
+            {
+                TelefoneDestinatario = telefone,
+                ConteudoMensagem = "Olá {{1}}, seu pedido saiu para entrega.",
+                OrigemContato = OrigemContato.Avulso,
+                Whatsapp = new ConfiguracoesWhatsapp { NomeTemplate = "pedido_enviado", CodConfiguradorProvedores = codProvedor, ComponentesTemplate = new List<string> { "Maria" } }
+            };
+        }
+
+        [Fact]
+        public void MensagemWhatsappSaiPeloProvedorConfiguradoEFicaNoHistorico()
+        {
+            var ouvinte = new HttpListener();
+            ouvinte.Prefixes.Add($"http://127.0.0.1:{PortaWhatsapp}/");
+            ouvinte.Start();
+            try
+            {
+                string caminho = null, corpo = null, autorizacao = null;
+                var atendimento = Task.Run(() =>
+                {
+                    var contexto = ouvinte.GetContext();
+                    caminho = contexto.Request.Url.AbsolutePath;
+                    autorizacao = contexto.Request.Headers["Authorization"];
+                    using (var leitor = new StreamReader(contexto.Request.InputStream, Encoding.UTF8))
+                        corpo = leitor.ReadToEnd();
+                    var resposta = Encoding.UTF8.GetBytes("{\"messages\":[{\"id\":\"wamid.901\"}]}");
+                    contexto.Response.ContentType = "application/json";
+                    contexto.Response.OutputStream.Write(resposta, 0, resposta.Length);
+                    contexto.Response.Close();
+                });
+
+                int codProvedor;
+                using (var db = Abrir())
+                {
+                    codProvedor = ProvedorWhatsapp(db);
+                    new EnvioMensagem(TipoProvedor.Whatsapp, new ConfiguracoesEnvioMensagem(codProvedor), db).EnviarMensagem(Mensagem(codProvedor, "(11) 98765-4321"));
+                }
+
+                Assert.True(atendimento.Wait(TimeSpan.FromSeconds(30)));
+                Assert.Equal("/v18.0/5511/messages", caminho);
+                Assert.Equal("Bearer tk-loja", autorizacao);
+                Assert.Contains("5511987654321", corpo);
+                Assert.Contains("pedido_enviado", corpo);
+
+                using (var db = Abrir())
+                {
+                    var contato = db.TAB_ProvedoresContatos.Single(c => c.Numero == "5511987654321");
+                    Assert.Equal(OrigemContato.Avulso, contato.OrigemContato);
+                    var historico = db.TAB_MensagensProvedores.Single(m => m.CodProvedoresContatos == contato.Cod);
+                    Assert.Equal("wamid.901", historico.IdMensagemMeta);
+                    Assert.Equal("Olá Maria, seu pedido saiu para entrega.", historico.ConteudoMensagem);
+                    Assert.Equal(codProvedor, historico.CodConfiguradorProvedores);
+                    Assert.Equal(7, historico.CodUsuarios);
+                }
+            }
+            finally
+            {
+                ouvinte.Close();
+            }
+        }
+
+        [Fact]
+        public void NumeroInvalidoNaoSaiEFicaNosErros()
+        {
+            using (var db = Abrir())
+            {
+                var codProvedor = ProvedorWhatsapp(db);
+                var antes = db.TAB_MensagensProvedoresErros.Count();
+
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new EnvioMensagem(TipoProvedor.Whatsapp, new ConfiguracoesEnvioMensagem(codProvedor), db).EnviarMensagem(Mensagem(codProvedor, "3333-4444")));
+
+                Assert.Contains("formato inválido", erro.Message);
+                Assert.Equal(antes + 1, db.TAB_MensagensProvedoresErros.Count());
+                Assert.False(db.TAB_ProvedoresContatos.Any(c => c.Numero.EndsWith("33334444")));
+            }
+        }
+
+        [Fact]
+        public void ProvedorDeOutroTipoNaoServeParaWhatsapp()
+        {
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_ConfiguradorProvedores (TipoProvedor, HabilitarEnvioSMSLongo, Descricao, TipoAmbiente) VALUES (@p0, 0, 'SMS', 2)", (int)TipoProvedor.Zenvia);
+                var codSms = db.TAB_ConfiguradorProvedores.Max(p => p.Cod);
+
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new EnvioMensagem(TipoProvedor.Whatsapp, new ConfiguracoesEnvioMensagem(codSms), db));
+                Assert.Contains("Provedor Whatsapp não encontrado", erro.Message);
+            }
+        }
+    }
+
+    /// <summary>
+    /// A store's access token renewed through its platform (TrayCommerce, whose address is the
+    /// store's own WebService, here a listener on this machine) and written back to the store.
+    /// </summary>
+    public class RenovacaoTokenTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public RenovacaoTokenTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_ECommerce));
+                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_Empresas));
+                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_ConfiguradorGeral));
+            }
+        }
+
+        private DataBaseEntities Abrir()
+        {
+            var db = new DataBaseEntities(_servidor.ConnectionString("ERP"));
+            db.SessionUser = new SessionUser { Cod = 7, CodigoCliente = 42 };
+            return db;
+        }
+
+        private static int PortaLivre()
+        {
+            var l = new System.Net.Sockets.TcpListener(IPAddress.Loopback, 0);
+            l.Start();
+            var porta = ((IPEndPoint)l.LocalEndpoint).Port;
+            l.Stop();
+            return porta;
+        }
+
+        private int Loja(DataBaseEntities db, string webService, string accessToken, string refreshToken)
+        {
+            var empresa = new Repositorio.ModelERP.TAB_Empresas { Descricao = "Loja Centro", Ativo = true, AbreviaturaEmpresa = "LC", Email = "loja@exemplo.com" };
+            db.TAB_Empresas.Add(empresa);
+            db.SaveChanges();
+            var loja = new Repositorio.ModelERP.TAB_ECommerce
+            {
+                CodEmpresas = empresa.Cod,
+                Descricao = "Loja virtual",
+                Tipo = Repositorio.ModelERP.TipoECommerce.TrayCommerce,
+                WebService = webService,
+                ConsumerKeyTrayCommerce = "ck-1",
+                ConsumerSecretTrayCommerce = "cs-1",
+                Code = "autorizacao-1",
+                AccessTokenTrayCommerce = accessToken,
+                RefreshTokenTrayCommerce = refreshToken
+            };
+            db.TAB_ECommerce.Add(loja);
+            db.SaveChanges();
+            return loja.Cod;
+        }
+
+        private static Task<string> Atender(HttpListener ouvinte, string resposta)
+        {
+            return Task.Run(() =>
+            {
+                var contexto = ouvinte.GetContext();
+                string pedido;
+                using (var leitor = new StreamReader(contexto.Request.InputStream, Encoding.UTF8))
+                    pedido = contexto.Request.HttpMethod + " " + contexto.Request.Url.PathAndQuery + " " + leitor.ReadToEnd();
+                var bytes = Encoding.UTF8.GetBytes(resposta);
+                contexto.Response.ContentType = "application/json";
+                contexto.Response.OutputStream.Write(bytes, 0, bytes.Length);
+                contexto.Response.Close();
+                return pedido;
+            });
+        }
+
+        [Fact]
+        public void LojaSemTokenPedeAutorizacaoEGuardaOsTokens()
+        {
+            var porta = PortaLivre();
+            var ouvinte = new HttpListener();
+            ouvinte.Prefixes.Add($"http://127.0.0.1:{porta}/");
+            ouvinte.Start();
+            try
+            {
+                var atendimento = Atender(ouvinte, "{\"access_token\":\"at-novo\",\"refresh_token\":\"rt-novo\"}");
+                int cod;
+                using (var db = Abrir())
+                {
+                    cod = Loja(db, $"http://127.0.0.1:{porta}", null, null);
+                    new RenovacaoToken(db).GeraTokenEcommerce(cod, "", null);
+                }
+
+                Assert.True(atendimento.Wait(TimeSpan.FromSeconds(30)));
+                Assert.StartsWith("POST /auth/ ", atendimento.Result);
+                Assert.Contains("consumer_key=ck-1", atendimento.Result);
+                Assert.Contains("code=autorizacao-1", atendimento.Result);
+
+                using (var db = Abrir())
+                {
+                    var loja = db.TAB_ECommerce.Find(cod);
+                    Assert.Equal("at-novo", loja.AccessTokenTrayCommerce);
+                    Assert.Equal("rt-novo", loja.RefreshTokenTrayCommerce);
+                }
+            }
+            finally
+            {
+                ouvinte.Close();
+            }
+        }
+
+        [Fact]
+        public void TokenExpiradoSaiERenovaPeloRefreshToken()
+        {
+            var porta = PortaLivre();
+            var ouvinte = new HttpListener();
+            ouvinte.Prefixes.Add($"http://127.0.0.1:{porta}/");
+            ouvinte.Start();
+            try
+            {
+                var atendimento = Atender(ouvinte, "{\"access_token\":\"at-2\",\"refresh_token\":\"rt-2\"}");
+                int cod;
+                using (var db = Abrir())
+                {
+                    cod = Loja(db, $"http://127.0.0.1:{porta}", "at-velho", "rt-1");
+                    new RenovacaoToken(db).RemoveTokenExpirado(cod, "");
+                }
+
+                Assert.True(atendimento.Wait(TimeSpan.FromSeconds(30)));
+                Assert.StartsWith("GET /auth?refresh_token=rt-1 ", atendimento.Result);
+
+                using (var db = Abrir())
+                {
+                    var loja = db.TAB_ECommerce.Find(cod);
+                    Assert.Equal("at-2", loja.AccessTokenTrayCommerce);
+                    Assert.Equal("rt-2", loja.RefreshTokenTrayCommerce);
+                }
+            }
+            finally
+            {
+                ouvinte.Close();
+            }
+        }
+
+        /// <summary>
+        /// Creates the table an entity is mapped to, with the columns, types and key the model gives
+        /// it, when it does not exist yet.
+        /// </summary>
+        private static void CriarTabela(DataBaseEntities db, Type entidade)
+        {
+            var metadados = ((IObjectContextAdapter)db).ObjectContext.MetadataWorkspace;
+            var conjunto = metadados.GetItems<EntityContainer>(DataSpace.SSpace).Single().BaseEntitySets.OfType<EntitySet>()
+                .Single(s => s.ElementType.Name == entidade.Name || s.Table == entidade.Name);
+            string tabela = "[" + (conjunto.Schema ?? "dbo") + "].[" + (conjunto.Table ?? conjunto.Name) + "]";
+            var chave = conjunto.ElementType.KeyMembers.Select(k => k.Name).ToList();
+
+            var colunas = conjunto.ElementType.Properties.Select(p =>
+            {
+                string tipo = p.TypeName;
+                if (tipo.EndsWith("(max)")) { }
+                else if (p.MaxLength.HasValue) tipo += "(" + p.MaxLength + ")";
+                else if (p.IsMaxLength) tipo += "(max)";
+                else if (tipo == "decimal" || tipo == "numeric") tipo += "(" + (p.Precision ?? 18) + "," + (p.Scale ?? 2) + ")";
+                string identidade = p.IsStoreGeneratedIdentity ? " IDENTITY(1,1)" : "";
+                return "[" + p.Name + "] " + tipo + identidade + (p.Nullable ? " NULL" : " NOT NULL");
+            });
+
+            string sql = "IF OBJECT_ID('" + tabela + "') IS NULL CREATE TABLE " + tabela + " (" + string.Join(", ", colunas) +
+                ", PRIMARY KEY (" + string.Join(", ", chave.Select(c => "[" + c + "]")) + "))";
+            db.Database.ExecuteSqlCommand(sql);
+        }
+    }
+}
