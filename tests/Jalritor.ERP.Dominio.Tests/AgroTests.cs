@@ -10,6 +10,8 @@ using System.Text;
 using System.Text.RegularExpressions;
 using System.Threading;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Romaneio;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Relatorios.Graos.ContratosVendaRentabilidade;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Frota.Rotas.Pontos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.DescontoImpureza;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.DescontoImpureza.Entidades;
@@ -46,7 +48,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_DescontosImpurezas') IS NULL CREATE TABLE TAB_DescontosImpurezas (Cod int IDENTITY(1,1) PRIMARY KEY, Descricao varchar(200) NULL, TipoImpureza tinyint NOT NULL, CodCulturasTipos int NOT NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('frota.TAB_Rotas_Pontos') IS NULL CREATE TABLE frota.TAB_Rotas_Pontos (Cod int IDENTITY(1,1) PRIMARY KEY, Latitude numeric(18,4) NULL, Longitude numeric(18,4) NULL, CodRotas int NOT NULL, CodCidades int NULL, Sequencia int NULL)");
                 CriarTabelas(db, "TAB_Produtos", "TAB_ProdutosGrupos", "TAB_Embalagens");
-                CriarTabelas(db, "TAB_Romaneios", "TAB_Empresas", "TAB_Clientes", "TAB_ConfiguradorGraos");
+                CriarTabelas(db, "TAB_Romaneios", "TAB_Empresas", "TAB_Clientes", "TAB_ConfiguradorGraos", "TAB_ContratosGraos", "TAB_ContratosGraosCPR", "TAB_ContratosGraosCPRFormas", "TAB_ContratosGraosReferenciasContratosGraosCPR");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
             }
         }
@@ -218,6 +220,52 @@ namespace Jalritor.ERP.Dominio.Tests
                     Assert.Equal(new DateTime(2026, 3, 10), romaneio.DataBaixaCreditosRoyaltiesRalsarex);
                 }
             }
+        }
+    
+        [Fact]
+        public void RentabilidadeDosContratosDeVendaTrazACompraCPRReferenciadaEOPrecoMedioDeCompra()
+        {
+            int codProduto;
+            using (var db = Abrir())
+            {
+                var produto = new TAB_Produtos { Descricao = "SOJA EM GRAOS", PesoSaco = 60m };
+                var comprador = new TAB_Clientes { Descricao = "TRADING COMPRADORA" };
+                var produtor = new TAB_Clientes { Descricao = "FAZENDA BOA VISTA" };
+                var referencia = new TAB_ContratosGraosCPRFormas { Descricao = "VENDA COM CPR", ReferenciarContratosCompraCPR = true };
+                var simples = new TAB_ContratosGraosCPRFormas { Descricao = "VENDA SIMPLES", ReferenciarContratosCompraCPR = false };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.Set<TAB_Clientes>().Add(comprador);
+                db.Set<TAB_Clientes>().Add(produtor);
+                db.Set<TAB_ContratosGraosCPRFormas>().Add(referencia);
+                db.Set<TAB_ContratosGraosCPRFormas>().Add(simples);
+                db.SaveChanges();
+                codProduto = produto.Cod;
+
+                var venda = new TAB_ContratosGraos { CodEmpresas = 1, CodClientes = comprador.Cod, CodProdutos = produto.Cod, CodContratosGraosCPRFormas = referencia.Cod, Numero = "CV-901", Safra = "2026", Data = DateTime.Today, Quantidade = 60000m, ValorUnitario = 150m };
+                var vendaSemReferencia = new TAB_ContratosGraos { CodEmpresas = 1, CodClientes = comprador.Cod, CodProdutos = produto.Cod, CodContratosGraosCPRFormas = simples.Cod, Numero = "CV-902", Safra = "2026", Data = DateTime.Today, Quantidade = 6000m, ValorUnitario = 150m };
+                var cpr = new TAB_ContratosGraosCPR { CodEmpresas = 1, CodClientes = produtor.Cod, CodProdutos = produto.Cod, Quantidade = 30000, ValorSaca = 120m, DataVencimento = DateTime.Today.AddMonths(3) };
+                db.Set<TAB_ContratosGraos>().Add(venda);
+                db.Set<TAB_ContratosGraos>().Add(vendaSemReferencia);
+                db.Set<TAB_ContratosGraosCPR>().Add(cpr);
+                db.SaveChanges();
+                db.Set<TAB_ContratosGraosReferenciasContratosGraosCPR>().Add(new TAB_ContratosGraosReferenciasContratosGraosCPR { CodContratosGraos = venda.Cod, CodContratosGraosCPR = cpr.Cod });
+                db.SaveChanges();
+            }
+
+            string relatorio;
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                var filtros = new FiltrosContratosVendaRentabilidade { CodEmpresas = new List<int> { 1 }, Empresas = new List<string> { "1" }, CodProdutos = codProduto, Produto = "SOJA EM GRAOS", ModoImpressao = Jalritor.Util.ModoImpressao.WORD };
+                relatorio = Encoding.UTF8.GetString(new ContratosVendaRentabilidade(null, db).GerarBytes(filtros));
+            }
+
+            Assert.Contains("CV-901", relatorio);
+            Assert.DoesNotContain("CV-902", relatorio);
+            Assert.Contains("FAZENDA BOA VISTA", relatorio);
+            // The sale of 60,000 kg carries the 30,000 kg bought under the CPR at 120 a 60 kg sack:
+            // 60,000 paid, 120 a sack on average.
+            Assert.Contains(string.Format("<td>30000</td><td>{0}</td><td>{1}</td>", 120.00m, 60000.00m), relatorio);
         }
     }
 }
