@@ -9,7 +9,18 @@ using System.Net.Sockets;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Threading;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Agro.AtividadesTalhoes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Agro.AtividadesTalhoes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.FinanceiroDespesas;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.FinanceiroDespesas.DespesasIdentificadores;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.FinanceiroDespesas.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.AutorizacaoFaturamento;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Romaneio;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ResponsavelTecnico;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ResponsavelTecnico.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas;
+using Jalritor.ERP.Dominio.Repositorio.ModelAgro;
+using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Relatorios.Graos.ContratosVendaRentabilidade;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Frota.Rotas.Pontos;
@@ -48,7 +59,9 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_DescontosImpurezas') IS NULL CREATE TABLE TAB_DescontosImpurezas (Cod int IDENTITY(1,1) PRIMARY KEY, Descricao varchar(200) NULL, TipoImpureza tinyint NOT NULL, CodCulturasTipos int NOT NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('frota.TAB_Rotas_Pontos') IS NULL CREATE TABLE frota.TAB_Rotas_Pontos (Cod int IDENTITY(1,1) PRIMARY KEY, Latitude numeric(18,4) NULL, Longitude numeric(18,4) NULL, CodRotas int NOT NULL, CodCidades int NULL, Sequencia int NULL)");
                 CriarTabelas(db, "TAB_Produtos", "TAB_ProdutosGrupos", "TAB_Embalagens");
-                CriarTabelas(db, "TAB_Romaneios", "TAB_Empresas", "TAB_Clientes", "TAB_ConfiguradorGraos", "TAB_ContratosGraos", "TAB_ContratosGraosCPR", "TAB_ContratosGraosCPRFormas", "TAB_ContratosGraosReferenciasContratosGraosCPR");
+                CriarTabelas(db, "TAB_Romaneios", "TAB_Empresas", "TAB_Clientes", "TAB_ConfiguradorGraos", "TAB_ContratosGraos", "TAB_ContratosGraosCPR", "TAB_ContratosGraosCPRFormas", "TAB_ContratosGraosReferenciasContratosGraosCPR",
+                    "TAB_AutorizacaoFaturamentoNew", "TAB_AutorizacaoFaturamentoNewItens", "TAB_ComexProcessosFinanceiroDespesas", "TAB_ComexDespesasIdentificadores", "TAB_ComexDespesasIdentificadoresDespesas",
+                    "agro.TAB_AtividadesTalhoes", "agrotoxico.TAB_ART", "TAB_Tarefas", "TAB_TarefasTipos");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
             }
         }
@@ -64,7 +77,9 @@ namespace Jalritor.ERP.Dominio.Tests
             string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
             foreach (string tabela in tabelas)
             {
-                var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                // "agro.TAB_X" names a table of another schema than dbo.
+                string[] partes = tabela.Contains(".") ? tabela.Split('.') : new[] { "dbo", tabela };
+                var criar = Regex.Match(script, @"create table \[" + partes[0] + @"\]\.\[" + partes[1] + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                 Assert.True(criar.Success, tabela);
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
             }
@@ -266,6 +281,152 @@ namespace Jalritor.ERP.Dominio.Tests
             // The sale of 60,000 kg carries the 30,000 kg bought under the CPR at 120 a 60 kg sack:
             // 60,000 paid, 120 a sack on average.
             Assert.Contains(string.Format("<td>30000</td><td>{0}</td><td>{1}</td>", 120.00m, 60000.00m), relatorio);
+        }
+    
+        [Fact]
+        public void AutorizacaoFaturamentoBaixaCreditosDoItemComClienteEQuantidade()
+        {
+            using (var servico = new ServicoRoyalties(caminho => caminho.StartsWith("POST /consume")
+                ? "{\"status\":\"SUCCESS\",\"result\":\"AF-31\",\"message\":\"\"}"
+                : "{\"status\":\"SUCCESS\",\"result\":[{\"status\":\"REGISTERED\",\"quantity\":\"12000\",\"creation_date\":\"2026-04-02\"}]}"))
+            {
+                int codItem;
+                using (var db = Abrir())
+                {
+                    db.Database.ExecuteSqlCommand("DELETE FROM TAB_ConfiguradorGraos");
+                    db.Set<TAB_ConfiguradorGraos>().Add(new TAB_ConfiguradorGraos { URLConsumoBaixaCreditosRoyaltiesRalsarex = servico.Url, AccessTokenBaixaCreditosRoyaltiesRalsarex = "token", UsuarioBaixaCreditosRoyaltiesRalsarex = "armazem" });
+                    var empresa = new TAB_Empresas { CNPJ = "77.888.999/0001-10" };
+                    var cliente = new TAB_Clientes { Descricao = "AGROPECUARIA SUL", CNPJ = "12.345.678/0001-95" };
+                    db.Set<TAB_Empresas>().Add(empresa);
+                    db.Set<TAB_Clientes>().Add(cliente);
+                    db.SaveChanges();
+                    var autorizacao = new TAB_AutorizacaoFaturamentoNew { CodEmpresas = empresa.Cod, CodClientes = cliente.Cod };
+                    db.Set<TAB_AutorizacaoFaturamentoNew>().Add(autorizacao);
+                    db.SaveChanges();
+                    var item = new TAB_AutorizacaoFaturamentoNewItens { CodAutorizacaoFaturamentoNew = autorizacao.Cod, Quantidade = 12000m };
+                    db.Set<TAB_AutorizacaoFaturamentoNewItens>().Add(item);
+                    db.SaveChanges();
+                    codItem = item.Cod;
+                }
+
+                using (var db = Abrir())
+                    new BaixaCreditosRoyaltiesRalsarexAutorizacaoFaturamento(db).Baixar(codItem);
+
+                string consumo = servico.Requisicoes.First(r => r.StartsWith("POST /consume"));
+                Assert.Contains("\"partnerDocNumber\":\"77.888.999/0001-10\"", consumo);
+                Assert.Contains("\"growerDocNumber\":\"12.345.678/0001-95\"", consumo);
+                Assert.Contains("\"qty\":12000", consumo);
+                using (var db = Abrir())
+                {
+                    var item = db.TAB_AutorizacaoFaturamentoNewItens.Single(i => i.Cod == codItem);
+                    Assert.Equal("AF-31", item.IDBaixaCreditosRoyaltiesRalsarex);
+                    Assert.Equal((byte)Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Status.ConfirmadoRegistro, item.StatusBaixaCreditosRoyaltiesRalsarex);
+                    Assert.Equal(12000, item.QuantidadeBaixaCreditosRoyaltiesRalsarex);
+                }
+            }
+        }
+
+        [Fact]
+        public void TalhaoDaAtividadeExigeOTalhaoEGravadoSaiPelaExclusao()
+        {
+            using (var db = Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarAtividadesTalhoes(db).Gravar(new MV_AtividadesTalhoes { CodAtividades = 4, Area = 10m }));
+                Assert.Contains("Talhão não informado", erro.Message);
+            }
+
+            int cod;
+            using (var db = Abrir())
+                cod = new GravarAtividadesTalhoes(db).Gravar(new MV_AtividadesTalhoes { CodAtividades = 4, CodTalhoes = 12, Area = 10.5m }).Cod;
+            using (var db = Abrir())
+            {
+                Assert.Equal(10.5m, db.agro_TAB_AtividadesTalhoes.Single(x => x.Cod == cod).Area);
+                new ExcluirAtividadesTalhoes(db).Excluir(new List<int> { cod });
+            }
+            using (var db = Abrir())
+                Assert.False(db.agro_TAB_AtividadesTalhoes.Any(x => x.Cod == cod));
+        }
+
+        [Fact]
+        public void DespesaDoProcessoDeImportacaoGravadaEIdentificadorComDespesasNaoSaiDoCadastro()
+        {
+            var data = new DateTime(2026, 5, 20);
+            int codDespesa, codIdentificador;
+            using (var db = Abrir())
+            {
+                codDespesa = new GravarFinanceiroDespesas(db).Gravar(new MV_ComexProcessosFinanceiroDespesas { CodComexProcessos = 3, CodComexDespesas = 8, CodUsuarios = 1, Data = data, DataInclusao = data, Valor = 1850.40m, Observacoes = "Frete internacional" }).Cod;
+                var identificador = new TAB_ComexDespesasIdentificadores();
+                db.Set<TAB_ComexDespesasIdentificadores>().Add(identificador);
+                db.SaveChanges();
+                codIdentificador = identificador.Cod;
+                db.Set<TAB_ComexDespesasIdentificadoresDespesas>().Add(new TAB_ComexDespesasIdentificadoresDespesas { CodComexDespesas = 8, CodComexDespesasIdentificadores = codIdentificador });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                var despesa = db.TAB_ComexProcessosFinanceiroDespesas.Single(x => x.Cod == codDespesa);
+                Assert.Equal(data, despesa.Data);
+                Assert.Equal("Frete internacional", despesa.Observacoes);
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new ExcluirDespesasIdentificadores(db).Excluir(codIdentificador, true));
+                Assert.Contains("despesas vinculadas", erro.Message);
+            }
+        }
+
+        [Fact]
+        public void CertificadoDoResponsavelTecnicoRemovidoLevaSenhaEAssinatura()
+        {
+            int cod;
+            using (var db = Abrir())
+            {
+                var tecnico = new agrotoxico_TAB_ART { CertificadoDigital = new byte[] { 1, 2, 3 }, SenhaCertificadoDigital = "1234", AssinarDigitalmenteQuandoEmiteReceita = true };
+                db.agrotoxico_TAB_ART.Add(tecnico);
+                db.SaveChanges();
+                cod = tecnico.Cod;
+            }
+
+            using (var db = Abrir())
+                new GravarResponsavelTecnico(db).GravarCertificadoDigital(new MV_CertificadoDigital { CodResponsavelTecnico = cod, CertificadoDigital = new byte[] { 9 } }, true);
+
+            using (var db = Abrir())
+            {
+                var tecnico = db.agrotoxico_TAB_ART.Single(x => x.Cod == cod);
+                Assert.Null(tecnico.CertificadoDigital);
+                Assert.Equal("", tecnico.SenhaCertificadoDigital);
+                Assert.False(tecnico.AssinarDigitalmenteQuandoEmiteReceita);
+            }
+        }
+
+        [Fact]
+        public void TarefaSoSeConfirmaQuandoOTipoPermiteEAindaNaoConfirmada()
+        {
+            int codLivre, codConfirmada, codTipoSemConfirmacao;
+            using (var db = Abrir())
+            {
+                var permite = new TAB_TarefasTipos { PermiteConfirmarTarefa = true };
+                var naoPermite = new TAB_TarefasTipos { PermiteConfirmarTarefa = false };
+                db.Set<TAB_TarefasTipos>().Add(permite);
+                db.Set<TAB_TarefasTipos>().Add(naoPermite);
+                db.SaveChanges();
+                var livre = new TAB_Tarefas { CodTarefasTipos = permite.Cod, CodAtividadesGrupos = 1 };
+                var confirmada = new TAB_Tarefas { CodTarefasTipos = permite.Cod, CodAtividadesGrupos = 1, CodStatusTarefa = TAB_Tarefas.StatusTarefa.Confirmada };
+                var semConfirmacao = new TAB_Tarefas { CodTarefasTipos = naoPermite.Cod, CodAtividadesGrupos = 1 };
+                db.Set<TAB_Tarefas>().Add(livre);
+                db.Set<TAB_Tarefas>().Add(confirmada);
+                db.Set<TAB_Tarefas>().Add(semConfirmacao);
+                db.SaveChanges();
+                codLivre = livre.Cod;
+                codConfirmada = confirmada.Cod;
+                codTipoSemConfirmacao = semConfirmacao.Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                var pesquisa = new PesquisarTarefas(db);
+                Assert.True(pesquisa.ConsultarControleConfirmarcaoTarefa(codLivre));
+                Assert.False(pesquisa.ConsultarControleConfirmarcaoTarefa(codConfirmada));
+                Assert.False(pesquisa.ConsultarControleConfirmarcaoTarefa(codTipoSemConfirmacao));
+            }
         }
     }
 }
