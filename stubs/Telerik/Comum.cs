@@ -53,6 +53,8 @@ namespace Telerik.Web.UI.ExportInfrastructure
 {
     /// <summary>
     /// The table structure a grid hands to its export event: tables of rows and columns of cells.
+    /// Rows, columns and a cell's ColIndex count from 1, as the handlers read them (Rows[1] is the
+    /// header row).
     /// </summary>
     public class ExportStructure
     {
@@ -61,8 +63,26 @@ namespace Telerik.Web.UI.ExportInfrastructure
 
     public class ExportTable
     {
-        public List<ExportRow> Rows { get; } = new List<ExportRow>();
-        public List<ExportColumn> Columns { get; } = new List<ExportColumn>();
+        public ExportItemCollection<ExportRow> Rows { get; } = new ExportItemCollection<ExportRow>();
+        public ExportItemCollection<ExportColumn> Columns { get; } = new ExportItemCollection<ExportColumn>();
+    }
+
+    /// <summary>
+    /// A list read by a 1-based index.
+    /// </summary>
+    public class ExportItemCollection<T> : IEnumerable<T>
+    {
+        private readonly List<T> itens = new List<T>();
+
+        public int Count { get { return itens.Count; } }
+
+        public T this[int indice] { get { return itens[indice - 1]; } }
+
+        public void Add(T item) { itens.Add(item); }
+
+        public IEnumerator<T> GetEnumerator() { return itens.GetEnumerator(); }
+
+        System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() { return itens.GetEnumerator(); }
     }
 
     public class ExportRow

@@ -37,6 +37,7 @@ namespace Telerik.Web.UI
         public bool Checked { get; set; }
         public bool Enabled { get; set; } = true;
         public object DataItem { get; set; }
+        public string ImageUrl { get; set; }
         public System.Web.UI.AttributeCollection Attributes { get; } = new System.Web.UI.AttributeCollection(new StateBag());
     }
 
@@ -82,6 +83,9 @@ namespace Telerik.Web.UI
         public RadComboBoxFilter Filter { get; set; }
         public RadComboBoxCheckedItemsTexts CheckedItemsTexts { get; set; }
         public WebServiceSettings WebServiceSettings { get; } = new WebServiceSettings();
+        /// <summary>Names of the page's script functions run on the client's events.</summary>
+        public string OnClientSelectedIndexChanged { get; set; }
+        public string OnClientLoad { get; set; }
 
         [TemplateContainer(typeof(RadComboBoxItem))]
         public ITemplate HeaderTemplate { get; set; }

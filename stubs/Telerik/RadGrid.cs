@@ -42,6 +42,7 @@ namespace Telerik.Web.UI
         public GridPagerStyle PagerStyle { get; private set; }
         public SortingSettings SortingSettings { get; private set; }
         public HierarchySettings HierarchySettings { get; private set; }
+        public GridExportSettings ExportSettings { get; } = new GridExportSettings();
 
         public GridTableView MasterTableView
         {
@@ -64,6 +65,44 @@ namespace Telerik.Web.UI
         public virtual void Rebind()
         {
             DataBind();
+        }
+
+        /// <summary>
+        /// Exports the master table's visible, exportable columns of every bound record to the
+        /// current response in the format given.
+        /// </summary>
+        internal void Exportar(ExportType tipo)
+        {
+            var colunas = Columns.FindAll(c => c.Visible && c.Exportable);
+            var exportador = new Exportador { EstiloCabecalho = MasterTableView.HeaderStyle };
+            foreach (var coluna in colunas)
+            {
+                exportador.Cabecalhos.Add(coluna.HeaderText);
+                exportador.Larguras.Add(coluna.HeaderStyle.Width.Value > 0 ? coluna.HeaderStyle.Width.Value : coluna.ItemStyle.Width.Value);
+            }
+            foreach (GridDataItem item in MasterTableView.Items)
+                exportador.Linhas.Add(colunas.ConvertAll(c => Exportador.Valor(item.DataItem, c.DataField)));
+
+            string nome = ExportSettings.FileName;
+            bool grade = MasterTableView.GridLines != GridLines.None;
+            switch (tipo)
+            {
+                case ExportType.Excel:
+                    var infraestrutura = new GridInfrastructureExportingEventArgs(exportador.Estrutura());
+                    OnInfrastructureExporting(infraestrutura);
+                    Exportador.Enviar(Exportador.Html(infraestrutura.ExportStructure, null, grade), "application/vnd.ms-excel", nome + ".xls", ExportSettings.OpenInNewWindow);
+                    break;
+                case ExportType.Word:
+                    var html = new GridHTMLExportingEventArgs();
+                    OnHTMLExporting(html);
+                    var saida = new GridExportingArgs { ExportType = tipo, ExportOutput = Exportador.Html(exportador.Estrutura(), html.Styles.ToString(), grade) };
+                    OnGridExporting(saida);
+                    Exportador.Enviar(saida.ExportOutput, "application/msword", nome + ".doc", ExportSettings.OpenInNewWindow);
+                    break;
+                case ExportType.Pdf:
+                    Exportador.Enviar(exportador.Pdf(ExportSettings.Pdf, ExportSettings.Pdf.PageHeader.MiddleCell.Text), "application/pdf", nome + ".pdf", ExportSettings.OpenInNewWindow);
+                    break;
+            }
         }
 
         protected virtual void OnItemCreated(GridItemEventArgs e) { ItemCreated?.Invoke(this, e); }
@@ -120,10 +159,18 @@ namespace Telerik.Web.UI
         public int VirtualItemCount { get; set; }
         public GridPagerStyle PagerStyle { get; private set; }
         public TableItemStyle FooterStyle { get; private set; }
+        public TableItemStyle HeaderStyle { get; } = new TableItemStyle();
+        public GridLines GridLines { get; set; }
         public GridTableViewCollection DetailTables { get; } = new GridTableViewCollection();
         public GridColumnCollection Columns { get; } = new GridColumnCollection();
         public GridDataItemCollection Items { get; } = new GridDataItemCollection();
         private readonly List<GridItem> outrosItens = new List<GridItem>();
+
+        public void ExportToExcel() { OwnerGrid.Exportar(ExportType.Excel); }
+
+        public void ExportToWord() { OwnerGrid.Exportar(ExportType.Word); }
+
+        public void ExportToPdf() { OwnerGrid.Exportar(ExportType.Pdf); }
 
         public GridItem[] GetItems(GridItemType tipo)
         {
@@ -223,6 +270,13 @@ namespace Telerik.Web.UI
 
     public class GridColumnCollection : List<GridColumn>
     {
+        /// <summary>
+        /// The column of this unique name, or null.
+        /// </summary>
+        public GridColumn FindByUniqueNameSafe(string uniqueName)
+        {
+            return Find(c => c.UniqueName == uniqueName);
+        }
     }
 
     public delegate void GridItemEventHandler(object sender, GridItemEventArgs e);
@@ -288,6 +342,7 @@ namespace Telerik.Web.UI
 
     public class GridInfrastructureExportingEventArgs : EventArgs
     {
-        public ExportStructure ExportStructure { get; } = new ExportStructure();
+        public GridInfrastructureExportingEventArgs(ExportStructure exportStructure) { ExportStructure = exportStructure; }
+        public ExportStructure ExportStructure { get; private set; }
     }
 }

@@ -34,6 +34,13 @@ namespace Telerik.Web.UI
         public TableItemStyle FooterItemStyle { get; } = new TableItemStyle();
         public TreeListColumnCollection Columns { get; } = new TreeListColumnCollection();
         public List<TreeListDataItem> Items { get; } = new List<TreeListDataItem>();
+        public bool IsExporting { get; set; }
+        public TreeListGridLines GridLines { get; set; }
+        public Unit ExpandCollapseColumnWidth { get; set; }
+        public TreeListExportSettings ExportSettings { get; } = new TreeListExportSettings();
+
+        // Hierarchy indexes of the expanded items, kept across binds.
+        private readonly HashSet<string> expandidos = new HashSet<string>();
         private readonly List<TreeListItem> outrosItens = new List<TreeListItem>();
 
         public event EventHandler<TreeListItemCreatedEventArgs> ItemCreated;
@@ -69,6 +76,115 @@ namespace Telerik.Web.UI
             return maior;
         }
 
+        public void ExpandAllItems()
+        {
+            foreach (var item in Todos()) Expandir(item, true);
+        }
+
+        public void CollapseAllItems()
+        {
+            expandidos.Clear();
+            foreach (var item in Todos()) item.Expanded = false;
+        }
+
+        /// <summary>
+        /// Expands the items above the given nesting level (0: none).
+        /// </summary>
+        public void ExpandToLevel(int nivel)
+        {
+            foreach (var item in Todos())
+                if (item.HierarchyIndex.NestedLevel < nivel) Expandir(item, true);
+        }
+
+        /// <summary>
+        /// Expands the item and its descendants down to the given number of levels.
+        /// </summary>
+        public void ExpandItemToLevel(TreeListDataItem item, int niveis)
+        {
+            if (item == null || niveis <= 0) return;
+            Expandir(item, true);
+            foreach (var filho in item.ChildItems) ExpandItemToLevel(filho, niveis - 1);
+        }
+
+        public void ExportToExcel() { Exportar(ExportType.Excel); }
+
+        public void ExportToPdf() { Exportar(ExportType.Pdf); }
+
+        /// <summary>
+        /// Exports the visible columns of the shown items (root items, and the children of
+        /// expanded ones) to the current response.
+        /// </summary>
+        private void Exportar(ExportType tipo)
+        {
+            var colunas = Columns.FindAll(c => c.Visible);
+            var exportador = new Exportador { EstiloCabecalho = tipo == ExportType.Pdf ? ExportSettings.Pdf.HeaderStyle : ExportSettings.Excel.HeaderStyle };
+            foreach (var coluna in colunas)
+            {
+                exportador.Cabecalhos.Add(coluna.HeaderText);
+                exportador.Larguras.Add(coluna.HeaderStyle.Width.Value > 0 ? coluna.HeaderStyle.Width.Value : coluna.ItemStyle.Width.Value);
+            }
+            foreach (var item in Mostrados(Items))
+                exportador.Linhas.Add(colunas.ConvertAll(c => Exportador.Valor(item.DataItem, c.DataField)));
+
+            string nome = ExportSettings.FileName;
+            if (tipo == ExportType.Pdf)
+            {
+                Exportador.Enviar(exportador.Pdf(ExportSettings.Pdf, null), "application/pdf", nome + ".pdf", ExportSettings.OpenInNewWindow);
+                return;
+            }
+            var infraestrutura = new TreeListInfrastructureExportingEventArgs(exportador.Estrutura());
+            OnInfrastructureExporting(infraestrutura);
+            Exportador.Enviar(Exportador.Html(infraestrutura.ExportStructure, null, GridLines != TreeListGridLines.None || ExportSettings.Excel.ShowGridlines),
+                "application/vnd.ms-excel", nome + ".xls", ExportSettings.OpenInNewWindow);
+        }
+
+        private static IEnumerable<TreeListDataItem> Mostrados(List<TreeListDataItem> itens)
+        {
+            foreach (var item in itens)
+            {
+                yield return item;
+                if (item.Expanded)
+                    foreach (var filho in Mostrados(item.ChildItems)) yield return filho;
+            }
+        }
+
+        private void Expandir(TreeListDataItem item, bool expandido)
+        {
+            item.Expanded = expandido;
+            if (expandido) expandidos.Add(item.HierarchyIndex.ToString()); else expandidos.Remove(item.HierarchyIndex.ToString());
+        }
+
+        private IEnumerable<TreeListDataItem> Todos()
+        {
+            var pilha = new Stack<TreeListDataItem>(Items);
+            while (pilha.Count > 0)
+            {
+                var item = pilha.Pop();
+                yield return item;
+                foreach (var filho in item.ChildItems) pilha.Push(filho);
+            }
+        }
+
+        /// <summary>
+        /// Where the item stands: its nesting level and its position at each level.
+        /// </summary>
+        internal TreeListHierarchyIndex IndiceDe(TreeListDataItem procurado)
+        {
+            var caminho = new List<int>();
+            return Procurar(Items, procurado, caminho) ? new TreeListHierarchyIndex(caminho) : new TreeListHierarchyIndex(new List<int>());
+        }
+
+        private static bool Procurar(List<TreeListDataItem> itens, TreeListDataItem procurado, List<int> caminho)
+        {
+            for (int i = 0; i < itens.Count; i++)
+            {
+                caminho.Add(i);
+                if (itens[i] == procurado || Procurar(itens[i].ChildItems, procurado, caminho)) return true;
+                caminho.RemoveAt(caminho.Count - 1);
+            }
+            return false;
+        }
+
         protected virtual void OnItemCreated(TreeListItemCreatedEventArgs e) { ItemCreated?.Invoke(this, e); }
         protected virtual void OnItemCommand(TreeListCommandEventArgs e) { ItemCommand?.Invoke(this, e); }
         protected virtual void OnSorting(TreeListSortEventArgs e) { SortCommand?.Invoke(this, e); }
@@ -83,6 +199,7 @@ namespace Telerik.Web.UI
             {
                 var item = new TreeListDataItem(this) { DataItem = registro };
                 Items.Add(item);
+                item.Expanded = expandidos.Contains(item.HierarchyIndex.ToString());
                 OnItemCreated(new TreeListItemCreatedEventArgs(item));
             }
         }
@@ -107,6 +224,28 @@ namespace Telerik.Web.UI
         public object DataItem { get; set; }
         public bool Expanded { get; set; }
         public List<TreeListDataItem> ChildItems { get; } = new List<TreeListDataItem>();
+
+        public TreeListHierarchyIndex HierarchyIndex { get { return OwnerTreeList.IndiceDe(this); } }
+
+        /// <summary>
+        /// The value of the record's field of this name.
+        /// </summary>
+        public object GetDataKeyValue(string keyName)
+        {
+            return DataBinder.Eval(DataItem, keyName);
+        }
+    }
+
+    public class TreeListHierarchyIndex
+    {
+        private readonly List<int> posicoes;
+
+        internal TreeListHierarchyIndex(List<int> posicoes) { this.posicoes = posicoes; }
+
+        /// <summary>0 for a root item, 1 for its children and so on.</summary>
+        public int NestedLevel { get { return Math.Max(0, posicoes.Count - 1); } }
+
+        public override string ToString() { return string.Join(":", posicoes); }
     }
 
     public class TreeListHeaderItem : TreeListItem
@@ -184,6 +323,7 @@ namespace Telerik.Web.UI
 
     public class TreeListInfrastructureExportingEventArgs : EventArgs
     {
-        public ExportStructure ExportStructure { get; } = new ExportStructure();
+        public TreeListInfrastructureExportingEventArgs(ExportStructure exportStructure) { ExportStructure = exportStructure; }
+        public ExportStructure ExportStructure { get; private set; }
     }
 }

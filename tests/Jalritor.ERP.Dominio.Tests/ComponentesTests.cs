@@ -2,7 +2,10 @@ using System;
 using System.Data.Entity.Core.Metadata.Edm;
 using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
+using System.IO;
 using System.Linq;
+using System.Web;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Versoes;
@@ -13,6 +16,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.RepositorioMetasAgrupamen
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using SqlServer.Tests;
 using Xunit;
@@ -194,6 +198,82 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(FonteDados.NotasValor, agrupamento.FonteDados);
                 Assert.Equal("Data de Emissão - Mês", agrupamento.Descricao);
             }
+        }
+
+        [Fact]
+        public void GridExportadoParaExcelComSeusCabecalhosELinhas()
+        {
+            var saida = ContextoWeb();
+            try
+            {
+                var grid = new Jalritor.Util.UI.Controls.RadGrid();
+                grid.Columns.Add(new Telerik.Web.UI.GridBoundColumn { HeaderText = "Número", DataField = "Numero", UniqueName = "Numero" });
+                grid.Columns.Add(new Telerik.Web.UI.GridBoundColumn { HeaderText = "Cliente", DataField = "Cliente", UniqueName = "Cliente" });
+                grid.DataSource = new[] { new { Numero = 101, Cliente = "Agropecuária Sul" }, new { Numero = 102, Cliente = "Cerealista Norte" } }.ToList();
+
+                var exportar = new RadGridExportar(grid, new Jalritor.Util.UI.Controls.Page());
+                exportar.Imprimir("Notas Fiscais", ModoImpressao.Excel);
+
+                Assert.Equal("Notas_Fiscais", exportar.RadGrid.ExportSettings.FileName);
+                string arquivo = saida.ToString();
+                Assert.Contains(">Cliente</th>", arquivo);
+                Assert.Contains(">Cerealista Norte</td>", arquivo);
+                Assert.Contains(">102</td>", arquivo);
+                // The grid's export handler sizes each column and wraps its cells.
+                Assert.DoesNotContain("<col width=\"0\"/><col width=\"0\"/>", arquivo);
+                Assert.Contains("vertical-align:top;white-space:normal;", arquivo);
+                // The page's grid keeps its columns: the temporary one went to the copy only.
+                Assert.Equal(2, grid.Columns.Count);
+                Assert.Equal(3, exportar.RadGrid.Columns.Count);
+            }
+            finally
+            {
+                HttpContext.Current = null;
+            }
+        }
+
+        [Fact]
+        public void ArvoreAnaliticaExportadaParaExcel()
+        {
+            var saida = ContextoWeb();
+            try
+            {
+                var arvore = new Jalritor.Util.UI.Controls.RadTreeList();
+                arvore.Columns.Add(new Telerik.Web.UI.TreeListColumn { HeaderText = "Produto", DataField = "Descricao", UniqueName = "Descricao" });
+                arvore.Columns.Add(new Telerik.Web.UI.TreeListColumn { HeaderText = "Saldo", DataField = "Saldo", UniqueName = "Saldo", Visible = false });
+                arvore.DataSource = new[] { new { Cod = 1, Descricao = "Soja em grao", Saldo = 40 }, new { Cod = 2, Descricao = "Milho", Saldo = 12 } }.ToList();
+
+                var exportar = new RadTreeListExportar(arvore, new Jalritor.Util.UI.Controls.Page(), RadTreeListExportar.TipoAnaliseExportacao.Analitica);
+                exportar.Imprimir(RadTreeListExportar.TipoExportacao.Excel, "Estoque", false);
+
+                string arquivo = saida.ToString();
+                Assert.Contains(">Soja em grao</td>", arquivo);
+                Assert.Contains(">Milho</td>", arquivo);
+                Assert.DoesNotContain("Saldo", arquivo);
+                Assert.True(exportar.RadTreeList.Items.All(i => i.Expanded));
+            }
+            finally
+            {
+                HttpContext.Current = null;
+            }
+        }
+
+        /// <summary>
+        /// A request of a web application in a folder of its own; what the response sends lands in
+        /// the writer returned.
+        /// </summary>
+        private static StringWriter ContextoWeb()
+        {
+            var saida = new StringWriter();
+            var pasta = Path.Combine(Path.GetTempPath(), "componentes_" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(pasta);
+            AppDomain.CurrentDomain.SetData(".appPath", pasta + Path.DirectorySeparatorChar);
+            AppDomain.CurrentDomain.SetData(".appVPath", "/");
+            AppDomain.CurrentDomain.SetData(".appDomain", "*");
+            AppDomain.CurrentDomain.SetData(".hostingVirtualPath", "/");
+            AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
+            HttpContext.Current = new HttpContext(new System.Web.Hosting.SimpleWorkerRequest("Relatorio.aspx", "", saida));
+            return saida;
         }
 
         private static void CriarTabela(DataBaseEntities db, Type entidade)
