@@ -107,7 +107,7 @@ namespace Jalritor.Util.UI
 		/// one was inserted. A null Valor never equals an int, so no box is checked and index 0 is
 		/// selected.
 		/// </summary>
-		public static void MostraComboBox(RadComboBox ComboBox, int? Valor)
+		public static void MostraComboBox(this RadComboBox ComboBox, int? Valor)
 		{
 			int index = 0;
 			int indexRetorno = 0;
@@ -144,7 +144,7 @@ namespace Jalritor.Util.UI
 		/// Valor can be a comma-separated list, for example "3,7" checks the items valued "3" and
 		/// "7". Values are matched exactly, so " 7" with a leading space does not match.
 		/// </summary>
-		public static void MostraComboBox(RadComboBox ComboBox, string Valor)
+		public static void MostraComboBox(this RadComboBox ComboBox, string Valor)
 		{
 			if (Valor == null)
 				Valor = string.Empty;
@@ -230,7 +230,7 @@ namespace Jalritor.Util.UI
 				}
 			}
 		}
-		public static void MontaComboBox(RadComboBox ComboBox, DataTable data, bool primeiraLinhaEmBranco = false, bool mostraCheckBox = false, string dataValueField = "Cod", string dataTextField = "Descricao")
+		public static void MontaComboBox(this RadComboBox ComboBox, DataTable data, bool primeiraLinhaEmBranco = false, bool mostraCheckBox = false, string dataValueField = "Cod", string dataTextField = "Descricao")
 		{
 			MontaComboBoxAttibuteStyleClear(ComboBox);
 			ComboBox.DataValueField = dataValueField;
@@ -239,7 +239,7 @@ namespace Jalritor.Util.UI
 			ComboBox.DataBind();
 			MontaComboBoxAttibuteStyle(ComboBox, primeiraLinhaEmBranco, mostraCheckBox);
 		}
-		public static void MontaComboBox(RadComboBox ComboBox, IDictionary<string, string> data, bool primeiraLinhaEmBranco = false, bool mostraCheckBox = false)
+		public static void MontaComboBox(this RadComboBox ComboBox, IDictionary<string, string> data, bool primeiraLinhaEmBranco = false, bool mostraCheckBox = false)
 		{
 			MontaComboBoxAttibuteStyleClear(ComboBox);
 			ComboBox.DataValueField = "Key";
@@ -260,7 +260,7 @@ namespace Jalritor.Util.UI
 			MontaComboBoxAttibuteStyle(ComboBox, primeiraLinhaEmBranco, mostraCheckBox);
 		}
 
-		public static void MontaComboBox(RadComboBox ComboBox, IDictionary<int, string> data, bool primeiraLinhaEmBranco = false, bool mostraCheckBox = false)
+		public static void MontaComboBox(this RadComboBox ComboBox, IDictionary<int, string> data, bool primeiraLinhaEmBranco = false, bool mostraCheckBox = false)
 		{
 			MontaComboBoxAttibuteStyleClear(ComboBox);
 			ComboBox.DataValueField = "Key";
@@ -273,7 +273,7 @@ namespace Jalritor.Util.UI
 		/// Unlike the other overloads, this one does not clear the items first, so calling it twice
 		/// appends items.
 		/// </summary>
-		public static void MontaComboBox<T>(RadComboBox ComboBox, List<T> data, bool primeiraLinhaEmBranco = false, string dataValueField = "Cod", string dataTextField = "Descricao", bool mostraCheckBox = false)
+		public static void MontaComboBox<T>(this RadComboBox ComboBox, List<T> data, bool primeiraLinhaEmBranco = false, string dataValueField = "Cod", string dataTextField = "Descricao", bool mostraCheckBox = false)
 		{
 			ComboBox.DataValueField = dataValueField;
 			ComboBox.DataTextField = dataTextField;
@@ -281,7 +281,15 @@ namespace Jalritor.Util.UI
 			ComboBox.DataBind();
 			MontaComboBoxAttibuteStyle(ComboBox, primeiraLinhaEmBranco, mostraCheckBox);
 		}
-		public static void MontaComboBoxWebService(RadComboBox comboBox, string method, string path, string tabela = "")
+		/// <summary>
+		/// Binds a list of any type (also anonymous), value and text fields picked by lambda.
+		/// </summary>
+		public static void MontaComboBox<T>(this RadComboBox ComboBox, List<T> data, System.Linq.Expressions.Expression<Func<T, object>> dataValueField, System.Linq.Expressions.Expression<Func<T, object>> dataTextField, bool primeiraLinhaEmBranco = false, bool mostraCheckBox = false)
+		{
+			MontaComboBoxAttibuteStyleClear(ComboBox);
+			MontaComboBox(ComboBox, data, primeiraLinhaEmBranco, ReflectionHelper.RecuperaNomeDaPropriedade(dataValueField), ReflectionHelper.RecuperaNomeDaPropriedade(dataTextField), mostraCheckBox);
+		}
+		public static void MontaComboBoxWebService(this RadComboBox comboBox, string method, string path, string tabela = "")
 		{
 			comboBox.WebServiceSettings.Method = method;
 			comboBox.WebServiceSettings.Path = path;

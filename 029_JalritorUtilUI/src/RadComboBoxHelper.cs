@@ -48,7 +48,7 @@ namespace Jalritor.Util.UI
         /// The overload for untyped lists. Field names still come from T, so the objects must
         /// expose properties with those names or binding fails at run time.
         /// </summary>
-        public static void MontaComboBox(RadComboBox ComboBox, List<object> data, Expression<Func<T, object>> dataValueField, Expression<Func<T, object>> dataTextField, bool primeiraLinhaEmBranco = false, bool mostraCheckBox = false)
+        public static void MontaComboBox(RadComboBox ComboBox, IEnumerable<object> data, Expression<Func<T, object>> dataValueField, Expression<Func<T, object>> dataTextField, bool primeiraLinhaEmBranco = false, bool mostraCheckBox = false)
         {
             RadComboBoxHelper.MontaComboBoxAttibuteStyleClear(ComboBox);
 

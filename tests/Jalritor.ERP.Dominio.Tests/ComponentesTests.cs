@@ -47,7 +47,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 foreach (var tabela in new[] { typeof(TAB_GeradorRelatorios), typeof(TAB_GeradorRelatoriosVersoes), typeof(TAB_GeradorRelatoriosSQLs),
                     typeof(TAB_GeradorRelatoriosArquivos), typeof(TAB_GeradorRelatoriosArquivosSQLs), typeof(TAB_FiltrosParametrosPersonalizados),
                     typeof(TAB_FiltrosParametrosPersonalizadosItens), typeof(TAB_NaturezaOperacaoGeradorRelatorios), typeof(TAB_Menu),
-                    typeof(TAB_UsuariosAcessos), typeof(TAB_IndicadoresNewRepositorioMetas), typeof(TAB_IndicadoresNewRepositorioMetasAgrupamentos), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
+                    typeof(TAB_UsuariosAcessos), typeof(TAB_Condicoes), typeof(TAB_CondicoesEmpresas), typeof(TAB_UsuariosCondicoes), typeof(TAB_UsuariosEmpresas), typeof(TAB_UsuariosGruposUsuarios), typeof(TAB_IndicadoresNewRepositorioMetas), typeof(TAB_IndicadoresNewRepositorioMetasAgrupamentos), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
                     CriarTabela(db, tabela);
             }
         }
@@ -274,6 +274,35 @@ namespace Jalritor.ERP.Dominio.Tests
             AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
             HttpContext.Current = new HttpContext(new System.Web.Hosting.SimpleWorkerRequest("Relatorio.aspx", "", saida));
             return saida;
+        }
+
+        [Fact]
+        public void ComboDeCondicoesTrazAsDaEmpresaMenosAsBloqueadasAoUsuario()
+        {
+            using (var db = Abrir(3))
+            {
+                db.TAB_UsuariosEmpresas.Add(new TAB_UsuariosEmpresas { CodUsuarios = 3, CodEmpresas = 1 });
+                var semEmpresa = new TAB_Condicoes { Descricao = "A vista", Ativo = true };
+                var daEmpresa = new TAB_Condicoes { Descricao = "30 dias", Ativo = true };
+                var deOutraEmpresa = new TAB_Condicoes { Descricao = "60 dias", Ativo = true };
+                var bloqueada = new TAB_Condicoes { Descricao = "90 dias", Ativo = true };
+                var inativa = new TAB_Condicoes { Descricao = "120 dias", Ativo = false };
+                db.TAB_Condicoes.AddRange(new[] { semEmpresa, daEmpresa, deOutraEmpresa, bloqueada, inativa });
+                db.SaveChanges();
+                db.TAB_CondicoesEmpresas.Add(new TAB_CondicoesEmpresas { CodCondicoes = daEmpresa.Cod, CodEmpresas = 1 });
+                db.TAB_CondicoesEmpresas.Add(new TAB_CondicoesEmpresas { CodCondicoes = deOutraEmpresa.Cod, CodEmpresas = 2 });
+                db.TAB_UsuariosCondicoes.Add(new TAB_UsuariosCondicoes { CodUsuarios = 3, CodCondicoes = bloqueada.Cod });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir(3))
+            {
+                var combo = new Telerik.Web.UI.RadComboBox();
+                new RadComboBox(db).MontaComboBoxCondicoes(combo);
+
+                Assert.Equal(new[] { "30 dias", "A vista" }, combo.Items.Select(i => i.Text).OrderBy(t => t).ToArray());
+                Assert.Equal(0, combo.SelectedIndex);
+            }
         }
 
         private static void CriarTabela(DataBaseEntities db, Type entidade)

@@ -51,8 +51,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
 
             // ToList runs the query here. Cod and Descricao are read through dynamic, so a renamed
             // member fails only at run time.
-            RadComboBoxHelper<ERP.Dominio.Repositorio.ModelERP.TAB_ProdutosGrupos>.MontaComboBox(radComboBox: radComboBox, tabela: query.ToList<dynamic>(),
-                cod: x => x.Cod, descricao: y => y.Descricao, primeiraLinhaEmBranco: primeiraLinhaEmBranco, mostraCheckBox: mostraCheckBox);
+            RadComboBoxHelper<ERP.Dominio.Repositorio.ModelERP.TAB_ProdutosGrupos>.MontaComboBox(ComboBox: radComboBox, data: query.ToList<dynamic>(),
+                dataValueField: x => x.Cod, dataTextField: y => y.Descricao, primeiraLinhaEmBranco: primeiraLinhaEmBranco, mostraCheckBox: mostraCheckBox);
         }
 
         #region WebService
@@ -186,19 +186,19 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
             var culturas = new IntegrarCulturas(db, tipoIntegracao).RetornaCulturas();
             // Cod and Descricao are passed as text, so renaming those members of the entity is not
             // caught by the compiler.
-            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.Cultura>(comboBox, culturas, true, "Cod", "Descricao", semId: false);
+            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.Cultura>(comboBox, culturas, true, "Cod", "Descricao");
         }
 
         public void MontaComboBoxProdutosIntegracoesAgrotoxicos(Telerik.Web.UI.RadComboBox comboBox, TipoIntegracao tipoIntegracao, string numeroRegistroMAPA = "")
         {
             var produtos = new IntegrarProdutos(db, tipoIntegracao).RetornaProdutos(numeroRegistroMAPA);
-            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.Produto>(comboBox, produtos, true, "Cod", "Descricao", semId: false);
+            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.Produto>(comboBox, produtos, true, "Cod", "Descricao");
         }
 
         public void MontaComboBoxVolumesEmbalagensIntegracoesAgrotoxicos(Telerik.Web.UI.RadComboBox comboBox, TipoIntegracao tipoIntegracao)
         {
             var volumes = new IntegrarUnidadesMedidas(db, tipoIntegracao).RetornaVolumesEmbalagens();
-            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.UnidadeMedida>(comboBox, volumes, true, "Cod", "Descricao", semId: false);
+            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.UnidadeMedida>(comboBox, volumes, true, "Cod", "Descricao");
         }
 
         /// <summary>
@@ -208,19 +208,19 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
         public void MontaComboBoxLocalidadesIntegracoesAgrotoxicos(Telerik.Web.UI.RadComboBox comboBox, TipoIntegracao tipoIntegracao, int codCidades)
         {
             var localidades = new IntegrarLocalidades(db, tipoIntegracao).RetornaLocalidades(codCidades);
-            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.Localidade>(comboBox, localidades, true, "Cod", "Descricao", semId: false);
+            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.Localidade>(comboBox, localidades, true, "Cod", "Descricao");
         }
 
         public void MontaComboBoxLocalidadesIntegracoesAgrotoxicos(Telerik.Web.UI.RadComboBox comboBox, TipoIntegracao tipoIntegracao, string CPFCNPJ)
         {
             var localidades = new IntegrarLocalidades(db, tipoIntegracao).RetornaLocalidades(CPFCNPJ);
-            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.Localidade>(comboBox, localidades, true, "Cod", "Descricao", semId: false);
+            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.Localidade>(comboBox, localidades, true, "Cod", "Descricao");
         }
 
         public void MontaComboBoxDiagnosticosIntegracoesAgrotoxicos(Telerik.Web.UI.RadComboBox comboBox, TipoIntegracao tipoIntegracao)
         {
             var diagnosticos = new IntegrarDiagnosticos(db, tipoIntegracao).RetornaDiagnosticos();
-            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.Diagnostico>(comboBox, diagnosticos, true, "Cod", "Descricao", semId: false);
+            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.Diagnostico>(comboBox, diagnosticos, true, "Cod", "Descricao");
         }
 
         /// <summary>
@@ -229,7 +229,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
         public void MontaComboBoxUnidadesMedidasIntegracoesAgrotoxicos(Telerik.Web.UI.RadComboBox comboBox, TipoIntegracao tipoIntegracao, TipoUnidadesMedidas tipoUnidadesMedidas)
         {
             var unidadesMedidas = new IntegrarUnidadesMedidas(db, tipoIntegracao).RetornaUnidadesMedidas(tipoUnidadesMedidas);
-            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.UnidadeMedida>(comboBox, unidadesMedidas, true, "Cod", "Descricao", semId: false);
+            RadComboBoxHelper.MontaComboBox<Integracoes.Agrotoxicos.Entidades.UnidadeMedida>(comboBox, unidadesMedidas, true, "Cod", "Descricao");
         }
 
         #endregion

@@ -161,7 +161,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
       }
       public void MontaComboBoxTipoContratante(Telerik.Web.UI.RadComboBox ComboBox, bool branco = false)
       {
-         RadComboBoxHelper.MontaComboBox<TipoContratante>(ComboBox, branco);
+         RadComboBoxHelper.MontaComboBox<Fiscal.LivroCaixaDigitalProdutorRural.Enumerados.TipoContratante>(ComboBox, branco);
       }
       public void MontaComboBoxTipoDocumento(Telerik.Web.UI.RadComboBox ComboBox, bool branco = false)
       {

@@ -67,7 +67,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
             {
                 // Both an unknown employee and one with no sub-centre give 0.
                 int codSubCentrosCusto = db.TAB_Funcionarios.Where(fun => fun.Cod == codFuncionarios).Select(fun => fun.CodSubCentrosCusto ?? 0).FirstOrDefault();
-                this.MostraComboBox(comboBox, codSubCentrosCusto);
+                RadComboBoxHelper.MostraComboBox(comboBox, codSubCentrosCusto);
             }
         }
 

@@ -92,7 +92,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
                 ProdutosLotes obj = new ProdutosLotes();
                 // Available balance is summed over every row of the lot in lstPorLote, whatever
                 // the stock type or packaging of this row. Lots with no rows there show 0.
-                var EstoqueDisponivel = lstPorLote.Where(x => x.Lote == item.Lote).Sum(x => x.Saldo);
+                var EstoqueDisponivel = lstPorLote.Where(x => x.LoteGrade == item.Lote).Sum(x => x.Saldo);
                 string descricao = item.Lote;
                 string quantidade = string.Empty;
                 // For example: "Qtd: 10 Disp: " followed by the available balance formatted by

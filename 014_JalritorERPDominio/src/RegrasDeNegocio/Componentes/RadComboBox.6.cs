@@ -157,7 +157,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
             // Find returns null for an unknown code, and the next line then throws
             // NullReferenceException.
             TAB_IndicadoresNewRepositorioMetas cTIIRM = db.TAB_IndicadoresNewRepositorioMetas.Find(codRepositorioMetas);
-            FonteDados fonte = ((ERP.Dominio.RegrasDeNegocio.Indicadores.FonteDados)Evvavex.Util.EnumHelper.RetornaEnum<ERP.Dominio.RegrasDeNegocio.Indicadores.FonteDados>(cTIIRM.FonteDados.ToString()));
+            Indicadores.FonteDados fonte = ((ERP.Dominio.RegrasDeNegocio.Indicadores.FonteDados)Evvavex.Util.EnumHelper.RetornaEnum<ERP.Dominio.RegrasDeNegocio.Indicadores.FonteDados>(cTIIRM.FonteDados.ToString()));
 
             int agrupamento = Convert.ToInt32(cTIIRM.TipoAgrupamento);
 

@@ -44,7 +44,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
                     if (comp != null)
                         comboBox.MontaComboBox(db.GerarTabela(comp.ConsultaSQLComponentePersonalizado, "tab"), branco, mostraCheckBox, "Cod", "Descricao");
                     break;
-                case TipoComponenteFiltrosParametros.Lista:
+                case TipoComponenteFiltrosParametros.Personalizado:
                 // Any other component type is filled from the fixed item list.
                 default:
                     var lista = from grp in db.TAB_FiltrosParametrosPersonalizadosItens.Where(grp => grp.CodFiltrosParametrosPersonalizados == codFiltrosParametros) select new { CodItem = grp.Cod, Cod = grp.Valor, grp.Descricao };

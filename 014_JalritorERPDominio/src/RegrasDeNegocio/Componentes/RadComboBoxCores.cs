@@ -29,7 +29,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
         /// <param name="ItensComboBox"></param>
         /// <param name="Branco"></param>
         /// <param name="MostraCheckBox"></param>
-        public void MontaComboBoxCores(RadComboBox ComboBox, List<RadComboBoxCoresItem> ItensComboBox, bool Branco = false, bool MostraCheckBox = false)
+        public void MontaComboBoxCores(Telerik.Web.UI.RadComboBox ComboBox, List<RadComboBoxCoresItem> ItensComboBox, bool Branco = false, bool MostraCheckBox = false)
         {
             // Selection and items are both cleared so repeated calls rebuild the list instead of
             // appending.
@@ -83,7 +83,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
         /// </summary>
         /// <typeparam name="T"></typeparam>
         /// <param name="ComboBox"></param>
-        public void MontaComboBoxCoresEnumerado<T>(RadComboBox ComboBox) where T : Enum
+        public void MontaComboBoxCoresEnumerado<T>(Telerik.Web.UI.RadComboBox ComboBox) where T : Enum
         {
             ComboBox.Items.Clear();
             var coresList = new List<RadComboBoxCoresItem>();

@@ -44,7 +44,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
         /// The period a date grouping splits by; the date groupings share the numbers of
         /// TipoPeriodoData. Any other grouping has none (0).
         /// </summary>
-        private TipoPeriodoData VerificaTipoDoAgrupamentoDeData(FonteDados fonteDados, int agrupamento)
+        public TipoPeriodoData VerificaTipoDoAgrupamentoDeData(FonteDados fonteDados, int agrupamento)
         {
             return VerificaAgrupamentoDeData(fonteDados, agrupamento) ? (TipoPeriodoData)agrupamento : default(TipoPeriodoData);
         }

@@ -115,9 +115,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas
             configProvedor.ConfigSMS = new global::Jalritor.Integracoes.MensagemInstantanea.Entidades.Configuracao
             {
               // The enums are mapped by id, so each value's id must exist in the target enum.
-              Ambiente = EnumHelper.RetornaEnum<TipoDeAmbiente>(EnumHelper.RetornaIdDoEnumerado(mvAvisoFalha.TipoAmbienteProvedor)),
+              Ambiente = EnumHelper.RetornaEnum<global::Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeAmbiente>(EnumHelper.RetornaIdDoEnumerado(mvAvisoFalha.TipoAmbienteProvedor)),
               EnviarSMSLongo = mvAvisoFalha.HabilitarEnvioSMSLongo,
-              Provedor = EnumHelper.RetornaEnum<TipoDeProvedor>(EnumHelper.RetornaIdDoEnumerado(tipoProvedor)),
+              Provedor = EnumHelper.RetornaEnum<global::Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeProvedor>(EnumHelper.RetornaIdDoEnumerado(tipoProvedor)),
               Senha = mvAvisoFalha.Senha,
               Token = mvAvisoFalha.Token,
               Usuario = mvAvisoFalha.Usuario

@@ -47,6 +47,20 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
                 select un.CodNaturezaOperacao;
         }
 
+        /// <summary>
+        /// Payment conditions blocked for the user, directly or through a group the user belongs
+        /// to. Zero selects the logged-in user.
+        /// </summary>
+        public System.Collections.Generic.List<int> CondicoesPagamentoBloqueadas(int codUsuario = 0)
+        {
+            if (codUsuario == 0) codUsuario = _db.SessionUser.Cod;
+
+            return (from uc in _db.TAB_UsuariosCondicoes
+                    where uc.CodUsuarios == codUsuario
+                       || _db.TAB_UsuariosGruposUsuarios.Any(ug => ug.CodUsuarios == codUsuario && ug.CodUsuariosGrupos == uc.CodUsuariosGrupos)
+                    select uc.CodCondicoes).Distinct().ToList();
+        }
+
         public IQueryable<string> QueryNaturezaOperacaoBloqueadasDescricao(bool bloquearLancamento = false, int codUsuario = 0)
         {
             var naturezas = QueryNaturezaOperacaoBloqueadas(bloquearLancamento, codUsuario);

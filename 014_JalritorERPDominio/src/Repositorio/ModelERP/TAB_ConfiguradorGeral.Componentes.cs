@@ -7,5 +7,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     public partial class TAB_ConfiguradorGeral
     {
         public byte? MostrarDescricaoInscricaoClientes { get; set; }
+        public byte? MostrarSomenteClientesVendedor { get; set; }
+        public byte? MostrarCidadeCPFCNPJListaSelecaoClientes { get; set; }
     }
 }

@@ -32,5 +32,27 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.LivroCaixaDigitalProdutorR
             [Description("Outros")]
             Outros = 6
         }
+
+        /// <summary>
+        /// Who shares a rural property with the producer (record 0045, TIPO_CONTRAPARTE); the
+        /// value is the code the book's file carries.
+        /// </summary>
+        public enum TipoContratante
+        {
+            [Description("Condômino")]
+            Condomino = 1,
+
+            [Description("Arrendador")]
+            Arrendador = 2,
+
+            [Description("Parceiro")]
+            Parceiro = 3,
+
+            [Description("Comodante")]
+            Comodante = 4,
+
+            [Description("Outros")]
+            Outros = 5
+        }
     }
 }

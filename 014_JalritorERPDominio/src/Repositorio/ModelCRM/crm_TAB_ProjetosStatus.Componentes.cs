@@ -1,0 +1,11 @@
+// Members of crm_TAB_ProjetosStatus that the combo box fillers (RegrasDeNegocio/Componentes) read, written from those
+// users; the map leaves them to EF's conventions (a column of the same name).
+using System;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
+{
+    public partial class crm_TAB_ProjetosStatus
+    {
+        public bool Finalizado { get; set; }
+    }
+}

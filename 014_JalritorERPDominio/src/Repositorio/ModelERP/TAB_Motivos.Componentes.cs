@@ -1,0 +1,13 @@
+// Members of TAB_Motivos that the combo box fillers (RegrasDeNegocio/Componentes) read, written from those
+// users; the map leaves them to EF's conventions (a column of the same name).
+using System;
+using Jalritor.Util.UI;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_Motivos : IEntidade
+    {
+        public TipoDeMotivo Tipo { get; set; }
+        public string Descricao { get; set; }
+    }
+}
