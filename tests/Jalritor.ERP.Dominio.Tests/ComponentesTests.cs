@@ -2,7 +2,10 @@ using System;
 using System.Data.Entity.Core.Metadata.Edm;
 using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
+using System.IO;
 using System.Linq;
+using System.Web;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Versoes;
@@ -13,6 +16,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.RepositorioMetasAgrupamen
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using SqlServer.Tests;
 using Xunit;
@@ -43,7 +47,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 foreach (var tabela in new[] { typeof(TAB_GeradorRelatorios), typeof(TAB_GeradorRelatoriosVersoes), typeof(TAB_GeradorRelatoriosSQLs),
                     typeof(TAB_GeradorRelatoriosArquivos), typeof(TAB_GeradorRelatoriosArquivosSQLs), typeof(TAB_FiltrosParametrosPersonalizados),
                     typeof(TAB_FiltrosParametrosPersonalizadosItens), typeof(TAB_NaturezaOperacaoGeradorRelatorios), typeof(TAB_Menu),
-                    typeof(TAB_UsuariosAcessos), typeof(TAB_IndicadoresNewRepositorioMetas), typeof(TAB_IndicadoresNewRepositorioMetasAgrupamentos), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
+                    typeof(TAB_UsuariosAcessos), typeof(TAB_Condicoes), typeof(TAB_CondicoesEmpresas), typeof(TAB_UsuariosCondicoes), typeof(TAB_UsuariosEmpresas), typeof(TAB_UsuariosGruposUsuarios), typeof(TAB_IndicadoresNewRepositorioMetas), typeof(TAB_IndicadoresNewRepositorioMetasAgrupamentos), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
                     CriarTabela(db, tabela);
             }
         }
@@ -193,6 +197,111 @@ namespace Jalritor.ERP.Dominio.Tests
                 var agrupamento = new ConsultarRepositorioMetasAgrupamentos(db).CarregarDados(codRepositorio).Single();
                 Assert.Equal(FonteDados.NotasValor, agrupamento.FonteDados);
                 Assert.Equal("Data de Emissão - Mês", agrupamento.Descricao);
+            }
+        }
+
+        [Fact]
+        public void GridExportadoParaExcelComSeusCabecalhosELinhas()
+        {
+            var saida = ContextoWeb();
+            try
+            {
+                var grid = new Jalritor.Util.UI.Controls.RadGrid();
+                grid.Columns.Add(new Telerik.Web.UI.GridBoundColumn { HeaderText = "Número", DataField = "Numero", UniqueName = "Numero" });
+                grid.Columns.Add(new Telerik.Web.UI.GridBoundColumn { HeaderText = "Cliente", DataField = "Cliente", UniqueName = "Cliente" });
+                grid.DataSource = new[] { new { Numero = 101, Cliente = "Agropecuária Sul" }, new { Numero = 102, Cliente = "Cerealista Norte" } }.ToList();
+
+                var exportar = new RadGridExportar(grid, new Jalritor.Util.UI.Controls.Page());
+                exportar.Imprimir("Notas Fiscais", ModoImpressao.Excel);
+
+                Assert.Equal("Notas_Fiscais", exportar.RadGrid.ExportSettings.FileName);
+                string arquivo = saida.ToString();
+                Assert.Contains(">Cliente</th>", arquivo);
+                Assert.Contains(">Cerealista Norte</td>", arquivo);
+                Assert.Contains(">102</td>", arquivo);
+                // The grid's export handler sizes each column and wraps its cells.
+                Assert.DoesNotContain("<col width=\"0\"/><col width=\"0\"/>", arquivo);
+                Assert.Contains("vertical-align:top;white-space:normal;", arquivo);
+                // The page's grid keeps its columns: the temporary one went to the copy only.
+                Assert.Equal(2, grid.Columns.Count);
+                Assert.Equal(3, exportar.RadGrid.Columns.Count);
+            }
+            finally
+            {
+                HttpContext.Current = null;
+            }
+        }
+
+        [Fact]
+        public void ArvoreAnaliticaExportadaParaExcel()
+        {
+            var saida = ContextoWeb();
+            try
+            {
+                var arvore = new Jalritor.Util.UI.Controls.RadTreeList();
+                arvore.Columns.Add(new Telerik.Web.UI.TreeListColumn { HeaderText = "Produto", DataField = "Descricao", UniqueName = "Descricao" });
+                arvore.Columns.Add(new Telerik.Web.UI.TreeListColumn { HeaderText = "Saldo", DataField = "Saldo", UniqueName = "Saldo", Visible = false });
+                arvore.DataSource = new[] { new { Cod = 1, Descricao = "Soja em grao", Saldo = 40 }, new { Cod = 2, Descricao = "Milho", Saldo = 12 } }.ToList();
+
+                var exportar = new RadTreeListExportar(arvore, new Jalritor.Util.UI.Controls.Page(), RadTreeListExportar.TipoAnaliseExportacao.Analitica);
+                exportar.Imprimir(RadTreeListExportar.TipoExportacao.Excel, "Estoque", false);
+
+                string arquivo = saida.ToString();
+                Assert.Contains(">Soja em grao</td>", arquivo);
+                Assert.Contains(">Milho</td>", arquivo);
+                Assert.DoesNotContain("Saldo", arquivo);
+                Assert.True(exportar.RadTreeList.Items.All(i => i.Expanded));
+            }
+            finally
+            {
+                HttpContext.Current = null;
+            }
+        }
+
+        /// <summary>
+        /// A request of a web application in a folder of its own; what the response sends lands in
+        /// the writer returned.
+        /// </summary>
+        private static StringWriter ContextoWeb()
+        {
+            var saida = new StringWriter();
+            var pasta = Path.Combine(Path.GetTempPath(), "componentes_" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(pasta);
+            AppDomain.CurrentDomain.SetData(".appPath", pasta + Path.DirectorySeparatorChar);
+            AppDomain.CurrentDomain.SetData(".appVPath", "/");
+            AppDomain.CurrentDomain.SetData(".appDomain", "*");
+            AppDomain.CurrentDomain.SetData(".hostingVirtualPath", "/");
+            AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
+            HttpContext.Current = new HttpContext(new System.Web.Hosting.SimpleWorkerRequest("Relatorio.aspx", "", saida));
+            return saida;
+        }
+
+        [Fact]
+        public void ComboDeCondicoesTrazAsDaEmpresaMenosAsBloqueadasAoUsuario()
+        {
+            using (var db = Abrir(3))
+            {
+                db.TAB_UsuariosEmpresas.Add(new TAB_UsuariosEmpresas { CodUsuarios = 3, CodEmpresas = 1 });
+                var semEmpresa = new TAB_Condicoes { Descricao = "A vista", Ativo = true };
+                var daEmpresa = new TAB_Condicoes { Descricao = "30 dias", Ativo = true };
+                var deOutraEmpresa = new TAB_Condicoes { Descricao = "60 dias", Ativo = true };
+                var bloqueada = new TAB_Condicoes { Descricao = "90 dias", Ativo = true };
+                var inativa = new TAB_Condicoes { Descricao = "120 dias", Ativo = false };
+                db.TAB_Condicoes.AddRange(new[] { semEmpresa, daEmpresa, deOutraEmpresa, bloqueada, inativa });
+                db.SaveChanges();
+                db.TAB_CondicoesEmpresas.Add(new TAB_CondicoesEmpresas { CodCondicoes = daEmpresa.Cod, CodEmpresas = 1 });
+                db.TAB_CondicoesEmpresas.Add(new TAB_CondicoesEmpresas { CodCondicoes = deOutraEmpresa.Cod, CodEmpresas = 2 });
+                db.TAB_UsuariosCondicoes.Add(new TAB_UsuariosCondicoes { CodUsuarios = 3, CodCondicoes = bloqueada.Cod });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir(3))
+            {
+                var combo = new Telerik.Web.UI.RadComboBox();
+                new RadComboBox(db).MontaComboBoxCondicoes(combo);
+
+                Assert.Equal(new[] { "30 dias", "A vista" }, combo.Items.Select(i => i.Text).OrderBy(t => t).ToArray());
+                Assert.Equal(0, combo.SelectedIndex);
             }
         }
 
