@@ -23,6 +23,8 @@ using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas
 {
+    using PesquisarConfiguracaoEnvioMensagem = Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.ConfiguracoesEnvioMensagem.PesquisarConfiguracaoEnvioMensagem;
+    using TipoProvedor = Jalritor.Util.TipoProvedor;
     public class MensagemEspecifica
     {
         private readonly DataBaseEntities _db = default;
@@ -203,7 +205,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecifica
             dadosEnvio.Whatsapp.NomeTemplate = template.Nome;
             dadosEnvio.Whatsapp.CodTemplatesMensagens = template.CodTemplatesMensagens;
             dadosEnvio.Whatsapp.CodConfiguradorProvedores = template.CodConfiguradorProvedores;
-            if (template.Cabecalho == CabecalhoTemplate.Documento)
+            if (template.Cabecalho == CabecalhoTemplate.Midia)
             {
                 dadosEnvio.Whatsapp.EnviarDocumento = true;
                 dadosEnvio.Whatsapp.NomeArquivo = entidade.NomeArquivo;
@@ -259,7 +261,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecifica
 
             dadosEnvio.Whatsapp.NomeTemplate = template.Nome;
 
-            if (template.Cabecalho == CabecalhoTemplate.Documento)
+            if (template.Cabecalho == CabecalhoTemplate.Midia)
             {
                 dadosEnvio.Whatsapp.EnviarDocumento = true;
                 dadosEnvio.Whatsapp.NomeArquivo = entidade.NomeArquivo;
