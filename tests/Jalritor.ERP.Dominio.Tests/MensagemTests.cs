@@ -8,6 +8,9 @@ using System.Linq;
 using System.Net;
 using System.Text;
 using System.Threading.Tasks;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates.Componentes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
@@ -176,9 +179,9 @@ namespace Jalritor.ERP.Dominio.Tests
             }
             using (var db = Abrir())
             {
-                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_ECommerce));
-                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_Empresas));
-                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_ConfiguradorGeral));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_ECommerce));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_Empresas));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_ConfiguradorGeral));
             }
         }
 
@@ -303,12 +306,91 @@ namespace Jalritor.ERP.Dominio.Tests
                 ouvinte.Close();
             }
         }
+    }
 
+    /// <summary>
+    /// WhatsApp message templates imported from the provider and offered to the sending setup
+    /// only while active.
+    /// </summary>
+    public class TemplatesMensagemTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public TemplatesMensagemTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_TemplatesMensagens));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_TemplatesMensagensComponentes));
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        private static MV_TemplatesMensagens Template(string nome, StatusTemplate status, int codProvedor = 3) => new MV_TemplatesMensagens
+        {
+            CodConfiguradorProvedores = codProvedor,
+            Nome = nome,
+            Descricao = "Aviso de " + nome,
+            Corpo = "Olá {{1}}, seu pedido foi enviado.",
+            Categoria = CategoriaTemplate.Utility,
+            Status = status,
+            IDTemplateWhatsapp = "wa-" + nome,
+            Componentes = new List<MV_ComponenteTemplate> { new MV_ComponenteTemplate { Nome = "{{1}}", Valor = "Maria", TipoComponente = TipoComponenteTemplate.Variavel } }
+        };
+
+        [Fact]
+        public void SoTemplatesAtivosDoProvedorVaoParaOEnvio()
+        {
+            using (var db = Abrir())
+            {
+                var gravar = new GravarTemplate(db);
+                gravar.Gravar(Template("pedido_enviado", StatusTemplate.AtivoAltaQualidade), true, true);
+                gravar.Gravar(Template("pedido_pausado", StatusTemplate.Pausado), true, true);
+                gravar.Gravar(Template("pedido_rejeitado", StatusTemplate.Rejeitado), true, true);
+                gravar.Gravar(Template("pedido_em_analise", StatusTemplate.EmAnalise), true, true);
+            }
+
+            using (var db = Abrir())
+            {
+                var combo = new ConsultarTemplates(db).ConsultarTemplatesProvedor(3).Select(t => t.Descricao).OrderBy(n => n).ToList();
+                Assert.Equal(new[] { "pedido_enviado", "pedido_pausado" }, combo);
+
+                var componente = db.TAB_TemplateMensagensComponentes.Single(c => c.TAB_TemplatesMensagens.Nome == "pedido_enviado");
+                Assert.Equal("Maria", componente.Valor);
+            }
+        }
+
+        [Fact]
+        public void TemplateComNomeRepetidoOuComEspacoERecusado()
+        {
+            using (var db = Abrir())
+            {
+                new GravarTemplate(db).Gravar(Template("boleto_gerado", StatusTemplate.AtivoQualidadePendente, 4), true, true);
+
+                var repetido = Assert.Throws<RegraDeNegocioException>(() => new GravarTemplate(db).Gravar(Template("boleto_gerado", StatusTemplate.AtivoQualidadePendente, 4), true, true));
+                Assert.Contains("Já existe um template cadastrado com o nome boleto_gerado", repetido.Message);
+
+                var comEspaco = Assert.Throws<RegraDeNegocioException>(() => new GravarTemplate(db).Gravar(Template("boleto vencido", StatusTemplate.AtivoQualidadePendente, 4), true, true));
+                Assert.Contains("não deve conter espaços", comEspaco.Message);
+            }
+        }
+    }
+
+    internal static class TabelasDoModelo
+    {
         /// <summary>
         /// Creates the table an entity is mapped to, with the columns, types and key the model gives
         /// it, when it does not exist yet.
         /// </summary>
-        private static void CriarTabela(DataBaseEntities db, Type entidade)
+        public static void Criar(DataBaseEntities db, Type entidade)
         {
             var metadados = ((IObjectContextAdapter)db).ObjectContext.MetadataWorkspace;
             var conjunto = metadados.GetItems<EntityContainer>(DataSpace.SSpace).Single().BaseEntitySets.OfType<EntitySet>()
