@@ -1,6 +1,7 @@
 // Members of TAB_ECommerce that the store integrations read and write (ConfiguracaoEcommerce hands them to
-// 018's store configuration, RenovacaoToken writes the renewed tokens back), written from those users with
-// the types of the store's screen model (MV_ECommerce); the map leaves them to EF's conventions.
+// 018's store configuration, RenovacaoToken writes the renewed tokens back, the order, product and portal
+// rules read the store's options), written from those users with the types of the store's screen model
+// (MV_ECommerce); the map leaves them to EF's conventions.
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;
@@ -88,6 +89,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public bool HabilitarAtualizacaoDocumentos { get; set; }
         public bool IntegrarTitulos { get; set; }
         public bool IntegrarDadosEnvio { get; set; }
+
+        public IntegraCom IntegraCom { get; set; }
+        public int? CodFuncionarios { get; set; }
+        public OrigemCategorias? OrigemCategorias { get; set; }
+        public bool? ImportarInformacoesClientesLetraMaiuscula { get; set; }
+        public bool IntegrarPedidosPreVendaVendedorCliente { get; set; }
+        public bool AtualizarDadosCadastroClienteIntegracaoPedido { get; set; }
+        public bool ConcatenarReferenciaDescricaoProdutos { get; set; }
+        public bool UtilizaPrazoEnvioEstoqueMinimo { get; set; }
 
         public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db)
         {
