@@ -100,8 +100,8 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Mapa
                 Empresas = new PesquisarCidades().GetCidadesEmpresas(x => x.Cod == codEmpresa);
 
                 MapaEntidade.DivId = "map";
-                MapaEntidade.Lat = Evvavex.Util.ConversorHelper.Int(Empresas.First().Lat);
-                MapaEntidade.Lng = Evvavex.Util.ConversorHelper.Int(Empresas.First().Lng);
+                MapaEntidade.Lat = Evvavex.Util.ConversorHelper.Decimal(Empresas.First().Lat);
+                MapaEntidade.Lng = Evvavex.Util.ConversorHelper.Decimal(Empresas.First().Lng);
             }
             else
                 throw new RegraDeNegocioException(@"Não foram encontradas vendas com os filtros selecionados, não foi possível gerar o mapa.");
