@@ -3,6 +3,7 @@ using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.Linq;
 using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.LocaisAplicacao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas;
@@ -21,7 +22,8 @@ namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
     /// The sales jobs on the SQL Server stand-in: the taxes of a sale computed from the company,
-    /// customer, product and ICMS rules of the database, a pre-sale item's promotion taken off,
+    /// customer, product and ICMS rules of the database, a pre-sale item's promotion taken off, a
+    /// customer's application sites,
     /// and the sales panel built from its filter over the database's sales view (V_Notas, a table
     /// here).
     /// </summary>
@@ -46,7 +48,8 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_RegrasICMS", "TAB_RegrasICMSEmpresas", "TAB_RegrasICMSNaturezaOperacao", "TAB_RegrasICMSClientes", "TAB_RegrasICMSProdutosCategoriaFiscal", "TAB_RegrasICMSNCM",
                     "TAB_RegrasPisCofins", "TAB_RegrasPisCofinsEmpresas", "TAB_RegrasPisCofinsNaturezaOperacao", "TAB_RegrasPisCofinsProdutosCategoriaFiscal", "TAB_RegrasPisCofinsNCM",
                     "TAB_RegrasPisCofinsRetencao", "TAB_ProdutosMarcas", "TAB_Funcionarios", "TAB_UsuariosPermissoes",
-                    "TAB_ProdutosGrupos", "TAB_PreVendaItens", "TAB_PreVendaInteracoes", "TAB_PedidosItens", "TAB_OrdensServicosNewProdutos", "TAB_RegrasPromocoes", "TAB_RegrasPromocoesEmpresas");
+                    "TAB_ProdutosGrupos", "TAB_PreVendaItens", "TAB_PreVendaInteracoes", "TAB_PedidosItens", "TAB_OrdensServicosNewProdutos", "TAB_RegrasPromocoes", "TAB_RegrasPromocoesEmpresas",
+                    "TAB_ClientesLocaisAplicacao");
                 // The sales view of the database, with the columns the sales panel reads.
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('V_Notas') IS NULL CREATE TABLE V_Notas (CodNotasItens int IDENTITY(1,1) PRIMARY KEY, CodEmpresas int NOT NULL, Empresa varchar(60) NULL, CodClientes int NOT NULL, CodProdutos int NOT NULL, CodCidades int NOT NULL, CodVendedor int NULL, CodVendedorAuxiliar int NULL, CodCulturas int NULL, CodProdutosKitPai int NULL, Produto varchar(60) NULL, DataEmissao datetime NOT NULL, Tipo bit NOT NULL, VendaMercadorias bit NOT NULL, PrestacaoServicos bit NOT NULL, DevolucaoNotaOrigem bit NOT NULL, QuantidadeLiquida decimal(19,4) NOT NULL, PesoBrutoProduto decimal(19,4) NOT NULL, PesoLiquidoProduto decimal(19,4) NOT NULL, Valor decimal(19,2) NOT NULL, ValorDevolucao decimal(19,2) NOT NULL, ValorTotalDescontoFinanceiro decimal(19,2) NULL, CustoMedio decimal(19,2) NOT NULL, CustoMedioDevolucao decimal(19,2) NOT NULL, ValorMedioComercial decimal(19,2) NOT NULL, ValorMedioComercialDevolucao decimal(19,2) NOT NULL)");
                 if (!db.Set<TAB_UsuariosPermissoes>().Any(p => p.CodUsuarios == 1))
@@ -290,6 +293,40 @@ namespace Jalritor.ERP.Dominio.Tests
                 var interacao = db.Set<TAB_PreVendaInteracoes>().Single(i => i.CodPreVenda == codPreVenda);
                 Assert.Equal(2, interacao.Status);
                 Assert.Contains("Removida Regra de Promoção [" + codRegra + "]", interacao.Texto);
+            }
+        }
+    
+        [Fact]
+        public void LocaisDeAplicacaoDoClienteComAInscricaoEAsCoordenadasGuardadas()
+        {
+            int codCliente;
+            using (var db = Abrir())
+            {
+                var cliente = new TAB_Clientes { Descricao = "SITIO SAO JOSE", TipoPessoa = false, Latitude = -28.6392m, Longitude = -53.6061m };
+                db.Set<TAB_Clientes>().Add(cliente);
+                db.SaveChanges();
+                codCliente = cliente.Cod;
+                var inscricao = new TAB_ClientesInscricoes { CodClientes = codCliente, Inscricao = "1230045678" };
+                db.Set<TAB_ClientesInscricoes>().Add(inscricao);
+                db.SaveChanges();
+                db.Set<TAB_ClientesLocaisAplicacao>().Add(new TAB_ClientesLocaisAplicacao { CodClientes = codCliente, Descricao = "TALHAO NORTE", CodClientesInscricoes = inscricao.Cod });
+                db.Set<TAB_ClientesLocaisAplicacao>().Add(new TAB_ClientesLocaisAplicacao { CodClientes = codCliente, Descricao = "LAVOURA SUL" });
+                db.Set<TAB_ClientesLocaisAplicacao>().Add(new TAB_ClientesLocaisAplicacao { CodClientes = codCliente + 1, Descricao = "DE OUTRO CLIENTE" });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                var consulta = new ConsultarLocaisAplicacao(db);
+                var locais = consulta.Consultar(codCliente, "Descricao", System.Web.UI.WebControls.SortDirection.Ascending).ToList();
+                Assert.Equal(new[] { "LAVOURA SUL", "TALHAO NORTE" }, locais.Select(l => l.Descricao).ToArray());
+                Assert.Equal("", locais[0].Inscricao);
+                Assert.Equal("1230045678", locais[1].Inscricao);
+
+                // Without a registration the customer's stored coordinates are used, no lookup.
+                var coordenadas = consulta.RetornaCoordenadas(codCliente);
+                Assert.Equal(-28.6392m, coordenadas.Latitude);
+                Assert.Equal(-53.6061m, coordenadas.Longitude);
             }
         }
     }
