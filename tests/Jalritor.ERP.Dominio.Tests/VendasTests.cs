@@ -49,7 +49,7 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_RegrasPisCofins", "TAB_RegrasPisCofinsEmpresas", "TAB_RegrasPisCofinsNaturezaOperacao", "TAB_RegrasPisCofinsProdutosCategoriaFiscal", "TAB_RegrasPisCofinsNCM",
                     "TAB_RegrasPisCofinsRetencao", "TAB_ProdutosMarcas", "TAB_Funcionarios", "TAB_UsuariosPermissoes",
                     "TAB_ProdutosGrupos", "TAB_PreVendaItens", "TAB_PreVendaInteracoes", "TAB_PedidosItens", "TAB_OrdensServicosNewProdutos", "TAB_RegrasPromocoes", "TAB_RegrasPromocoesEmpresas",
-                    "TAB_ClientesLocaisAplicacao");
+                    "TAB_ClientesLocaisAplicacao", "TAB_PedidosItensLote");
                 // The sales view of the database, with the columns the sales panel reads.
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('V_Notas') IS NULL CREATE TABLE V_Notas (CodNotasItens int IDENTITY(1,1) PRIMARY KEY, CodEmpresas int NOT NULL, Empresa varchar(60) NULL, CodClientes int NOT NULL, CodProdutos int NOT NULL, CodCidades int NOT NULL, CodVendedor int NULL, CodVendedorAuxiliar int NULL, CodCulturas int NULL, CodProdutosKitPai int NULL, Produto varchar(60) NULL, DataEmissao datetime NOT NULL, Tipo bit NOT NULL, VendaMercadorias bit NOT NULL, PrestacaoServicos bit NOT NULL, DevolucaoNotaOrigem bit NOT NULL, QuantidadeLiquida decimal(19,4) NOT NULL, PesoBrutoProduto decimal(19,4) NOT NULL, PesoLiquidoProduto decimal(19,4) NOT NULL, Valor decimal(19,2) NOT NULL, ValorDevolucao decimal(19,2) NOT NULL, ValorTotalDescontoFinanceiro decimal(19,2) NULL, CustoMedio decimal(19,2) NOT NULL, CustoMedioDevolucao decimal(19,2) NOT NULL, ValorMedioComercial decimal(19,2) NOT NULL, ValorMedioComercialDevolucao decimal(19,2) NOT NULL)");
                 if (!db.Set<TAB_UsuariosPermissoes>().Any(p => p.CodUsuarios == 1))
@@ -327,6 +327,42 @@ namespace Jalritor.ERP.Dominio.Tests
                 var coordenadas = consulta.RetornaCoordenadas(codCliente);
                 Assert.Equal(-28.6392m, coordenadas.Latitude);
                 Assert.Equal(-53.6061m, coordenadas.Longitude);
+            }
+        }
+    
+        [Fact]
+        public void ImpostosDoPedidoGravadosNosItens()
+        {
+            int[] cods;
+            int codPedido = new System.Random().Next(1000, 1000000), codItem;
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("DELETE FROM TAB_RegrasICMS; DELETE FROM TAB_RegrasICMSEmpresas");
+                cods = CadastrosDaVenda(db);
+                var grupo = new TAB_ProdutosGrupos { Descricao = "ADUBOS", Familia = "00" };
+                db.Set<TAB_ProdutosGrupos>().Add(grupo);
+                db.SaveChanges();
+                db.Database.ExecuteSqlCommand("UPDATE TAB_Produtos SET CodProdutosGrupos = @p0 WHERE Cod = @p1", grupo.Cod, cods[3]);
+                var item = new TAB_PedidosItens { CodPedidos = codPedido, CodProdutos = cods[3], Quantidade = 4m, ValorUnidade = 25m, ValorTotal = 100m, Item = 1 };
+                db.Set<TAB_PedidosItens>().Add(item);
+                db.SaveChanges();
+                codItem = item.Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                // No ICMS rule: the product's own ICMS inside the state (17 %) applies.
+                new CalculoImpostosPedido(db, cods[0], cods[1], 0, cods[2], 0m, 0m, 0m).CalcularImpostos(codPedido);
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                var item = db.Set<TAB_PedidosItens>().Single(i => i.Cod == codItem);
+                Assert.Equal(17m, item.AliquotaICMS);
+                Assert.Equal(100m, item.ValorBaseCalculoICMS);
+                Assert.Equal(17m, item.ValorICMS);
+                Assert.Equal("5102", item.CFOP);
             }
         }
     }
