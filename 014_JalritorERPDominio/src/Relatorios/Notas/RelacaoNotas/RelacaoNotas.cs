@@ -129,7 +129,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Notas.RelacaoNotas
             // yields two rows. A null code becomes 0. For example, rows for carrier 5 with
             // quantities 2 and 3 and freights 10 and 15 give one row with Quantidade 5 and
             // ValorFrete 25.
-            var MV_Transportador = listaMomovimento.GroupBy(tr => new { tr.CodTransportadores, tr.DescricaoTransportador }, tr => new { tr = tr }, (g) => new MV_Transportador()
+            var MV_Transportador = listaMomovimento.GroupBy(tr => new { tr.CodTransportadores, tr.DescricaoTransportador }, tr => new { tr = tr }).Select(g => new MV_Transportador()
             {
                 CodTransportadores = g.Key.CodTransportadores.GetValueOrDefault(),
                 DescricaoTransportador = g.Key.DescricaoTransportador,
