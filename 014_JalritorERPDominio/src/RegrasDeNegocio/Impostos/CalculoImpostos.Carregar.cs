@@ -4,6 +4,7 @@ using Jalritor.Impostos;
 using Jalritor.Impostos.Cadastros;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Collections.Generic;
+using System.Data.Entity;
 using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
@@ -325,7 +326,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
             // A rule chosen on an item is handed over even if its links leave this sale out.
             var regrasInformadas = itensVenda.Select(x => x.CodRegraICMSInformada).Where(x => x > 0).ToList();
 
-            var regras = db.TAB_RegrasICMS.Where(r => r.Ativo != false || regrasInformadas.Contains(r.Cod)).ToList();
+            var regras = db.TAB_RegrasICMS.AsNoTracking().Where(r => r.Ativo != false || regrasInformadas.Contains(r.Cod)).ToList();
             var codRegras = regras.Select(r => r.Cod).ToList();
 
             var empresas = db.TAB_RegrasICMSEmpresas.Where(x => codRegras.Contains(x.CodRegrasICMS ?? 0)).Select(x => new { Regra = x.CodRegrasICMS ?? 0, Cod = x.CodEmpresas ?? 0 }).ToList();
@@ -441,7 +442,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
             int codNatureza = Venda.NaturezaOperacao.Cod;
             int codCliente = Venda.Cliente.Cod;
 
-            var regras = db.TAB_RegrasPisCofins.Where(r => (r.CodClientes ?? 0) == 0 || r.CodClientes == codCliente).ToList();
+            var regras = db.TAB_RegrasPisCofins.AsNoTracking().Where(r => (r.CodClientes ?? 0) == 0 || r.CodClientes == codCliente).ToList();
             var codRegras = regras.Select(r => r.Cod).ToList();
 
             var empresas = db.TAB_RegrasPisCofinsEmpresas.Where(x => codRegras.Contains(x.CodRegrasPisCofins)).Select(x => new { Regra = x.CodRegrasPisCofins, Cod = x.CodEmpresas ?? 0 }).ToList();
@@ -507,7 +508,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
             int codNatureza = Venda.NaturezaOperacao.Cod;
             int codCliente = Venda.Cliente.Cod;
 
-            var regras = db.TAB_RegrasPisCofinsRetencao.Where(r => ((r.CodEmpresas ?? 0) == 0 || empresasVenda.Contains(r.CodEmpresas ?? 0))
+            var regras = db.TAB_RegrasPisCofinsRetencao.AsNoTracking().Where(r => ((r.CodEmpresas ?? 0) == 0 || empresasVenda.Contains(r.CodEmpresas ?? 0))
                                                                 && ((r.CodClientes ?? 0) == 0 || r.CodClientes == codCliente)
                                                                 && ((r.CodNaturezaOperacao ?? 0) == 0 || r.CodNaturezaOperacao == codNatureza)).ToList();
 
