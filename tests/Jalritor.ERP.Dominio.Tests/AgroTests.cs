@@ -16,6 +16,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.FinanceiroDespesas.De
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Comex.Processos.FinanceiroDespesas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.AutorizacaoFaturamento;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Romaneio;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Localidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ResponsavelTecnico;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ResponsavelTecnico.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas;
@@ -61,7 +62,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 CriarTabelas(db, "TAB_Produtos", "TAB_ProdutosGrupos", "TAB_Embalagens");
                 CriarTabelas(db, "TAB_Romaneios", "TAB_Empresas", "TAB_Clientes", "TAB_ConfiguradorGraos", "TAB_ContratosGraos", "TAB_ContratosGraosCPR", "TAB_ContratosGraosCPRFormas", "TAB_ContratosGraosReferenciasContratosGraosCPR",
                     "TAB_AutorizacaoFaturamentoNew", "TAB_AutorizacaoFaturamentoNewItens", "TAB_ComexProcessosFinanceiroDespesas", "TAB_ComexDespesasIdentificadores", "TAB_ComexDespesasIdentificadoresDespesas",
-                    "agro.TAB_AtividadesTalhoes", "agrotoxico.TAB_ART", "TAB_Tarefas", "TAB_TarefasTipos");
+                    "agro.TAB_AtividadesTalhoes", "agrotoxico.TAB_ART", "TAB_Tarefas", "TAB_TarefasTipos", "TAB_ConfiguradorGeral", "TAB_Culturas");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
             }
         }
@@ -426,6 +427,34 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.True(pesquisa.ConsultarControleConfirmarcaoTarefa(codLivre));
                 Assert.False(pesquisa.ConsultarControleConfirmarcaoTarefa(codConfirmada));
                 Assert.False(pesquisa.ConsultarControleConfirmarcaoTarefa(codTipoSemConfirmacao));
+            }
+        }
+    
+        [Fact]
+        public void CulturasDoReceituarioNaNuvemNaoSeImportamSemOPlano()
+        {
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("DELETE FROM TAB_ConfiguradorGeral");
+                db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral());
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal.Culturas().Importar(db, false));
+                Assert.Contains("Plano não contratado", erro.Message);
+                Assert.False(db.TAB_Culturas.Any());
+            }
+        }
+
+        [Fact]
+        public void LocalidadeDaIntegracaoEstadualPedeOCPFOuCNPJ()
+        {
+            using (var db = Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new IntegrarLocalidades(db, Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados.TipoIntegracao.SISDEV).RetornaLocalidades(" "));
+                Assert.Contains("CPF ou CNPJ", erro.Message);
             }
         }
     }
