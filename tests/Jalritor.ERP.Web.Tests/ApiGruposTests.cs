@@ -59,6 +59,18 @@ namespace Jalritor.ERP.Web.Tests
         }
 
         [Fact]
+        public void Mobile_Titles_FirstSyncSendsTheOpenReceivables()
+        {
+            var r = Enviar(HttpMethod.Get, "api/v3/FinanceiroTitulosMobile?dataUltimaSincronizacao=", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            // The settled title has no balance; the payable is blocked for the user
+            var titulo = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal("1001", (string)titulo["Numero"]);
+            Assert.Equal(60m, (decimal)titulo["Saldo"]);
+        }
+
+        [Fact]
         public void Calterio_DavPrint_ConfirmedOnlyOnce()
         {
             string url = "api/Calterio/DAVs/Impressao?codEmpresa=" + BancoERP.CodEmpresa + "&codigoDAV=" + BancoERP.CodDavOS

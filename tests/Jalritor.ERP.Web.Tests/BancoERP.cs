@@ -2,7 +2,7 @@
 // model of Jalritor.ERP.Dominio (the model's create script; the foreign keys, which the stand-in
 // keeps but does not enforce, are left out) and the rows the API tests read, saved through the
 // model: the general settings (no plan, two stock types), an API user, the API tokens of four kinds, a company and its
-// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions, two employees, a crop and the
+// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, two employees, a crop and the
 // API user's and another user's price types.
 using System;
 using System.Data.Entity;
@@ -73,7 +73,7 @@ namespace Jalritor.ERP.Web.Tests
                 db.TAB_Funcionarios.Add(new TAB_Funcionarios { Cod = 2, Descricao = "Bruno Desligado", CPF = "987.654.321-00", CodCidades = 5, Ativo = false });
                 db.TAB_Culturas.Add(new TAB_Culturas { Descricao = "Soja" });
                 // Customers' keys set apart from the users' CRM account (0), which EF would otherwise take for theirs
-                db.TAB_Clientes.Add(new TAB_Clientes { Cod = 101, Descricao = "Fazenda Boa Vista", CPF = "11122233344", TipoPessoa = false, Cliente = true, Ativo = true, CodVendedores = 1 });
+                var fazenda = db.TAB_Clientes.Add(new TAB_Clientes { Cod = 101, Descricao = "Fazenda Boa Vista", CPF = "11122233344", TipoPessoa = false, Cliente = true, Ativo = true, CodVendedores = 1 });
                 db.TAB_Clientes.Add(new TAB_Clientes { Cod = 102, Descricao = "Sitio Inativo", CPF = "55566677788", TipoPessoa = false, Cliente = true, Ativo = false, CodVendedores = 1 });
                 db.TAB_Clientes.Add(new TAB_Clientes { Cod = 103, Descricao = "Granja de Outro Vendedor", CPF = "99988877766", TipoPessoa = false, Cliente = true, Ativo = true, CodVendedores = 2 });
                 // The general settings, with no contracted plan, and stock types in slots 1 and 3
@@ -96,7 +96,12 @@ namespace Jalritor.ERP.Web.Tests
                 CodDavOS = dav.Cod;
 
                 // The API user (seller 1) sees the records of the sellers enabled for it
-                db.TAB_UsuariosPermissoes.Add(new TAB_UsuariosPermissoes { CodUsuarios = usuario.Cod, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados });
+                db.TAB_UsuariosPermissoes.Add(new TAB_UsuariosPermissoes { CodUsuarios = usuario.Cod, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados, BloquearContasReceber = 0, BloquearContasPagar = 1 });
+
+                // A receivable of seller 1's customer partly paid, one settled, and a payable (which the user may not see)
+                db.TAB_FinanceiroTitulos.Add(new TAB_FinanceiroTitulos { Tipo = "R", Numero = "1001", Sequencia = 1, CodEmpresas = empresa.Cod, CodVendedores = 1, CodClientes = fazenda.Cod, Valor = 100m, ValorPago = 40m, DataEmissao = new DateTime(2026, 11, 2), DataProgramacao = new DateTime(2026, 12, 2) });
+                db.TAB_FinanceiroTitulos.Add(new TAB_FinanceiroTitulos { Tipo = "R", Numero = "1002", Sequencia = 1, CodEmpresas = empresa.Cod, CodVendedores = 1, CodClientes = fazenda.Cod, Valor = 50m, ValorPago = 50m, DataEmissao = new DateTime(2026, 11, 2), DataProgramacao = new DateTime(2026, 12, 2) });
+                db.TAB_FinanceiroTitulos.Add(new TAB_FinanceiroTitulos { Tipo = "P", Numero = "9001", Sequencia = 1, CodEmpresas = empresa.Cod, CodVendedores = 1, CodClientes = fazenda.Cod, Valor = 70m, ValorPago = 0m, DataEmissao = new DateTime(2026, 11, 2), DataProgramacao = new DateTime(2026, 12, 2) });
 
                 // A price type of the API user and one of another user
                 db.TAB_UsuariosProdutosPrecosTipos.Add(new TAB_UsuariosProdutosPrecosTipos { CodUsuarios = usuario.Cod, CodProdutosPrecosTipos = 3 });

@@ -137,5 +137,34 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                 return InternalServerError(ex);
             }
         }
+
+        /// <summary>
+        /// The titles' query holding no title, in the shape the receivables and payables queries
+        /// give (same members, same order), so that a kind the user is blocked from still joins
+        /// the other in one Concat.
+        /// </summary>
+        private IQueryable<FinanceiroTitulo> InicializaQuery(DataBaseEntities db)
+        {
+            return db.TAB_FinanceiroTitulos
+                .Join(db.TAB_Clientes, t => t.CodClientes, c => c.Cod, (t, c) => new { t, c })
+                .Where(h => false)
+                .Select(h => new FinanceiroTitulo
+                {
+                    Cod = h.t.Cod,
+                    CodFuncionario = h.t.CodVendedores.Value,
+                    CodCliente = h.t.CodClientes.Value,
+                    CodEmpresa = h.t.CodEmpresas.Value,
+                    Numero = h.t.Numero,
+                    Sequencia = (h.t.Sequencia ?? 0),
+                    DataEmissao = (h.t.DataEmissao ?? DateTime.MinValue),
+                    DataVencimento = (h.t.DataProgramacao ?? DateTime.MinValue),
+                    DataPagamento = (h.t.DataPagamento),
+                    Saldo = (h.t.Valor - h.t.ValorPago ?? 0),
+                    Tipo = h.t.Tipo,
+                    CodNota = (h.t.CodNotas ?? 0),
+                    DataCriacao = (h.t.DataCriacao),
+                    DataAlteracao = (h.t.DataAlteracao)
+                });
+        }
     }
 }

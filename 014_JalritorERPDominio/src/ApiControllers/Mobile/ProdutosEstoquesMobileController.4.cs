@@ -56,9 +56,9 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                     .Select(p => new
                     {
                         CodProdutos = p.p.Cod,
-                        CodEmpresas = p.disp.CodEmpresas ?? 0,
+                        CodEmpresas = (int?)p.disp.CodEmpresas ?? 0,
                         CodProdutosGrupos = p.p.CodProdutosGrupos,
-                        EstoqueDisponivel = p.disp.Saldo ?? 0,
+                        EstoqueDisponivel = (decimal?)p.disp.Saldo ?? 0,
                         Grade = p.disp.LoteGrade
                     });
 

@@ -11,6 +11,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Entidades;
 using Jalritor.Util.UI.Email;
+using Email = Jalritor.ERP.Dominio.RegrasDeNegocio.Email.Email;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
 {
