@@ -34,7 +34,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
         /// Finds the stock row for product, company and stock type. CodClientes narrows it only
         /// when positive, so zero matches rows of any client.
         /// </summary>
-        private TAB_ProdutosEstoque RetornaEstoqueProduto(int CodProdutos, int CodEmpresas, int TipoEstoque, int CodClientes, string Lote = "", bool RetornaEmMemoria = false)
+        public TAB_ProdutosEstoque RetornaEstoqueProduto(int CodProdutos, int CodEmpresas, int TipoEstoque, int CodClientes, string Lote = "", bool RetornaEmMemoria = false)
         {
             //verifica se o produto controla lote
             var prod = (from prods in db.TAB_Produtos
