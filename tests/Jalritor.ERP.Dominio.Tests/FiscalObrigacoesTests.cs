@@ -5,6 +5,7 @@ using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoRessarcimentoIcmsST;
+using FunruralSenar = Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFunruralSenar.RelatorioFunruralSenar;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.Royalties;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -18,7 +19,8 @@ namespace Jalritor.ERP.Dominio.Tests
     /// <summary>
     /// REINF events kept on the context over the SQL Server stand-in: an event recorded, listed for
     /// its company, period and event code, and dropped when its return is a rejection; the payments
-    /// to legal persons with the paid share withheld; the notes of the royalties report; and the
+    /// to legal persons with the paid share withheld; the FUNDEINFRA of the Funrural report's
+    /// products; the notes of the royalties report; the ICMS-ST refund statement; and the
     /// interstate payment slip's printed line.
     /// </summary>
     public class FiscalObrigacoesTests : IClassFixture<SqlServerStub>
@@ -40,7 +42,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Clientes') IS NULL CREATE TABLE TAB_Clientes (Cod int PRIMARY KEY, Descricao varchar(100) NULL, CNPJ varchar(14) NULL, CPF varchar(11) NULL, TipoPessoa bit NULL, CodCidades int NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NaturezaOperacao') IS NULL CREATE TABLE TAB_NaturezaOperacao (Cod int PRIMARY KEY, Tipo bit NULL, GerarRegistroR4010 bit NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Notas') IS NULL CREATE TABLE TAB_Notas (Cod int PRIMARY KEY, NFeID varchar(44) NULL, CodEmpresas int NOT NULL, CodClientes int NOT NULL, CodNaturezaOperacao int NOT NULL, NumeroNota bigint NOT NULL, Serie varchar(3) NULL, DataEmissao datetime NOT NULL, Situacao varchar(1) NULL, Tipo bit NULL, ValorContabil money NULL, ValorTotalProduto money NULL, ValorRoyalties money NULL, BaseCalculoINSS decimal(20,2) NULL, ValorINSS money NULL, BaseCalculoCSLL money NULL, ValorCSLL money NULL, BaseCalculoIRRF money NULL, ValorIRF money NULL, BaseCalculoPISRetencao money NULL, ValorPISRetencao money NULL, BaseCalculoCOFINSRetencao money NULL, ValorCOFINSRetencao money NULL)");
-                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NotasItens') IS NULL CREATE TABLE TAB_NotasItens (Cod int PRIMARY KEY, CodNotas int NOT NULL, CodProdutos int NULL, CodigoNaturezaRendimento varchar(5) NULL, QuantidadeLiquida decimal(18,4) NOT NULL DEFAULT 0, ItemSequencia int NULL, DescricaoProduto varchar(100) NULL, CFOP varchar(4) NULL, ValorTotal money NULL, ValorBase money NULL, ValorICM money NULL, PercentualAliquotaICM varchar(10) NULL, BaseCalculoICMSubstituicao money NULL, ValorSubstituicaoTributaria money NULL, PercentualSubstituicaoTributaria decimal(8,4) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_NotasItens') IS NULL CREATE TABLE TAB_NotasItens (Cod int PRIMARY KEY, CodNotas int NOT NULL, CodProdutos int NULL, CodigoNaturezaRendimento varchar(5) NULL, QuantidadeLiquida decimal(18,4) NOT NULL DEFAULT 0, ItemSequencia int NULL, DescricaoProduto varchar(100) NULL, CFOP varchar(4) NULL, ValorTotal money NULL, ValorBase money NULL, ValorICM money NULL, PercentualAliquotaICM varchar(10) NULL, BaseCalculoICMSubstituicao money NULL, ValorSubstituicaoTributaria money NULL, PercentualSubstituicaoTributaria decimal(8,4) NULL, ValorFUNDEINFRA money NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Produtos') IS NULL CREATE TABLE TAB_Produtos (Cod int PRIMARY KEY, Descricao varchar(100) NULL, UnidadeVenda varchar(6) NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_ProdutosCodigoBarra') IS NULL CREATE TABLE TAB_ProdutosCodigoBarra (Cod int PRIMARY KEY, CodProdutos int NULL, CodigoBarra varchar(20) NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Cidades') IS NULL CREATE TABLE TAB_Cidades (Cod int PRIMARY KEY, Descricao varchar(60) NULL, Estado varchar(2) NULL)");
@@ -183,6 +185,27 @@ namespace Jalritor.ERP.Dominio.Tests
                 var julho = new FiltrosDemonstrativoRessarcimentoIcmsST { CodEmpresas = 7, Empresa = "Loja", TipoMovimento = TipoMovimento.Saidas, DataInicial = new DateTime(2024, 7, 1), DataFinal = new DateTime(2024, 7, 31) };
                 var erro = Record.Exception(() => new DemonstrativoRessarcimentoIcmsST(null, db).GerarBytes(julho));
                 Assert.True(erro == null || erro is System.Resources.MissingManifestResourceException, erro?.Message);
+            }
+        }
+
+        [Fact]
+        public void ResumoDoFunruralSomaOFundeinfraPorProdutoDasNotasPedidas()
+        {
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Produtos (Cod, Descricao, UnidadeVenda) VALUES (40, 'Soja em grao', 'KG'), (41, 'Milho em grao', 'KG')");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_NotasItens (Cod, CodNotas, CodProdutos, QuantidadeLiquida, ValorFUNDEINFRA) VALUES " +
+                    "(40, 40, 40, 1000, 12.5), (41, 41, 40, 500, NULL), (42, 41, 41, 800, 7.25), (43, 42, 40, 100, 99)");
+            }
+
+            using (var db = Abrir())
+            {
+                var resumo = new FunruralSenar(db).RetornaResumoProdutosNotasCompras(new List<int> { 40, 41 }).OrderBy(p => p.CodProdutos).ToList();
+
+                Assert.Equal(2, resumo.Count);
+                Assert.Equal("Soja em grao", resumo[0].DescricaoProduto);
+                Assert.Equal(12.5m, resumo[0].ValorFUNDEINFRA);
+                Assert.Equal(7.25m, resumo[1].ValorFUNDEINFRA);
             }
         }
 
