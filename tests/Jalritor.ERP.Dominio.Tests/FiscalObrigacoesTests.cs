@@ -96,6 +96,19 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void EventoDeServicosPedeUmaEmpresaENotasEscolhidas()
+        {
+            var filtros = new FiltrosReinf { Evento = "R2010", CodEmpresas = new List<int> { 5, 6 }, EmpresaContribuinte = 5, DataInicial = new DateTime(2024, 3, 1), DataFinal = new DateTime(2024, 3, 31), CodigosNotas = new List<int>() };
+
+            var variasEmpresas = Assert.Throws<RegraDeNegocioException>(() => new Reinf(ContextoSemServidor.Abrir()).GerarReinf(filtros));
+            Assert.Equal("Para este evento selecione apenas uma empresa!", variasEmpresas.Message);
+
+            filtros.CodEmpresas = new List<int> { 5 };
+            var semNotas = Assert.Throws<RegraDeNegocioException>(() => new Reinf(ContextoSemServidor.Abrir()).GerarReinf(filtros));
+            Assert.Contains("Não foi selecionado nenhum registro", semNotas.Message);
+        }
+
+        [Fact]
         public void PagamentoAPessoaJuridicaLevaAParteRetidaDoQueFoiPago()
         {
             using (var db = Abrir())
