@@ -84,7 +84,7 @@ namespace Jalritor.ERP.Dominio.Tests
             int cod;
             using (var db = Abrir())
             {
-                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_IndicadoresNewRepositorioMetas') IS NULL CREATE TABLE TAB_IndicadoresNewRepositorioMetas (Cod int IDENTITY(1,1) PRIMARY KEY)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_IndicadoresNewRepositorioMetas') IS NULL CREATE TABLE TAB_IndicadoresNewRepositorioMetas (Cod int IDENTITY(1,1) PRIMARY KEY, FonteDados int NULL, TipoAgrupamento int NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_IndicadoresNewRepositorioMetasAgrupamentos') IS NULL CREATE TABLE TAB_IndicadoresNewRepositorioMetasAgrupamentos (Cod int IDENTITY(1,1) PRIMARY KEY, CodIndicadoresNewRepositorioMetas int NOT NULL, TipoAgrupamento int NOT NULL, FonteDados int NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_IndicadoresNewRepositorioMetasValores') IS NULL CREATE TABLE TAB_IndicadoresNewRepositorioMetasValores (Cod int IDENTITY(1,1) PRIMARY KEY, ValorMeta decimal(15,4) NULL, CodIndicadoresNewRepositorioMetasAgrupamentos int NULL, CodIndicadoresNewRepositorioMetas int NOT NULL, CodAgrupamentosValores int NULL, CodAgrupamento varchar(50) NULL, DescricaoAgrupamento varchar(200) NULL, DataInicial datetime NULL, DataFinal datetime NULL)");
 
