@@ -12,6 +12,9 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.Confi
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates.Componentes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.ConfiguracoesEnvioMensagem.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Nota.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
@@ -380,6 +383,51 @@ namespace Jalritor.ERP.Dominio.Tests
 
                 var comEspaco = Assert.Throws<RegraDeNegocioException>(() => new GravarTemplate(db).Gravar(Template("boleto vencido", StatusTemplate.AtivoQualidadePendente, 4), true, true));
                 Assert.Contains("não deve conter espaços", comEspaco.Message);
+            }
+        }
+    }
+
+    /// <summary>
+    /// Which document messages go out: the operation's "sends message" flag, and, for a setup
+    /// tied to a document status, only a document in that status whose status just changed.
+    /// </summary>
+    public class MensagemEspecificaTests
+    {
+        private static MV_ConfiguracaoEnvioMensagemProvedores Configuracao(int? codStatus) => new MV_ConfiguracaoEnvioMensagemProvedores
+        {
+            TipoProvedor = TipoProvedor.Zenvia,
+            TextoMensagem = "Seu pedido mudou de situação.",
+            CodStatusFinalidade = codStatus
+        };
+
+        private static RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Entidades.Pedido Pedido(bool? naturezaEnviaSMS) =>
+            new RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Entidades.Pedido { Cod = 10, CodClientes = 4, NaturezaEnviaSMS = naturezaEnviaSMS };
+
+        [Fact]
+        public void PedidoDeOperacaoQueEnviaRecebeOTextoConfigurado()
+        {
+            using (var db = ContextoSemServidor.Abrir())
+            {
+                var dados = new MV_MensagemEspecifica { Cod = 10, CodStatus = 2 };
+                var envio = new MensagemEspecifica(db).MontaDadosEnvioMensagem(Pedido(true), dados, Configuracao(null));
+
+                Assert.Equal("Seu pedido mudou de situação.", envio.ConteudoMensagem);
+                Assert.Null(new MensagemEspecifica(db).MontaDadosEnvioMensagem(Pedido(false), dados, Configuracao(null)));
+                Assert.Null(new MensagemEspecifica(db).MontaDadosEnvioMensagem(Pedido(null), dados, Configuracao(null)));
+            }
+        }
+
+        [Fact]
+        public void SetupDeUmStatusSoEnviaNaMudancaParaEle()
+        {
+            using (var db = ContextoSemServidor.Abrir())
+            {
+                var regra = new MensagemEspecifica(db);
+
+                Assert.NotNull(regra.MontaDadosEnvioMensagem(Pedido(true), new MV_MensagemEspecifica { CodStatus = 5, AlterouStatus = true, EditandoDocumento = true }, Configuracao(5)));
+                Assert.NotNull(regra.MontaDadosEnvioMensagem(Pedido(true), new MV_MensagemEspecifica { CodStatus = 5 }, Configuracao(5)));
+                Assert.Null(regra.MontaDadosEnvioMensagem(Pedido(true), new MV_MensagemEspecifica { CodStatus = 5, EditandoDocumento = true }, Configuracao(5)));
+                Assert.Null(regra.MontaDadosEnvioMensagem(Pedido(true), new MV_MensagemEspecifica { CodStatus = 4, AlterouStatus = true }, Configuracao(5)));
             }
         }
     }
