@@ -432,6 +432,134 @@ namespace Jalritor.ERP.Dominio.Tests
         }
     }
 
+    /// <summary>
+    /// Internal messages between users: each recipient gets it in the inbox and the sender keeps a
+    /// copy among the sent ones.
+    /// </summary>
+    public class MensagemInternaTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public MensagemInternaTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_Usuarios));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_Mensagens));
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        [Fact]
+        public void MensagemInternaChegaACadaDestinatarioEFicaNosEnviados()
+        {
+            using (var db = Abrir())
+                new RegrasDeNegocio.Mensagens.EnviarMensagem(db).Enviar(1, "Inventário", "Contagem do estoque na sexta.", new List<int> { 2, 3 }, new List<string>(), true, false);
+
+            using (var db = Abrir())
+            {
+                var recebidas = db.TAB_Mensagens.Where(m => m.TipoCaixaMensagem == Repositorio.ModelERP.TipoCaixaMensagem.CaixaEntrada).OrderBy(m => m.CodUsuariosDestinatario).ToList();
+                Assert.Equal(new int?[] { 2, 3 }, recebidas.Select(m => m.CodUsuariosDestinatario));
+                Assert.All(recebidas, m => Assert.Equal(1, m.CodUsuariosRemetente));
+                Assert.All(recebidas, m => Assert.False(m.Lida));
+                Assert.Equal(2, db.TAB_Mensagens.Count(m => m.TipoCaixaMensagem == Repositorio.ModelERP.TipoCaixaMensagem.Enviados && m.Assunto == "Inventário"));
+            }
+        }
+
+        [Fact]
+        public void MensagemSemFormaDeEnvioOuSemDestinatarioERecusada()
+        {
+            using (var db = Abrir())
+            {
+                var semForma = Assert.Throws<RegraDeNegocioException>(() => new RegrasDeNegocio.Mensagens.EnviarMensagem(db).Enviar(1, "", "texto", new List<int> { 2 }, new List<string>(), false, false));
+                Assert.Contains("Forma de envio não informada", semForma.Message);
+
+                var semDestinatario = Assert.Throws<RegraDeNegocioException>(() => new RegrasDeNegocio.Mensagens.EnviarMensagem(db).Enviar(1, "", "texto", new List<int>(), new List<string>(), true, false));
+                Assert.Contains("Destinatário não informado", semDestinatario.Message);
+
+                var emailInvalido = Assert.Throws<RegraDeNegocioException>(() => new RegrasDeNegocio.Mensagens.EnviarMensagem(db).Enviar(1, "", "texto", new List<int>(), new List<string> { "compras.empresa" }, false, true));
+                Assert.Contains("formato inválido", emailInvalido.Message);
+            }
+        }
+    }
+
+    /// <summary>
+    /// An order's message: the company's sending setup for orders, sent only when the order's
+    /// operation is marked to send messages.
+    /// </summary>
+    public class MensagemPedidoTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public MensagemPedidoTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                foreach (var tabela in new[] { typeof(Repositorio.ModelERP.TAB_Pedidos), typeof(Repositorio.ModelERP.TAB_NaturezaOperacao), typeof(Repositorio.ModelERP.TAB_Empresas),
+                                               typeof(Repositorio.ModelERP.TAB_Clientes), typeof(Repositorio.ModelERP.TAB_Funcionarios), typeof(Repositorio.ModelERP.TAB_ConfiguradorEnvioMensagem),
+                                               typeof(Repositorio.ModelERP.TAB_ConfiguradorProvedores) })
+                    TabelasDoModelo.Criar(db, tabela);
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        private static int Pedido(DataBaseEntities db, int cod, bool naturezaEnvia)
+        {
+            var natureza = new Repositorio.ModelERP.TAB_NaturezaOperacao { Descricao = naturezaEnvia ? "Venda" : "Remessa", EnviarSMS = naturezaEnvia };
+            db.TAB_NaturezaOperacao.Add(natureza);
+            db.SaveChanges();
+            var pedido = new Repositorio.ModelERP.TAB_Pedidos { Cod = cod, CodEmpresas = 1, CodNaturezaOperacao = natureza.Cod, Numero = 1500, Data = new DateTime(2024, 5, 2), ValorLiquido = 310.5m };
+            db.TAB_Pedidos.Add(pedido);
+            db.SaveChanges();
+            return pedido.Cod;
+        }
+
+        private static int Configuracao(DataBaseEntities db)
+        {
+            var provedor = new Repositorio.ModelERP.TAB_ConfiguradorProvedores { TipoProvedor = TipoProvedor.Zenvia, Descricao = "SMS", TipoAmbiente = Repositorio.ModelERP.TipoAmbienteProvedor.Producao };
+            db.TAB_ConfiguradorProvedores.Add(provedor);
+            db.SaveChanges();
+            var configuracao = new Repositorio.ModelERP.TAB_ConfiguradorEnvioMensagem { CodEmpresas = 1, CodConfiguradorProvedores = provedor.Cod, TipoConteudoMensagem = Repositorio.ModelERP.TipoConteudoMensagem.Pedido, TextoMensagem = "Recebemos seu pedido." };
+            db.TAB_ConfiguradorEnvioMensagem.Add(configuracao);
+            db.SaveChanges();
+            return configuracao.Cod;
+        }
+
+        [Fact]
+        public void PedidoDeOperacaoQueEnviaGanhaAMensagemDaConfiguracao()
+        {
+            using (var db = Abrir())
+            {
+                var codConfiguracao = Configuracao(db);
+                var codEnvia = Pedido(db, 501, true);
+                var codNaoEnvia = Pedido(db, 502, false);
+
+                var envio = new MensagemPedido(db).RetornaParametrosEnvioMensagem(new MV_MensagemEspecifica { Cod = codEnvia, CodEmpresas = 1, CodConfiguradorEnvioMensagem = codConfiguracao });
+                Assert.Equal("Recebemos seu pedido.", envio.ParametrosEnvioMensagem.ConteudoMensagem);
+                Assert.Equal(TipoProvedor.Zenvia, envio.EnvioMensagem.TipoProvedor);
+
+                var semEnvio = new MensagemPedido(db).RetornaParametrosEnvioMensagem(new MV_MensagemEspecifica { Cod = codNaoEnvia, CodEmpresas = 1, CodConfiguradorEnvioMensagem = codConfiguracao });
+                Assert.Null(semEnvio.ParametrosEnvioMensagem);
+            }
+        }
+    }
+
     internal static class TabelasDoModelo
     {
         /// <summary>
