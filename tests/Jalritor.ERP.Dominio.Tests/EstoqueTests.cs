@@ -5,7 +5,9 @@ using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.Linq;
 using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes;
 using Origem = Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes.Enumerados.Origem;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes.Entidades;
@@ -21,7 +23,8 @@ namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
     /// The stock jobs on the SQL Server stand-in: the available stock by its formula, an order item's
-    /// components with their available stock, and the stock position report built from its filter.
+    /// components with their available stock, a scale label read into product, price and quantity, and
+    /// the stock position report built from its filter.
     /// </summary>
     public class EstoqueTests : IClassFixture<SqlServerStub>
     {
@@ -40,7 +43,8 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
                 foreach (string tabela in new[] { "TAB_ConfiguradorGeral", "TAB_Produtos", "TAB_ProdutosGrupos", "TAB_ProdutosEstoque",
-                    "TAB_PreVenda", "TAB_PreVendaItens", "TAB_PreVendaConfiguradorStatus", "TAB_PedidosItensComponentes" })
+                    "TAB_PreVenda", "TAB_PreVendaItens", "TAB_PreVendaConfiguradorStatus", "TAB_PedidosItensComponentes",
+                    "TAB_ConfiguradorCodigoBarrasEtiquetas", "TAB_ProdutosPrecos", "TAB_ProdutosCodigoBarra" })
                 {
                     var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                     Assert.True(criar.Success, tabela);
@@ -124,6 +128,32 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(codComponente, componente.CodProdutos);
                 Assert.Equal(2m, componente.Quantidade);
                 Assert.Equal(10m, componente.EstoqueDisponivel);
+            }
+        }
+
+        [Fact]
+        public void EtiquetaDeBalancaTrazProdutoValorEQuantidadePeloPreco()
+        {
+            using (var db = Abrir())
+            {
+                int codProduto = NovoProduto(db, 0m, 0m);
+                const int tabelaBalanca = 7;
+                db.Set<TAB_ProdutosPrecos>().Add(new TAB_ProdutosPrecos { CodProdutos = codProduto, CodEmpresas = 1, CodProdutosPrecosTipos = tabelaBalanca, Preco = 20m });
+                db.Set<TAB_ConfiguradorCodigoBarrasEtiquetas>().Add(new TAB_ConfiguradorCodigoBarrasEtiquetas
+                {
+                    Descricao = "BALANCA", DigitoInicialCodigoBarras = "2", TamanhoCodigoBarras = 13, DigitoInicialProduto = 2, DigitoFinalProduto = 7,
+                    DigitoInicialValor = 8, DigitoFinalValor = 12, BuscaPor = CodigoBarrasEtiquetasBuscaPor.CodigoProduto, CodProdutosPrecosTipos = tabelaBalanca
+                });
+                db.SaveChanges();
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+
+                // Product, then R$ 10.00, then the check digit.
+                var produto = new ConsultaProdutoCodigoBarras(db).GetProduto("2" + codProduto.ToString("000000") + "01000" + "0");
+
+                Assert.Equal(codProduto, produto.Cod);
+                Assert.Equal(10m, produto.PrecoCodigoBarraVenda);
+                Assert.Equal(20m, produto.PrecoUnitarioVenda);
+                Assert.Equal(0.5m, produto.QuantidadeVenda);
             }
         }
 

@@ -47,7 +47,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto
             if (configuracao.BuscaPor == CodigoBarrasEtiquetasBuscaPor.Referencia)
                 etiqueta.Referencia = Trecho(codigo, configuracao.DigitoInicialReferencia, configuracao.DigitoFinalReferencia);
             else
-                etiqueta.CodigoBarra = Trecho(codigo, configuracao.DigitoInicialProduto, configuracao.DigitoFinalProduto).TrimStart('0');
+                etiqueta.CodigoBarra = Trecho(codigo, configuracao.DigitoInicialProduto, configuracao.DigitoFinalProduto);
 
             string gradeLote = Trecho(codigo, configuracao.DigitoInicialGradeLote, configuracao.DigitoFinalGradeLote);
             if (!string.IsNullOrEmpty(gradeLote) && configuracao.ConverterGradeCodigoExterno.GetValueOrDefault())
