@@ -6,6 +6,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     {
         public byte? AnalizarPorEmpresaAuxiliarCompras { get; set; }
         public byte? MostrarQuantidadeEmbalagemAuxiliarCompras { get; set; }
+        public byte? MostrarPesoResumoProdutosRelatorioMovimentacoes { get; set; }
+        public byte? NumeroCasasDecimaisValor { get; set; }
 
         /// <summary>
         /// Whether the stock type (1 to 15) is in use, that is, has a name.
