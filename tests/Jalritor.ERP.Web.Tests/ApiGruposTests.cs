@@ -71,6 +71,17 @@ namespace Jalritor.ERP.Web.Tests
         }
 
         [Fact]
+        public void Mobile_MenuAccess_OnlyTheEntriesTheUserHolds()
+        {
+            var permitido = Enviar(HttpMethod.Get, "api/VerificaPermissoesMenuMobile?codigoMenu=370", BancoERP.TokenMobile);
+            var negado = Enviar(HttpMethod.Get, "api/VerificaPermissoesMenuMobile?codigoMenu=371", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.OK, permitido.StatusCode);
+            Assert.True(JToken.Parse(Corpo(permitido)).Value<bool>());
+            Assert.False(JToken.Parse(Corpo(negado)).Value<bool>());
+        }
+
+        [Fact]
         public void Calterio_DavPrint_ConfirmedOnlyOnce()
         {
             string url = "api/Calterio/DAVs/Impressao?codEmpresa=" + BancoERP.CodEmpresa + "&codigoDAV=" + BancoERP.CodDavOS

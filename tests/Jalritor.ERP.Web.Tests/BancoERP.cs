@@ -2,7 +2,7 @@
 // model of Jalritor.ERP.Dominio (the model's create script; the foreign keys, which the stand-in
 // keeps but does not enforce, are left out) and the rows the API tests read, saved through the
 // model: the general settings (no plan, two stock types), an API user, the API tokens of four kinds, a company and its
-// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, two employees, a crop and the
+// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, two employees, a crop and the
 // API user's and another user's price types.
 using System;
 using System.Data.Entity;
@@ -97,6 +97,9 @@ namespace Jalritor.ERP.Web.Tests
 
                 // The API user (seller 1) sees the records of the sellers enabled for it
                 db.TAB_UsuariosPermissoes.Add(new TAB_UsuariosPermissoes { CodUsuarios = usuario.Cod, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados, BloquearContasReceber = 0, BloquearContasPagar = 1 });
+
+                // The API user holds menu entry 370
+                db.TAB_UsuariosMenu.Add(new TAB_UsuariosMenu { CodUsuarios = usuario.Cod, CodMenu = 370 });
 
                 // A receivable of seller 1's customer partly paid, one settled, and a payable (which the user may not see)
                 db.TAB_FinanceiroTitulos.Add(new TAB_FinanceiroTitulos { Tipo = "R", Numero = "1001", Sequencia = 1, CodEmpresas = empresa.Cod, CodVendedores = 1, CodClientes = fazenda.Cod, Valor = 100m, ValorPago = 40m, DataEmissao = new DateTime(2026, 11, 2), DataProgramacao = new DateTime(2026, 12, 2) });

@@ -3,6 +3,7 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
+using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
 {
@@ -77,6 +78,20 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
 
             if (persisteEntidade)
                 _db.SaveChanges();
+        }
+
+        /// <summary>
+        /// Whether the active user holds the menu entry (a TAB_UsuariosMenu row of the user and the
+        /// entry); without an active user there is no access.
+        /// </summary>
+        public bool VerificaAcesso(int codMenu)
+        {
+            var usuario = _db.UsuarioAtivo;
+            if (usuario == null)
+                return false;
+
+            int codUsuarios = usuario.Cod;
+            return _db.TAB_UsuariosMenu.Any(um => um.CodUsuarios == codUsuarios && um.CodMenu == codMenu);
         }
     }
 }
