@@ -1,9 +1,9 @@
+using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
-using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
 {
@@ -81,17 +81,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
         }
 
         /// <summary>
-        /// Whether the active user holds the menu entry (a TAB_UsuariosMenu row of the user and the
-        /// entry); without an active user there is no access.
+        /// Whether the signed-in user has the menu entry among his menus (TAB_UsuariosMenu).
         /// </summary>
         public bool VerificaAcesso(int codMenu)
         {
-            var usuario = _db.UsuarioAtivo;
-            if (usuario == null)
-                return false;
-
-            int codUsuarios = usuario.Cod;
-            return _db.TAB_UsuariosMenu.Any(um => um.CodUsuarios == codUsuarios && um.CodMenu == codMenu);
+            int codUsuario = _db.SessionUser?.Cod ?? 0;
+            return _db.TAB_UsuariosMenu.Any(um => um.CodUsuarios == codUsuario && um.CodMenu == codMenu);
         }
     }
 }
