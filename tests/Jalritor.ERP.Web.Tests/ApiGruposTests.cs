@@ -82,6 +82,27 @@ namespace Jalritor.ERP.Web.Tests
         }
 
         [Fact]
+        public void Mobile_Orders_OfTheWindowWithTheirItems()
+        {
+            var r = Enviar(HttpMethod.Get, "api/v3/PedidosMobile?diaInicio=3&diaFim=0", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var pedido = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal(501, (int)pedido["Numero"]);
+            var item = Assert.Single((JArray)pedido["Itens"]);
+            Assert.Equal(18m, (decimal)item["ValorTotal"]);
+        }
+
+        [Fact]
+        public void Mobile_Orders_WithoutDaysOfPermanence_IsRefused()
+        {
+            var r = Enviar(HttpMethod.Get, "api/v3/PedidosMobile?diasPermanencia=0", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Contains("Dias de permanência dos dados não informado ou inválido (0)", Corpo(r));
+        }
+
+        [Fact]
         public void Calterio_DavPrint_ConfirmedOnlyOnce()
         {
             string url = "api/Calterio/DAVs/Impressao?codEmpresa=" + BancoERP.CodEmpresa + "&codigoDAV=" + BancoERP.CodDavOS

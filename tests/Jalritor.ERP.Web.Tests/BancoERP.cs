@@ -2,7 +2,7 @@
 // model of Jalritor.ERP.Dominio (the model's create script; the foreign keys, which the stand-in
 // keeps but does not enforce, are left out) and the rows the API tests read, saved through the
 // model: the general settings (no plan, two stock types), an API user, the API tokens of four kinds, a company and its
-// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, two employees, a crop and the
+// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, an order of today, two employees, a crop and the
 // API user's and another user's price types.
 using System;
 using System.Data.Entity;
@@ -97,6 +97,11 @@ namespace Jalritor.ERP.Web.Tests
 
                 // The API user (seller 1) sees the records of the sellers enabled for it
                 db.TAB_UsuariosPermissoes.Add(new TAB_UsuariosPermissoes { CodUsuarios = usuario.Cod, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados, BloquearContasReceber = 0, BloquearContasPagar = 1 });
+
+                // An order of seller 1's customer taken today, with one item
+                var pedido = db.TAB_Pedidos.Add(new TAB_Pedidos { Numero = 501, CodEmpresas = empresa.Cod, CodClientes = fazenda.Cod, CodFuncionarios = 1, Status = 1, Data = DateTime.Today });
+                db.SaveChanges();
+                db.TAB_PedidosItens.Add(new TAB_PedidosItens { CodPedidos = pedido.Cod, Item = 1, CodProdutos = 1, Quantidade = 2m, ValorUnidade = 9m, ValorTotal = 18m, PrecoTabela = 10m });
 
                 // The API user holds menu entry 370
                 db.TAB_UsuariosMenu.Add(new TAB_UsuariosMenu { CodUsuarios = usuario.Cod, CodMenu = 370 });
