@@ -153,6 +153,18 @@ namespace Jalritor.ERP.Web.Tests
         }
 
         [Fact]
+        public void WhatsappTemplate_TokenOfAnotherApi_IsRefused()
+        {
+            var corpo = new JObject { ["CodTemplatesMensagens"] = 1, ["CodConfiguradorProvedores"] = 1, ["TelefoneDestinatario"] = "5554999990000", ["Componentes"] = new JObject() };
+
+            var r = Enviar(HttpMethod.Post, "api/mensagens/whatsapp/mensagem", BancoERP.TokenMobile, corpo);
+
+            // The check runs inside the action's try, whose last catch answers every exception,
+            // the check's refusal included, as a bad request
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+        }
+
+        [Fact]
         public void Implanta_Distributor_TheCompanyAsTheMakerReadsIt()
         {
             var r = Enviar(HttpMethod.Get, "api/ihara/sendDistributor/" + BancoERP.CodEmpresa, BancoERP.TokenIhara);

@@ -53,11 +53,11 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mensagens
 
                 var template = new PesquisarTemplate(_db).Pesquisar(json.CodTemplatesMensagens);
 
-                var envioMensagem = new ERP.Dominio.RegrasDeNegocio.EnvioMensagem.EnvioMensagem(Util.TipoProvedor.DesMobile, new RegrasDeNegocio.EnvioMensagem.Provedores.Entidades.ConfiguracoesEnvioMensagem(template.CodConfiguradorProvedores), _db);
+                var envioMensagem = new ERP.Dominio.RegrasDeNegocio.EnvioMensagem.EnvioMensagem(Util.TipoProvedor.Whatsapp, new RegrasDeNegocio.EnvioMensagem.Provedores.Entidades.ConfiguracoesEnvioMensagem(template.CodConfiguradorProvedores), _db);
 
-                envioMensagem.EnviarMensagem(new Integracoes.Mensagens.Entidades.ParametrosEnvioMensagem()
+                envioMensagem.EnviarMensagem(new Jalritor.Integracoes.Mensagens.Entidades.ParametrosEnvioMensagem()
                 {
-                    Whatsapp = new Integracoes.Mensagens.Whatsapp.Entidades.ConfiguracoesWhatsapp()
+                    Whatsapp = new Jalritor.Integracoes.Mensagens.Whatsapp.Entidades.ConfiguracoesWhatsapp()
                     {
                         EnviarDocumento = possuiArquivo,
                         MIMEType = "application/pdf",
