@@ -165,6 +165,25 @@ namespace Jalritor.ERP.Web.Tests
         }
 
         [Fact]
+        public void PortalCliente_StoreCategories_TheStoresOwn()
+        {
+            var r = Enviar(HttpMethod.Get, "api/CategoriasEcommercePortalCliente?codEcommerce=" + BancoERP.CodECommerce, BancoERP.TokenPortalCliente);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var categoria = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal("Sementes", (string)categoria["Descricao"]);
+        }
+
+        [Fact]
+        public void PortalCliente_CategoriesOfAnUnknownStore_AreRefused()
+        {
+            var r = Enviar(HttpMethod.Get, "api/CategoriasEcommercePortalCliente?codEcommerce=999", BancoERP.TokenPortalCliente);
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Contains("E-commerce não encontrado!", Corpo(r));
+        }
+
+        [Fact]
         public void Implanta_Distributor_TheCompanyAsTheMakerReadsIt()
         {
             var r = Enviar(HttpMethod.Get, "api/ihara/sendDistributor/" + BancoERP.CodEmpresa, BancoERP.TokenIhara);

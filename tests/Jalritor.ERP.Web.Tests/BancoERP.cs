@@ -2,7 +2,7 @@
 // model of Jalritor.ERP.Dominio (the model's create script; the foreign keys, which the stand-in
 // keeps but does not enforce, are left out) and the rows the API tests read, saved through the
 // model: the general settings (no plan, two stock types), an API user, the API tokens of four kinds, a company and its
-// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, an order of today, two employees, a crop and the
+// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, an order of today, a store with its categories, two employees, a crop and the
 // API user's and another user's price types.
 using System;
 using System.Data.Entity;
@@ -27,6 +27,7 @@ namespace Jalritor.ERP.Web.Tests
 
         public static int CodEmpresa { get; private set; }
         public static int CodDavOS { get; private set; }
+        public static int CodECommerce { get; private set; }
 
         private class Configuracao : DbConfiguration
         {
@@ -102,6 +103,13 @@ namespace Jalritor.ERP.Web.Tests
                 var pedido = db.TAB_Pedidos.Add(new TAB_Pedidos { Numero = 501, CodEmpresas = empresa.Cod, CodClientes = fazenda.Cod, CodFuncionarios = 1, Status = 1, Data = DateTime.Today });
                 db.SaveChanges();
                 db.TAB_PedidosItens.Add(new TAB_PedidosItens { CodPedidos = pedido.Cod, Item = 1, CodProdutos = 1, Quantidade = 2m, ValorUnidade = 9m, ValorTotal = 18m, PrecoTabela = 10m });
+
+                // A store whose categories are registered apart: one of its own, one tied to a product group
+                var loja = db.TAB_ECommerce.Add(new TAB_ECommerce { Cod = 201, CodEmpresas = empresa.Cod, OrigemCategorias = OrigemCategorias.CadastrarCategorias });
+                db.SaveChanges();
+                CodECommerce = loja.Cod;
+                db.TAB_EcommerceCategorias.Add(new TAB_EcommerceCategorias { CodECommerce = loja.Cod, Descricao = "Sementes", NivelPosicao = 1 });
+                db.TAB_EcommerceCategorias.Add(new TAB_EcommerceCategorias { CodECommerce = loja.Cod, CodProdutosGrupos = 5, Descricao = "Grupo de produtos", NivelPosicao = 2 });
 
                 // The API user holds menu entry 370
                 db.TAB_UsuariosMenu.Add(new TAB_UsuariosMenu { CodUsuarios = usuario.Cod, CodMenu = 370 });
