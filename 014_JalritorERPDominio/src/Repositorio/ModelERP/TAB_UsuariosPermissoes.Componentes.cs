@@ -6,6 +6,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_UsuariosPermissoes
     {
+        public bool? MostraCusto { get; set; }
         public bool? BloquearAcessoCadastroFornecedores { get; set; }
     }
 }
