@@ -6,6 +6,7 @@ using System.IO;
 using System.Linq;
 using System.Web;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Versoes;
@@ -47,7 +48,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 foreach (var tabela in new[] { typeof(TAB_GeradorRelatorios), typeof(TAB_GeradorRelatoriosVersoes), typeof(TAB_GeradorRelatoriosSQLs),
                     typeof(TAB_GeradorRelatoriosArquivos), typeof(TAB_GeradorRelatoriosArquivosSQLs), typeof(TAB_FiltrosParametrosPersonalizados),
                     typeof(TAB_FiltrosParametrosPersonalizadosItens), typeof(TAB_NaturezaOperacaoGeradorRelatorios), typeof(TAB_Menu),
-                    typeof(TAB_UsuariosAcessos), typeof(TAB_Condicoes), typeof(TAB_CondicoesEmpresas), typeof(TAB_UsuariosCondicoes), typeof(TAB_UsuariosEmpresas), typeof(TAB_UsuariosGruposUsuarios), typeof(TAB_IndicadoresNewRepositorioMetas), typeof(TAB_IndicadoresNewRepositorioMetasAgrupamentos), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
+                    typeof(TAB_UsuariosAcessos), typeof(TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros), typeof(TAB_Condicoes), typeof(TAB_CondicoesEmpresas), typeof(TAB_UsuariosCondicoes), typeof(TAB_UsuariosEmpresas), typeof(TAB_UsuariosGruposUsuarios), typeof(TAB_IndicadoresNewRepositorioMetas), typeof(TAB_IndicadoresNewRepositorioMetasAgrupamentos), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
                     CriarTabela(db, tabela);
             }
         }
@@ -111,6 +112,66 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarConfiguracoes(db).Gravar(mv, true));
                 Assert.Contains("Tela/menu existente não informada.", erro.Message);
+            }
+        }
+
+        [Fact]
+        public void VersaoPostaEmProducaoRegistraOMenuDoRelatorio()
+        {
+            int cod, codVersao;
+            using (var db = Abrir())
+            {
+                var configuracao = new GravarConfiguracoes(db).Gravar(NovaConfiguracao("Fretes", StatusVersaoGeradorRelatorios.Edicao), true);
+                cod = configuracao.Cod;
+                codVersao = configuracao.TAB_GeradorRelatoriosVersoes.Single().Cod;
+            }
+            using (var db = Abrir())
+                Assert.Null(db.TAB_Menu.Find(1000000 + cod));
+
+            using (var db = Abrir())
+                new GravarVersoes(db).Gravar(new MV_Versoes { Cod = codVersao, CodGeradorRelatorios = cod, Status = StatusVersaoGeradorRelatorios.Producao }, true);
+
+            using (var db = Abrir())
+            {
+                Assert.Equal(StatusVersaoGeradorRelatorios.Producao, db.TAB_GeradorRelatoriosVersoes.Find(codVersao).Status);
+                Assert.Equal("Relatório Fretes", db.TAB_Menu.Find(1000000 + cod).ToolTipTop);
+            }
+        }
+
+        [Fact]
+        public void FiltrosDaVersaoEmEdicaoExcluidosComSeusItensEOsDaProducaoNao()
+        {
+            int codEdicao, codProducao;
+            using (var db = Abrir())
+            {
+                // Versions of no report, of a user of their own, so no other test's new report adopts them.
+                var edicao = new TAB_GeradorRelatoriosVersoes { Versao = 1, Status = StatusVersaoGeradorRelatorios.Edicao, CodUsuariosCriacao = 4, DataCriacao = DateTime.Now };
+                var producao = new TAB_GeradorRelatoriosVersoes { Versao = 2, Status = StatusVersaoGeradorRelatorios.Producao, CodUsuariosCriacao = 4, DataCriacao = DateTime.Now };
+                foreach (var versao in new[] { edicao, producao })
+                {
+                    var filtro = new TAB_FiltrosParametrosPersonalizados { Nome = "$FiltroSafra()", Descricao = "Safra", Ordem = 1, Componente = ComponenteFiltrosParametros.Lista };
+                    filtro.TAB_FiltrosParametrosPersonalizadosItens.Add(new TAB_FiltrosParametrosPersonalizadosItens { Descricao = "2024/25", Valor = "24" });
+                    versao.TAB_FiltrosParametrosPersonalizados.Add(filtro);
+                }
+                db.TAB_GeradorRelatoriosVersoes.AddRange(new[] { edicao, producao });
+                db.SaveChanges();
+                codEdicao = edicao.Cod;
+                codProducao = producao.Cod;
+            }
+
+            using (var db = Abrir())
+                new ExcluirFiltrosParametros(db).ExcluirTodos(codEdicao, OrigemFiltrosParametros.GeradorRelatorios, true);
+            using (var db = Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new ExcluirFiltrosParametros(db).ExcluirTodos(codProducao, OrigemFiltrosParametros.GeradorRelatorios, true));
+                Assert.Contains("[Em Produção]", erro.Message);
+            }
+
+            using (var db = Abrir())
+            {
+                Assert.False(db.TAB_FiltrosParametrosPersonalizados.Any(f => f.CodGeradorRelatoriosVersoes == codEdicao));
+                Assert.False(db.TAB_FiltrosParametrosPersonalizadosItens.Any(i => i.Valor == "24" && i.TAB_FiltrosParametrosPersonalizados.CodGeradorRelatoriosVersoes == codEdicao));
+                Assert.Equal(1, db.TAB_FiltrosParametrosPersonalizados.Count(f => f.CodGeradorRelatoriosVersoes == codProducao));
             }
         }
 
