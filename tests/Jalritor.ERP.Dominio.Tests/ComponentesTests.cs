@@ -7,6 +7,7 @@ using System.Linq;
 using System.Web;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Versoes;
@@ -100,6 +101,43 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Null(db.TAB_Menu.Find(1000000 + cod));
                 Assert.False(db.TAB_GeradorRelatoriosVersoes.Any(v => v.CodGeradorRelatorios == cod));
             }
+        }
+
+        [Fact]
+        public void ImpressaoExportadaJuntaUmDocumentoPorCodigoEmCadaVia()
+        {
+            int codArquivo;
+            using (var db = Abrir(6))
+            {
+                var mv = NovaConfiguracao("Pedido", StatusVersaoGeradorRelatorios.Producao);
+                mv.Finalidade = GeradorRelatoriosFinalidade.TelaMenuExistente;
+                mv.TelaMenu = GeradorRelatoriosTelaMenu.Pedido;
+                mv.GerarUmCodigoPorDocumento = true;
+                mv.QuantidadeDeVias = 2;
+                var versao = new GravarConfiguracoes(db).Gravar(mv, true).TAB_GeradorRelatoriosVersoes.Single();
+                versao.TAB_GeradorRelatoriosSQLs.Add(new TAB_GeradorRelatoriosSQLs { Nome = "Dados", SQLConsulta = "SELECT Cod, Descricao FROM TAB_Menu" });
+                // The report file is the generator's own example layout, as the configuration screen offers it.
+                var arquivo = new TAB_GeradorRelatoriosArquivos { Descricao = "Exemplo", ArquivoBytes = ExemploDeLayout() };
+                versao.TAB_GeradorRelatoriosArquivos.Add(arquivo);
+                db.SaveChanges();
+                codArquivo = arquivo.Cod;
+            }
+
+            using (var db = Abrir(6))
+            {
+                var impressao = new Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Entidades.MV_ImpressaoTela { ModoImpressao = ModoImpressao.Download, RetornarBytes = true };
+                impressao.Chaves.AddRange(new[] { 7, 8 });
+                var pdf = new GeradorRelatoriosImpressao(db).Imprimir(impressao, codArquivo, null);
+
+                Assert.NotNull(pdf);
+                Assert.Equal(4, new iTextSharp.text.pdf.PdfReader(pdf).NumberOfPages);
+            }
+        }
+
+        private static byte[] ExemploDeLayout()
+        {
+            var tipo = typeof(GravarConfiguracoes).Assembly.GetType("Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Arquivos.Rec_RelatorioPersonalizadoPadrao");
+            return (byte[])tipo.GetProperty("RL_RelatorioPersonalizadoPadrao", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic).GetValue(null);
         }
 
         [Fact]

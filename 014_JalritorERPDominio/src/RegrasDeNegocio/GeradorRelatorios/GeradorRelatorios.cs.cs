@@ -166,7 +166,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
         {
             TAB_GeradorRelatorios geradorRelatorios = new Configuracoes.PesquisarConfiguracoes(_db).Pesquisar(relatorioPersonalizado.CodGeradorRelatorios);
 
-            var geradorRelatoriosVersoes = _db.TAB_GeradorRelatoriosVersoes.Where(x => x.Cod == _db.TAB_GeradorRelatoriosArquivos.Where(y => y.Cod == relatorioPersonalizado.CodArquivoGeradorRelatorios).Select(y => y.CodGeradorRelatoriosVersoes).First()).FirstOrDefault();
+            var geradorRelatoriosVersoes = _db.TAB_GeradorRelatoriosVersoes.Where(x => x.Cod == _db.TAB_GeradorRelatoriosArquivos.Where(y => y.Cod == relatorioPersonalizado.CodArquivoGeradorRelatorios).Select(y => y.CodGeradorRelatoriosVersoes).FirstOrDefault()).FirstOrDefault();
 
             RealizaValidacoes(geradorRelatorios, geradorRelatoriosVersoes, relatorioPersonalizado.ModoImpressao);
 
