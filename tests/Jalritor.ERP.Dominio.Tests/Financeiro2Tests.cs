@@ -1,0 +1,175 @@
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.IO;
+using System.Linq;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Web;
+using System.Web.SessionState;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Relatorios.Financeiro.PosicaoFinanceiraClientes;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Util.UI.Mensagens.Exception;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// The customers' financial position report built from its filter on the context over the SQL
+    /// Server stand-in.
+    /// </summary>
+    public class Financeiro2Tests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public Financeiro2Tests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+                CriarTabelas(db, "TAB_Empresas", "TAB_Clientes", "TAB_Bancos", "TAB_NaturezaOperacao", "TAB_Notas", "TAB_NotasReferenciadas", "TAB_NotasCentrosCusto",
+                    "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosPagamentos", "TAB_FinanceiroTitulosSituacao", "TAB_Cheques",
+                    "TAB_UsuariosEmpresas", "TAB_UsuariosGruposUsuarios", "TAB_UsuariosNaturezaOperacao");
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        /// <summary>
+        /// Creates the tables as the model describes them (the model's own CREATE TABLE script).
+        /// </summary>
+        private static void CriarTabelas(DataBaseEntities db, params string[] tabelas)
+        {
+            string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+            foreach (string tabela in tabelas)
+            {
+                var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                Assert.True(criar.Success, tabela);
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+            }
+        }
+
+        /// <summary>
+        /// A web request with a session, where the report viewer leaves the rendered report.
+        /// </summary>
+        private static SessionStateItemCollection ContextoWeb()
+        {
+            var pasta = Path.Combine(Path.GetTempPath(), "financeiro2_" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(pasta);
+            AppDomain.CurrentDomain.SetData(".appPath", pasta + Path.DirectorySeparatorChar);
+            AppDomain.CurrentDomain.SetData(".appVPath", "/");
+            AppDomain.CurrentDomain.SetData(".appDomain", "*");
+            AppDomain.CurrentDomain.SetData(".hostingVirtualPath", "/");
+            AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
+            var contexto = new HttpContext(new System.Web.Hosting.SimpleWorkerRequest("Relatorio.aspx", "", new StringWriter()));
+            var itens = new SessionStateItemCollection();
+            SessionStateUtility.AddHttpSessionStateToContext(contexto, new HttpSessionStateContainer("financeiro2", itens, new HttpStaticObjectsCollection(), 20, true,
+                HttpCookieMode.UseCookies, SessionStateMode.InProc, false));
+            HttpContext.Current = contexto;
+            return itens;
+        }
+
+        [Fact]
+        public void PosicaoFinanceiraDoClienteTrazTitulosPagamentosAdiantamentosECheques()
+        {
+            int codCliente, codOutroCliente;
+            using (var db = Abrir())
+            {
+                var cliente = new TAB_Clientes { Descricao = "AGROPECUARIA SUL" };
+                var outro = new TAB_Clientes { Descricao = "CEREALISTA NORTE" };
+                var banco = new TAB_Bancos { Descricao = "CAIXA INTERNO" };
+                var venda = new TAB_NaturezaOperacao { Descricao = "VENDA DE MERCADORIAS", Tipo = true };
+                db.Set<TAB_Clientes>().AddRange(new[] { cliente, outro });
+                db.Set<TAB_Bancos>().Add(banco);
+                db.Set<TAB_NaturezaOperacao>().Add(venda);
+                db.Set<TAB_UsuariosEmpresas>().Add(new TAB_UsuariosEmpresas { CodUsuarios = 1, CodEmpresas = 1 });
+                db.SaveChanges();
+                codCliente = cliente.Cod;
+                codOutroCliente = outro.Cod;
+
+                var nota = new TAB_Notas { CodEmpresas = 1, CodClientes = cliente.Cod, CodNaturezaOperacao = venda.Cod, NumeroNota = 4711, DataEmissao = new DateTime(2026, 3, 2), ValorContabil = 1000m, Situacao = "N" };
+                var notaOutro = new TAB_Notas { CodEmpresas = 1, CodClientes = outro.Cod, CodNaturezaOperacao = venda.Cod, NumeroNota = 4712, DataEmissao = new DateTime(2026, 3, 2), ValorContabil = 50m, Situacao = "N" };
+                db.Set<TAB_Notas>().AddRange(new[] { nota, notaOutro });
+                db.SaveChanges();
+
+                var pago = new TAB_FinanceiroTitulos { Tipo = "R", CodEmpresas = 1, CodClientes = cliente.Cod, CodNotas = nota.Cod, Numero = "4711/1", Valor = 600m, ValorPago = 600m, DataEmissao = nota.DataEmissao, DataVencimento = new DateTime(2026, 4, 1) };
+                var aberto = new TAB_FinanceiroTitulos { Tipo = "R", CodEmpresas = 1, CodClientes = cliente.Cod, CodNotas = nota.Cod, Numero = "4711/2", Valor = 400m, ValorPago = 150m, DataEmissao = nota.DataEmissao, DataVencimento = new DateTime(2026, 5, 1) };
+                var doOutro = new TAB_FinanceiroTitulos { Tipo = "R", CodEmpresas = 1, CodClientes = outro.Cod, CodNotas = notaOutro.Cod, Numero = "4712/1", Valor = 50m, ValorPago = 0m, DataEmissao = notaOutro.DataEmissao };
+                var adiantamento = new TAB_FinanceiroTitulos { Tipo = "P", Adiantamento = 1, CodEmpresas = 1, CodClientes = cliente.Cod, Numero = "ADT-77", Valor = 300m, ValorPago = 0m, DataEmissao = new DateTime(2026, 3, 5) };
+                db.Set<TAB_FinanceiroTitulos>().AddRange(new[] { pago, aberto, doOutro, adiantamento });
+                db.SaveChanges();
+
+                db.Set<TAB_FinanceiroTitulosPagamentos>().AddRange(new[]
+                {
+                    new TAB_FinanceiroTitulosPagamentos { CodFinanceiroTitulos = pago.Cod, CodBancos = banco.Cod, Data = new DateTime(2026, 4, 3), Valor = 600m, Juros = 6m, Historico = "PAGTO PARCELA 1" },
+                    new TAB_FinanceiroTitulosPagamentos { CodFinanceiroTitulos = aberto.Cod, CodBancos = banco.Cod, Data = new DateTime(2026, 4, 20), Valor = 150m, Historico = "PAGTO PARCIAL 2" }
+                });
+                db.Set<TAB_Cheques>().AddRange(new[]
+                {
+                    new TAB_Cheques { Tipo = "R", CodClientes = cliente.Cod, CodEmpresas = 1, Valor = 80m, Vencimento = DateTime.Today.AddDays(-3), Liquidado = false },
+                    new TAB_Cheques { Tipo = "R", CodClientes = cliente.Cod, CodEmpresas = 1, Valor = 120m, Vencimento = DateTime.Today.AddDays(20), Liquidado = false },
+                    new TAB_Cheques { Tipo = "R", CodClientes = cliente.Cod, CodEmpresas = 1, Valor = 999m, Vencimento = DateTime.Today.AddDays(-30), Liquidado = true }
+                });
+                db.SaveChanges();
+            }
+
+            var sessao = ContextoWeb();
+            try
+            {
+                using (var db = Abrir())
+                {
+                    db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                    var filtros = new FiltrosPosicaoFinanceiraClientes
+                    {
+                        CodClientes = new List<int> { codCliente },
+                        Clientes = new List<string> { "AGROPECUARIA SUL" },
+                        Tipo = 2,
+                        MostrarResumoCheques = true,
+                        AnaliseAdiantamentos = "True",
+                        ModoImpressao = Jalritor.Util.ModoImpressao.WORD
+                    };
+                    new PosicaoFinanceiraClientes(null, db).Gerar(filtros);
+                }
+
+                var relatorio = Encoding.UTF8.GetString(Enumerable.Range(0, sessao.Count).Select(i => sessao[i]).OfType<MemoryStream>().Single().ToArray());
+
+                Assert.Contains("PAGTO PARCELA 1", relatorio);
+                Assert.Contains("PAGTO PARCIAL 2", relatorio);
+                Assert.Contains("CAIXA INTERNO", relatorio);
+                Assert.DoesNotContain("4712", relatorio);
+                // Only the open title's 250 is owed: the paid title's balance is 0, and the open
+                // title counts once although it has a payment row.
+                Assert.Contains(string.Format("<dd>{0:N}</dd>", 250m), relatorio);
+                // The advance the customer holds, and the cheques not yet settled: 80 overdue, 120
+                // still to fall due, the settled one left out.
+                Assert.Contains("ADT-77", relatorio);
+                Assert.Contains(string.Format("<td>{0}</td><td>{1}</td><td>{2}</td><td>{3}</td>", 2, 80.0000m, 120.0000m, 200.0000m), relatorio);
+                Assert.DoesNotContain("999", relatorio);
+            }
+            finally
+            {
+                HttpContext.Current = null;
+            }
+        }
+
+        [Fact]
+        public void PosicaoFinanceiraSemTitulosNoFiltroAvisaQueNadaFoiEncontrado()
+        {
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                var filtros = new FiltrosPosicaoFinanceiraClientes { CodClientes = new List<int> { -5 }, Clientes = new List<string> { "NINGUEM" }, Tipo = 2 };
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new PosicaoFinanceiraClientes(null, db).Gerar(filtros));
+                Assert.Equal("Nenhum registro encontrado.", erro.Message);
+            }
+        }
+    }
+}
