@@ -1,5 +1,7 @@
 using System;
 using System.Collections.Generic;
+using System.Configuration;
+using System.Reflection;
 using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.IO;
@@ -8,6 +10,9 @@ using System.Text;
 using System.Text.RegularExpressions;
 using System.Web;
 using System.Web.SessionState;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Relatorios.Financeiro.PosicaoFinanceiraClientes;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -19,8 +24,8 @@ using Xunit;
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
-    /// The customers' financial position report built from its filter on the context over the SQL
-    /// Server stand-in.
+    /// The customers' financial position report built from its filter, and a customers' sheet
+    /// imported by the data importer, on the context over the SQL Server stand-in.
     /// </summary>
     public class Financeiro2Tests : IClassFixture<SqlServerStub>
     {
@@ -38,7 +43,8 @@ namespace Jalritor.ERP.Dominio.Tests
             using (var db = Abrir())
                 CriarTabelas(db, "TAB_Empresas", "TAB_Clientes", "TAB_Bancos", "TAB_NaturezaOperacao", "TAB_Notas", "TAB_NotasReferenciadas", "TAB_NotasCentrosCusto",
                     "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosPagamentos", "TAB_FinanceiroTitulosSituacao", "TAB_Cheques",
-                    "TAB_UsuariosEmpresas", "TAB_UsuariosGruposUsuarios", "TAB_UsuariosNaturezaOperacao");
+                    "TAB_UsuariosEmpresas", "TAB_UsuariosGruposUsuarios", "TAB_UsuariosNaturezaOperacao",
+                    "TAB_Usuarios", "TAB_Cidades", "TAB_ClientesInscricoes", "TAB_ClientesAreas");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -169,6 +175,95 @@ namespace Jalritor.ERP.Dominio.Tests
                 var filtros = new FiltrosPosicaoFinanceiraClientes { CodClientes = new List<int> { -5 }, Clientes = new List<string> { "NINGUEM" }, Tipo = 2 };
                 var erro = Assert.Throws<RegraDeNegocioException>(() => new PosicaoFinanceiraClientes(null, db).Gerar(filtros));
                 Assert.Equal("Nenhum registro encontrado.", erro.Message);
+            }
+        }
+    
+        /// <summary>
+        /// The importer opens its own contexts: on the connection string named DataBaseEntities
+        /// (the web host's Web.config holds it) and, for the audit, on the server the conn.xml
+        /// beside the program names. Both point at the stand-in while the test runs; the returned
+        /// action puts things back.
+        /// </summary>
+        private Action ConexaoDoImportador()
+        {
+            var conexoes = ConfigurationManager.ConnectionStrings;
+            for (var tipo = conexoes.GetType(); tipo != null; tipo = tipo.BaseType)
+                foreach (var campo in tipo.GetFields(BindingFlags.Instance | BindingFlags.NonPublic).Where(c => c.FieldType == typeof(bool) && c.Name.IndexOf("readonly", StringComparison.OrdinalIgnoreCase) >= 0))
+                    campo.SetValue(conexoes, false);
+            conexoes.Remove("DataBaseEntities");
+            conexoes.Add(new ConnectionStringSettings("DataBaseEntities", _servidor.ConnectionString("ERP"), "System.Data.SqlClient"));
+            // Entity Framework keeps the connection strings it read at its start: it is handed
+            // the collection with this one.
+            var appConfig = typeof(System.Data.Entity.DbContext).Assembly.GetType("System.Data.Entity.Internal.AppConfig");
+            var padrao = appConfig.GetField("_defaultInstance", BindingFlags.Static | BindingFlags.NonPublic);
+            object anterior = padrao.GetValue(null);
+            padrao.SetValue(null, Activator.CreateInstance(appConfig, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public, null, new object[] { conexoes }, null));
+
+            var conn = new Jalritor.Util.Conn.Connection { Server = "127.0.0.1," + _servidor.Port, User = "sa", Password = "x" };
+            conn.DataBase.Add(new Jalritor.Util.Conn.DataBase { DataBaseName = "ERP" });
+            conn.Write();
+            return () =>
+            {
+                File.Delete(conn.CaminhoArquivoConn);
+                conexoes.Remove("DataBaseEntities");
+                padrao.SetValue(null, anterior);
+            };
+        }
+
+        [Fact]
+        public void InscricoesDosClientesImportadasDaPlanilhaERecusadaADeClienteDesconhecido()
+        {
+            int codCliente;
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("DELETE FROM TAB_ClientesInscricoes");
+                var usuario = new TAB_Usuarios();
+                var cliente = new TAB_Clientes { Descricao = "FAZENDA SANTA LUZIA", CPF = "52998224725" };
+                var cidade = new TAB_Cidades { Descricao = "CRUZ ALTA", CodCidadeIBGE = 4306106 };
+                db.Set<TAB_Usuarios>().Add(usuario);
+                db.Set<TAB_Clientes>().Add(cliente);
+                db.Set<TAB_Cidades>().Add(cidade);
+                db.SaveChanges();
+                codCliente = cliente.Cod;
+                HttpContext.Current = null;
+                ContextoWeb();
+                HttpContext.Current.Items[DataBaseEntities.ChaveUsuarioApi] = usuario.Cod;
+
+                string pasta = HttpContext.Current.Server.MapPath("~/Arquivos/Temp/");
+                Directory.CreateDirectory(pasta);
+                File.WriteAllLines(Path.Combine(pasta, "Planilha_ClientesInscricoes_" + usuario.Cod + ".csv"), new[]
+                {
+                    "Código;CPF/CNPJ;Inscrição Estadual;Descrição;Endereço;Número;Complemento;Bairro;IBGE;Cidade;CEP;CAEPF;Liminar;Funrural;Inativo",
+                    ";529.982.247-25;1790012345;SEDE;ESTRADA GERAL;km 12;;INTERIOR;4306106;;98.005-000;;;1;0",
+                    ";111.444.777-35;1790099999;OUTRA;RUA B;10;;CENTRO;4306106;;98005000;;;1;0"
+                }, Encoding.UTF8);
+            }
+
+            Action restaurar = ConexaoDoImportador();
+            try
+            {
+                var contexto = HttpContext.Current;
+                string guid = "importacao_inscricoes";
+                new ClientesInscricoes().ImportarArquivo(guid, Acao.Importar, contexto, Encoding.UTF8);
+
+                var status = ProgressBar.RetornaStatusProgresso(guid, contexto);
+                Assert.Equal("Inscrições importadas com sucesso!", status.Mensagem);
+                // The second row's customer is in no register: logged, and the import goes on.
+                Assert.Contains("Cliente não encontrado para o CPF/CNPJ 11144477735", status.Log.ToString());
+                using (var db = Abrir())
+                {
+                    var inscricao = db.TAB_ClientesInscricoes.Single();
+                    Assert.Equal(codCliente, inscricao.CodClientes);
+                    Assert.Equal("1790012345", inscricao.Inscricao);
+                    Assert.Equal("ESTRADA GERAL", inscricao.Endereco);
+                    Assert.Equal("98005000", inscricao.CEP);
+                    Assert.Equal(db.TAB_Cidades.Single(c => c.CodCidadeIBGE == 4306106).Cod, inscricao.CodCidades);
+                }
+            }
+            finally
+            {
+                restaurar();
+                HttpContext.Current = null;
             }
         }
     }
