@@ -92,7 +92,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
         public IntegraCom IntegraCom { get; set; }
         public int? CodFuncionarios { get; set; }
-        public OrigemCategorias? OrigemCategorias { get; set; }
         public bool? ImportarInformacoesClientesLetraMaiuscula { get; set; }
         public bool IntegrarPedidosPreVendaVendedorCliente { get; set; }
         public bool AtualizarDadosCadastroClienteIntegracaoPedido { get; set; }
