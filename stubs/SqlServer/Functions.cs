@@ -384,7 +384,7 @@ namespace SqlServerStandIn
                     decimal d = Values.ToDecimal(v is string str ? str.Trim().TrimStart('$') : v);
                     int scale = t.Name.EndsWith("money") ? 4 : t.Scale;
                     d = Math.Round(d, scale, MidpointRounding.AwayFromZero);
-                    if (t.IsExactNumeric && (t.Name == "decimal" || t.Name == "numeric"))
+                    if (t.IsExactNumeric && (t.Name == "decimal" || t.Name == "numeric") && t.Precision - t.Scale <= 28)
                     {
                         decimal limit = 1; for (int i = 0; i < t.Precision - t.Scale; i++) limit *= 10;
                         if (Math.Abs(d) >= limit) throw new TsqlException(8115, "Arithmetic overflow error converting " + (src?.Name ?? "numeric") + " to data type numeric.");
