@@ -1,7 +1,9 @@
 using System;
 using System.Data.SqlClient;
+using System.Text;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI.Registro1601.Entidades;
+using Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFiscalSaidasMS;
 using Jalritor.ERP.Dominio.Repositorio;
 using SqlServer.Tests;
 using Xunit;
@@ -24,6 +26,31 @@ namespace Jalritor.ERP.Dominio.Tests
                 master.Open();
                 new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
             }
+
+            using (var db = Abrir())
+            {
+                foreach (string tabela in new[]
+                {
+                    "TAB_Clientes (Cod int PRIMARY KEY, Descricao varchar(100) NULL, TipoPessoa bit NULL, CNPJ varchar(20) NULL, CPF varchar(20) NULL, CodCidades int NULL)",
+                    "TAB_Cidades (Cod int PRIMARY KEY, Estado varchar(2) NULL)",
+                    "TAB_BandeirasCartao (Cod int PRIMARY KEY, CodClientes int NULL)",
+                    "TAB_Bancos (Cod int PRIMARY KEY, IntermediadorPagamento int NULL)",
+                    "TAB_NaturezaOperacao (Cod int PRIMARY KEY, ListarRelatorioFiscalSaidasMS bit NULL, FinalidadeNFe tinyint NULL)",
+                    "TAB_Produtos (Cod int PRIMARY KEY, Descricao varchar(100) NULL)",
+                    "TAB_Notas (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodClientes int NOT NULL, CodNaturezaOperacao int NOT NULL DEFAULT 0, NumeroNota bigint NOT NULL, DataEmissao datetime NOT NULL, Situacao varchar(1) NULL, Tipo bit NULL)",
+                    "TAB_NotasItens (Cod int PRIMARY KEY, CodNotas int NOT NULL, CodProdutos int NOT NULL, CFOP varchar(5) NULL, QuantidadeLiquida decimal(19,4) NOT NULL, ValorUnitario money NULL, ValorTotal money NULL, ValorFUNDERSUL decimal(15,2) NULL, ValorFUNDEMS decimal(15,2) NULL, ValorBase money NULL, ValorICM money NULL, SituacaoTributaria varchar(3) NULL)",
+                    "TAB_ContabilidadePlanoContas (Cod int PRIMARY KEY, IncluirCalculoPDAGROMS bit NULL)",
+                    "TAB_ConhecimentosTransporte (Cod int PRIMARY KEY)",
+                    "TAB_ConhecimentosTransporteOS (Cod int PRIMARY KEY)",
+                    "TAB_FinanceiroTitulos (Cod int PRIMARY KEY, CodEmpresas int NULL, CodClientes int NULL, CodNotas int NULL, CodConhecimentosTransporte int NULL, CodConhecimentosTransporteOS int NULL, CodBandeirasCartao int NULL, CodPlanoContas int NULL, Tipo varchar(1) NULL, DataEmissao datetime NULL, Valor money NULL)",
+                    "TAB_FinanceiroRecibosPagamentosCartao (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodClientes int NOT NULL, CodBandeirasCartao int NULL, Valor decimal(19,4) NOT NULL, DataVencimento datetime NULL, TEFDataTransacao datetime NULL)",
+                    "TAB_FinanceiroBancosCaixa (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodBancos int NULL, Data datetime NULL, Tipo bit NULL, Historico varchar(100) NULL, CodFinanceiroTitulosPagamentos int NULL, CodNotas int NULL, Valor money NULL)",
+                })
+                {
+                    string nome = tabela.Substring(0, tabela.IndexOf(' '));
+                    db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + nome + "') IS NULL CREATE TABLE " + tabela);
+                }
+            }
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -33,15 +60,6 @@ namespace Jalritor.ERP.Dominio.Tests
         {
             using (var db = Abrir())
             {
-                db.Database.ExecuteSqlCommand("CREATE TABLE TAB_Clientes (Cod int PRIMARY KEY, Descricao varchar(100) NULL)");
-                db.Database.ExecuteSqlCommand("CREATE TABLE TAB_BandeirasCartao (Cod int PRIMARY KEY, CodClientes int NULL)");
-                db.Database.ExecuteSqlCommand("CREATE TABLE TAB_Bancos (Cod int PRIMARY KEY, IntermediadorPagamento int NULL)");
-                db.Database.ExecuteSqlCommand("CREATE TABLE TAB_Notas (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodClientes int NOT NULL, NumeroNota bigint NOT NULL, DataEmissao datetime NOT NULL, Situacao varchar(1) NULL, Tipo bit NULL)");
-                db.Database.ExecuteSqlCommand("CREATE TABLE TAB_ConhecimentosTransporte (Cod int PRIMARY KEY)");
-                db.Database.ExecuteSqlCommand("CREATE TABLE TAB_ConhecimentosTransporteOS (Cod int PRIMARY KEY)");
-                db.Database.ExecuteSqlCommand("CREATE TABLE TAB_FinanceiroTitulos (Cod int PRIMARY KEY, CodEmpresas int NULL, CodClientes int NULL, CodNotas int NULL, CodConhecimentosTransporte int NULL, CodConhecimentosTransporteOS int NULL, CodBandeirasCartao int NULL, Tipo varchar(1) NULL, DataEmissao datetime NULL, Valor money NULL)");
-                db.Database.ExecuteSqlCommand("CREATE TABLE TAB_FinanceiroRecibosPagamentosCartao (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodClientes int NOT NULL, CodBandeirasCartao int NULL, Valor decimal(19,4) NOT NULL, DataVencimento datetime NULL, TEFDataTransacao datetime NULL)");
-                db.Database.ExecuteSqlCommand("CREATE TABLE TAB_FinanceiroBancosCaixa (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodBancos int NULL, Data datetime NULL, Tipo bit NULL, Historico varchar(100) NULL, CodFinanceiroTitulosPagamentos int NULL, CodNotas int NULL, Valor money NULL)");
 
                 db.Database.ExecuteSqlCommand("INSERT INTO TAB_Clientes (Cod, Descricao) VALUES (10, 'Mercado Central'), (20, 'Credenciadora')");
                 db.Database.ExecuteSqlCommand("INSERT INTO TAB_BandeirasCartao (Cod, CodClientes) VALUES (5, 20)");
@@ -72,6 +90,40 @@ namespace Jalritor.ERP.Dominio.Tests
                 var semInstituicao = registros.Single(r => r.CodClientesPagamento == 0);
                 Assert.Equal(25m, semInstituicao.ValorTotalOutros);
             }
+        }
+            [Fact]
+        public void RelatorioFiscalSaidasMSApuraOIcmsLiquidoComOsCreditosDoPeriodo()
+        {
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Cidades (Cod, Estado) VALUES (1, 'MS')");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Clientes (Cod, Descricao, TipoPessoa, CNPJ, CodCidades) VALUES (30, 'Fazenda Nova', 1, '12345678000195', 1)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Produtos (Cod, Descricao) VALUES (40, 'SOJA EM GRAOS')");
+                // A listed sale, a listed return (NF-e purpose 4) and a nature left out of the report.
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_NaturezaOperacao (Cod, ListarRelatorioFiscalSaidasMS, FinalidadeNFe) VALUES (50, 1, 1), (51, 1, 4), (52, 0, 1)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Notas (Cod, CodEmpresas, CodClientes, CodNaturezaOperacao, NumeroNota, DataEmissao, Situacao, Tipo) VALUES " +
+                    "(200, 2, 30, 50, 900, '2024-05-05', 'N', 1), (201, 2, 30, 51, 901, '2024-05-20', 'N', 0), (202, 2, 30, 52, 902, '2024-05-21', 'N', 1)");
+                // Full base (CST 00), reduced base (CST 20), the return's full base, and the unlisted note's item.
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_NotasItens (Cod, CodNotas, CodProdutos, CFOP, QuantidadeLiquida, ValorUnitario, ValorTotal, ValorBase, ValorICM, SituacaoTributaria) VALUES " +
+                    "(300, 200, 40, '5101', 100, 80, 8000, 8000, 1000, '000'), (301, 200, 40, '5101', 50, 80, 4000, 4000, 500, '020'), " +
+                    "(302, 201, 40, '1201', 10, 80, 800, 800, 100, '000'), (303, 202, 40, '5101', 10, 80, 800, 800, 999, '000')");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_ContabilidadePlanoContas (Cod, IncluirCalculoPDAGROMS) VALUES (60, 1)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_FinanceiroTitulos (Cod, CodEmpresas, CodClientes, CodPlanoContas, Tipo, DataEmissao, Valor) VALUES (400, 2, 30, 60, 'R', '2024-05-10', 50)");
+            }
+
+            string relatorio;
+            using (var db = Abrir())
+            {
+                var filtros = new FiltrosRelatorioFiscalSaidasMS { CodEmpresas = 2, Empresa = "2", DataInicial = new DateTime(2024, 5, 1), DataFinal = new DateTime(2024, 5, 31), ModoImpressao = Jalritor.Util.ModoImpressao.WORD };
+                relatorio = Encoding.UTF8.GetString(new RelatorioFiscalSaidasMS(null, db).GerarBytes(filtros));
+            }
+
+            Assert.Contains("<td>901</td>", relatorio);
+            Assert.DoesNotContain("<td>902</td>", relatorio);
+            // ICMS of 1,500 on sales less 100 on the return, less the net presumed credit (30% of the
+            // full-base ICMS: 300 - 30), the granted credit (15% of the reduced-base ICMS: 75) and the
+            // PDAGRO credit (50).
+            Assert.Contains(string.Format("RECOLHER:</td><td>0</td><td>0</td><td>{0}</td>", 1005.0000m), relatorio);
         }
     }
 }

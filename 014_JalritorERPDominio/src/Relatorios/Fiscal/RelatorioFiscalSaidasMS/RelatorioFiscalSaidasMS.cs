@@ -13,10 +13,6 @@ using System.Data.Entity;
 using System.Linq;
 using System.Web.UI;
 
-using static Jalritor.ERP.Dominio.Repositorio.SpSelect;
-using static Jalritor.ERP.Dominio.Repositorio.Funcoes;
-using static Jalritor.ERP.Dominio.Repositorio.TableFunctions;
-using static Jalritor.ERP.Dominio.Repositorio.EnumGeral;
 using static Evvavex.Util.ReflectionHelper;
 using static Evvavex.Util.FormatHelper;
 using static Evvavex.Util.ConversorHelper;
@@ -123,7 +119,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFiscalSaidasMS
         void CarregarDados()
         {
             listFiltro.Add(new Filtro("Empresa:", filtros.Empresa));
-            listFiltro.Add(new Filtro("Período:", $"{Data(filtros.DataInicial)} - {Data(filtros.DataFinal)}"));
+            listFiltro.Add(new Filtro("Período:", $"{Evvavex.Util.FormatHelper.Data(filtros.DataInicial)} - {Evvavex.Util.FormatHelper.Data(filtros.DataFinal)}"));
 
             // A product row is added only when a product was chosen.
             if (filtros.CodProdutos > 0)
@@ -165,9 +161,9 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFiscalSaidasMS
         void CarregarDadosResumoICMS()
         {
             List<MV_ResumoICMS> list = new List<MV_ResumoICMS>();
-            // ValorNormal lines take no credit and are left out. Every remaining line that is not
+            // Lines without ICMS take no credit and are left out. Every remaining line that is not
             // BaseCheia is counted under the granted-credit heading.
-            List<MV_Movimento> movimento = listMovimento.Where(x => x.TipoBaseCalculo != TipoBaseCalculo.ValorNormal).ToList();
+            List<MV_Movimento> movimento = listMovimento.Where(x => x.TipoBaseCalculo != TipoBaseCalculo.SemICMS).ToList();
 
             foreach (MV_Movimento mov in movimento)
             {

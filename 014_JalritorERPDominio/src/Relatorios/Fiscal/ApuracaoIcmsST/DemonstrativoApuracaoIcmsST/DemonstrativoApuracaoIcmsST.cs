@@ -103,7 +103,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoApu
             listFiltro.Add(new Filtro("Empresa:", filtros.Empresa));
             listFiltro.Add(new Filtro("Período:",
                 string.Format("{0} - {1}",
-                    DatasHelper.RetornaMesPorExtenso(
+                    DateHelper.ObterNomeMes(
                         ConversorHelper.Int(filtros.AnoMes.ToString().Substring(4)), false),
                     filtros.AnoMes.ToString().Substring(0, 4))));
 
