@@ -2,6 +2,7 @@ using Evvavex.Util;
 using Newtonsoft.Json;
 using Jalritor.ERP.Dominio.ApiControllers.AzureDevops.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.ConfiguracoesSprints.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAzureDevops.WorkItems;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas.Entidades;
