@@ -83,6 +83,21 @@ namespace Jalritor.ERP.Dominio.Tests
             return itens;
         }
 
+        /// <summary>
+        /// A request of the site sets the web configuration in the place of the program's (whose
+        /// appSettings later tests read): the returned action puts the program's back.
+        /// </summary>
+        private static Action GuardaConfiguracao()
+        {
+            var campos = typeof(ConfigurationManager).GetFields(BindingFlags.Static | BindingFlags.NonPublic | BindingFlags.Public)
+                .Where(c => !c.IsLiteral && !c.IsInitOnly).ToDictionary(c => c, c => c.GetValue(null));
+            return () =>
+            {
+                foreach (var campo in campos)
+                    campo.Key.SetValue(null, campo.Value);
+            };
+        }
+
         [Fact]
         public void PosicaoFinanceiraDoClienteTrazTitulosPagamentosAdiantamentosECheques()
         {
@@ -127,6 +142,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.SaveChanges();
             }
 
+            var configuracao = GuardaConfiguracao();
             var sessao = ContextoWeb();
             try
             {
@@ -163,6 +179,7 @@ namespace Jalritor.ERP.Dominio.Tests
             finally
             {
                 HttpContext.Current = null;
+                configuracao();
             }
         }
 
@@ -213,6 +230,7 @@ namespace Jalritor.ERP.Dominio.Tests
         [Fact]
         public void InscricoesDosClientesImportadasDaPlanilhaERecusadaADeClienteDesconhecido()
         {
+            var configuracao = GuardaConfiguracao();
             int codCliente;
             using (var db = Abrir())
             {
@@ -264,6 +282,7 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 restaurar();
                 HttpContext.Current = null;
+                configuracao();
             }
         }
     }
