@@ -71,6 +71,38 @@ namespace Jalritor.ERP.Web.Tests
         }
 
         [Fact]
+        public void Mobile_MenuAccess_OnlyTheEntriesTheUserHolds()
+        {
+            var permitido = Enviar(HttpMethod.Get, "api/VerificaPermissoesMenuMobile?codigoMenu=370", BancoERP.TokenMobile);
+            var negado = Enviar(HttpMethod.Get, "api/VerificaPermissoesMenuMobile?codigoMenu=371", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.OK, permitido.StatusCode);
+            Assert.True(JToken.Parse(Corpo(permitido)).Value<bool>());
+            Assert.False(JToken.Parse(Corpo(negado)).Value<bool>());
+        }
+
+        [Fact]
+        public void Mobile_Orders_OfTheWindowWithTheirItems()
+        {
+            var r = Enviar(HttpMethod.Get, "api/v3/PedidosMobile?diaInicio=3&diaFim=0", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var pedido = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal(501, (int)pedido["Numero"]);
+            var item = Assert.Single((JArray)pedido["Itens"]);
+            Assert.Equal(18m, (decimal)item["ValorTotal"]);
+        }
+
+        [Fact]
+        public void Mobile_Orders_WithoutDaysOfPermanence_IsRefused()
+        {
+            var r = Enviar(HttpMethod.Get, "api/v3/PedidosMobile?diasPermanencia=0", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Contains("Dias de permanência dos dados não informado ou inválido (0)", Corpo(r));
+        }
+
+        [Fact]
         public void Calterio_DavPrint_ConfirmedOnlyOnce()
         {
             string url = "api/Calterio/DAVs/Impressao?codEmpresa=" + BancoERP.CodEmpresa + "&codigoDAV=" + BancoERP.CodDavOS
@@ -118,6 +150,37 @@ namespace Jalritor.ERP.Web.Tests
             // The check runs inside the action's try, whose catch answers every exception as a
             // server error
             Assert.Equal(HttpStatusCode.InternalServerError, r.StatusCode);
+        }
+
+        [Fact]
+        public void WhatsappTemplate_TokenOfAnotherApi_IsRefused()
+        {
+            var corpo = new JObject { ["CodTemplatesMensagens"] = 1, ["CodConfiguradorProvedores"] = 1, ["TelefoneDestinatario"] = "5554999990000", ["Componentes"] = new JObject() };
+
+            var r = Enviar(HttpMethod.Post, "api/mensagens/whatsapp/mensagem", BancoERP.TokenMobile, corpo);
+
+            // The check runs inside the action's try, whose last catch answers every exception,
+            // the check's refusal included, as a bad request
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+        }
+
+        [Fact]
+        public void PortalCliente_StoreCategories_TheStoresOwn()
+        {
+            var r = Enviar(HttpMethod.Get, "api/CategoriasEcommercePortalCliente?codEcommerce=" + BancoERP.CodECommerce, BancoERP.TokenPortalCliente);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var categoria = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal("Sementes", (string)categoria["Descricao"]);
+        }
+
+        [Fact]
+        public void PortalCliente_CategoriesOfAnUnknownStore_AreRefused()
+        {
+            var r = Enviar(HttpMethod.Get, "api/CategoriasEcommercePortalCliente?codEcommerce=999", BancoERP.TokenPortalCliente);
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Contains("E-commerce não encontrado!", Corpo(r));
         }
 
         [Fact]
