@@ -185,6 +185,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_ECommerce));
                 TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_Empresas));
                 TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_ConfiguradorGeral));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_ProdutosECommerce));
             }
         }
 
@@ -275,6 +276,40 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 ouvinte.Close();
             }
+        }
+
+        [Fact]
+        public void AnuncioDeProdutoLigadoDuasVezesALojaDoMercadoLivreNaoMudaDeStatus()
+        {
+            using (var db = Abrir())
+            {
+                var empresa = new Repositorio.ModelERP.TAB_Empresas { Descricao = "Loja Norte", Ativo = true };
+                db.TAB_Empresas.Add(empresa);
+                db.SaveChanges();
+                var loja = new Repositorio.ModelERP.TAB_ECommerce
+                {
+                    CodEmpresas = empresa.Cod,
+                    Descricao = "Mercado Livre",
+                    Tipo = Repositorio.ModelERP.TipoECommerce.MercadoLivre,
+                    AppIDMercadoLivre = "app-1",
+                    ClientSecretMercadoLivre = "cs-ml",
+                    UrlRedirecionamentoMercadoLivre = "http://127.0.0.1/retorno",
+                    AccessTokenMercadoLivre = "at-ml",
+                    RefreshTokenMercadoLivre = "rt-ml"
+                };
+                db.TAB_ECommerce.Add(loja);
+                db.SaveChanges();
+                var primeiro = new Repositorio.ModelERP.TAB_ProdutosECommerce { CodECommerce = loja.Cod, CodProdutos = 77, StatusAnuncioIntegracao = "active" };
+                db.TAB_ProdutosECommerce.Add(primeiro);
+                db.TAB_ProdutosECommerce.Add(new Repositorio.ModelERP.TAB_ProdutosECommerce { CodECommerce = loja.Cod, CodProdutos = 77, StatusAnuncioIntegracao = "active" });
+                db.SaveChanges();
+
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new RegrasDeNegocio.IntegracaoEcommerces.Produtos.AlterarStatusAnuncio(db).Alterar(loja.Cod, primeiro.Cod, "MLB123", "paused", 77));
+                Assert.Contains("mais de um produto do ML", erro.Message);
+            }
+
+            using (var db = Abrir())
+                Assert.All(db.TAB_ProdutosECommerce.Where(p => p.CodProdutos == 77).ToList(), p => Assert.Equal("active", p.StatusAnuncioIntegracao));
         }
 
         [Fact]

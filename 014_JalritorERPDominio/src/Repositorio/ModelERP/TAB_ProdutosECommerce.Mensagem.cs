@@ -1,5 +1,5 @@
 // Members of TAB_ProdutosECommerce that the store integrations read (the store-specific fields of a
-// product's link: its categories there, ad type and category attributes), written from those users with
+// product's link: its categories there, ad type, category attributes and ad status), written from those users with
 // the types of 018's store product; the map leaves them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
@@ -8,5 +8,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public string CodigoCategoriasIntegracao { get; set; }
 		public string TipoAnuncioIntegracao { get; set; }
 		public string JsonAtributosCategoria { get; set; }
+		public string StatusAnuncioIntegracao { get; set; }
 	}
 }
