@@ -1,0 +1,112 @@
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.Text;
+using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.Relatorios.Graos.ContratosComissaoCorretora;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// Reports brought in by the second reports pass, built from their filters on the context over
+    /// the SQL Server stand-in.
+    /// </summary>
+    public class Relatorios2Tests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public Relatorios2Tests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+                CriarTabelas(db, "TAB_Produtos", "TAB_Clientes", "TAB_NaturezaOperacao", "TAB_Notas", "TAB_NotasItens", "TAB_ContratosGraos",
+                    "TAB_ContratosGraosCPR", "TAB_ContratosGraosCPRBaixas", "TAB_UsuariosEmpresas", "TAB_UsuariosGruposUsuarios");
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        /// <summary>
+        /// Creates the tables as the model describes them (the model's own CREATE TABLE script),
+        /// leaving out the keys between tables.
+        /// </summary>
+        private static void CriarTabelas(DataBaseEntities db, params string[] tabelas)
+        {
+            string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+            foreach (string tabela in tabelas)
+            {
+                var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                Assert.True(criar.Success, tabela);
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+            }
+        }
+
+        [Fact]
+        public void ComissaoDaCorretoraContaEntregasMenosDevolucoesSemOFaturamentoFuturo()
+        {
+            int codCorretora;
+            using (var db = Abrir())
+            {
+                var produto = new TAB_Produtos { Descricao = "MILHO EM GRAOS", PesoSaco = 60m };
+                var comprador = new TAB_Clientes { Descricao = "CEREALISTA NORTE" };
+                var corretora = new TAB_Clientes { Descricao = "CORRETORA PLANALTO" };
+                var remessa = new TAB_NaturezaOperacao { Descricao = "REMESSA VENDA ENTREGA FUTURA", RemessaEntregaFutura = true };
+                var devolucao = new TAB_NaturezaOperacao { Descricao = "DEVOLUCAO DE VENDA", DevolucaoNotaOrigem = true };
+                var faturamento = new TAB_NaturezaOperacao { Descricao = "VENDA ENTREGA FUTURA", VendaEntregaFutura = true };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.Set<TAB_Clientes>().Add(comprador);
+                db.Set<TAB_Clientes>().Add(corretora);
+                db.Set<TAB_NaturezaOperacao>().AddRange(new[] { remessa, devolucao, faturamento });
+                db.Set<TAB_UsuariosEmpresas>().Add(new TAB_UsuariosEmpresas { CodUsuarios = 1, CodEmpresas = 1 });
+                db.SaveChanges();
+                codCorretora = corretora.Cod;
+
+                // Commission by value (type 0), 2% of the value without ICMS.
+                var contrato = new TAB_ContratosGraos { CodEmpresas = 1, CodClientes = comprador.Cod, CodClientesCorretora = corretora.Cod, CodProdutos = produto.Cod, Numero = "CV-501",
+                    Data = new DateTime(2026, 3, 2), Quantidade = 60000m, ValorUnitario = 10m, TipoComissaoCorretora = 0, ComissaoCorretora = 2m };
+                db.Set<TAB_ContratosGraos>().Add(contrato);
+                db.SaveChanges();
+
+                void Nota(TAB_NaturezaOperacao natureza, long numero, string situacao, decimal quantidade, decimal valor, decimal icms)
+                {
+                    var nota = new TAB_Notas { CodEmpresas = 1, CodClientes = comprador.Cod, CodNaturezaOperacao = natureza.Cod, NumeroNota = numero, DataEmissao = new DateTime(2026, 3, 10), Situacao = situacao };
+                    db.Set<TAB_Notas>().Add(nota);
+                    db.SaveChanges();
+                    db.Set<TAB_NotasItens>().Add(new TAB_NotasItens { CodNotas = nota.Cod, CodProdutos = produto.Cod, CodContratosGraos = contrato.Cod, QuantidadeLiquida = quantidade, ValorTotal = valor, ValorICM = icms });
+                    db.SaveChanges();
+                }
+
+                Nota(remessa, 7001, "N", 60000m, 10000m, 1200m);
+                Nota(devolucao, 7002, "N", 6000m, 1000m, 120m);
+                Nota(faturamento, 7003, "N", 60000m, 10000m, 1200m);
+                Nota(remessa, 7004, "C", 30000m, 5000m, 600m);
+            }
+
+            string relatorio;
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                var filtros = new FiltrosContratosComissaoCorretora { CodEmpresas = new List<int>(), Empresas = new List<string>(), CodClientesCorretora = codCorretora, ClienteCorretora = "CORRETORA PLANALTO",
+                    TipoContrato = "V", TipoAnalise = TipoAnalise.Corretora, ModoImpressao = Jalritor.Util.ModoImpressao.WORD };
+                relatorio = Encoding.UTF8.GetString(new ContratosComissaoCorretora(null, db).GerarBytes(filtros));
+            }
+
+            Assert.Contains("CV-501", relatorio);
+            Assert.Contains("CORRETORA PLANALTO", relatorio);
+            // 60,000 kg delivered less 6,000 returned; the future-delivery billing and the cancelled
+            // note count nothing. Value 8,800 - 880 without ICMS, commission 176 - 17.60.
+            Assert.Contains(string.Format("<td>60000</td><td>54000</td><td>6000</td><td>{0}</td><td>{1}</td>", 7920.0000m, 158.40m), relatorio);
+        }
+    }
+}
