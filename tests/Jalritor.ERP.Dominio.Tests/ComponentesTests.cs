@@ -302,6 +302,7 @@ namespace Jalritor.ERP.Dominio.Tests
         [Fact]
         public void GridExportadoParaExcelComSeusCabecalhosELinhas()
         {
+            var configuracao = SistemaDeConfiguracao?.GetValue(null);
             var saida = ContextoWeb();
             try
             {
@@ -327,13 +328,14 @@ namespace Jalritor.ERP.Dominio.Tests
             }
             finally
             {
-                HttpContext.Current = null;
+                FecharContextoWeb(configuracao);
             }
         }
 
         [Fact]
         public void ArvoreAnaliticaExportadaParaExcel()
         {
+            var configuracao = SistemaDeConfiguracao?.GetValue(null);
             var saida = ContextoWeb();
             try
             {
@@ -353,8 +355,19 @@ namespace Jalritor.ERP.Dominio.Tests
             }
             finally
             {
-                HttpContext.Current = null;
+                FecharContextoWeb(configuracao);
             }
+        }
+
+        // Once a page exists, the run's settings are read from the web application; the tests that
+        // make one put the run's own back afterwards.
+        private static readonly System.Reflection.FieldInfo SistemaDeConfiguracao =
+            typeof(System.Configuration.ConfigurationManager).GetField("configSystem", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic);
+
+        private static void FecharContextoWeb(object configuracao)
+        {
+            HttpContext.Current = null;
+            SistemaDeConfiguracao?.SetValue(null, configuracao);
         }
 
         /// <summary>
