@@ -8,7 +8,13 @@ using System.Linq;
 using System.Net;
 using System.Text;
 using System.Threading.Tasks;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates.Componentes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.ConfiguracoesEnvioMensagem.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Nota.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
@@ -176,9 +182,9 @@ namespace Jalritor.ERP.Dominio.Tests
             }
             using (var db = Abrir())
             {
-                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_ECommerce));
-                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_Empresas));
-                CriarTabela(db, typeof(Repositorio.ModelERP.TAB_ConfiguradorGeral));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_ECommerce));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_Empresas));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_ConfiguradorGeral));
             }
         }
 
@@ -303,12 +309,264 @@ namespace Jalritor.ERP.Dominio.Tests
                 ouvinte.Close();
             }
         }
+    }
 
+    /// <summary>
+    /// WhatsApp message templates imported from the provider and offered to the sending setup
+    /// only while active.
+    /// </summary>
+    public class TemplatesMensagemTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public TemplatesMensagemTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_TemplatesMensagens));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_TemplatesMensagensComponentes));
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        private static MV_TemplatesMensagens Template(string nome, StatusTemplate status, int codProvedor = 3) => new MV_TemplatesMensagens
+        {
+            CodConfiguradorProvedores = codProvedor,
+            Nome = nome,
+            Descricao = "Aviso de " + nome,
+            Corpo = "Olá {{1}}, seu pedido foi enviado.",
+            Categoria = CategoriaTemplate.Utility,
+            Status = status,
+            IDTemplateWhatsapp = "wa-" + nome,
+            Componentes = new List<MV_ComponenteTemplate> { new MV_ComponenteTemplate { Nome = "{{1}}", Valor = "Maria", TipoComponente = TipoComponenteTemplate.Variavel } }
+        };
+
+        [Fact]
+        public void SoTemplatesAtivosDoProvedorVaoParaOEnvio()
+        {
+            using (var db = Abrir())
+            {
+                var gravar = new GravarTemplate(db);
+                gravar.Gravar(Template("pedido_enviado", StatusTemplate.AtivoAltaQualidade), true, true);
+                gravar.Gravar(Template("pedido_pausado", StatusTemplate.Pausado), true, true);
+                gravar.Gravar(Template("pedido_rejeitado", StatusTemplate.Rejeitado), true, true);
+                gravar.Gravar(Template("pedido_em_analise", StatusTemplate.EmAnalise), true, true);
+            }
+
+            using (var db = Abrir())
+            {
+                var combo = new ConsultarTemplates(db).ConsultarTemplatesProvedor(3).Select(t => t.Descricao).OrderBy(n => n).ToList();
+                Assert.Equal(new[] { "pedido_enviado", "pedido_pausado" }, combo);
+
+                var componente = db.TAB_TemplateMensagensComponentes.Single(c => c.TAB_TemplatesMensagens.Nome == "pedido_enviado");
+                Assert.Equal("Maria", componente.Valor);
+            }
+        }
+
+        [Fact]
+        public void TemplateComNomeRepetidoOuComEspacoERecusado()
+        {
+            using (var db = Abrir())
+            {
+                new GravarTemplate(db).Gravar(Template("boleto_gerado", StatusTemplate.AtivoQualidadePendente, 4), true, true);
+
+                var repetido = Assert.Throws<RegraDeNegocioException>(() => new GravarTemplate(db).Gravar(Template("boleto_gerado", StatusTemplate.AtivoQualidadePendente, 4), true, true));
+                Assert.Contains("Já existe um template cadastrado com o nome boleto_gerado", repetido.Message);
+
+                var comEspaco = Assert.Throws<RegraDeNegocioException>(() => new GravarTemplate(db).Gravar(Template("boleto vencido", StatusTemplate.AtivoQualidadePendente, 4), true, true));
+                Assert.Contains("não deve conter espaços", comEspaco.Message);
+            }
+        }
+    }
+
+    /// <summary>
+    /// Which document messages go out: the operation's "sends message" flag, and, for a setup
+    /// tied to a document status, only a document in that status whose status just changed.
+    /// </summary>
+    public class MensagemEspecificaTests
+    {
+        private static MV_ConfiguracaoEnvioMensagemProvedores Configuracao(int? codStatus) => new MV_ConfiguracaoEnvioMensagemProvedores
+        {
+            TipoProvedor = TipoProvedor.Zenvia,
+            TextoMensagem = "Seu pedido mudou de situação.",
+            CodStatusFinalidade = codStatus
+        };
+
+        private static RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Entidades.Pedido Pedido(bool? naturezaEnviaSMS) =>
+            new RegrasDeNegocio.EnvioMensagem.MensagensEspecificas.Entidades.Pedido { Cod = 10, CodClientes = 4, NaturezaEnviaSMS = naturezaEnviaSMS };
+
+        [Fact]
+        public void PedidoDeOperacaoQueEnviaRecebeOTextoConfigurado()
+        {
+            using (var db = ContextoSemServidor.Abrir())
+            {
+                var dados = new MV_MensagemEspecifica { Cod = 10, CodStatus = 2 };
+                var envio = new MensagemEspecifica(db).MontaDadosEnvioMensagem(Pedido(true), dados, Configuracao(null));
+
+                Assert.Equal("Seu pedido mudou de situação.", envio.ConteudoMensagem);
+                Assert.Null(new MensagemEspecifica(db).MontaDadosEnvioMensagem(Pedido(false), dados, Configuracao(null)));
+                Assert.Null(new MensagemEspecifica(db).MontaDadosEnvioMensagem(Pedido(null), dados, Configuracao(null)));
+            }
+        }
+
+        [Fact]
+        public void SetupDeUmStatusSoEnviaNaMudancaParaEle()
+        {
+            using (var db = ContextoSemServidor.Abrir())
+            {
+                var regra = new MensagemEspecifica(db);
+
+                Assert.NotNull(regra.MontaDadosEnvioMensagem(Pedido(true), new MV_MensagemEspecifica { CodStatus = 5, AlterouStatus = true, EditandoDocumento = true }, Configuracao(5)));
+                Assert.NotNull(regra.MontaDadosEnvioMensagem(Pedido(true), new MV_MensagemEspecifica { CodStatus = 5 }, Configuracao(5)));
+                Assert.Null(regra.MontaDadosEnvioMensagem(Pedido(true), new MV_MensagemEspecifica { CodStatus = 5, EditandoDocumento = true }, Configuracao(5)));
+                Assert.Null(regra.MontaDadosEnvioMensagem(Pedido(true), new MV_MensagemEspecifica { CodStatus = 4, AlterouStatus = true }, Configuracao(5)));
+            }
+        }
+    }
+
+    /// <summary>
+    /// Internal messages between users: each recipient gets it in the inbox and the sender keeps a
+    /// copy among the sent ones.
+    /// </summary>
+    public class MensagemInternaTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public MensagemInternaTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_Usuarios));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_Mensagens));
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        [Fact]
+        public void MensagemInternaChegaACadaDestinatarioEFicaNosEnviados()
+        {
+            using (var db = Abrir())
+                new RegrasDeNegocio.Mensagens.EnviarMensagem(db).Enviar(1, "Inventário", "Contagem do estoque na sexta.", new List<int> { 2, 3 }, new List<string>(), true, false);
+
+            using (var db = Abrir())
+            {
+                var recebidas = db.TAB_Mensagens.Where(m => m.TipoCaixaMensagem == Repositorio.ModelERP.TipoCaixaMensagem.CaixaEntrada).OrderBy(m => m.CodUsuariosDestinatario).ToList();
+                Assert.Equal(new int?[] { 2, 3 }, recebidas.Select(m => m.CodUsuariosDestinatario));
+                Assert.All(recebidas, m => Assert.Equal(1, m.CodUsuariosRemetente));
+                Assert.All(recebidas, m => Assert.False(m.Lida));
+                Assert.Equal(2, db.TAB_Mensagens.Count(m => m.TipoCaixaMensagem == Repositorio.ModelERP.TipoCaixaMensagem.Enviados && m.Assunto == "Inventário"));
+            }
+        }
+
+        [Fact]
+        public void MensagemSemFormaDeEnvioOuSemDestinatarioERecusada()
+        {
+            using (var db = Abrir())
+            {
+                var semForma = Assert.Throws<RegraDeNegocioException>(() => new RegrasDeNegocio.Mensagens.EnviarMensagem(db).Enviar(1, "", "texto", new List<int> { 2 }, new List<string>(), false, false));
+                Assert.Contains("Forma de envio não informada", semForma.Message);
+
+                var semDestinatario = Assert.Throws<RegraDeNegocioException>(() => new RegrasDeNegocio.Mensagens.EnviarMensagem(db).Enviar(1, "", "texto", new List<int>(), new List<string>(), true, false));
+                Assert.Contains("Destinatário não informado", semDestinatario.Message);
+
+                var emailInvalido = Assert.Throws<RegraDeNegocioException>(() => new RegrasDeNegocio.Mensagens.EnviarMensagem(db).Enviar(1, "", "texto", new List<int>(), new List<string> { "compras.empresa" }, false, true));
+                Assert.Contains("formato inválido", emailInvalido.Message);
+            }
+        }
+    }
+
+    /// <summary>
+    /// An order's message: the company's sending setup for orders, sent only when the order's
+    /// operation is marked to send messages.
+    /// </summary>
+    public class MensagemPedidoTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public MensagemPedidoTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                foreach (var tabela in new[] { typeof(Repositorio.ModelERP.TAB_Pedidos), typeof(Repositorio.ModelERP.TAB_NaturezaOperacao), typeof(Repositorio.ModelERP.TAB_Empresas),
+                                               typeof(Repositorio.ModelERP.TAB_Clientes), typeof(Repositorio.ModelERP.TAB_Funcionarios), typeof(Repositorio.ModelERP.TAB_ConfiguradorEnvioMensagem),
+                                               typeof(Repositorio.ModelERP.TAB_ConfiguradorProvedores) })
+                    TabelasDoModelo.Criar(db, tabela);
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        private static int Pedido(DataBaseEntities db, int cod, bool naturezaEnvia)
+        {
+            var natureza = new Repositorio.ModelERP.TAB_NaturezaOperacao { Descricao = naturezaEnvia ? "Venda" : "Remessa", EnviarSMS = naturezaEnvia };
+            db.TAB_NaturezaOperacao.Add(natureza);
+            db.SaveChanges();
+            var pedido = new Repositorio.ModelERP.TAB_Pedidos { Cod = cod, CodEmpresas = 1, CodNaturezaOperacao = natureza.Cod, Numero = 1500, Data = new DateTime(2024, 5, 2), ValorLiquido = 310.5m };
+            db.TAB_Pedidos.Add(pedido);
+            db.SaveChanges();
+            return pedido.Cod;
+        }
+
+        private static int Configuracao(DataBaseEntities db)
+        {
+            var provedor = new Repositorio.ModelERP.TAB_ConfiguradorProvedores { TipoProvedor = TipoProvedor.Zenvia, Descricao = "SMS", TipoAmbiente = Repositorio.ModelERP.TipoAmbienteProvedor.Producao };
+            db.TAB_ConfiguradorProvedores.Add(provedor);
+            db.SaveChanges();
+            var configuracao = new Repositorio.ModelERP.TAB_ConfiguradorEnvioMensagem { CodEmpresas = 1, CodConfiguradorProvedores = provedor.Cod, TipoConteudoMensagem = Repositorio.ModelERP.TipoConteudoMensagem.Pedido, TextoMensagem = "Recebemos seu pedido." };
+            db.TAB_ConfiguradorEnvioMensagem.Add(configuracao);
+            db.SaveChanges();
+            return configuracao.Cod;
+        }
+
+        [Fact]
+        public void PedidoDeOperacaoQueEnviaGanhaAMensagemDaConfiguracao()
+        {
+            using (var db = Abrir())
+            {
+                var codConfiguracao = Configuracao(db);
+                var codEnvia = Pedido(db, 501, true);
+                var codNaoEnvia = Pedido(db, 502, false);
+
+                var envio = new MensagemPedido(db).RetornaParametrosEnvioMensagem(new MV_MensagemEspecifica { Cod = codEnvia, CodEmpresas = 1, CodConfiguradorEnvioMensagem = codConfiguracao });
+                Assert.Equal("Recebemos seu pedido.", envio.ParametrosEnvioMensagem.ConteudoMensagem);
+                Assert.Equal(TipoProvedor.Zenvia, envio.EnvioMensagem.TipoProvedor);
+
+                var semEnvio = new MensagemPedido(db).RetornaParametrosEnvioMensagem(new MV_MensagemEspecifica { Cod = codNaoEnvia, CodEmpresas = 1, CodConfiguradorEnvioMensagem = codConfiguracao });
+                Assert.Null(semEnvio.ParametrosEnvioMensagem);
+            }
+        }
+    }
+
+    internal static class TabelasDoModelo
+    {
         /// <summary>
         /// Creates the table an entity is mapped to, with the columns, types and key the model gives
         /// it, when it does not exist yet.
         /// </summary>
-        private static void CriarTabela(DataBaseEntities db, Type entidade)
+        public static void Criar(DataBaseEntities db, Type entidade)
         {
             var metadados = ((IObjectContextAdapter)db).ObjectContext.MetadataWorkspace;
             var conjunto = metadados.GetItems<EntityContainer>(DataSpace.SSpace).Single().BaseEntitySets.OfType<EntitySet>()
