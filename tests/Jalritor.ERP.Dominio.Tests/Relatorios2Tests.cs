@@ -91,6 +91,15 @@ namespace Jalritor.ERP.Dominio.Tests
                 Nota(devolucao, 7002, "N", 6000m, 1000m, 120m);
                 Nota(faturamento, 7003, "N", 60000m, 10000m, 1200m);
                 Nota(remessa, 7004, "C", 30000m, 5000m, 600m);
+
+                // A purchase/CPR contract by quantity (1.5 a sack) written off by a billing
+                // authorisation.
+                var cpr = new TAB_ContratosGraosCPR { CodEmpresas = 1, CodClientes = comprador.Cod, CodClientesCorretora = corretora.Cod, CodProdutos = produto.Cod, Data = new DateTime(2026, 3, 3),
+                    Quantidade = 30000, ValorSaca = 100m, TipoComissaoCorretora = 1, ComissaoCorretora = 1.5m };
+                db.Set<TAB_ContratosGraosCPR>().Add(cpr);
+                db.SaveChanges();
+                db.Set<TAB_ContratosGraosCPRBaixas>().Add(new TAB_ContratosGraosCPRBaixas { CodContratosGraosCPR = cpr.Cod, CodAutorizacaoFaturamentoNew = 1, Quantidade = 6000, DataCriacao = new DateTime(2026, 3, 12) });
+                db.SaveChanges();
             }
 
             string relatorio;
@@ -98,7 +107,7 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
                 var filtros = new FiltrosContratosComissaoCorretora { CodEmpresas = new List<int>(), Empresas = new List<string>(), CodClientesCorretora = codCorretora, ClienteCorretora = "CORRETORA PLANALTO",
-                    TipoContrato = "V", TipoAnalise = TipoAnalise.Corretora, ModoImpressao = Jalritor.Util.ModoImpressao.WORD };
+                    TipoContrato = "T", TipoAnalise = TipoAnalise.Corretora, ModoImpressao = Jalritor.Util.ModoImpressao.WORD };
                 relatorio = Encoding.UTF8.GetString(new ContratosComissaoCorretora(null, db).GerarBytes(filtros));
             }
 
@@ -107,6 +116,8 @@ namespace Jalritor.ERP.Dominio.Tests
             // 60,000 kg delivered less 6,000 returned; the future-delivery billing and the cancelled
             // note count nothing. Value 8,800 - 880 without ICMS, commission 176 - 17.60.
             Assert.Contains(string.Format("<td>60000</td><td>54000</td><td>6000</td><td>{0}</td><td>{1}</td>", 7920.0000m, 158.40m), relatorio);
+            // 6,000 kg of the CPR: 100 sacks at 100, commission 100 sacks x 1.5.
+            Assert.Contains(string.Format("<td>30000</td><td>6000</td><td>24000</td><td>{0}</td><td>{1}</td>", 10000.0000m, 150.00m), relatorio);
         }
     }
 }
