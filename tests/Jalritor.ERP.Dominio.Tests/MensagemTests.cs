@@ -186,6 +186,9 @@ namespace Jalritor.ERP.Dominio.Tests
                 TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_Empresas));
                 TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_ConfiguradorGeral));
                 TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_ProdutosECommerce));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_FinanceiroTitulos));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_FinanceiroTitulosECommerce));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelERP.TAB_ClientesECommerce));
             }
         }
 
@@ -310,6 +313,29 @@ namespace Jalritor.ERP.Dominio.Tests
 
             using (var db = Abrir())
                 Assert.All(db.TAB_ProdutosECommerce.Where(p => p.CodProdutos == 77).ToList(), p => Assert.Equal("active", p.StatusAnuncioIntegracao));
+        }
+
+        [Fact]
+        public void TituloIntegradoFicaVinculadoALojaComADataDaIntegracao()
+        {
+            using (var db = Abrir())
+            {
+                var cod = Loja(db, "http://127.0.0.1:9", "at-1", "rt-1");
+                var titulo = new Repositorio.ModelERP.TAB_FinanceiroTitulos { Numero = "9001-1", Valor = 120m };
+                db.TAB_FinanceiroTitulos.Add(titulo);
+                db.SaveChanges();
+
+                var configuracao = new ConfiguracaoEcommerce(cod, db).RetornaConfiguracao();
+                new RegrasDeNegocio.IntegracaoEcommerces.Titulos.IntegrarTitulos(configuracao, db).Integrar(new List<int> { titulo.Cod }, OrigemIntegracao.Modal, cod);
+
+                var vinculo = db.TAB_FinanceiroTitulosECommerce.Single(v => v.CodFinanceiroTitulos == titulo.Cod);
+                Assert.Equal(cod, vinculo.CodECommerce);
+                Assert.NotNull(vinculo.DataIntegracao);
+                Assert.Null(vinculo.ErroIntegracao);
+
+                var excesso = Assert.Throws<RegraDeNegocioException>(() => new RegrasDeNegocio.IntegracaoEcommerces.Titulos.IntegrarTitulos(configuracao, db).Integrar(Enumerable.Range(1, 26).ToList(), OrigemIntegracao.Modal, cod));
+                Assert.Contains("no máximo 25 diferentes títulos", excesso.Message);
+            }
         }
 
         [Fact]

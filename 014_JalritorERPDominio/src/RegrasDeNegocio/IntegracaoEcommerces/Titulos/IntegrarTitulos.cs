@@ -55,7 +55,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Titulos
             bool hasIntegracaoComFalha = false;
 
             if (codECommerce == 0)
-                throw new RegraDeNegocioException("Selecione o e-commerce que deseja integrar.", new AttributeValidation("CodECommerce", TypeNotificator.Error));
+                throw new RegraDeNegocioException("Selecione o e-commerce que deseja integrar.", new AttributeValidation("CodECommerce", Util.TypeNotificator.Error));
 
             // Only distinct codes count, so duplicates never trip the limit. An empty list passes
             // this check and is rejected just below.
