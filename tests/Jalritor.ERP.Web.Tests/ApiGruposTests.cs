@@ -183,6 +183,37 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Contains("E-commerce não encontrado!", Corpo(r));
         }
 
+        HttpResponseMessage ExecutarRotinaSQL(string token)
+        {
+            var pedido = new HttpRequestMessage(HttpMethod.Post, "api/RotinasAutomaticas/RotinasSQL")
+            {
+                Content = new StringContent(BancoERP.CodRotinaSQL.ToString(), System.Text.Encoding.UTF8, "application/json")
+            };
+            pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", token);
+            return client.SendAsync(pedido).Result;
+        }
+
+        [Fact]
+        public void AutomaticRoutine_SqlRoutine_RunsItsCommand()
+        {
+            var r = ExecutarRotinaSQL(BancoERP.TokenRotinas);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            using (var c = new System.Data.SqlClient.SqlConnection(BancoERP.ConexaoERP))
+            {
+                c.Open();
+                var linhas = new System.Data.SqlClient.SqlCommand("SELECT COUNT(*) FROM TAB_TelefonesTipos WHERE Descricao = 'Celular da rotina'", c).ExecuteScalar();
+                Assert.Equal(1, System.Convert.ToInt32(linhas));
+            }
+        }
+
+        [Fact]
+        public void AutomaticRoutine_TokenOfAnotherApi_IsRefused()
+        {
+            // The check runs inside the action's try, whose catches answer as a server error
+            Assert.Equal(HttpStatusCode.InternalServerError, ExecutarRotinaSQL(BancoERP.TokenMobile).StatusCode);
+        }
+
         [Fact]
         public void Implanta_Distributor_TheCompanyAsTheMakerReadsIt()
         {

@@ -1,8 +1,8 @@
 // The ERP's database on the SQL Server stand-in: its tables created from the Entity Framework
 // model of Jalritor.ERP.Dominio (the model's create script; the foreign keys, which the stand-in
 // keeps but does not enforce, are left out) and the rows the API tests read, saved through the
-// model: the general settings (no plan, two stock types), an API user, the API tokens of four kinds, a company and its
-// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, an order of today, a store with its categories, two employees, a crop and the
+// model: the general settings (no plan, two stock types), an API user, the API tokens of five kinds, a company and its
+// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, an order of today, a store with its categories, an automatic SQL routine, two employees, a crop and the
 // API user's and another user's price types.
 using System;
 using System.Data.Entity;
@@ -22,12 +22,15 @@ namespace Jalritor.ERP.Web.Tests
         public const string TokenMobile = "9f4d7a31-mobile";
         public const string TokenCorteva = "7c22e9d0-corteva";
         public const string TokenIhara = "3a90b6e1-ihara";
+        public const string TokenRotinas = "0d8e4b27-rotinas";
         public const string LoginApi = "integracao";
         public const string SenhaApi = "s3nha!";
 
         public static int CodEmpresa { get; private set; }
         public static int CodDavOS { get; private set; }
         public static int CodECommerce { get; private set; }
+        public static int CodRotinaSQL { get; private set; }
+        public static string ConexaoERP { get; private set; }
 
         private class Configuracao : DbConfiguration
         {
@@ -46,6 +49,7 @@ namespace Jalritor.ERP.Web.Tests
         public static void Criar(string master, string erp)
         {
             DbConfiguration.SetConfiguration(new Configuracao());
+            ConexaoERP = erp;
 
             using (var c = new SqlConnection(master))
             {
@@ -111,6 +115,11 @@ namespace Jalritor.ERP.Web.Tests
                 db.TAB_EcommerceCategorias.Add(new TAB_EcommerceCategorias { CodECommerce = loja.Cod, Descricao = "Sementes", NivelPosicao = 1 });
                 db.TAB_EcommerceCategorias.Add(new TAB_EcommerceCategorias { CodECommerce = loja.Cod, CodProdutosGrupos = 5, Descricao = "Grupo de produtos", NivelPosicao = 2 });
 
+                // An automatic SQL routine (the scheduled jobs call it back over the API)
+                var rotina = db.TAB_RotinasAutomaticasRotinasSQL.Add(new TAB_RotinasAutomaticasRotinasSQL { Descricao = "Registra tipo de telefone", ExpressaoCrontab = "0 1 * * *", SQLExecutar = "INSERT INTO TAB_TelefonesTipos (Descricao) VALUES ('Celular da rotina')", NaoEnviarAvisoFalha = true });
+                db.SaveChanges();
+                CodRotinaSQL = rotina.Cod;
+
                 // The API user holds menu entry 370
                 db.TAB_UsuariosMenu.Add(new TAB_UsuariosMenu { CodUsuarios = usuario.Cod, CodMenu = 370 });
 
@@ -126,6 +135,7 @@ namespace Jalritor.ERP.Web.Tests
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.Mobile, Token = TokenMobile });
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.Integracao_Corteva, Token = TokenCorteva });
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.Integracao_Ihara, Token = TokenIhara });
+                db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.RotinasAutomaticas, Token = TokenRotinas });
                 db.SaveChanges();
             }
         }
