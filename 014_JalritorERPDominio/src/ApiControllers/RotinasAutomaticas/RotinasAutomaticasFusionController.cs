@@ -25,9 +25,6 @@ using System.Linq;
 using System.Web;
 using System.Web.Http;
 using RD = Jalritor.ERP.Dominio;
-using RC = Jalritor.ERP.Constantes;
-using RT = Jalritor.ERP.Terminologia;
-using RU = Jalritor.ERP.Utilidades;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
 {
