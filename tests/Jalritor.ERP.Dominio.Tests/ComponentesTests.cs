@@ -7,6 +7,8 @@ using System.Linq;
 using System.Web;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Entidades;
@@ -49,7 +51,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 foreach (var tabela in new[] { typeof(TAB_GeradorRelatorios), typeof(TAB_GeradorRelatoriosVersoes), typeof(TAB_GeradorRelatoriosSQLs),
                     typeof(TAB_GeradorRelatoriosArquivos), typeof(TAB_GeradorRelatoriosArquivosSQLs), typeof(TAB_FiltrosParametrosPersonalizados),
                     typeof(TAB_FiltrosParametrosPersonalizadosItens), typeof(TAB_NaturezaOperacaoGeradorRelatorios), typeof(TAB_Menu),
-                    typeof(TAB_UsuariosAcessos), typeof(TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros), typeof(TAB_Condicoes), typeof(TAB_CondicoesEmpresas), typeof(TAB_UsuariosCondicoes), typeof(TAB_UsuariosEmpresas), typeof(TAB_UsuariosGruposUsuarios), typeof(TAB_IndicadoresNewRepositorioMetas), typeof(TAB_IndicadoresNewRepositorioMetasAgrupamentos), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
+                    typeof(TAB_UsuariosAcessos), typeof(TAB_RotinasAutomaticasLog), typeof(TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros), typeof(TAB_Condicoes), typeof(TAB_CondicoesEmpresas), typeof(TAB_UsuariosCondicoes), typeof(TAB_UsuariosEmpresas), typeof(TAB_UsuariosGruposUsuarios), typeof(TAB_IndicadoresNewRepositorioMetas), typeof(TAB_IndicadoresNewRepositorioMetasAgrupamentos), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria) })
                     CriarTabela(db, tabela);
             }
         }
@@ -296,6 +298,26 @@ namespace Jalritor.ERP.Dominio.Tests
                 var agrupamento = new ConsultarRepositorioMetasAgrupamentos(db).CarregarDados(codRepositorio).Single();
                 Assert.Equal(FonteDados.NotasValor, agrupamento.FonteDados);
                 Assert.Equal("Data de Emissão - Mês", agrupamento.Descricao);
+            }
+        }
+
+        [Fact]
+        public void FalhaDeRotinaFicaNoLogMesmoSemAviso()
+        {
+            using (var db = Abrir())
+                new TratarFalhaRotinasAutomaticas(db).TratarFalha(new MV_AvisoFalha
+                {
+                    RotinaRotinasAutomaticasLog = RotinaRotinasAutomaticas.AlertaFinanceiro,
+                    ErroFalhaExecucaoRotinasAutomaticas = "Falha ao ler os títulos vencidos",
+                    NaoEnviarAvisoFalha = true,
+                    EnviarMensagemFalha = true,
+                    CodUsuariosMensagemFalha = 2
+                });
+
+            using (var db = Abrir())
+            {
+                var log = db.TAB_RotinasAutomaticasLog.Single(l => l.Descricao == "Falha ao ler os títulos vencidos");
+                Assert.Equal(RotinaRotinasAutomaticas.AlertaFinanceiro, log.Rotina);
             }
         }
 
