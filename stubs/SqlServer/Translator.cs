@@ -107,6 +107,13 @@ namespace SqlServerStandIn
                 if (def != null && !scopeTables.Contains(def)) { scopeTables.Add(def); scope[name] = def; }
             }
             foreach (var d in Descendants(f).OfType<QueryDerivedTable>()) if (d.Alias != null) derived[d.Alias.Value] = d.QueryExpression;
+            // A common table expression read under its name or an alias types its columns as a derived table does.
+            var ctes = Descendants(f).OfType<CommonTableExpression>().Where(c => c.ExpressionName != null).ToList();
+            foreach (var t in Descendants(f).OfType<NamedTableReference>())
+            {
+                var cte = ctes.FirstOrDefault(c => string.Equals(c.ExpressionName.Value, BaseName(t.SchemaObject), StringComparison.OrdinalIgnoreCase));
+                if (cte != null) derived[t.Alias?.Value ?? cte.ExpressionName.Value] = cte.QueryExpression;
+            }
         }
 
         public SqlType ColumnType(ColumnReferenceExpression c)
