@@ -4,6 +4,8 @@ using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.Text;
 using System.Text.RegularExpressions;
+using System.Linq;
+using Jalritor.ERP.Dominio.Relatorios.Comex.EstoqueImportacao;
 using Jalritor.ERP.Dominio.Relatorios.Graos.ContratosComissaoCorretora;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -32,7 +34,8 @@ namespace Jalritor.ERP.Dominio.Tests
             }
             using (var db = Abrir())
                 CriarTabelas(db, "TAB_Produtos", "TAB_Clientes", "TAB_NaturezaOperacao", "TAB_Notas", "TAB_NotasItens", "TAB_ContratosGraos",
-                    "TAB_ContratosGraosCPR", "TAB_ContratosGraosCPRBaixas", "TAB_UsuariosEmpresas", "TAB_UsuariosGruposUsuarios");
+                    "TAB_ContratosGraosCPR", "TAB_ContratosGraosCPRBaixas", "TAB_UsuariosEmpresas", "TAB_UsuariosGruposUsuarios",
+                    "TAB_ConfiguradorGeral", "TAB_ProdutosEstoque", "TAB_ProdutosMarcas", "TAB_ComexProcessos", "TAB_ComexProcessosProdutos", "TAB_ComexProcessosStatus");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -118,6 +121,67 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Contains(string.Format("<td>60000</td><td>54000</td><td>6000</td><td>{0}</td><td>{1}</td>", 7920.0000m, 158.40m), relatorio);
             // 6,000 kg of the CPR: 100 sacks at 100, commission 100 sacks x 1.5.
             Assert.Contains(string.Format("<td>30000</td><td>6000</td><td>24000</td><td>{0}</td><td>{1}</td>", 10000.0000m, 150.00m), relatorio);
+        }
+    
+        [Fact]
+        public void AnaliseEstoqueImportacaoSomaOsProcessosDoStatusComComprasVendasEEstoque()
+        {
+            int codProduto;
+            using (var db = Abrir())
+            {
+                if (!db.Set<TAB_ConfiguradorGeral>().Any())
+                    db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { FormulaEstoqueDisponivel = "+L1" });
+                var marca = new TAB_ProdutosMarcas { Descricao = "AGROIMPORT" };
+                var status = new TAB_ComexProcessosStatus { Descricao = "EMBARCADO" };
+                var compra = new TAB_NaturezaOperacao { Descricao = "COMPRA IMPORTACAO", CompraMercadorias = true };
+                var venda = new TAB_NaturezaOperacao { Descricao = "VENDA", VendaMercadorias = true };
+                db.Set<TAB_ProdutosMarcas>().Add(marca);
+                db.Set<TAB_ComexProcessosStatus>().Add(status);
+                db.Set<TAB_NaturezaOperacao>().AddRange(new[] { compra, venda });
+                db.SaveChanges();
+                var produto = new TAB_Produtos { Descricao = "FERTILIZANTE MAP", GrupoSimilaridade = "FOSFATADOS", CodProdutosMarcas = marca.Cod };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                codProduto = produto.Cod;
+                db.Set<TAB_ProdutosEstoque>().Add(new TAB_ProdutosEstoque { CodEmpresas = 1, CodClientes = 0, CodProdutos = produto.Cod, TipoEstoque = 1, Lote = "", NumeroSerie = "", LocalEstoque = "", EstoqueAtual = 700m });
+
+                // Two processes in the same status carry 400 and 250 of the product.
+                foreach (decimal quantidade in new[] { 400m, 250m })
+                {
+                    var processo = new TAB_ComexProcessos { CodEmpresas = 1, CodComexProcessosStatus = status.Cod };
+                    db.Set<TAB_ComexProcessos>().Add(processo);
+                    db.SaveChanges();
+                    db.Set<TAB_ComexProcessosProdutos>().Add(new TAB_ComexProcessosProdutos { CodComexProcessos = processo.Cod, CodProdutos = produto.Cod, Quantidade = quantidade });
+                }
+                db.SaveChanges();
+
+                foreach (var item in new[] { (compra, 900m), (venda, 200m) })
+                {
+                    var nota = new TAB_Notas { CodEmpresas = 1, CodClientes = 1, CodNaturezaOperacao = item.Item1.Cod, NumeroNota = 8000 + item.Item1.Cod, DataEmissao = new DateTime(2026, 4, 10), Situacao = "N" };
+                    db.Set<TAB_Notas>().Add(nota);
+                    db.SaveChanges();
+                    db.Set<TAB_NotasItens>().Add(new TAB_NotasItens { CodNotas = nota.Cod, CodProdutos = produto.Cod, QuantidadeLiquida = item.Item2 });
+                }
+                db.SaveChanges();
+            }
+
+            string relatorio;
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                var filtros = new FiltrosEstoqueImportacao
+                {
+                    CodEmpresas = new List<int> { 1 }, Empresas = new List<string> { "MATRIZ" }, TipoEstoque = new List<int> { 1 }, TipoEstoqueDescricao = new List<string> { "PROPRIO" },
+                    CodProdutosGrupos = new List<int>(), ProdutosGrupos = new List<string>(), CodProdutosMarca = new List<int>(), ProdutosMarca = new List<string>(),
+                    CodProcessosStatus = new List<int>(), ProcessosStatus = new List<string>(), GrupoSimilaridade = "FOSFAT",
+                    DataInicial = new DateTime(2026, 4, 1), DataFinal = new DateTime(2026, 4, 30), TipoAnalise = "1", ModoImpressao = Jalritor.Util.ModoImpressao.WORD
+                };
+                relatorio = Encoding.UTF8.GetString(new AnaliseEstoqueImportacao(null, db).GerarBytes(filtros));
+            }
+
+            // One row for the status: 650 in processes, 900 bought, 200 sold, 700 in stock and available.
+            Assert.Contains(string.Format("<td>FOSFATADOS</td><td>{0}</td><td>FERTILIZANTE MAP</td><td>AGROIMPORT</td><td>EMBARCADO</td><td>{1}</td><td>{2}</td><td>{3}</td><td>{4}</td><td>{4}</td>",
+                codProduto, 650.00m, 900.0000m, 200.0000m, 700.0000m), relatorio);
         }
     }
 }
