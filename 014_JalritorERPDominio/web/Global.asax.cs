@@ -30,6 +30,18 @@ namespace Jalritor.ERP.Web
             GlobalConfiguration.Configure(WebApiConfig.Register);
 
             var conexao = new SqlConnectionStringBuilder(ConfigurationManager.ConnectionStrings["DataBaseEntities"].ConnectionString);
+
+            // The rules and jobs read the installation's connection file (conn.xml) beside the application, which the
+            // database updater writes where the ERP is installed; without one, it is written from the same connection
+            var conn = new Jalritor.Util.Conn.Connection();
+            if (!conn.VerificaExistenciaArquivoConn())
+            {
+                conn.Server = conexao.DataSource;
+                conn.User = conexao.UserID;
+                conn.Password = conexao.Password;
+                conn.DataBase.Add(new Jalritor.Util.Conn.DataBase { DataBaseName = conexao.InitialCatalog });
+                conn.Write();
+            }
             HangfireBootstrapper.Instance.Start(conexao.DataSource, conexao.InitialCatalog);
             new HangfireStartup().Configuration(new AppBuilder());
 
