@@ -39,100 +39,9 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                     throw new RegraDeNegocioException("Dias de permanência dos dados não informado ou inválido. Informe um valor válido, maior que zero.");
 
                 db = new DataBaseEntities();
-                var permissaoFuncionarios = new Permissao(db).PermissaoFuncionarios(true);
-                // This value stands in for null dates in the projection.
-                var minData = DateTime.MinValue;
-
-                // Only customers flagged as Cliente are included. An order is returned if it was
-                // created or altered on or after today's midnight minus diasPermanencia days.
-                var pedidos = (from p in db.TAB_Pedidos
-                               join c in db.TAB_Clientes on p.CodClientes equals c.Cod
-                               where c.Cliente == true &&
-                                    (p.Data >= DbFunctions.AddDays(DateTime.Today, -diasPermanencia) ||
-                                    p.DataAlteracao >= DbFunctions.AddDays(DateTime.Today, -diasPermanencia))
-                               select new ApiControllers.Entidades.Pedido
-                               {
-                                   Cod = p.Cod,
-                                   CodBancos = p.CodBancos ?? 0,
-                                   CodClientes = p.CodClientes ?? 0,
-                                   CodClientesVisitas = p.CodClientesVisitas ?? 0,
-                                   CodCondicoes = p.CodCondicoes ?? 0,
-                                   CodEmpresas = p.CodEmpresas ?? 0,
-                                   CodFormaPagamento = p.FormasPagamento ?? 0,
-                                   CodFuncionarios = p.CodFuncionarios ?? 0,
-                                   CodNaturezaOperacao = p.CodNaturezaOperacao ?? 0,
-                                   CodPedidosStatus = p.Status ?? 0,
-                                   CodTransportador = p.CodTransportador ?? 0,
-                                   Data = p.Data ?? minData,
-                                   Itens = (from i in db.TAB_PedidosItens
-                                            where i.CodPedidos == p.Cod
-                                            select new ApiControllers.Entidades.PedidoItem
-                                            {
-                                                Cod = i.Cod,
-                                                CodPedidos = i.CodPedidos ?? 0,
-                                                CodProdutos = i.CodProdutos ?? 0,
-                                                CodProdutosPrecosTipos = i.CodProdutosPrecosTipos ?? 0,
-                                                Quantidade = (double)i.Quantidade,
-                                                ValorUnidade = i.ValorUnidade ?? 0,
-                                                ValorTabela = i.PrecoTabela ?? 0,
-                                                ValorTotal = i.ValorTotal ?? 0,
-                                                PercentualDesconto = (i.PercentualDesconto ?? 0),
-                                                DescontoUnitario = (i.ValorDescontoUnitario ?? 0),
-                                                CodCultura = i.CodCulturas ?? 0,
-                                                CodReceitaDiagnostico = i.CodReceitaDiagnosticos ?? 0,
-                                                PrecoTabelaFlex = i.PrecoTabelaFlex ?? 0
-                                            }),
-                                   Pagamentos = (from pag in db.TAB_PedidosFormasPagamento
-                                                 where pag.CodPedidos == p.Cod
-                                                 select new Pagamento
-                                                 {
-                                                     BoletoCarteira = pag.BoletoCarteira,
-                                                     BoletoEmissor = pag.BoletoEmissor,
-                                                     BoletoJuros = pag.BoletoJuros,
-                                                     BoletoMulta = pag.BoletoMulta,
-                                                     BoletoProtesto = pag.BoletoProtesto,
-                                                     BoletoRegistro = pag.BoletoRegistro,
-                                                     BoletoTaxa = pag.BoletoTaxa,
-                                                     ChequeBanco = pag.ChequeBanco,
-                                                     ChequeNumero = pag.ChequeNumero,
-                                                     ChequeTitular = pag.ChequeTitular,
-                                                     Cod = pag.cod,
-                                                     CodBanco = pag.codBancos ?? 0,
-                                                     CodMobile = 0,
-                                                     CodPedido = pag.CodPedidos ?? 0,
-                                                     CodUsuario = pag.CodUsuarios ?? 0,
-                                                     Data = pag.Data ?? minData,
-                                                     Tipo = (int)(pag.Tipo ?? 0),
-                                                     TipoCheque = pag.TipoCheque ?? 0,
-                                                     Valor = pag.valor ?? 0,
-                                                 }),
-                                   ValorDesconto = p.Desconto ?? 0,
-                                   ValorFrete = p.ValorFrete ?? 0,
-                                   Observacoes = p.Observacoes,
-                                   DescontoPercentual = p.DescontoPercentual ?? 0,
-                                   Desconto = (decimal?)(p.Descontos ?? 0),
-                                   Numero = p.Numero ?? 0,
-                                   Vencimento = p.Vencimento
-                               });
-
-                // These filters are added before materializing, so they run in the database.
-                // Enabled mode keeps orders whose employee is listed or whose customer is linked
-                // to a listed employee. Block mode keeps only orders where neither holds. Any
-                // other mode applies no filter.
-                if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados)
-                    pedidos = pedidos.Where(p => permissaoFuncionarios.QueryFuncionarios.Contains(p.CodFuncionarios) ||
-                            (from f in db.TAB_ClientesFuncionarios where permissaoFuncionarios.QueryFuncionarios.Contains(f.CodFuncionarios ?? 0) && f.CodClientes == p.CodClientes select f.Cod).Any());
-                else if (permissaoFuncionarios.PermiteVisualizarRegistros == PermiteVisualizarRegistrosFuncionarios.BloquearFuncionarios)
-                    pedidos = pedidos.Where(p => !permissaoFuncionarios.QueryFuncionarios.Contains(p.CodFuncionarios) &&
-                            !(from f in db.TAB_ClientesFuncionarios where permissaoFuncionarios.QueryFuncionarios.Contains(f.CodFuncionarios ?? 0) && f.CodClientes == p.CodClientes select f.Cod).Any());
-
-                // The list is materialized before AjustarValorFlex because it edits items in
-                // memory. Edits made on the queryable would be lost, since each enumeration runs
-                // the query again.
-                var pedidosLista = pedidos.AsNoTracking().ToList();
-                AjustarValorFlex(db, pedidosLista);
-
-                return Ok(pedidosLista);
+                // An order is returned if it was created or altered on or after today's midnight
+                // minus diasPermanencia days.
+                return Ok(RetornaPedidos(DateTime.Today.AddDays(-diasPermanencia), null, db, 0));
             }
             catch (RegraDeNegocioException ex)
             {
@@ -266,19 +175,26 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
         /// </summary>
         private List<ApiControllers.Entidades.Pedido> RetornaPedidos(int diaInicio, int diaFim, DataBaseEntities db, int codPedido)
         {
+            return RetornaPedidos(DateTime.Today.AddDays(-diaInicio), DateTime.Today.AddDays(-diaFim + 1), db, codPedido);
+        }
+
+        /// <summary>
+        /// The orders created or altered from inicio on (before fim when it is given), with their
+        /// items, payments and flex value, of the user's sellers only; codPedido above 0 keeps
+        /// that order alone.
+        /// </summary>
+        private List<ApiControllers.Entidades.Pedido> RetornaPedidos(DateTime inicio, DateTime? fim, DataBaseEntities db, int codPedido)
+        {
             var permissaoFuncionarios = new Permissao(db).PermissaoFuncionarios(true);
             // This value stands in for null dates in the projection.
             var minData = DateTime.MinValue;
-            DateTime inicio = DateTime.Today.AddDays(-diaInicio);
-            DateTime fim = DateTime.Today.AddDays(-diaFim + 1);
 
-            // Only customers flagged as Cliente are included. An order is returned if it was
-            // created or altered between the window's first day and the end of its last day.
+            // Only customers flagged as Cliente are included.
             var pedidos = (from p in db.TAB_Pedidos
                            join c in db.TAB_Clientes on p.CodClientes equals c.Cod
                            where c.Cliente == true &&
-                                ((p.Data >= inicio && p.Data < fim) ||
-                                (p.DataAlteracao >= inicio && p.DataAlteracao < fim)) &&
+                                ((p.Data >= inicio && (fim == null || p.Data < fim)) ||
+                                (p.DataAlteracao >= inicio && (fim == null || p.DataAlteracao < fim))) &&
                                 (codPedido == 0 || p.Cod == codPedido)
                            select new ApiControllers.Entidades.Pedido
                            {
