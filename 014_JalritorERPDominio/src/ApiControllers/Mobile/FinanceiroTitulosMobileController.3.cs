@@ -38,51 +38,13 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                     // Only titles with company, salesperson and client set are kept. The inner
                     // join also drops titles whose client row is missing. Saldo is (Valor -
                     // ValorPago) ?? 0, so a null difference counts as a settled title.
-                    qContasReceber = db.TAB_FinanceiroTitulos
-                        .Join(db.TAB_Clientes, t => t.CodClientes, c => c.Cod, (t, c) => new {t, c})
-                        .Where(h => h.t.Tipo == "R" && h.t.CodEmpresas != null && h.t.CodVendedores != null && h.t.CodClientes != null)
-                        .Select(h => new FinanceiroTitulo
-                        {
-                            Cod = h.t.Cod,
-                            CodFuncionario = h.t.CodVendedores.Value,
-                            CodCliente = h.t.CodClientes.Value,
-                            CodEmpresa = h.t.CodEmpresas.Value,
-                            Numero = h.t.Numero,
-                            Sequencia = (h.t.Sequencia ?? 0),
-                            DataEmissao = (h.t.DataEmissao ?? DateTime.MinValue),
-                            DataVencimento = (h.t.DataProgramacao ?? DateTime.MinValue),
-                            DataPagamento = (h.t.DataPagamento),
-                            Saldo = (h.t.Valor - h.t.ValorPago ?? 0),
-                            Tipo = h.t.Tipo,
-                            CodNota = (h.t.CodNotas ?? 0),
-                            DataCriacao = (h.t.DataCriacao),
-                            DataAlteracao = (h.t.DataAlteracao)
-                        });
+                    qContasReceber = ConsultaTitulos(db, "R");
                 }
 
                 // Same projection as receivables, restricted to Tipo "P".
                 if (db.UsuarioPermissoes.BloquearContasPagar == 0)
                 {
-                    qContasPagar = db.TAB_FinanceiroTitulos
-                        .Join(db.TAB_Clientes, t => t.CodClientes, c => c.Cod, (t, c) => new {t, c})
-                        .Where(h => h.t.Tipo == "P" && h.t.CodEmpresas != null && h.t.CodVendedores != null && h.t.CodClientes != null)
-                        .Select(h => new FinanceiroTitulo
-                        {
-                            Cod = h.t.Cod,
-                            CodFuncionario = h.t.CodVendedores.Value,
-                            CodCliente = h.t.CodClientes.Value,
-                            CodEmpresa = h.t.CodEmpresas.Value,
-                            Numero = h.t.Numero,
-                            Sequencia = (h.t.Sequencia ?? 0),
-                            DataEmissao = (h.t.DataEmissao ?? DateTime.MinValue),
-                            DataVencimento = (h.t.DataProgramacao ?? DateTime.MinValue),
-                            DataPagamento = (h.t.DataPagamento),
-                            Saldo = (h.t.Valor - h.t.ValorPago ?? 0),
-                            Tipo = h.t.Tipo,
-                            CodNota = (h.t.CodNotas ?? 0),
-                            DataCriacao = (h.t.DataCriacao),
-                            DataAlteracao = (h.t.DataAlteracao)
-                        });
+                    qContasPagar = ConsultaTitulos(db, "P");
                 }
 
                 var qUnion = qContasReceber.Concat(qContasPagar);
@@ -140,14 +102,24 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 
         /// <summary>
         /// The titles' query holding no title, in the shape the receivables and payables queries
-        /// give (same members, same order), so that a kind the user is blocked from still joins
-        /// the other in one Concat.
+        /// give, so that a kind the user is blocked from still joins the other in one Concat.
         /// </summary>
         private IQueryable<FinanceiroTitulo> InicializaQuery(DataBaseEntities db)
         {
+            return ConsultaTitulos(db, null);
+        }
+
+        /// <summary>
+        /// The titles of the kind (R receivables, P payables) that have company, salesperson and
+        /// client set; the inner join also drops titles whose client row is missing. Saldo is
+        /// (Valor - ValorPago) ?? 0, so a null difference counts as a settled title. A null kind
+        /// gives no title.
+        /// </summary>
+        private IQueryable<FinanceiroTitulo> ConsultaTitulos(DataBaseEntities db, string tipo)
+        {
             return db.TAB_FinanceiroTitulos
                 .Join(db.TAB_Clientes, t => t.CodClientes, c => c.Cod, (t, c) => new { t, c })
-                .Where(h => false)
+                .Where(h => tipo != null && h.t.Tipo == tipo && h.t.CodEmpresas != null && h.t.CodVendedores != null && h.t.CodClientes != null)
                 .Select(h => new FinanceiroTitulo
                 {
                     Cod = h.t.Cod,
