@@ -1,7 +1,9 @@
 using Jalritor.ERP.Dominio.ApiControllers.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Evvavex.Util;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;

@@ -58,7 +58,7 @@ namespace Jalritor.ERP.Dominio.Repositorio
             return proximo * 10 + (int)DigitoModulo11(proximo);
         }
 
-        private static long DigitoModulo11(long numero)
+        internal static long DigitoModulo11(long numero)
         {
             long soma = 0;
             int peso = 2;

@@ -2,6 +2,8 @@ using Evvavex.Util;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Email;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ResponsavelTecnico.Entidades;
 using Jalritor.Util;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Collections.Generic;
@@ -119,8 +121,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes
                 tabClientes.ContribuinteICMS = ConversorHelper.Byte((object)cliente.ContribuinteICMS);
                 tabClientes.CodClientesAtividadeFiscal = cliente.CodClientesAtividadeFiscal;
 
-                // Nenhum maps to 0, Feminino to 1, and any other value to 2.
-                tabClientes.Sexo = cliente.Sexo == Sexo.Nenhum ? ConversorHelper.Byte(0m) : (cliente.Sexo == Sexo.Feminino ? ConversorHelper.Byte(1m) : ConversorHelper.Byte(2m));
+                // Masculino maps to 0, Feminino to 1, and any other value to 2.
+                tabClientes.Sexo = cliente.Sexo == Sexo.Masculino ? ConversorHelper.Byte(0m) : (cliente.Sexo == Sexo.Feminino ? ConversorHelper.Byte(1m) : ConversorHelper.Byte(2m));
                 tabClientes.Ativo = cliente.Ativo;
                 tabClientes.UtilizarEnderecoPrincipalCobranca = cliente.UtilizarEnderecoPrincipalCobranca;
                 tabClientes.DataNascimento = cliente.DataNascimento;

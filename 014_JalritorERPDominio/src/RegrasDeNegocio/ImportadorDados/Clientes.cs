@@ -12,6 +12,7 @@ using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados.Entidades;
 using MV_Clientes = Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades.MV_Clientes;
 using MV_Telefones = Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades.MV_Telefones;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
 using System.IO;
 using System.Web;
 using Jalritor.Util;

@@ -88,20 +88,20 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                                 // These descriptions are the only header names accepted for
                                 // grouping columns. A grouping whose FonteDados is not listed adds
                                 // no name, so a column for it is rejected.
-                                titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorNotas>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(consultaReplica: true));
+                                titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorNotas>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(descriptionAttribute: true));
                                 break;
 
                             case FonteDados.PedidosValor:
                             case FonteDados.PedidosQuantidade:
-                                titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorPedidos>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(consultaReplica: true));
+                                titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorPedidos>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(descriptionAttribute: true));
                                 break;
 
                             case FonteDados.FinanceiroMovimentacaoRegimeCaixa:
-                                titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorFinanceiro>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(consultaReplica: true));
+                                titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorFinanceiro>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(descriptionAttribute: true));
                                 break;
 
                             case FonteDados.FinanceiroDRE:
-                                titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorFinanceiroDre>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(consultaReplica: true));
+                                titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorFinanceiroDre>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(descriptionAttribute: true));
                                 break;
 
                             default:
@@ -595,7 +595,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
 
                 case "ESTADO":
                     codigo = dado.ConvertToInt();
-                    return EnumHelper.RetornaEnum<EstadosBrasileiros>(codigo).RetornaDescricaoDoEnumerado(consultaReplica: true);
+                    return EnumHelper.RetornaEnum<EstadosBrasileiros>(codigo).RetornaDescricaoDoEnumerado(descriptionAttribute: true);
 
                 case "VENDEDOR":
                     codigo = dado.ConvertToInt();

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
@@ -60,7 +61,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce
 
                 // Type F is saved as false with the CPF. Any other type is saved as true with the
                 // CNPJ and no birth date.
-                if (pedido.Comprador.TipoPessoa == TipoPessoa.F)
+                if (pedido.Comprador.TipoPessoa == TipoPessoa.Fisica)
                 {
                     cliente.TipoPessoa = false;
                     cliente.CpfCnpj = pedido.Comprador.CPF;

@@ -57,7 +57,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce
                 // Strips the punctuation so the document compares equal to stored values, e.g.
                 // "123.456.789-01" becomes "12345678901". This must run before RetornaCliente,
                 // whose predicate reads CPFCNPJFormatado.
-                pedido.Comprador.CPFCNPJFormatado = (pedido.Comprador.TipoPessoa == Jalritor.Integracoes.ECommerces.Entidades.TipoPessoa.TipoPessoaFisica ? pedido.Comprador.CPF : pedido.Comprador.CNPJ).Replace(".", "").Replace("-", "").Replace("/", "");
+                pedido.Comprador.CPFCNPJFormatado = (pedido.Comprador.TipoPessoa == Jalritor.Integracoes.ECommerces.Entidades.TipoPessoa.Fisica ? pedido.Comprador.CPF : pedido.Comprador.CNPJ).Replace(".", "").Replace("-", "").Replace("/", "");
 
                 //Aqui verificamos se no caso de ter mais de um cliente que compra com o mesmo CPF/CNPJ, ele pega o cliente que está com o cadastro como Ativo
                 ClientesVendedores clienteVendedor = RetornaCliente(pedido);
@@ -246,7 +246,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce
                         // TipoPessoa false means a CPF record and true a CNPJ record. Clients
                         // whose stored document is blank are left out, so a blank formatted
                         // document never matches them.
-                        if (pedido.Comprador.TipoPessoa == Jalritor.Integracoes.ECommerces.Entidades.TipoPessoa.TipoPessoaFisica)
+                        if (pedido.Comprador.TipoPessoa == Jalritor.Integracoes.ECommerces.Entidades.TipoPessoa.Fisica)
                             predicate = predicate.And(x => x.CPF.Equals(pedido.Comprador.CPFCNPJFormatado) && string.IsNullOrEmpty(x.CPF) == false && x.TipoPessoa == false);
                         else
                             predicate = predicate.And(x => x.CNPJ.Equals(pedido.Comprador.CPFCNPJFormatado) && string.IsNullOrEmpty(x.CNPJ) == false && x.TipoPessoa == true);

@@ -1,0 +1,279 @@
+using System.Collections.Generic;
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.Linq;
+using System.Security.Cryptography;
+using System.Text;
+using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Integracoes.ECommerces.Entidades;
+using Jalritor.Util.UI.Mensagens.Exception;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// The customer rules on the context over the SQL Server stand-in: a customer saved with its
+    /// phone, e-mail and PAF evidence, the rules that refuse a save, an edit that writes only the
+    /// changed fields, the importer's own codes and a customer written from an e-commerce order.
+    /// </summary>
+    public class ClientesTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public ClientesTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                CriarTabelas(db, "TAB_Clientes", "TAB_Telefones", "TAB_ClientesEmail", "TAB_ClientesLimiteCreditoHistorico", "TAB_ConfiguradorGeral", "TAB_Cidades",
+                    "paf.TAB_Evidencia", "paf.TAB_EvidenciaAtributos");
+                if (!db.Set<TAB_ConfiguradorGeral>().Any())
+                {
+                    db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { PermiteCadastrarCNPJIEDuplicados = false, ObrigarClienteTelefone = false });
+                    db.SaveChanges();
+                }
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        private static void CriarTabelas(DataBaseEntities db, params string[] tabelas)
+        {
+            string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+            foreach (string tabela in tabelas)
+            {
+                string[] partes = tabela.Contains(".") ? tabela.Split('.') : new[] { "dbo", tabela };
+                var criar = Regex.Match(script, @"create table \[" + partes[0] + @"\]\.\[" + partes[1] + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                Assert.True(criar.Success, tabela);
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+            }
+        }
+
+        private static MV_Clientes Novo(string nome, string cpf)
+        {
+            return new MV_Clientes { Descricao = nome, TipoPessoa = false, CpfCnpj = cpf, Cliente = true, Ativo = true, CodCidades = 1, Sexo = Sexo.Feminino };
+        }
+
+        private static string Md5(string texto)
+        {
+            using (var md5 = MD5.Create())
+                return string.Concat(md5.ComputeHash(Encoding.UTF8.GetBytes(texto)).Select(b => b.ToString("x2")));
+        }
+
+        [Fact]
+        public void ClienteNovoGravadoComTelefoneEmailEEvidenciaPaf()
+        {
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("DELETE FROM paf.TAB_EvidenciaAtributos");
+                db.Database.ExecuteSqlCommand("INSERT INTO paf.TAB_EvidenciaAtributos (TipoRegistro, Schemas, Tabela, Atributo) VALUES ('C1', 'dbo', 'TAB_Clientes', 'Descricao'), ('C1', 'dbo', 'TAB_Clientes', 'CPF')");
+            }
+
+            int cod;
+            using (var db = Abrir())
+            {
+                var mv = Novo("MARIA DA SILVA", "31415926590");
+                mv.Email = "maria@exemplo.com.br";
+                mv.Telefones = new List<MV_Telefones> { new MV_Telefones { CodTelefonesTipos = 7, Telefone = "(55) 99999-0001" } };
+                cod = new GravarCliente(db).Gravar(mv, true).Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                var cliente = db.TAB_Clientes.Single(c => c.Cod == cod);
+                Assert.Equal("31415926590", cliente.CPF);
+                Assert.Null(cliente.CNPJ);
+                Assert.Equal((byte)1, cliente.Sexo);
+                Assert.Equal("maria@exemplo.com.br", cliente.Email);
+                Assert.Equal("(55) 99999-0001", db.TAB_Telefones.Single(t => t.CodCadastro == cod && t.Tabela == "TAB_Clientes").Descricao);
+                Assert.Single(db.TAB_ClientesEmail.Where(e => e.CodClientes == cod));
+
+                string chave = cod.ToString();
+                var evidencia = db.paf_TAB_Evidencia.Single(e => e.Tabela == "TAB_Clientes" && e.CodChave == chave);
+                Assert.Equal("C1", evidencia.TipoRegistro);
+                Assert.Equal(Md5("MARIA DA SILVA|31415926590"), evidencia.Hash);
+            }
+        }
+
+        [Fact]
+        public void EvidenciaRefeitaAcompanhaORegistroSemDuplicarALinha()
+        {
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("DELETE FROM paf.TAB_EvidenciaAtributos");
+                db.Database.ExecuteSqlCommand("INSERT INTO paf.TAB_EvidenciaAtributos (TipoRegistro, Schemas, Tabela, Atributo) VALUES ('C1', 'dbo', 'TAB_Clientes', 'Descricao')");
+            }
+
+            int cod;
+            using (var db = Abrir())
+                cod = new GravarCliente(db).Gravar(Novo("JOAO PEREIRA", "27182818205"), true).Cod;
+
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("UPDATE TAB_Clientes SET Descricao = 'JOAO P. PEREIRA' WHERE Cod = @p0", cod);
+                new IndicarAlteracao(db).AssinarRegistroPaf(cod, "TAB_Clientes", true);
+            }
+
+            using (var db = Abrir())
+            {
+                string chave = cod.ToString();
+                var evidencia = db.paf_TAB_Evidencia.Single(e => e.Tabela == "TAB_Clientes" && e.CodChave == chave);
+                Assert.Equal(Md5("JOAO P. PEREIRA"), evidencia.Hash);
+            }
+        }
+
+        [Fact]
+        public void DocumentoDeOutroClienteRecusadoAteAConfiguracaoPermitir()
+        {
+            using (var db = Abrir())
+                new GravarCliente(db).Gravar(Novo("ANA COSTA", "16180339805"), true);
+
+            using (var db = Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarCliente(db).Gravar(Novo("ANA C. COSTA", "16180339805"), true));
+                Assert.Contains("CPF já cadastrado", erro.Message);
+                Assert.Throws<RegraDeNegocioException>(() => new GravarCliente(db).Gravar(Novo("CPF ERRADO", "16180339806"), true));
+            }
+
+            try
+            {
+                using (var db = Abrir())
+                {
+                    db.Database.ExecuteSqlCommand("UPDATE TAB_ConfiguradorGeral SET PermiteCadastrarCNPJIEDuplicados = 1");
+                    new GravarCliente(db).Gravar(Novo("ANA C. COSTA", "16180339805"), true);
+                }
+                using (var db = Abrir())
+                    Assert.Equal(2, db.TAB_Clientes.Count(c => c.CPF == "16180339805"));
+            }
+            finally
+            {
+                using (var db = Abrir())
+                    db.Database.ExecuteSqlCommand("UPDATE TAB_ConfiguradorGeral SET PermiteCadastrarCNPJIEDuplicados = 0");
+            }
+        }
+
+        [Fact]
+        public void TelefoneObrigatorioRecusaClienteSemTelefoneSalvoQuandoDispensado()
+        {
+            try
+            {
+                using (var db = Abrir())
+                {
+                    db.Database.ExecuteSqlCommand("UPDATE TAB_ConfiguradorGeral SET ObrigarClienteTelefone = 1");
+                    var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarCliente(db).Gravar(Novo("SEM TELEFONE", "14142135651"), true));
+                    Assert.Contains("telefone", erro.Message);
+                }
+                using (var db = Abrir())
+                {
+                    int cod = new GravarCliente(db).Gravar(Novo("SEM TELEFONE", "14142135651"), true, verificarConfiguracaoTelefoneObrigatorio: false).Cod;
+                    Assert.True(db.TAB_Clientes.Any(c => c.Cod == cod));
+                }
+            }
+            finally
+            {
+                using (var db = Abrir())
+                    db.Database.ExecuteSqlCommand("UPDATE TAB_ConfiguradorGeral SET ObrigarClienteTelefone = 0");
+            }
+        }
+
+        [Fact]
+        public void EdicaoGravaSoOsCamposMarcadosComoAlterados()
+        {
+            int cod;
+            using (var db = Abrir())
+            {
+                var mv = Novo("LOJA DO PEDRO", "");
+                mv.NomeFantasia = "PEDRAO";
+                cod = new GravarCliente(db).Gravar(mv, true).Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                var mv = Novo("LOJA DO PEDRO LTDA", "");
+                mv.Cod = cod;
+                mv.Edit = true;
+                mv.NomeFantasia = "OUTRO NOME";
+                mv.NomeFantasiaModified = false;
+                new GravarCliente(db).Gravar(mv, true);
+            }
+
+            using (var db = Abrir())
+            {
+                var cliente = db.TAB_Clientes.Single(c => c.Cod == cod);
+                Assert.Equal("LOJA DO PEDRO LTDA", cliente.Descricao);
+                Assert.Equal("PEDRAO", cliente.NomeFantasia);
+
+                var inexistente = Novo("NINGUEM", "");
+                inexistente.Cod = cod + 1000;
+                inexistente.Edit = true;
+                Assert.Throws<RegraDeNegocioException>(() => new GravarCliente(db).Gravar(inexistente, true));
+            }
+        }
+
+        [Fact]
+        public void ImportadorDistribuiCodigosComDigitoEmSequencia()
+        {
+            using (var db = Abrir())
+            {
+                var gravar = new GravarCliente(db).asImportador(new MV_ParametrosImportador());
+                int proximo = gravar.PegaProximoCodigoCliente(true);
+
+                var primeiro = gravar.Gravar(Novo("IMPORTADO UM", ""), false, false, false, false);
+                var segundo = gravar.Gravar(Novo("IMPORTADO DOIS", ""), false, false, false, false);
+
+                Assert.Equal(proximo, primeiro.Cod);
+                Assert.Equal(primeiro.Cod / 10 + 1, segundo.Cod / 10);
+                Assert.False(db.ChangeTracker.Entries<TAB_Clientes>().Any());
+            }
+        }
+
+        [Fact]
+        public void PedidoDoECommerceCadastraOClienteNaCidadeDoComprador()
+        {
+            int codCidade;
+            using (var db = Abrir())
+            {
+                var cidade = new TAB_Cidades { Descricao = "SANTA MARIA", Estado = "RS" };
+                db.TAB_Cidades.Add(cidade);
+                db.SaveChanges();
+                codCidade = cidade.Cod;
+            }
+
+            Pedido NovoPedido(string cidade) => new Pedido
+            {
+                Comprador = new Comprador
+                {
+                    Nome = "Márcia Souza",
+                    TipoPessoa = TipoPessoa.Fisica,
+                    CPF = "11144477735",
+                    Email = "marcia@exemplo.com.br",
+                    EnderecoDefault = new Endereco { Logradouro = "Rua Acampamento", Numero = "100", Bairro = "Centro", Cidade = cidade, Estado = "RS", CEP = "97050000", Telefone = "55999990002;55999990003" }
+                }
+            };
+
+            using (var db = Abrir())
+            {
+                var cliente = new GravarClienteECommerce(db).Gravar(NovoPedido("Santa Maria"), 3);
+                Assert.Equal(codCidade, cliente.CodCidades);
+                Assert.Equal("Marcia Souza", cliente.Descricao);
+                Assert.True(cliente.UtilizarEnderecoPrincipalCobranca);
+                Assert.Equal(2, db.TAB_Telefones.Count(t => t.CodCadastro == cliente.Cod && t.Tabela == "TAB_Clientes"));
+
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarClienteECommerce(db).Gravar(NovoPedido("Cidade Inexistente"), 3));
+                Assert.Contains("Cidade do cliente não localizada", erro.Message);
+            }
+        }
+    }
+}
