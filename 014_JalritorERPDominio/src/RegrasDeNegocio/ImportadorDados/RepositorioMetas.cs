@@ -83,24 +83,24 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
 
                         switch (fonteDados)
                         {
-                            case FonteDados.NotasValor:
-                            case FonteDados.NotasQuantidade:
+                            case Indicadores.FonteDados.NotasValor:
+                            case Indicadores.FonteDados.NotasQuantidade:
                                 // These descriptions are the only header names accepted for
                                 // grouping columns. A grouping whose FonteDados is not listed adds
                                 // no name, so a column for it is rejected.
                                 titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorNotas>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(descriptionAttribute: true));
                                 break;
 
-                            case FonteDados.PedidosValor:
-                            case FonteDados.PedidosQuantidade:
+                            case Indicadores.FonteDados.PedidosValor:
+                            case Indicadores.FonteDados.PedidosQuantidade:
                                 titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorPedidos>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(descriptionAttribute: true));
                                 break;
 
-                            case FonteDados.FinanceiroMovimentacaoRegimeCaixa:
+                            case Indicadores.FonteDados.FinanceiroMovimentacaoRegimeCaixa:
                                 titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorFinanceiro>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(descriptionAttribute: true));
                                 break;
 
-                            case FonteDados.FinanceiroDRE:
+                            case Indicadores.FonteDados.FinanceiroDRE:
                                 titulosAgrupamentos.Add(EnumHelper.RetornaEnum<AgrupamentoIndicadorFinanceiroDre>(agrupamento.TipoAgrupamento).RetornaDescricaoDoEnumerado(descriptionAttribute: true));
                                 break;
 
@@ -159,7 +159,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                             linhaAtual++;
                             // Divides in decimal so the fraction survives before scaling; 3 of 8
                             // lines gives 37.5 before conversion.
-                            percentual = ((decimal)linhaAtual * 100 / totalDeLinhas).ConvertToInt();
+                            percentual = ((decimal)linhaAtual * 100 / totalDeLinhas).Int();
                             AtualizaStatusProgresso(ref statusProgresso, guidSessao, contexto, "Importando as metas.", percentual);
 
                             if (vetCabecalho == null)
@@ -286,10 +286,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
 
                                         mv.DescricaoAgrupamento = PegarDescricaoAgrupamento(vetCabecalho[colCab], mv.CodAgrupamento);
 
-                                        mv.ValorMeta = vetLinha[colunaValorMeta].ConvertToDecimal();
+                                        mv.ValorMeta = vetLinha[colunaValorMeta].Decimal();
 
-                                        mv.DataInicial = vetLinha[colunaDataInicial].ConvertToDate();
-                                        mv.DataFinal = vetLinha[colunaDataFinal].ConvertToDate();
+                                        mv.DataInicial = vetLinha[colunaDataInicial].Date();
+                                        mv.DataFinal = vetLinha[colunaDataFinal].Date();
 
                                         // An empty description means the code was not found; the
                                         // value is dropped and the logged line later fails the
@@ -500,21 +500,21 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
 
                 switch (fonteDados)
                 {
-                    case FonteDados.NotasValor:
-                    case FonteDados.NotasQuantidade:
+                    case Indicadores.FonteDados.NotasValor:
+                    case Indicadores.FonteDados.NotasQuantidade:
                         codIndicadoresNewRepositorioMetasAgrupamentos = EnumHelper.RetornaEnum<AgrupamentoIndicadorNotas>(nomeColuna).RetornaIdDoEnumerado();
                         break;
 
-                    case FonteDados.PedidosValor:
-                    case FonteDados.PedidosQuantidade:
+                    case Indicadores.FonteDados.PedidosValor:
+                    case Indicadores.FonteDados.PedidosQuantidade:
                         codIndicadoresNewRepositorioMetasAgrupamentos = EnumHelper.RetornaEnum<AgrupamentoIndicadorPedidos>(nomeColuna).RetornaIdDoEnumerado();
                         break;
 
-                    case FonteDados.FinanceiroMovimentacaoRegimeCaixa:
+                    case Indicadores.FonteDados.FinanceiroMovimentacaoRegimeCaixa:
                         codIndicadoresNewRepositorioMetasAgrupamentos = EnumHelper.RetornaEnum<AgrupamentoIndicadorFinanceiro>(nomeColuna).RetornaIdDoEnumerado();
                         break;
 
-                    case FonteDados.FinanceiroDRE:
+                    case Indicadores.FonteDados.FinanceiroDRE:
                         codIndicadoresNewRepositorioMetasAgrupamentos = EnumHelper.RetornaEnum<AgrupamentoIndicadorFinanceiroDre>(agrupamento.TipoAgrupamento).RetornaIdDoEnumerado();
                         break;
 
@@ -578,37 +578,37 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
             switch (tipo.ToUpper())
             {
                 case "EMPRESA":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     return db.TAB_Empresas.Where(x => x.Cod == codigo).Select(x => x.Descricao).FirstOrDefault()?.ToString() ?? string.Empty;
 
                 case "NATUREZA DE OPERAÇÃO":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     return db.TAB_NaturezaOperacao.Where(x => x.Cod == codigo).Select(x => x.Descricao).FirstOrDefault()?.ToString() ?? string.Empty;
 
                 case "CLIENTE":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     return db.TAB_Clientes.Where(x => x.Cod == codigo).Select(x => x.Descricao).FirstOrDefault()?.ToString() ?? string.Empty;
 
                 case "CIDADE":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     return db.TAB_Cidades.Where(x => x.Cod == codigo).Select(x => x.Descricao).FirstOrDefault()?.ToString() ?? string.Empty;
 
                 case "ESTADO":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     return EnumHelper.RetornaEnum<EstadosBrasileiros>(codigo).RetornaDescricaoDoEnumerado(descriptionAttribute: true);
 
                 case "VENDEDOR":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     return db.TAB_Funcionarios.Where(x => x.Cod == codigo).Select(x => x.Descricao).FirstOrDefault()?.ToString() ?? string.Empty;
 
                 case "PRODUTO":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     return db.TAB_Produtos.Where(x => x.Cod == codigo).Select(x => x.Descricao).FirstOrDefault()?.ToString() ?? string.Empty;
 
                 // A code of 0 and any exception from the group lookup both become an empty
                 // description, so they are logged instead of aborting the import.
                 case "GRUPO DE PRODUTO":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     if (codigo == 0)
                     {
                         return string.Empty;
@@ -623,15 +623,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                     }
 
                 case "CATEGORIA":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     return db.TAB_Categorias.Where(x => x.Cod == codigo).Select(x => x.Descricao).FirstOrDefault()?.ToString() ?? string.Empty;
 
                 case "CENTROS DE CUSTO":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     return db.TAB_CentrosCusto.Where(x => x.Cod == codigo).Select(x => x.Descricao).FirstOrDefault()?.ToString() ?? string.Empty;
 
                 case "MARCA DE PRODUTO":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     return db.TAB_ProdutosMarcas.Where(x => x.Cod == codigo).Select(x => x.Descricao).FirstOrDefault()?.ToString() ?? string.Empty;
 
                 // The cell text is the description, so a non-blank cell here always passes.
@@ -639,7 +639,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                     return dado;
 
                 case "VENDEDOR AUXILIAR":
-                    codigo = dado.ConvertToInt();
+                    codigo = dado.Int();
                     return db.TAB_Funcionarios.Where(x => x.Cod == codigo).Select(x => x.Descricao).FirstOrDefault()?.ToString() ?? string.Empty;
 
                 // Compares the stored code as text with the cell as given, without number
