@@ -1,11 +1,19 @@
+using System;
 using System.Collections.Generic;
+using System.Configuration;
 using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
+using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Security.Cryptography;
 using System.Text;
 using System.Text.RegularExpressions;
+using System.Web;
+using System.Web.SessionState;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -273,6 +281,106 @@ namespace Jalritor.ERP.Dominio.Tests
 
                 var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarClienteECommerce(db).Gravar(NovoPedido("Cidade Inexistente"), 3));
                 Assert.Contains("Cidade do cliente não localizada", erro.Message);
+            }
+        }
+    
+        /// <summary>
+        /// A web request with a session (the importer reports its progress there) on a temporary
+        /// site folder; the returned action puts the program's configuration and connection back.
+        /// The importer opens its own contexts on the connection string named DataBaseEntities and,
+        /// for the audit, on the server conn.xml names: both point at the stand-in meanwhile.
+        /// </summary>
+        private Action ContextoDoImportador()
+        {
+            var campos = typeof(ConfigurationManager).GetFields(BindingFlags.Static | BindingFlags.NonPublic | BindingFlags.Public)
+                .Where(c => !c.IsLiteral && !c.IsInitOnly).ToDictionary(c => c, c => c.GetValue(null));
+
+            var pasta = Path.Combine(Path.GetTempPath(), "clientes_" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(pasta);
+            AppDomain.CurrentDomain.SetData(".appPath", pasta + Path.DirectorySeparatorChar);
+            AppDomain.CurrentDomain.SetData(".appVPath", "/");
+            AppDomain.CurrentDomain.SetData(".appDomain", "*");
+            AppDomain.CurrentDomain.SetData(".hostingVirtualPath", "/");
+            AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
+            var contexto = new HttpContext(new System.Web.Hosting.SimpleWorkerRequest("Importador.aspx", "", new StringWriter()));
+            SessionStateUtility.AddHttpSessionStateToContext(contexto, new HttpSessionStateContainer("clientes", new SessionStateItemCollection(), new HttpStaticObjectsCollection(), 20, true,
+                HttpCookieMode.UseCookies, SessionStateMode.InProc, false));
+            HttpContext.Current = contexto;
+
+            var conexoes = ConfigurationManager.ConnectionStrings;
+            for (var tipo = conexoes.GetType(); tipo != null; tipo = tipo.BaseType)
+                foreach (var campo in tipo.GetFields(BindingFlags.Instance | BindingFlags.NonPublic).Where(c => c.FieldType == typeof(bool) && c.Name.IndexOf("readonly", StringComparison.OrdinalIgnoreCase) >= 0))
+                    campo.SetValue(conexoes, false);
+            conexoes.Remove("DataBaseEntities");
+            conexoes.Add(new ConnectionStringSettings("DataBaseEntities", _servidor.ConnectionString("ERP"), "System.Data.SqlClient"));
+            var appConfig = typeof(System.Data.Entity.DbContext).Assembly.GetType("System.Data.Entity.Internal.AppConfig");
+            var padrao = appConfig.GetField("_defaultInstance", BindingFlags.Static | BindingFlags.NonPublic);
+            object anterior = padrao.GetValue(null);
+            padrao.SetValue(null, Activator.CreateInstance(appConfig, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public, null, new object[] { conexoes }, null));
+
+            var conn = new Jalritor.Util.Conn.Connection { Server = "127.0.0.1," + _servidor.Port, User = "sa", Password = "x" };
+            conn.DataBase.Add(new Jalritor.Util.Conn.DataBase { DataBaseName = "ERP" });
+            conn.Write();
+            return () =>
+            {
+                File.Delete(conn.CaminhoArquivoConn);
+                conexoes.Remove("DataBaseEntities");
+                padrao.SetValue(null, anterior);
+                HttpContext.Current = null;
+                foreach (var campo in campos)
+                    campo.Key.SetValue(null, campo.Value);
+            };
+        }
+
+        [Fact]
+        public void PlanilhaDeClientesImportadaComTelefonesERecusadaALinhaSemCidade()
+        {
+            using (var db = Abrir())
+            {
+                CriarTabelas(db, "TAB_Usuarios", "TAB_ClientesGrupoEconomico");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
+            }
+
+            Action restaurar = ContextoDoImportador();
+            try
+            {
+                using (var db = Abrir())
+                {
+                    var usuario = new TAB_Usuarios();
+                    db.Set<TAB_Usuarios>().Add(usuario);
+                    db.TAB_Cidades.Add(new TAB_Cidades { Descricao = "IJUI", Estado = "RS", CodCidadeIBGE = 4310207 });
+                    db.SaveChanges();
+                    HttpContext.Current.Items[DataBaseEntities.ChaveUsuarioApi] = usuario.Cod;
+
+                    string pasta = HttpContext.Current.Server.MapPath("~/Arquivos/Temp/");
+                    Directory.CreateDirectory(pasta);
+                    File.WriteAllLines(Path.Combine(pasta, "Planilha_Clientes_" + usuario.Cod + ".csv"), new[]
+                    {
+                        "Código;Descrição;Nome Fantasia;CPF/CNPJ;RG;Inscrição Estadual;IM;Nascimento;Endereço;Número;Complemento;Bairro;IBGE;Cidade;CEP;Referência;E-mail;Residenciais;Celulares;Vendedor;Ativo;Cliente;Fornecedor;Transportador;ICMS",
+                        "0;SITIO DAS PALMEIRAS;PALMEIRAS;902.718.456-94;;;;;LINHA 5;;;INTERIOR;4310207;;98700-000;;;5533331111;55999991111,55999992222;;;1;0;0;",
+                        "0;SEM CIDADE;;;;;;;RUA A;1;;CENTRO;9999999;ATLANTIDA;;;;;;;;1;0;0;"
+                    }, Encoding.UTF8);
+                }
+
+                string guid = "importacao_clientes";
+                new RegrasDeNegocio.ImportadorDados.Clientes().ImportarArquivo(guid, Acao.Importar, HttpContext.Current, Encoding.UTF8);
+
+                var status = ProgressBar.RetornaStatusProgresso(guid, HttpContext.Current);
+                Assert.Equal("Clientes importados com sucesso!", status.Mensagem);
+                Assert.Contains("Cidade não encontrada para o cliente SEM CIDADE", status.Log.ToString());
+                using (var db = Abrir())
+                {
+                    var cliente = db.TAB_Clientes.Single(c => c.CPF == "90271845694");
+                    Assert.Equal("SITIO DAS PALMEIRAS", cliente.Descricao);
+                    Assert.Equal("", cliente.EnderecoNumero);
+                    Assert.Equal("98700000", cliente.CEP);
+                    Assert.Equal(3, db.TAB_Telefones.Count(t => t.CodCadastro == cliente.Cod && t.Tabela == "TAB_Clientes"));
+                    Assert.False(db.TAB_Clientes.Any(c => c.Descricao == "SEM CIDADE"));
+                }
+            }
+            finally
+            {
+                restaurar();
             }
         }
     }

@@ -477,7 +477,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                             db.SaveChanges();
                         }
 
-                        db.Database.Connection.Close();
                         // These updates clear the placeholders set while reading: "0" for a blank
                         // number and the fixed CPF/CNPJ values for invalid documents. They run
                         // over the whole table, so any existing customer holding those exact
@@ -524,8 +523,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                         ArquivosHelper.DeletarArquivo("~/Arquivos/Temp/", nomeArquivo, contexto);
                     }
 
-                    // Always paired with ReservaTabelas, whether or not the import failed.
+                    // Always paired with ReservaTabelas, whether or not the import failed. The
+                    // reservation holds the import's transaction on the connection opened by
+                    // CarregarVariaveis, so that connection is closed only once it is released.
                     ClienteGravar.LiberaTabelas();
+                    db.Database.Connection.Close();
                     db.Configuration.AutoDetectChangesEnabled = true;
                 }
             }

@@ -831,9 +831,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                                             // The stock rows are appended to
                                             // produtosEstoqueImportar, so they are saved with the
                                             // batch.
-                                            statusEstoque.asImportador(new MV_Produto() { Ativo = produto.Ativo, CalculoCusto = grupo.CalculoCusto.GetValueOrDefault(),
-                                                CodProdutosGrupos = produto.CodProdutosGrupos, ControlarGrade = produto.ControlarGrade,
-                                                ControlarLote = produto.ControlarLote }, ref produtosEstoqueImportar).AcertoEstoque(acertoEstoque, false);
+                                            statusEstoque.asImportador(new MV_Produto() { Ativo = produto.Ativo, CalculoCusto = (byte)grupo.CalculoCusto.GetValueOrDefault(),
+                                                CodProdutosGrupos = produto.CodProdutosGrupos, ControlarGrade = (byte?)produto.ControlarGrade,
+                                                ControlarLote = (byte?)produto.ControlarLote }, ref produtosEstoqueImportar).AcertoEstoque(acertoEstoque, false);
                                         }
                                     }
 

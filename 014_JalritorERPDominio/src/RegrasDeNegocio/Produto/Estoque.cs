@@ -37,7 +37,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
         public TAB_ProdutosEstoque RetornaEstoqueProduto(int CodProdutos, int CodEmpresas, int TipoEstoque, int CodClientes, string Lote = "", bool RetornaEmMemoria = false)
         {
             //verifica se o produto controla lote
-            var prod = (from prods in db.TAB_Produtos
+            var prod = _produtoImportador != null
+                ? new { ControlarLote = (int)(_produtoImportador.ControlarLote ?? 0), ControlarGrade = (int)(_produtoImportador.ControlarGrade ?? 0) }
+                : (from prods in db.TAB_Produtos
                         where prods.Cod == CodProdutos
                         select new { ControlarLote = prods.ControlarLote ?? 0, ControlarGrade = prods.ControlarGrade ?? 0 }).FirstOrDefault();
             // The Local branch searches only entities already tracked by this context, including
@@ -95,7 +97,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
                 throw new RegraDeNegocioException("Produto não informado para realizar o acerto do estoque.");
             if (AcertoEstoque.CodEmpresas <= 0)
                 throw new RegraDeNegocioException("Empresa não informada para realizar o acerto do estoque.");
-            var prod = (from prods in db.TAB_Produtos
+            var prod = _produtoImportador != null
+                ? new { Ativo = _produtoImportador.Ativo ?? false, CodProdutosGrupos = _produtoImportador.CodProdutosGrupos ?? 0, CalculoCusto = (int)_produtoImportador.CalculoCusto }
+                : (from prods in db.TAB_Produtos
                         where prods.Cod == AcertoEstoque.CodProdutos
                         select new { Ativo = prods.Ativo ?? false, CodProdutosGrupos = prods.CodProdutosGrupos ?? 0, CalculoCusto = prods.TAB_ProdutosGrupos.CalculoCusto ?? 0 }).FirstOrDefault();
             if (!prod.Ativo)
@@ -209,7 +213,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
             }
             ret.DataAquisicao = AcertoEstoque.DataAquisicao;
             ret.DataUltimaAlteracao = DateTime.Now;
-            if (!existeEstoque)
+            if (!existeEstoque && _estoquesImportador != null)
+                _estoquesImportador.Add(ret);
+            else if (!existeEstoque)
                 db.TAB_ProdutosEstoque.Add(ret);
             else
                 db.Entry(ret).State = System.Data.Entity.EntityState.Modified;

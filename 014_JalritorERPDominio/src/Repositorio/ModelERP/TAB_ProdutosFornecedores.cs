@@ -9,7 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	{
 		public int Cod { get; set; }
 		public int CodClientes { get; set; }
-		public int CodUsuarios { get; set; }
+		public int? CodUsuarios { get; set; }
 		public int CodProdutos { get; set; }
 
 		public virtual TAB_Clientes TAB_Clientes { get; set; }

@@ -10,6 +10,21 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
 
     public partial class Estoque
     {
+        private MV_Produto _produtoImportador;
+        private System.Collections.Generic.List<TAB_ProdutosEstoque> _estoquesImportador;
+
+        /// <summary>
+        /// The product importer's form: the product, not saved yet, is described by produto (read
+        /// instead of its row), and a new stock row goes to estoquesImportar, saved with the
+        /// importer's batch, instead of the context. Returns this instance for the adjustment.
+        /// </summary>
+        public Estoque asImportador(MV_Produto produto, ref System.Collections.Generic.List<TAB_ProdutosEstoque> estoquesImportar)
+        {
+            _produtoImportador = produto;
+            _estoquesImportador = estoquesImportar;
+            return this;
+        }
+
         /// <summary>
         /// The stock adjustment, saved on the context only when persisteEntidade is set (whichever
         /// context it is). The adjustment's minimum and maximum stock go on the stock row, and its

@@ -1,0 +1,28 @@
+// Members of TAB_ProdutosCodigoBarra that the product importer (RegrasDeNegocio/ImportadorDados/Produtos) reads and writes,
+// written from that user; the map leaves them to EF's conventions (a column of the same name).
+using System;
+using Jalritor.ERP.Dominio.RegrasDeNegocio;
+using Jalritor.Util;
+using Jalritor.Util.UI;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_ProdutosCodigoBarra : EntidadeRN, IEntidade
+    {
+        /// <summary>
+        /// 1 for a 14-digit (DUN-14) code, 0 otherwise.
+        /// </summary>
+        public byte? Tipo { get; set; }
+
+        /// <summary>
+        /// Runs the validation of the given kind through the rule base (EntidadeRN). The importer passes a third
+        /// flag; no rule of this entity's own that reads it is known.
+        /// </summary>
+        public void Validar(TipoDeValidacao tipoDeValidacao, DataBaseEntities db, bool validarCadastro = true)
+        {
+            _tipoDeValidacao = tipoDeValidacao;
+            _db = db;
+            Validar();
+        }
+    }
+}
