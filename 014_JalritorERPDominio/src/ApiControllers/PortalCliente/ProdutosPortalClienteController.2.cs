@@ -34,7 +34,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente
             TAB_Clientes clientes = db.TAB_Clientes.Find(filtros.CodClientes);
             // This stays a query, so each product's available stock becomes a subquery. The cast
             // to decimal? lets a product with no stock rows sum to 0 instead of null.
-            IQueryable<EstoqueDisponivel> queryDisp = new EstoqueDisponivelECommerce(tabECommerce, false, db).Query(codEmpresasIntegrar);
+            var queryDisp = new EstoqueDisponivelECommerce(tabECommerce, false, db).Query(codEmpresasIntegrar);
             // The reference is appended only when it is non-empty, giving, for example, "Bolt -
             // AB12".
             bool concatenarReferenciaDescricaoProdutos = ((bool?)tabECommerce.ConcatenarReferenciaDescricaoProdutos).Bool();

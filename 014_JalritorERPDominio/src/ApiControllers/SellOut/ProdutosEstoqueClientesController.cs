@@ -1,3 +1,6 @@
+using Jalritor.ERP.Dominio.ApiControllers.SellOut.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.SellOut.ProdutosEstoqueClientes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.SellOut.ProdutosEstoqueClientes.Entidades;
 using Jalritor.ERP.Dominio.Relatorios.SellOut.AcompanhamentoEstoquesClientes;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
@@ -59,7 +62,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.SellOut
                             (ped.DataEmissao >= filtros.DataInicial && ped.DataEmissao <= filtros.DataFinal)
                         )
                         .GroupBy(ped => new { ped.CodClientes, ped.CodProdutos })
-                        .Select(gPed => gPed.Sum(x => x.Quantidade))
+                        .Select(gPed => (decimal?)gPed.Sum(x => x.Quantidade))
                         .FirstOrDefault() ?? 0
                     ),
                     SaldoVendasFuturas =
@@ -70,7 +73,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.SellOut
                             (ped.DataEmissao >= filtros.DataInicial && ped.DataEmissao <= filtros.DataFinal)
                         )
                         .GroupBy(ped => new { ped.CodClientes, ped.CodProdutos })
-                        .Select(gSaldo => gSaldo.Sum(x => x.Quantidade))
+                        .Select(gSaldo => (decimal?)gSaldo.Sum(x => x.Quantidade))
                         .FirstOrDefault() ?? 0
                     ),
                     DataEstoqueInformado = g.Select(x => x.est.DataEstoque).FirstOrDefault(),
