@@ -99,7 +99,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente
                    join emp in db.TAB_Empresas on ped.CodEmpresas equals emp.Cod
                    join prod in db.TAB_Produtos on it.CodProdutos equals prod.Cod
                    where codigosClientes.Contains(ped.CodClientes ?? 0) && ped.Tipo == "V"
-                   let saldo = db.VIEW_PedidoItemSaldo.Where(s => s.Cod == it.Cod).FirstOrDefault()
+                   from saldo in db.VIEW_PedidoItemSaldo.Where(s => s.Cod == it.Cod).DefaultIfEmpty()
                    select new PedidosItens
                    {
                        CodPedido = ped.Cod,
