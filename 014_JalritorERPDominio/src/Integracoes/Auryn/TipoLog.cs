@@ -9,6 +9,8 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
     enum TipoLog
     {
         Produto = 0,
+        // The item lines of a pending order look up their product log under this name.
+        Padrao = Produto,
         Cliente = 1,
         CampoNovoJSON = 2
     }

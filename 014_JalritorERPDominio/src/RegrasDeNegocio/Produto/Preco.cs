@@ -30,6 +30,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto
         }
 
         /// <summary>
+        /// The customer's own price of the product in the given table, null when it has none.
+        /// </summary>
+        public TAB_ClientesProdutosPrecos RetornaPrecoCliente(int codProdutos, int codProdutosPrecosTipos, int codClientes)
+        {
+            return _db.TAB_ClientesProdutosPrecos.Where(p => p.CodProdutos == codProdutos && p.CodProdutosPrecosTipos == codProdutosPrecosTipos && p.CodClientes == codClientes).FirstOrDefault();
+        }
+
+        /// <summary>
         /// Writes a price: with alterar the row cod, else a new row (refused when the product already
         /// has a price in that table). The price is rounded to casasDecimais places; cost, embedded
         /// freight and company are written only when given. Saves only with persisteEntidade.

@@ -8,7 +8,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 	public partial class TAB_AurynProdutos
 	{
 		public int Cod { get; set; }
-		public int CodProdutos { get; set; }
+		public int? CodProdutos { get; set; }
 
 		public virtual TAB_Produtos TAB_Produtos { get; set; }
 	}

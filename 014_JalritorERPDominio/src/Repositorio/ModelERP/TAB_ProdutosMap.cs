@@ -157,7 +157,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             // every row of that table must point at an existing product. WithOptional makes the
             // foreign key nullable, so those rows may exist with no product at all.
             this.HasMany(e => e.TAB_AurynProdutos)
-                .WithRequired(e => e.TAB_Produtos)
+                .WithOptional(e => e.TAB_Produtos)
                 .HasForeignKey(e => e.CodProdutos)
                 .WillCascadeOnDelete(false);
 
