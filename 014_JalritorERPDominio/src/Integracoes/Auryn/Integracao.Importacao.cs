@@ -83,7 +83,8 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
 
         private void IntegrarPedido(Pedido pedido)
         {
-            if (db.TAB_AurynPendencias.Any(pend => pend.NumeroPedido == pedido.CodPedido))
+            // An order without items has nothing to open; one already pending waits for its links.
+            if (pedido.listaPedidoItens.Count == 0 || db.TAB_AurynPendencias.Any(pend => pend.NumeroPedido == pedido.CodPedido))
                 return;
 
             Logs = new List<Log>();
