@@ -10,5 +10,7 @@ namespace Jalritor.Util
         Telefone = 3,
         Usuario = 4,
         Avulso = 5,
+        // a message the ERP's automatic routines send on their own (financial alerts)
+        ERP = 6,
     }
 }

@@ -27,5 +27,12 @@ namespace Jalritor.Util
 
         [Description("Protocolo")]
         Protocolo = 7,
+
+        // providers the automatic message routines name; no sender of this tree serves them
+        [Description("Zenvia V2")]
+        ZenviaV2 = 8,
+
+        [Description("Avanti")]
+        Avanti = 9,
     }
 }

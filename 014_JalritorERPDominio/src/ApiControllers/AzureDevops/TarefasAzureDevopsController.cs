@@ -311,7 +311,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.AzureDevops
                         select new Atividade
                         {
                             Cod = ati.Cod,
-                            CodAtividadesGrupos = ati.CodAtividadesGrupos ?? 0,
+                            CodAtividadesGrupos = ati.CodAtividadesGrupos,
                             CodContas = ati.CodContas ?? 0,
                             CodUsuariosSolicitante = ati.CodUsuariosSolicitante ?? 0
                         };

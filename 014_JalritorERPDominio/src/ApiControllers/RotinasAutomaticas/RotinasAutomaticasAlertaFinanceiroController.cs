@@ -39,6 +39,13 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.AlertaFinanceiro.E
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem;
 using Jalritor.ERP.Dominio.Relatorios.OrdemEntrega;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCobranca;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosCobranca.Entidades;
+using Email = Jalritor.ERP.Dominio.RegrasDeNegocio.Email.Email;
+using MV_EnvioEmail = Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.EnvioEmail.Entidades.MV_EnvioEmail;
+using TipoProvedor = Jalritor.Util.TipoProvedor;
+using TipoDeAmbiente = Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeAmbiente;
+using TipoDeProvedor = Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeProvedor;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
 {
@@ -328,8 +335,8 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
             // lets Entity Framework translate the combined expression.
             var predicate = PredicateBuilder.False<TAB_Telefones>();
 
-            predicate = predicate.Or(x => x.FinalidadeEnvioMensagem == (int)TipoEmail.Financeiro);
-            predicate = predicate.Or(x => x.FinalidadeEnvioMensagem == (int)TipoEmail.Geral);
+            predicate = predicate.Or(x => x.FinalidadeEnvioMensagem == TipoEmail.Financeiro);
+            predicate = predicate.Or(x => x.FinalidadeEnvioMensagem == TipoEmail.Geral);
 
             listaTelefones = listaTelefones.Where(predicate.Expand());
 
@@ -615,10 +622,10 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
             bool montarLimiteTextoPorTitulo = false;
 
             if (tabRotinasAutomaticasAlertaFinanceiro.TextoEnvio.Contains("[emp_Descricao]")) montarTextoEmpresa = true;
-            // The grid only goes into an SMS for ZenviaSMS with long SMS enabled and a template
+            // The grid only goes into an SMS for Zenvia with long SMS enabled and a template
             // containing [grid_Titulos]. Otherwise FinanceiroTitulos stays an empty list and the
             // tag is not replaced.
-            if (ctConfiguradorProvedores.TipoProvedor == Util.TipoProvedor.ZenviaSMS && ctConfiguradorProvedores.HabilitarEnvioSMSLongo && tabRotinasAutomaticasAlertaFinanceiro.TextoEnvio.Contains("[grid_Titulos]")) montarLimiteTextoPorTitulo = true;
+            if (ctConfiguradorProvedores.TipoProvedor == Util.TipoProvedor.Zenvia && ctConfiguradorProvedores.HabilitarEnvioSMSLongo && tabRotinasAutomaticasAlertaFinanceiro.TextoEnvio.Contains("[grid_Titulos]")) montarLimiteTextoPorTitulo = true;
 
             foreach (string telefone in clientesTelefones)
             {
@@ -779,7 +786,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
                     // limitando texto a 160 caracteres, tamanho padrão _maxlength = 160 (Jalritor.Integracoes.MensagemInstantanea.TotalVoice.SMS.cs)
                     texto = TextoHelper.Substring(texto, 0, 160);
                     break;
-                case Util.TipoProvedor.ZenviaSMS:
+                case Util.TipoProvedor.Zenvia:
                     // limitando texto a 160 caracteres caso não tenha a configuração de SMS LONGO, caso tenha o tamanho padrão _maxlength = 1520 (Jalritor.Integracoes.MensagemInstantanea.Zenvia.SMS.cs)
                     if (!mvEnvioSms.HabilitarEnvioSMSLongo)
                         texto = TextoHelper.Substring(texto, 0, 160);

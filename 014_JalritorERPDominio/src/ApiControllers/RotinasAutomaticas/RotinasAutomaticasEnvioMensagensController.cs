@@ -4,6 +4,7 @@ using System.Linq;
 using System.Web.Http;
 using Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.ConfiguracaoTemplates.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem;
@@ -27,6 +28,9 @@ using Evvavex.Util;
 using LinqKit;
 using static Jalritor.ERP.Dominio.RegrasDeNegocio.Email.Email;
 using FormatHelper = Evvavex.Util.FormatHelper;
+using TipoProvedor = Jalritor.Util.TipoProvedor;
+using TipoDeAmbiente = Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeAmbiente;
+using TipoDeProvedor = Jalritor.Integracoes.MensagemInstantanea.Enumerados.TipoDeProvedor;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
 {
@@ -474,7 +478,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
 
             // A document is attached only when the template header expects a file and the routine
             // actually has one. Otherwise the text-only template is sent.
-            if (templateEscolhido.Cabecalho == CabecalhoTemplate.Arquivo && arquivo != null && arquivo.Length > 0)
+            if (templateEscolhido.Cabecalho == CabecalhoTemplate.Midia && arquivo != null && arquivo.Length > 0)
             {
                 var extAndMemoria = ArquivosHelper.RetornaExtensaoMimeType(arquivo);
 
@@ -508,7 +512,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
 
                 foreach (var tel in telefonesCliente)
                 {
-                    parametros.OrigemContato = OrigemContato.Clientes;
+                    parametros.OrigemContato = OrigemContato.Cliente;
                     parametros.CodTelefones = tel.Key;
                     parametros.TelefoneDestinatario = tel.Value;
 
@@ -539,7 +543,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
             // is just that condition.
             var predicadoTelefone = PredicateBuilder.False<TAB_Telefones>();
 
-            predicadoTelefone = predicadoTelefone.Or(x => x.FinalidadeEnvioMensagem == (int)TipoEmail.Geral);
+            predicadoTelefone = predicadoTelefone.Or(x => x.FinalidadeEnvioMensagem == TipoEmail.Geral);
 
             targetTelefones = targetTelefones.AsExpandable().Where(predicadoTelefone);
 

@@ -24,7 +24,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades
         /// Points the activity at a sprint. With no sprint given, it falls back to the
         /// latest-ending sprint among the activity's tasks, or to none.
         /// </summary>
-        public void AtualizarSprint(ConfiguracoesSprint configuracoesSprint, Int32 codAtividades, Boolean persistir)
+        public void AtualizarSprint(ConfiguracoesSprint configuracoesSprint, Int32 codAtividades, Boolean persistir = true)
         {
             var ultimaSprintUsada = (from tf in _db.TAB_Tarefas
                                      join conf in _db.crm_TAB_ConfiguracoesSprint on tf.CodConfiguracoesSprint equals conf.Cod

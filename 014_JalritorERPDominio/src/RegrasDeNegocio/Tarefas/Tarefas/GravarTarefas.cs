@@ -3,6 +3,7 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.TarefasTempos;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Linq;
@@ -82,7 +83,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas
                 if (!String.IsNullOrWhiteSpace(tarefa.Estimativa))
                     tabTarefas.Estimativa = ConversorHelper.Date(tarefa.Estimativa);
 
-                tabTarefas.DataFechamento = tarefa.DataFechamento;
+                // DateTime.MinValue (no close date given, or a reopened task) is stored as no date.
+                tabTarefas.DataFechamento = tarefa.DataFechamento == DateTime.MinValue ? (DateTime?)null : tarefa.DataFechamento;
                 tabTarefas.Concluida = tarefa.Concluida;
 
                 tabTarefas.Validar(tipoValidacao, _db);

@@ -1,0 +1,127 @@
+using System;
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.Linq;
+using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Util.UI.Mensagens.Exception;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// Tasks and the automatic routines' customer occurrences on the context over the SQL Server
+    /// stand-in: a task saved, rescheduled (the old one closed, a new one for the new date) and
+    /// deleted, a task without its user refused, and an occurrence recorded for a customer.
+    /// </summary>
+    public class rotinasTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public rotinasTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+                CriarTabelas(db, "TAB_Tarefas", "TAB_TarefasTempos", "TAB_TarefasAzureDevops", "TAB_TarefasTipos", "TAB_Clientes", "TAB_ClientesOcorrencias");
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        private static void CriarTabelas(DataBaseEntities db, params string[] tabelas)
+        {
+            string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+            foreach (string tabela in tabelas)
+            {
+                var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                Assert.True(criar.Success, tabela);
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+            }
+        }
+
+        private int NovoTipo(DataBaseEntities db)
+        {
+            var tipo = new TAB_TarefasTipos { PermiteConfirmarTarefa = true };
+            db.Set<TAB_TarefasTipos>().Add(tipo);
+            db.SaveChanges();
+            return tipo.Cod;
+        }
+
+        [Fact]
+        public void TarefaReagendadaFechaAAntigaECriaOutraNaNovaData()
+        {
+            int cod, codTipo;
+            var novaData = new DateTime(2026, 3, 10, 9, 0, 0);
+            using (var db = Abrir())
+            {
+                codTipo = NovoTipo(db);
+                cod = new GravarTarefas(db).Gravar(new Tarefa { CodTarefasTipos = codTipo, CodAtividadesGrupos = 1, CodUsuarios = 7, CodUsuariosSolicitante = 8, Titulo = "Visita", Texto = "Levar proposta", Previsao = new DateTime(2026, 3, 1), DataFechamento = new DateTime(2026, 3, 1) }).Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 5, CodEmpresa = 1 };
+                new GravarTarefas(db).ReagendarTarefa(cod, novaData, "cliente pediu outra data", "");
+            }
+
+            using (var db = Abrir())
+            {
+                var antiga = db.TAB_Tarefas.Single(t => t.Cod == cod);
+                Assert.True(antiga.Concluida);
+                Assert.Equal(TAB_Tarefas.StatusTarefa.Reagendada, antiga.CodStatusTarefa);
+                Assert.Equal(5, antiga.CodUsuarioConfirmacaoCancelamentoReagendamento);
+                Assert.Equal("cliente pediu outra data", antiga.Observacao);
+
+                var nova = db.TAB_Tarefas.Single(t => t.CodTarefasTipos == codTipo && t.Cod != cod);
+                Assert.Equal(novaData, nova.Previsao);
+                Assert.Equal("Visita", nova.Titulo);
+                Assert.Equal(7, nova.CodUsuarios);
+                Assert.False(nova.Concluida);
+
+                new ExcluirTarefas(db).Excluir(nova.Cod);
+                Assert.False(db.TAB_Tarefas.Any(t => t.Cod == nova.Cod));
+            }
+        }
+
+        [Fact]
+        public void TarefaSemUsuarioResponsavelERecusada()
+        {
+            using (var db = Abrir())
+            {
+                int codTipo = NovoTipo(db);
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarTarefas(db).Gravar(new Tarefa { CodTarefasTipos = codTipo, CodAtividadesGrupos = 1, Previsao = new DateTime(2026, 3, 1), DataFechamento = new DateTime(2026, 3, 1) }));
+                Assert.Contains("Usuário responsável", erro.Message);
+            }
+        }
+
+        [Fact]
+        public void OcorrenciaDoClienteGravadaComOTextoDaRotina()
+        {
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("SET IDENTITY_INSERT TAB_Clientes ON; IF NOT EXISTS (SELECT 1 FROM TAB_Clientes WHERE Cod = 41) INSERT INTO TAB_Clientes (Cod, Descricao) VALUES (41, 'Cliente 41'); SET IDENTITY_INSERT TAB_Clientes OFF");
+                new ClientesOcorrencias(db).Gravar(new MV_ClientesOcorrencias { CodClientes = 41, Data = new DateTime(2026, 3, 1, 8, 0, 0), TipoOcorrencia = TipoOcorrencia.Registro, Finalizado = true, Texto = "Aniversário_Mensagem para Aniversariantes", CodUsuariosCriador = 1 });
+            }
+
+            using (var db = Abrir())
+            {
+                var ocorrencia = db.TAB_ClientesOcorrencias.Where(o => o.CodClientes == 41).OrderByDescending(o => o.Cod).First();
+                Assert.Equal(new DateTime(2026, 3, 1, 8, 0, 0), ocorrencia.Data);
+                Assert.Equal("Aniversário_Mensagem para Aniversariantes", ocorrencia.Texto);
+                Assert.Throws<RegraDeNegocioException>(() => new ClientesOcorrencias(db).Gravar(new MV_ClientesOcorrencias { CodClientes = 999999, Texto = "x" }));
+            }
+        }
+    }
+}
