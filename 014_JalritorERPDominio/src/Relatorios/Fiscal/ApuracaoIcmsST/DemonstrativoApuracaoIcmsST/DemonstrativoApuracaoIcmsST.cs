@@ -90,7 +90,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoApu
             reportRenderHelper.SubreportProcessing = LocalReport_SubreportProcessing;
             reportRenderHelper.CodEmpresaLogo = ConversorHelper.Int(filtros.CodEmpresas);
             reportRenderHelper.ReportParameter.Add("TipoRelatorio",
-                EnumHelper.RetornaIdDoEnumerado(filtros.TipoRelatorio, typeof(TipoRelatorio)));
+                EnumHelper.RetornaIdDoEnumeradoInt(filtros.TipoRelatorio, typeof(TipoRelatorio)).ToString());
             reportRenderHelper.ModoImpressao = filtros.ModoImpressao;
 
             return reportRenderHelper;
