@@ -83,6 +83,70 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos
             mv_ProjetosEtapas.Etapas = etapas;
         }
         
+        /// <summary>
+        /// The project's activities (codProjetosEtapas -1: of every stage; 0: those without a
+        /// stage), each with the minutes its tasks' time entries add up to and the way its type
+        /// counts hours toward the project (a type that sets none counts the executed hours).
+        /// carregarDescricaoAtividade brings the activity's text; mostrarTarefas adds its tasks'
+        /// time entries to it, one line each.
+        /// </summary>
+        public List<Entidades.Atividades> CarregarAtividadesEtapasProjeto(int codProjetos, int codProjetosEtapas, bool carregarDescricaoAtividade = false, bool mostrarTarefas = false)
+        {
+            var dados = (from ati in _db.crm_TAB_Atividades
+                         join tipo in _db.crm_TAB_AtividadesTipos on ati.CodAtividadesTipos equals (int?)tipo.cod into tipos
+                         from tipo in tipos.DefaultIfEmpty()
+                         join con in _db.TAB_Contatos on ati.CodUsuariosResponsavel equals (int?)con.Cod into contatos
+                         from con in contatos.DefaultIfEmpty()
+                         where ati.CodProjetos == codProjetos
+                            && (codProjetosEtapas == -1 || (ati.CodProjetosEtapas ?? 0) == codProjetosEtapas)
+                         select new
+                         {
+                             ati.Cod,
+                             CodProjetosEtapas = ati.CodProjetosEtapas ?? 0,
+                             ati.Titulo,
+                             ati.Descricao,
+                             ati.DataPrevisao,
+                             Responsavel = con.Descricao,
+                             TipoContabilizacao = tipo.TipoContabilizacaoHorasProjeto,
+                             ati.HorasOrcadas,
+                             Minutos = _db.TAB_TarefasTempos.Where(tmp => tmp.TAB_Tarefas.CodAtividades == ati.Cod).Sum(tmp => tmp.Tempo) ?? 0
+                         }).ToList();
+
+            var atividades = dados.OrderBy(x => x.DataPrevisao).ThenBy(x => x.Cod).Select(x => new Entidades.Atividades
+            {
+                CodAtividades = x.Cod,
+                CodProjetosEtapas = x.CodProjetosEtapas,
+                Titulo = x.Titulo,
+                Descricao = carregarDescricaoAtividade ? x.Descricao : null,
+                Responsavel = x.Responsavel,
+                DataPrevisao = x.DataPrevisao,
+                TipoContabilizacaoHorasProjeto = x.TipoContabilizacao ?? TipoContabilizacaoHorasProjeto.HorasExecutadas,
+                HorasOrcadas = x.HorasOrcadas.HasValue ? x.HorasOrcadas.Value.ToString() : null,
+                HorasUtilizadasInt = x.Minutos
+            }).ToList();
+
+            if (mostrarTarefas && atividades.Count > 0)
+            {
+                List<int?> codAtividades = atividades.Select(x => (int?)x.CodAtividades).ToList();
+                var tempos = _db.TAB_TarefasTempos.Where(tmp => codAtividades.Contains(tmp.TAB_Tarefas.CodAtividades))
+                    .Select(tmp => new { CodAtividades = tmp.TAB_Tarefas.CodAtividades ?? 0, tmp.DataInicio, tmp.HoraInicio, tmp.HoraFim, tmp.Tempo })
+                    .ToList()
+                    .OrderBy(x => x.DataInicio).ThenBy(x => x.HoraInicio);
+
+                foreach (var atividade in atividades)
+                {
+                    var linhas = tempos.Where(x => x.CodAtividades == atividade.CodAtividades)
+                        .Select(x => (x.DataInicio.HasValue ? x.DataInicio.Value.ToString("dd/MM/yyyy") + " " : "")
+                            + x.HoraInicio + " - " + x.HoraFim + " (" + Evvavex.Util.FormatHelper.MinutosEmHoras(x.Tempo ?? 0) + ")")
+                        .ToList();
+                    if (linhas.Count > 0)
+                        atividade.Descricao = string.Join("<br/>", new[] { atividade.Descricao }.Where(d => !string.IsNullOrEmpty(d)).Concat(linhas));
+                }
+            }
+
+            return atividades;
+        }
+
         public List<Entidades.ProjetosEtapas> ConsultaEtapasProjeto(int codProjetos) {
             return (from eta in _db.crm_TAB_ProjetosEtapas
              where eta.CodProjetos == codProjetos

@@ -1,0 +1,163 @@
+using System;
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.Linq;
+using System.Text;
+using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Relatorios.CRM.Projetos;
+using Projetos = Jalritor.ERP.Dominio.Relatorios.CRM.Projetos.Projetos;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// The management area's rules and reports (CRM projects, comex, expedition, salespeople),
+    /// built from their filters on the context over the SQL Server stand-in.
+    /// </summary>
+    public class GerencialTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public GerencialTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+                CriarTabelas(db, "crm.TAB_Projetos", "crm.TAB_ProjetosEtapas", "crm.TAB_ProjetosMembros", "crm.TAB_ProjetosNoticias", "crm.TAB_ProjetosRecursos",
+                    "crm.TAB_ProjetosRequisitos", "crm.TAB_Atividades", "crm.TAB_AtividadesTipos", "dbo.TAB_Contatos", "dbo.TAB_Clientes", "dbo.TAB_Tarefas",
+                    "dbo.TAB_TarefasTempos");
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        /// <summary>
+        /// Creates the tables (schema.table) as the model describes them, leaving out the keys
+        /// between tables.
+        /// </summary>
+        private static void CriarTabelas(DataBaseEntities db, params string[] tabelas)
+        {
+            string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+            foreach (string tabela in tabelas)
+            {
+                var partes = tabela.Split('.');
+                var criar = Regex.Match(script, @"create table \[" + partes[0] + @"\]\.\[" + partes[1] + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                Assert.True(criar.Success, tabela);
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+            }
+        }
+
+        /// <summary>
+        /// A project of 10 planned hours with one stage of 120 minutes: its activities' used
+        /// minutes come from their tasks' time entries, and the billed ones follow the activity
+        /// type (a type that counts nothing bills nothing); activities without a stage fall under
+        /// "SEM ETAPA" with the minutes the stages leave.
+        /// </summary>
+        private int CriarProjeto()
+        {
+            using (var db = Abrir())
+            {
+                var cliente = new TAB_Clientes { Descricao = "COOPERATIVA VALE" };
+                var gerente = new TAB_Contatos { Descricao = "MARINA GERENTE" };
+                var analista = new TAB_Contatos { Descricao = "PAULO ANALISTA" };
+                db.Set<TAB_Clientes>().Add(cliente);
+                db.Set<TAB_Contatos>().AddRange(new[] { gerente, analista });
+                var semCobranca = new crm_TAB_AtividadesTipos { CodAtividadesGrupos = 1, TipoContabilizacaoHorasProjeto = TipoContabilizacaoHorasProjeto.NaoContabilizar };
+                db.crm_TAB_AtividadesTipos.Add(semCobranca);
+                db.SaveChanges();
+
+                var projeto = new crm_TAB_Projetos { CodClientes = cliente.Cod, CodAtividadesGrupos = 1, CodProjetosTipos = 1, CodProjetosStatus = 1, CodUsuariosResponsavel = gerente.Cod,
+                    Descricao = "IMPLANTACAO ERP", HorasPrevista = 10, DataCriacao = new DateTime(2026, 1, 5) };
+                db.crm_TAB_Projetos.Add(projeto);
+                db.SaveChanges();
+                var etapa = new crm_TAB_ProjetosEtapas { CodProjetos = projeto.Cod, Nivel = "1", Descricao = "LEVANTAMENTO", DataPrevisao = new DateTime(2026, 2, 1), MinutosPrevistos = 120 };
+                db.crm_TAB_ProjetosEtapas.Add(etapa);
+                db.SaveChanges();
+
+                void Atividade(string titulo, int? codEtapa, int? codTipo, params int[] tempos)
+                {
+                    var atividade = new crm_TAB_Atividades { CodProjetos = projeto.Cod, CodAtividadesGrupos = 1, CodProjetosEtapas = codEtapa, CodAtividadesTipos = codTipo,
+                        Titulo = titulo, Descricao = "texto de " + titulo, CodUsuariosResponsavel = analista.Cod, DataPrevisao = new DateTime(2026, 1, 20) };
+                    db.crm_TAB_Atividades.Add(atividade);
+                    db.SaveChanges();
+                    var tarefa = new TAB_Tarefas { CodTarefasTipos = 1, CodAtividades = atividade.Cod, CodAtividadesGrupos = 1 };
+                    db.Set<TAB_Tarefas>().Add(tarefa);
+                    db.SaveChanges();
+                    foreach (var tempo in tempos)
+                        db.Set<TAB_TarefasTempos>().Add(new TAB_TarefasTempos { CodTarefas = tarefa.Cod, DataInicio = new DateTime(2026, 1, 12), HoraInicio = "08:00", HoraFim = "09:00", Tempo = tempo });
+                    db.SaveChanges();
+                }
+
+                Atividade("ENTREVISTAS", etapa.Cod, null, 90, 30);
+                Atividade("REUNIAO INTERNA", etapa.Cod, semCobranca.cod, 60);
+                Atividade("AJUSTE AVULSO", null, null, 45);
+                return projeto.Cod;
+            }
+        }
+
+        [Fact]
+        public void EtapasDoProjetoSomamOsTemposDasTarefasPelaContabilizacaoDoTipo()
+        {
+            int codProjeto = CriarProjeto();
+            MV_ProjetosEtapas etapas;
+            using (var db = Abrir())
+                new ConsultarProjetosEtapas(db).CarregarEtapasProjeto(codProjeto, out etapas, true, true);
+
+            var levantamento = etapas.Etapas.Single(e => e.Descricao == "LEVANTAMENTO");
+            Assert.Equal(180, levantamento.HorasUtilizadasInt);
+            Assert.Equal(120m, levantamento.HorasCobradasInt);
+
+            // 600 planned minutes less the stage's 120; the activity without a stage falls here.
+            var semEtapa = etapas.Etapas.Single(e => e.Cod == 0);
+            Assert.Equal("SEM ETAPA", semEtapa.Descricao);
+            Assert.Equal(480, semEtapa.MinutosPrevistos);
+            Assert.Equal(45, semEtapa.HorasUtilizadasInt);
+
+            var entrevistas = etapas.Atividades.Single(a => a.Titulo == "ENTREVISTAS");
+            Assert.Equal("PAULO ANALISTA", entrevistas.Responsavel);
+            Assert.StartsWith("texto de ENTREVISTAS<br/>12/01/2026 08:00 - 09:00 (01:30)", entrevistas.Descricao);
+        }
+
+        [Fact]
+        public void ImpressaoDoProjetoListaEtapasEAtividadesDeCadaEtapa()
+        {
+            int codProjeto = CriarProjeto();
+            string relatorio;
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                relatorio = Encoding.GetEncoding("ISO-8859-1").GetString(new Projetos(null, db).GerarBytes(new FiltrosProjetos { CodProjetos = codProjeto, Analise = TipoAnalise.Analitica }));
+            }
+
+            Assert.Contains("IMPLANTACAO ERP | COOPERATIVA VALE | MARINA GERENTE", relatorio);
+            Assert.Contains("1 | LEVANTAMENTO | 02:00 / 02:00 | 03:00", relatorio);
+            // The first stage row carries the project's totals: 165 minutes billed of the 600
+            // planned, 225 used.
+            Assert.Contains("02:45 / 10:00 | 03:45", relatorio);
+            Assert.Contains("REUNIAO INTERNA | texto de REUNIAO INTERNA", relatorio);
+            Assert.Contains("AJUSTE AVULSO", relatorio);
+        }
+
+        [Fact]
+        public void ImpressaoDeProjetoInexistenteAvisa()
+        {
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                var erro = Assert.Throws<Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException>(() => new Projetos(null, db).GerarBytes(new FiltrosProjetos { CodProjetos = 999999 }));
+                Assert.Equal("Projeto não encontrado para gerar a impressão.", erro.Message);
+            }
+        }
+    }
+}
