@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util;
 
@@ -12,6 +13,17 @@ namespace Jalritor.ERP.Dominio
             {
                 namespace ModelView
                 {
+                    /// <summary>
+                    /// The arrivals calendar: a line per product and arrival date, and the dates
+                    /// that have arrivals (the report's columns), in date order.
+                    /// </summary>
+                    public class MV_Chegadas
+                    {
+                        public List<MV_ChegadasProdutos> MV_ChegadasProdutosRelatorio { get; set; } = new List<MV_ChegadasProdutos>();
+
+                        public List<MV_DataChegada> MV_DatasChegadas { get; set; } = new List<MV_DataChegada>();
+                    }
+
                     /// <summary>
                     /// One product line of the arrivals report, with stock, available quantity and
                     /// the arriving quantity for a date.

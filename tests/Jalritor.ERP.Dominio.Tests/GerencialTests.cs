@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.Linq;
@@ -7,6 +8,7 @@ using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Relatorios.Comex.Chegadas;
 using Jalritor.ERP.Dominio.Relatorios.CRM.Projetos;
 using Projetos = Jalritor.ERP.Dominio.Relatorios.CRM.Projetos.Projetos;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -37,7 +39,8 @@ namespace Jalritor.ERP.Dominio.Tests
             using (var db = Abrir())
                 CriarTabelas(db, "crm.TAB_Projetos", "crm.TAB_ProjetosEtapas", "crm.TAB_ProjetosMembros", "crm.TAB_ProjetosNoticias", "crm.TAB_ProjetosRecursos",
                     "crm.TAB_ProjetosRequisitos", "crm.TAB_Atividades", "crm.TAB_AtividadesTipos", "dbo.TAB_Contatos", "dbo.TAB_Clientes", "dbo.TAB_Tarefas",
-                    "dbo.TAB_TarefasTempos");
+                    "dbo.TAB_TarefasTempos", "dbo.TAB_ComexProcessos", "dbo.TAB_ComexProcessosProdutos", "dbo.TAB_Produtos", "dbo.TAB_ProdutosEstoque",
+                    "dbo.TAB_ConfiguradorGeral", "dbo.TAB_UsuariosEmpresas");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -157,6 +160,65 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
                 var erro = Assert.Throws<Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException>(() => new Projetos(null, db).GerarBytes(new FiltrosProjetos { CodProjetos = 999999 }));
                 Assert.Equal("Projeto não encontrado para gerar a impressão.", erro.Message);
+            }
+        }
+    
+        /// <summary>
+        /// The calendar prints only through the page (Gerar); its viewer renders here without one.
+        /// </summary>
+        private static byte[] RenderizarChegadas(Chegadas chegadas)
+        {
+            var gerar = typeof(Chegadas).GetMethod("GerarRelatorio", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            return ((Jalritor.ERP.Dominio.Relatorios.Impressao.ReportViewer)gerar.Invoke(chegadas, null)).GerarBytes();
+        }
+
+        /// <summary>
+        /// Two processes bring the product on two dates and a third has no arrival date yet: the
+        /// calendar lists a line per date with the product's stock, and the dates as its columns;
+        /// the screen also shows the undated arrival, the printout leaves it out.
+        /// </summary>
+        [Fact]
+        public void CalendarioDeChegadasSomaOsProcessosPorProdutoEData()
+        {
+            int codProduto;
+            using (var db = Abrir())
+            {
+                if (!db.Set<TAB_ConfiguradorGeral>().Any())
+                    db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { FormulaEstoqueDisponivel = "+L1" });
+                var produto = new TAB_Produtos { Descricao = "UREIA GRANULADA", GrupoSimilaridade = "NITROGENADOS" };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                codProduto = produto.Cod;
+                db.Set<TAB_ProdutosEstoque>().Add(new TAB_ProdutosEstoque { CodEmpresas = 1, CodClientes = 0, CodProdutos = produto.Cod, TipoEstoque = 1, Lote = "", NumeroSerie = "", LocalEstoque = "", EstoqueAtual = 300m });
+                foreach (var chegada in new[] { (new DateTime(2026, 5, 10) as DateTime?, 100m), (new DateTime(2026, 5, 10), 50m), (new DateTime(2026, 6, 2), 80m), ((DateTime?)null, 70m) })
+                {
+                    var processo = new TAB_ComexProcessos { CodEmpresas = 1, DataChegada = chegada.Item1 };
+                    db.Set<TAB_ComexProcessos>().Add(processo);
+                    db.SaveChanges();
+                    db.Set<TAB_ComexProcessosProdutos>().Add(new TAB_ComexProcessosProdutos { CodComexProcessos = processo.Cod, CodProdutos = produto.Cod, Quantidade = chegada.Item2 });
+                }
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                var filtros = new FiltrosChegadas { CodEmpresas = new List<int> { 1 }, GrupoSimilaridade = "NITROGEN" };
+                var tela = new Chegadas(null, filtros, db).GerarDadosVisualizarEmTela();
+
+                var linhas = tela.MV_ChegadasProdutosRelatorio.Where(x => x.Cod == codProduto).ToList();
+                Assert.Equal(new[] { DateTime.MinValue, new DateTime(2026, 5, 10), new DateTime(2026, 6, 2) }, linhas.Select(x => x.DataChegada));
+                Assert.Equal(new[] { 70m, 150m, 80m }, linhas.Select(x => x.Quantidade));
+                Assert.All(linhas, x => Assert.Equal(300m, x.Estoque));
+                Assert.Equal(new[] { new DateTime(2026, 5, 10), new DateTime(2026, 6, 2) }, tela.MV_DatasChegadas.Select(x => x.DataChegada));
+
+                // The printout leaves the undated arrival out.
+                filtros.DataFinal = new DateTime(2026, 5, 31);
+                filtros.ModoImpressao = Jalritor.Util.ModoImpressao.WORD;
+                var relatorio = Encoding.UTF8.GetString(RenderizarChegadas(new Chegadas(null, filtros, db)));
+                Assert.Contains("UREIA GRANULADA", relatorio);
+                Assert.DoesNotContain(">70", relatorio);
+                Assert.DoesNotContain(">80", relatorio);
             }
         }
     }
