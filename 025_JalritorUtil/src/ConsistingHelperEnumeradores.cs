@@ -298,6 +298,7 @@ namespace Jalritor.Util
         Valor2Casas = ApenasValor_2,
         Valor5Casas = ApenasValor_5,
         Decimal = 12,
+        ApenasDecimais = Decimal,
         Hora = 13,
         Cambio = 14,
         DecimalComAltaPrecisaoDeVenda = 15,

@@ -310,7 +310,7 @@ namespace Jalritor.Util.UI
         /// <param name="Proximo">The proximo.</param>
         /// <param name="tipoDeCampo">The tipo de campo.</param>
         /// <param name="mostrarTodasCasasDecimais">if set to <c>true</c> [mostrar todas casas decimais].</param>
-        public static void JSTabEnter(object Componente, string Proximo, TipoDeCampo tipoDeCampo = TipoDeCampo.Automatico, bool mostrarTodasCasasDecimais = false)
+        public static void JSTabEnter(this object Componente, string Proximo, TipoDeCampo tipoDeCampo = TipoDeCampo.Automatico, bool mostrarTodasCasasDecimais = false)
 		{
 			JSTabEnter(Componente, new string[] { Proximo }, tipoDeCampo, mostrarTodasCasasDecimais);
 		}
@@ -322,7 +322,7 @@ namespace Jalritor.Util.UI
 		/// <param name="Proximo">The proximo.</param>
 		/// <param name="tipoDeCampo">The tipo de campo.</param>
 		/// <param name="mostrarTodasCasasDecimais">if set to <c>true</c> [mostrar todas casas decimais].</param>
-		public static void JSTabEnter(object Componente, string[] Proximo, TipoDeCampo tipoDeCampo = TipoDeCampo.Automatico, bool mostrarTodasCasasDecimais = false)
+		public static void JSTabEnter(this object Componente, string[] Proximo, TipoDeCampo tipoDeCampo = TipoDeCampo.Automatico, bool mostrarTodasCasasDecimais = false)
 		{
             // decimal_ is 1 only when the enum value is -1, which is not one of the decimal
             // members listed in the switch below.
