@@ -4,6 +4,7 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using System;
+using System.Data.Entity.SqlServer;
 using System.Linq;
 using System.Linq.Expressions;
 using System.Net.Http;
@@ -103,6 +104,61 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
             // The query is still deferred, so the permission filter runs in the same database
             // query when the caller enumerates it.
             return lstNotas;
+        }
+
+        /// <summary>
+        /// The payments of the given invoices: their payment forms (cash, cheque, card, credit,
+        /// return), and their titles as a bank slip (issued, with a nosso número) or as a term sale
+        /// (no nosso número, no card). Forms of kind 4 (slip) and 5 (term) stand as titles, and titles
+        /// of a card as the card's form, so neither is sent twice. A form without a date takes the
+        /// invoice's issue date. Forms and titles are numbered apart, so a Cod may repeat between them.
+        /// </summary>
+        private IQueryable<NotaFormaPagamento> CarregaPagamentos(DataBaseEntities db, IQueryable<TAB_Notas> notas)
+        {
+            var formas =
+                from n in notas
+                join fp in db.TAB_NotasFormasPagamento on (int?)n.Cod equals fp.CodNotas
+                from banco in db.TAB_Bancos.Where(b => b.Cod == fp.CodBancos).DefaultIfEmpty()
+                from bandeira in db.TAB_BandeirasCartao.Where(b => b.Cod == fp.CodBandeirasCartao).DefaultIfEmpty()
+                where fp.Tipo != 4 && fp.Tipo != 5
+                select new NotaFormaPagamento
+                {
+                    Cod = fp.Cod,
+                    CodNota = n.Cod,
+                    FormaPagamento = fp.Tipo == 1 ? "Dinheiro"
+                        : fp.Tipo == 2 ? "Cheque"
+                        : fp.Tipo == 3 ? "Cartão"
+                        : fp.Tipo == 6 ? "Crédito/Adiantamento"
+                        : fp.Tipo == 7 ? "Devolução"
+                        : null,
+                    Boleto = null,
+                    Data = fp.Data ?? n.DataEmissao,
+                    NumeroBanco = SqlFunctions.StringConvert((double?)banco.NumeroBanco).Trim(),
+                    Banco = banco.Descricao,
+                    BandeiraCartao = bandeira.Descricao,
+                    Valor = fp.Valor ?? 0
+                };
+
+            var titulos =
+                from n in notas
+                join tit in db.TAB_FinanceiroTitulos on (int?)n.Cod equals tit.CodNotas
+                from banco in db.TAB_Bancos.Where(b => b.Cod == tit.CodBancos).DefaultIfEmpty()
+                let boleto = (tit.Boleto ?? 0) > 0 && (tit.NossoNumero ?? "") != ""
+                where boleto || ((tit.NossoNumero ?? "") == "" && (tit.CodBandeirasCartao ?? 0) == 0)
+                select new NotaFormaPagamento
+                {
+                    Cod = tit.Cod,
+                    CodNota = n.Cod,
+                    FormaPagamento = boleto ? "Boleto" : "A Prazo",
+                    Boleto = boleto ? tit.LinhaDigitavel : null,
+                    Data = tit.DataVencimento ?? n.DataEmissao,
+                    NumeroBanco = SqlFunctions.StringConvert((double?)banco.NumeroBanco).Trim(),
+                    Banco = banco.Descricao,
+                    BandeiraCartao = null,
+                    Valor = tit.Valor ?? 0
+                };
+
+            return formas.Concat(titulos).OrderBy(p => p.CodNota).ThenBy(p => p.Data);
         }
     }
 }

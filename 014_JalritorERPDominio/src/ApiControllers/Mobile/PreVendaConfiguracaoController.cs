@@ -1,5 +1,6 @@
 using Jalritor.ERP.Dominio.Aplicacao;
 using Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Configurador;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.AppPortal;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,4 +1,5 @@
 using System.Linq;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Configurador.Entidades;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Mobile.Entidades
 {
