@@ -1,5 +1,5 @@
 // Members of crm_TAB_Atividades that the Azure DevOps webhooks read and write (requesting user,
-// current status and responsible user of an activity), written from those users; the map leaves
+// current status of an activity; the responsible user is in the gerencial piece), written from those users; the map leaves
 // the columns to EF's conventions.
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
@@ -7,6 +7,5 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 	{
 		public int? CodUsuariosSolicitante { get; set; }
 		public int? Status { get; set; }
-		public int? CodUsuariosResponsavel { get; set; }
 	}
 }
