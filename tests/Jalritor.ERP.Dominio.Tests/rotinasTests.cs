@@ -5,6 +5,8 @@ using System.Linq;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
@@ -19,7 +21,8 @@ namespace Jalritor.ERP.Dominio.Tests
     /// <summary>
     /// Tasks and the automatic routines' customer occurrences on the context over the SQL Server
     /// stand-in: a task saved, rescheduled (the old one closed, a new one for the new date) and
-    /// deleted, a task without its user refused, and an occurrence recorded for a customer.
+    /// deleted, a task without its user refused, an occurrence recorded for a customer, and a pre-sale
+    /// cancelled by the automatic routine with its note while a finalised one is refused.
     /// </summary>
     public class rotinasTests : IClassFixture<SqlServerStub>
     {
@@ -35,7 +38,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
             }
             using (var db = Abrir())
-                CriarTabelas(db, "TAB_Tarefas", "TAB_TarefasTempos", "TAB_TarefasAzureDevops", "TAB_TarefasTipos", "TAB_Clientes", "TAB_ClientesOcorrencias");
+                CriarTabelas(db, "TAB_Tarefas", "TAB_TarefasTempos", "TAB_TarefasAzureDevops", "TAB_TarefasTipos", "TAB_Clientes", "TAB_ClientesOcorrencias", "TAB_PreVenda", "TAB_PreVendaInteracoes");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -121,6 +124,39 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(new DateTime(2026, 3, 1, 8, 0, 0), ocorrencia.Data);
                 Assert.Equal("Aniversário_Mensagem para Aniversariantes", ocorrencia.Texto);
                 Assert.Throws<RegraDeNegocioException>(() => new ClientesOcorrencias(db).Gravar(new MV_ClientesOcorrencias { CodClientes = 999999, Texto = "x" }));
+            }
+        }
+        [Fact]
+        public void PreVendaCanceladaComInteracaoEFinalizadaRecusada()
+        {
+            int aberta, finalizada;
+            using (var db = Abrir())
+            {
+                var a = new TAB_PreVenda { Status = 2, Situacao = "N", CodMotivoCancelamento = 1 };
+                var f = new TAB_PreVenda { Status = 1, Situacao = "N", CodMotivoCancelamento = 1 };
+                db.TAB_PreVenda.Add(a);
+                db.TAB_PreVenda.Add(f);
+                db.SaveChanges();
+                aberta = a.Cod;
+                finalizada = f.Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 3, CodEmpresa = 1 };
+                new CancelarPreVenda(db).Cancelar(new MV_PreVenda { Cod = aberta, Situacao = "C", MotivoCancelamento = "Cancelado via rotinas automáticas", CodMotivoCancelamento = 4, TextoInteracaoPreVenda = "Cancelado via rotinas automáticas" }, true);
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new CancelarPreVenda(db).Cancelar(new MV_PreVenda { Cod = finalizada, Situacao = "C" }, true));
+                Assert.Contains("finalizada", erro.Message);
+            }
+
+            using (var db = Abrir())
+            {
+                var preVenda = db.TAB_PreVenda.Single(p => p.Cod == aberta);
+                Assert.Equal("C", preVenda.Situacao);
+                Assert.Equal(4, preVenda.CodMotivoCancelamento);
+                Assert.Equal(3, preVenda.CodUsuariosUltimaAlteracao);
+                Assert.Equal("Cancelado via rotinas automáticas", db.TAB_PreVendaInteracoes.Single(i => i.CodPreVenda == aberta).Texto);
+                Assert.Equal("N", db.TAB_PreVenda.Single(p => p.Cod == finalizada).Situacao);
             }
         }
     }

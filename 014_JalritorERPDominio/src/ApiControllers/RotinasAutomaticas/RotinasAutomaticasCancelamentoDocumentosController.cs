@@ -5,6 +5,7 @@ using System.Linq;
 using LinqKit;
 using System.Web.Http;
 using Evvavex.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Logs;
