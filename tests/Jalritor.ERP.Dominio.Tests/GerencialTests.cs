@@ -8,6 +8,7 @@ using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Relatorios.Comex.AcompanhamentoProcessos;
 using Jalritor.ERP.Dominio.Relatorios.Comex.Chegadas;
 using Jalritor.ERP.Dominio.Relatorios.CRM.Projetos;
 using Projetos = Jalritor.ERP.Dominio.Relatorios.CRM.Projetos.Projetos;
@@ -40,7 +41,8 @@ namespace Jalritor.ERP.Dominio.Tests
                 CriarTabelas(db, "crm.TAB_Projetos", "crm.TAB_ProjetosEtapas", "crm.TAB_ProjetosMembros", "crm.TAB_ProjetosNoticias", "crm.TAB_ProjetosRecursos",
                     "crm.TAB_ProjetosRequisitos", "crm.TAB_Atividades", "crm.TAB_AtividadesTipos", "dbo.TAB_Contatos", "dbo.TAB_Clientes", "dbo.TAB_Tarefas",
                     "dbo.TAB_TarefasTempos", "dbo.TAB_ComexProcessos", "dbo.TAB_ComexProcessosProdutos", "dbo.TAB_Produtos", "dbo.TAB_ProdutosEstoque",
-                    "dbo.TAB_ConfiguradorGeral", "dbo.TAB_UsuariosEmpresas");
+                    "dbo.TAB_ConfiguradorGeral", "dbo.TAB_UsuariosEmpresas", "dbo.TAB_ComexProcessosStatus", "dbo.TAB_ComexProcessosContainer",
+                    "dbo.TAB_ComexPortos");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -219,6 +221,63 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Contains("UREIA GRANULADA", relatorio);
                 Assert.DoesNotContain(">70", relatorio);
                 Assert.DoesNotContain(">80", relatorio);
+            }
+        }
+    
+        /// <summary>
+        /// The follow-up lists the importer's processes by ETA with their registration deadline
+        /// (ETA plus free time) and the days left to it; "days to register" keeps only the
+        /// unregistered processes due within them.
+        /// </summary>
+        [Fact]
+        public void AcompanhamentoDeProcessosMostraOPrazoDeRegistroEFiltraPelosDias()
+        {
+            DateTime hoje = DateTime.Today;
+            int codImportador;
+            using (var db = Abrir())
+            {
+                var importador = new TAB_Clientes { Descricao = "IMPORTADORA SUL" };
+                var exportador = new TAB_Clientes { Descricao = "SHANGHAI TRADING" };
+                db.Set<TAB_Clientes>().AddRange(new[] { importador, exportador });
+                var status = new TAB_ComexProcessosStatus { Descricao = "EM TRANSITO" };
+                db.Set<TAB_ComexProcessosStatus>().Add(status);
+                db.SaveChanges();
+                codImportador = importador.Cod;
+
+                var aVencer = new TAB_ComexProcessos { CodEmpresas = 1, CodImportador = importador.Cod, CodExportador = exportador.Cod, CodComexProcessosStatus = status.Cod,
+                    Numero = "IMP-001", NumeroOrigem = "PO-77", NumeroBL = "BL-9", DataChegada = hoje.AddDays(5), FreeTime = 7 };
+                var registrado = new TAB_ComexProcessos { CodEmpresas = 1, CodImportador = importador.Cod, CodExportador = exportador.Cod, CodComexProcessosStatus = status.Cod,
+                    Numero = "IMP-002", DataChegada = hoje.AddDays(1), DataRegistroDI = hoje };
+                var distante = new TAB_ComexProcessos { CodEmpresas = 1, CodImportador = importador.Cod, CodExportador = exportador.Cod, CodComexProcessosStatus = status.Cod,
+                    Numero = "IMP-003", DataChegada = hoje.AddDays(40), FreeTime = 10 };
+                db.Set<TAB_ComexProcessos>().AddRange(new[] { aVencer, registrado, distante });
+                db.SaveChanges();
+                db.Set<TAB_ComexProcessosProdutos>().Add(new TAB_ComexProcessosProdutos { CodComexProcessos = aVencer.Cod, CodProdutos = 1, Quantidade = 10m, Peso = 1000m });
+                db.Set<TAB_ComexProcessosProdutos>().Add(new TAB_ComexProcessosProdutos { CodComexProcessos = aVencer.Cod, CodProdutos = 2, Quantidade = 5m, Peso = 500m });
+                db.SaveChanges();
+            }
+
+            FiltrosAcompanhamentoProcessos Filtros(int diasRegistro) => new FiltrosAcompanhamentoProcessos { CodStatusProcessos = new List<int>(), StatusProcessos = new List<string>(),
+                CodImportador = codImportador, Importador = "IMPORTADORA SUL", DiasRegistro = diasRegistro, ModoImpressao = Jalritor.Util.ModoImpressao.WORD };
+
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                string todos = Encoding.UTF8.GetString(new AcompanhamentoProcessos(null, db).GerarBytes(Filtros(0)));
+                Assert.True(todos.IndexOf("IMP-002") < todos.IndexOf("IMP-001") && todos.IndexOf("IMP-001") < todos.IndexOf("IMP-003"));
+                // Deadline 12 days ahead, 12 days left; no DI date nor clearance yet.
+                Assert.Contains("<td>" + hoje.AddDays(12).ToString("dd/MM/yyyy") + "</td><td>BL-9</td><td></td><td></td><td>12</td>", todos);
+
+                string aRegistrar = Encoding.UTF8.GetString(new AcompanhamentoProcessos(null, db).GerarBytes(Filtros(15)));
+                Assert.Contains("IMP-001", aRegistrar);
+                Assert.DoesNotContain("IMP-002", aRegistrar);
+                Assert.DoesNotContain("IMP-003", aRegistrar);
+                // Net weight: the products' 1,000 and 500.
+                Assert.Matches("<td>1500([.,]0+)?</td>", aRegistrar);
+
+                var filtroVazio = Filtros(0);
+                filtroVazio.CodExportador = 999999;
+                Assert.Throws<Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException>(() => new AcompanhamentoProcessos(null, db).GerarBytes(filtroVazio));
             }
         }
     }
