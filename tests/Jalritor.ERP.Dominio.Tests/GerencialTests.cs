@@ -1,0 +1,284 @@
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.Linq;
+using System.Text;
+using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.Relatorios.Comex.AcompanhamentoProcessos;
+using Jalritor.ERP.Dominio.Relatorios.Comex.Chegadas;
+using Jalritor.ERP.Dominio.Relatorios.CRM.Projetos;
+using Projetos = Jalritor.ERP.Dominio.Relatorios.CRM.Projetos.Projetos;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// The management area's rules and reports (CRM projects, comex, expedition, salespeople),
+    /// built from their filters on the context over the SQL Server stand-in.
+    /// </summary>
+    public class GerencialTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public GerencialTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+                CriarTabelas(db, "crm.TAB_Projetos", "crm.TAB_ProjetosEtapas", "crm.TAB_ProjetosMembros", "crm.TAB_ProjetosNoticias", "crm.TAB_ProjetosRecursos",
+                    "crm.TAB_ProjetosRequisitos", "crm.TAB_Atividades", "crm.TAB_AtividadesTipos", "dbo.TAB_Contatos", "dbo.TAB_Clientes", "dbo.TAB_Tarefas",
+                    "dbo.TAB_TarefasTempos", "dbo.TAB_ComexProcessos", "dbo.TAB_ComexProcessosProdutos", "dbo.TAB_Produtos", "dbo.TAB_ProdutosEstoque",
+                    "dbo.TAB_ConfiguradorGeral", "dbo.TAB_UsuariosEmpresas", "dbo.TAB_ComexProcessosStatus", "dbo.TAB_ComexProcessosContainer",
+                    "dbo.TAB_ComexPortos");
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        /// <summary>
+        /// Creates the tables (schema.table) as the model describes them, leaving out the keys
+        /// between tables.
+        /// </summary>
+        private static void CriarTabelas(DataBaseEntities db, params string[] tabelas)
+        {
+            string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+            foreach (string tabela in tabelas)
+            {
+                var partes = tabela.Split('.');
+                var criar = Regex.Match(script, @"create table \[" + partes[0] + @"\]\.\[" + partes[1] + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                Assert.True(criar.Success, tabela);
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+            }
+        }
+
+        /// <summary>
+        /// A project of 10 planned hours with one stage of 120 minutes: its activities' used
+        /// minutes come from their tasks' time entries, and the billed ones follow the activity
+        /// type (a type that counts nothing bills nothing); activities without a stage fall under
+        /// "SEM ETAPA" with the minutes the stages leave.
+        /// </summary>
+        private int CriarProjeto()
+        {
+            using (var db = Abrir())
+            {
+                var cliente = new TAB_Clientes { Descricao = "COOPERATIVA VALE" };
+                var gerente = new TAB_Contatos { Descricao = "MARINA GERENTE" };
+                var analista = new TAB_Contatos { Descricao = "PAULO ANALISTA" };
+                db.Set<TAB_Clientes>().Add(cliente);
+                db.Set<TAB_Contatos>().AddRange(new[] { gerente, analista });
+                var semCobranca = new crm_TAB_AtividadesTipos { CodAtividadesGrupos = 1, TipoContabilizacaoHorasProjeto = TipoContabilizacaoHorasProjeto.NaoContabilizar };
+                db.crm_TAB_AtividadesTipos.Add(semCobranca);
+                db.SaveChanges();
+
+                var projeto = new crm_TAB_Projetos { CodClientes = cliente.Cod, CodAtividadesGrupos = 1, CodProjetosTipos = 1, CodProjetosStatus = 1, CodUsuariosResponsavel = gerente.Cod,
+                    Descricao = "IMPLANTACAO ERP", HorasPrevista = 10, DataCriacao = new DateTime(2026, 1, 5) };
+                db.crm_TAB_Projetos.Add(projeto);
+                db.SaveChanges();
+                var etapa = new crm_TAB_ProjetosEtapas { CodProjetos = projeto.Cod, Nivel = "1", Descricao = "LEVANTAMENTO", DataPrevisao = new DateTime(2026, 2, 1), MinutosPrevistos = 120 };
+                db.crm_TAB_ProjetosEtapas.Add(etapa);
+                db.SaveChanges();
+
+                void Atividade(string titulo, int? codEtapa, int? codTipo, params int[] tempos)
+                {
+                    var atividade = new crm_TAB_Atividades { CodProjetos = projeto.Cod, CodAtividadesGrupos = 1, CodProjetosEtapas = codEtapa, CodAtividadesTipos = codTipo,
+                        Titulo = titulo, Descricao = "texto de " + titulo, CodUsuariosResponsavel = analista.Cod, DataPrevisao = new DateTime(2026, 1, 20) };
+                    db.crm_TAB_Atividades.Add(atividade);
+                    db.SaveChanges();
+                    var tarefa = new TAB_Tarefas { CodTarefasTipos = 1, CodAtividades = atividade.Cod, CodAtividadesGrupos = 1 };
+                    db.Set<TAB_Tarefas>().Add(tarefa);
+                    db.SaveChanges();
+                    foreach (var tempo in tempos)
+                        db.Set<TAB_TarefasTempos>().Add(new TAB_TarefasTempos { CodTarefas = tarefa.Cod, DataInicio = new DateTime(2026, 1, 12), HoraInicio = "08:00", HoraFim = "09:00", Tempo = tempo });
+                    db.SaveChanges();
+                }
+
+                Atividade("ENTREVISTAS", etapa.Cod, null, 90, 30);
+                Atividade("REUNIAO INTERNA", etapa.Cod, semCobranca.cod, 60);
+                Atividade("AJUSTE AVULSO", null, null, 45);
+                return projeto.Cod;
+            }
+        }
+
+        [Fact]
+        public void EtapasDoProjetoSomamOsTemposDasTarefasPelaContabilizacaoDoTipo()
+        {
+            int codProjeto = CriarProjeto();
+            MV_ProjetosEtapas etapas;
+            using (var db = Abrir())
+                new ConsultarProjetosEtapas(db).CarregarEtapasProjeto(codProjeto, out etapas, true, true);
+
+            var levantamento = etapas.Etapas.Single(e => e.Descricao == "LEVANTAMENTO");
+            Assert.Equal(180, levantamento.HorasUtilizadasInt);
+            Assert.Equal(120m, levantamento.HorasCobradasInt);
+
+            // 600 planned minutes less the stage's 120; the activity without a stage falls here.
+            var semEtapa = etapas.Etapas.Single(e => e.Cod == 0);
+            Assert.Equal("SEM ETAPA", semEtapa.Descricao);
+            Assert.Equal(480, semEtapa.MinutosPrevistos);
+            Assert.Equal(45, semEtapa.HorasUtilizadasInt);
+
+            var entrevistas = etapas.Atividades.Single(a => a.Titulo == "ENTREVISTAS");
+            Assert.Equal("PAULO ANALISTA", entrevistas.Responsavel);
+            Assert.StartsWith("texto de ENTREVISTAS<br/>12/01/2026 08:00 - 09:00 (01:30)", entrevistas.Descricao);
+        }
+
+        [Fact]
+        public void ImpressaoDoProjetoListaEtapasEAtividadesDeCadaEtapa()
+        {
+            int codProjeto = CriarProjeto();
+            string relatorio;
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                relatorio = Encoding.GetEncoding("ISO-8859-1").GetString(new Projetos(null, db).GerarBytes(new FiltrosProjetos { CodProjetos = codProjeto, Analise = TipoAnalise.Analitica }));
+            }
+
+            Assert.Contains("IMPLANTACAO ERP | COOPERATIVA VALE | MARINA GERENTE", relatorio);
+            Assert.Contains("1 | LEVANTAMENTO | 02:00 / 02:00 | 03:00", relatorio);
+            // The first stage row carries the project's totals: 165 minutes billed of the 600
+            // planned, 225 used.
+            Assert.Contains("02:45 / 10:00 | 03:45", relatorio);
+            Assert.Contains("REUNIAO INTERNA | texto de REUNIAO INTERNA", relatorio);
+            Assert.Contains("AJUSTE AVULSO", relatorio);
+        }
+
+        [Fact]
+        public void ImpressaoDeProjetoInexistenteAvisa()
+        {
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                var erro = Assert.Throws<Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException>(() => new Projetos(null, db).GerarBytes(new FiltrosProjetos { CodProjetos = 999999 }));
+                Assert.Equal("Projeto não encontrado para gerar a impressão.", erro.Message);
+            }
+        }
+    
+        /// <summary>
+        /// The calendar prints only through the page (Gerar); its viewer renders here without one.
+        /// </summary>
+        private static byte[] RenderizarChegadas(Chegadas chegadas)
+        {
+            var gerar = typeof(Chegadas).GetMethod("GerarRelatorio", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            return ((Jalritor.ERP.Dominio.Relatorios.Impressao.ReportViewer)gerar.Invoke(chegadas, null)).GerarBytes();
+        }
+
+        /// <summary>
+        /// Two processes bring the product on two dates and a third has no arrival date yet: the
+        /// calendar lists a line per date with the product's stock, and the dates as its columns;
+        /// the screen also shows the undated arrival, the printout leaves it out.
+        /// </summary>
+        [Fact]
+        public void CalendarioDeChegadasSomaOsProcessosPorProdutoEData()
+        {
+            int codProduto;
+            using (var db = Abrir())
+            {
+                if (!db.Set<TAB_ConfiguradorGeral>().Any())
+                    db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { FormulaEstoqueDisponivel = "+L1" });
+                var produto = new TAB_Produtos { Descricao = "UREIA GRANULADA", GrupoSimilaridade = "NITROGENADOS" };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                codProduto = produto.Cod;
+                db.Set<TAB_ProdutosEstoque>().Add(new TAB_ProdutosEstoque { CodEmpresas = 1, CodClientes = 0, CodProdutos = produto.Cod, TipoEstoque = 1, Lote = "", NumeroSerie = "", LocalEstoque = "", EstoqueAtual = 300m });
+                foreach (var chegada in new[] { (new DateTime(2026, 5, 10) as DateTime?, 100m), (new DateTime(2026, 5, 10), 50m), (new DateTime(2026, 6, 2), 80m), ((DateTime?)null, 70m) })
+                {
+                    var processo = new TAB_ComexProcessos { CodEmpresas = 1, DataChegada = chegada.Item1 };
+                    db.Set<TAB_ComexProcessos>().Add(processo);
+                    db.SaveChanges();
+                    db.Set<TAB_ComexProcessosProdutos>().Add(new TAB_ComexProcessosProdutos { CodComexProcessos = processo.Cod, CodProdutos = produto.Cod, Quantidade = chegada.Item2 });
+                }
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                var filtros = new FiltrosChegadas { CodEmpresas = new List<int> { 1 }, GrupoSimilaridade = "NITROGEN" };
+                var tela = new Chegadas(null, filtros, db).GerarDadosVisualizarEmTela();
+
+                var linhas = tela.MV_ChegadasProdutosRelatorio.Where(x => x.Cod == codProduto).ToList();
+                Assert.Equal(new[] { DateTime.MinValue, new DateTime(2026, 5, 10), new DateTime(2026, 6, 2) }, linhas.Select(x => x.DataChegada));
+                Assert.Equal(new[] { 70m, 150m, 80m }, linhas.Select(x => x.Quantidade));
+                Assert.All(linhas, x => Assert.Equal(300m, x.Estoque));
+                Assert.Equal(new[] { new DateTime(2026, 5, 10), new DateTime(2026, 6, 2) }, tela.MV_DatasChegadas.Select(x => x.DataChegada));
+
+                // The printout leaves the undated arrival out.
+                filtros.DataFinal = new DateTime(2026, 5, 31);
+                filtros.ModoImpressao = Jalritor.Util.ModoImpressao.WORD;
+                var relatorio = Encoding.UTF8.GetString(RenderizarChegadas(new Chegadas(null, filtros, db)));
+                Assert.Contains("UREIA GRANULADA", relatorio);
+                Assert.DoesNotContain(">70", relatorio);
+                Assert.DoesNotContain(">80", relatorio);
+            }
+        }
+    
+        /// <summary>
+        /// The follow-up lists the importer's processes by ETA with their registration deadline
+        /// (ETA plus free time) and the days left to it; "days to register" keeps only the
+        /// unregistered processes due within them.
+        /// </summary>
+        [Fact]
+        public void AcompanhamentoDeProcessosMostraOPrazoDeRegistroEFiltraPelosDias()
+        {
+            DateTime hoje = DateTime.Today;
+            int codImportador;
+            using (var db = Abrir())
+            {
+                var importador = new TAB_Clientes { Descricao = "IMPORTADORA SUL" };
+                var exportador = new TAB_Clientes { Descricao = "SHANGHAI TRADING" };
+                db.Set<TAB_Clientes>().AddRange(new[] { importador, exportador });
+                var status = new TAB_ComexProcessosStatus { Descricao = "EM TRANSITO" };
+                db.Set<TAB_ComexProcessosStatus>().Add(status);
+                db.SaveChanges();
+                codImportador = importador.Cod;
+
+                var aVencer = new TAB_ComexProcessos { CodEmpresas = 1, CodImportador = importador.Cod, CodExportador = exportador.Cod, CodComexProcessosStatus = status.Cod,
+                    Numero = "IMP-001", NumeroOrigem = "PO-77", NumeroBL = "BL-9", DataChegada = hoje.AddDays(5), FreeTime = 7 };
+                var registrado = new TAB_ComexProcessos { CodEmpresas = 1, CodImportador = importador.Cod, CodExportador = exportador.Cod, CodComexProcessosStatus = status.Cod,
+                    Numero = "IMP-002", DataChegada = hoje.AddDays(1), DataRegistroDI = hoje };
+                var distante = new TAB_ComexProcessos { CodEmpresas = 1, CodImportador = importador.Cod, CodExportador = exportador.Cod, CodComexProcessosStatus = status.Cod,
+                    Numero = "IMP-003", DataChegada = hoje.AddDays(40), FreeTime = 10 };
+                db.Set<TAB_ComexProcessos>().AddRange(new[] { aVencer, registrado, distante });
+                db.SaveChanges();
+                db.Set<TAB_ComexProcessosProdutos>().Add(new TAB_ComexProcessosProdutos { CodComexProcessos = aVencer.Cod, CodProdutos = 1, Quantidade = 10m, Peso = 1000m });
+                db.Set<TAB_ComexProcessosProdutos>().Add(new TAB_ComexProcessosProdutos { CodComexProcessos = aVencer.Cod, CodProdutos = 2, Quantidade = 5m, Peso = 500m });
+                db.SaveChanges();
+            }
+
+            FiltrosAcompanhamentoProcessos Filtros(int diasRegistro) => new FiltrosAcompanhamentoProcessos { CodStatusProcessos = new List<int>(), StatusProcessos = new List<string>(),
+                CodImportador = codImportador, Importador = "IMPORTADORA SUL", DiasRegistro = diasRegistro, ModoImpressao = Jalritor.Util.ModoImpressao.WORD };
+
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                string todos = Encoding.UTF8.GetString(new AcompanhamentoProcessos(null, db).GerarBytes(Filtros(0)));
+                Assert.True(todos.IndexOf("IMP-002") < todos.IndexOf("IMP-001") && todos.IndexOf("IMP-001") < todos.IndexOf("IMP-003"));
+                // Deadline 12 days ahead, 12 days left; no DI date nor clearance yet.
+                Assert.Contains("<td>" + hoje.AddDays(12).ToString("dd/MM/yyyy") + "</td><td>BL-9</td><td></td><td></td><td>12</td>", todos);
+
+                string aRegistrar = Encoding.UTF8.GetString(new AcompanhamentoProcessos(null, db).GerarBytes(Filtros(15)));
+                Assert.Contains("IMP-001", aRegistrar);
+                Assert.DoesNotContain("IMP-002", aRegistrar);
+                Assert.DoesNotContain("IMP-003", aRegistrar);
+                // Net weight: the products' 1,000 and 500.
+                Assert.Matches("<td>1500([.,]0+)?</td>", aRegistrar);
+
+                var filtroVazio = Filtros(0);
+                filtroVazio.CodExportador = 999999;
+                Assert.Throws<Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException>(() => new AcompanhamentoProcessos(null, db).GerarBytes(filtroVazio));
+            }
+        }
+    }
+}
