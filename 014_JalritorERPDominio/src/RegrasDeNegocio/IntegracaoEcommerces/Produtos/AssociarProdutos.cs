@@ -2,6 +2,8 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.Produto;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.Produto.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.ProdutoVariante;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.ProdutoVariante.Entidades;
 using Jalritor.Integracoes.ECommerces;

@@ -1,7 +1,10 @@
-// Written from its caller (the product's ad status change of the store integrations): the local ad status
-// of a product's link to a store, like the ads' own AlterarStatusAnuncioIntegracao.
+// Written from its callers (the product's ad status change, association and integration of the stores):
+// the local ad status of a product's link to a store, like the ads' own AlterarStatusAnuncioIntegracao,
+// and the link itself.
 using System.Data.Entity;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.Produto.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.Produto
@@ -31,6 +34,58 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.Produto
 
             if (persisteEntidade)
                 _db.SaveChanges();
+        }
+        /// <summary>
+        /// Editar false adds the link, true changes the link of Cod; every field is written as
+        /// given. With persisteEntidade false the caller's SaveChanges writes it (the returned row
+        /// can then be handed to its variants and images before it has a code).
+        /// </summary>
+        public TAB_ProdutosECommerce Gravar(MV_ProdutosECommerce mvProduto, bool persisteEntidade = true)
+        {
+            TAB_ProdutosECommerce produto;
+
+            if (mvProduto.Editar)
+            {
+                produto = _db.TAB_ProdutosECommerce.Find(mvProduto.Cod);
+                if (produto == null)
+                    throw new RegraDeNegocioException("Produto do e-commerce não encontrado, não foi possível realizar a atualização.");
+            }
+            else
+                produto = new TAB_ProdutosECommerce();
+
+            produto.CodProdutos = mvProduto.CodProdutos;
+            produto.CodECommerce = mvProduto.CodECommerce;
+            produto.Descricao = mvProduto.Descricao;
+            produto.Texto = mvProduto.Texto;
+            produto.PalavrasChaves = mvProduto.PalavrasChaves;
+            produto.UrlVideo = mvProduto.UrlVideo;
+            produto.DataIntegracao = mvProduto.DataIntegracao;
+            produto.ErroIntegracao = mvProduto.ErroIntegracao;
+            produto.CodEcommerceCategorias = mvProduto.CodECommerceCategorias;
+            produto.CodECommerceDestaquesPortal = mvProduto.CodECommerceDestaquesPortal;
+            produto.CodigoProdutoIntegracao = mvProduto.CodigoProdutoIntegracao;
+            produto.CodigoVarianteIntegracao = mvProduto.CodigoVarianteIntegracao;
+            produto.CodigoCategoriasIntegracao = mvProduto.CodigoCategoriasIntegracao;
+            produto.CodigoCategoriasIntegracaoAdicionais = mvProduto.CodigoCategoriasIntegracaoAdicionais;
+            produto.StatusAnuncioIntegracao = mvProduto.StatusAnuncioIntegracao;
+            produto.TipoAnuncioIntegracao = mvProduto.TipoAnuncioIntegracao;
+            produto.JsonAtributosCategoria = mvProduto.JsonAtributosCategoria;
+            produto.Modelo = mvProduto.Modelo;
+            produto.ItensInclusos = mvProduto.ItensInclusos;
+            produto.TipoGarantia = mvProduto.TipoGarantia;
+            produto.TipoGarantiaPeriodo = mvProduto.TipoGarantiaPeriodo;
+            produto.TempoGarantia = mvProduto.TempoGarantia;
+            produto.IntegrarApenasCatalogos = mvProduto.integrarApenasCatalogos;
+
+            if (mvProduto.Editar)
+                _db.Entry(produto).State = EntityState.Modified;
+            else
+                _db.TAB_ProdutosECommerce.Add(produto);
+
+            if (persisteEntidade)
+                _db.SaveChanges();
+
+            return produto;
         }
     }
 }

@@ -1,0 +1,13 @@
+// Members of TAB_ProdutosECommerceVariantes (a product variant's link to a store) that the store
+// integrations read and write, written from those users and the variant's view model
+// (MV_ProdutosECommerceVariantes); the map leaves them to EF's conventions (a column of the same name).
+using System;
+
+namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
+{
+    public partial class TAB_ProdutosECommerceVariantes
+    {
+        public string CodigoVarianteIntegracao { get; set; }
+        public DateTime? DataIntegracao { get; set; }
+    }
+}
