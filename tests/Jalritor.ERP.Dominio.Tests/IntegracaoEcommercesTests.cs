@@ -1,0 +1,104 @@
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.Linq;
+using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// The store integrations' product association on the context over the SQL Server stand-in: a
+    /// local product tied to a store's product and variant by their codes.
+    /// </summary>
+    public class IntegracaoEcommercesTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public IntegracaoEcommercesTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                // The tables as the model describes them (its own CREATE TABLE script)
+                string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+                foreach (string tabela in new[] { "TAB_Produtos", "TAB_ProdutosECommerce", "TAB_ProdutosECommerceVariantes" })
+                    db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase).Value.TrimEnd(';'));
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        private int NovoProduto(string descricao)
+        {
+            using (var db = Abrir())
+            {
+                var produto = db.TAB_Produtos.Add(new TAB_Produtos { Descricao = descricao, Ativo = true });
+                db.SaveChanges();
+                return produto.Cod;
+            }
+        }
+
+        [Fact]
+        public void ProdutoAssociadoComVarianteGravaOVinculoEAVarianteDaLoja()
+        {
+            int codProduto = NovoProduto("Camiseta");
+            using (var db = Abrir())
+                new AssociarProdutos(db).Associar(new MV_ProdutosAssociar
+                {
+                    CodProdutos = codProduto, CodECommerces = 31, TipoECommerce = TipoECommerce.NuvemShop, CodProdutosGradeTipo = 4,
+                    DescricaoProdutoECommerce = "Camiseta", CodigoProdutoIntegracao = "P-900", CodigoVarianteIntegracao = "V-901"
+                });
+
+            using (var db = Abrir())
+            {
+                var vinculo = db.TAB_ProdutosECommerce.Single(x => x.CodProdutos == codProduto);
+                Assert.Equal(31, vinculo.CodECommerce);
+                Assert.Equal("P-900", vinculo.CodigoProdutoIntegracao);
+                // The same description as the product's is not repeated on the link
+                Assert.Equal("", vinculo.Descricao);
+                var variante = db.TAB_ProdutosECommerceVariantes.Single(x => x.CodProdutosECommerce == vinculo.Cod);
+                Assert.Equal("V-901", variante.CodigoVarianteIntegracao);
+                Assert.Equal(4, variante.CodProdutosGradeTipo);
+            }
+        }
+
+        [Fact]
+        public void VinculoSemCodigoDaLojaRecebeSoOCodigo()
+        {
+            int codProduto = NovoProduto("Boné");
+            int codVinculo;
+            using (var db = Abrir())
+            {
+                var vinculo = db.TAB_ProdutosECommerce.Add(new TAB_ProdutosECommerce { CodProdutos = codProduto, CodECommerce = 32, CodigoProdutoIntegracao = "", Descricao = "Boné da loja" });
+                db.SaveChanges();
+                codVinculo = vinculo.Cod;
+            }
+
+            using (var db = Abrir())
+                new AssociarProdutos(db).Associar(new MV_ProdutosAssociar
+                {
+                    CodProdutos = codProduto, CodECommerces = 32, TipoECommerce = TipoECommerce.NuvemShop,
+                    DescricaoProdutoECommerce = "Outra descrição", CodigoProdutoIntegracao = "P-77"
+                });
+
+            using (var db = Abrir())
+            {
+                var vinculo = db.TAB_ProdutosECommerce.Single(x => x.CodProdutos == codProduto);
+                Assert.Equal(codVinculo, vinculo.Cod);
+                Assert.Equal("P-77", vinculo.CodigoProdutoIntegracao);
+                Assert.Equal("Boné da loja", vinculo.Descricao);
+            }
+        }
+    }
+}
