@@ -2,6 +2,7 @@ using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.Linq;
 using System.Text.RegularExpressions;
+using TipoProdutos = Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Tipo;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -12,8 +13,9 @@ using Xunit;
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
-    /// The store integrations' product association on the context over the SQL Server stand-in: a
-    /// local product tied to a store's product and variant by their codes.
+    /// The store integrations' products on the context over the SQL Server stand-in: a local product
+    /// tied to a store's product and variant by their codes, and the listing of the products
+    /// integrated or not with a store.
     /// </summary>
     public class IntegracaoEcommercesTests : IClassFixture<SqlServerStub>
     {
@@ -32,7 +34,7 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 // The tables as the model describes them (its own CREATE TABLE script)
                 string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
-                foreach (string tabela in new[] { "TAB_Produtos", "TAB_ProdutosECommerce", "TAB_ProdutosECommerceVariantes" })
+                foreach (string tabela in new[] { "TAB_Produtos", "TAB_ProdutosECommerce", "TAB_ProdutosECommerceVariantes", "TAB_ECommerce", "TAB_ConfiguradorGeral", "TAB_ProdutosGradeTipo" })
                     db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase).Value.TrimEnd(';'));
             }
         }
@@ -98,6 +100,34 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(codVinculo, vinculo.Cod);
                 Assert.Equal("P-77", vinculo.CodigoProdutoIntegracao);
                 Assert.Equal("Boné da loja", vinculo.Descricao);
+            }
+        }
+
+        [Fact]
+        public void ListagemSeparaProdutosIntegradosDosNaoIntegradosDaLoja()
+        {
+            int codLoja, integrado = NovoProduto("Tênis integrado"), naoIntegrado = NovoProduto("Tênis sem vínculo"), semCodigo = NovoProduto("Tênis sem código");
+            using (var db = Abrir())
+            {
+                if (!db.Set<TAB_ConfiguradorGeral>().Any())
+                    db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { UsarControleGrade = false });
+                var loja = db.TAB_ECommerce.Add(new TAB_ECommerce { Tipo = TipoECommerce.TrayCommerce });
+                db.SaveChanges();
+                codLoja = loja.Cod;
+                db.TAB_ProdutosECommerce.Add(new TAB_ProdutosECommerce { CodProdutos = integrado, CodECommerce = codLoja, CodigoProdutoIntegracao = "T-1" });
+                db.TAB_ProdutosECommerce.Add(new TAB_ProdutosECommerce { CodProdutos = semCodigo, CodECommerce = codLoja, CodigoProdutoIntegracao = "" });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                var consulta = new ConsultaProdutos(codLoja, db);
+                var integrados = consulta.CarregarDadosQuery(new FiltrosProdutosConsultar { Origem = Origem.ERP, TipoProdutos = TipoProdutos.Integrados, Pesquisa = "Tênis" }).Select(x => x.Cod).ToList();
+                var naoIntegrados = consulta.CarregarDadosQuery(new FiltrosProdutosConsultar { Origem = Origem.ERP, TipoProdutos = TipoProdutos.NaoIntegrados, Pesquisa = "Tênis" }).Select(x => x.Cod).ToList();
+
+                Assert.Equal(new[] { integrado }, integrados);
+                // A link without the store's code is not integrated yet
+                Assert.Equal(new[] { naoIntegrado, semCodigo }.OrderBy(c => c), naoIntegrados);
             }
         }
     }

@@ -1,5 +1,6 @@
-// Members of TAB_ConfiguradorGeral that the customer portal's sell-out stock API reads, written from
-// that user; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_ConfiguradorGeral that the customer portal's sell-out stock API and the store
+// integrations' product listing read, written from those users; the map leaves them to EF's
+// conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
@@ -11,5 +12,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         /// </summary>
         public DateTime? DataInicialAcompanhamentoEstoquePortalCliente { get; set; }
         public DateTime? DataFinalAcompanhamentoEstoquePortalCliente { get; set; }
+
+        /// <summary>
+        /// Whether the products' stock is kept per grade (line and column) variant.
+        /// </summary>
+        public bool? UsarControleGrade { get; set; }
     }
 }
