@@ -1,5 +1,6 @@
-// Written from its caller (the automatic message routine, which records each customer it messaged):
-// records a customer occurrence.
+// Written from its callers (the automatic message routine, which records each customer it messaged, and the
+// Auryn import, which reads a customer's occurrences): records and reads customer occurrences.
+using System;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -46,6 +47,23 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes
                 _db.SaveChanges();
 
             return tabOcorrencia;
+        }
+
+        /// <summary>
+        /// The texts of the customer's unfinished occurrences of the kind, of the company or of no
+        /// company, oldest first and one per line; empty when there is none.
+        /// </summary>
+        public string RetornaOcorrencias(int codEmpresas, int codClientes, TipoOcorrencia tipo)
+        {
+            var textos = _db.TAB_ClientesOcorrencias
+                .Where(oc => oc.CodClientes == codClientes && oc.Tipo == tipo && oc.Finalizado != true
+                          && (oc.CodEmpresas == null || oc.CodEmpresas == codEmpresas))
+                .OrderBy(oc => oc.Cod)
+                .Select(oc => oc.Texto)
+                .ToList()
+                .Where(texto => !string.IsNullOrWhiteSpace(texto));
+
+            return string.Join(Environment.NewLine, textos);
         }
     }
 }
