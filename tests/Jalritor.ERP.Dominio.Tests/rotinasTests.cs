@@ -4,6 +4,8 @@ using System.Data.SqlClient;
 using System.Linq;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Entidades;
@@ -11,6 +13,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;
 using SqlServer.Tests;
@@ -22,7 +25,8 @@ namespace Jalritor.ERP.Dominio.Tests
     /// Tasks and the automatic routines' customer occurrences on the context over the SQL Server
     /// stand-in: a task saved, rescheduled (the old one closed, a new one for the new date) and
     /// deleted, a task without its user refused, an occurrence recorded for a customer, and a pre-sale
-    /// cancelled by the automatic routine with its note while a finalised one is refused.
+    /// cancelled by the automatic routine with its note while a finalised one is refused, and an Azure
+    /// DevOps interaction moving an open activity (a finished one stays).
     /// </summary>
     public class rotinasTests : IClassFixture<SqlServerStub>
     {
@@ -38,7 +42,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
             }
             using (var db = Abrir())
-                CriarTabelas(db, "TAB_Tarefas", "TAB_TarefasTempos", "TAB_TarefasAzureDevops", "TAB_TarefasTipos", "TAB_Clientes", "TAB_ClientesOcorrencias", "TAB_PreVenda", "TAB_PreVendaInteracoes");
+                CriarTabelas(db, "TAB_Tarefas", "TAB_TarefasTempos", "TAB_TarefasAzureDevops", "TAB_TarefasTipos", "TAB_Clientes", "TAB_ClientesOcorrencias", "TAB_PreVenda", "TAB_PreVendaInteracoes", "crm.TAB_Atividades", "crm.TAB_AtividadesLog");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -48,7 +52,9 @@ namespace Jalritor.ERP.Dominio.Tests
             string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
             foreach (string tabela in tabelas)
             {
-                var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                // "crm.TAB_X" names a table of another schema than dbo.
+                string[] partes = tabela.Contains(".") ? tabela.Split('.') : new[] { "dbo", tabela };
+                var criar = Regex.Match(script, @"create table \[" + partes[0] + @"\]\.\[" + partes[1] + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                 Assert.True(criar.Success, tabela);
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
             }
@@ -157,6 +163,37 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(3, preVenda.CodUsuariosUltimaAlteracao);
                 Assert.Equal("Cancelado via rotinas automáticas", db.TAB_PreVendaInteracoes.Single(i => i.CodPreVenda == aberta).Texto);
                 Assert.Equal("N", db.TAB_PreVenda.Single(p => p.Cod == finalizada).Situacao);
+            }
+        }
+        [Fact]
+        public void InteracaoMudaStatusEResponsavelDaAtividadeAbertaERegistraNoLog()
+        {
+            int aberta, finalizada;
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("IF NOT EXISTS (SELECT 1 FROM sys.schemas WHERE name = 'crm') EXEC('CREATE SCHEMA crm')");
+                var a = new crm_TAB_Atividades { CodAtividadesGrupos = 1, Status = 10, CodUsuariosResponsavel = 2 };
+                var f = new crm_TAB_Atividades { CodAtividadesGrupos = 1, Status = 10, CodUsuariosResponsavel = 2, Finalizada = true };
+                db.crm_TAB_Atividades.Add(a);
+                db.crm_TAB_Atividades.Add(f);
+                db.SaveChanges();
+                aberta = a.Cod;
+                finalizada = f.Cod;
+            }
+
+            using (var db = Abrir())
+                new InteragirAtividades(db).Interagir(new Interagir { CodAtividades = new System.Collections.Generic.List<int> { aberta, finalizada }, CodAtividadesStatus = 144, CodUsuarioResponsavel = 9, CodUsuarios = 4, TextoInteracao = "Em análise" }, Origem.IntegracaoAzureDevops);
+
+            using (var db = Abrir())
+            {
+                var atividade = db.crm_TAB_Atividades.Single(x => x.Cod == aberta);
+                Assert.Equal(144, atividade.Status);
+                Assert.Equal(9, atividade.CodUsuariosResponsavel);
+                var log = db.crm_TAB_AtividadesLog.Single(x => x.CodAtividades == aberta);
+                Assert.Equal(4, log.CodUsuarios);
+                Assert.Equal("Em análise", log.Texto);
+                Assert.Equal(10, db.crm_TAB_Atividades.Single(x => x.Cod == finalizada).Status);
+                Assert.False(db.crm_TAB_AtividadesLog.Any(x => x.CodAtividades == finalizada));
             }
         }
     }
