@@ -7,6 +7,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PAF.Evidencias;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas;
@@ -15,6 +16,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.ERP.Dominio.Repositorio.ModelPAF;
 using Jalritor.Util.UI.Mensagens.Exception;
 using SqlServer.Tests;
 using Xunit;
@@ -26,7 +28,8 @@ namespace Jalritor.ERP.Dominio.Tests
     /// stand-in: a task saved, rescheduled (the old one closed, a new one for the new date) and
     /// deleted, a task without its user refused, an occurrence recorded for a customer, and a pre-sale
     /// cancelled by the automatic routine with its note while a finalised one is refused, and an Azure
-    /// DevOps interaction moving an open activity (a finished one stays).
+    /// DevOps interaction moving an open activity (a finished one stays), and the PAF evidence check
+    /// finding a record changed and then deleted outside the program.
     /// </summary>
     public class rotinasTests : IClassFixture<SqlServerStub>
     {
@@ -42,7 +45,11 @@ namespace Jalritor.ERP.Dominio.Tests
                 new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
             }
             using (var db = Abrir())
-                CriarTabelas(db, "TAB_Tarefas", "TAB_TarefasTempos", "TAB_TarefasAzureDevops", "TAB_TarefasTipos", "TAB_Clientes", "TAB_ClientesOcorrencias", "TAB_PreVenda", "TAB_PreVendaInteracoes", "crm.TAB_Atividades", "crm.TAB_AtividadesLog");
+            {
+                db.Database.ExecuteSqlCommand("IF NOT EXISTS (SELECT 1 FROM sys.schemas WHERE name = 'crm') EXEC('CREATE SCHEMA crm')");
+                db.Database.ExecuteSqlCommand("IF NOT EXISTS (SELECT 1 FROM sys.schemas WHERE name = 'paf') EXEC('CREATE SCHEMA paf')");
+                CriarTabelas(db, "TAB_Tarefas", "TAB_TarefasTempos", "TAB_TarefasAzureDevops", "TAB_TarefasTipos", "TAB_Clientes", "TAB_ClientesOcorrencias", "TAB_PreVenda", "TAB_PreVendaInteracoes", "crm.TAB_Atividades", "crm.TAB_AtividadesLog", "paf.TAB_Evidencia", "paf.TAB_EvidenciaAtributos");
+            }
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -171,7 +178,6 @@ namespace Jalritor.ERP.Dominio.Tests
             int aberta, finalizada;
             using (var db = Abrir())
             {
-                db.Database.ExecuteSqlCommand("IF NOT EXISTS (SELECT 1 FROM sys.schemas WHERE name = 'crm') EXEC('CREATE SCHEMA crm')");
                 var a = new crm_TAB_Atividades { CodAtividadesGrupos = 1, Status = 10, CodUsuariosResponsavel = 2 };
                 var f = new crm_TAB_Atividades { CodAtividadesGrupos = 1, Status = 10, CodUsuariosResponsavel = 2, Finalizada = true };
                 db.crm_TAB_Atividades.Add(a);
@@ -194,6 +200,30 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal("Em análise", log.Texto);
                 Assert.Equal(10, db.crm_TAB_Atividades.Single(x => x.Cod == finalizada).Status);
                 Assert.False(db.crm_TAB_AtividadesLog.Any(x => x.CodAtividades == finalizada));
+            }
+        }
+        [Fact]
+        public void EvidenciaPafApontaRegistroAlteradoEExcluidoForaDoPrograma()
+        {
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("DELETE FROM paf.TAB_Evidencia; DELETE FROM paf.TAB_EvidenciaAtributos");
+                db.Database.ExecuteSqlCommand("SET IDENTITY_INSERT TAB_Clientes ON; IF NOT EXISTS (SELECT 1 FROM TAB_Clientes WHERE Cod = 77) INSERT INTO TAB_Clientes (Cod, Descricao) VALUES (77, 'Cliente 77'); SET IDENTITY_INSERT TAB_Clientes OFF");
+                db.paf_TAB_EvidenciaAtributos.Add(new paf_TAB_EvidenciaAtributos { TipoRegistro = "E2", Schemas = "dbo", Tabela = "TAB_Clientes", Atributo = "Descricao" });
+                db.SaveChanges();
+                new IndicarAlteracao(db).AssinarRegistroPaf(77, "TAB_Clientes", true);
+            }
+
+            using (var db = Abrir())
+            {
+                Assert.Equal(0, new VerificarAlteracao(db).VerificarAlteracaoDeDados("E2", "TAB_Clientes", "77"));
+                Assert.False(new VerificarExclusao(db).VerificarExclusaoDeDados());
+
+                db.Database.ExecuteSqlCommand("UPDATE TAB_Clientes SET Descricao = 'Alterado por fora' WHERE Cod = 77");
+                Assert.Equal(1, new VerificarAlteracao(db).VerificarAlteracaoDeDados("E2", "TAB_Clientes", "77"));
+
+                db.Database.ExecuteSqlCommand("DELETE FROM TAB_Clientes WHERE Cod = 77");
+                Assert.True(new VerificarExclusao(db).VerificarExclusaoDeDados());
             }
         }
     }

@@ -83,6 +83,26 @@ namespace Jalritor.ERP.Dominio.Repositorio
         }
 
         /// <summary>
+        /// The hash the record codChave of tabela would be signed with now for tipoRegistro (the
+        /// same columns and text as AssinarRegistroPaf), or null when the table has no evidence
+        /// attributes for that record type or the record is neither tracked nor stored.
+        /// </summary>
+        internal string RetornaHashAtual(int codChave, string tabela, string tipoRegistro)
+        {
+            var atributos = _db.paf_TAB_EvidenciaAtributos
+                .Where(x => x.Tabela == tabela && x.TipoRegistro == tipoRegistro)
+                .OrderBy(x => x.Cod)
+                .ToList();
+
+            if (atributos.Count == 0)
+                return null;
+
+            string schema = string.IsNullOrWhiteSpace(atributos.First().Schemas) ? "dbo" : atributos.First().Schemas;
+            List<string> valores = LerValores(schema, tabela, codChave, atributos.Select(x => x.Atributo).ToList());
+            return valores == null ? null : Md5Helper.GenerateHash(string.Join("|", valores));
+        }
+
+        /// <summary>
         /// The record's values of the columns, as invariant text (null as empty), or null when the
         /// record is neither tracked nor stored.
         /// </summary>

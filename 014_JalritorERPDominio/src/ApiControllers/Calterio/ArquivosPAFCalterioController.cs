@@ -13,6 +13,7 @@ using System.Runtime.InteropServices.ComTypes;
 using Jalritor.Util.UI.Mensagens;
 using Telerik.Web.UI;
 using System.Data.Entity;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PAF.Evidencias;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.Calterio
 {
