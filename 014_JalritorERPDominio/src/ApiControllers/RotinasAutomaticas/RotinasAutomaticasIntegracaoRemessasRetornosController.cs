@@ -44,6 +44,9 @@ using System.Web;
 using System.Web.UI;
 using MV_Filtros = Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Entidades.MV_Filtros;
 using MV_Titulos = Jalritor.Boleto.Cobranca.Retorno.Entidades.MV_Titulos;
+using EnviarArquivos = Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoRemessasRetornos.Finnet.EnviarArquivos;
+using MV_RemessaPagamento = Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Entidades.MV_RemessaPagamento;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
 
 
 #endregion
@@ -198,7 +201,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
             if (tabRotinasAutomaticasIntegracaoRemessasRetornos.TipoIntegracao == RotinasAutomaticasTipoIntegracao.Remessa)
                 predicate = predicate.And(x => x.IntermediadorPagamento == TipoDeIntermediadorPagamento.Finnet);
             else
-                predicate = predicate.And(x => x.IntermediadorPagamento != TipoDeIntermediadorPagamento.NaoUtiliza || x.TipoComunicacao == (int)TipoComunicacao.ArquivoCNAB);
+                predicate = predicate.And(x => x.IntermediadorPagamento != TipoDeIntermediadorPagamento.NaoUtiliza || x.TipoComunicacao == TipoComunicacao.ArquivoCNAB);
 
             // AsExpandable lets Entity Framework translate the LinqKit predicate into SQL.
             return query.AsExpandable().Where(predicate).ToList();
@@ -281,7 +284,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
         {
             var consultas = new List<string>();
             var sequencialArquivo = 0;
-            RegrasDeNegocio.Financeiro.Pagamentos.Remessas.ConsultarTitulos consultarTitulos = new RegrasDeNegocio.Financeiro.Pagamentos.Remessas.ConsultarTitulos(_db);
+            RegrasDeNegocio.Financeiro.Pagamentos.ConsultarTitulos consultarTitulos = new RegrasDeNegocio.Financeiro.Pagamentos.ConsultarTitulos(_db);
             RegrasDeNegocio.Financeiro.Pagamentos.Remessas.Remessas remessas = new RegrasDeNegocio.Financeiro.Pagamentos.Remessas.Remessas(_db);
 
             MV_Banco retBanco = new PesquisarBancos(_db).RetornaEntidadeBancos(tabBancos);
@@ -309,7 +312,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
                     GerarRemessaNovoFormato = true,
                     RotinasAutomaticas = true,
                     SequenciaArquivo = sequencialArquivo,
-                    TipoArquivo = TipoArquivo.RetornoDados,
+                    TipoArquivo = TipoArquivo.Finnet,
                     Titulos = titulos
                 });
 

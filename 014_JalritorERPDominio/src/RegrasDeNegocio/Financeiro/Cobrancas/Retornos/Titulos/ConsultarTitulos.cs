@@ -21,7 +21,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Tit
     using System.Linq;
     using System.Text;
 
-    public class ConsultarTitulos
+    public partial class ConsultarTitulos
     {
         private DataBaseEntities _db;
         private MV_Filtros _filtros;
