@@ -120,3 +120,148 @@ namespace Jalritor.ERP.Dominio.Tests
         }
     }
 }
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    using System.Collections.Generic;
+    using System.Data.Entity.Infrastructure;
+    using System.IO;
+    using System.Linq;
+    using System.Web;
+    using System.Web.SessionState;
+    using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+    using Jalritor.ERP.Dominio.Relatorios.Estoques.CompraVendaEntregaFutura;
+    using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+
+    /// <summary>
+    /// The future-delivery purchases/sales report built from its filter on the context over the SQL
+    /// Server stand-in, inside a web request (the report leaves its file in the session).
+    /// </summary>
+    public class Fiscal3EntregaFuturaTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public Fiscal3EntregaFuturaTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+                foreach (string tabela in new[] { "TAB_Clientes", "TAB_NaturezaOperacao", "TAB_Notas", "TAB_NotasItens", "TAB_Produtos",
+                    "TAB_ProdutosVendaCompraFutura", "TAB_ProdutosVendaCompraFuturaMovimentacao", "TAB_ProdutosFornecedores", "TAB_UsuariosEmpresas", "TAB_Usuarios" })
+                {
+                    var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                    Assert.True(criar.Success, tabela);
+                    db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+                }
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        private static SessionStateItemCollection ContextoWeb()
+        {
+            var pasta = Path.Combine(Path.GetTempPath(), "fiscal3_" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(pasta);
+            AppDomain.CurrentDomain.SetData(".appPath", pasta + Path.DirectorySeparatorChar);
+            AppDomain.CurrentDomain.SetData(".appVPath", "/");
+            AppDomain.CurrentDomain.SetData(".appDomain", "*");
+            AppDomain.CurrentDomain.SetData(".hostingVirtualPath", "/");
+            AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
+            var contexto = new HttpContext(new System.Web.Hosting.SimpleWorkerRequest("Relatorio.aspx", "", new StringWriter()));
+            var itens = new SessionStateItemCollection();
+            SessionStateUtility.AddHttpSessionStateToContext(contexto, new HttpSessionStateContainer("fiscal3", itens, new HttpStaticObjectsCollection(), 20, true,
+                HttpCookieMode.UseCookies, SessionStateMode.InProc, false));
+            HttpContext.Current = contexto;
+            return itens;
+        }
+
+        [Fact]
+        public void RemessaEntregaFuturaListaAsEntregasEDevolucoesDaVendaEOSaldoDoProduto()
+        {
+            using (var db = Abrir())
+            {
+                var cliente = new TAB_Clientes { Descricao = "COOPERATIVA VALE" };
+                var vendaFutura = new TAB_NaturezaOperacao { Descricao = "VENDA ENTREGA FUTURA", VendaEntregaFutura = true };
+                var remessa = new TAB_NaturezaOperacao { Descricao = "REMESSA ENTREGA FUTURA", RemessaEntregaFutura = true };
+                var devolucaoRemessa = new TAB_NaturezaOperacao { Descricao = "DEVOLUCAO DE REMESSA", DevolucaoRemessaEntregaFutura = true };
+                var devolucaoSaldo = new TAB_NaturezaOperacao { Descricao = "DEVOLUCAO VENDA FUTURA", DevolucaoCompraVendaEntregaFutura = true };
+                var produto = new TAB_Produtos { Descricao = "ADUBO NPK", UnidadeVenda = "SC" };
+                db.Set<TAB_Clientes>().Add(cliente);
+                db.Set<TAB_NaturezaOperacao>().AddRange(new[] { vendaFutura, remessa, devolucaoRemessa, devolucaoSaldo });
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+
+                Func<long, DateTime, TAB_NaturezaOperacao, decimal, TAB_Notas> nota = (numero, data, natureza, valor) =>
+                    new TAB_Notas { CodEmpresas = 1, CodClientes = cliente.Cod, CodNaturezaOperacao = natureza.Cod, NumeroNota = numero, DataEmissao = data, ValorContabil = valor, Situacao = "N", CodVendedor = 9 };
+                var venda = nota(100, new DateTime(2025, 2, 1), vendaFutura, 1000m);
+                var entrega1 = nota(101, new DateTime(2025, 2, 10), remessa, 600m);
+                var retorno = nota(102, new DateTime(2025, 2, 12), devolucaoRemessa, 100m);
+                var cancelado = nota(103, new DateTime(2025, 2, 20), devolucaoSaldo, 200m);
+                db.Set<TAB_Notas>().AddRange(new[] { venda, entrega1, retorno, cancelado });
+                db.SaveChanges();
+
+                Func<TAB_Notas, decimal, decimal, TAB_NotasItens> item = (n, quantidade, total) =>
+                    new TAB_NotasItens { CodNotas = n.Cod, CodProdutos = produto.Cod, QuantidadeLiquida = quantidade, ValorTotal = total };
+                var itVenda = item(venda, 100, 1000);
+                var itens = new[] { item(entrega1, 60, 600), item(retorno, 10, 100), item(cancelado, 20, 200) };
+                db.Set<TAB_NotasItens>().Add(itVenda);
+                db.Set<TAB_NotasItens>().AddRange(itens);
+                db.SaveChanges();
+
+                var futura = new TAB_ProdutosVendaCompraFutura { CodNotas = venda.Cod, CodNotasItens = itVenda.Cod, CodProdutos = produto.Cod, Tipo = 1, QuantidadeFutura = 100, Situacao = "N" };
+                db.Set<TAB_ProdutosVendaCompraFutura>().Add(futura);
+                db.SaveChanges();
+                db.Set<TAB_ProdutosVendaCompraFuturaMovimentacao>().AddRange(itens.Select(i => new TAB_ProdutosVendaCompraFuturaMovimentacao
+                {
+                    CodProdutosVendaCompraFutura = futura.Cod, CodNotas = i.CodNotas, CodNotasItens = i.Cod, CodProdutos = produto.Cod, Quantidade = i.QuantidadeLiquida, Situacao = "N"
+                }));
+                db.SaveChanges();
+            }
+
+            var sessao = ContextoWeb();
+            try
+            {
+                using (var db = Abrir())
+                {
+                    db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                    var filtros = new FiltrosCompraVendaEntregaFutura
+                    {
+                        CodEmpresas = new List<int> { 1 },
+                        Empresas = new List<string> { "MATRIZ" },
+                        CodVendedores = new List<int> { 9 },
+                        Vendedor = new List<string> { "JOAO" },
+                        DataInicial = new DateTime(2025, 2, 1),
+                        DataFinal = new DateTime(2025, 2, 28),
+                        TipoCompraVenda = TipoCompraVenda.Venda,
+                        MostrarResumoProdutos = true,
+                        ModoImpressao = Jalritor.Util.ModoImpressao.WORD
+                    };
+                    // The panel of a page, where the report registers the script that opens the file.
+                    var pagina = new System.Web.UI.Page();
+                    var painel = new System.Web.UI.UpdatePanel();
+                    pagina.Controls.Add(painel);
+                    new RemessaEntregaFutura(painel, db).Gerar(filtros);
+                }
+
+                var relatorio = Encoding.UTF8.GetString(Enumerable.Range(0, sessao.Count).Select(i => sessao[i]).OfType<MemoryStream>().Single().ToArray());
+
+                // The deliveries less the returned delivery and the returned balance: 600 - 100 - 200.
+                Assert.Equal(300m, decimal.Parse(Regex.Match(relatorio, "<dt>ValorTotalNotasReferenciadas</dt><dd>([^<]*)</dd>").Groups[1].Value));
+                // 60 delivered less 10 returned; 100 sold less the 20 returned before delivery.
+                Assert.Contains(string.Format("<td>ADUBO NPK</td><td>{0}</td><td>{1}</td><td>SC</td>", 50.0000m, 80.0000m), relatorio);
+                Assert.Contains("<td>DEVOLUCAO DE REMESSA</td>", relatorio);
+            }
+            finally
+            {
+                HttpContext.Current = null;
+            }
+        }
+    }
+}
