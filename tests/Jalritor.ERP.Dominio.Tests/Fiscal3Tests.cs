@@ -265,3 +265,102 @@ namespace Jalritor.ERP.Dominio.Tests
         }
     }
 }
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    using System.Collections.Generic;
+    using System.Data.Entity.Infrastructure;
+    using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.Inventario;
+    using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+
+    /// <summary>
+    /// The EFD inventory's query built from its filter on the context over the SQL Server stand-in.
+    /// </summary>
+    public class Fiscal3InventarioTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public Fiscal3InventarioTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+                foreach (string tabela in new[] { "TAB_ConfiguradorGeral", "TAB_Empresas", "TAB_Cidades", "TAB_Clientes", "TAB_NaturezaOperacao", "TAB_Notas", "TAB_NotasItens", "TAB_Produtos" })
+                {
+                    var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                    Assert.True(criar.Success, tabela);
+                    db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+                }
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        [Fact]
+        public void InventarioMotivo02DeixaDeForaOsProdutosVendidosNoEstadoComIcms()
+        {
+            using (var db = Abrir())
+            {
+                db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { TipoEstoqueProprioEFDICMSIPI = 1 });
+                var sp = new TAB_Cidades { Descricao = "SAO PAULO", Estado = "SP" };
+                var rj = new TAB_Cidades { Descricao = "RIO DE JANEIRO", Estado = "RJ" };
+                db.Set<TAB_Cidades>().AddRange(new[] { sp, rj });
+                db.SaveChanges();
+                var empresa = new TAB_Empresas { Descricao = "DISTRIBUIDORA", CodCidades = sp.Cod };
+                var paulista = new TAB_Clientes { Descricao = "MERCADO PAULISTA", CodCidades = sp.Cod };
+                var carioca = new TAB_Clientes { Descricao = "MERCADO CARIOCA", CodCidades = rj.Cod };
+                var venda = new TAB_NaturezaOperacao { Descricao = "VENDA", VendaMercadorias = true };
+                var refrigerante = new TAB_Produtos { Descricao = "REFRIGERANTE", NCM = "22021000" };
+                var suco = new TAB_Produtos { Descricao = "SUCO", NCM = "22029900" };
+                var agua = new TAB_Produtos { Descricao = "AGUA", NCM = "22011000" };
+                var isotonico = new TAB_Produtos { Descricao = "ISOTONICO", NCM = "22021000" };
+                db.Set<TAB_Empresas>().Add(empresa);
+                db.Set<TAB_Clientes>().AddRange(new[] { paulista, carioca });
+                db.Set<TAB_NaturezaOperacao>().Add(venda);
+                db.Set<TAB_Produtos>().AddRange(new[] { refrigerante, suco, agua, isotonico });
+                db.SaveChanges();
+
+                var dentro = new TAB_Notas { CodEmpresas = empresa.Cod, CodClientes = paulista.Cod, CodNaturezaOperacao = venda.Cod, NumeroNota = 1, DataEmissao = new DateTime(2024, 6, 10), Situacao = "N" };
+                var fora = new TAB_Notas { CodEmpresas = empresa.Cod, CodClientes = carioca.Cod, CodNaturezaOperacao = venda.Cod, NumeroNota = 2, DataEmissao = new DateTime(2024, 6, 11), Situacao = "N" };
+                var depois = new TAB_Notas { CodEmpresas = empresa.Cod, CodClientes = paulista.Cod, CodNaturezaOperacao = venda.Cod, NumeroNota = 3, DataEmissao = new DateTime(2024, 7, 2), Situacao = "N" };
+                db.Set<TAB_Notas>().AddRange(new[] { dentro, fora, depois });
+                db.SaveChanges();
+                db.Set<TAB_NotasItens>().AddRange(new[]
+                {
+                    new TAB_NotasItens { CodNotas = dentro.Cod, CodProdutos = refrigerante.Cod, QuantidadeLiquida = 1, ValorICM = 1.8m },
+                    new TAB_NotasItens { CodNotas = dentro.Cod, CodProdutos = agua.Cod, QuantidadeLiquida = 1, ValorICM = 0m },
+                    new TAB_NotasItens { CodNotas = fora.Cod, CodProdutos = suco.Cod, QuantidadeLiquida = 1, ValorICM = 1.2m },
+                    new TAB_NotasItens { CodNotas = depois.Cod, CodProdutos = isotonico.Cod, QuantidadeLiquida = 1, ValorICM = 1.8m },
+                });
+                db.SaveChanges();
+
+                var filtros = new RegrasDeNegocio.Fiscal.Inventario.Entidades.Filtros
+                {
+                    CodEmpresas = empresa.Cod,
+                    Data = new DateTime(2024, 6, 30),
+                    TipoMotivoInventario = "02",
+                    TipoCustoInventario = "0",
+                    NCMs = new List<string> { "2202" },
+                    CESTs = new List<string>(),
+                    ControlaCliente = "",
+                    CodLocaisDeTerceiros = "",
+                    CodLocaisEmTerceiros = ""
+                };
+                string sql = new Inventario(db).SQLInventarioEFD(filtros);
+
+                // Only the soft drink sold inside the state with ICMS debited up to the date; the
+                // isotonic's sale falls after it.
+                Assert.Contains(" And prod.Cod Not In (" + refrigerante.Cod + ")", sql);
+                Assert.Contains(" prod.NCM like '2202%'", sql);
+                Assert.Contains(", IcmsInterno as (", sql);
+            }
+        }
+    }
+}

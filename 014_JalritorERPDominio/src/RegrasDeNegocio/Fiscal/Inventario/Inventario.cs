@@ -9,6 +9,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.Inventario.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Graos;
+using ModelERP = Jalritor.ERP.Dominio.Repositorio.ModelERP;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.Inventario
 {

@@ -1,0 +1,82 @@
+// Resource class of the ST credits statement's plain report definitions (Rec_DemonstrativoCreditosSTDecreto56541.resx).
+namespace Jalritor.ERP.Dominio.Relatorios.Especifico.DemonstrativoCreditosSTDecreto56541 {
+    /// <summary>
+    ///   Uma classe de recurso fortemente tipada para pesquisar cadeias de caracteres localizadas, etc.
+    /// </summary>
+    // Essa classe foi gerada automaticamente pela classe StronglyTypedResourceBuilder
+    // através de uma ferramenta, como ResGen ou Visual Studio.
+    // Para adicionar ou remover um associado, edite o arquivo .ResX e execute ResGen novamente
+    // com a opção /str, ou recrie o projeto do VS.
+    [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "16.0.0.0")]
+    [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+    [global::System.Runtime.CompilerServices.CompilerGeneratedAttribute()]
+    internal class Rec_DemonstrativoCreditosSTDecreto56541 {
+        
+        private static global::System.Resources.ResourceManager resourceMan;
+        
+        private static global::System.Globalization.CultureInfo resourceCulture;
+        
+        [global::System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")]
+        internal Rec_DemonstrativoCreditosSTDecreto56541() {
+        }
+        
+        /// <summary>
+        ///   Retorna a instância de ResourceManager armazenada em cache usada por essa classe.
+        /// </summary>
+        [global::System.ComponentModel.EditorBrowsableAttribute(global::System.ComponentModel.EditorBrowsableState.Advanced)]
+        internal static global::System.Resources.ResourceManager ResourceManager {
+            get {
+                if ((resourceMan == null)) {
+                    global::System.Resources.ResourceManager temp = new global::System.Resources.ResourceManager("Jalritor.ERP.Dominio.Relatorios.Especifico.DemonstrativoCreditosSTDecreto56541.R" +
+                            "ec_DemonstrativoCreditosSTDecreto56541", typeof(Rec_DemonstrativoCreditosSTDecreto56541).Assembly);
+                    resourceMan = temp;
+                }
+                return resourceMan;
+            }
+        }
+        
+        /// <summary>
+        ///   Substitui a propriedade CurrentUICulture do thread atual para todas as
+        ///   pesquisas de recursos que usem essa classe de recurso fortemente tipada.
+        /// </summary>
+        [global::System.ComponentModel.EditorBrowsableAttribute(global::System.ComponentModel.EditorBrowsableState.Advanced)]
+        internal static global::System.Globalization.CultureInfo Culture {
+            get {
+                return resourceCulture;
+            }
+            set {
+                resourceCulture = value;
+            }
+        }
+        
+        /// <summary>
+        ///   Pesquisa um array de bytes localizado.
+        /// </summary>
+        internal static byte[] DemonstrativoCreditosSTDecreto56541 {
+            get {
+                object obj = ResourceManager.GetObject("DemonstrativoCreditosSTDecreto56541", resourceCulture);
+                return ((byte[])(obj));
+            }
+        }
+        
+        /// <summary>
+        ///   Pesquisa um array de bytes localizado.
+        /// </summary>
+        internal static byte[] DemonstrativoCreditosSTDecreto56541ECac {
+            get {
+                object obj = ResourceManager.GetObject("DemonstrativoCreditosSTDecreto56541ECac", resourceCulture);
+                return ((byte[])(obj));
+            }
+        }
+        
+        /// <summary>
+        ///   Pesquisa um array de bytes localizado.
+        /// </summary>
+        internal static byte[] DemonstrativoCreditosSTDecreto56541NotasFiscais {
+            get {
+                object obj = ResourceManager.GetObject("DemonstrativoCreditosSTDecreto56541NotasFiscais", resourceCulture);
+                return ((byte[])(obj));
+            }
+        }
+    }
+}
