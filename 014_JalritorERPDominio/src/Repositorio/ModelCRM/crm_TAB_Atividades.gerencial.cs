@@ -1,10 +1,12 @@
-// Member of crm_TAB_Atividades that the project stages' activity list (ConsultarProjetosEtapas)
-// reads, written from that user: the hours budgeted for the activity (its responsible, which the
-// list shows, is in crm_TAB_Atividades.rotinas.cs). The map leaves it to EF's conventions.
+// Members of crm_TAB_Atividades that the project stages' activity list (ConsultarProjetosEtapas)
+// and the Azure DevOps activity webhook read, written from those users: the contact responsible
+// for the activity (project members and news name their people as contacts too) and the hours
+// budgeted for it. The map leaves them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
 	public partial class crm_TAB_Atividades
 	{
+		public int? CodUsuariosResponsavel { get; set; }
 		public decimal? HorasOrcadas { get; set; }
 	}
 }
