@@ -5,7 +5,11 @@ using System.Data.SqlClient;
 using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Notas;
 using Jalritor.ERP.Dominio.Relatorios.Graos.ExtratoQuebraTecnicaQuinzenal;
+using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
+using Jalritor.Integracoes.Agrotoxicos.Entidades;
+using TipoIntegracao = Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.Enumerados.TipoIntegracao;
 using Jalritor.ERP.Dominio.Relatorios.ProducoesSementes;
 using Jalritor.ERP.Dominio.Relatorios.ProducoesSementes.ModelView;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -35,7 +39,9 @@ namespace Jalritor.ERP.Dominio.Tests
             using (var db = Abrir())
                 CriarTabelas(db, "TAB_Produtos", "TAB_Clientes", "TAB_Embalagens", "TAB_ProdutosLotesDetalhes", "TAB_ProducoesSementes", "TAB_ProducoesSementesItens",
                     "TAB_ProducoesSementesStatus", "TAB_ProducoesSementesEtapas", "TAB_ProducoesSementesItensEtapas", "TAB_ProducoesSementesItensInscricoesCampos",
-                    "TAB_ProducoesSementesInsumos", "TAB_ProdutosGraos", "TAB_Romaneios", "TAB_Umidade", "TAB_Notas", "TAB_NotasItens", "TAB_NaturezaOperacao");
+                    "TAB_ProducoesSementesInsumos", "TAB_ProdutosGraos", "TAB_Romaneios", "TAB_Umidade", "TAB_Notas", "TAB_NotasItens", "TAB_NaturezaOperacao",
+                    "TAB_Empresas", "TAB_Cidades", "TAB_NotasReferenciadas", "TAB_ProdutosAgrotoxicosIntegracoes", "TAB_ProdutosSementesIntegracoesEstaduais", "TAB_Categorias",
+                    "TAB_CategoriaSementesIntegracoesEstaduais", "agrotoxico.TAB_NotasIntegracoes");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -153,6 +159,62 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Matches(@"<h2>MV_ResumoQuebraTecnica</h2>.*<tr><td>30000[,.]0*</td><td>150[,.]0*</td>", relatorio);
             // The sale then leaves 30,000 - 150 - 10,000 kg.
             Assert.Matches(@"NF 3300 - VENDA DE GRAOS DEPOSITADOS</td><td>VENDA DE GRAOS DEPOSITADOS</td><td>-10000[,.]0*</td>(<td>[^<]*</td>){6}<td>29850[,.]0*</td><td>19850[,.]0*</td>", relatorio);
+        }
+
+        [Fact]
+        public void NotaParaOSistemaEstadualLevaOsLotesDosAgrotoxicosRegistradosComOQueJaFoiIntegrado()
+        {
+            int codEmpresa, codNota;
+            using (var db = Abrir())
+            {
+                var cuiaba = new TAB_Cidades { Descricao = "CUIABA", Estado = "MT", CodCidadeIBGE = 5103403 };
+                var goiania = new TAB_Cidades { Descricao = "GOIANIA", Estado = "GO", CodCidadeIBGE = 5208707 };
+                db.Set<TAB_Cidades>().AddRange(new[] { cuiaba, goiania });
+                db.SaveChanges();
+                var empresa = new TAB_Empresas { Descricao = "REVENDA AGRO", CNPJ = "11.222.333/0001-81", HashAcessoSISDEV = "H4SH", CodCidades = cuiaba.Cod };
+                var cliente = new TAB_Clientes { Descricao = "JOAO PRODUTOR", TipoPessoa = false, CPF = "123.456.789-09", Endereco = "ROD. BR 070", Bairro = "ZONA RURAL", CodCidades = goiania.Cod, Renasem = "go 1234 2020" };
+                var venda = new TAB_NaturezaOperacao { Descricao = "VENDA", VendaMercadorias = true };
+                var herbicida = new TAB_Produtos { Descricao = "HERBICIDA 20L", UnidadeVenda = "GL", NCM = "38089329" };
+                var adubo = new TAB_Produtos { Descricao = "ADUBO 50KG", UnidadeVenda = "SC" };
+                db.Set<TAB_Empresas>().Add(empresa);
+                db.Set<TAB_Clientes>().Add(cliente);
+                db.Set<TAB_NaturezaOperacao>().Add(venda);
+                db.Set<TAB_Produtos>().AddRange(new[] { herbicida, adubo });
+                db.SaveChanges();
+                codEmpresa = empresa.Cod;
+                db.Set<TAB_ProdutosAgrotoxicosIntegracoes>().Add(new TAB_ProdutosAgrotoxicosIntegracoes { CodProdutos = herbicida.Cod, TipoIntegracao = TipoIntegracao.SISDEV, CodigoIntegracao = 555, CodigoVolumeEmbalagem = 9 });
+                var nota = new TAB_Notas { CodEmpresas = empresa.Cod, CodClientes = cliente.Cod, CodNaturezaOperacao = venda.Cod, NumeroNota = 7101, Serie = "1", DataEmissao = new DateTime(2026, 5, 2), Situacao = "N", Tipo = true };
+                db.Set<TAB_Notas>().Add(nota);
+                db.SaveChanges();
+                codNota = nota.Cod;
+                // The same lot on two lines, another lot, and a product no integration knows.
+                db.Set<TAB_NotasItens>().Add(new TAB_NotasItens { CodNotas = nota.Cod, CodProdutos = herbicida.Cod, Lote = "H-1", QuantidadeLiquida = 4m });
+                db.Set<TAB_NotasItens>().Add(new TAB_NotasItens { CodNotas = nota.Cod, CodProdutos = herbicida.Cod, Lote = "H-1", QuantidadeLiquida = 6m });
+                db.Set<TAB_NotasItens>().Add(new TAB_NotasItens { CodNotas = nota.Cod, CodProdutos = herbicida.Cod, Lote = "H-2", QuantidadeLiquida = 3m });
+                db.Set<TAB_NotasItens>().Add(new TAB_NotasItens { CodNotas = nota.Cod, CodProdutos = adubo.Cod, Lote = "A-9", QuantidadeLiquida = 50m });
+                // H-1 went through before and got its id.
+                db.Set<agrotoxico_TAB_NotasIntegracoes>().Add(new agrotoxico_TAB_NotasIntegracoes { CodNotas = nota.Cod, CodProdutos = herbicida.Cod, Lote = "H-1", TipoIntegracao = TipoIntegracao.SISDEV, IDIntegracao = 88, Integrado = true });
+                db.SaveChanges();
+            }
+
+            List<Nota> notas;
+            using (var db = Abrir())
+                notas = new IntegrarNotas(db).MontaClasseEnvio(TipoIntegracao.SISDEV, codEmpresa, new List<int> { codNota }, false);
+
+            var enviada = Assert.Single(notas);
+            Assert.Equal("11222333000181", enviada.CNPJEmpresa);
+            Assert.Equal("12345678909", enviada.CPFCNPJCliente);
+            Assert.Equal(TipoOperacao.VendaMercadorias, enviada.TipoOperacao);
+            Assert.True(enviada.ClienteForaEstado);
+            Assert.Equal("GO-1234/2020", enviada.ClienteRenasem);
+            Assert.False(enviada.Integrada);
+            Assert.Equal(2, enviada.NotaItens.Count);
+            var h1 = enviada.NotaItens.Single(x => x.NumeroLote == "H-1");
+            Assert.Equal(10, h1.Quantidade);
+            Assert.Equal(555, h1.CodigoIntegracaoProduto);
+            Assert.Equal(88, h1.IDIntegracao);
+            Assert.True(h1.Integrado);
+            Assert.False(enviada.NotaItens.Single(x => x.NumeroLote == "H-2").Integrado);
         }
     }
 }
