@@ -6,6 +6,7 @@ using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Notas;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Receitas;
 using Jalritor.ERP.Dominio.Relatorios.Graos.ExtratoQuebraTecnicaQuinzenal;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
 using Jalritor.Integracoes.Agrotoxicos.Entidades;
@@ -41,7 +42,10 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_ProducoesSementesStatus", "TAB_ProducoesSementesEtapas", "TAB_ProducoesSementesItensEtapas", "TAB_ProducoesSementesItensInscricoesCampos",
                     "TAB_ProducoesSementesInsumos", "TAB_ProdutosGraos", "TAB_Romaneios", "TAB_Umidade", "TAB_Notas", "TAB_NotasItens", "TAB_NaturezaOperacao",
                     "TAB_Empresas", "TAB_Cidades", "TAB_NotasReferenciadas", "TAB_ProdutosAgrotoxicosIntegracoes", "TAB_ProdutosSementesIntegracoesEstaduais", "TAB_Categorias",
-                    "TAB_CategoriaSementesIntegracoesEstaduais", "agrotoxico.TAB_NotasIntegracoes");
+                    "TAB_CategoriaSementesIntegracoesEstaduais", "agrotoxico.TAB_NotasIntegracoes",
+                    "agrotoxico.TAB_ReceitaAgronomica", "agrotoxico.TAB_ART", "TAB_ClientesLocaisAplicacao", "TAB_ClientesInscricoes", "agrotoxico.TAB_ReceitaAgronomicaRecomendacoes",
+                    "agrotoxico.TAB_ReceitaDiagnosticos", "agrotoxico.TAB_Diagnosticos", "agrotoxico.TAB_Receita", "agrotoxico.TAB_DiagnosticosIntegracoes", "TAB_CulturasIntegracoes",
+                    "agrotoxico.TAB_UnidadesMedidasIntegracoes", "agrotoxico.TAB_TiposAplicacaoAgrotoxicosIntegracoes", "agrotoxico.TAB_ReceitaAgronomicaIntegracoes");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -215,6 +219,70 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Equal(88, h1.IDIntegracao);
             Assert.True(h1.Integrado);
             Assert.False(enviada.NotaItens.Single(x => x.NumeroLote == "H-2").Integrado);
+        }
+
+        [Fact]
+        public void ReceitaParaOSistemaEstadualLevaTecnicoLocalEDiagnosticosPelosCodigosDaIntegracao()
+        {
+            int codReceita;
+            using (var db = Abrir())
+            {
+                var cidade = new TAB_Cidades { Descricao = "CHAPECO", Estado = "SC", CodCidadeIBGE = 4204202 };
+                db.Set<TAB_Cidades>().Add(cidade);
+                db.SaveChanges();
+                var tecnico = new agrotoxico_TAB_ART { Descricao = "ENG. AGRONOMO SILVA", CPF = "987.654.321-00", CodCidades = cidade.Cod };
+                var cliente = new TAB_Clientes { Descricao = "AGRICULTOR SOUZA", TipoPessoa = false, CPF = "111.222.333-96" };
+                var fungicida = new TAB_Produtos { Descricao = "FUNGICIDA 5L", RegistroMinisterio = "01234" };
+                var diagnostico = new agrotoxico_TAB_Diagnosticos { Descricao = "FERRUGEM ASIATICA" };
+                db.Set<agrotoxico_TAB_ART>().Add(tecnico);
+                db.Set<TAB_Clientes>().Add(cliente);
+                db.Set<TAB_Produtos>().Add(fungicida);
+                db.Set<agrotoxico_TAB_Diagnosticos>().Add(diagnostico);
+                db.SaveChanges();
+                var local = new TAB_ClientesLocaisAplicacao { CodClientes = cliente.Cod, Descricao = "TALHAO NORTE", TipoIntegracao = TipoIntegracao.SIGEN, CodigoIntegracao = 31, Ativo = true };
+                var tecnica = new agrotoxico_TAB_Receita { Ativo = true, CodCulturas = 4, CodProdutos = fungicida.Cod, CodTiposAplicacaoAgrotoxicos = 2, IntervaloSeguranca = "30 DIAS", Orientacao = "APLICAR NO INICIO" };
+                db.Set<TAB_ClientesLocaisAplicacao>().Add(local);
+                db.Set<agrotoxico_TAB_Receita>().Add(tecnica);
+                db.SaveChanges();
+                var receitaDiagnostico = new agrotoxico_TAB_ReceitaDiagnosticos { CodReceita = tecnica.Cod, CodDiagnosticos = diagnostico.Cod, Dosagem = 0.5m, Epoca = "R1" };
+                db.Set<agrotoxico_TAB_ReceitaDiagnosticos>().Add(receitaDiagnostico);
+                db.Set<TAB_ProdutosAgrotoxicosIntegracoes>().Add(new TAB_ProdutosAgrotoxicosIntegracoes { CodProdutos = fungicida.Cod, TipoIntegracao = TipoIntegracao.SIGEN, CodigoIntegracao = 777 });
+                db.Set<TAB_ProdutosAgrotoxicosIntegracoes>().Add(new TAB_ProdutosAgrotoxicosIntegracoes { CodProdutos = fungicida.Cod, TipoIntegracao = TipoIntegracao.SISDEV, CodigoIntegracao = 999 });
+                db.Set<TAB_CulturasIntegracoes>().Add(new TAB_CulturasIntegracoes { CodCulturas = 4, TipoIntegracao = TipoIntegracao.SIGEN, CodigoIntegracao = "C-SOJA" });
+                db.Set<agrotoxico_TAB_DiagnosticosIntegracoes>().Add(new agrotoxico_TAB_DiagnosticosIntegracoes { CodDiagnosticos = diagnostico.Cod, TipoIntegracao = TipoIntegracao.SIGEN, CodigoIntegracao = "D-FERR" });
+                var receita = new agrotoxico_TAB_ReceitaAgronomica { CodClientes = cliente.Cod, CodArt = tecnico.Cod, CodClientesLocaisAplicacao = local.Cod, NumeroArt = "ART-55", DataEmissao = new DateTime(2026, 6, 1), Situacao = "N" };
+                db.Set<agrotoxico_TAB_ReceitaAgronomica>().Add(receita);
+                db.SaveChanges();
+                db.Set<agrotoxico_TAB_ReceitaAgronomicaRecomendacoes>().Add(new agrotoxico_TAB_ReceitaAgronomicaRecomendacoes { CodReceitaAgronomica = receita.Cod, CodReceitaDiagnosticos = receitaDiagnostico.Cod,
+                    CodProdutos = fungicida.Cod, Quantidade = 4m, AreaTratar = 20m });
+                db.SaveChanges();
+                codReceita = receita.Cod;
+            }
+
+            List<Receita> receitas;
+            using (var db = Abrir())
+            {
+                var integrar = new IntegrarReceitas(db, TipoIntegracao.SIGEN);
+                // The class offers the sending only (to the state's host); the prescriptions it
+                // builds for it are read here.
+                var montaClasseEnvio = typeof(IntegrarReceitas).GetMethod("MontaClasseEnvio", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+                receitas = (List<Receita>)montaClasseEnvio.Invoke(integrar, new object[] { new List<int> { codReceita } });
+            }
+
+            var enviada = Assert.Single(receitas);
+            // Without a number of its own the prescription goes by its code.
+            Assert.Equal(codReceita.ToString(), enviada.NumeroReceitaIntegracao);
+            Assert.Equal("98765432100", enviada.CPFTecnico);
+            Assert.Equal(4204202, enviada.CodigoIBGEMunicipioTecnico);
+            Assert.Equal("11122233396", enviada.CPFCNPJCliente);
+            Assert.Equal(31, enviada.CodigoIntegracaoLocalAplicacao);
+            var diagnosticoEnviado = Assert.Single(enviada.Diagnosticos);
+            Assert.Equal(777, diagnosticoEnviado.CodigoIntegracaoProduto);
+            Assert.Equal("C-SOJA", diagnosticoEnviado.CodigoIntegracaoCultura);
+            Assert.Equal("D-FERR", diagnosticoEnviado.CodigoIntegracaoDiagnostico);
+            Assert.Equal(0.5m, diagnosticoEnviado.Dosagem);
+            Assert.Equal("R1", diagnosticoEnviado.EpocaAplicacao);
+            Assert.Equal("30 DIAS", diagnosticoEnviado.IntervaloSeguranca);
         }
     }
 }
