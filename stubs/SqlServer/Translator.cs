@@ -141,26 +141,42 @@ namespace SqlServerStandIn
         /// <summary>The type of a derived table's column: that of the select item of its (first) query named so.</summary>
         SqlType DerivedColumnType(string alias, QueryExpression q, string col)
         {
-            while (q is BinaryQueryExpression b) q = b.FirstQueryExpression;
-            while (q is QueryParenthesisExpression qp) q = qp.QueryExpression;
-            var item = (q as QuerySpecification)?.SelectElements.OfType<SelectScalarExpression>().FirstOrDefault(e => string.Equals(col,
+            var original = q;
+            var ramos = Ramos(q);
+            var elementos = ramos.FirstOrDefault()?.SelectElements;
+            var item = elementos?.OfType<SelectScalarExpression>().FirstOrDefault(e => string.Equals(col,
                 e.ColumnName?.Value ?? (e.Expression as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers.Last().Value, StringComparison.OrdinalIgnoreCase));
             derived.Remove(alias);   // inside, the alias names no more this table (nor loops back to it)
-            try { return Infer(item?.Expression); } finally { derived[alias] = q; }
+            try { return item == null || ramos.Count == 1 ? Infer(item?.Expression) : Highest(Coluna(ramos, elementos.IndexOf(item))); }
+            finally { derived[alias] = original; }
+        }
+
+        /// <summary>The queries a UNION/EXCEPT/INTERSECT joins (the query itself when it joins none).</summary>
+        static List<QuerySpecification> Ramos(QueryExpression q)
+        {
+            while (q is QueryParenthesisExpression qp) q = qp.QueryExpression;
+            if (q is BinaryQueryExpression b) return Ramos(b.FirstQueryExpression).Concat(Ramos(b.SecondQueryExpression)).ToList();
+            return q is QuerySpecification spec ? new List<QuerySpecification> { spec } : new List<QuerySpecification>();
+        }
+
+        /// <summary>The i-th select item of each joined query: SQL Server types the column from all of them.</summary>
+        static IEnumerable<ScalarExpression> Coluna(List<QuerySpecification> ramos, int i)
+        {
+            return ramos.Where(r => i < r.SelectElements.Count).Select(r => (r.SelectElements[i] as SelectScalarExpression)?.Expression).Where(e => e != null);
         }
 
         void DescribeResult(QueryExpression q, Prepared p)
         {
-            while (q is BinaryQueryExpression b) q = b.FirstQueryExpression;
-            while (q is QueryParenthesisExpression qp) q = qp.QueryExpression;
-            if (!(q is QuerySpecification spec)) return;
+            var ramos = Ramos(q);
+            if (ramos.Count == 0) return;
+            var spec = ramos[0];
             p.ColumnTypes = new List<SqlType>();
             p.ColumnNames = new List<string>();
             foreach (var el in spec.SelectElements)
             {
                 if (el is SelectScalarExpression sse)
                 {
-                    p.ColumnTypes.Add(Infer(sse.Expression));
+                    p.ColumnTypes.Add(ramos.Count == 1 ? Infer(sse.Expression) : Highest(Coluna(ramos, spec.SelectElements.IndexOf(el))));
                     string name = sse.ColumnName?.Value ?? sse.ColumnName?.ValueExpression?.ToString();
                     if (name == null && sse.Expression is ColumnReferenceExpression cr && cr.MultiPartIdentifier != null)
                         name = cr.MultiPartIdentifier.Identifiers.Last().Value;
