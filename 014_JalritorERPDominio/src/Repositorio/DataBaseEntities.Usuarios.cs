@@ -31,14 +31,14 @@ namespace Jalritor.ERP.Dominio.Repositorio
 
         /// <summary>
         /// The signed-in user's session; when none was given, the one of the active user (its code
-        /// and company).
+        /// and company) at the installation's customer code of the connection file.
         /// </summary>
         public RegrasDeNegocio.Usuario.SessionUser SessionUser
         {
             get
             {
                 if (_sessionUser == null && UsuarioAtivo != null)
-                    _sessionUser = new RegrasDeNegocio.Usuario.SessionUser { Cod = UsuarioAtivo.Cod, CodEmpresa = UsuarioAtivo.CodEmpresas.GetValueOrDefault() };
+                    _sessionUser = new RegrasDeNegocio.Usuario.SessionUser { Cod = UsuarioAtivo.Cod, CodEmpresa = UsuarioAtivo.CodEmpresas.GetValueOrDefault(), CodigoCliente = new Conn(false, false).connection.DataBase.FirstOrDefault()?.CodigoCliente ?? 0 };
                 return _sessionUser;
             }
             set { _sessionUser = value; }
