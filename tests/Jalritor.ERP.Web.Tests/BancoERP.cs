@@ -5,6 +5,7 @@
 // city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, an order of today, a store with its categories, an automatic SQL routine, two employees, a crop and the
 // API user's and another user's price types.
 using System;
+using System.Linq;
 using System.Data.Entity;
 using System.Data.Entity.Infrastructure;
 using System.Data.Entity.SqlServer;
@@ -16,7 +17,7 @@ using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 
 namespace Jalritor.ERP.Web.Tests
 {
-    internal static class BancoERP
+    internal static partial class BancoERP
     {
         public const string TokenPortalCliente = "5b1e0c2a-portal-cliente";
         public const string TokenMobile = "9f4d7a31-mobile";
@@ -63,7 +64,9 @@ namespace Jalritor.ERP.Web.Tests
                 using (var c = new SqlConnection(erp))
                 {
                     c.Open();
-                    foreach (var comando in script.Split(new[] { ";\r\n", ";\n" }, StringSplitOptions.RemoveEmptyEntries))
+                    // The ERP's own (dbo) tables first, so a table of another schema under the same name gives way to them
+                    foreach (var comando in script.Split(new[] { ";\r\n", ";\n" }, StringSplitOptions.RemoveEmptyEntries)
+                        .OrderBy(c => c.TrimStart().StartsWith("create table [dbo].", StringComparison.OrdinalIgnoreCase) ? 0 : 1))
                     {
                         if (comando.Trim().Length == 0 || comando.TrimStart().StartsWith("alter table", StringComparison.OrdinalIgnoreCase))
                             continue;
@@ -137,6 +140,8 @@ namespace Jalritor.ERP.Web.Tests
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.Integracao_Ihara, Token = TokenIhara });
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = usuario.Cod, TipoAPI = TipoAPI.RotinasAutomaticas, Token = TokenRotinas });
                 db.SaveChanges();
+
+                CriarMobile(db, empresa, cidade);
             }
         }
     }

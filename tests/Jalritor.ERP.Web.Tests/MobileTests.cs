@@ -1,0 +1,118 @@
+using System;
+using System.Linq;
+using System.Net;
+using System.Net.Http;
+using System.Net.Http.Headers;
+using Newtonsoft.Json.Linq;
+using Xunit;
+
+namespace Jalritor.ERP.Web.Tests
+{
+    /// <summary>
+    /// Through the started host over HTTP, on the ERP's database: the mobile app's invoices with
+    /// their payments, the pre-sale's price tables and the product barcodes.
+    /// </summary>
+    [Collection(ServidorApi.Colecao)]
+    public class MobileTests
+    {
+        readonly HttpClient client;
+
+        public MobileTests(ServidorApi servidor) { client = servidor.Host.Client; }
+
+        HttpResponseMessage Get(string url)
+        {
+            var pedido = new HttpRequestMessage(HttpMethod.Get, url);
+            pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", BancoERP.TokenMobile);
+            return client.SendAsync(pedido).Result;
+        }
+
+        static string Corpo(HttpResponseMessage r) => r.Content.ReadAsStringAsync().Result;
+
+        [Fact]
+        public void Invoices_TheSellersOnesWithTheirPaymentsOnce()
+        {
+            var r = Get("api/v2/NotasMobile?diasPermanencia=7");
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            // The invoice of seller 2 is not the user's
+            var nota = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal(9001, (long)nota["Numero"]);
+            // (2 freight - 6 discount + 4 x 10) / 4
+            Assert.Equal(9m, (decimal)Assert.Single((JArray)nota["Itens"])["ValorUnitario"]);
+
+            // The slip's form and the card's title are not sent again; a form without a date takes the issue date
+            var pagamentos = (JArray)nota["FormasPagamento"];
+            Assert.Equal(new[] { "Dinheiro", "Cartão", "Boleto" }, pagamentos.Select(p => (string)p["FormaPagamento"]));
+            Assert.Equal(DateTime.Today.AddDays(-3), (DateTime)pagamentos[0]["Data"]);
+            Assert.Equal("Banco do Brasil", (string)pagamentos[0]["Banco"]);
+            Assert.Equal("1", (string)pagamentos[0]["NumeroBanco"]);
+            Assert.Equal("Visa", (string)pagamentos[1]["BandeiraCartao"]);
+            Assert.Equal(BancoERP.LinhaDigitavelBoleto, (string)pagamentos[2]["Boleto"]);
+            Assert.Equal(DateTime.Today.AddDays(30), (DateTime)pagamentos[2]["Data"]);
+            Assert.Equal(36m, pagamentos.Sum(p => (decimal)p["Valor"]));
+        }
+
+        [Fact]
+        public void InvoicesV3_OfTheWindow_NeedTheInstallationsCustomerCodeForTheirFiles()
+        {
+            var ontem = Get("api/v3/NotasMobile?diaInicio=1&diaFim=0");
+            var semana = Get("api/v3/NotasMobile?diaInicio=7&diaFim=0");
+
+            Assert.Equal(HttpStatusCode.OK, ontem.StatusCode);
+            Assert.Empty(JArray.Parse(Corpo(ontem)));
+            // The invoices of three days ago are found; their files' folder is the installation's,
+            // whose customer code the host's connection file does not hold
+            Assert.Equal(HttpStatusCode.BadRequest, semana.StatusCode);
+            Assert.Contains("Código do Cliente não informado", Corpo(semana));
+        }
+
+        [Fact]
+        public void PreSalePrices_TheCompanysSlotsWithoutTheInactiveTable()
+        {
+            var r = Get("api/PrevendaConfiguradorPrecoMobile?codEmpresa=" + BancoERP.CodEmpresa + "&codCliente=0");
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var precos = JObject.Parse(Corpo(r));
+            Assert.Equal(BancoERP.CodTabelaAtacado, (int)precos["CodTabelaPreco1"]);
+            Assert.Equal(BancoERP.CodTabelaVarejo, (int)precos["CodTabelaPreco2"]);
+            Assert.Equal(0, (int)precos["CodTabelaPreco3"]);
+            Assert.Equal(BancoERP.CodTabelaVarejo, (int)precos["CodTabelaPrecoMinimo"]);
+            Assert.Equal(BancoERP.CodTabelaAtacado, (int)precos["CodTabelaPrecoInclusaoAutomaticaProdutos"]);
+        }
+
+        [Fact]
+        public void PreSalePrices_TheTablesOfTheCustomersRule()
+        {
+            var r = Get("api/PrevendaConfiguradorPrecoMobile?codEmpresa=" + BancoERP.CodEmpresa + "&codCliente=" + BancoERP.CodClienteComRegra);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var precos = JObject.Parse(Corpo(r));
+            Assert.Equal(BancoERP.CodTabelaVarejo, (int)precos["CodTabelaPreco1"]);
+            Assert.Equal(0, (int)precos["CodTabelaPreco2"]);
+            Assert.Equal(BancoERP.CodTabelaVarejo, (int)precos["CodTabelaPrecoMinimo"]);
+        }
+
+        [Fact]
+        public void PreSalePrices_CompanyWithoutConfigurator_IsRefused()
+        {
+            var r = Get("api/PrevendaConfiguradorPrecoMobile?codEmpresa=999&codCliente=0");
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Contains("Configurador de preços da pré-venda não cadastrado para a empresa 999.", Corpo(r));
+        }
+
+        [Fact]
+        public void Barcodes_ProductAndGridOnesNotTheInternal_SinceTheLastSync()
+        {
+            var todos = Get("api/ProdutosCodigoBarrasMobile");
+            var desde = Get("api/ProdutosCodigoBarrasMobile?dataUltimaSincronizacao=" + DateTime.Today.AddDays(-5).ToString("yyyy-MM-dd"));
+
+            Assert.Equal(HttpStatusCode.OK, todos.StatusCode);
+            Assert.Equal(new[] { "7891000100103", "17891000100100" }, JArray.Parse(Corpo(todos)).Select(c => (string)c["CodigoBarra"]).OrderBy(c => c.Length));
+            Assert.Equal(HttpStatusCode.OK, desde.StatusCode);
+            var alterado = Assert.Single(JArray.Parse(Corpo(desde)));
+            Assert.Equal("17891000100100", (string)alterado["CodigoBarra"]);
+            Assert.Equal(1, (int)alterado["Tipo"]);
+        }
+    }
+}
