@@ -1,6 +1,6 @@
 // The rows the mobile API's invoices, pre-sale price tables and barcodes read: a product with its
 // barcodes (product, grid variant, internal), a bank and a card brand, an invoice of seller 1 with
-// an item, its payment forms and its settled titles, an invoice of seller 2, three price tables (one
+// an item, its payment forms and its settled titles, an invoice of seller 2, a cancelled invoice, three price tables (one
 // inactive), the company's pre-sale configurator, and a customer in the company's city with a rule
 // that assigns it one table.
 using System;
@@ -17,6 +17,7 @@ namespace Jalritor.ERP.Web.Tests
         public static int CodTabelaVarejo { get; private set; }
         public static int CodTabelaAtacado { get; private set; }
         public static int CodClienteComRegra { get; private set; }
+        public static int CodNotaCancelada { get; private set; }
 
         private static void CriarMobile(DataBaseEntities db, TAB_Empresas empresa, TAB_Cidades cidade)
         {
@@ -36,7 +37,10 @@ namespace Jalritor.ERP.Web.Tests
             // in cash at the bank, by card, and by a bank slip; its card title and the slip's form stand for the same money
             var nota = db.TAB_Notas.Add(new TAB_Notas { NumeroNota = 9001, Situacao = "N", CodClientes = codFazenda, CodVendedor = 1, CodEmpresas = empresa.Cod, CodNaturezaOperacao = 1, DataEmissao = DateTime.Today.AddDays(-3), ValorContabil = 36m });
             var outra = db.TAB_Notas.Add(new TAB_Notas { NumeroNota = 9002, Situacao = "N", CodClientes = codGranja, CodVendedor = 2, CodEmpresas = empresa.Cod, CodNaturezaOperacao = 1, DataEmissao = DateTime.Today.AddDays(-3), ValorContabil = 10m });
+            // A cancelled invoice, out of the app's lists, whose documents the tests sign
+            var cancelada = db.TAB_Notas.Add(new TAB_Notas { NumeroNota = 9003, Situacao = "C", CodClientes = codFazenda, CodVendedor = 1, CodEmpresas = empresa.Cod, CodNaturezaOperacao = 1, DataEmissao = DateTime.Today.AddDays(-3), ValorContabil = 10m });
             db.SaveChanges();
+            CodNotaCancelada = cancelada.Cod;
             db.TAB_NotasItens.Add(new TAB_NotasItens { CodNotas = nota.Cod, CodProdutos = produto.Cod, QuantidadeLiquida = 4m, ValorUnitario = 10m, ValorFrete = 2m, ValorDesconto = 6m });
             db.TAB_NotasItens.Add(new TAB_NotasItens { CodNotas = outra.Cod, CodProdutos = produto.Cod, QuantidadeLiquida = 1m, ValorUnitario = 10m });
             db.TAB_NotasFormasPagamento.Add(new TAB_NotasFormasPagamento { CodNotas = nota.Cod, Tipo = 1, Valor = 10m, CodBancos = banco.Cod });

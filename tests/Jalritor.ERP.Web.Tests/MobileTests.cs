@@ -19,6 +19,13 @@ namespace Jalritor.ERP.Web.Tests
 
         public MobileTests(ServidorApi servidor) { client = servidor.Host.Client; }
 
+        HttpResponseMessage Post(string url, JObject corpo)
+        {
+            var pedido = new HttpRequestMessage(HttpMethod.Post, url) { Content = new StringContent(corpo.ToString(), System.Text.Encoding.UTF8, "application/json") };
+            pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", BancoERP.TokenMobile);
+            return client.SendAsync(pedido).Result;
+        }
+
         HttpResponseMessage Get(string url)
         {
             var pedido = new HttpRequestMessage(HttpMethod.Get, url);
@@ -64,6 +71,36 @@ namespace Jalritor.ERP.Web.Tests
             // whose customer code the host's connection file does not hold
             Assert.Equal(HttpStatusCode.BadRequest, semana.StatusCode);
             Assert.Contains("Código do Cliente não informado", Corpo(semana));
+        }
+
+        [Fact]
+        public void InvoiceSignature_SavedForTheTokensUser_AndTheSameDocumentNotTwice()
+        {
+            var assinatura = new JObject { ["CodMobile"] = 77, ["CodNota"] = BancoERP.CodNotaCancelada, ["Assinado"] = true, ["Documento"] = 1 };
+
+            var gravada = Post("api/NotasAssinaturasMobile", assinatura);
+            var repetida = Post("api/NotasAssinaturasMobile", assinatura);
+
+            Assert.Equal(HttpStatusCode.OK, gravada.StatusCode);
+            var retorno = JObject.Parse(Corpo(gravada));
+            Assert.True((int)retorno["Cod"] > 0);
+            Assert.Equal(77, (int)retorno["CodMobile"]);
+            Assert.NotNull((int?)retorno["CodUsuario"]);
+            Assert.NotNull((DateTime?)retorno["DataAssinatura"]);
+            Assert.Equal(HttpStatusCode.BadRequest, repetida.StatusCode);
+            Assert.Contains("Assinatura para essa nota e documento já cadastrada.", Corpo(repetida));
+        }
+
+        [Fact]
+        public void InvoiceSignatureAndFile_OfAnUnknownInvoice_AnswerNothing()
+        {
+            var assinatura = Post("api/NotasAssinaturasMobile", new JObject { ["CodMobile"] = 5, ["CodNota"] = 987654, ["Assinado"] = true, ["Documento"] = 2 });
+            var arquivo = Post("api/NotasArquivosMobile", new JObject { ["CodMobile"] = 6, ["CodNota"] = 987654, ["Descricao"] = "Canhoto", ["NomeArquivo"] = "canhoto.jpg" });
+
+            Assert.Equal(HttpStatusCode.OK, assinatura.StatusCode);
+            Assert.Equal("null", Corpo(assinatura));
+            Assert.Equal(HttpStatusCode.OK, arquivo.StatusCode);
+            Assert.Equal("null", Corpo(arquivo));
         }
 
         [Fact]
