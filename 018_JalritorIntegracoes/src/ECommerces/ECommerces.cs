@@ -10,7 +10,7 @@ namespace Jalritor.Integracoes.ECommerces
     /// <summary>
     /// Classe para integração com E-Commerces
     /// </summary>
-    public class ECommerces
+    public class ECommerces : IECommerce
     {
         private ECommerceConfiguracao eCommerceConfiguracao;
         public ECommerces(ECommerceConfiguracao eCommerceConfiguracao)

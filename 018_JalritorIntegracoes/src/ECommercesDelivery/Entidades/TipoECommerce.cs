@@ -38,6 +38,18 @@ namespace Jalritor.Integracoes.ECommercesDelivery.Entidades
         [Description("Delivery Much")]
         DeliveryMuch = 16,
         [Description("Anota Aí")]
-        AnotaAi = 17
+        AnotaAi = 17,
+        // Stores that fetch the product images by their URL, which the product integration names;
+        // no store type of the ERP's settings (ModelERP.TipoECommerce) maps to them.
+        [Description("WebPorta")]
+        WebPorta = 18,
+        [Description("Dallazo Shop")]
+        DallazoShop = 19,
+        [Description("VHSys")]
+        VHSys = 20,
+        [Description("Dallazo Shop Hstore B2B WebPorta")]
+        DallazoShopHstoreB2BWebPorta = 21,
+        [Description("WebEnvios")]
+        WebEnvios = 22
     }
 }

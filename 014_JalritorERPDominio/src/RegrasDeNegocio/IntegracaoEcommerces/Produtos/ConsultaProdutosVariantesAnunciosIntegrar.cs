@@ -1,3 +1,6 @@
+using System.Collections.Generic;
+using System.Linq;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos
@@ -28,6 +31,31 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos
                 this.db = db;
             else
                 this.db = new DataBaseEntities();
+        }
+
+        /// <summary>
+        /// The variants of the selected products (as the product integration reads them), each
+        /// with the ad variant already mapped to it on the store, when there is one.
+        /// </summary>
+        public IEnumerable<MV_ProdutosVarianteIntegrar> CarregarDados(List<FiltrosProdutosIntegrar> produtos)
+        {
+            List<int> codigos = produtos.Select(x => x.Cod).Distinct().ToList();
+
+            var anunciosVariantes = (from av in db.TAB_ProdutosEcommerceAnunciosVariantes
+                                     join an in db.TAB_ProdutosEcommerceAnuncios on av.CodProdutosEcommerceAnuncios equals an.Cod
+                                     join pe in db.TAB_ProdutosECommerce on an.CodProdutosEcommerce equals pe.Cod
+                                     where pe.CodECommerce == codEcommerce && codigos.Contains(pe.CodProdutos)
+                                     select new { pe.CodProdutos, CodProdutosGradeTipo = av.CodProdutosGradeTipo ?? 0, av.Cod, av.CodVarianteIntegracao }).ToList();
+
+            var variantes = new ConsultaProdutosVariantesIntegrar(codEcommerce, db).CarregarDados(produtos, false);
+            foreach (var variante in variantes)
+            {
+                var anuncioVariante = anunciosVariantes.FirstOrDefault(x => x.CodProdutos == variante.CodProdutos && x.CodProdutosGradeTipo == variante.CodProdutosGradeTipo);
+                variante.CodProdutosEcommerceVariantes = anuncioVariante?.Cod ?? 0;
+                variante.CodigoVarianteIntegracao = anuncioVariante?.CodVarianteIntegracao;
+            }
+
+            return variantes;
         }
     }
 }

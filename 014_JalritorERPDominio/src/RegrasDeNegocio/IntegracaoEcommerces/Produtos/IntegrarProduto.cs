@@ -3,6 +3,8 @@ using LinqKit;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Anuncios;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.Anuncios.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.Produto;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.Produto.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.ProdutoVariante;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.ProdutoVariante.Entidades;
 using Jalritor.Integracoes.ECommerces;
@@ -21,9 +23,11 @@ using System.Web.Management;
 using System.Web.UI.WebControls;
 using ECommerceProduto = Jalritor.Integracoes.ECommerces.Entidades.Produto;
 using TipoECommerce = Jalritor.ERP.Dominio.Repositorio.ModelERP.TipoECommerce;
+using TipoECommerceIntegracao = Jalritor.Integracoes.ECommercesDelivery.Entidades.TipoECommerce;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos
 {
+    using Integracoes = Jalritor.Integracoes;
     /// <summary>
     /// This class sends selected products to one e-commerce and records the returned codes, errors
     /// and removed links.
@@ -474,12 +478,12 @@ private DataBaseEntities _db;
                         if (!prodImg.Excluir)
                         {
                             // These types fetch images by URL, so they need the external address.
-                            if ((eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.WebPorta ||
-                                 eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.DallazoShop ||
-                                 eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.VHSys ||
-                                 eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.MercadoLivre ||
-                                 eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.DallazoShopHstoreB2BWebPorta ||
-                                 eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.WebEnvios
+                            if ((eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.WebPorta ||
+                                 eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.DallazoShop ||
+                                 eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.VHSys ||
+                                 eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.MercadoLivre ||
+                                 eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.DallazoShopHstoreB2BWebPorta ||
+                                 eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.WebEnvios
                                  ) && string.IsNullOrEmpty(enderecoSistema))
                                 throw new RegraDeNegocioException("Endereço Externo do Sistema não informado no configurador geral para integrar as imagens do produto").asWarning();
 
@@ -493,15 +497,15 @@ private DataBaseEntities _db;
 
                             if (System.IO.File.Exists(NomeArquivo))
                             {
-                                if (eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.WebPorta ||
-                                    eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.DallazoShop ||
-                                    eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.VHSys ||
-                                    eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.WebEnvios)
+                                if (eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.WebPorta ||
+                                    eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.DallazoShop ||
+                                    eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.VHSys ||
+                                    eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.WebEnvios)
                                     caminhoImagem = $@"{enderecoSistema}../Imagens/Produtos/{produtoIntegrar.Cod.ToString()}/{nomeSemExtensao}_original.{extensao}";
                                 else
                                 {
-                                    if (eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.MercadoLivre ||
-                                        eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.DallazoShopHstoreB2BWebPorta)
+                                    if (eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.MercadoLivre ||
+                                        eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.DallazoShopHstoreB2BWebPorta)
                                     {
 
                                         // The trailing slash is removed so that resolving "." goes
@@ -526,15 +530,15 @@ private DataBaseEntities _db;
                                 // run.
                                 if (System.IO.File.Exists(NomeArquivo))
                                 {
-                                    if (eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.WebPorta ||
-                                    eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.DallazoShop ||
-                                    eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.VHSys ||
-                                    eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.DallazoShopHstoreB2BWebPorta ||
-                                    eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.WebEnvios)
+                                    if (eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.WebPorta ||
+                                    eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.DallazoShop ||
+                                    eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.VHSys ||
+                                    eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.DallazoShopHstoreB2BWebPorta ||
+                                    eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.WebEnvios)
                                         caminhoImagem = $@"{enderecoSistema}../Imagens/Produtos/{produtoIntegrar.Cod.ToString()}/{prodImg.NomeArquivo}";
                                     else
                                     {
-                                        if (eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.MercadoLivre)
+                                        if (eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.MercadoLivre)
                                         {
                                             caminhoImagem = $@"{new Uri(new Uri(enderecoSistema), ".").AbsoluteUri}Imagens/Produtos/{produtoIntegrar.Cod.ToString()}/{prodImg.NomeArquivo}";
                                         }
@@ -547,21 +551,21 @@ private DataBaseEntities _db;
                             }
                             // URL-based types receive the public URL; the others receive the local
                             // path.
-                            imagem.CaminhoImagem = eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.WebPorta ||
-                                                   eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.DallazoShop ||
-                                                   eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.VHSys ||
-                                                   eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.MercadoLivre ||
-                                                   eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.DallazoShopHstoreB2BWebPorta ||
-                                                   eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.WebEnvios
+                            imagem.CaminhoImagem = eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.WebPorta ||
+                                                   eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.DallazoShop ||
+                                                   eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.VHSys ||
+                                                   eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.MercadoLivre ||
+                                                   eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.DallazoShopHstoreB2BWebPorta ||
+                                                   eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.WebEnvios
                 ? caminhoImagem : NomeArquivo;
                             // Already integrated images, and types that fetch by URL, send no
                             // Base64 content. Only new images for the other types read the file.
-                            if (prodImg.CodigoEcommerceIntegracao > 0 || (eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.WebPorta ||
-                                                                          eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.DallazoShop ||
-                                                                          eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.VHSys ||
-                                                                          eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.MercadoLivre ||
-                                                                          eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.DallazoShopHstoreB2BWebPorta ||
-                                                                          eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.WebEnvios))
+                            if (prodImg.CodigoEcommerceIntegracao > 0 || (eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.WebPorta ||
+                                                                          eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.DallazoShop ||
+                                                                          eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.VHSys ||
+                                                                          eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.MercadoLivre ||
+                                                                          eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.DallazoShopHstoreB2BWebPorta ||
+                                                                          eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.WebEnvios))
                                 imagem.Base64 = string.Empty;
                             else
                             {
@@ -676,7 +680,7 @@ private DataBaseEntities _db;
                 errosIntegracao += string.IsNullOrEmpty(produto.MensagemErro) ? string.Empty :
                                     $@"Ocorreu um erro na integração do produto com o e-commerce. Produto [{produto.Cod.ToString()}]. Motivo: {produto.MensagemErro}";
 
-                if (eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.MercadoLivre)
+                if (eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.MercadoLivre)
                     errosIntegracao += produto.MensagemErrosCatalogosMercadoLivre;
 
                 if (!string.IsNullOrWhiteSpace(produto.MensagemErroAnuncios))
@@ -762,7 +766,7 @@ private DataBaseEntities _db;
                             imagem.CodigoEcommerceIntegracao = 0;
                             imagem.MensagemErro = string.Empty;
 
-                            if (!(eCommerceConfiguracao.Tipo == Integracoes.ECommerces.Entidades.TipoECommerce.WebPorta))
+                            if (!(eCommerceConfiguracao.Tipo == TipoECommerceIntegracao.WebPorta))
                                 imagem.Base64 = Convert.ToBase64String(System.IO.File.ReadAllBytes(imagem.CaminhoImagem));
 
                             eCommerceReintegrar.IntegrarImagemProduto(imagem, produto.CodigoProdutoIntegracao);
