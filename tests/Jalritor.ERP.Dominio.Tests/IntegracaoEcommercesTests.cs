@@ -1,12 +1,15 @@
+using System.Collections.Generic;
 using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.Linq;
 using System.Text.RegularExpressions;
 using TipoProdutos = Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Tipo;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Integracoes.ECommerces.Entidades;
 using SqlServer.Tests;
 using Xunit;
 
@@ -14,8 +17,9 @@ namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
     /// The store integrations' products on the context over the SQL Server stand-in: a local product
-    /// tied to a store's product and variant by their codes, and the listing of the products
-    /// integrated or not with a store.
+    /// tied to a store's product and variant by their codes, the listing of the products integrated
+    /// or not with a store, and a product sent to a store whose type has no client (it comes back
+    /// as sent) and recorded.
     /// </summary>
     public class IntegracaoEcommercesTests : IClassFixture<SqlServerStub>
     {
@@ -36,6 +40,15 @@ namespace Jalritor.ERP.Dominio.Tests
                 string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
                 foreach (string tabela in new[] { "TAB_Produtos", "TAB_ProdutosECommerce", "TAB_ProdutosECommerceVariantes", "TAB_ECommerce", "TAB_ConfiguradorGeral", "TAB_ProdutosGradeTipo" })
                     db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase).Value.TrimEnd(';'));
+
+                // The rest of the model once (the stock of the store's companies reads many of its
+                // tables); a name another schema took first is skipped
+                if (db.Database.SqlQuery<int>("SELECT COUNT(*) FROM sys.tables").First() < 100)
+                    foreach (Match criar in Regex.Matches(script, @"create table \[[a-z]+\]\.\[[A-Za-z0-9_]+\] \([\s\S]*?\);", RegexOptions.IgnoreCase))
+                    {
+                        try { db.Database.ExecuteSqlCommand(criar.Value.TrimEnd(';')); }
+                        catch (SqlException) { }
+                    }
             }
         }
 
@@ -128,6 +141,57 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(new[] { integrado }, integrados);
                 // A link without the store's code is not integrated yet
                 Assert.Equal(new[] { naoIntegrado, semCodigo }.OrderBy(c => c), naoIntegrados);
+            }
+        }
+
+        [Fact]
+        public void ProdutoIntegradoGravaOVinculoEAVarianteUnicaComADataDaIntegracao()
+        {
+            int codProduto = NovoProduto("Chinelo"), codLoja;
+            using (var db = Abrir())
+            {
+                if (!db.Set<TAB_ConfiguradorGeral>().Any())
+                    db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { UsarControleGrade = false });
+                var loja = db.TAB_ECommerce.Add(new TAB_ECommerce { Tipo = TipoECommerce.PortalCliente });
+                db.SaveChanges();
+                codLoja = loja.Cod;
+            }
+
+            using (var db = Abrir())
+                new IntegrarProduto(new ECommerceConfiguracao { Cod = codLoja, Tipo = Jalritor.Integracoes.ECommercesDelivery.Entidades.TipoECommerce.PortalCliente }, db)
+                    .Integrar(codLoja, new List<FiltrosProdutosIntegrar> { new FiltrosProdutosIntegrar { Cod = codProduto } }, OrigemIntegracao.Modal);
+
+            using (var db = Abrir())
+            {
+                var vinculo = db.TAB_ProdutosECommerce.Single(x => x.CodProdutos == codProduto && x.CodECommerce == codLoja);
+                Assert.NotNull(vinculo.DataIntegracao);
+                Assert.Null(vinculo.ErroIntegracao);
+                // A product without grade goes to the store as its single variant
+                var variante = db.TAB_ProdutosECommerceVariantes.Single(x => x.CodProdutosECommerce == vinculo.Cod);
+                Assert.Null(variante.CodProdutosGradeTipo);
+                Assert.NotNull(variante.DataIntegracao);
+            }
+        }
+
+        [Fact]
+        public void MaisDe25ProdutosDistintosSaoRecusadosAntesDeIrALoja()
+        {
+            int codLoja;
+            using (var db = Abrir())
+            {
+                var loja = db.TAB_ECommerce.Add(new TAB_ECommerce { Tipo = TipoECommerce.PortalCliente });
+                db.SaveChanges();
+                codLoja = loja.Cod;
+            }
+
+            var produtos = Enumerable.Range(1, 26).Select(c => new FiltrosProdutosIntegrar { Cod = c }).ToList();
+            using (var db = Abrir())
+            {
+                var erro = Assert.Throws<Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException>(() =>
+                    new IntegrarProduto(new ECommerceConfiguracao { Cod = codLoja, Tipo = Jalritor.Integracoes.ECommercesDelivery.Entidades.TipoECommerce.PortalCliente }, db)
+                        .Integrar(codLoja, produtos, OrigemIntegracao.Modal));
+                Assert.Equal("Podem ser selecionados no máximo 25 diferentes produtos.", erro.Message);
+                Assert.False(db.TAB_ProdutosECommerce.Any(x => x.CodECommerce == codLoja));
             }
         }
     }
