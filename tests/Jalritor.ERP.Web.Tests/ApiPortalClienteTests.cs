@@ -13,8 +13,8 @@ using Xunit;
 namespace Jalritor.ERP.Web.Tests
 {
     /// <summary>
-    /// Through the started host over HTTP, on the ERP's database: the customer portal's orders and
-    /// future deliveries and the sell-out stock a customer informs, for a customer of its own (of
+    /// Through the started host over HTTP, on the ERP's database: the customer portal's products,
+    /// orders and future deliveries and the sell-out stock a customer informs, for a customer of its own (of
     /// seller 2, so the mobile tests of seller 1 do not see its rows).
     /// </summary>
     [Collection(ServidorApi.Colecao)]
@@ -60,6 +60,11 @@ namespace Jalritor.ERP.Web.Tests
                 var produto = db.TAB_Produtos.Add(new TAB_Produtos { Descricao = "Semente de Soja", Ativo = true });
                 db.SaveChanges();
                 CodCliente = cliente.Cod;
+
+                // The product is in the store under its own category, priced in the store's price type
+                int codCategoria = db.TAB_EcommerceCategorias.Where(c => c.CodECommerce == BancoERP.CodECommerce && c.Descricao == "Sementes").Select(c => c.Cod).First();
+                db.TAB_ProdutosECommerce.Add(new TAB_ProdutosECommerce { CodProdutos = produto.Cod, CodECommerce = BancoERP.CodECommerce, CodEcommerceCategorias = codCategoria, Descricao = "" });
+                db.TAB_ProdutosPrecos.Add(new TAB_ProdutosPrecos { CodProdutos = produto.Cod, CodEmpresas = BancoERP.CodEmpresa, CodProdutosPrecosTipos = db.TAB_ECommerce.Find(BancoERP.CodECommerce).CodProdutosPrecosTiposPreco, Preco = 25m });
 
                 var venda = db.TAB_Pedidos.Add(new TAB_Pedidos { Cod = 7001, Tipo = "V", Numero = 7001, CodEmpresas = BancoERP.CodEmpresa, CodClientes = CodCliente, CodFuncionarios = 2, Status = 1, Data = new DateTime(2026, 10, 5), ValorLiquido = 250m });
                 db.TAB_Pedidos.Add(new TAB_Pedidos { Cod = 7002, Tipo = "C", Numero = 7002, CodEmpresas = BancoERP.CodEmpresa, CodClientes = CodCliente, CodFuncionarios = 2, Status = 1, Data = new DateTime(2026, 10, 5) });
@@ -140,6 +145,19 @@ namespace Jalritor.ERP.Web.Tests
                 Assert.Equal(12.5m, estoque.Quantidade);
                 Assert.Equal(DateTime.Today, estoque.DataCriacao.Value.Date);
             }
+        }
+
+        [Fact]
+        public void Products_TheStoresWithTheCustomersPrice()
+        {
+            var r = Enviar(HttpMethod.Post, "api/ProdutosPortalCliente", new JObject { ["CodECommerce"] = BancoERP.CodECommerce, ["CodClientes"] = CodCliente, ["Pagina"] = 1, ["TamanhoPagina"] = 10, ["Produto"] = "Soja" });
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var resposta = JObject.Parse(Corpo(r));
+            var produto = Assert.Single((JArray)resposta["Produtos"]);
+            Assert.Equal("Semente de Soja", (string)produto["Descricao"]);
+            Assert.Equal(25m, (decimal)produto["Preco"]);
+            Assert.Equal(1, (int)resposta["QuantidadeRegistros"]);
         }
     }
 }

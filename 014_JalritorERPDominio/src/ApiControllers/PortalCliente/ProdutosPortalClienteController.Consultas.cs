@@ -44,6 +44,11 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente
                            && (cadastrarCategorias ? pec.CodEcommerceCategorias != null : (pec != null || gruposLoja.Contains(p.CodProdutosGrupos)))
                         let embalagem = porEmbalagem && (p.QuantidadeProdutosEmbalagem ?? 0) > 0 ? (p.QuantidadeProdutosEmbalagem ?? 1) : 1
                         let saldo = (decimal?)queryDisp.Where(x => x.CodProdutos == p.Cod).Sum(x => x.Saldo) ?? 0
+                        // The first image the product has in the store
+                        let primeiraImagem = (from pi in db.TAB_ProdutosImagens
+                                              join pie in db.TAB_ProdutosImagensECommerce on pi.Cod equals pie.CodProdutosImagens
+                                              where pi.CodProdutos == p.Cod && pie.CodECommerce == codECommerce && pi.NomeArquivo != null && pi.NomeArquivo != ""
+                                              select (int?)pi.Cod).Min()
                         select new Produtos()
                         {
                             Cod = p.Cod,
@@ -54,11 +59,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente
                             EstoqueDisponivel = embalagem == 1 ? saldo : Math.Floor(saldo / embalagem),
                             Preco = (db.TAB_ProdutosPrecos.Where(pre => pre.CodProdutos == p.Cod && pre.CodProdutosPrecosTipos == codPrecoTipo).Sum(pre => pre.Preco) ?? 0) * embalagem,
                             PrecoPromocao = (db.TAB_ProdutosPrecos.Where(pre => pre.CodProdutos == p.Cod && pre.CodProdutosPrecosTipos == codPrecoTipoPromocao).Sum(pre => pre.Preco) ?? 0) * embalagem,
-                            URLImagem = (from pi in db.TAB_ProdutosImagens
-                                         join pie in db.TAB_ProdutosImagensECommerce on pi.Cod equals pie.CodProdutosImagens
-                                         where pi.CodProdutos == p.Cod && pie.CodECommerce == codECommerce && pi.NomeArquivo != null && pi.NomeArquivo != ""
-                                         orderby pi.Cod
-                                         select pi.NomeArquivo).FirstOrDefault(),
+                            URLImagem = db.TAB_ProdutosImagens.Where(pi => pi.Cod == primeiraImagem).Select(pi => pi.NomeArquivo).FirstOrDefault(),
                             QuantidadeProdutosEmbalagem = porEmbalagem ? (p.QuantidadeProdutosEmbalagem ?? 0) : 0,
                             UnidadeVendaEmbalagem = p.UnidadeVendaEmbalagem,
                             UnidadeVenda = p.UnidadeVenda,
