@@ -364,3 +364,104 @@ namespace Jalritor.ERP.Dominio.Tests
         }
     }
 }
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    using System.Collections.Generic;
+    using System.Data.Entity.Infrastructure;
+    using System.Linq;
+    using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque;
+    using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+
+    /// <summary>
+    /// The stock ledger's reprocessing (balances and costs recalculated row by row) on the context
+    /// over the SQL Server stand-in.
+    /// </summary>
+    public class Fiscal3KardexTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public Fiscal3KardexTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+                foreach (string tabela in new[] { "TAB_ConfiguradorGeral", "TAB_Empresas", "TAB_Clientes", "TAB_NaturezaOperacao", "TAB_Notas", "TAB_NotasItens",
+                    "TAB_NotasReferenciadas", "TAB_NotasItensRateioFreteCTe", "TAB_Produtos", "TAB_ProdutosGrupos", "TAB_Kardex" })
+                {
+                    var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                    Assert.True(criar.Success, tabela);
+                    db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+                }
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        [Fact]
+        public void SimularReprocessamentoRecalculaSaldoECustoMedioDaCompra()
+        {
+            using (var db = Abrir())
+            {
+                db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { TipoEstoque1 = "Próprio", TipoEstoque1Cli = "N" });
+                var empresa = new TAB_Empresas { Descricao = "LOJA" };
+                var fornecedor = new TAB_Clientes { Descricao = "FORNECEDOR" };
+                var compra = new TAB_NaturezaOperacao { Descricao = "COMPRA", Custo = true, DevolucaoNotaOrigem = false, TipoEstoque1 = "+" };
+                var grupo = new TAB_ProdutosGrupos { Descricao = "BEBIDAS" };
+                db.Set<TAB_Empresas>().Add(empresa);
+                db.Set<TAB_Clientes>().Add(fornecedor);
+                db.Set<TAB_NaturezaOperacao>().Add(compra);
+                db.Set<TAB_ProdutosGrupos>().Add(grupo);
+                db.SaveChanges();
+                var produto = new TAB_Produtos { Descricao = "CERVEJA", CodProdutosGrupos = grupo.Cod };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                var nota = new TAB_Notas { CodEmpresas = empresa.Cod, CodClientes = fornecedor.Cod, CodNaturezaOperacao = compra.Cod, NumeroNota = 77, DataEmissao = new DateTime(2024, 2, 1), Situacao = "N" };
+                db.Set<TAB_Notas>().Add(nota);
+                db.SaveChanges();
+                db.Set<TAB_NotasItens>().Add(new TAB_NotasItens { CodNotas = nota.Cod, CodProdutos = produto.Cod, QuantidadeLiquida = 30, ValorUnitario = 7m, ValorTotal = 210m });
+
+                Func<int, DateTime, string, decimal, decimal, decimal, TAB_Kardex> linha = (codNotas, data, situacao, quantidade, estoque, custoMedio) => new TAB_Kardex
+                {
+                    CodEmpresas = empresa.Cod, TipoEstoque = 1, CodProdutos = produto.Cod, Lote = "", CodNotas = codNotas == 0 ? (int?)null : codNotas,
+                    NumeroNota = codNotas == 0 ? 0 : 77, Data = data, Situacao = situacao, Motivo = "", QuantidadeNota = quantidade, EstoqueAtual = estoque, Custo = custoMedio, CustoMedio = custoMedio
+                };
+                // The opening balance (before the period), the purchase and a sale recorded with
+                // wrong balances and costs.
+                db.Set<TAB_Kardex>().Add(linha(0, new DateTime(2024, 1, 2), "E", 10, 10, 5m));
+                db.SaveChanges();
+                db.Set<TAB_Kardex>().Add(linha(nota.Cod, new DateTime(2024, 2, 1), "E", 30, 35, 9m));
+                db.SaveChanges();
+                db.Set<TAB_Kardex>().Add(linha(0, new DateTime(2024, 2, 5), "S", 15, 20, 9m));
+                db.SaveChanges();
+
+                var filtros = new RegrasDeNegocio.Produto.Estoque.Entidades.EstoqueKardexReprocessar
+                {
+                    CodEmpresas = empresa.Cod,
+                    TipoEstoque = new List<int> { 1 },
+                    DataInicial = new DateTime(2024, 1, 15)
+                };
+                var resultado = new EstoqueKardexReprocessar(db).Simular(filtros);
+
+                var linhas = resultado.Item1.OrderBy(x => x.Cod).ToList();
+                Assert.Equal(2, linhas.Count);
+                // 10 units at 5.00 and 30 bought at 7.00: 40 units at 6.50; the sale leaves 25.
+                Assert.Equal(40m, linhas[0].EstoqueAtual);
+                Assert.Equal(7m, linhas[0].Custo);
+                Assert.Equal(6.5m, linhas[0].CustoMedio);
+                Assert.Equal(25m, linhas[1].EstoqueAtual);
+                Assert.Equal(6.5m, linhas[1].CustoMedio);
+                var divergente = Assert.Single(resultado.Item2);
+                Assert.Equal(25m, divergente.EstoqueRecalculado);
+                Assert.Equal(20m, divergente.EstoqueAtual);
+            }
+        }
+    }
+}

@@ -1103,7 +1103,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
                         select new MV_ProdutoGrupo
                         {
                             CodProdutos = p.Cod,
-                            CalculoCusto = g.CalculoCusto ?? 0
+                            CalculoCusto = (byte)(g.CalculoCusto ?? 0)
                         };
             return query.ToList();
         }
