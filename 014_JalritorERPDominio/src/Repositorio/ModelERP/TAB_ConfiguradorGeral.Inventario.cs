@@ -5,9 +5,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     public partial class TAB_ConfiguradorGeral
     {
         /// <summary>
-        /// The stock type the EFD ICMS/IPI inventory takes as the company's own stock.
+        /// The stock type the EFD ICMS/IPI inventory takes as the company's own stock; the
+        /// inventory needs it set.
         /// </summary>
-        public byte TipoEstoqueProprioEFDICMSIPI { get; set; }
+        public byte? TipoEstoqueProprioEFDICMSIPI { get; set; }
 
         /// <summary>
         /// Values a product with no cost at the inventory date at its current average cost instead
