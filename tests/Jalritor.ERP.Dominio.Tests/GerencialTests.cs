@@ -10,6 +10,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Relatorios.Comex.AcompanhamentoProcessos;
 using Jalritor.ERP.Dominio.Relatorios.Comex.Chegadas;
+using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendedores;
 using Jalritor.ERP.Dominio.Relatorios.CRM.Projetos;
 using Projetos = Jalritor.ERP.Dominio.Relatorios.CRM.Projetos.Projetos;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -42,7 +43,9 @@ namespace Jalritor.ERP.Dominio.Tests
                     "crm.TAB_ProjetosRequisitos", "crm.TAB_Atividades", "crm.TAB_AtividadesTipos", "dbo.TAB_Contatos", "dbo.TAB_Clientes", "dbo.TAB_Tarefas",
                     "dbo.TAB_TarefasTempos", "dbo.TAB_ComexProcessos", "dbo.TAB_ComexProcessosProdutos", "dbo.TAB_Produtos", "dbo.TAB_ProdutosEstoque",
                     "dbo.TAB_ConfiguradorGeral", "dbo.TAB_UsuariosEmpresas", "dbo.TAB_ComexProcessosStatus", "dbo.TAB_ComexProcessosContainer",
-                    "dbo.TAB_ComexPortos");
+                    "dbo.TAB_ComexPortos", "dbo.V_Notas", "dbo.TAB_FinanceiroTitulos", "dbo.TAB_ContabilidadePlanoContas",
+                    "dbo.TAB_FinanceiroBancosCaixa", "dbo.TAB_FinanceiroBancosCaixaCentrosCusto", "dbo.TAB_Funcionarios", "dbo.TAB_ClientesFuncionarios",
+                    "dbo.TAB_UsuariosPermissoes", "dbo.TAB_UsuariosFuncionarios", "dbo.TAB_UsuariosGruposUsuarios", "dbo.TAB_UsuariosNaturezaOperacao");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -279,6 +282,97 @@ namespace Jalritor.ERP.Dominio.Tests
                 filtroVazio.CodExportador = 999999;
                 Assert.Throws<Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException>(() => new AcompanhamentoProcessos(null, db).GerarBytes(filtroVazio));
             }
+        }
+    
+        /// <summary>
+        /// Two salespeople, one under a manager, and a sale without salesperson: each line nets
+        /// sales and returns at the chosen cost, weighs the average term by value, counts the
+        /// invoices and clients served against the portfolio, the open and overdue receivables,
+        /// and the expenses of titles and of the cash allocated to the salesperson's cost centre.
+        /// A user who sees only the employees enabled for them gets only those lines; choosing a
+        /// manager leaves only that manager's salespeople.
+        /// </summary>
+        [Fact]
+        public void PainelDeVendedoresTotalizaVendasTitulosEDespesasPorVendedor()
+        {
+            DateTime hoje = DateTime.Today;
+            int codAna, codBruno, codGerente;
+            using (var db = Abrir())
+            {
+                var gerente = new TAB_Funcionarios { Descricao = "GERALDO GERENTE" };
+                db.Set<TAB_Funcionarios>().Add(gerente);
+                db.SaveChanges();
+                var ana = new TAB_Funcionarios { Descricao = "ANA VENDAS", CodFuncionarios = gerente.Cod, CodCentrosCusto = 10 };
+                var bruno = new TAB_Funcionarios { Descricao = "BRUNO VENDAS" };
+                db.Set<TAB_Funcionarios>().AddRange(new[] { ana, bruno });
+                db.SaveChanges();
+                codAna = ana.Cod; codBruno = bruno.Cod; codGerente = gerente.Cod;
+
+                void Nota(int codNota, int? vendedor, int cliente, decimal valor, decimal custo, bool devolucao = false)
+                {
+                    db.Set<V_Notas>().Add(new V_Notas { CodNotas = codNota, CodNotasItens = codNota, CodEmpresas = 1, DataEmissao = hoje, CodClientes = cliente, CodVendedor = vendedor,
+                        Tipo = devolucao ? false : true, VendaMercadorias = !devolucao, DevolucaoNotaOrigem = devolucao, CodNaturezaOperacao = 1,
+                        Valor = devolucao ? 0 : valor, ValorDevolucao = devolucao ? valor : 0, CustoMedio = devolucao ? 0 : custo, CustoMedioDevolucao = devolucao ? custo : 0 });
+                }
+                Nota(9001, ana.Cod, 100, 1000m, 600m);
+                Nota(9002, ana.Cod, 101, 500m, 300m);
+                Nota(9003, ana.Cod, 100, 200m, 120m, true);
+                Nota(9004, bruno.Cod, 102, 800m, 500m);
+                Nota(9005, null, 103, 100m, 50m);
+                // A view of the invoices' terms, keyed by the invoice: a plain table here.
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('dbo.V_NotasPrazoMedio') IS NULL CREATE TABLE dbo.V_NotasPrazoMedio (Cod int NOT NULL PRIMARY KEY, CodClientes int NOT NULL, Valor decimal(18,2) NULL, PrazoMedio decimal(18,2) NULL, PrazoMedioPagamento decimal(18,2) NULL)");
+                db.Database.ExecuteSqlCommand("INSERT INTO dbo.V_NotasPrazoMedio (Cod, CodClientes, Valor, PrazoMedio) VALUES (9001, 100, 1000, 30), (9002, 101, 500, 60)");
+
+                var despesaVendas = new TAB_ContabilidadePlanoContas { TipoDespesa = 5 };
+                db.Set<TAB_ContabilidadePlanoContas>().Add(despesaVendas);
+                db.SaveChanges();
+                db.Set<TAB_FinanceiroTitulos>().AddRange(new[]
+                {
+                    new TAB_FinanceiroTitulos { Tipo = "R", CodEmpresas = 1, CodVendedores = ana.Cod, Valor = 400m, ValorPago = 100m, DataEmissao = hoje.AddDays(-40), DataVencimento = hoje.AddDays(-1) },
+                    new TAB_FinanceiroTitulos { Tipo = "R", CodEmpresas = 1, CodVendedores = ana.Cod, Valor = 200m, DataEmissao = hoje.AddDays(-40), DataVencimento = hoje.AddDays(10) },
+                    new TAB_FinanceiroTitulos { Tipo = "R", CodEmpresas = 1, CodVendedores = ana.Cod, Valor = 900m, ValorPago = 900m, DataEmissao = hoje.AddDays(-40), DataVencimento = hoje.AddDays(-5), DataPagamento = hoje.AddDays(-5) },
+                    new TAB_FinanceiroTitulos { Tipo = "P", CodEmpresas = 1, CodVendedores = ana.Cod, Valor = 50m, DataEmissao = hoje, DataVencimento = hoje.AddDays(30), CodPlanoContas = despesaVendas.Cod }
+                });
+                var saida = new TAB_FinanceiroBancosCaixa { CodEmpresas = 1, Data = hoje, Tipo = false, Valor = 80m, CodPlanoContas = despesaVendas.Cod };
+                db.Set<TAB_FinanceiroBancosCaixa>().Add(saida);
+                db.SaveChanges();
+                db.Set<TAB_FinanceiroBancosCaixaCentrosCusto>().Add(new TAB_FinanceiroBancosCaixaCentrosCusto { CodFinanceiroBancosCaixa = saida.Cod, CodCentrosCusto = 10, Valor = 80m });
+
+                foreach (var vendedor in new[] { ana.Cod, ana.Cod, bruno.Cod })
+                    db.Set<TAB_Clientes>().Add(new TAB_Clientes { Descricao = "CLIENTE", Ativo = true, Cliente = true, TipoPessoa = false, CodVendedores = vendedor });
+                db.Set<TAB_UsuariosPermissoes>().Add(new TAB_UsuariosPermissoes { CodUsuarios = 71, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios });
+                db.Set<TAB_UsuariosPermissoes>().Add(new TAB_UsuariosPermissoes { CodUsuarios = 72, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados });
+                db.SaveChanges();
+            }
+
+            List<MV_ConsultaVendedores> Painel(int codUsuario, int codFuncionario, params int[] gerentes)
+            {
+                using (var db = Abrir())
+                {
+                    db.UsuarioAtivo = new TAB_Usuarios { Cod = codUsuario, CodEmpresas = 1, CodFuncionarios = codFuncionario };
+                    db.SessionUser = new SessionUser { Cod = codUsuario, CodEmpresa = 1 };
+                    return new Vendedores(null, db).RetornaDadosTela(new FiltrosVendedores { CodEmpresas = new List<int> { 1 }, DataInicial = hoje, DataFinal = hoje,
+                        CodGerentes = gerentes.ToList() });
+                }
+            }
+
+            var todos = Painel(71, 0);
+            var linhaAna = todos.Single(x => x.CodVendedores == codAna);
+            Assert.Equal("GERALDO GERENTE", linhaAna.Gerente);
+            Assert.Equal(1300m, linhaAna.ValorVendasLiquidas);
+            Assert.Equal(780m, linhaAna.Custo);
+            Assert.Equal(40m, linhaAna.PrazoMedio);
+            Assert.Equal(2, linhaAna.QuantidadeNotas);
+            Assert.Equal(2, linhaAna.ClientesAtendidos);
+            Assert.Equal(2, linhaAna.ClientesCarteira);
+            Assert.Equal(500m, linhaAna.TitulosAberto);
+            Assert.Equal(300m, linhaAna.TitulosVencidos);
+            Assert.Equal(130m, linhaAna.Despesas);
+            Assert.Equal(390m, linhaAna.Resultado);
+            Assert.Equal(100m, todos.Single(x => x.CodVendedores == 0).ValorVendas);
+
+            Assert.Equal(new[] { codBruno }, Painel(72, codBruno).Select(x => x.CodVendedores));
+            Assert.Equal(new[] { codAna }, Painel(71, 0, codGerente).Select(x => x.CodVendedores));
         }
     }
 }

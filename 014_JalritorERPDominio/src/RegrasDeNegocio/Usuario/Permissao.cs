@@ -203,6 +203,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
             return QueryEmpresas(codUsuario).ToList();
         }
 
+        /// <summary>
+        /// The names QueryEmpresasDescricao gives, loaded.
+        /// </summary>
+        public System.Collections.Generic.List<string> EmpresasDescricao(int codUsuario = 0)
+        {
+            return QueryEmpresasDescricao(codUsuario).ToList();
+        }
+
         #endregion
     }
 }

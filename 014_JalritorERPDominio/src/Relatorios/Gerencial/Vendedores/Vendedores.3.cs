@@ -5,7 +5,6 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendedores
     using System.Linq;
     using System.Linq.Expressions;
     using LinqKit;
-    using ModelView;
     using Repositorio.ModelERP;
     using RegrasDeNegocio.Usuario.Entidades;
     using Repositorio ;
@@ -35,7 +34,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendedores
 
 
             Expression<Func<MV_Clientes, bool>> predicate = PredicateBuilder.True<MV_Clientes>();
-            if (filtros.TipoPessoa != TipoPessoa.Todos)
+            if (filtros.TipoPessoa != TipoPessoa.Ambos)
             {
                 if (filtros.TipoPessoa == TipoPessoa.Fisica)
                     predicate = predicate.And(x => x.TipoPessoa == false);
