@@ -8,6 +8,7 @@ using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores;
 using Jalritor.ERP.Dominio.Relatorios.Comex.AcompanhamentoProcessos;
 using Jalritor.ERP.Dominio.Relatorios.Comex.Chegadas;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendedores;
@@ -373,6 +374,46 @@ namespace Jalritor.ERP.Dominio.Tests
 
             Assert.Equal(new[] { codBruno }, Painel(72, codBruno).Select(x => x.CodVendedores));
             Assert.Equal(new[] { codAna }, Painel(71, 0, codGerente).Select(x => x.CodVendedores));
+        }
+    
+        /// <summary>
+        /// A goal's grouping value selector: a salesperson grouping shows the plain selector with
+        /// the employees (inactive ones only when filtering stored goals), a month grouping the
+        /// period labels the indicator's query writes, a client grouping the web service selector.
+        /// </summary>
+        [Fact]
+        public void SeletorDoValorDoAgrupamentoSegueOAgrupamentoDoIndicador()
+        {
+            using (var db = Abrir())
+            {
+                db.Set<TAB_Funcionarios>().Add(new TAB_Funcionarios { Descricao = "ZULEIDE ATIVA", Ativo = true });
+                db.Set<TAB_Funcionarios>().Add(new TAB_Funcionarios { Descricao = "ZENON INATIVO", Ativo = false });
+                db.SaveChanges();
+
+                var webService = new Telerik.Web.UI.RadComboBox();
+                var combo = new Telerik.Web.UI.RadComboBox();
+                var arvore = new Telerik.Web.UI.RadComboBox();
+                var lista = new System.Web.UI.WebControls.DropDownList();
+                var componentes = new Componentes(db);
+
+                componentes.MontaComboBoxValorAgrupamentoSequencia(ref webService, ref combo, ref arvore, ref lista, FonteDados.NotasValor, (int)AgrupamentoIndicadorNotas.Vendedor, true, true);
+                Assert.True(combo.Visible);
+                Assert.False(webService.Visible || arvore.Visible || lista.Visible);
+                Assert.Contains(combo.Items, i => i.Text == "ZULEIDE ATIVA");
+                Assert.DoesNotContain(combo.Items, i => i.Text == "ZENON INATIVO");
+
+                componentes.MontaComboBoxValorAgrupamentoSequencia(ref webService, ref combo, ref arvore, ref lista, FonteDados.NotasValor, (int)AgrupamentoIndicadorNotas.Vendedor, true, false);
+                Assert.Contains(combo.Items, i => i.Text == "ZENON INATIVO");
+
+                componentes.MontaComboBoxValorAgrupamentoSequencia(ref webService, ref combo, ref arvore, ref lista, FonteDados.PedidosValor, (int)AgrupamentoIndicadorPedidos.DataEmissaoMes, true, true);
+                Assert.True(lista.Visible);
+                Assert.False(combo.Visible);
+                Assert.NotNull(lista.Items.FindByValue("03/" + DateTime.Today.Year));
+
+                componentes.MontaComboBoxValorAgrupamentoSequencia(ref webService, ref combo, ref arvore, ref lista, FonteDados.NotasQuantidade, (int)AgrupamentoIndicadorNotas.Cliente, true, true);
+                Assert.True(webService.Visible);
+                Assert.Equal("RetornaClientes", webService.WebServiceSettings.Method);
+            }
         }
     }
 }
