@@ -12,6 +12,10 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores;
 using Jalritor.ERP.Dominio.Relatorios.Comex.AcompanhamentoProcessos;
 using Jalritor.ERP.Dominio.Relatorios.Comex.Chegadas;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendedores;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Expedicao;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Expedicao.Entidades;
+using ExpedicaoRelatorio = Jalritor.ERP.Dominio.Relatorios.Expedicao.Expedicao;
+using FiltrosExpedicaoPedidosItens = Jalritor.ERP.Dominio.Relatorios.Expedicao.FiltrosExpedicaoPedidosItens;
 using Jalritor.ERP.Dominio.Relatorios.CRM.Projetos;
 using Projetos = Jalritor.ERP.Dominio.Relatorios.CRM.Projetos.Projetos;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -46,7 +50,9 @@ namespace Jalritor.ERP.Dominio.Tests
                     "dbo.TAB_ConfiguradorGeral", "dbo.TAB_UsuariosEmpresas", "dbo.TAB_ComexProcessosStatus", "dbo.TAB_ComexProcessosContainer",
                     "dbo.TAB_ComexPortos", "dbo.V_Notas", "dbo.TAB_FinanceiroTitulos", "dbo.TAB_ContabilidadePlanoContas",
                     "dbo.TAB_FinanceiroBancosCaixa", "dbo.TAB_FinanceiroBancosCaixaCentrosCusto", "dbo.TAB_Funcionarios", "dbo.TAB_ClientesFuncionarios",
-                    "dbo.TAB_UsuariosPermissoes", "dbo.TAB_UsuariosFuncionarios", "dbo.TAB_UsuariosGruposUsuarios", "dbo.TAB_UsuariosNaturezaOperacao");
+                    "dbo.TAB_UsuariosPermissoes", "dbo.TAB_UsuariosFuncionarios", "dbo.TAB_UsuariosGruposUsuarios", "dbo.TAB_UsuariosNaturezaOperacao",
+                    "dbo.TAB_Pedidos", "dbo.TAB_PedidosItens", "dbo.TAB_ProdutosMarcas", "dbo.TAB_ProdutosGrupos", "dbo.TAB_Expedicao", "dbo.TAB_ExpedicaoItens",
+                    "dbo.TAB_ExpedicaoStatus", "dbo.TAB_PedidosStatusLogistica");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -413,6 +419,70 @@ namespace Jalritor.ERP.Dominio.Tests
                 componentes.MontaComboBoxValorAgrupamentoSequencia(ref webService, ref combo, ref arvore, ref lista, FonteDados.NotasQuantidade, (int)AgrupamentoIndicadorNotas.Cliente, true, true);
                 Assert.True(webService.Visible);
                 Assert.Equal("RetornaClientes", webService.WebServiceSettings.Method);
+            }
+        }
+    
+        /// <summary>
+        /// Two orders of one product, the first partly delivered, and an expedition taking part of
+        /// the first and all of the second: the orders' items print with their balance and
+        /// packages, the synthetic printout sums them per product, and the expedition's totals
+        /// take its items' quantities at the product's weight and cubage and the items' unit value.
+        /// </summary>
+        [Fact]
+        public void ExpedicaoImprimeItensDosPedidosETotalizaAsExpedicoes()
+        {
+            int codPedido1, codPedido2, codExpedicao;
+            using (var db = Abrir())
+            {
+                if (!db.Set<TAB_ConfiguradorGeral>().Any())
+                    db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { FormulaEstoqueDisponivel = "+L1" });
+                if (!db.Set<TAB_UsuariosPermissoes>().Any(p => p.CodUsuarios == 71))
+                    db.Set<TAB_UsuariosPermissoes>().Add(new TAB_UsuariosPermissoes { CodUsuarios = 71, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios });
+                var cliente = new TAB_Clientes { Descricao = "ARMAZEM CENTRAL" };
+                var produto = new TAB_Produtos { Descricao = "SEMENTE SOJA BRS", PesoBruto = 2m, Cubagem = 0.5m, QuantidadeProdutosEmbalagem = 10m, UnidadeVenda = "KG", UnidadeVendaEmbalagem = "SC" };
+                db.Set<TAB_Clientes>().Add(cliente);
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                // Order codes are given by the application, not the table.
+                var pedido1 = new TAB_Pedidos { Cod = 880001, CodEmpresas = 1, CodClientes = cliente.Cod, Numero = 501, Situacao = "A", Data = DateTime.Today };
+                var pedido2 = new TAB_Pedidos { Cod = 880002, CodEmpresas = 1, CodClientes = cliente.Cod, Numero = 502, Situacao = "A", Data = DateTime.Today };
+                db.Set<TAB_Pedidos>().AddRange(new[] { pedido1, pedido2 });
+                db.SaveChanges();
+                codPedido1 = pedido1.Cod; codPedido2 = pedido2.Cod;
+                db.Set<TAB_PedidosItens>().Add(new TAB_PedidosItens { CodPedidos = pedido1.Cod, Item = 1, CodProdutos = produto.Cod, Quantidade = 30m, QuantidadeEntregue = 10m, ValorUnidade = 5m });
+                db.Set<TAB_PedidosItens>().Add(new TAB_PedidosItens { CodPedidos = pedido2.Cod, Item = 1, CodProdutos = produto.Cod, Quantidade = 20m, ValorUnidade = 4m });
+                var expedicao = new TAB_Expedicao { CodEmpresas = 1, Data = DateTime.Today, Identificacao = "CARGA 7" };
+                db.TAB_Expedicao.Add(expedicao);
+                db.SaveChanges();
+                codExpedicao = expedicao.Cod;
+                db.TAB_ExpedicaoItens.Add(new TAB_ExpedicaoItens { CodExpedicao = expedicao.Cod, CodPedidos = pedido1.Cod, ItemPedido = 1, CodProdutos = produto.Cod, Quantidade = 15m });
+                db.TAB_ExpedicaoItens.Add(new TAB_ExpedicaoItens { CodExpedicao = expedicao.Cod, CodPedidos = pedido2.Cod, ItemPedido = 1, CodProdutos = produto.Cod, Quantidade = 20m });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                db.UsuarioAtivo = new TAB_Usuarios { Cod = 71, CodEmpresas = 1 };
+                db.SessionUser = new SessionUser { Cod = 71, CodEmpresa = 1 };
+                var filtros = new FiltrosExpedicaoPedidosItens { CodPedidos = new List<int> { codPedido1, codPedido2 }, Ordem = 1, Analitico = true, ModoImpressao = Jalritor.Util.ModoImpressao.WORD };
+                string analitico = Encoding.UTF8.GetString(new ExpedicaoRelatorio(null, db).GerarBytesRelatorioItens(filtros));
+                // Order 501: 30 ordered, 20 still to deliver, three sacks of ten.
+                Assert.Matches("<td>3 SC</td><td></td><td></td><td></td><td>30([.,]0+)?</td><td>20([.,]0+)?</td>", analitico);
+
+                filtros.Analitico = false;
+                filtros.Ordem = 3;
+                string sintetico = Encoding.UTF8.GetString(new ExpedicaoRelatorio(null, db).GerarBytesRelatorioItens(filtros));
+                Assert.Matches("<td>50([.,]0+)?</td><td>40([.,]0+)?</td>", sintetico);
+
+                var expedicoes = new ConsultarExpedicao(db).CarregarDadosExpedicoes(new FiltrosExpedicao { CodExpedicao = codExpedicao }).ToList();
+                var carga = Assert.Single(expedicoes);
+                Assert.Equal(new[] { codPedido1, codPedido2 }, carga.CodPedidos.OrderBy(x => x));
+                Assert.Equal(35m, carga.QuantidadeTotal);
+                Assert.Equal(70m, carga.PesoTotal);
+                Assert.Equal(17.5m, carga.CubagemTotal);
+                Assert.Equal(155m, carga.ValorTotal);
+
+                Assert.Throws<Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException>(() => new ExpedicaoRelatorio(null, db).GerarBytesRelatorioItens(new FiltrosExpedicaoPedidosItens()));
             }
         }
     }

@@ -83,7 +83,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Expedicao
             else 
                 report.SubreportDefinition.Add(new SubreportDefinition("MV_ExpedicaoPedidosItens", Rec_Expedicao.ExpedicaoPedidosItensAnalitico));
 
-            report.SubreportProcessing += new Microsoft.Reporting.WebForms.SubreportProcessingEventHandler(this.LocalReport_SubreportProcessing);
+            report.SubreportProcessing = new Microsoft.Reporting.WebForms.SubreportProcessingEventHandler(this.LocalReport_SubreportProcessing);
 
             report.ReportParameter.Add("Analitico", filtros.Analitico.ToString());
             report.ReportParameter.Add("Ordem", filtros.Ordem.ToString());
@@ -235,7 +235,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Expedicao
             report.SubreportDefinition.Add(new SubreportDefinition("MV_ExpedicaoPedidosItens", Rec_Expedicao.ExpedicaoPedidosItensAnalitico));
 
           
-            report.SubreportProcessing += new Microsoft.Reporting.WebForms.SubreportProcessingEventHandler(this.LocalReport_SubreportProcessing);
+            report.SubreportProcessing = new Microsoft.Reporting.WebForms.SubreportProcessingEventHandler(this.LocalReport_SubreportProcessing);
 
             report.ReportParameter.Add("Analitico", false.ToString());
             report.ReportParameter.Add("Rota", "");
