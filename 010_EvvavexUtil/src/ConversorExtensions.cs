@@ -24,6 +24,7 @@ namespace Evvavex.Util
         public static DateTime? Data_Null(this object valor) => ConversorHelper.Data_Null(valor);
         public static bool IsNumeric(this object valor) => ConversorHelper.IsNumeric(valor);
         public static int ToInt(this object valor) => ConversorHelper.Int(valor);
+        public static DateTime ToDate(this object valor) => ConversorHelper.Date(valor);
         public static int ConvertInt(this object valor) => ConversorHelper.Int(valor);
         public static decimal ToDecimal(this object valor) => ConversorHelper.Decimal(valor);
         public static bool ToBool(this object valor) => ConversorHelper.Bool(valor);

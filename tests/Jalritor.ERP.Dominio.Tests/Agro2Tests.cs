@@ -1,12 +1,15 @@
 using System;
 using System.Collections.Generic;
+using System.Configuration;
 using System.Data.Entity.Infrastructure;
+using System.Reflection;
 using System.Data.SqlClient;
 using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Notas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Receitas;
+using Jalritor.ERP.Dominio.Relatorios.Graos.ExtratoFisicoFinanceiro;
 using Jalritor.ERP.Dominio.Relatorios.Graos.ExtratoQuebraTecnicaQuinzenal;
 using Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico;
 using Jalritor.Integracoes.Agrotoxicos.Entidades;
@@ -45,7 +48,8 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_CategoriaSementesIntegracoesEstaduais", "agrotoxico.TAB_NotasIntegracoes",
                     "agrotoxico.TAB_ReceitaAgronomica", "agrotoxico.TAB_ART", "TAB_ClientesLocaisAplicacao", "TAB_ClientesInscricoes", "agrotoxico.TAB_ReceitaAgronomicaRecomendacoes",
                     "agrotoxico.TAB_ReceitaDiagnosticos", "agrotoxico.TAB_Diagnosticos", "agrotoxico.TAB_Receita", "agrotoxico.TAB_DiagnosticosIntegracoes", "TAB_CulturasIntegracoes",
-                    "agrotoxico.TAB_UnidadesMedidasIntegracoes", "agrotoxico.TAB_TiposAplicacaoAgrotoxicosIntegracoes", "agrotoxico.TAB_ReceitaAgronomicaIntegracoes");
+                    "agrotoxico.TAB_UnidadesMedidasIntegracoes", "agrotoxico.TAB_TiposAplicacaoAgrotoxicosIntegracoes", "agrotoxico.TAB_ReceitaAgronomicaIntegracoes",
+                    "TAB_ContratosGraos", "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosPagamentos");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -283,6 +287,115 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Equal(0.5m, diagnosticoEnviado.Dosagem);
             Assert.Equal("R1", diagnosticoEnviado.EpocaAplicacao);
             Assert.Equal("30 DIAS", diagnosticoEnviado.IntervaloSeguranca);
+        }
+
+        /// <summary>
+        /// The statement opens a context of its own on the connection string named
+        /// DataBaseEntities (the web host's Web.config holds it): it points at the stand-in while
+        /// the test runs; the returned action puts things back.
+        /// </summary>
+        private Action ConexaoPadrao()
+        {
+            var conexoes = ConfigurationManager.ConnectionStrings;
+            for (var tipo = conexoes.GetType(); tipo != null; tipo = tipo.BaseType)
+                foreach (var campo in tipo.GetFields(BindingFlags.Instance | BindingFlags.NonPublic).Where(c => c.FieldType == typeof(bool) && c.Name.IndexOf("readonly", StringComparison.OrdinalIgnoreCase) >= 0))
+                    campo.SetValue(conexoes, false);
+            conexoes.Remove("DataBaseEntities");
+            conexoes.Add(new ConnectionStringSettings("DataBaseEntities", _servidor.ConnectionString("ERP"), "System.Data.SqlClient"));
+            var appConfig = typeof(System.Data.Entity.DbContext).Assembly.GetType("System.Data.Entity.Internal.AppConfig");
+            var padrao = appConfig.GetField("_defaultInstance", BindingFlags.Static | BindingFlags.NonPublic);
+            object anterior = padrao.GetValue(null);
+            padrao.SetValue(null, Activator.CreateInstance(appConfig, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public, null, new object[] { conexoes }, null));
+            return () =>
+            {
+                conexoes.Remove("DataBaseEntities");
+                padrao.SetValue(null, anterior);
+            };
+        }
+
+        [Fact]
+        public void ExtratoFisicoFinanceiroSegueEntregasFixacoesERecebimentosDesdeOSaldoAnterior()
+        {
+            int codProduto, codA, codB;
+            using (var db = Abrir())
+            {
+                var produto = new TAB_Produtos { Descricao = "SOJA EM GRAOS", PesoSaco = 60m };
+                var a = new TAB_Clientes { Descricao = "TRADING A", CNPJ = "11.111.111/0001-11" };
+                var b = new TAB_Clientes { Descricao = "TRADING B", CNPJ = "22.222.222/0001-22" };
+                var remessa = new TAB_NaturezaOperacao { Descricao = "REMESSA DE VENDA", RemessaEntregaFutura = true };
+                var faturamento = new TAB_NaturezaOperacao { Descricao = "FIXACAO DE PRECO", VendaEntregaFutura = true };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.Set<TAB_Clientes>().AddRange(new[] { a, b });
+                db.Set<TAB_NaturezaOperacao>().AddRange(new[] { remessa, faturamento });
+                db.SaveChanges();
+                codProduto = produto.Cod; codA = a.Cod; codB = b.Cod;
+
+                Func<int, string, DateTime, decimal, decimal?, TAB_ContratosGraos> contrato = (cliente, numero, data, quantidade, preco) =>
+                    new TAB_ContratosGraos { CodEmpresas = 5, CodClientes = cliente, CodProdutos = produto.Cod, CodNaturezaOperacao = remessa.Cod, Numero = numero, Data = data, Quantidade = quantidade, ValorUnitario = preco, Safra = "2026" };
+                var anterior = contrato(a.Cod, "CV-1", new DateTime(2026, 2, 1), 500m, 120m);
+                var doPeriodo = contrato(a.Cod, "CV-2", new DateTime(2026, 3, 1), 1000m, 120m);
+                var aFixar = contrato(b.Cod, "CV-3", new DateTime(2026, 3, 2), 600m, 0m);
+                db.Set<TAB_ContratosGraos>().AddRange(new[] { anterior, doPeriodo, aFixar });
+                db.SaveChanges();
+
+                Func<TAB_ContratosGraos, TAB_NaturezaOperacao, long, DateTime, decimal, decimal, TAB_Notas> nota = (ctr, nat, numero, data, quantidade, valor) =>
+                {
+                    var nt = new TAB_Notas { CodEmpresas = 5, CodClientes = ctr.CodClientes ?? 0, CodNaturezaOperacao = nat.Cod, NumeroNota = numero, DataEmissao = data, Situacao = "N", Tipo = true };
+                    db.Set<TAB_Notas>().Add(nt);
+                    db.SaveChanges();
+                    db.Set<TAB_NotasItens>().Add(new TAB_NotasItens { CodNotas = nt.Cod, CodProdutos = produto.Cod, CodContratosGraos = ctr.Cod, QuantidadeLiquida = quantidade, ValorTotal = valor });
+                    db.SaveChanges();
+                    return nt;
+                };
+                nota(anterior, remessa, 10, new DateTime(2026, 2, 10), 200m, 400m);
+                var entrega = nota(doPeriodo, remessa, 11, new DateTime(2026, 3, 5), 400m, 800m);
+                nota(aFixar, remessa, 12, new DateTime(2026, 3, 6), 600m, 0m);
+                nota(aFixar, faturamento, 13, new DateTime(2026, 3, 20), 600m, 1500m);
+
+                var titulo = new TAB_FinanceiroTitulos { CodEmpresas = 5, CodClientes = a.Cod, CodNotas = entrega.Cod, Valor = 800m };
+                db.Set<TAB_FinanceiroTitulos>().Add(titulo);
+                db.SaveChanges();
+                db.Set<TAB_FinanceiroTitulosPagamentos>().Add(new TAB_FinanceiroTitulosPagamentos { CodFinanceiroTitulos = titulo.Cod, Data = new DateTime(2026, 3, 10), Valor = 300m });
+                db.SaveChanges();
+            }
+
+            var restaura = ConexaoPadrao();
+            List<MV_ExtratoFisicoFinanceiroVendasMovimento> linhas;
+            List<MV_ExtratoFisicoFinanceiroMovimentoTotalizadores> totais;
+            try
+            {
+                using (var db = Abrir())
+                {
+                    var extrato = new ExtratoFisicoFinanceiroVendas(null, db);
+                    var filtros = new FiltrosExtratoFisicoFinanceiro { CodEmpresas = "5", Empresa = "5 - MATRIZ", CodProdutos = codProduto, Produto = "SOJA EM GRAOS",
+                        DataInicial = new DateTime(2026, 3, 1), DataFinal = new DateTime(2026, 3, 31) };
+                    // The statement is printed inside the web application; the lines it prints
+                    // are read here, built by its own loading step.
+                    var tipo = typeof(ExtratoFisicoFinanceiroVendas);
+                    tipo.GetField("_filtrosRelatorio", BindingFlags.Instance | BindingFlags.NonPublic).SetValue(extrato, filtros);
+                    tipo.GetMethod("CarregarDados", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(extrato, null);
+                    linhas = (List<MV_ExtratoFisicoFinanceiroVendasMovimento>)tipo.GetField("_extratoFisicoFinanceiroMovimento", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(extrato);
+                    totais = (List<MV_ExtratoFisicoFinanceiroMovimentoTotalizadores>)tipo.GetField("totalizadoresSaldos", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(extrato);
+                }
+            }
+            finally
+            {
+                restaura();
+            }
+
+            var deA = linhas.Where(x => x.CodClientes == codA).ToList();
+            // February left 300 to deliver and 400 owed; the March contract adds 1,000, the
+            // delivery takes 400 and owes 800 more, the payment brings 300.
+            Assert.Equal(new[] { "Saldo Anterior", "REMESSA DE VENDA", "REMESSA DE VENDA", "Recebimento" }, deA.Select(x => x.HistoricoOperacao).ToArray());
+            Assert.Equal(new[] { 300m, 1300m, 900m, 900m }, deA.Select(x => x.SaldoEntregar).ToArray());
+            Assert.Equal(new[] { 400m, 400m, 1200m, 900m }, deA.Select(x => x.SaldoFinanceiro).ToArray());
+            var deB = linhas.Where(x => x.CodClientes == codB).ToList();
+            // The contract to fix is delivered to fix, then its price fixing is owed.
+            Assert.Equal(new[] { 0m, 600m, 0m, 0m }, deB.Select(x => x.SaldoEntregar).ToArray());
+            Assert.Equal(new[] { 0m, 0m, 600m, 0m }, deB.Select(x => x.SaldoFixar).ToArray());
+            Assert.Equal(new[] { 0m, 0m, 0m, 1500m }, deB.Select(x => x.SaldoFinanceiro).ToArray());
+            Assert.Equal(400m, totais.Single().SaldoFinanceiroInicialGeral);
+            Assert.Equal(2400m, totais.Single().SaldoFinanceiroFinalGeral);
         }
     }
 }
