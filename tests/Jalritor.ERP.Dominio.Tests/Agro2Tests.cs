@@ -8,6 +8,8 @@ using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Notas;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Sementes.TermoAditivo.Componentes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicos.Receitas;
 using Jalritor.ERP.Dominio.Relatorios.Graos.ExtratoFisicoFinanceiro;
 using Jalritor.ERP.Dominio.Relatorios.Graos.ExtratoQuebraTecnicaQuinzenal;
@@ -49,7 +51,8 @@ namespace Jalritor.ERP.Dominio.Tests
                     "agrotoxico.TAB_ReceitaAgronomica", "agrotoxico.TAB_ART", "TAB_ClientesLocaisAplicacao", "TAB_ClientesInscricoes", "agrotoxico.TAB_ReceitaAgronomicaRecomendacoes",
                     "agrotoxico.TAB_ReceitaDiagnosticos", "agrotoxico.TAB_Diagnosticos", "agrotoxico.TAB_Receita", "agrotoxico.TAB_DiagnosticosIntegracoes", "TAB_CulturasIntegracoes",
                     "agrotoxico.TAB_UnidadesMedidasIntegracoes", "agrotoxico.TAB_TiposAplicacaoAgrotoxicosIntegracoes", "agrotoxico.TAB_ReceitaAgronomicaIntegracoes",
-                    "TAB_ContratosGraos", "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosPagamentos");
+                    "TAB_ContratosGraos", "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosPagamentos",
+                    "TAB_SementesTermoAditivoLotes", "TAB_SementesTratamentos");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -396,6 +399,65 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Equal(new[] { 0m, 0m, 0m, 1500m }, deB.Select(x => x.SaldoFinanceiro).ToArray());
             Assert.Equal(400m, totais.Single().SaldoFinanceiroInicialGeral);
             Assert.Equal(2400m, totais.Single().SaldoFinanceiroFinalGeral);
+        }
+
+        [Fact]
+        public void LotesGravadosDoTermoAditivoVoltamSelecionadosPelaSessaoDaGrade()
+        {
+            int codTermo, codLote;
+            using (var db = Abrir())
+            {
+                var tratamento = new TAB_SementesTratamentos { Descricao = "FUNGICIDA + INSETICIDA", Observacao = "Tratado com dose de bula" };
+                var lote = new TAB_ProdutosLotesDetalhes { CodEmpresas = 3, CodProdutos = 40, Lote = "TA-01", Safra = "2026", Categoria = "C1" };
+                db.Set<TAB_SementesTratamentos>().Add(tratamento);
+                db.Set<TAB_ProdutosLotesDetalhes>().Add(lote);
+                db.SaveChanges();
+                codLote = lote.Cod;
+                codTermo = 9100 + lote.Cod;
+                db.Set<TAB_SementesTermoAditivoLotes>().Add(new TAB_SementesTermoAditivoLotes { CodTermoAditivo = codTermo, CodLote = lote.Cod, NumeroEmbalagensOriginal = 100, PesoEmbalagemOriginal = 40m,
+                    NumeroEmbalagensNovo = 200, PesoEmbalagemNovo = 20m, DataTratamento = new DateTime(2026, 4, 1), CodSementesTratamentos = tratamento.Cod });
+                db.SaveChanges();
+            }
+
+            var pasta = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "termoaditivo_" + Guid.NewGuid().ToString("N"));
+            System.IO.Directory.CreateDirectory(pasta);
+            AppDomain.CurrentDomain.SetData(".appPath", pasta + System.IO.Path.DirectorySeparatorChar);
+            AppDomain.CurrentDomain.SetData(".appVPath", "/");
+            AppDomain.CurrentDomain.SetData(".appDomain", "*");
+            AppDomain.CurrentDomain.SetData(".hostingVirtualPath", "/");
+            AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
+            var configuracao = typeof(ConfigurationManager).GetField("configSystem", BindingFlags.Static | BindingFlags.NonPublic)?.GetValue(null);
+            var contexto = new System.Web.HttpContext(new System.Web.Hosting.SimpleWorkerRequest("TermoAditivo.aspx", "", new System.IO.StringWriter()));
+            System.Web.SessionState.SessionStateUtility.AddHttpSessionStateToContext(contexto, new System.Web.SessionState.HttpSessionStateContainer("sessao",
+                new System.Web.SessionState.SessionStateItemCollection(), new System.Web.HttpStaticObjectsCollection(), 20, true, System.Web.HttpCookieMode.UseCookies,
+                System.Web.SessionState.SessionStateMode.InProc, false));
+            System.Web.HttpContext.Current = contexto;
+            try
+            {
+                List<RegrasDeNegocio.Sementes.TermoAditivo.Entidades.MV_Lotes> selecionados;
+                using (var db = Abrir())
+                {
+                    db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 3 };
+                    var pagina = new System.Web.UI.Page();
+                    // The saved lots go through the session only, not through the grid (Mono's GridView
+                    // lacks the custom paging the ERP's grid sets).
+                    var grade = new GridTermoAditivo(null, ref pagina, db);
+                    grade.PesquisaLotesGravados(codTermo);
+                    selecionados = grade.FiltraLotesSessao();
+                }
+
+                var lote = Assert.Single(selecionados);
+                Assert.Equal(codLote, lote.Cod);
+                Assert.Equal("TA-01", lote.DescricaoLote);
+                Assert.Equal(200, lote.NumeroEmbalagensNovo);
+                Assert.Equal(20m, lote.PesoEmbalagemNovo);
+                Assert.Equal("Tratado com dose de bula", lote.ObservacaoTratamento);
+            }
+            finally
+            {
+                System.Web.HttpContext.Current = null;
+                typeof(ConfigurationManager).GetField("configSystem", BindingFlags.Static | BindingFlags.NonPublic)?.SetValue(null, configuracao);
+            }
         }
     }
 }
