@@ -10,11 +10,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     public partial class TAB_ProdutosCodigoBarra : EntidadeRN, IEntidade
     {
         /// <summary>
-        /// 1 for a 14-digit (DUN-14) code, 0 otherwise.
-        /// </summary>
-        public byte? Tipo { get; set; }
-
-        /// <summary>
         /// Runs the validation of the given kind through the rule base (EntidadeRN). The importer passes a third
         /// flag; no rule of this entity's own that reads it is known.
         /// </summary>
