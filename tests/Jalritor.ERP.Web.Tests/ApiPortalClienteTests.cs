@@ -1,10 +1,8 @@
 using System;
-using System.Data.Entity.Infrastructure;
 using System.Linq;
 using System.Net;
 using System.Net.Http;
 using System.Net.Http.Headers;
-using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Newtonsoft.Json.Linq;
@@ -47,15 +45,6 @@ namespace Jalritor.ERP.Web.Tests
         {
             using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
             {
-                // The stand-in keeps one table per name: the CRM's products and another schema's
-                // notes took the names first, so the ERP's tables are made as the model describes them
-                string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
-                foreach (string tabela in new[] { "TAB_Produtos", "TAB_Notas" })
-                {
-                    db.Database.ExecuteSqlCommand("DROP TABLE " + tabela);
-                    db.Database.ExecuteSqlCommand(Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase).Value.TrimEnd(';'));
-                }
-
                 var cliente = db.TAB_Clientes.Add(new TAB_Clientes { Descricao = "Cooperativa do Portal", CPF = "44455566677", TipoPessoa = false, Cliente = true, Ativo = true, CodVendedores = 2 });
                 var produto = db.TAB_Produtos.Add(new TAB_Produtos { Descricao = "Semente de Soja", Ativo = true });
                 db.SaveChanges();
