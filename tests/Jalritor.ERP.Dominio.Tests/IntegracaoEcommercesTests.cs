@@ -194,5 +194,37 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.False(db.TAB_ProdutosECommerce.Any(x => x.CodECommerce == codLoja));
             }
         }
+
+        [Fact]
+        public void ListagemDasGradesDeUmProdutoMarcaAsVariantesJaNaLoja()
+        {
+            int codProduto, codLoja, codAzul, codVerde;
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("DELETE FROM TAB_ConfiguradorGeral");
+                db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { UsarControleGrade = true });
+                var azul = db.TAB_ProdutosGradeTipo.Add(new TAB_ProdutosGradeTipo { CodProdutosGrade = 77, Linha = "P", Coluna = "Azul" });
+                var verde = db.TAB_ProdutosGradeTipo.Add(new TAB_ProdutosGradeTipo { CodProdutosGrade = 77, Linha = "P", Coluna = "Verde" });
+                var produto = db.TAB_Produtos.Add(new TAB_Produtos { Descricao = "Camisa com grade", Ativo = true, ControlarGrade = 1, CodProdutosGrade = 77 });
+                var loja = db.TAB_ECommerce.Add(new TAB_ECommerce { Tipo = TipoECommerce.TrayCommerce });
+                db.SaveChanges();
+                codProduto = produto.Cod; codLoja = loja.Cod; codAzul = azul.Cod; codVerde = verde.Cod;
+                var vinculo = db.TAB_ProdutosECommerce.Add(new TAB_ProdutosECommerce { CodProdutos = codProduto, CodECommerce = codLoja, CodigoProdutoIntegracao = "C-1" });
+                db.SaveChanges();
+                db.TAB_ProdutosECommerceVariantes.Add(new TAB_ProdutosECommerceVariantes { CodProdutosECommerce = vinculo.Cod, CodProdutosGradeTipo = codAzul, CodigoVarianteIntegracao = "C-1-AZ" });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                var grades = new ConsultaProdutos(codLoja, db).CarregarDadosQuery(new FiltrosProdutosConsultar { Origem = Origem.ERP, TipoProdutos = TipoProdutos.Todos, CodProdutosPai = codProduto }).ToList();
+
+                Assert.Equal(new[] { codAzul, codVerde }, grades.Select(x => x.CodProdutosGradeTipo));
+                Assert.True(grades[0].Integrado);
+                Assert.Equal("C-1-AZ", grades[0].CodigoVarianteIntegracao);
+                Assert.False(grades[1].Integrado);
+                Assert.Equal("P Verde", grades[1].Grade);
+            }
+        }
     }
 }
