@@ -13,8 +13,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente
     {
         /// <summary>
         /// With details, one row per note item; without, one row per customer and product, the
-        /// quantities summed. With a store code, only the notes of the companies linked to the
-        /// store's portal.
+        /// quantities summed. When the store's portal has companies linked, only their notes.
         /// </summary>
         private IQueryable<VendaEntregaFuturaPedidosItens> GetVendaEntregaFutura(DataBaseEntities db, List<int> codigosClientes, bool vendaEntregaFuturaDetalhes, int codEcommerce)
         {
@@ -27,7 +26,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente
                         join cli in db.TAB_Clientes on nt.CodClientes equals cli.Cod
                         join prod in db.TAB_Produtos on vf.CodProdutos equals prod.Cod
                         where vf.Tipo == 1 && vf.Situacao == "N" && codigosClientes.Contains(nt.CodClientes)
-                           && (codEcommerce == 0 || codEmpresas.Contains(nt.CodEmpresas))
+                           && (codEmpresas.Count == 0 || codEmpresas.Contains(nt.CodEmpresas))
                         select new VendaEntregaFuturaPedidosItens
                         {
                             Empresa = emp.AbreviaturaEmpresa,
