@@ -8,8 +8,14 @@ using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores;
 using Jalritor.ERP.Dominio.Relatorios.Comex.AcompanhamentoProcessos;
 using Jalritor.ERP.Dominio.Relatorios.Comex.Chegadas;
+using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendedores;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Expedicao;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Expedicao.Entidades;
+using ExpedicaoRelatorio = Jalritor.ERP.Dominio.Relatorios.Expedicao.Expedicao;
+using FiltrosExpedicaoPedidosItens = Jalritor.ERP.Dominio.Relatorios.Expedicao.FiltrosExpedicaoPedidosItens;
 using Jalritor.ERP.Dominio.Relatorios.CRM.Projetos;
 using Projetos = Jalritor.ERP.Dominio.Relatorios.CRM.Projetos.Projetos;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -42,7 +48,11 @@ namespace Jalritor.ERP.Dominio.Tests
                     "crm.TAB_ProjetosRequisitos", "crm.TAB_Atividades", "crm.TAB_AtividadesTipos", "dbo.TAB_Contatos", "dbo.TAB_Clientes", "dbo.TAB_Tarefas",
                     "dbo.TAB_TarefasTempos", "dbo.TAB_ComexProcessos", "dbo.TAB_ComexProcessosProdutos", "dbo.TAB_Produtos", "dbo.TAB_ProdutosEstoque",
                     "dbo.TAB_ConfiguradorGeral", "dbo.TAB_UsuariosEmpresas", "dbo.TAB_ComexProcessosStatus", "dbo.TAB_ComexProcessosContainer",
-                    "dbo.TAB_ComexPortos");
+                    "dbo.TAB_ComexPortos", "dbo.V_Notas", "dbo.TAB_FinanceiroTitulos", "dbo.TAB_ContabilidadePlanoContas",
+                    "dbo.TAB_FinanceiroBancosCaixa", "dbo.TAB_FinanceiroBancosCaixaCentrosCusto", "dbo.TAB_Funcionarios", "dbo.TAB_ClientesFuncionarios",
+                    "dbo.TAB_UsuariosPermissoes", "dbo.TAB_UsuariosFuncionarios", "dbo.TAB_UsuariosGruposUsuarios", "dbo.TAB_UsuariosNaturezaOperacao",
+                    "dbo.TAB_Pedidos", "dbo.TAB_PedidosItens", "dbo.TAB_ProdutosMarcas", "dbo.TAB_ProdutosGrupos", "dbo.TAB_Expedicao", "dbo.TAB_ExpedicaoItens",
+                    "dbo.TAB_ExpedicaoStatus", "dbo.TAB_PedidosStatusLogistica");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -278,6 +288,201 @@ namespace Jalritor.ERP.Dominio.Tests
                 var filtroVazio = Filtros(0);
                 filtroVazio.CodExportador = 999999;
                 Assert.Throws<Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException>(() => new AcompanhamentoProcessos(null, db).GerarBytes(filtroVazio));
+            }
+        }
+    
+        /// <summary>
+        /// Two salespeople, one under a manager, and a sale without salesperson: each line nets
+        /// sales and returns at the chosen cost, weighs the average term by value, counts the
+        /// invoices and clients served against the portfolio, the open and overdue receivables,
+        /// and the expenses of titles and of the cash allocated to the salesperson's cost centre.
+        /// A user who sees only the employees enabled for them gets only those lines; choosing a
+        /// manager leaves only that manager's salespeople.
+        /// </summary>
+        [Fact]
+        public void PainelDeVendedoresTotalizaVendasTitulosEDespesasPorVendedor()
+        {
+            DateTime hoje = DateTime.Today;
+            int codAna, codBruno, codGerente;
+            using (var db = Abrir())
+            {
+                var gerente = new TAB_Funcionarios { Descricao = "GERALDO GERENTE" };
+                db.Set<TAB_Funcionarios>().Add(gerente);
+                db.SaveChanges();
+                var ana = new TAB_Funcionarios { Descricao = "ANA VENDAS", CodFuncionarios = gerente.Cod, CodCentrosCusto = 10 };
+                var bruno = new TAB_Funcionarios { Descricao = "BRUNO VENDAS" };
+                db.Set<TAB_Funcionarios>().AddRange(new[] { ana, bruno });
+                db.SaveChanges();
+                codAna = ana.Cod; codBruno = bruno.Cod; codGerente = gerente.Cod;
+
+                void Nota(int codNota, int? vendedor, int cliente, decimal valor, decimal custo, bool devolucao = false)
+                {
+                    db.Set<V_Notas>().Add(new V_Notas { CodNotas = codNota, CodNotasItens = codNota, CodEmpresas = 1, DataEmissao = hoje, CodClientes = cliente, CodVendedor = vendedor,
+                        Tipo = devolucao ? false : true, VendaMercadorias = !devolucao, DevolucaoNotaOrigem = devolucao, CodNaturezaOperacao = 1,
+                        Valor = devolucao ? 0 : valor, ValorDevolucao = devolucao ? valor : 0, CustoMedio = devolucao ? 0 : custo, CustoMedioDevolucao = devolucao ? custo : 0 });
+                }
+                Nota(9001, ana.Cod, 100, 1000m, 600m);
+                Nota(9002, ana.Cod, 101, 500m, 300m);
+                Nota(9003, ana.Cod, 100, 200m, 120m, true);
+                Nota(9004, bruno.Cod, 102, 800m, 500m);
+                Nota(9005, null, 103, 100m, 50m);
+                // A view of the invoices' terms, keyed by the invoice: a plain table here.
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('dbo.V_NotasPrazoMedio') IS NULL CREATE TABLE dbo.V_NotasPrazoMedio (Cod int NOT NULL PRIMARY KEY, CodClientes int NOT NULL, Valor decimal(18,2) NULL, PrazoMedio decimal(18,2) NULL, PrazoMedioPagamento decimal(18,2) NULL)");
+                db.Database.ExecuteSqlCommand("INSERT INTO dbo.V_NotasPrazoMedio (Cod, CodClientes, Valor, PrazoMedio) VALUES (9001, 100, 1000, 30), (9002, 101, 500, 60)");
+
+                var despesaVendas = new TAB_ContabilidadePlanoContas { TipoDespesa = 5 };
+                db.Set<TAB_ContabilidadePlanoContas>().Add(despesaVendas);
+                db.SaveChanges();
+                db.Set<TAB_FinanceiroTitulos>().AddRange(new[]
+                {
+                    new TAB_FinanceiroTitulos { Tipo = "R", CodEmpresas = 1, CodVendedores = ana.Cod, Valor = 400m, ValorPago = 100m, DataEmissao = hoje.AddDays(-40), DataVencimento = hoje.AddDays(-1) },
+                    new TAB_FinanceiroTitulos { Tipo = "R", CodEmpresas = 1, CodVendedores = ana.Cod, Valor = 200m, DataEmissao = hoje.AddDays(-40), DataVencimento = hoje.AddDays(10) },
+                    new TAB_FinanceiroTitulos { Tipo = "R", CodEmpresas = 1, CodVendedores = ana.Cod, Valor = 900m, ValorPago = 900m, DataEmissao = hoje.AddDays(-40), DataVencimento = hoje.AddDays(-5), DataPagamento = hoje.AddDays(-5) },
+                    new TAB_FinanceiroTitulos { Tipo = "P", CodEmpresas = 1, CodVendedores = ana.Cod, Valor = 50m, DataEmissao = hoje, DataVencimento = hoje.AddDays(30), CodPlanoContas = despesaVendas.Cod }
+                });
+                var saida = new TAB_FinanceiroBancosCaixa { CodEmpresas = 1, Data = hoje, Tipo = false, Valor = 80m, CodPlanoContas = despesaVendas.Cod };
+                db.Set<TAB_FinanceiroBancosCaixa>().Add(saida);
+                db.SaveChanges();
+                db.Set<TAB_FinanceiroBancosCaixaCentrosCusto>().Add(new TAB_FinanceiroBancosCaixaCentrosCusto { CodFinanceiroBancosCaixa = saida.Cod, CodCentrosCusto = 10, Valor = 80m });
+
+                foreach (var vendedor in new[] { ana.Cod, ana.Cod, bruno.Cod })
+                    db.Set<TAB_Clientes>().Add(new TAB_Clientes { Descricao = "CLIENTE", Ativo = true, Cliente = true, TipoPessoa = false, CodVendedores = vendedor });
+                db.Set<TAB_UsuariosPermissoes>().Add(new TAB_UsuariosPermissoes { CodUsuarios = 71, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios });
+                db.Set<TAB_UsuariosPermissoes>().Add(new TAB_UsuariosPermissoes { CodUsuarios = 72, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeFuncionariosHabilitados });
+                db.SaveChanges();
+            }
+
+            List<MV_ConsultaVendedores> Painel(int codUsuario, int codFuncionario, params int[] gerentes)
+            {
+                using (var db = Abrir())
+                {
+                    db.UsuarioAtivo = new TAB_Usuarios { Cod = codUsuario, CodEmpresas = 1, CodFuncionarios = codFuncionario };
+                    db.SessionUser = new SessionUser { Cod = codUsuario, CodEmpresa = 1 };
+                    return new Vendedores(null, db).RetornaDadosTela(new FiltrosVendedores { CodEmpresas = new List<int> { 1 }, DataInicial = hoje, DataFinal = hoje,
+                        CodGerentes = gerentes.ToList() });
+                }
+            }
+
+            var todos = Painel(71, 0);
+            var linhaAna = todos.Single(x => x.CodVendedores == codAna);
+            Assert.Equal("GERALDO GERENTE", linhaAna.Gerente);
+            Assert.Equal(1300m, linhaAna.ValorVendasLiquidas);
+            Assert.Equal(780m, linhaAna.Custo);
+            Assert.Equal(40m, linhaAna.PrazoMedio);
+            Assert.Equal(2, linhaAna.QuantidadeNotas);
+            Assert.Equal(2, linhaAna.ClientesAtendidos);
+            Assert.Equal(2, linhaAna.ClientesCarteira);
+            Assert.Equal(500m, linhaAna.TitulosAberto);
+            Assert.Equal(300m, linhaAna.TitulosVencidos);
+            Assert.Equal(130m, linhaAna.Despesas);
+            Assert.Equal(390m, linhaAna.Resultado);
+            Assert.Equal(100m, todos.Single(x => x.CodVendedores == 0).ValorVendas);
+
+            Assert.Equal(new[] { codBruno }, Painel(72, codBruno).Select(x => x.CodVendedores));
+            Assert.Equal(new[] { codAna }, Painel(71, 0, codGerente).Select(x => x.CodVendedores));
+        }
+    
+        /// <summary>
+        /// A goal's grouping value selector: a salesperson grouping shows the plain selector with
+        /// the employees (inactive ones only when filtering stored goals), a month grouping the
+        /// period labels the indicator's query writes, a client grouping the web service selector.
+        /// </summary>
+        [Fact]
+        public void SeletorDoValorDoAgrupamentoSegueOAgrupamentoDoIndicador()
+        {
+            using (var db = Abrir())
+            {
+                db.Set<TAB_Funcionarios>().Add(new TAB_Funcionarios { Descricao = "ZULEIDE ATIVA", Ativo = true });
+                db.Set<TAB_Funcionarios>().Add(new TAB_Funcionarios { Descricao = "ZENON INATIVO", Ativo = false });
+                db.SaveChanges();
+
+                var webService = new Telerik.Web.UI.RadComboBox();
+                var combo = new Telerik.Web.UI.RadComboBox();
+                var arvore = new Telerik.Web.UI.RadComboBox();
+                var lista = new System.Web.UI.WebControls.DropDownList();
+                var componentes = new Componentes(db);
+
+                componentes.MontaComboBoxValorAgrupamentoSequencia(ref webService, ref combo, ref arvore, ref lista, FonteDados.NotasValor, (int)AgrupamentoIndicadorNotas.Vendedor, true, true);
+                Assert.True(combo.Visible);
+                Assert.False(webService.Visible || arvore.Visible || lista.Visible);
+                Assert.Contains(combo.Items, i => i.Text == "ZULEIDE ATIVA");
+                Assert.DoesNotContain(combo.Items, i => i.Text == "ZENON INATIVO");
+
+                componentes.MontaComboBoxValorAgrupamentoSequencia(ref webService, ref combo, ref arvore, ref lista, FonteDados.NotasValor, (int)AgrupamentoIndicadorNotas.Vendedor, true, false);
+                Assert.Contains(combo.Items, i => i.Text == "ZENON INATIVO");
+
+                componentes.MontaComboBoxValorAgrupamentoSequencia(ref webService, ref combo, ref arvore, ref lista, FonteDados.PedidosValor, (int)AgrupamentoIndicadorPedidos.DataEmissaoMes, true, true);
+                Assert.True(lista.Visible);
+                Assert.False(combo.Visible);
+                Assert.NotNull(lista.Items.FindByValue("03/" + DateTime.Today.Year));
+
+                componentes.MontaComboBoxValorAgrupamentoSequencia(ref webService, ref combo, ref arvore, ref lista, FonteDados.NotasQuantidade, (int)AgrupamentoIndicadorNotas.Cliente, true, true);
+                Assert.True(webService.Visible);
+                Assert.Equal("RetornaClientes", webService.WebServiceSettings.Method);
+            }
+        }
+    
+        /// <summary>
+        /// Two orders of one product, the first partly delivered, and an expedition taking part of
+        /// the first and all of the second: the orders' items print with their balance and
+        /// packages, the synthetic printout sums them per product, and the expedition's totals
+        /// take its items' quantities at the product's weight and cubage and the items' unit value.
+        /// </summary>
+        [Fact]
+        public void ExpedicaoImprimeItensDosPedidosETotalizaAsExpedicoes()
+        {
+            int codPedido1, codPedido2, codExpedicao;
+            using (var db = Abrir())
+            {
+                if (!db.Set<TAB_ConfiguradorGeral>().Any())
+                    db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { FormulaEstoqueDisponivel = "+L1" });
+                if (!db.Set<TAB_UsuariosPermissoes>().Any(p => p.CodUsuarios == 71))
+                    db.Set<TAB_UsuariosPermissoes>().Add(new TAB_UsuariosPermissoes { CodUsuarios = 71, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios });
+                var cliente = new TAB_Clientes { Descricao = "ARMAZEM CENTRAL" };
+                var produto = new TAB_Produtos { Descricao = "SEMENTE SOJA BRS", PesoBruto = 2m, Cubagem = 0.5m, QuantidadeProdutosEmbalagem = 10m, UnidadeVenda = "KG", UnidadeVendaEmbalagem = "SC" };
+                db.Set<TAB_Clientes>().Add(cliente);
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                // Order codes are given by the application, not the table.
+                var pedido1 = new TAB_Pedidos { Cod = 880001, CodEmpresas = 1, CodClientes = cliente.Cod, Numero = 501, Situacao = "A", Data = DateTime.Today };
+                var pedido2 = new TAB_Pedidos { Cod = 880002, CodEmpresas = 1, CodClientes = cliente.Cod, Numero = 502, Situacao = "A", Data = DateTime.Today };
+                db.Set<TAB_Pedidos>().AddRange(new[] { pedido1, pedido2 });
+                db.SaveChanges();
+                codPedido1 = pedido1.Cod; codPedido2 = pedido2.Cod;
+                db.Set<TAB_PedidosItens>().Add(new TAB_PedidosItens { CodPedidos = pedido1.Cod, Item = 1, CodProdutos = produto.Cod, Quantidade = 30m, QuantidadeEntregue = 10m, ValorUnidade = 5m });
+                db.Set<TAB_PedidosItens>().Add(new TAB_PedidosItens { CodPedidos = pedido2.Cod, Item = 1, CodProdutos = produto.Cod, Quantidade = 20m, ValorUnidade = 4m });
+                var expedicao = new TAB_Expedicao { CodEmpresas = 1, Data = DateTime.Today, Identificacao = "CARGA 7" };
+                db.TAB_Expedicao.Add(expedicao);
+                db.SaveChanges();
+                codExpedicao = expedicao.Cod;
+                db.TAB_ExpedicaoItens.Add(new TAB_ExpedicaoItens { CodExpedicao = expedicao.Cod, CodPedidos = pedido1.Cod, ItemPedido = 1, CodProdutos = produto.Cod, Quantidade = 15m });
+                db.TAB_ExpedicaoItens.Add(new TAB_ExpedicaoItens { CodExpedicao = expedicao.Cod, CodPedidos = pedido2.Cod, ItemPedido = 1, CodProdutos = produto.Cod, Quantidade = 20m });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                db.UsuarioAtivo = new TAB_Usuarios { Cod = 71, CodEmpresas = 1 };
+                db.SessionUser = new SessionUser { Cod = 71, CodEmpresa = 1 };
+                var filtros = new FiltrosExpedicaoPedidosItens { CodPedidos = new List<int> { codPedido1, codPedido2 }, Ordem = 1, Analitico = true, ModoImpressao = Jalritor.Util.ModoImpressao.WORD };
+                string analitico = Encoding.UTF8.GetString(new ExpedicaoRelatorio(null, db).GerarBytesRelatorioItens(filtros));
+                // Order 501: 30 ordered, 20 still to deliver, three sacks of ten.
+                Assert.Matches("<td>3 SC</td><td></td><td></td><td></td><td>30([.,]0+)?</td><td>20([.,]0+)?</td>", analitico);
+
+                filtros.Analitico = false;
+                filtros.Ordem = 3;
+                string sintetico = Encoding.UTF8.GetString(new ExpedicaoRelatorio(null, db).GerarBytesRelatorioItens(filtros));
+                Assert.Matches("<td>50([.,]0+)?</td><td>40([.,]0+)?</td>", sintetico);
+
+                var expedicoes = new ConsultarExpedicao(db).CarregarDadosExpedicoes(new FiltrosExpedicao { CodExpedicao = codExpedicao }).ToList();
+                var carga = Assert.Single(expedicoes);
+                Assert.Equal(new[] { codPedido1, codPedido2 }, carga.CodPedidos.OrderBy(x => x));
+                Assert.Equal(35m, carga.QuantidadeTotal);
+                Assert.Equal(70m, carga.PesoTotal);
+                Assert.Equal(17.5m, carga.CubagemTotal);
+                Assert.Equal(155m, carga.ValorTotal);
+
+                Assert.Throws<Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException>(() => new ExpedicaoRelatorio(null, db).GerarBytesRelatorioItens(new FiltrosExpedicaoPedidosItens()));
             }
         }
     }
