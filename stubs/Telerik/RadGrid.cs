@@ -172,6 +172,17 @@ namespace Telerik.Web.UI
 
         public void ExportToPdf() { OwnerGrid.Exportar(ExportType.Pdf); }
 
+        /// <summary>
+        /// The column of this unique name; like the control, a name the table does not hold throws.
+        /// </summary>
+        public GridColumn GetColumn(string uniqueName)
+        {
+            var coluna = Columns.FindByUniqueNameSafe(uniqueName);
+            if (coluna == null)
+                throw new InvalidOperationException("Cannot find a column with UniqueName '" + uniqueName + "'");
+            return coluna;
+        }
+
         public GridItem[] GetItems(GridItemType tipo)
         {
             var itens = new List<GridItem>();

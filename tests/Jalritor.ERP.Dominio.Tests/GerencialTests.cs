@@ -9,6 +9,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores;
+using Jalritor.ERP.Dominio.Relatorios.AuxiliarCompras.Entidades;
 using Jalritor.ERP.Dominio.Relatorios.Comex.AcompanhamentoProcessos;
 using Jalritor.ERP.Dominio.Relatorios.Comex.Chegadas;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendedores;
@@ -52,7 +53,7 @@ namespace Jalritor.ERP.Dominio.Tests
                     "dbo.TAB_FinanceiroBancosCaixa", "dbo.TAB_FinanceiroBancosCaixaCentrosCusto", "dbo.TAB_Funcionarios", "dbo.TAB_ClientesFuncionarios",
                     "dbo.TAB_UsuariosPermissoes", "dbo.TAB_UsuariosFuncionarios", "dbo.TAB_UsuariosGruposUsuarios", "dbo.TAB_UsuariosNaturezaOperacao",
                     "dbo.TAB_Pedidos", "dbo.TAB_PedidosItens", "dbo.TAB_ProdutosMarcas", "dbo.TAB_ProdutosGrupos", "dbo.TAB_Expedicao", "dbo.TAB_ExpedicaoItens",
-                    "dbo.TAB_ExpedicaoStatus", "dbo.TAB_PedidosStatusLogistica");
+                    "dbo.TAB_ExpedicaoStatus", "dbo.TAB_PedidosStatusLogistica", "dbo.TAB_Empresas");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -483,6 +484,72 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(155m, carga.ValorTotal);
 
                 Assert.Throws<Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException>(() => new ExpedicaoRelatorio(null, db).GerarBytesRelatorioItens(new FiltrosExpedicaoPedidosItens()));
+            }
+        }
+    
+        /// <summary>
+        /// The purchase assistant: a product sold in two periods (net of a return) has its monthly
+        /// quantities, total and monthly average; the suggestion tops the stock up to one month of
+        /// average sales in whole packages. Lines the user took out leave the grid, which then shows
+        /// its empty state.
+        /// </summary>
+        [Fact]
+        public void AuxiliarDeComprasSugereACompraPelaMediaMensalEmEmbalagens()
+        {
+            int ano = DateTime.Today.Year - 1;
+            int codProduto;
+            using (var db = Abrir())
+            {
+                if (!db.Set<TAB_ConfiguradorGeral>().Any())
+                    db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { FormulaEstoqueDisponivel = "+L1" });
+                var produto = new TAB_Produtos { Descricao = "OLEO LUBRIFICANTE 1L", QuantidadeProdutosEmbalagem = 10m, UnidadeVendaEmbalagem = "CX" };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                codProduto = produto.Cod;
+                db.Set<TAB_ProdutosEstoque>().Add(new TAB_ProdutosEstoque { CodEmpresas = 1, CodClientes = 0, CodProdutos = produto.Cod, TipoEstoque = 1, Lote = "", NumeroSerie = "", LocalEstoque = "", EstoqueAtual = 12m, Custo = 7.5m });
+                int nota = 7700;
+                void Venda(int mes, decimal quantidade, bool devolucao = false)
+                {
+                    nota++;
+                    db.Set<V_Notas>().Add(new V_Notas { CodNotas = nota, CodNotasItens = nota, CodEmpresas = 1, DataEmissao = new DateTime(ano, mes, 15), CodClientes = 1, CodProdutos = produto.Cod,
+                        Tipo = !devolucao, VendaMercadorias = !devolucao, DevolucaoNotaOrigem = devolucao, QuantidadeLiquida = quantidade });
+                }
+                Venda(1, 10m);
+                Venda(2, 20m);
+                Venda(2, 5m, true);
+                Venda(3, 30m);
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                var filtros = new FiltrosAuxiliarCompras
+                {
+                    CodEmpresas = new List<int> { 1 },
+                    Periodos = new List<Periodo>
+                    {
+                        new Periodo { SequencialPeriodo = 1, DataInicial = new DateTime(ano, 1, 1), DataFinal = new DateTime(ano, 2, 28) },
+                        new Periodo { SequencialPeriodo = 2, DataInicial = new DateTime(ano, 3, 1), DataFinal = new DateTime(ano, 3, 31) }
+                    }
+                };
+                var linha = Assert.Single(new Jalritor.ERP.Dominio.Relatorios.AuxiliarCompras.AuxiliarCompras(db).CarregarDados(filtros), x => x.Cod == codProduto);
+                Assert.Equal(55m, linha.TotalVendas);
+                Assert.Equal(18.33m, linha.MediaGeral);
+                Assert.Equal(12m, linha.Estoque);
+                Assert.Equal(10m, linha.SugestaoCompra);
+                Assert.Contains("1º Período", linha.Periodo1);
+                Assert.Contains(">fev<", linha.Periodo1.Replace("<b>", ">").Replace("</b>", "<"));
+                Assert.Contains("2º Período", linha.Periodo2);
+                Assert.Equal(string.Empty, linha.Periodo3);
+
+                var grade = new Jalritor.Util.UI.Controls.RadGrid();
+                foreach (var coluna in new[] { "QuantidadeProdutosEmbalagem", "MediaGeral", "TotalVendas", "Empresa", "Periodo1", "Periodo2", "Periodo3", "Periodo4", "Periodo5", "EstoqueMinimoSugerido" })
+                    grade.MasterTableView.Columns.Add(new Telerik.Web.UI.GridBoundColumn { UniqueName = coluna });
+                filtros.Excluidos.Add(new ProdutoExcluido { CodProduto = codProduto, CodEmpresa = 0 });
+                var restantes = new Jalritor.ERP.Dominio.Relatorios.AuxiliarCompras.Componentes(db).MontaRadGridAuxiliarCompras(grade, filtros, dados: new List<MV_AuxiliarCompras> { linha });
+                Assert.Empty(restantes);
+                Assert.False(grade.MasterTableView.GetColumn("MediaGeral").Visible);
             }
         }
     }

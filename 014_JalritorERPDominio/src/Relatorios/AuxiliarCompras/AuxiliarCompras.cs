@@ -9,7 +9,7 @@ using Evvavex.Util;
 
 namespace Jalritor.ERP.Dominio.Relatorios.AuxiliarCompras
 {
-    public class AuxiliarCompras
+    public partial class AuxiliarCompras
     {
         private DataBaseEntities _db;
         private List<MV_PeriodosAuxiliarCompras> _periodos;

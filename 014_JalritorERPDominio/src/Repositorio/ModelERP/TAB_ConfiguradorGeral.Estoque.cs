@@ -4,7 +4,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_ConfiguradorGeral
     {
-        public byte? AnalizarPorEmpresaAuxiliarCompras { get; set; }
+        public bool? AnalizarPorEmpresaAuxiliarCompras { get; set; }
         public byte? MostrarQuantidadeEmbalagemAuxiliarCompras { get; set; }
         public byte? MostrarPesoResumoProdutosRelatorioMovimentacoes { get; set; }
         public byte? NumeroCasasDecimaisValor { get; set; }
