@@ -118,9 +118,10 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Contains("CORRETORA PLANALTO", relatorio);
             // 60,000 kg delivered less 6,000 returned; the future-delivery billing and the cancelled
             // note count nothing. Value 8,800 - 880 without ICMS, commission 176 - 17.60.
-            Assert.Contains(string.Format("<td>60000</td><td>54000</td><td>6000</td><td>{0}</td><td>{1}</td>", 7920.0000m, 158.40m), relatorio);
+            // (the scale of the values is the query's: trailing zeros vary)
+            Assert.Matches(@"<td>60000</td><td>54000</td><td>6000</td><td>7920[,.]0+</td><td>158[,.]40*</td>", relatorio);
             // 6,000 kg of the CPR: 100 sacks at 100, commission 100 sacks x 1.5.
-            Assert.Contains(string.Format("<td>30000</td><td>6000</td><td>24000</td><td>{0}</td><td>{1}</td>", 10000.0000m, 150.00m), relatorio);
+            Assert.Matches(@"<td>30000</td><td>6000</td><td>24000</td><td>10000[,.]0+</td><td>150[,.]0+</td>", relatorio);
         }
     
         [Fact]

@@ -10,6 +10,11 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
     public partial class TAB_ProdutosICMS : EntidadeRN, IEntidade
     {
         /// <summary>
+        /// The state or region code of the row (the importer writes one row each for "I", "R1" and "R2").
+        /// </summary>
+        public string UF { get; set; }
+
+        /// <summary>
         /// Runs the validation of the given kind through the rule base (EntidadeRN). The importer passes a third
         /// flag; no rule of this entity's own that reads it is known.
         /// </summary>
