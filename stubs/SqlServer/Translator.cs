@@ -49,6 +49,7 @@ namespace SqlServerStandIn
 
         public Prepared Prepare(TSqlFragment statement, QueryExpression resultQuery)
         {
+            RewriteApplies(statement);
             CollectScope(statement);
             var p = new Prepared();
             if (resultQuery != null) DescribeResult(resultQuery, p);
@@ -82,6 +83,96 @@ namespace SqlServerStandIn
             var q = new QuerySpecification();
             q.SelectElements.Add(new SelectScalarExpression { Expression = cse });
             return Prepare(q, null);
+        }
+
+        // ---------- OUTER APPLY ----------
+
+        /// <summary>SQLite has no APPLY. An OUTER APPLY over a correlated TOP 1 subquery gives each outer row that
+        /// subquery's one row (or NULLs), so each column read from it becomes the same subquery selecting that column alone.
+        /// Inner queries go first, so a subquery copied out already holds no APPLY.</summary>
+        void RewriteApplies(TSqlFragment statement)
+        {
+            foreach (var spec in Descendants(statement).OfType<QuerySpecification>().Reverse().ToList())
+            {
+                if (spec.FromClause == null) continue;
+                for (int i = 0; i < spec.FromClause.TableReferences.Count; i++)
+                {
+                    var applies = new List<QueryDerivedTable>();
+                    spec.FromClause.TableReferences[i] = DropApplies(spec.FromClause.TableReferences[i], applies);
+                    for (int k = 0; k < applies.Count; k++)
+                    {
+                        ReplaceApplyColumns(spec, applies[k].Alias.Value, (QuerySpecification)applies[k].QueryExpression);
+                        // a later apply may read an earlier one's columns
+                        for (int m = k + 1; m < applies.Count; m++) ReplaceApplyColumns(applies[m], applies[k].Alias.Value, (QuerySpecification)applies[k].QueryExpression);
+                    }
+                }
+            }
+        }
+
+        static TableReference DropApplies(TableReference t, List<QueryDerivedTable> applies)
+        {
+            switch (t)
+            {
+                case UnqualifiedJoin uj when uj.UnqualifiedJoinType == UnqualifiedJoinType.OuterApply:
+                {
+                    var first = DropApplies(uj.FirstTableReference, applies);
+                    if (!(uj.SecondTableReference is QueryDerivedTable d) || d.Alias == null || !(d.QueryExpression is QuerySpecification q) || !IsTopOne(q))
+                        throw new TsqlException(40000, "The SQL Server stand-in runs OUTER APPLY only over a subquery of TOP 1.");
+                    applies.Add(d);
+                    return first;
+                }
+                case JoinTableReference j:
+                    j.FirstTableReference = DropApplies(j.FirstTableReference, applies);
+                    j.SecondTableReference = DropApplies(j.SecondTableReference, applies);
+                    return j;
+                case JoinParenthesisTableReference jp:
+                    jp.Join = DropApplies(jp.Join, applies);
+                    return jp;
+            }
+            return t;
+        }
+
+        static bool IsTopOne(QuerySpecification q)
+        {
+            var e = q.TopRowFilter?.Expression;
+            while (e is ParenthesisExpression pe) e = pe.Expression;
+            return q.TopRowFilter != null && !q.TopRowFilter.Percent && !q.TopRowFilter.WithTies && e is IntegerLiteral il && il.Value == "1";
+        }
+
+        /// <summary>Each alias.column of the query becomes (SELECT TOP 1 that column's expression FROM ... WHERE ... ORDER BY ...).</summary>
+        void ReplaceApplyColumns(TSqlFragment node, string alias, QuerySpecification sub)
+        {
+            string text = Session.Tsql(new ScalarSubquery { QueryExpression = sub });
+            ScalarExpression Column(ScalarExpression e)
+            {
+                var ids = (e as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers;
+                if (ids == null || ids.Count != 2 || !ids[0].Value.Equals(alias, StringComparison.OrdinalIgnoreCase)) return null;
+                var copy = (ScalarSubquery)new TSql160Parser(true).ParseExpression(new StringReader(text), out IList<ParseError> errs);
+                var q = (QuerySpecification)copy.QueryExpression;
+                var item = q.SelectElements.OfType<SelectScalarExpression>().FirstOrDefault(x => ids[1].Value.Equals(
+                    x.ColumnName?.Value ?? (x.Expression as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers.Last().Value, StringComparison.OrdinalIgnoreCase));
+                if (item == null) throw new TsqlException(207, "Invalid column name '" + ids[1].Value + "'.", 16, true);
+                q.SelectElements.Clear();
+                q.SelectElements.Add(new SelectScalarExpression { Expression = item.Expression });
+                return copy;
+            }
+            foreach (var p in Props(node.GetType()))
+            {
+                var v = p.GetValue(node);
+                if (v is ScalarExpression se && Column(se) is ScalarExpression r && p.CanWrite && p.PropertyType.IsInstanceOfType(r))
+                {
+                    if (node is SelectScalarExpression sse && sse.ColumnName == null)
+                        sse.ColumnName = new IdentifierOrValueExpression { Identifier = Id(((ColumnReferenceExpression)se).MultiPartIdentifier.Identifiers[1].Value) };
+                    p.SetValue(node, r);
+                }
+                else if (v is TSqlFragment c) ReplaceApplyColumns(c, alias, sub);
+                else if (v is IList list)
+                    for (int i = 0; i < list.Count; i++)
+                    {
+                        if (list[i] is ScalarExpression le && Column(le) is ScalarExpression lr && p.PropertyType.GetGenericArguments()[0].IsInstanceOfType(lr)) list[i] = lr;
+                        else if (list[i] is TSqlFragment lc) ReplaceApplyColumns(lc, alias, sub);
+                    }
+            }
         }
 
         // ---------- scope and types ----------

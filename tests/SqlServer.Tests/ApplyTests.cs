@@ -1,0 +1,86 @@
+// Tests of the SQL Server stand-in on the T-SQL forms of 014's inventory and Auryn queries: OUTER APPLY over a
+// correlated TOP 1 subquery, and a date variable declared and set before a CTE query in the same batch.
+using System;
+using System.Data.SqlClient;
+using Xunit;
+
+namespace SqlServer.Tests
+{
+    public sealed class ApplyTests : IClassFixture<SqlServerStub>
+    {
+        readonly SqlServerStub stub;
+
+        public ApplyTests(SqlServerStub stub)
+        {
+            this.stub = stub;
+            using (var c = new SqlConnection(stub.ConnectionString()))
+            {
+                c.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'Apply') CREATE DATABASE Apply", c).ExecuteNonQuery();
+            }
+            using (var c = Open())
+                new SqlCommand("IF OBJECT_ID('TAB_Kardex') IS NULL BEGIN " +
+                    "CREATE TABLE TAB_Prod (Cod int PRIMARY KEY, Descricao varchar(50)); " +
+                    "CREATE TABLE TAB_Kardex (Cod int PRIMARY KEY, CodProdutos int, Data datetime, CustoMedio decimal(12,4), EstoqueAtual decimal(12,3)); " +
+                    "CREATE TABLE TAB_Precos (CodProdutos int, Tipo int, Preco money); " +
+                    "INSERT INTO TAB_Prod VALUES (1, 'Arroz'), (2, 'Feijao'); " +
+                    "INSERT INTO TAB_Kardex VALUES (1, 1, '2024-01-10', 2.5, 10), (2, 1, '2024-01-31', 3.0, 8), (3, 1, '2024-01-31 10:00', 4.0, 5), (4, 2, '2024-02-05', 9, 1); " +
+                    "INSERT INTO TAB_Precos VALUES (1, 1, 7.5), (1, 2, 6), (2, 2, 11) END", c).ExecuteNonQuery();
+        }
+
+        SqlConnection Open()
+        {
+            var c = new SqlConnection(stub.ConnectionString("Apply"));
+            c.Open();
+            return c;
+        }
+
+        [Fact]
+        public void OuterApplyTopOneGivesEachRowItsNewestMatchOrNulls()
+        {
+            using (var c = Open())
+            using (var cmd = new SqlCommand(
+                "select prod.Cod, isnull(ult.CustoMedio, 0) as Custo, ult.Estoque, prc.Preco, ult.Lote " +
+                "from TAB_Prod prod " +
+                "outer apply (select top(1) k.CustoMedio, k.Cod as Lote, convert(decimal(20, 6), isnull((select top(1) k2.EstoqueAtual from TAB_Kardex k2 " +
+                "             where k2.CodProdutos = k.CodProdutos and k2.Data <= '2024-01-20' order by k2.Cod desc), 0)) as Estoque " +
+                "             from TAB_Kardex k where k.CodProdutos = prod.Cod and k.Data < '2024-02-01' order by k.Cod desc, k.Data desc) ult " +
+                "outer apply (select top 1 p.Preco from TAB_Precos p where p.CodProdutos = prod.Cod and p.Tipo = 1) prc " +
+                "where isnull(ult.Estoque, 0) + 1 > 0 order by prod.Cod", c))
+            using (var r = cmd.ExecuteReader())
+            {
+                Assert.True(r.Read());
+                Assert.Equal(1, r.GetInt32(0));
+                Assert.Equal(4.0m, r.GetDecimal(1));
+                Assert.Equal(10m, r.GetDecimal(2));
+                Assert.Equal(7.5m, r.GetDecimal(3));
+                Assert.Equal(3, r.GetInt32(4));
+                Assert.True(r.Read());
+                Assert.Equal(2, r.GetInt32(0));
+                Assert.Equal(0m, r.GetDecimal(1));
+                Assert.True(r.IsDBNull(2));
+                Assert.True(r.IsDBNull(3));
+                Assert.False(r.Read());
+            }
+        }
+
+        [Fact]
+        public void DeclaredDateSetByStyle103FiltersTheCteQueryThatFollows()
+        {
+            using (var c = Open())
+            using (var cmd = new SqlCommand(
+                " declare @DataInventario date \r\n set @DataInventario = CONVERT(datetime, '31/01/2024', 103) \r\n" +
+                "; with ctePreco as ( Select pr.CodProdutos, pr.Preco from TAB_Precos pr where pr.Tipo = 2 )\r\n" +
+                "select k.Cod, cte.Preco from TAB_Kardex k join ctePreco cte on cte.CodProdutos = k.CodProdutos where k.Data <= @DataInventario order by k.Cod", c))
+            using (var r = cmd.ExecuteReader())
+            {
+                Assert.True(r.Read());
+                Assert.Equal(1, r.GetInt32(0));
+                Assert.Equal(6m, r.GetDecimal(1));
+                Assert.True(r.Read());
+                Assert.Equal(2, r.GetInt32(0));
+                Assert.False(r.Read());
+            }
+        }
+    }
+}
