@@ -198,6 +198,7 @@ namespace SqlServerStandIn
                 if (def != null && !scopeTables.Contains(def)) { scopeTables.Add(def); scope[name] = def; }
             }
             foreach (var d in Descendants(f).OfType<QueryDerivedTable>()) if (d.Alias != null) derived[d.Alias.Value] = d.QueryExpression;
+            BindDerived(f, new Dictionary<string, QueryExpression>(StringComparer.OrdinalIgnoreCase));
             // A common table expression read under its name or an alias types its columns as a derived table does.
             var ctes = Descendants(f).OfType<CommonTableExpression>().Where(c => c.ExpressionName != null).ToList();
             foreach (var t in Descendants(f).OfType<NamedTableReference>())
@@ -207,11 +208,43 @@ namespace SqlServerStandIn
             }
         }
 
+        /// <summary>Each alias.column read from a derived table, bound to the derived table of that alias in its own
+        /// query's FROM (or an enclosing one): one statement may name several nested derived tables alike.</summary>
+        void BindDerived(TSqlFragment node, Dictionary<string, QueryExpression> visible)
+        {
+            if (node is QuerySpecification qs && qs.FromClause != null)
+            {
+                visible = new Dictionary<string, QueryExpression>(visible, StringComparer.OrdinalIgnoreCase);
+                var pending = new Stack<TableReference>(qs.FromClause.TableReferences);
+                while (pending.Count > 0)
+                {
+                    switch (pending.Pop())
+                    {
+                        case QueryDerivedTable d when d.Alias != null: visible[d.Alias.Value] = d.QueryExpression; break;
+                        case JoinTableReference j: pending.Push(j.FirstTableReference); pending.Push(j.SecondTableReference); break;
+                        case JoinParenthesisTableReference jp: pending.Push(jp.Join); break;
+                    }
+                }
+            }
+            if (node is ColumnReferenceExpression cr && cr.MultiPartIdentifier?.Identifiers.Count >= 2 &&
+                visible.TryGetValue(cr.MultiPartIdentifier.Identifiers[cr.MultiPartIdentifier.Identifiers.Count - 2].Value, out var q))
+                boundDerived[cr] = q;
+            foreach (var p in Props(node.GetType()))
+            {
+                var v = p.GetValue(node);
+                if (v is TSqlFragment c) BindDerived(c, visible);
+                else if (v is IEnumerable list) foreach (var x in list) if (x is TSqlFragment cx) BindDerived(cx, visible);
+            }
+        }
+
+        readonly Dictionary<TSqlFragment, QueryExpression> boundDerived = new Dictionary<TSqlFragment, QueryExpression>();
+
         public SqlType ColumnType(ColumnReferenceExpression c)
         {
             var ids = c.MultiPartIdentifier?.Identifiers;
             if (ids == null || ids.Count == 0) return null;
             string col = ids[ids.Count - 1].Value;
+            if (ids.Count >= 2 && boundDerived.TryGetValue(c, out var bq)) return DerivedColumnType(ids[ids.Count - 2].Value, bq, col);
             if (ids.Count >= 2)
             {
                 if (scope.TryGetValue(ids[ids.Count - 2].Value, out var def)) return def.Column(col)?.SqlType;

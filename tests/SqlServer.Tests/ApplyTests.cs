@@ -65,6 +65,16 @@ namespace SqlServer.Tests
         }
 
         [Fact]
+        public void NestedDerivedTablesOfOneAliasTypeEachColumnFromItsOwnTable()
+        {
+            using (var c = Open())
+            using (var cmd = new SqlCommand(
+                "select sum(inv.Estoque) as Estoque from (select case when inv.Individual > 0 then inv.Individual else 0 end as Estoque " +
+                "from (select isnull(k.EstoqueAtual, 0) as Individual from TAB_Kardex k where k.CodProdutos = 1) inv) inv", c))
+                Assert.Equal(23m, Assert.IsType<decimal>(cmd.ExecuteScalar()));
+        }
+
+        [Fact]
         public void DeclaredDateSetByStyle103FiltersTheCteQueryThatFollows()
         {
             using (var c = Open())
