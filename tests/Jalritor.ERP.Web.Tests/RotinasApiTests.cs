@@ -57,5 +57,14 @@ namespace Jalritor.ERP.Web.Tests
                 Assert.Equal("N", db.TAB_PreVenda.Single(p => p.Cod == recente).Situacao);
             }
         }
+
+        [Fact]
+        public void BotrixDataSet_UnknownExpression_IsRefused()
+        {
+            var r = Enviar("api/RotinasAutomaticas/IntegracaoBotrixConjuntoDados", BancoERP.TokenRotinas, "987654");
+
+            Assert.Equal(HttpStatusCode.InternalServerError, r.StatusCode);
+            Assert.Contains("Expressão do Conjunto de dados não encontrada", r.Content.ReadAsStringAsync().Result);
+        }
     }
 }

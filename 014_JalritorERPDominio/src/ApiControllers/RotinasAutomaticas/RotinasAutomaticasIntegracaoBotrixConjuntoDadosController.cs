@@ -1,5 +1,6 @@
 using System;
 using System.Web.Http;
+using Jalritor.ERP.Dominio.Integracoes.Botrix;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;
 

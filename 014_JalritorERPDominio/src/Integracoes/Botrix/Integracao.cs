@@ -1,0 +1,19 @@
+// Plain stand-in for the Botrix dashboard integration: the tree holds no client, address or protocol for the
+// dashboard service, so after finding the data set's expression the send is refused with a business error.
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Botrix;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.Util.UI.Mensagens.Exception;
+
+namespace Jalritor.ERP.Dominio.Integracoes.Botrix
+{
+    public class Integracao
+    {
+        public void IntegrarConjuntoDadosExpressao(int codBotrixConjuntoDadosExpressao)
+        {
+            using (var db = new DataBaseEntities())
+                new PesquisarRotinasAutomaticasBotrix(db).PesquisarConjuntoDadosExpressao(codBotrixConjuntoDadosExpressao);
+
+            throw new RegraDeNegocioException("Integração com o Botrix não disponível.");
+        }
+    }
+}
