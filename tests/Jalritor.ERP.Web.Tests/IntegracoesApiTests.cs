@@ -93,5 +93,13 @@ namespace Jalritor.ERP.Web.Tests
 
             Assert.Equal(HttpStatusCode.Unauthorized, r.StatusCode);
         }
+
+        [Fact]
+        public void SigiXmlImport_TokenOfAnotherApi_IsUnauthorized()
+        {
+            var r = Enviar("api/sigiimportacaoxml", BancoERP.TokenMobile, "<OrdemServico/>");
+
+            Assert.Equal(HttpStatusCode.Unauthorized, r.StatusCode);
+        }
     }
 }
