@@ -130,6 +130,8 @@ namespace Microsoft.Reporting.WebForms
         private byte[] definicao;
         private readonly Dictionary<string, byte[]> subrelatorios = new Dictionary<string, byte[]>();
         private readonly ReportParameterCollection parametros = new ReportParameterCollection();
+        // The data each subreport got, for the subreports nested in it.
+        private readonly Dictionary<string, ReportDataSourceCollection> fontesSubrelatorios = new Dictionary<string, ReportDataSourceCollection>();
 
         public LocalReport()
         {
@@ -208,13 +210,16 @@ namespace Microsoft.Reporting.WebForms
 
             var secoes = new List<KeyValuePair<string, object>>();
             foreach (var fonte in DataSources) secoes.Add(new KeyValuePair<string, object>(fonte.Name, fonte.Value));
+            fontesSubrelatorios.Clear();
             foreach (var subrelatorio in subrelatorios)
             {
+                fontesSubrelatorios[subrelatorio.Key] = new ReportDataSourceCollection();
                 foreach (var parametrosSubrelatorio in ParametrosDosSubrelatorios(subrelatorio.Key, subrelatorio.Value))
                 {
                     var args = new SubreportProcessingEventArgs(subrelatorio.Key, parametrosSubrelatorio);
                     SubreportProcessing?.Invoke(this, args);
                     foreach (var fonte in args.DataSources) secoes.Add(new KeyValuePair<string, object>(subrelatorio.Key + " / " + fonte.Name, fonte.Value));
+                    foreach (var fonte in args.DataSources) fontesSubrelatorios[subrelatorio.Key].Add(fonte);
                 }
             }
 
@@ -256,15 +261,24 @@ namespace Microsoft.Reporting.WebForms
         private IEnumerable<ReportParameterCollection> ParametrosDosSubrelatorios(string nome, byte[] definicaoSubrelatorio)
         {
             XElement item = null;
+            var fontes = DataSources;
             var principal = Definicao(definicao);
             if (principal != null)
                 item = principal.Descendants().FirstOrDefault(e => e.Name.LocalName == "Subreport"
                     && (string)Filho(e, "ReportName") == nome);
+            // A subreport nested in another one (rendered before it) gets an instance per row of
+            // that one's data.
+            foreach (var pai in fontesSubrelatorios.Where(f => item == null && f.Key != nome))
+            {
+                item = Definicao(subrelatorios[pai.Key])?.Descendants().FirstOrDefault(e => e.Name.LocalName == "Subreport"
+                    && (string)Filho(e, "ReportName") == nome);
+                if (item != null) fontes = pai.Value;
+            }
 
             if (item != null)
             {
                 var conjunto = item.Ancestors().Select(e => (string)Filho(e, "DataSetName")).FirstOrDefault(n => n != null);
-                var fonte = (conjunto != null ? DataSources[conjunto] : null) ?? DataSources.FirstOrDefault();
+                var fonte = (conjunto != null ? fontes[conjunto] : null) ?? fontes.FirstOrDefault();
                 var declarados = (Filho(item, "Parameters")?.Elements() ?? Enumerable.Empty<XElement>())
                     .Where(e => e.Name.LocalName == "Parameter").ToList();
                 foreach (var registro in Registros(fonte))

@@ -54,5 +54,30 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.LivroCaixaDigitalProdutorR
             [Description("Outros")]
             Outros = 5
         }
+
+        /// <summary>
+        /// The document behind a movement of the book (record Q100, TIPO_DOC); the value is the
+        /// code the titles and the statement settings keep in TipoDocumentoLivroCaixaDigitalProdutorRural.
+        /// </summary>
+        public enum TipoDocumento
+        {
+            [Description("Nota fiscal")]
+            NotaFiscal = 1,
+
+            [Description("Fatura")]
+            Fatura = 2,
+
+            [Description("Recibo")]
+            Recibo = 3,
+
+            [Description("Contrato")]
+            Contrato = 4,
+
+            [Description("Folha de pagamento")]
+            FolhaPagamento = 5,
+
+            [Description("Outros")]
+            Outros = 6
+        }
     }
 }
