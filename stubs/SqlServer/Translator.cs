@@ -221,6 +221,7 @@ namespace SqlServerStandIn
                     switch (pending.Pop())
                     {
                         case QueryDerivedTable d when d.Alias != null: visible[d.Alias.Value] = d.QueryExpression; break;
+                        case NamedTableReference nt when (nt.Alias?.Value ?? BaseName(nt.SchemaObject)) != null: visible.Remove(nt.Alias?.Value ?? BaseName(nt.SchemaObject)); break;
                         case JoinTableReference j: pending.Push(j.FirstTableReference); pending.Push(j.SecondTableReference); break;
                         case JoinParenthesisTableReference jp: pending.Push(jp.Join); break;
                     }
