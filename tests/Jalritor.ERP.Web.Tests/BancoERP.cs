@@ -3,7 +3,7 @@
 // keeps but does not enforce, are left out) and the rows the API tests read, saved through the
 // model: the general settings (no plan, two stock types), an API user, the API tokens of five kinds, a company and its
 // city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, an order of today, a store with its categories, an automatic SQL routine, two employees, a crop and the
-// API user's and another user's price types.
+// API user's and another user's price types; the Azure DevOps webhooks' rows are in BancoERP.Rotinas.
 using System;
 using System.Linq;
 using System.Data.Entity;
@@ -64,9 +64,11 @@ namespace Jalritor.ERP.Web.Tests
                 using (var c = new SqlConnection(erp))
                 {
                     c.Open();
-                    // The ERP's own (dbo) tables first, so a table of another schema under the same name gives way to them
+                    // The ERP's own (dbo) tables first, so a table of another schema under the same name gives way to them,
+                    // then the CRM's (its activities, which the Azure DevOps webhooks move, over the farm's of the same name)
                     foreach (var comando in script.Split(new[] { ";\r\n", ";\n" }, StringSplitOptions.RemoveEmptyEntries)
-                        .OrderBy(c => c.TrimStart().StartsWith("create table [dbo].", StringComparison.OrdinalIgnoreCase) ? 0 : 1))
+                        .OrderBy(c => c.TrimStart().StartsWith("create table [dbo].", StringComparison.OrdinalIgnoreCase) ? 0
+                            : c.TrimStart().StartsWith("create table [crm].", StringComparison.OrdinalIgnoreCase) ? 1 : 2))
                     {
                         if (comando.Trim().Length == 0 || comando.TrimStart().StartsWith("alter table", StringComparison.OrdinalIgnoreCase))
                             continue;
@@ -142,6 +144,7 @@ namespace Jalritor.ERP.Web.Tests
                 db.SaveChanges();
 
                 CriarMobile(db, empresa, cidade);
+                CriarRotinas(db);
             }
         }
     }
