@@ -1,9 +1,13 @@
+using System;
 using System.Collections.Generic;
 using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.Linq;
 using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Titulos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Nota;
+using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using SqlServer.Tests;
@@ -14,7 +18,8 @@ namespace Jalritor.ERP.Dominio.Tests
     /// <summary>
     /// The automatic routines' database steps on the context over the SQL Server stand-in: the bank
     /// remittance routine's batch (the titles marked sent and the bank's file sequence) run as one
-    /// transaction, and the Giver routine marking the notes Giver received.
+    /// transaction, the fees of the returns it imported matched to their receivables to be posted,
+    /// and the Giver routine marking the notes Giver received.
     /// </summary>
     public class RotinasJobsTests : IClassFixture<SqlServerStub>
     {
@@ -32,7 +37,7 @@ namespace Jalritor.ERP.Dominio.Tests
             using (var db = Abrir())
             {
                 string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
-                foreach (string tabela in new[] { "TAB_Bancos", "TAB_FinanceiroTitulos", "TAB_Notas" })
+                foreach (string tabela in new[] { "TAB_Bancos", "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosCobrancasRetornos", "TAB_Notas" })
                 {
                     var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                     db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
@@ -85,6 +90,38 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 Assert.Equal(8, db.TAB_Bancos.Single(b => b.Cod == banco).SequenciaArquivoPagamento);
                 Assert.Equal(banco, db.TAB_FinanceiroTitulos.Single(t => t.Cod == titulo).CodBancos);
+            }
+        }
+
+        [Fact]
+        public void TarifasDosRetornosDaRotinaAchamSeuTituloESoAsDeValorPodemSerLancadas()
+        {
+            var importacao = Guid.NewGuid();
+            int banco, titulo;
+            using (var db = Abrir())
+            {
+                var b = db.TAB_Bancos.Add(new TAB_Bancos { Descricao = "Itaú", NumeroBanco = 341 });
+                db.SaveChanges();
+                banco = b.Cod;
+                var t = db.TAB_FinanceiroTitulos.Add(new TAB_FinanceiroTitulos { Tipo = "R", Numero = "700", Sequencia = 1, Valor = 50m, CodBancos = banco, CodClientes = 12, NossoNumero = "000777" });
+                db.SaveChanges();
+                titulo = t.Cod;
+                // A fee of this run's import, one of nothing, and one of another import
+                db.TAB_FinanceiroTitulosCobrancasRetornos.Add(new TAB_FinanceiroTitulosCobrancasRetornos { CodBancos = banco, Tarifa = true, NossoNumero = "000777", ValorTarifa = 2.5m, IDGuid = importacao, DataImportacao = DateTime.Today });
+                db.TAB_FinanceiroTitulosCobrancasRetornos.Add(new TAB_FinanceiroTitulosCobrancasRetornos { CodBancos = banco, Tarifa = true, NossoNumero = "000777", ValorTarifa = 0m, IDGuid = importacao, DataImportacao = DateTime.Today });
+                db.TAB_FinanceiroTitulosCobrancasRetornos.Add(new TAB_FinanceiroTitulosCobrancasRetornos { CodBancos = banco, Tarifa = true, NossoNumero = "000777", ValorTarifa = 9m, IDGuid = Guid.NewGuid(), DataImportacao = DateTime.Today });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                var filtros = new MV_Filtros { RotinaAutomatica = true, TipoPainelRetornos = TipoPainelRetornos.Tarifas, IDsGuids = new List<string> { importacao.ToString() } };
+                var tarifas = new ConsultarTitulos(filtros, db).CarregarDadosTarifas().OrderByDescending(x => x.ValorTarifa).ToList();
+
+                Assert.Equal(new[] { 2.5m, 0m }, tarifas.Select(x => x.ValorTarifa));
+                Assert.All(tarifas, x => Assert.Equal(titulo, x.CodFinanceiroTitulos));
+                Assert.Equal(12, tarifas[0].CodClientes);
+                Assert.Equal(new[] { true, false }, tarifas.Select(x => x.PermiteLancar));
             }
         }
 
