@@ -1,5 +1,5 @@
 // The rows the Azure DevOps webhooks read: their token, a developer user known to Azure DevOps, a CRM
-// activity in a sprint with a task linked to a work item, and the CRM status an "Active" work item
+// activity in a sprint with a task (and its time) linked to a work item, and the CRM status an "Active" work item
 // stands for.
 using System;
 using Jalritor.ERP.Dominio.ApiControllers;
@@ -36,6 +36,8 @@ namespace Jalritor.ERP.Web.Tests
             tarefa.TAB_TarefasAzureDevops = new TAB_TarefasAzureDevops { IdAzureDevops = IdWorkItemTarefa };
             db.SaveChanges();
             CodTarefaAzure = tarefa.Cod;
+            db.TAB_TarefasTempos.Add(new TAB_TarefasTempos { CodTarefas = tarefa.Cod, DataInicio = DateTime.Today, HoraInicio = "08:00", Tempo = 30 });
+            db.SaveChanges();
         }
     }
 }

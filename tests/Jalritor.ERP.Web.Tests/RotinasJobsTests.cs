@@ -69,7 +69,7 @@ namespace Jalritor.ERP.Web.Tests
         }
 
         [Fact]
-        public void AzureDevopsTarefas_DeletedWorkItem_DeletesItsTaskAndClearsTheActivitysSprint()
+        public void AzureDevopsTarefas_DeletedWorkItem_DeletesItsTaskWithItsTimesAndClearsTheActivitysSprint()
         {
             var r = Enviar("api/AzureDevops/Tarefas/Deletar", BancoERP.TokenAzureDevops, "{\"resource\":{\"id\":" + BancoERP.IdWorkItemTarefa + "}}");
 
@@ -77,6 +77,8 @@ namespace Jalritor.ERP.Web.Tests
             using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
             {
                 Assert.False(db.TAB_Tarefas.Any(t => t.Cod == BancoERP.CodTarefaAzure));
+                Assert.False(db.TAB_TarefasTempos.Any(t => t.CodTarefas == BancoERP.CodTarefaAzure));
+                Assert.False(db.TAB_TarefasAzureDevops.Any(t => t.IdAzureDevops == BancoERP.IdWorkItemTarefa));
                 Assert.Null(db.crm_TAB_Atividades.Single(a => a.Cod == BancoERP.CodAtividadeAzure).CodConfiguracoesSprint);
             }
         }
