@@ -165,8 +165,14 @@ namespace Jalritor.ERP.Dominio.Tests
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
 
+        // Once a page exists, the run's settings are read from the web application: the test puts the run's own back.
+        private static readonly System.Reflection.FieldInfo SistemaDeConfiguracao =
+            typeof(System.Configuration.ConfigurationManager).GetField("configSystem", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic);
+        private static object configuracao;
+
         private static SessionStateItemCollection ContextoWeb()
         {
+            configuracao = SistemaDeConfiguracao?.GetValue(null);
             var pasta = Path.Combine(Path.GetTempPath(), "fiscal3_" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(pasta);
             AppDomain.CurrentDomain.SetData(".appPath", pasta + Path.DirectorySeparatorChar);
@@ -261,6 +267,7 @@ namespace Jalritor.ERP.Dominio.Tests
             finally
             {
                 HttpContext.Current = null;
+                SistemaDeConfiguracao?.SetValue(null, configuracao);
             }
         }
     }
