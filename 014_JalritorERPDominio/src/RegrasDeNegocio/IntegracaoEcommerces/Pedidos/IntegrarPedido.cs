@@ -1,5 +1,6 @@
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Pedidos
 {
+    using Integracoes = Jalritor.Integracoes;
     using Pedido = Jalritor.Integracoes.ECommerces.Entidades.Pedido;
     using System;
     using System.Collections.Generic;
@@ -8,6 +9,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Pedidos
     using AtualizacaoDataBase.Enumerados;
     using Evvavex.Serialization.Json;
     using Evvavex.Util;
+    using Jalritor.Integracoes.ECommerces.Entidades;
     using Entidades;
     using Repositorio;
     using Repositorio.ModelERP;
@@ -61,7 +63,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Pedidos
 
             var eCommerce = new Jalritor.Integracoes.ECommerces.ECommerces(_eCommerceConfiguracao);
 
-            var pedidoAtual = eCommerce.RetornaPedido(new PedidoFiltros { CodigoPedido = pedido.Id });
+            var pedidoAtual = eCommerce.RetornaPedido(new PedidoFiltros { CodigoPedido = pedido.Id }, pedido.CompradorCPFCNPJ);
 
             if (atualizarStatus)
             {
@@ -496,7 +498,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Pedidos
                 {
                     var dataVencimento = forma.Data.AddDays(forma.IntevaloDias * p);
                     if (_db.ConfGeral.GerarVencimentoParcelasEmDiasUteis.GetValueOrDefault() ||
-                        forma.FormaPagamento == (byte)TipoPreVendaFormasPagamento.Cartão && !forma.NaoConsiderarDiasUteisGerarParcelas.GetValueOrDefault())
+                        forma.FormaPagamento == (byte)TipoPreVendaFormasPagamento.Cartao && !forma.NaoConsiderarDiasUteisGerarParcelas.GetValueOrDefault())
                         dataVencimento = dataVencimento.AddDays(DateHelper.DiasCorridos(dataVencimento, 0, true));
 
                     formasPagamento.Add(new MV_FormaPagamento
@@ -509,8 +511,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Pedidos
                         Valor = valorParcelas + (p == pedido.QuantidadeParcelas ? valorDiferenca : 0),
                         NSU = forma.NSU,
                         Data = dataVencimento,
-                        ParcelaCartao = ConversorHelper.Byte(forma.FormaPagamento != (byte)TipoPreVendaFormasPagamento.Cartão && forma.FormaPIX ? 0 : p),
-                        TotalParcelaCartao = ConversorHelper.Byte(forma.FormaPagamento != (byte)TipoPreVendaFormasPagamento.Cartão && forma.FormaPIX ? 0 : pedido.QuantidadeParcelas),
+                        ParcelaCartao = ConversorHelper.Byte(forma.FormaPagamento != (byte)TipoPreVendaFormasPagamento.Cartao && forma.FormaPIX ? 0 : p),
+                        TotalParcelaCartao = ConversorHelper.Byte(forma.FormaPagamento != (byte)TipoPreVendaFormasPagamento.Cartao && forma.FormaPIX ? 0 : pedido.QuantidadeParcelas),
                         TipoCartao = forma.TipoCartao
                     });
                 }

@@ -210,7 +210,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce
         /// <summary>
         /// Returns null when no client matches.
         /// </summary>
-        private ClientesVendedores RetornaCliente(Jalritor.Integracoes.ECommerces.Entidades.Pedido pedido)
+        internal ClientesVendedores RetornaCliente(Jalritor.Integracoes.ECommerces.Entidades.Pedido pedido)
         {
             IQueryable<ClientesVendedores> query = (from c in _db.TAB_Clientes
                                                     select new ClientesVendedores()
