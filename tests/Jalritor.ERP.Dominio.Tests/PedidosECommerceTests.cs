@@ -133,6 +133,21 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void PedidoSemCPFOuCNPJDoCompradorNaoEIntegrado()
+        {
+            var (loja, _) = Preparar(IntegraCom.Pedido, "44477700068");
+
+            // A store type without a client hands back an empty order
+            using (var db = Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new IntegrarPedidos(db).Integrar("900", loja,
+                    new Jalritor.Integracoes.ECommerces.ECommerces(new ECommerceConfiguracao { Cod = loja, Tipo = Jalritor.Integracoes.ECommercesDelivery.Entidades.TipoECommerce.PortalCliente }), ""));
+                Assert.Equal("CPF/CNPJ não informado no e-commerce.", erro.Message);
+                Assert.False(db.TAB_Pedidos.Any(x => x.CodECommerce == loja));
+            }
+        }
+
+        [Fact]
         public void PedidoDoECommerceViraPreVendaComPagamentos()
         {
             var (loja, produto) = Preparar(IntegraCom.PreVenda, "22255588846");
