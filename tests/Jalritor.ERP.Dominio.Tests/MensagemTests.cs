@@ -84,6 +84,12 @@ namespace Jalritor.ERP.Dominio.Tests
         [Fact]
         public void MensagemWhatsappSaiPeloProvedorConfiguradoEFicaNoHistorico()
         {
+            // A test that made a web request may have left the web application's settings in place: the
+            // Cloud API address is this run's (App.config), never the default one outside.
+            if (System.Configuration.ConfigurationManager.AppSettings["WhatsAppCloudApiUrl"] == null)
+                typeof(System.Configuration.ConfigurationManager).GetField("configSystem", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic)
+                    .SetValue(null, Activator.CreateInstance(typeof(System.Configuration.ConfigurationManager).Assembly.GetType("System.Configuration.ClientConfigurationSystem"), true));
+            Assert.Equal($"http://127.0.0.1:{PortaWhatsapp}/v18.0/", System.Configuration.ConfigurationManager.AppSettings["WhatsAppCloudApiUrl"]);
             var ouvinte = new HttpListener();
             ouvinte.Prefixes.Add($"http://127.0.0.1:{PortaWhatsapp}/");
             ouvinte.Start();
