@@ -83,28 +83,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI.Registro1601
         /// </summary>
         private IQueryable<Entidades.Movimento> CarregarCtes(Entidades.FiltrosEFD filtro)
         {
-            return from tit in db.TAB_FinanceiroTitulos
-                   join cte in db.TAB_ConhecimentosTransporte on tit.CodConhecimentosTransporte equals (int?)cte.Cod
-                   join band in db.TAB_BandeirasCartao on tit.CodBandeirasCartao equals (int?)band.Cod
-                   where tit.CodEmpresas == filtro.CodEmpresas
-                         && tit.DataEmissao >= filtro.DataInicial
-                         && tit.DataEmissao <= filtro.DataFinal
-                         && tit.Tipo == "R"
-                   group tit by new { tit.CodEmpresas, cte.Cod, band.CodClientes } into g
-                   select new Entidades.Movimento
-                   {
-                       CodEmpresas = g.Key.CodEmpresas ?? 0,
-                       Origem = "CT-e",
-                       Data = g.Min(x => x.DataEmissao),
-                       Numero = g.Key.Cod,
-                       CodClientes = g.Min(x => x.CodClientes),
-                       NomeCliente = g.Min(x => x.TAB_Clientes.Descricao),
-                       CodParticipanteIntermediadorPagamento = g.Key.CodClientes,
-                       CodParticipanteIntermediadorPTransacao = (int?)null,
-                       ValorBrutoVendas = (decimal?)0,
-                       ValorBrutoPrestacaoServico = g.Sum(x => x.Valor),
-                       ValorTotalOutros = (decimal?)0
-                   };
+            return CarregarTransportes(filtro, "CT-e",
+                from tit in db.TAB_FinanceiroTitulos
+                join cte in db.TAB_ConhecimentosTransporte on tit.CodConhecimentosTransporte equals (int?)cte.Cod
+                select new TituloDocumento { Titulo = tit, CodDocumento = cte.Cod });
         }
 
         /// <summary>
@@ -112,20 +94,40 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI.Registro1601
         /// </summary>
         private IQueryable<Entidades.Movimento> CarregarCteOS(Entidades.FiltrosEFD filtro)
         {
-            return from tit in db.TAB_FinanceiroTitulos
-                   join cte in db.TAB_ConhecimentosTransporteOS on tit.CodConhecimentosTransporteOS equals (int?)cte.Cod
-                   join band in db.TAB_BandeirasCartao on tit.CodBandeirasCartao equals (int?)band.Cod
-                   where tit.CodEmpresas == filtro.CodEmpresas
-                         && tit.DataEmissao >= filtro.DataInicial
-                         && tit.DataEmissao <= filtro.DataFinal
-                         && tit.Tipo == "R"
-                   group tit by new { tit.CodEmpresas, cte.Cod, band.CodClientes } into g
+            return CarregarTransportes(filtro, "CT-e OS",
+                from tit in db.TAB_FinanceiroTitulos
+                join cte in db.TAB_ConhecimentosTransporteOS on tit.CodConhecimentosTransporteOS equals (int?)cte.Cod
+                select new TituloDocumento { Titulo = tit, CodDocumento = cte.Cod });
+        }
+
+        /// <summary>
+        /// A title with the code of the transport document it is of.
+        /// </summary>
+        private class TituloDocumento
+        {
+            public TAB_FinanceiroTitulos Titulo { get; set; }
+            public int CodDocumento { get; set; }
+        }
+
+        /// <summary>
+        /// The receivable titles of the company, issued in the period and paid by card, of the given
+        /// transport documents: the service amount per document and card institution.
+        /// </summary>
+        private IQueryable<Entidades.Movimento> CarregarTransportes(Entidades.FiltrosEFD filtro, string origem, IQueryable<TituloDocumento> titulos)
+        {
+            return from x in titulos
+                   join band in db.TAB_BandeirasCartao on x.Titulo.CodBandeirasCartao equals (int?)band.Cod
+                   where x.Titulo.CodEmpresas == filtro.CodEmpresas
+                         && x.Titulo.DataEmissao >= filtro.DataInicial
+                         && x.Titulo.DataEmissao <= filtro.DataFinal
+                         && x.Titulo.Tipo == "R"
+                   group x.Titulo by new { x.Titulo.CodEmpresas, x.CodDocumento, band.CodClientes } into g
                    select new Entidades.Movimento
                    {
                        CodEmpresas = g.Key.CodEmpresas ?? 0,
-                       Origem = "CT-e OS",
+                       Origem = origem,
                        Data = g.Min(x => x.DataEmissao),
-                       Numero = g.Key.Cod,
+                       Numero = g.Key.CodDocumento,
                        CodClientes = g.Min(x => x.CodClientes),
                        NomeCliente = g.Min(x => x.TAB_Clientes.Descricao),
                        CodParticipanteIntermediadorPagamento = g.Key.CodClientes,
