@@ -419,19 +419,8 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.SaveChanges();
             }
 
-            var pasta = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "termoaditivo_" + Guid.NewGuid().ToString("N"));
-            System.IO.Directory.CreateDirectory(pasta);
-            AppDomain.CurrentDomain.SetData(".appPath", pasta + System.IO.Path.DirectorySeparatorChar);
-            AppDomain.CurrentDomain.SetData(".appVPath", "/");
-            AppDomain.CurrentDomain.SetData(".appDomain", "*");
-            AppDomain.CurrentDomain.SetData(".hostingVirtualPath", "/");
-            AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
-            var configuracao = typeof(ConfigurationManager).GetField("configSystem", BindingFlags.Static | BindingFlags.NonPublic)?.GetValue(null);
-            var contexto = new System.Web.HttpContext(new System.Web.Hosting.SimpleWorkerRequest("TermoAditivo.aspx", "", new System.IO.StringWriter()));
-            System.Web.SessionState.SessionStateUtility.AddHttpSessionStateToContext(contexto, new System.Web.SessionState.HttpSessionStateContainer("sessao",
-                new System.Web.SessionState.SessionStateItemCollection(), new System.Web.HttpStaticObjectsCollection(), 20, true, System.Web.HttpCookieMode.UseCookies,
-                System.Web.SessionState.SessionStateMode.InProc, false));
-            System.Web.HttpContext.Current = contexto;
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            RequisicaoWeb.AbrirComSessao("termoaditivo", "TermoAditivo.aspx");
             try
             {
                 List<RegrasDeNegocio.Sementes.TermoAditivo.Entidades.MV_Lotes> selecionados;
@@ -456,7 +445,7 @@ namespace Jalritor.ERP.Dominio.Tests
             finally
             {
                 System.Web.HttpContext.Current = null;
-                typeof(ConfigurationManager).GetField("configSystem", BindingFlags.Static | BindingFlags.NonPublic)?.SetValue(null, configuracao);
+                configuracao();
             }
         }
     }

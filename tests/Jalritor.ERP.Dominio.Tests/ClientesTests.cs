@@ -292,20 +292,8 @@ namespace Jalritor.ERP.Dominio.Tests
         /// </summary>
         private Action ContextoDoImportador()
         {
-            var campos = typeof(ConfigurationManager).GetFields(BindingFlags.Static | BindingFlags.NonPublic | BindingFlags.Public)
-                .Where(c => !c.IsLiteral && !c.IsInitOnly).ToDictionary(c => c, c => c.GetValue(null));
-
-            var pasta = Path.Combine(Path.GetTempPath(), "clientes_" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(pasta);
-            AppDomain.CurrentDomain.SetData(".appPath", pasta + Path.DirectorySeparatorChar);
-            AppDomain.CurrentDomain.SetData(".appVPath", "/");
-            AppDomain.CurrentDomain.SetData(".appDomain", "*");
-            AppDomain.CurrentDomain.SetData(".hostingVirtualPath", "/");
-            AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
-            var contexto = new HttpContext(new System.Web.Hosting.SimpleWorkerRequest("Importador.aspx", "", new StringWriter()));
-            SessionStateUtility.AddHttpSessionStateToContext(contexto, new HttpSessionStateContainer("clientes", new SessionStateItemCollection(), new HttpStaticObjectsCollection(), 20, true,
-                HttpCookieMode.UseCookies, SessionStateMode.InProc, false));
-            HttpContext.Current = contexto;
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            RequisicaoWeb.AbrirComSessao("clientes", "Importador.aspx");
 
             var conexoes = ConfigurationManager.ConnectionStrings;
             for (var tipo = conexoes.GetType(); tipo != null; tipo = tipo.BaseType)
@@ -327,8 +315,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 conexoes.Remove("DataBaseEntities");
                 padrao.SetValue(null, anterior);
                 HttpContext.Current = null;
-                foreach (var campo in campos)
-                    campo.Key.SetValue(null, campo.Value);
+                configuracao();
             };
         }
 

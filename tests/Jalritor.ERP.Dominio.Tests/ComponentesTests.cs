@@ -324,8 +324,9 @@ namespace Jalritor.ERP.Dominio.Tests
         [Fact]
         public void GridExportadoParaExcelComSeusCabecalhosELinhas()
         {
-            var configuracao = SistemaDeConfiguracao?.GetValue(null);
-            var saida = ContextoWeb();
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            var saida = new StringWriter();
+            RequisicaoWeb.Abrir("componentes", "Relatorio.aspx", saida);
             try
             {
                 var grid = new Jalritor.Util.UI.Controls.RadGrid();
@@ -350,15 +351,17 @@ namespace Jalritor.ERP.Dominio.Tests
             }
             finally
             {
-                FecharContextoWeb(configuracao);
+                HttpContext.Current = null;
+                configuracao();
             }
         }
 
         [Fact]
         public void ArvoreAnaliticaExportadaParaExcel()
         {
-            var configuracao = SistemaDeConfiguracao?.GetValue(null);
-            var saida = ContextoWeb();
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            var saida = new StringWriter();
+            RequisicaoWeb.Abrir("componentes", "Relatorio.aspx", saida);
             try
             {
                 var arvore = new Jalritor.Util.UI.Controls.RadTreeList();
@@ -377,37 +380,9 @@ namespace Jalritor.ERP.Dominio.Tests
             }
             finally
             {
-                FecharContextoWeb(configuracao);
+                HttpContext.Current = null;
+                configuracao();
             }
-        }
-
-        // Once a page exists, the run's settings are read from the web application; the tests that
-        // make one put the run's own back afterwards.
-        private static readonly System.Reflection.FieldInfo SistemaDeConfiguracao =
-            typeof(System.Configuration.ConfigurationManager).GetField("configSystem", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic);
-
-        private static void FecharContextoWeb(object configuracao)
-        {
-            HttpContext.Current = null;
-            SistemaDeConfiguracao?.SetValue(null, configuracao);
-        }
-
-        /// <summary>
-        /// A request of a web application in a folder of its own; what the response sends lands in
-        /// the writer returned.
-        /// </summary>
-        private static StringWriter ContextoWeb()
-        {
-            var saida = new StringWriter();
-            var pasta = Path.Combine(Path.GetTempPath(), "componentes_" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(pasta);
-            AppDomain.CurrentDomain.SetData(".appPath", pasta + Path.DirectorySeparatorChar);
-            AppDomain.CurrentDomain.SetData(".appVPath", "/");
-            AppDomain.CurrentDomain.SetData(".appDomain", "*");
-            AppDomain.CurrentDomain.SetData(".hostingVirtualPath", "/");
-            AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
-            HttpContext.Current = new HttpContext(new System.Web.Hosting.SimpleWorkerRequest("Relatorio.aspx", "", saida));
-            return saida;
         }
 
         [Fact]

@@ -63,41 +63,6 @@ namespace Jalritor.ERP.Dominio.Tests
             }
         }
 
-        /// <summary>
-        /// A web request with a session, where the report viewer leaves the rendered report.
-        /// </summary>
-        private static SessionStateItemCollection ContextoWeb()
-        {
-            var pasta = Path.Combine(Path.GetTempPath(), "financeiro2_" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(pasta);
-            AppDomain.CurrentDomain.SetData(".appPath", pasta + Path.DirectorySeparatorChar);
-            AppDomain.CurrentDomain.SetData(".appVPath", "/");
-            AppDomain.CurrentDomain.SetData(".appDomain", "*");
-            AppDomain.CurrentDomain.SetData(".hostingVirtualPath", "/");
-            AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
-            var contexto = new HttpContext(new System.Web.Hosting.SimpleWorkerRequest("Relatorio.aspx", "", new StringWriter()));
-            var itens = new SessionStateItemCollection();
-            SessionStateUtility.AddHttpSessionStateToContext(contexto, new HttpSessionStateContainer("financeiro2", itens, new HttpStaticObjectsCollection(), 20, true,
-                HttpCookieMode.UseCookies, SessionStateMode.InProc, false));
-            HttpContext.Current = contexto;
-            return itens;
-        }
-
-        /// <summary>
-        /// A request of the site sets the web configuration in the place of the program's (whose
-        /// appSettings later tests read): the returned action puts the program's back.
-        /// </summary>
-        private static Action GuardaConfiguracao()
-        {
-            var campos = typeof(ConfigurationManager).GetFields(BindingFlags.Static | BindingFlags.NonPublic | BindingFlags.Public)
-                .Where(c => !c.IsLiteral && !c.IsInitOnly).ToDictionary(c => c, c => c.GetValue(null));
-            return () =>
-            {
-                foreach (var campo in campos)
-                    campo.Key.SetValue(null, campo.Value);
-            };
-        }
-
         [Fact]
         public void PosicaoFinanceiraDoClienteTrazTitulosPagamentosAdiantamentosECheques()
         {
@@ -142,8 +107,8 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.SaveChanges();
             }
 
-            var configuracao = GuardaConfiguracao();
-            var sessao = ContextoWeb();
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            var sessao = RequisicaoWeb.AbrirComSessao("financeiro2", "Relatorio.aspx");
             try
             {
                 using (var db = Abrir())
@@ -230,7 +195,7 @@ namespace Jalritor.ERP.Dominio.Tests
         [Fact]
         public void InscricoesDosClientesImportadasDaPlanilhaERecusadaADeClienteDesconhecido()
         {
-            var configuracao = GuardaConfiguracao();
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
             int codCliente;
             using (var db = Abrir())
             {
@@ -244,7 +209,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.SaveChanges();
                 codCliente = cliente.Cod;
                 HttpContext.Current = null;
-                ContextoWeb();
+                RequisicaoWeb.AbrirComSessao("financeiro2", "Relatorio.aspx");
                 HttpContext.Current.Items[DataBaseEntities.ChaveUsuarioApi] = usuario.Cod;
 
                 string pasta = HttpContext.Current.Server.MapPath("~/Arquivos/Temp/");

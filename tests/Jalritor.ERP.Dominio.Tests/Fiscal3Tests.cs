@@ -165,29 +165,6 @@ namespace Jalritor.ERP.Dominio.Tests
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
 
-        // Once a page exists, the run's settings are read from the web application: the test puts the run's own back.
-        private static readonly System.Reflection.FieldInfo SistemaDeConfiguracao =
-            typeof(System.Configuration.ConfigurationManager).GetField("configSystem", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic);
-        private static object configuracao;
-
-        private static SessionStateItemCollection ContextoWeb()
-        {
-            configuracao = SistemaDeConfiguracao?.GetValue(null);
-            var pasta = Path.Combine(Path.GetTempPath(), "fiscal3_" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(pasta);
-            AppDomain.CurrentDomain.SetData(".appPath", pasta + Path.DirectorySeparatorChar);
-            AppDomain.CurrentDomain.SetData(".appVPath", "/");
-            AppDomain.CurrentDomain.SetData(".appDomain", "*");
-            AppDomain.CurrentDomain.SetData(".hostingVirtualPath", "/");
-            AppDomain.CurrentDomain.SetData(".hostingInstallDir", pasta);
-            var contexto = new HttpContext(new System.Web.Hosting.SimpleWorkerRequest("Relatorio.aspx", "", new StringWriter()));
-            var itens = new SessionStateItemCollection();
-            SessionStateUtility.AddHttpSessionStateToContext(contexto, new HttpSessionStateContainer("fiscal3", itens, new HttpStaticObjectsCollection(), 20, true,
-                HttpCookieMode.UseCookies, SessionStateMode.InProc, false));
-            HttpContext.Current = contexto;
-            return itens;
-        }
-
         [Fact]
         public void RemessaEntregaFuturaListaAsEntregasEDevolucoesDaVendaEOSaldoDoProduto()
         {
@@ -231,7 +208,8 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.SaveChanges();
             }
 
-            var sessao = ContextoWeb();
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            var sessao = RequisicaoWeb.AbrirComSessao("fiscal3", "Relatorio.aspx");
             try
             {
                 using (var db = Abrir())
@@ -267,7 +245,7 @@ namespace Jalritor.ERP.Dominio.Tests
             finally
             {
                 HttpContext.Current = null;
-                SistemaDeConfiguracao?.SetValue(null, configuracao);
+                configuracao();
             }
         }
     }
