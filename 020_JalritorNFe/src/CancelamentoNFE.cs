@@ -14,7 +14,9 @@ namespace Jalritor.NF_e
         public NFe SolicitarCancelamento(NFe nfe, string justificativa, System.Security.Cryptography.X509Certificates.X509Certificate2 certificado)
         {
             try {
-                Patch_Arquivos patch_Arquivos = new Patch_Arquivos(null, nfe.Path_Salvar);
+                // The folders are mapped only when the files are saved (a desktop program has no
+                // web request to map them through).
+                Patch_Arquivos patch_Arquivos = nfe.XmlSalvarAquivo ? new Patch_Arquivos(null, nfe.Path_Salvar) : null;
                 string UrlWebService = WebServiceURL.DefineURLEvento(nfe, false);
 
                 XmlDocument xml, xmlEnvio;
@@ -37,12 +39,15 @@ namespace Jalritor.NF_e
 
                 XmlHelper xmlHelper = new XmlHelper();
                 // Model "55" uses the NF-e folders. Every other model uses the NFC-e folders.
-                if (nfe.Ide_ModeloDocumento == "55")
-                    tipoPatchArquivo = patch_Arquivos.Cancelamento_Envio;
-                else
-                    tipoPatchArquivo = patch_Arquivos.CancelamentoNFCe_Envio;
+                if (patch_Arquivos != null)
+                {
+                    if (nfe.Ide_ModeloDocumento == "55")
+                        tipoPatchArquivo = patch_Arquivos.Cancelamento_Envio;
+                    else
+                        tipoPatchArquivo = patch_Arquivos.CancelamentoNFCe_Envio;
 
-                xmlHelper.SalvarXML(xmlEnvio, nfe.Ide_ChaveAcessoNFe, tipoPatchArquivo, Tipo_Prefixo_Arquivo_NFE.can_);
+                    xmlHelper.SalvarXML(xmlEnvio, nfe.Ide_ChaveAcessoNFe, tipoPatchArquivo, Tipo_Prefixo_Arquivo_NFE.can_);
+                }
                 // The sent envelope is kept on the NFe because ProcessarDocumentoParaCancelamento
                 // later parses it back to extract the evento.
                 nfe.XmlCancelamento = xmlEnvio.InnerXml;
@@ -50,12 +55,15 @@ namespace Jalritor.NF_e
                 Transmissao transmissao = new Transmissao();
                 XmlDocument xmlRetorno = transmissao.TransmitirNFE(xmlEnvio, certificado, UrlWebService, null, nfe.TransmitirNFe4_00);
 
-                if (nfe.Ide_ModeloDocumento == "55")
-                    tipoPatchArquivo = patch_Arquivos.Cancelamento_Retorno;
-                else
-                    tipoPatchArquivo = patch_Arquivos.CancelamentoNFCe_Retorno;
+                if (patch_Arquivos != null)
+                {
+                    if (nfe.Ide_ModeloDocumento == "55")
+                        tipoPatchArquivo = patch_Arquivos.Cancelamento_Retorno;
+                    else
+                        tipoPatchArquivo = patch_Arquivos.CancelamentoNFCe_Retorno;
 
-                xmlHelper.SalvarXML(xmlRetorno, nfe.Ide_ChaveAcessoNFe, tipoPatchArquivo, Tipo_Prefixo_Arquivo_NFE.can_ret_);
+                    xmlHelper.SalvarXML(xmlRetorno, nfe.Ide_ChaveAcessoNFe, tipoPatchArquivo, Tipo_Prefixo_Arquivo_NFE.can_ret_);
+                }
                 // The raw reply is stored before it is processed, since the final cancellation
                 // file reads the return from this property.
                 nfe.XmlRetCancelamento = xmlRetorno.InnerXml;
