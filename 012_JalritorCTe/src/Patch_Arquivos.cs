@@ -20,9 +20,9 @@ namespace Jalritor.CT_e
                 this.path = HttpContext.Current.Server.MapPath(pathVirtual);
             } else {
                 // With no root given, the folder is resolved one level above the current request's
-                // virtual directory.
+                // physical directory (mapping a leading ".." that leaves the site root is refused).
                 pathVirtual = "..\\CTe";
-                this.path = HttpContext.Current.Server.MapPath(pathVirtual);
+                this.path = HttpContext.Current.Server.MapPath(".") + "\\" + pathVirtual;
             }
             // This runs after MapPath, so only the virtual URL form uses '/' and the physical path
             // keeps '\'. Every *_Virtual property assumes '/'.

@@ -25,8 +25,9 @@ namespace Jalritor.MDF_e
         {
             pasta = "../MDFe";
             // Needs a live HTTP request. Outside one, HttpContext.Current is null and construction
-            // throws.
-            path = HttpContext.Current.Server.MapPath(@"..\MDFe");
+            // throws. The folder sits one level above the request's physical folder (mapping a
+            // leading ".." that leaves the site root is refused).
+            path = HttpContext.Current.Server.MapPath(".") + @"\..\MDFe";
 
             // Files go under the month of issue when one is given, so a document issued in month 3
             // lands in a folder ending "03" whatever the current date.

@@ -27,14 +27,15 @@ namespace Jalritor.NF_e
 				pathCFe = HttpContext.Current.Server.MapPath(path + "\\CFe");
 			}
 			else {
-				// With no base, folders sit one level above the application. Only the NFe virtual
-				// path keeps the "~" prefix.
+				// With no base, folders sit one level above the application (NFe) or the request's
+				// folder, mapped from there (mapping a leading ".." that leaves the site root is
+				// refused). Only the NFe virtual path keeps the "~" prefix.
 				pathVirtual = "~\\..\\NFe";
 				pathNFCeVirtual = "..\\NFCe";
 				pathCFeVirtual = "..\\CFe";
-				this.path = HttpContext.Current.Server.MapPath(pathVirtual);
-				pathNFCe = HttpContext.Current.Server.MapPath("..\\NFCe");
-				pathCFe = HttpContext.Current.Server.MapPath("..\\CFe");
+				this.path = HttpContext.Current.Server.MapPath("~") + "\\..\\NFe";
+				pathNFCe = HttpContext.Current.Server.MapPath(".") + "\\..\\NFCe";
+				pathCFe = HttpContext.Current.Server.MapPath(".") + "\\..\\CFe";
 			}
 
 			// Virtual paths are URL-style, so backslashes become forward slashes. The CFe virtual

@@ -1,9 +1,13 @@
 using System;
 using System.Globalization;
+using System.IO;
 using System.Reflection;
 using System.Security.Cryptography.Xml;
+using System.Web;
+using System.Web.Hosting;
 using System.Xml;
 using Jalritor.MDF_e.Entidade;
+using Jalritor.NF_e.Tests;
 using Xunit;
 
 namespace Jalritor.MDF_e.Tests
@@ -120,6 +124,50 @@ namespace Jalritor.MDF_e.Tests
             var validar = typeof(EnvioMDFe).Assembly.GetType("Jalritor.MDF_e.UtilMDFe.ValidarXml");
             validar.GetMethod("ValidarXMLEnvio").Invoke(null, new object[] { envelope });
             validar.GetMethod("ValidarXMLModalRodoviario").Invoke(null, new object[] { envelope });
+        }
+
+        /// <summary>
+        /// The manifest sent and then closed as the ERP does it, inside a web request of a site
+        /// on the root path: both reach the national MDF-e services, the service's protocols come
+        /// back on the manifest, and the files are kept in the MDFe folder beside the site.
+        /// </summary>
+        [Fact]
+        public void MDFeEnviadoEEncerrado()
+        {
+            var raiz = Path.Combine(Path.GetTempPath(), "mdfe_" + Guid.NewGuid().ToString("N"));
+            var site = Path.Combine(raiz, "site");
+            Directory.CreateDirectory(site);
+            AppDomain.CurrentDomain.SetData(".appPath", site + Path.DirectorySeparatorChar);
+            AppDomain.CurrentDomain.SetData(".appVPath", "/");
+            HttpContext.Current = new HttpContext(new SimpleWorkerRequest("default.aspx", "", new StringWriter()));
+            var certificado = CertificadoTeste.Certificado();
+            try
+            {
+                using (var sefaz = new ServicoFiscalLocal(p => ServicoFiscalLocal.Envelope(p.Corpo.Contains("evEncMDFe")
+                    ? "<mdfeRecepcaoEventoResult xmlns=\"http://www.portalfiscal.inf.br/mdfe/wsdl/MDFeRecepcaoEvento\"><retEventoMDFe versao=\"3.00\" xmlns=\"http://www.portalfiscal.inf.br/mdfe\"><infEvento><tpAmb>2</tpAmb><cOrgao>43</cOrgao><cStat>135</cStat><xMotivo>Evento registrado e vinculado ao MDF-e</xMotivo><nProt>943240000000002</nProt></infEvento></retEventoMDFe></mdfeRecepcaoEventoResult>"
+                    : "<mdfeRecepcaoResult xmlns=\"http://www.portalfiscal.inf.br/mdfe/wsdl/MDFeRecepcaoSinc\"><retMDFe versao=\"3.00\" xmlns=\"http://www.portalfiscal.inf.br/mdfe\"><tpAmb>2</tpAmb><cUF>43</cUF><cStat>104</cStat><xMotivo>Arquivo processado</xMotivo><protMDFe versao=\"3.00\"><infProt><tpAmb>2</tpAmb><chMDFe>x</chMDFe><dhRecbto>2024-03-05T10:01:00-03:00</dhRecbto><nProt>943240000000001</nProt><cStat>100</cStat><xMotivo>Autorizado o uso do MDF-e</xMotivo></infProt></protMDFe></retMDFe></mdfeRecepcaoResult>")))
+                {
+                    var mdfe = new EnvioMDFe().TransferirMDFe(Manifesto(), certificado);
+
+                    Assert.Equal("100 - Autorizado o uso do MDF-e", mdfe.Motivo);
+                    Assert.Equal("943240000000001", mdfe.Protocolo);
+                    Assert.True(File.Exists(Path.Combine(raiz, "MDFe", "Assinadas", "202403", mdfe.Ide_ChaveAcessoMDFe + "-env.xml")),
+                        string.Join(", ", Directory.GetFiles(raiz, "*", SearchOption.AllDirectories)));
+
+                    mdfe = new EncerramentoMDFe().SolicitarEncerramento(mdfe, new DateTime(2024, 3, 6), 42, 4205407, certificado);
+
+                    Assert.Equal("135 - Evento registrado e vinculado ao MDF-e", mdfe.Motivo);
+                    Assert.Equal("943240000000002", mdfe.ProtocoloEncerramento);
+                    Assert.Equal(2, sefaz.Pedidos.Count);
+                    Assert.All(sefaz.Pedidos, p => Assert.Equal("mdfe-homologacao.svrs.rs.gov.br", p.Host));
+                    Assert.Contains("<cMun>4205407</cMun>", sefaz.Pedidos[1].Corpo);
+                }
+            }
+            finally
+            {
+                HttpContext.Current = null;
+                try { Directory.Delete(raiz, true); } catch (IOException) { }
+            }
         }
     }
 }
