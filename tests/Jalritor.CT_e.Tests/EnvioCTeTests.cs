@@ -20,6 +20,7 @@ namespace Jalritor.CT_e.Tests
     /// application's folder). The way out is a proxy on this machine that refuses every tunnel, so
     /// the send stops at the SOAP call and the host asked for is seen.
     /// </summary>
+    [Collection("Saida")]
     public class EnvioCTeTests : IDisposable
     {
         private const string Cte = "http://www.portalfiscal.inf.br/cte";
