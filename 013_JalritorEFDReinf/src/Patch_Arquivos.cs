@@ -30,10 +30,10 @@ namespace Jalritor.EFDReinf
             }
             else
             {
-                // With no base path given, the folder is resolved relative to the current
-                // request's location.
+                // With no base path given, the folder sits one level above the current request's
+                // physical folder (mapping a leading ".." that leaves the site root is refused).
                 this.pathVirtual = @"..\EFDReinf";
-                this.path = HttpContext.Current.Server.MapPath(pathVirtual);
+                this.path = HttpContext.Current.Server.MapPath(".") + @"\" + pathVirtual;
             }
             // Only the web path gets forward slashes; the disk path was mapped before this line
             // and keeps backslashes.

@@ -13,6 +13,7 @@ namespace Jalritor.EFDReinf.Schemas.v1_05_01.evtAquisicaoProdRural
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtAquisicaoProdRural/v1_05_01")]
     public partial class ReinfEvtAqProd
     {
+        [System.Xml.Serialization.XmlAttributeAttribute()]
         public string id { get; set; }
         public ReinfEvtAqProdIdeEvento ideEvento { get; set; }
         public ReinfEvtAqProdIdeContri ideContri { get; set; }

@@ -14,6 +14,7 @@ namespace Jalritor.EFDReinf.Schemas.v1_05_01.evtExclusao
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtExclusao/v1_05_01")]
     public partial class ReinfEvtExclusao
     {
+        [System.Xml.Serialization.XmlAttributeAttribute()]
         public string id { get; set; }
         public ReinfEvtExclusaoIdeContri ideContri { get; set; }
         public ReinfEvtExclusaoIdeEvento ideEvento { get; set; }

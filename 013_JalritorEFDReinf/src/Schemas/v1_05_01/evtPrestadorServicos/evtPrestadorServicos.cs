@@ -13,6 +13,7 @@ namespace Jalritor.EFDReinf.Schemas.v1_05_01.evtPrestadorServicos
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtPrestadorServicos/v1_05_01")]
     public partial class ReinfEvtServPrest
     {
+        [System.Xml.Serialization.XmlAttributeAttribute()]
         public string id { get; set; }
         public ReinfEvtServPrestIdeEvento ideEvento { get; set; }
         public ReinfEvtServPrestIdeContri ideContri { get; set; }

@@ -14,6 +14,7 @@ namespace Jalritor.EFDReinf.Schemas.v2_01_02.evtExclusao
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtExclusao/v2_01_02")]
     public partial class ReinfEvtExclusao
     {
+        [System.Xml.Serialization.XmlAttributeAttribute()]
         public string id { get; set; }
         public ReinfEvtExclusaoIdeContri ideContri { get; set; }
         public ReinfEvtExclusaoIdeEvento ideEvento { get; set; }

@@ -13,6 +13,7 @@ namespace Jalritor.EFDReinf.Schemas.v2_01_02.evtInfoContribuinte
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtInfoContribuinte/v2_01_02")]
     public partial class ReinfEvtInfoContri
     {
+        [System.Xml.Serialization.XmlAttributeAttribute()]
         public string id { get; set; }
         public ReinfEvtInfoContriIdeContri ideContri { get; set; }
         public ReinfEvtInfoContriIdeEvento ideEvento { get; set; }

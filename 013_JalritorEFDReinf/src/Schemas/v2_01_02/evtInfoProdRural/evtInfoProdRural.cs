@@ -13,6 +13,7 @@ namespace Jalritor.EFDReinf.Schemas.v2_01_02.evtInfoProdRural
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtInfoProdRural/v2_01_02")]
     public partial class ReinfEvtComProd
     {
+        [System.Xml.Serialization.XmlAttributeAttribute()]
         public string id { get; set; }
         public ReinfEvtComProdIdeContri ideContri { get; set; }
         public ReinfEvtComProdIdeEvento ideEvento { get; set; }

@@ -55,6 +55,7 @@ namespace Jalritor.EFDReinf.Schemas.v2_01_02.evtPagtoBeneficiarioPF4010
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtPagtoBeneficiarioPF4010/v2_01_02")]
     public partial class ReinfEvtRetPF
     {
+        [System.Xml.Serialization.XmlAttributeAttribute()]
         public string id { get; set; }
         public ReinfEvtRetPFIdeEvento ideEvento { get; set; }
         public ReinfEvtRetPFIdeContri ideContri { get; set; }

@@ -13,6 +13,7 @@ namespace Jalritor.EFDReinf.Schemas.v2_01_02.evtPagtoBeneficiarioPJ
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtPagtoBeneficiarioPJ/v2_01_02")]
     public partial class ReinfEvtRetPJ
     {
+        [System.Xml.Serialization.XmlAttributeAttribute()]
         public string id { get; set; }
         public ReinfEvtRetPJIdeEvento ideEvento { get; set; }
         public ReinfEvtRetPJIdeContri ideContri { get; set; }

@@ -13,6 +13,7 @@ namespace Jalritor.EFDReinf.Schemas.v2_01_02.evtPrestadorServicos
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtPrestadorServicos/v2_01_02")]
     public partial class ReinfEvtServPrest
     {
+        [System.Xml.Serialization.XmlAttributeAttribute()]
         public string id { get; set; }
         public ReinfEvtServPrestIdeEvento ideEvento { get; set; }
         public ReinfEvtServPrestIdeContri ideContri { get; set; }

@@ -13,6 +13,7 @@ namespace Jalritor.EFDReinf.Schemas.v2_01_02.evtTomadorServicos
     [System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="http://www.reinf.esocial.gov.br/schemas/evtTomadorServicos/v2_01_02")]
     public partial class ReinfEvtServTom
     {
+        [System.Xml.Serialization.XmlAttributeAttribute()]
         public string id { get; set; }
         public ReinfEvtServTomIdeEvento ideEvento { get; set; }
         public ReinfEvtServTomIdeContri ideContri { get; set; }
