@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 
 namespace Jalritor.NFS_e
 {
@@ -43,7 +44,7 @@ namespace Jalritor.NFS_e
         #region Propriedades
         public string NFSe_Lote
         {
-            get { return path + $"\\Assinadas\\Lotes\\{anoMes}\\"; }
+            get { return Pasta($"\\Assinadas\\Lotes\\{anoMes}\\"); }
         }
         public string NFSe_Lote_Virtual
         {
@@ -53,7 +54,7 @@ namespace Jalritor.NFS_e
         public string NFSe_Consulta
         {
             // Query files are not split by month.
-            get { return path + $"\\Assinadas\\Consulta\\"; }
+            get { return Pasta($"\\Assinadas\\Consulta\\"); }
         }
         public string NFSe_Consulta_Virtual
         {
@@ -62,7 +63,7 @@ namespace Jalritor.NFS_e
 
         public string NFSe_Distribuicao
         {
-            get { return path + $"\\Distribuicao\\{anoMes}\\"; }
+            get { return Pasta($"\\Distribuicao\\{anoMes}\\"); }
         }
         public string NFSe_Distribuicao_Virtual
         {
@@ -71,7 +72,7 @@ namespace Jalritor.NFS_e
 
         public string NFSe_Cancelamento
         {
-            get { return path + $"\\Distribuicao\\{anoMes}\\Canceladas\\"; }
+            get { return Pasta($"\\Distribuicao\\{anoMes}\\Canceladas\\"); }
         }
         public string NFSe_Cancelamento_Virtual
         {
@@ -79,7 +80,7 @@ namespace Jalritor.NFS_e
         }
         public string NFSe_Danfe
         {
-            get { return path + $"\\RPS\\{anoMes}\\"; }
+            get { return Pasta($"\\RPS\\{anoMes}\\"); }
         }
         public string NFSE_Danfe_Virtual
         {
@@ -90,12 +91,12 @@ namespace Jalritor.NFS_e
 
         public string NFSe_Danfe_Cancelamento
         {
-            get { return path + $"\\RPS\\{anoMes}\\Canceladas\\"; }
+            get { return Pasta($"\\RPS\\{anoMes}\\Canceladas\\"); }
         }
 
         public string NFSe_RetornoTransmissao
         {
-            get { return path + $"\\RetornoTransmissao\\{anoMes}\\"; }
+            get { return Pasta($"\\RetornoTransmissao\\{anoMes}\\"); }
         }
         public string NFSe_RetornoTransmissao_Virtual
         {
@@ -104,12 +105,21 @@ namespace Jalritor.NFS_e
 
         public string NFSe_RetornoRPS
         {
-            get { return path + $"\\RetornoRPS\\{anoMes}\\"; }
+            get { return Pasta($"\\RetornoRPS\\{anoMes}\\"); }
         }
         public string NFSe_RetornoRPS_Virtual
         {
             get { return pathVirtual + $"/RetornoRPS/{anoMes}/"; }
         }
         #endregion Propriedades
+
+        /// <summary>
+        /// The physical folder under the NFS-e folder, created when it is not there yet.
+        /// </summary>
+        private string Pasta(string subpasta)
+        {
+            Directory.CreateDirectory(path + subpasta);
+            return path + subpasta;
+        }
     }
 }

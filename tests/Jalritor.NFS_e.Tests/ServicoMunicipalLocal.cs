@@ -13,10 +13,11 @@ namespace Jalritor.NFS_e.Tests
 {
     /// <summary>
     /// A municipal web service on this machine for the factory tests: every request is recorded and
-    /// answered by the function the test gives (request body in, answer body out). The city's
-    /// service entry (ServicosNFSe.xml beside the program) points every operation at it, and the
-    /// program's NFS-e folders are mapped under a temporary site. A test may add settings to the
-    /// entry (configuracao: more of its elements, {Url} standing for the service's address).
+    /// answered by the function the test gives (request body in, answer body out). The city is
+    /// added to the services file shipped beside the program (ServicosNFSe.xml, put back as it was
+    /// at the end) with every operation pointed at the service, and the program's NFS-e folders
+    /// are mapped under a new temporary site, as on a fresh installation. A test may add settings
+    /// to the entry (configuracao: more of its elements, {Url} standing for the service's address).
     /// </summary>
     internal sealed class ServicoMunicipalLocal : IDisposable
     {
@@ -29,6 +30,7 @@ namespace Jalritor.NFS_e.Tests
         public readonly List<string> Acoes = new List<string>();
         public readonly string Url;
         public readonly string PastaNFSe;
+        private readonly string _enviado;
 
         public ServicoMunicipalLocal(Provedor provedor, Func<string, string> resposta, string contentType = "text/xml; charset=utf-8", string configuracao = "")
         {
@@ -39,9 +41,10 @@ namespace Jalritor.NFS_e.Tests
             _listener.Start();
             Task.Run(() => Atender(contentType));
 
-            File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ServicosNFSe.ArquivoServicos),
-                $"<ServicosNFSe><ServicoNFSe CodMunicipioIBGE=\"{Municipio}\" Ambiente=\"2\" URLUnica=\"{Url}\"><Provedor>{provedor}</Provedor>" +
-                "<Username>usuario</Username><Password>senha</Password><UnidadeGestora>01</UnidadeGestora>" + configuracao.Replace("{Url}", Url) + "</ServicoNFSe></ServicosNFSe>");
+            _enviado = File.ReadAllText(ArquivoServicos);
+            File.WriteAllText(ArquivoServicos, _enviado.Replace("</ServicosNFSe>",
+                $"<ServicoNFSe CodMunicipioIBGE=\"{Municipio}\" Ambiente=\"2\" URLUnica=\"{Url}\"><Provedor>{provedor}</Provedor>" +
+                "<Username>usuario</Username><Password>senha</Password><UnidadeGestora>01</UnidadeGestora>" + configuracao.Replace("{Url}", Url) + "</ServicoNFSe></ServicosNFSe>"));
 
             var raiz = Path.Combine(Path.GetTempPath(), "nfse_fabrica_" + Guid.NewGuid().ToString("N"));
             var site = Path.Combine(raiz, "site");
@@ -50,17 +53,10 @@ namespace Jalritor.NFS_e.Tests
             AppDomain.CurrentDomain.SetData(".appPath", site + Path.DirectorySeparatorChar);
             AppDomain.CurrentDomain.SetData(".appVPath", "/");
             HttpContext.Current = new HttpContext(new Requisicao(site));
-
-            // The program expects its folders to be there: every physical folder the program's
-            // paths name, for this month and the test invoice's month.
-            foreach (var data in new DateTime?[] { null, NotaTeste.Nota().DataEmissao })
-            {
-                var pastas = new Path_Arquivos(data, "");
-                foreach (var propriedade in typeof(Path_Arquivos).GetProperties())
-                    if (propriedade.PropertyType == typeof(string) && !propriedade.Name.EndsWith("_Virtual"))
-                        Directory.CreateDirectory(((string)propriedade.GetValue(pastas)).Replace('\\', '/'));
-            }
         }
+
+        /// <summary>The services file as shipped beside the program.</summary>
+        public static string ArquivoServicos => Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ServicosNFSe.ArquivoServicos);
 
         private void Atender(string contentType)
         {
@@ -100,6 +96,7 @@ namespace Jalritor.NFS_e.Tests
             _fim.Cancel();
             _listener.Close();
             HttpContext.Current = null;
+            File.WriteAllText(ArquivoServicos, _enviado);
         }
 
         private static int PortaLivre()

@@ -7,14 +7,22 @@ using Xunit;
 namespace Jalritor.NFS_e.Tests
 {
     [Collection("Fabrica")]
-    public class ServicosNFSeTests
+    public class ServicosNFSeTests : IDisposable
     {
+        // The services file as shipped, put back after the test.
+        private readonly string _enviado = File.ReadAllText(ServicoMunicipalLocal.ArquivoServicos);
+
+        public void Dispose()
+        {
+            File.WriteAllText(ServicoMunicipalLocal.ArquivoServicos, _enviado);
+        }
+
         [Fact]
         public void CidadesConfiguradasCarregamServicoEMotivosDoProvedor()
         {
             // Campinas on the DSF layout with one endpoint for every operation; Maringá on
             // ISSe with its own URLs; a city with no entry is left out.
-            File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ServicosNFSe.ArquivoServicos),
+            File.WriteAllText(ServicoMunicipalLocal.ArquivoServicos,
                 @"<ServicosNFSe>
                     <ServicoNFSe CodMunicipioIBGE=""3509502"" Ambiente=""1"" URLUnica=""http://127.0.0.1:1/dsf"">
                       <Provedor>IssDSF_1_0</Provedor>
