@@ -26,8 +26,10 @@ namespace Jalritor.NFS_e
             }
             else
             {
+                // The application's folder is mapped and the NFSe folder taken beside it (mapping
+                // "~\..\NFSe" itself is refused or leaves the site).
                 pathVirtual = "~\\..\\NFSe";
-                this.path = System.Web.HttpContext.Current.Server.MapPath(pathVirtual);
+                this.path = System.Web.HttpContext.Current.Server.MapPath("~") + "\\..\\NFSe";
             }
 
             // Virtual paths use forward slashes, e.g. "~\..\NFSe" becomes "~/../NFSe".
