@@ -6,7 +6,7 @@ using System.Web.Hosting;
 using Jalritor.CT_e.CancelamentoCTe_4_00;
 using Jalritor.CT_e.CartaCorrecaoCTe_4_00;
 using Jalritor.CT_e.Entidade;
-using Jalritor.NF_e.Tests;
+using Jalritor.MDF_e.Tests;
 using Xunit;
 
 namespace Jalritor.CT_e.Tests

@@ -8,7 +8,7 @@ using System.Web;
 using System.Web.Hosting;
 using System.Xml;
 using Jalritor.EFDReinf.Entidade;
-using Jalritor.NF_e.Tests;
+using Jalritor.MDF_e.Tests;
 using Xunit;
 
 namespace Jalritor.EFDReinf.Tests

@@ -7,7 +7,6 @@ using System.Web;
 using System.Web.Hosting;
 using System.Xml;
 using Jalritor.MDF_e.Entidade;
-using Jalritor.NF_e.Tests;
 using Xunit;
 
 namespace Jalritor.MDF_e.Tests

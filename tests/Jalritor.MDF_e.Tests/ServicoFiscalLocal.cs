@@ -17,7 +17,7 @@ using Org.BouncyCastle.Pkcs;
 using Org.BouncyCastle.Security;
 using Org.BouncyCastle.X509;
 
-namespace Jalritor.NF_e.Tests
+namespace Jalritor.MDF_e.Tests
 {
     /// <summary>
     /// The fiscal web services (SEFAZ, EFD-Reinf) on this machine. The process's way out
