@@ -5,8 +5,9 @@ namespace Jalritor.TEF
     public class Enumerados
     {
         /// <summary>
-        /// Values are explicit and not contiguous, so new members need their own fixed number
-        /// rather than the next one in sequence.
+        /// Values are explicit. The PDV keeps its settings screen's choice (0 Accipiens, 1 Padrão,
+        /// 2 Sitef, 3 Auttar/Getnet, 4 Linx) and compares it with these members, so a member named
+        /// after another TEF shares the number of the choice or transaction type it stands for.
         /// </summary>
         public enum TipoTEF
         {
@@ -19,27 +20,27 @@ namespace Jalritor.TEF
             [Description("Linx")]
             Linx = 4,
             [Description("PayGo")]
-            PayGo = 5,
+            PayGo = 1,
             [Description("Ppbanrisul")]
-            Ppbanrisul = 6,
+            Ppbanrisul = 2,
             [Description("Cielo")]
-            Cielo = 7,
+            Cielo = 4,
             [Description("Ciotef")]
-            Ciotef = 8,
+            Ciotef = 1,
             [Description("ZooP")]
-            ZooP = 9,
+            ZooP = 2,
             [Description("Shipay")]
-            Shipay = 10,
+            Shipay = 4,
             [Description("Getnet")]
-            Getnet = 11,
+            Getnet = 2,
             [Description("Stone")]
-            Stone = 12,
+            Stone = 3,
             [Description("TEF Dual")]
-            TEFDual = 13,
+            TEFDual = 3,
             [Description("Control iD")]
-            ControlID = 14,
+            ControlID = 0,
             [Description("Sem TEF")]
-            SemTEF = -1
+            SemTEF = 0
         }
 
         public enum StatusConfirmacao

@@ -61,7 +61,7 @@ namespace Jalritor.TEF.Tests
                 "030-000 = APROVADA", "999-999 = 0", "");
             var gerenciador = Gerenciador(resposta);
 
-            var retorno = new Transacao(_diretorio, Enumerados.TipoTEF.PayGo).Venda(10.50m, "123", false);
+            var retorno = new Transacao(_diretorio, Enumerados.TipoTEF.Outros).Venda(10.50m, "123", false);
 
             var pedido = gerenciador.Result;
             Assert.Contains("000-000 = CRT", pedido);
@@ -82,7 +82,7 @@ namespace Jalritor.TEF.Tests
         {
             var gerenciador = Gerenciador("000-000 = CRT\r\n009-000 = 5\r\n030-000 = TRANSACAO NEGADA\r\n999-999 = 0\r\n");
 
-            var erro = Assert.Throws<Exception>(() => new Transacao(_diretorio, Enumerados.TipoTEF.PayGo).Venda(5m, "77", false));
+            var erro = Assert.Throws<Exception>(() => new Transacao(_diretorio, Enumerados.TipoTEF.Outros).Venda(5m, "77", false));
 
             Assert.NotNull(gerenciador.Result);
             Assert.Equal("5 - TRANSACAO NEGADA", erro.Message);

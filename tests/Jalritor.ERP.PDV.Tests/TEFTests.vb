@@ -1,0 +1,92 @@
+Imports System.Reflection
+Imports System.Threading
+Imports Jalritor.ERP.PDV
+
+''' <summary>
+''' A card payment (F7, then F2) on a terminal set to each TEF type of the settings screen.
+''' </summary>
+Public Class TEFTests
+    Implements IClassFixture(Of TerminalComBanco)
+
+    Private ReadOnly Banco As TerminalComBanco
+
+    Public Sub New(Banco As TerminalComBanco)
+        Me.Banco = Banco
+    End Sub
+
+    ''' <summary>
+    ''' A sale of 2 x 25,50 paid by card on the closing screen, with the consumer's CPF typed.
+    ''' </summary>
+    Private Sub VendeNoCartao(Respostas As Dialogos, Ajuste As Action(Of Entidades.Configuracoes))
+        Banco.Entra(Ajuste)
+        Using Venda As New frmVenda
+            Venda.Show()
+            Campo(Of TextBox)(Venda, "txtProduto").Text = "10"
+            Venda.GetType().GetMethod("txtProduto_KeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Venda, {Venda, New KeyPressEventArgs(ChrW(Keys.Enter))})
+            Campo(Of TextBox)(Venda, "txtQuantidade").Text = "2"
+            Campo(Of Button)(Venda, "btnAdicionar").PerformClick()
+            Respostas.Quando(Of frmVendaFechamento)(Sub(f)
+                                                        Campo(Of TextBox)(f, "txtCPFCNPJ").Text = "52998224725"
+                                                        For Each Tecla In {Keys.F7, Keys.F2}
+                                                            f.GetType().GetMethod("frmVendaFechamento_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f, New KeyEventArgs(Tecla)})
+                                                        Next
+                                                        If f.Visible Then f.Close()
+                                                    End Sub)
+            Campo(Of Button)(Venda, "btnFinalizaVenda").PerformClick()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Types 1 to 4 send the sale to the TEF manager through the exchange folder (played here: it
+    ''' answers each request it finds in REQ) as their transaction type: Sitef with the company's
+    ''' CNPJ; Auttar/Getnet and Linx confirm the card parcel with its NSU line.
+    ''' </summary>
+    <Theory>
+    <InlineData(1, False, False)>
+    <InlineData(2, True, False)>
+    <InlineData(3, False, True)>
+    <InlineData(4, False, True)>
+    Public Sub Cartao_ChegaAoTEFDoTipoConfigurado(Tipo As Integer, EnviaCNPJ As Boolean, EnviaNSU As Boolean)
+        Dim Pasta = Path.Combine(Path.GetTempPath(), "tef_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(Pasta, "REQ"))
+        Directory.CreateDirectory(Path.Combine(Pasta, "RESP"))
+        Dim Pedidos As New List(Of String)
+        Dim Fim As New CancellationTokenSource
+        Dim Gerenciador = Tasks.Task.Run(Sub()
+                                             Do Until Fim.IsCancellationRequested
+                                                 If File.Exists(Pasta & "\REQ\IntPos.001") Then
+                                                     Thread.Sleep(100)
+                                                     Dim Pedido = File.ReadAllText(Pasta & "\REQ\IntPos.001")
+                                                     File.Delete(Pasta & "\REQ\IntPos.001")
+                                                     SyncLock Pedidos
+                                                         Pedidos.Add(Pedido)
+                                                     End SyncLock
+                                                     File.WriteAllText(Pasta & "\RESP\IntPos.STS", Pedido.Substring(0, 13) & vbCrLf)
+                                                     If Pedido.StartsWith("000-000 = CRT") Then
+                                                         File.WriteAllText(Pasta & "\RESP\IntPos.001", String.Join(vbCrLf, "000-000 = CRT", "001-000 = 0", "002-000 = 1", "003-000 = 5100", "009-000 = 0",
+                                                             "010-000 = REDE", "011-000 = 10", "012-000 = 998877", "018-000 = 1", "022-000 = 14122026", "023-000 = 153045",
+                                                             "027-000 = FIN123", "028-000 = 1", "029-001 = ""VALOR 51,00""", "030-000 = APROVADA", "999-999 = 0", ""))
+                                                     End If
+                                                 End If
+                                                 Thread.Sleep(50)
+                                             Loop
+                                         End Sub)
+        Try
+            Using Respostas As New Dialogos
+                VendeNoCartao(Respostas, Sub(c)
+                                             c.UtilizaTef = True
+                                             c.TipoTEF = Tipo
+                                             c.DiretorioTEF = Pasta
+                                         End Sub)
+            End Using
+        Finally
+            Fim.Cancel()
+            Gerenciador.Wait()
+        End Try
+        Dim Venda = Pedidos.Single(Function(p) p.StartsWith("000-000 = CRT"))
+        Assert.Contains("003-000 = 5100", Venda)
+        Assert.Equal(EnviaCNPJ, Venda.Contains("565-008 = 1=11222333000181;"))
+        Assert.Equal(EnviaNSU, Pedidos.Single(Function(p) p.StartsWith("000-000 = CNF")).Contains("012-000"))
+    End Sub
+
+End Class
