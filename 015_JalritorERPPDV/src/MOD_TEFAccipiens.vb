@@ -8,9 +8,9 @@ Public Class MOD_TEFAccipiens
     ''' The service writes result.txt when a transaction ends. Its first line is "0" on success. The
     ''' code waits for this file to exist, so it must not be left over from an earlier run.
     ''' </summary>
-    Private _fileRerult As String = "C:\ATEF\result.txt"
-    Private _fileDisplay As String = "C:\ATEF\display.txt"
-    Private _directoryAtef As String = "C:\ATEF\"
+    Private _fileRerult As String = System.IO.Path.GetFullPath("C:\ATEF\result.txt")
+    Private _fileDisplay As String = System.IO.Path.GetFullPath("C:\ATEF\display.txt")
+    Private _directoryAtef As String = System.IO.Path.GetFullPath("C:\ATEF\")
     Private _directoryComprovantes As String = My.Application.Info.DirectoryPath & "\ComprovantesTEF\"
     Private modiPDV As New MOD_PDV
     Private Mensagem As String

@@ -128,6 +128,9 @@ Partial Public Class frmVendaFechamento
                 Mensagem = modiPDV.GravaParcelas(Today.AddDays(intervalos(i)).ToString("dd/MM/yyyy"), valor, forma, 0, banco)
                 If modiPDV.VerificaErro(Mensagem) <> "" Then Exit For
             Next
+        ElseIf forma = Entidades.Enumerados.FormasPagto.Cartão AndAlso modiPDV.Configuracao.UtilizaTef AndAlso modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.ControlID Then
+            ' The Accipiens terminal takes the card now; its answer records the parcels.
+            Mensagem = New MOD_TEFAccipiens().IniciaTransacao(falta)
         Else
             Mensagem = modiPDV.GravaParcelas(Today.ToString("dd/MM/yyyy"), falta, forma, 0, banco, UtilizaTef:=forma = Entidades.Enumerados.FormasPagto.Cartão AndAlso modiPDV.Configuracao.UtilizaTef)
         End If

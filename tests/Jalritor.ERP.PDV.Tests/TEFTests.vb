@@ -15,9 +15,9 @@ Public Class TEFTests
     End Sub
 
     ''' <summary>
-    ''' A sale of 2 x 25,50 paid by card on the closing screen, with the consumer's CPF typed.
+    ''' A sale of 2 x 25,50 on the closing screen, with the consumer's CPF typed, then the keys.
     ''' </summary>
-    Private Sub VendeNoCartao(Respostas As Dialogos, Ajuste As Action(Of Entidades.Configuracoes))
+    Private Sub VendeNoCartao(Respostas As Dialogos, Ajuste As Action(Of Entidades.Configuracoes), ParamArray Teclas As Keys())
         Banco.Entra(Ajuste)
         Using Venda As New frmVenda
             Venda.Show()
@@ -27,7 +27,7 @@ Public Class TEFTests
             Campo(Of Button)(Venda, "btnAdicionar").PerformClick()
             Respostas.Quando(Of frmVendaFechamento)(Sub(f)
                                                         Campo(Of TextBox)(f, "txtCPFCNPJ").Text = "52998224725"
-                                                        For Each Tecla In {Keys.F7, Keys.F2}
+                                                        For Each Tecla In Teclas
                                                             f.GetType().GetMethod("frmVendaFechamento_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f, New KeyEventArgs(Tecla)})
                                                         Next
                                                         If f.Visible Then f.Close()
@@ -77,7 +77,7 @@ Public Class TEFTests
                                              c.UtilizaTef = True
                                              c.TipoTEF = Tipo
                                              c.DiretorioTEF = Pasta
-                                         End Sub)
+                                         End Sub, Keys.F7, Keys.F2)
             End Using
         Finally
             Fim.Cancel()
@@ -87,6 +87,29 @@ Public Class TEFTests
         Assert.Contains("003-000 = 5100", Venda)
         Assert.Equal(EnviaCNPJ, Venda.Contains("565-008 = 1=11222333000181;"))
         Assert.Equal(EnviaNSU, Pedidos.Single(Function(p) p.StartsWith("000-000 = CNF")).Contains("012-000"))
+    End Sub
+
+    ''' <summary>
+    ''' Accipiens (type 0): the card key hands what is missing to the terminal (its stand-in, built
+    ''' beside the tests), which answers in the exchange folder C:\ATEF; the card parcel is recorded
+    ''' from its answer with the brand, acquirer and NSU it sent.
+    ''' </summary>
+    <Fact>
+    Public Sub Accipiens_CartaoPassaPeloTerminal()
+        Directory.CreateDirectory("C:/ATEF")
+        Assert.Equal("", Banco.Db().ExecutaSQLDBLocal("Insert Into TAB_BandeirasCartao (Cod, Descricao, IdentificacaoTef, UtilizaTEF) Values (4, 'Visa', '|VISA|', 1)"))
+        Using Respostas As New Dialogos
+            VendeNoCartao(Respostas, Sub(c)
+                                         c.UtilizaTef = True
+                                         c.TipoTEF = 0
+                                     End Sub, Keys.F7)
+            Assert.Empty(Respostas.Erros)
+        End Using
+        Dim Parcelas As New List(Of Entidades.ParcelasVenda)
+        Entidades.Serializacao(Of Entidades.ParcelasVenda).Deserialize(Parcelas, Entidades.Enumerados.pathArquivo.ParcelasVenda)
+        Dim Parcela = Parcelas.Single()
+        Assert.Equal((3, 51D, 4, "Visanet(Cielo)", True), (Parcela.CodFormasPagamento, Parcela.Valor, Parcela.CodBandeirasCartao, Parcela.RedeAdquirente, Parcela.UtilizaTef))
+        Assert.Matches("^[0-9]{9}$", Parcela.NSUCartao)
     End Sub
 
 End Class
