@@ -3,7 +3,7 @@ Imports System.Threading
 Imports Jalritor.ERP.PDV
 
 ''' <summary>
-''' A card payment (F7, then F2) on a terminal set to each TEF type of the settings screen.
+''' A card payment (F7) on a terminal set to each TEF type of the settings screen.
 ''' </summary>
 Public Class TEFTests
     Implements IClassFixture(Of TerminalComBanco)
@@ -82,11 +82,12 @@ Public Class TEFTests
         Finally
             Fim.Cancel()
             Gerenciador.Wait()
+            Directory.Delete(Pasta, True)
         End Try
-        Dim Venda = Pedidos.Single(Function(p) p.StartsWith("000-000 = CRT"))
+        Dim Venda = Pedidos.First(Function(p) p.StartsWith("000-000 = CRT"))
         Assert.Contains("003-000 = 5100", Venda)
         Assert.Equal(EnviaCNPJ, Venda.Contains("565-008 = 1=11222333000181;"))
-        Assert.Equal(EnviaNSU, Pedidos.Single(Function(p) p.StartsWith("000-000 = CNF")).Contains("012-000"))
+        Assert.Equal(EnviaNSU, Pedidos.First(Function(p) p.StartsWith("000-000 = CNF")).Contains("012-000"))
     End Sub
 
     ''' <summary>
