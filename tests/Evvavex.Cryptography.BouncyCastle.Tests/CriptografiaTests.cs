@@ -11,13 +11,17 @@ namespace Evvavex.Cryptography.BouncyCastle.Tests
 {
     public class CriptografiaTests
     {
+        /// <summary>
+        /// AesHelper encrypts as 001's MOD_Modulo (EncryptText_AES), which reads it back.
+        /// </summary>
         [Fact]
-        public void AesIdaEVolta()
+        public void AesComoO001()
         {
+            var modulo = typeof(AtualizacaoDataBase.RealizaAtualizacao).Assembly.GetType("AtualizacaoDataBase.MOD_Modulo", true);
             string token = AesHelper.EncryptText("T#usuario#senha#31/12/2024 10:00:00");
 
-            Assert.NotEqual(token, AesHelper.EncryptText("T#usuario#senha#31/12/2024 10:00:00"));
-            Assert.Equal("T#usuario#senha#31/12/2024 10:00:00", AesHelper.DecryptText(token));
+            Assert.Equal(modulo.GetMethod("EncryptText_AES").Invoke(null, new object[] { "T#usuario#senha#31/12/2024 10:00:00" }), token);
+            Assert.Equal("T#usuario#senha#31/12/2024 10:00:00", modulo.GetMethod("DecryptText_AES").Invoke(null, new object[] { token }));
         }
 
         [Fact]
