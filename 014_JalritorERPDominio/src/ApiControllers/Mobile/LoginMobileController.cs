@@ -31,6 +31,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                 var admPortal           = usuario.TipoDeUsuario == ValidarUsuarioSuporte.TipoDeUsuario.Administrator;
                 var sessionUser         = new SessionUser(usuario);
                 db                      = new DataBaseEntities();
+                db.UsuarioAtivo         = db.TAB_Usuarios.Find(usuario.Cod);
 
                 // --------------------------------------------------------
                 if (!db.ConfGeral.PlanoAtivo(AtualizacaoDataBase.Enumerados.ModuloMenuEnum.ModuloMenu.APIMobile))
