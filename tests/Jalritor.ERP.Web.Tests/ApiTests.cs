@@ -163,5 +163,27 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
             Assert.Contains("Login ou senha inválidos.", Corpo(r));
         }
-    }
+    
+
+        HttpResponseMessage PedirToken(string senha)
+        {
+            var pedido = new HttpRequestMessage(HttpMethod.Post, "api/token/" + (int)TipoAPI.Integracao_Corteva)
+            {
+                Content = new StringContent(new JObject { ["login"] = BancoERP.LoginApi, ["senha"] = senha }.ToString(), System.Text.Encoding.UTF8, "application/json")
+            };
+            return client.SendAsync(pedido).Result;
+        }
+
+        [Fact]
+        public void Token_StoredUsersLoginAndPassword_AnswersItsToken_AWrongPasswordIsRefused()
+        {
+            var r = PedirToken(BancoERP.SenhaApi);
+            var errada = PedirToken("errada");
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            Assert.Equal(BancoERP.TokenCorteva, JToken.Parse(Corpo(r)).Value<string>());
+            Assert.Equal(HttpStatusCode.BadRequest, errada.StatusCode);
+            Assert.Contains("Login ou senha inválidos.", Corpo(errada));
+        }
+}
 }
