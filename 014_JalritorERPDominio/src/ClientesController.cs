@@ -16,11 +16,14 @@ using entidades = Jalritor.ERP.Dominio.ApiControllers.Clientes.Entidades;
 
 namespace Jalritor.ERP.Dominio
 {
-	namespace ApiControllers.Clientes
+	namespace ApiControllers
 	{
+#if CLIENTESCONTROLLER_V1_REPEAT // the route prefix, the v1 actions and the answer repeat ApiControllers/ClientesController.cs, which builds
 		[RoutePrefix("api")]
+#endif
 		public partial class ClientesController : ApiController
 		{
+#if CLIENTESCONTROLLER_V1_REPEAT
 			[HttpGet]
 			public IHttpActionResult GetClientes(int codClientes)
 			{
@@ -250,6 +253,7 @@ namespace Jalritor.ERP.Dominio
 
 				return entidade;
 			}
+#endif
 
 			#region v2
 			/// <summary>
@@ -416,7 +420,7 @@ namespace Jalritor.ERP.Dominio
 					entidade.CodAtividadesModified = false;
 
 					TAB_Clientes result = new GravarCliente(model)
-						.Gravar(entidade, validarClienteRepetido: true, apenasValidar: true, validarCupomFiscalClientesRelacionados: false, adicionarHistorico: true);
+						.Gravar(entidade, true, true, false);
 
 					return Ok(MontaClienteRetorno(result));
 				}
@@ -496,6 +500,7 @@ namespace Jalritor.ERP.Dominio
 				return entidade;
 			}
 
+#if CLIENTESCONTROLLER_V1_REPEAT
 			/// <summary>
 			/// Builds the response from the saved row. A stored null Ativo is reported as true, and
 			/// other null flags as false.
@@ -569,6 +574,7 @@ namespace Jalritor.ERP.Dominio
 
 				return entidadeRetorno;
 			}
+#endif
 			#endregion
 		}
 	}

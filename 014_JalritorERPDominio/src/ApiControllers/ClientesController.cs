@@ -16,7 +16,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers
     /// Controller que manipula a entidade Cliente/Fornecedor
     /// </summary>
     [RoutePrefix("api")]
-    public class ClientesController : ApiController
+    public partial class ClientesController : ApiController
     {
         /// <summary>
         /// Creates a new customer or supplier; fails with a business-rule message when the tax ID

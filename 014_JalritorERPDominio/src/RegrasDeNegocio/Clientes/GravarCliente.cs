@@ -124,6 +124,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes
                 // Masculino maps to 0, Feminino to 1, and any other value to 2.
                 tabClientes.Sexo = cliente.Sexo == Sexo.Masculino ? ConversorHelper.Byte(0m) : (cliente.Sexo == Sexo.Feminino ? ConversorHelper.Byte(1m) : ConversorHelper.Byte(2m));
                 tabClientes.Ativo = cliente.Ativo;
+                if (cliente.Bloqueado.HasValue)
+                    tabClientes.Bloqueado = ConversorHelper.Byte(cliente.Bloqueado.Value);
                 tabClientes.UtilizarEnderecoPrincipalCobranca = cliente.UtilizarEnderecoPrincipalCobranca;
                 tabClientes.DataNascimento = cliente.DataNascimento;
                 tabClientes.CodVendedores = cliente.CodVendedores;
@@ -275,6 +277,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes
                     db.Entry(tabClientes).Property(x => x.CodClientesAtividadeFiscal).IsModified = cliente.CodClientesAtividadeFiscalModified;
                     db.Entry(tabClientes).Property(x => x.Sexo).IsModified = cliente.SexoModified;
                     db.Entry(tabClientes).Property(x => x.Ativo).IsModified = cliente.AtivoModified;
+                    db.Entry(tabClientes).Property(x => x.Bloqueado).IsModified = cliente.BloqueadoModified;
                     db.Entry(tabClientes).Property(x => x.UtilizarEnderecoPrincipalCobranca).IsModified = cliente.UtilizarEnderecoPrincipalCobrancaModified;
                     db.Entry(tabClientes).Property(x => x.DataNascimento).IsModified = cliente.DataNascimentoModified;
                     db.Entry(tabClientes).Property(x => x.CodVendedores).IsModified = cliente.CodVendedoresModified;

@@ -27,6 +27,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string Renasem { get; set; }
         public DateTime? DataNascimento { get; set; }
         public DateTime? DataUltimaAlteracao { get; set; }
+        public DateTime? DataCadastro { get; set; }
         public int? CodBancos { get; set; }
         public int? CodCondicoes { get; set; }
         public int? CodNaturezaOperacao { get; set; }

@@ -30,6 +30,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades
         public bool Funcionario { get; set; }
         public bool Transportador { get; set; }
         public bool? Ativo { get; set; }
+        /// <summary>
+        /// Blocks (true) or unblocks (false) the customer; null leaves it as stored.
+        /// </summary>
+        public bool? Bloqueado { get; set; }
 
         public string Endereco { get; set; }
         public string EnderecoNumero { get; set; }
@@ -92,6 +96,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades
         public bool CodClientesAtividadeFiscalModified { get; set; } = true;
         public bool SexoModified { get; set; } = true;
         public bool AtivoModified { get; set; } = true;
+        public bool BloqueadoModified { get; set; } = true;
         public bool UtilizarEnderecoPrincipalCobrancaModified { get; set; } = true;
         public bool DataNascimentoModified { get; set; } = true;
         public bool CodVendedoresModified { get; set; } = true;
