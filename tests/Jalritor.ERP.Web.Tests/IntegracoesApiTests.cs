@@ -101,5 +101,29 @@ namespace Jalritor.ERP.Web.Tests
 
             Assert.Equal(HttpStatusCode.Unauthorized, r.StatusCode);
         }
-    }
+    
+
+        [Fact]
+        public void ECommerceSync_StoreWithoutNewOrders_AnswersTheNoNewOrdersMessage()
+        {
+            const string token = "e1c0a5f2-ecommerce";
+            int loja;
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+            {
+                db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = 1, TipoAPI = TipoAPI.Integracao_ECommerce, Token = token });
+                var ecommerce = db.TAB_ECommerce.Add(new TAB_ECommerce { Tipo = TipoECommerce.PortalCliente, CodEmpresas = BancoERP.CodEmpresa });
+                db.SaveChanges();
+                loja = ecommerce.Cod;
+            }
+            // The body PDVSinc's e-commerce screen posts (a store of a type whose client lists no orders)
+            string corpo = "[{\"Cod\":" + loja + ",\"StatusPedidoIntegrar\":[\"\"],\"IntegrarPedidos\":true,\"IntegrarProdutos\":false,\"DiasSincronizacaoPedidos\":15}]";
+
+            var r = Enviar("api/v2/IntegracaoECommerce", token, corpo);
+            var recusada = Enviar("api/v2/IntegracaoECommerce", BancoERP.TokenMobile, corpo);
+
+            Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
+            Assert.Equal("Não há novos pedidos para serem sincronizados.", r.Content.ReadAsStringAsync().Result);
+            Assert.Equal(HttpStatusCode.Unauthorized, recusada.StatusCode);
+        }
+}
 }
