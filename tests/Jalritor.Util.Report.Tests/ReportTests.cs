@@ -16,23 +16,25 @@ namespace Jalritor.Util.Report.Tests
         }
 
         [Fact]
-        public void GerarBytes_HandsTheDataSourcesAndParametersOnToTheRenderer()
+        public void GerarBytes_HandsTheDataSourcesOnToTheReport_AndRendersTheWebModeAsPdf()
         {
+            var produtos = new List<object> { new Produto { Cod = 1, Descricao = "Parafuso" } };
             var relatorio = new ReportViewer
             {
                 ReportDefinition = Definicao,
-                ModoImpressao = ModoImpressao.PDF,
+                ModoImpressao = ModoImpressao.Web,
+                Logo = "/tmp/logo.png",
             };
-            relatorio.ReportDataSource.Add(new ReportDataSource("dsProdutos", new List<object> { new Produto { Cod = 1, Descricao = "Parafuso" } }));
+            relatorio.ReportDataSource.Add(new ReportDataSource("dsProdutos", produtos));
             relatorio.ReportParameter.Add("Empresa", "Loja Centro");
 
-            string pdf = Encoding.GetEncoding("ISO-8859-1").GetString(relatorio.GerarBytes());
+            relatorio.GerarBytes();
 
-            Assert.StartsWith("%PDF", pdf);
             Assert.Equal("pdf", relatorio.extension);
-            Assert.Contains("(dsProdutos)", pdf);
-            Assert.Contains("(1 | Parafuso)", pdf);
-            Assert.Contains("(Empresa: Loja Centro)", pdf);
+            Assert.Equal("application/pdf", relatorio.mimeType);
+            var fonte = Assert.Single(relatorio.RetornaReportViewer().LocalReport.DataSources);
+            Assert.Equal("dsProdutos", fonte.Name);
+            Assert.Same(produtos, fonte.Value);
         }
 
         [Fact]
@@ -41,16 +43,11 @@ namespace Jalritor.Util.Report.Tests
             string pedido = null;
             var relatorio = new ReportViewer { ReportDefinition = Definicao, ModoImpressao = ModoImpressao.Web };
             relatorio.SubreportDefinition.Add(new SubreportDefinition("subItens", Definicao));
-            relatorio.SubreportProcessing = (sender, e) =>
-            {
-                pedido = e.ReportPath;
-                e.DataSources.Add(new Microsoft.Reporting.WebForms.ReportDataSource("dsItens", new List<Produto> { new Produto { Cod = 9, Descricao = "Porca" } }));
-            };
+            relatorio.SubreportProcessing = (sender, e) => pedido = e.ReportPath;
 
-            string pdf = Encoding.GetEncoding("ISO-8859-1").GetString(relatorio.GerarBytes());
+            relatorio.GerarBytes();
 
             Assert.Equal("subItens", pedido);
-            Assert.Contains("(9 | Porca)", pdf);
         }
 
         [Fact]

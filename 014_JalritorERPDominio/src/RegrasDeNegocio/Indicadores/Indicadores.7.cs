@@ -1,4 +1,5 @@
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.Tipos;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 using System.Collections.Generic;
@@ -7,7 +8,7 @@ using Evvavex.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 {
-    public partial class Indicadores
+    public class Indicadores
     {
         /// <summary>
         /// Counts how many distinct tax or operation condition types, among those that apply to the

@@ -1,9 +1,24 @@
+using Jalritor.ERP.Dominio.Context;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Estoques;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Estoques.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.NotasFiscais.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PedidosCompras;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PedidosCompras.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PedidosVendas;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PedidosVendas.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PlanoProducao;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PlanoProducao.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Entidades;
 using System;
 using System.Collections.Generic;
 using System.Data.Entity;
 using System.Linq;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.OrdensServicos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVendas;
+using Jalritor.ERP.Dominio.Entidades;
+using Jalritor.ERP.Dominio.CodeFirstStore;
 using Jalritor.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto

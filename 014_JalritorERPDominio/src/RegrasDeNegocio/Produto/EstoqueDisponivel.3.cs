@@ -1,7 +1,16 @@
 using System.Data.Entity;
 using System.Linq;
 using System.Linq.Expressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Combo._Classes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Inventario.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Enumeradores;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.PVD;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.VendaNormal.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.VendaNormal.Enumeradores;
+using Jalritor.Util.Entity;
+using Jalritor.Util.Extension;
+using Jalritor.Util.Extension.Ordernacao;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto
 {

@@ -1,7 +1,9 @@
 using LinqKit;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Cliente.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Compras;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Entidades;
+using Jalritor.ERP.Dominio.Repositorio.Model;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using System;
 using System.Collections.Generic;

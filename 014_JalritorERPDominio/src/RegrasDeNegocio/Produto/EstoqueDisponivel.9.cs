@@ -1,6 +1,7 @@
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Parametros;
 using System;
 using System.Collections.Generic;
 using System.Linq;

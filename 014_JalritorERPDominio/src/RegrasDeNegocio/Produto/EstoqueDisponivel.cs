@@ -1,9 +1,14 @@
 using System.Collections.Generic;
 using System.Data.Entity;
 using System.Linq;
+using Jalritor.ERP.Dominio.Services;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Estoque;
 using Jalritor.ERP.Dominio.Repositorio;
 using System.Data.SqlClient;
 using Jalritor.Util;
+using Jalritor.ERP.Dominio.Utilidades;
+using Jalritor.Util.UI.Helpers;
+using EntityFramework.Functions;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto
 {

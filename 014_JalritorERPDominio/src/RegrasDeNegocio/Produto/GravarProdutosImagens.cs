@@ -6,7 +6,6 @@ using System.Collections;
 using System.Linq;
 using System.Text.RegularExpressions;
 using System.IO;
-using Evvavex.Util;
 using Jalritor.Util;
 using Jalritor.Util.UI;
 using Jalritor.Util.UI.Mensagens.Exception;

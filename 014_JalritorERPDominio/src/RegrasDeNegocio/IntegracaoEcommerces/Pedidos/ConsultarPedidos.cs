@@ -7,7 +7,6 @@ using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Pedidos
 {
-    using Pedido = Jalritor.Integracoes.ECommerces.Entidades.Pedido;
     /// <summary>
     /// Lists store orders, flags those already imported and maps store statuses to system statuses.
     /// </summary>

@@ -1,5 +1,7 @@
 using Evvavex.Util;
 using Microsoft.Reporting.WebForms;
+using Jalritor.ERP.Dominio.Relatorios.Complementar;
+using Jalritor.ERP.Dominio.Relatorios.Fiscal.Apuracao.ApuracaoIcmsST.DemonstrativoRessarcimentoIcmsST.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Filtros;
 using Jalritor.ERP.Dominio.Relatorios.Impressao;
 using Jalritor.ERP.Dominio.Repositorio;
