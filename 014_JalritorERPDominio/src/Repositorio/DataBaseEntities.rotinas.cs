@@ -1,6 +1,5 @@
-// Written from its callers (the bank remittance routine, RotinasAutomaticasIntegracaoRemessasRetornos
-// Controller): runs a batch of SQL statements as one unit, the way the PDV sync's VariasEtapasSQL
-// does (016 MOD_DB).
+// Runs a batch of SQL statements as one unit, the way the PDV sync's VariasEtapasSQL does (016
+// MOD_DB).
 using System;
 using System.Collections.Generic;
 

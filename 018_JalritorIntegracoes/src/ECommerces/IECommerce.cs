@@ -1,5 +1,5 @@
-// Written from its callers (the product integration of 014): what a store client does with a product
-// and its images, which ECommerces does for every store type.
+// What a store client does with a product and its images, which ECommerces does for every store
+// type.
 using Jalritor.Integracoes.ECommerces.Entidades;
 
 namespace Jalritor.Integracoes.ECommerces

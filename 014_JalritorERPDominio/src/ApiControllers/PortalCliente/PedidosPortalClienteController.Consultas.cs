@@ -1,6 +1,6 @@
-// The customer portal's order queries, written from their callers (the order, item and item-lot
-// actions of this controller): the documents of the given customers, of the kind the portal's store
-// records its orders as (sales orders or pre-sales), with each item's delivered quantity and balance.
+// The customer portal's order queries: the documents of the given customers, of the kind the portal's
+// store records its orders as (sales orders or pre-sales), with each item's delivered quantity and
+// balance.
 using System;
 using System.Collections.Generic;
 using System.Linq;

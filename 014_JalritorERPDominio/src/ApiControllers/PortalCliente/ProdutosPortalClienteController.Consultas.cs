@@ -1,7 +1,6 @@
-// The customer portal's product list and lot stock queries, written from their callers (this
-// controller's product and lot actions) and the product summary query beside them: the store's
-// active products with the customer's prices, available stock and first image, narrowed by the
-// request's filters; and a product's available stock per company and lot.
+// The customer portal's product list and lot stock queries: the store's active products with the
+// customer's prices, available stock and first image, narrowed by the request's filters; and a
+// product's available stock per company and lot.
 using System;
 using System.Collections.Generic;
 using System.Linq;

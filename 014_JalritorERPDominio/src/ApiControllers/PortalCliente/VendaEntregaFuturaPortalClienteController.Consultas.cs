@@ -1,6 +1,5 @@
-// The customer portal's future-delivery query, written from its caller (this controller's action)
-// and the future-delivery balance the stock queries compute: each open future sale (Tipo 1,
-// Situacao "N") of the customers, sold net of returns, delivered net of delivery returns.
+// The customer portal's future-delivery query: each open future sale (Tipo 1, Situacao "N") of the
+// customers, sold net of returns, delivered net of delivery returns.
 using System.Collections.Generic;
 using System.Linq;
 using System.Web.Http;

@@ -1,6 +1,4 @@
-// The part of the financial alert routine that selects the receivables to alert, written from
-// its callers in RotinasAutomaticasAlertaFinanceiroController.cs (Post, the e-mail, SMS and
-// WhatsApp senders) and the receivable holder MV_FinanceiroTitulos.
+// The part of the financial alert routine that selects the receivables to alert.
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -1,6 +1,4 @@
-// The part of the Giver routine that selects the notes to send (RetornaNotas), written from its
-// caller in RotinasAutomaticasGiverController.cs and the note the Giver sender reads (018's
-// Jalritor.Integracoes.Giver.Entidades.Nota).
+// The part of the Giver routine that selects the notes to send (RetornaNotas).
 using System;
 using System.Collections.Generic;
 using System.Linq;

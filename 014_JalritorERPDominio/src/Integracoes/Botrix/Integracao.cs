@@ -1,5 +1,5 @@
-// Plain stand-in for the Botrix dashboard integration: the tree holds no client, address or protocol for the
-// dashboard service, so after finding the data set's expression the send is refused with a business error.
+// Plain stand-in for the Botrix dashboard integration: after finding the data set's expression, the send to the
+// dashboard service is refused with a business error.
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Botrix;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,5 +1,5 @@
-// Plain stand-in for the Sigi order import: the tree holds neither the layout of the XML orders Sigi posts nor the
-// Sigi tables' columns beyond their keys, so each order is refused with a business error and nothing is stored.
+// Plain stand-in for the Sigi order import: each order Sigi posts is refused with a business error and nothing is
+// stored.
 using Jalritor.Util.UI.Mensagens.Exception;
 
 namespace Jalritor.ERP.Dominio.Integracoes.Sigi

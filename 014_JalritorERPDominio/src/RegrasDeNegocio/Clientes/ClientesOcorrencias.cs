@@ -1,5 +1,4 @@
-// Written from its callers (the automatic message routine, which records each customer it messaged, and the
-// Auryn import, which reads a customer's occurrences): records and reads customer occurrences.
+// Records and reads customer occurrences.
 using System;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;

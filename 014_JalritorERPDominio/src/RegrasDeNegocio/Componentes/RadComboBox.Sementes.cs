@@ -1,5 +1,4 @@
-// Fillers of the seed screens' combo boxes (the seed treatments of the addendum term's lot grid),
-// written from their caller, GridTermoAditivo.
+// Fillers of the seed screens' combo boxes (the seed treatments of the addendum term's lot grid).
 using System.Linq;
 using Jalritor.Util.UI;
 using RCB = Telerik.Web.UI.RadComboBox;

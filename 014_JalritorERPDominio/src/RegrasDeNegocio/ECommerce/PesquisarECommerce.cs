@@ -1,5 +1,4 @@
-// Written from its callers (product, order, ad and title integrations, the store's stock, the customer
-// portal): the store's settings row by its code, like the other Pesquisar* classes of the e-commerce.
+// The store's settings row by its code, like the other Pesquisar* classes of the e-commerce.
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,6 +1,5 @@
-// Written from its callers (message configurations, templates, automatic routines, electronic signature
-// requests): the one entry point that sends a message or manages a template through the provider of the
-// given type.
+// The one entry point that sends a message or manages a template through the provider of the given
+// type.
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Integracoes.Mensagens.Entidades;

@@ -1,6 +1,5 @@
 // The producers' grain balance as SQL text, which the inventory's grain branch (Fiscal/Inventario)
-// reads through SQLSaldoProdutor; written from that caller and the grain natures' flags the
-// inventory's other grain branches read (TAB_NaturezaOperacaoGraos).
+// reads through SQLSaldoProdutor.
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos
 {
     public partial class Graos

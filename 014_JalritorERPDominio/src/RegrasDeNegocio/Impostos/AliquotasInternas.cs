@@ -1,6 +1,5 @@
 // The products' internal ICMS taxation as SQL text, which the inventory (Fiscal/Inventario) joins as
-// IcmsInterno; written from that caller (columns CodProdutos, CST, Aliquota) and the products' ICMS
-// rows per company and state (TAB_ProdutosICMS) the tax calculation reads.
+// IcmsInterno.
 using System.Text;
 using Jalritor.ERP.Dominio.Repositorio;
 

@@ -1,5 +1,4 @@
-// Written from its callers (token renewal, ad status, titles and product links of the store
-// integrations): the store's row and its company read into the configuration 018's store clients take.
+// The store's row and its company read into the configuration 018's store clients take.
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce;
 using Jalritor.ERP.Dominio.Repositorio;

@@ -1,5 +1,4 @@
-// The part of EmailNota that loads a note for the notice mails (PopulaNota), written from its users
-// in EmailNota.cs (the Nota view it fills and the fields the mails read) and the model's columns.
+// The part of EmailNota that loads a note for the notice mails (PopulaNota).
 using System;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

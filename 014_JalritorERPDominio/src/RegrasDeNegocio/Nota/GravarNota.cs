@@ -1,5 +1,4 @@
-// Written from its caller (the Giver routine, which marks the notes Giver received): writes a
-// note's integration flags.
+// Writes a note's integration flags.
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;

@@ -1,5 +1,4 @@
-// Written from its callers (the automatic cancellation routine; the e-commerce order integration
-// cancels a pre-sale the same way in its own CancelarPreVenda): cancels a pre-sale and notes it.
+// Cancels a pre-sale and notes it.
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Interacoes;

@@ -1,5 +1,5 @@
-// Members of agro_TAB_OcorrenciasImagens that GravarOcorrenciasImagens (RegrasDeNegocio/Agro) writes,
-// written from that user; the map leaves them to EF's conventions (a column of the same name).
+// Members of agro_TAB_OcorrenciasImagens that GravarOcorrenciasImagens (RegrasDeNegocio/Agro) writes;
+// the map leaves them to EF's conventions (a column of the same name).
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

@@ -1,6 +1,6 @@
 // Members of agrotoxico_TAB_ART (the responsible technician) that the state pesticide integrations
 // (RegrasDeNegocio/IntegracaoAgrotoxicos) and GravarResponsavelTecnico (its digital certificate)
-// read and write, written from those users; the map leaves the columns to EF's conventions.
+// read and write; the map leaves the columns to EF's conventions.
 namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
 {
     public partial class agrotoxico_TAB_ART

@@ -1,6 +1,6 @@
 // Members of agrotoxico_TAB_ART (the technical responsible who signs the agronomic prescriptions) that the sending of
-// prescriptions to the state systems (IntegracaoAgrotoxicos/Receitas) reads, written from its users; the map leaves them
-// to EF's conventions (a column of the same name).
+// prescriptions to the state systems (IntegracaoAgrotoxicos/Receitas) reads; the map leaves them to EF's conventions (a
+// column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
 {
     public partial class agrotoxico_TAB_ART

@@ -1,4 +1,3 @@
-// Entity class written from its map (agrotoxico_TAB_ReceitaAgronomicaMap.cs) and its users.
 using System;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;

@@ -1,6 +1,6 @@
 // Members of agrotoxico_TAB_TiposAplicacaoAgrotoxicos that the application type rules
 // (RegrasDeNegocio/Agrotoxicos/TiposAplicacao) and the prescription portal integration read and
-// write, written from those users; the map leaves the columns to EF's conventions.
+// write; the map leaves the columns to EF's conventions.
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

@@ -1,5 +1,5 @@
-// Members of crm_TAB_Atividades that the Azure DevOps work item integration reads, written from
-// that user; the map leaves them to EF's conventions (a column of the same name).
+// Members of crm_TAB_Atividades that the Azure DevOps work item integration reads; the map leaves
+// them to EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM

@@ -1,4 +1,3 @@
-// Entity class written from its map (crm_TAB_AtividadesMap.cs) and its users.
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades.Entidades;

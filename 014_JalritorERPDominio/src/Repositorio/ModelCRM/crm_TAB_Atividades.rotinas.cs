@@ -1,6 +1,5 @@
-// Members of crm_TAB_Atividades that the Azure DevOps webhooks read and write (requesting user,
-// current status of an activity; the responsible user is in the gerencial piece), written from those users; the map leaves
-// the columns to EF's conventions.
+// Members of crm_TAB_Atividades that the Azure DevOps webhooks read and write (requesting user, current status of an
+// activity; the responsible user is in the gerencial piece); the map leaves the columns to EF's conventions.
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 {
 	public partial class crm_TAB_Atividades

@@ -1,4 +1,3 @@
-// Entity class written from its map (crm_TAB_AtividadesCardsMap.cs) and its users.
 using System;
 using Jalritor.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;

@@ -1,6 +1,6 @@
 // Member of crm_TAB_AtividadesTipos that the project stages' activity list (ConsultarProjetosEtapas)
-// reads, written from that user: how the activities of this type count toward a project's hours
-// (none set counts the executed hours). The map leaves it to EF's conventions.
+// reads: how the activities of this type count toward a project's hours (none set counts the
+// executed hours). The map leaves it to EF's conventions.
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM

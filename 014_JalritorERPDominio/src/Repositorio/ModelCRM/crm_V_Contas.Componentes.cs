@@ -1,5 +1,5 @@
-// Members of crm_V_Contas that the combo box fillers (RegrasDeNegocio/Componentes) read, written from those
-// users; the map leaves them to EF's conventions (a column of the same name).
+// Members of crm_V_Contas that the combo box fillers (RegrasDeNegocio/Componentes) read; the map leaves
+// them to EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM

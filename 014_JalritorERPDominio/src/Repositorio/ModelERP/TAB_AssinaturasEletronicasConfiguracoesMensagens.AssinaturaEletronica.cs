@@ -1,6 +1,6 @@
 // Members of TAB_AssinaturasEletronicasConfiguracoesMensagens that the e-signature rules
-// (RegrasDeNegocio/AssinaturaEletronica) read, written from those users; the map leaves them to EF's
-// conventions (a column of the same name).
+// (RegrasDeNegocio/AssinaturaEletronica) read; the map leaves them to EF's conventions (a column of
+// the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

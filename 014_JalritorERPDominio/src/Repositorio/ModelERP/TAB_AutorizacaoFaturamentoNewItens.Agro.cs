@@ -1,6 +1,6 @@
 // Members of TAB_AutorizacaoFaturamentoNewItens that the royalty credit write-off of a billing
-// authorisation item (RegrasDeNegocio/Graos/AutorizacaoFaturamento) reads and writes, written from
-// those users; the map leaves them to EF's conventions (a column of the same name).
+// authorisation item (RegrasDeNegocio/Graos/AutorizacaoFaturamento) reads and writes; the map
+// leaves them to EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,6 +1,6 @@
 // Members of TAB_BancosWebhooks that the financial rules (titles, bank remittances and returns, card
-// reconciliation, bank webhooks) read and write, written from those users; the map leaves them to EF's
-// conventions (a column of the same name). Validar runs the rules' validation of the base class.
+// reconciliation, bank webhooks) read and write; the map leaves them to EF's conventions (a column of
+// the same name). Validar runs the rules' validation of the base class.
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

@@ -1,4 +1,3 @@
-// Entity class written from the maps that relate to it and its users (it has no map of its own).
 using System;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;

@@ -1,5 +1,5 @@
-// Members of TAB_Clientes that the customer rules (RegrasDeNegocio/Clientes) read and write, written from
-// those users; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_Clientes that the customer rules (RegrasDeNegocio/Clientes) read and write; the map
+// leaves them to EF's conventions (a column of the same name).
 using System;
 using System.Collections.Generic;
 using System.Linq;

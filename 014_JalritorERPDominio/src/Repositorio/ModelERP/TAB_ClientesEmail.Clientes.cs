@@ -1,5 +1,5 @@
 // Members of TAB_ClientesEmail that the customer e-mail rules (RegrasDeNegocio/Clientes/Email) read and
-// write, written from those users; the map leaves them to EF's conventions (a column of the same name).
+// write; the map leaves them to EF's conventions (a column of the same name).
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

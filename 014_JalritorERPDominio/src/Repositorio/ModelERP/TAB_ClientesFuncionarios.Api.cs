@@ -1,5 +1,5 @@
-// Members of TAB_ClientesFuncionarios that the mobile API (the salespeople a customer is linked to) read, written from those users;
-// the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_ClientesFuncionarios that the mobile API (the salespeople a customer is linked to) read; the map leaves them to
+// EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

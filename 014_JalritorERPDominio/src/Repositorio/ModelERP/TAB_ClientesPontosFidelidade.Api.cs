@@ -1,5 +1,5 @@
-// Members of TAB_ClientesPontosFidelidade that the mobile API's customers read (the loyalty
-// points still valid today), written from those users; the map leaves them to EF's conventions.
+// Members of TAB_ClientesPontosFidelidade that the mobile API's customers read (the loyalty points
+// still valid today); the map leaves them to EF's conventions.
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,5 +1,5 @@
-// Members of TAB_ClientesVisitas that the mobile API's visits read, written from those users;
-// the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_ClientesVisitas that the mobile API's visits read; the map leaves them to EF's
+// conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

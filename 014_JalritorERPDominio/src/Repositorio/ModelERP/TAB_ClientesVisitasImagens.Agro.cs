@@ -1,6 +1,6 @@
 // Members of TAB_ClientesVisitasImagens that GravarImagensClientesVisitas (RegrasDeNegocio/Visitas)
-// writes, written from that user; the map leaves them to EF's conventions (a column of the same
-// name). Validar is what it runs before saving a visit's image.
+// writes; the map leaves them to EF's conventions (a column of the same name). Validar is what it
+// runs before saving a visit's image.
 using System;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;

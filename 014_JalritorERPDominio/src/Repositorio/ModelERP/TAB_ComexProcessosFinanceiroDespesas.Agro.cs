@@ -1,6 +1,6 @@
 // Members of TAB_ComexProcessosFinanceiroDespesas that GravarFinanceiroDespesas
-// (RegrasDeNegocio/Comex) writes, written from that user; the map leaves them to EF's conventions.
-// Validar is what it runs before saving an import process expense.
+// (RegrasDeNegocio/Comex) writes; the map leaves them to EF's conventions. Validar is what it runs
+// before saving an import process expense.
 using System;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;

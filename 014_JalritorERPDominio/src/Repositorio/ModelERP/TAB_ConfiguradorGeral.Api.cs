@@ -1,6 +1,5 @@
-// Members of TAB_ConfiguradorGeral that the web host's start-up and the API controllers read,
-// written from those users;
-// the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_ConfiguradorGeral that the web host's start-up and the API controllers read; the
+// map leaves them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_ConfiguradorGeral

@@ -1,6 +1,6 @@
 // Members of TAB_ConfiguradorGeral that the financial rules (titles, bank remittances and returns, card
-// reconciliation, bank webhooks) read and write, written from those users; the map leaves them to EF's
-// conventions (a column of the same name).
+// reconciliation, bank webhooks) read and write; the map leaves them to EF's conventions (a column of
+// the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,5 +1,5 @@
-// Members of TAB_ConfiguradorGeral that the tax inventory (Fiscal/Inventario) reads, written from that
-// user; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_ConfiguradorGeral that the tax inventory (Fiscal/Inventario) reads; the map leaves
+// them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_ConfiguradorGeral

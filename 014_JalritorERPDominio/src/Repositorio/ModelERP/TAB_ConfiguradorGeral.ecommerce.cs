@@ -1,6 +1,6 @@
 // Members of TAB_ConfiguradorGeral that the customer portal's sell-out stock API and the store
-// integrations' product listing read, written from those users; the map leaves them to EF's
-// conventions (a column of the same name).
+// integrations' product listing read; the map leaves them to EF's conventions (a column of the same
+// name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

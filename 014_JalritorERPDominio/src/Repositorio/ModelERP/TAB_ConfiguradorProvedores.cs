@@ -1,4 +1,3 @@
-// Entity class written from its map (ModelERP_Map.cs) and its users.
 using System;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;

@@ -1,6 +1,6 @@
 // Members of TAB_ContratosGraosArquivos that the grain contract file rules
-// (RegrasDeNegocio/Graos/ContratosGraos/ContratoGraosArquivos) read and write, written from those
-// users; the map leaves the columns to EF's conventions.
+// (RegrasDeNegocio/Graos/ContratosGraos/ContratoGraosArquivos) read and write; the map leaves the
+// columns to EF's conventions.
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

@@ -1,5 +1,4 @@
-// Entity class written from the map that links it (TAB_CamposEspecificosMap.cs): a grain
-// contract's value of a specific field, as its CPR sibling holds one.
+// Entity class: a grain contract's value of a specific field, as its CPR sibling holds one.
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,6 +1,6 @@
 // Member of TAB_Culturas that the prescription portal integration (RegrasDeNegocio/IntegracaoAgrotoxicosPortal)
-// matches the portal's crops by, written from those users; the map leaves the column to EF's conventions.
-// Validar is what GravarCulturas (RegrasDeNegocio/Culturas) runs before saving a crop.
+// matches the portal's crops by; the map leaves the column to EF's conventions. Validar is what GravarCulturas
+// (RegrasDeNegocio/Culturas) runs before saving a crop.
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

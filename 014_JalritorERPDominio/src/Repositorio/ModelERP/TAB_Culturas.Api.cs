@@ -1,5 +1,5 @@
-// Members of TAB_Culturas that the Web API reads (the mobile app's crops), written from those
-// users; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_Culturas that the Web API reads (the mobile app's crops); the map leaves them to
+// EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_Culturas

@@ -1,5 +1,5 @@
-// Members of TAB_ECommerce that the customer portal's API reads, written from those users; the map
-// leaves them to EF's conventions (a column of the same name).
+// Members of TAB_ECommerce that the customer portal's API reads; the map leaves them to EF's
+// conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_ECommerce

@@ -1,7 +1,6 @@
 // Members of TAB_ECommerce that the store integrations read and write (ConfiguracaoEcommerce hands them to
 // 018's store configuration, RenovacaoToken writes the renewed tokens back, the order, product and portal
-// rules read the store's options), written from those users with the types of the store's screen model
-// (MV_ECommerce); the map leaves them to EF's conventions.
+// rules read the store's options); the map leaves them to EF's conventions.
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

@@ -1,5 +1,5 @@
-// Members of TAB_ECommerceEmpresasEstoquePortal that the e-commerce rules (RegrasDeNegocio/ECommerce) read and write, written from those
-// users; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_ECommerceEmpresasEstoquePortal that the e-commerce rules (RegrasDeNegocio/ECommerce) read and write; the map leaves
+// them to EF's conventions (a column of the same name).
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

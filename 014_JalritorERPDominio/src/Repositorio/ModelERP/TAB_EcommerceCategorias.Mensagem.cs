@@ -1,5 +1,5 @@
-// Members of TAB_EcommerceCategorias that the store's category tree reads (RegrasDeNegocio/ECommerce/Categorias),
-// written from those users; the map leaves the columns to EF's conventions (a column of the same name).
+// Members of TAB_EcommerceCategorias that the store's category tree reads (RegrasDeNegocio/ECommerce/Categorias);
+// the map leaves the columns to EF's conventions (a column of the same name).
 using System.Linq;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,5 +1,5 @@
-// Members of TAB_Embalagens that the seed packaging rule (RegrasDeNegocio/Sementes/Embalagens) reads,
-// written from its users; the map leaves the columns to EF's conventions.
+// Members of TAB_Embalagens that the seed packaging rule (RegrasDeNegocio/Sementes/Embalagens) reads;
+// the map leaves the columns to EF's conventions.
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_Embalagens

@@ -1,6 +1,6 @@
 // Members of TAB_Empresas that the state pesticide integrations (RegrasDeNegocio/IntegracaoAgrotoxicos:
-// SISDEV, SIGEN+, SIDAGO) read, written from those users; the map leaves the columns to EF's
-// conventions. A TipoAmbiente of 0 means the integration is not configured for the company.
+// SISDEV, SIGEN+, SIDAGO) read; the map leaves the columns to EF's conventions. A TipoAmbiente of 0
+// means the integration is not configured for the company.
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_Empresas

@@ -1,6 +1,6 @@
 // Members of TAB_Empresas that the REINF rules read (the contributor's registration, its accountant, the
-// REINF environment and obligations, the head office), written from those users; the map leaves them to
-// EF's conventions (a column of the same name).
+// REINF environment and obligations, the head office); the map leaves them to EF's conventions (a column
+// of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_Empresas

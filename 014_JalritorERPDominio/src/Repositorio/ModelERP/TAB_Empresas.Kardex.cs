@@ -1,6 +1,5 @@
 // Members of TAB_Empresas that the stock ledger's reprocessing (Produto/Estoque/EstoqueKardexReprocessar)
-// reads to form the entries' cost, written from that user; the map leaves them to EF's conventions (a
-// column of the same name).
+// reads to form the entries' cost; the map leaves them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_Empresas

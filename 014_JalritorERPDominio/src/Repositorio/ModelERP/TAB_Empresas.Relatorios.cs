@@ -1,5 +1,5 @@
-// Member of TAB_Empresas that the reports (Relatorios/) read, written from those users; the map leaves it
-// to EF's conventions (a column of the same name).
+// Member of TAB_Empresas that the reports (Relatorios/) read; the map leaves it to EF's conventions (a
+// column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,7 +1,7 @@
 // Members of TAB_FinanceiroBancosCaixa (the bank and cash entries) that the bank reconciliation
 // report and the SQL of the DRE and indicators read (Data, Tipo: 1 in, 0 out, Numero,
-// CodFinanceiroTitulosPagamentos), written from those users; the map leaves them to EF's
-// conventions (a column of the same name).
+// CodFinanceiroTitulosPagamentos); the map leaves them to EF's conventions (a column of the same
+// name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,7 +1,6 @@
 // Columns of TAB_FinanceiroBancosCaixa that the REINF rules read (the cash entry paying a note: its
 // company, date, note, the title payment it settles, and whether it is an additional value of a title's
-// settlement), written from those users and the SQL of FinanceiroDRE; the map leaves them to EF's
-// conventions (a column of the same name).
+// settlement); the map leaves them to EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

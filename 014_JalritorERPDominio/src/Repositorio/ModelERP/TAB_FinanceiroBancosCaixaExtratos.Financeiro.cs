@@ -1,6 +1,5 @@
 // Members of TAB_FinanceiroBancosCaixaExtratos (the bank statement's lines) that the bank
-// reconciliation report reads, written from that user; the map leaves them to EF's conventions (a
-// column of the same name).
+// reconciliation report reads; the map leaves them to EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

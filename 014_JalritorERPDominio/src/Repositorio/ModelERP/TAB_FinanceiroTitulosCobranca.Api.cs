@@ -1,6 +1,6 @@
 // Members of TAB_FinanceiroTitulosCobranca that the collection notes (GravarTitulosCobranca, called
-// by the automatic e-mail routine) write, written from those users; the map leaves them to EF's
-// conventions (a column of the same name).
+// by the automatic e-mail routine) write; the map leaves them to EF's conventions (a column of the
+// same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

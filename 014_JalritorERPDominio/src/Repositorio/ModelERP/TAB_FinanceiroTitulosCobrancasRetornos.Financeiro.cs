@@ -1,7 +1,6 @@
 // Members of TAB_FinanceiroTitulosCobrancasRetornos that the financial rules (titles, bank remittances and returns, card
-// reconciliation, bank webhooks) read and write, written from those users; the map leaves them to EF's
-// conventions (a column of the same name). Validar runs the rules' validation of the base class; a
-// collection return another file already brought in is refused.
+// reconciliation, bank webhooks) read and write; the map leaves them to EF's conventions (a column of the same name).
+// Validar runs the rules' validation of the base class; a collection return another file already brought in is refused.
 using System;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;

@@ -1,5 +1,5 @@
-// Members of TAB_FuncionariosProdutosGrupos that the mobile API (the product groups a salesperson sells) read, written from those users;
-// the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_FuncionariosProdutosGrupos that the mobile API (the product groups a salesperson sells) read; the map leaves them to
+// EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

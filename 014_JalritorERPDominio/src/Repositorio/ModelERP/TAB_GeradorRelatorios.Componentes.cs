@@ -1,6 +1,5 @@
 // Rules of TAB_GeradorRelatorios (a user-defined report) that its configuration screen's classes
-// (RegrasDeNegocio/GeradorRelatorios/Configuracoes) run before saving or deleting one, written from
-// those users and the map's required keys.
+// (RegrasDeNegocio/GeradorRelatorios/Configuracoes) run before saving or deleting one.
 using System.Linq;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;

@@ -1,5 +1,5 @@
 // Rules of TAB_GeradorRelatoriosVersoes (a version of a user-defined report) that GravarVersoes and
-// CopiarVersao run before saving one, written from those users and the map's keys.
+// CopiarVersao run before saving one.
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

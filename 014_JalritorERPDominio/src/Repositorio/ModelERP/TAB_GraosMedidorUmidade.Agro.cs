@@ -1,6 +1,6 @@
 // Members of TAB_GraosMedidorUmidade that the grain moisture meter rules
-// (RegrasDeNegocio/Graos/MedidorUmidade) read and write, written from those users; the map leaves the
-// column to EF's conventions.
+// (RegrasDeNegocio/Graos/MedidorUmidade) read and write; the map leaves the column to EF's
+// conventions.
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

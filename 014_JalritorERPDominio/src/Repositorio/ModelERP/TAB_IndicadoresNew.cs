@@ -1,4 +1,3 @@
-// Entity class written from its map (TAB_IndicadoresNewMap.cs) and its users.
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores;
 using System.Collections.Generic;

@@ -1,6 +1,6 @@
 // Members and rules of TAB_IndicadoresNewRepositorioMetasAgrupamentos (a grouping of a goal
-// repository) that RegrasDeNegocio/Indicadores/RepositorioMetasAgrupamentos writes and reads,
-// written from those users; the map leaves FonteDados to EF's conventions (a column of the same name).
+// repository) that RegrasDeNegocio/Indicadores/RepositorioMetasAgrupamentos writes and reads; the map
+// leaves FonteDados to EF's conventions (a column of the same name).
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores;

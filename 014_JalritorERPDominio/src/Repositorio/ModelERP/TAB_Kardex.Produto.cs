@@ -1,5 +1,5 @@
-// Members of the stock ledger (Kardex) that the stock rules write and read, written from those users
-// (Produto/Estoque.cs, Produto/Estoque/EstoqueKarkex.cs); the map leaves them to EF's conventions.
+// Members of the stock ledger (Kardex) that the stock rules write and read; the map leaves them to
+// EF's conventions.
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

@@ -1,4 +1,3 @@
-// Entity class written from its map (TAB_LocalArmazenamentoMap.cs) and its users.
 using System;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;

@@ -1,5 +1,5 @@
-// Members of TAB_Notas that the mobile API's invoices and the PDV (Calterio) API's fiscal files
-// read, written from those users; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_Notas that the mobile API's invoices and the PDV (Calterio) API's fiscal files read;
+// the map leaves them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_Notas

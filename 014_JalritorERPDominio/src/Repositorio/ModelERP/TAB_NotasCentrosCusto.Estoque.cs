@@ -1,6 +1,5 @@
 // Members of TAB_NotasCentrosCusto that the stock movements report (Relatorios/Estoques/Movimentacoes) reads and
-// filters by, written from its view models and filters; the map leaves them to EF's conventions (a
-// column of the same name).
+// filters by; the map leaves them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_NotasCentrosCusto

@@ -1,5 +1,5 @@
-// Members of TAB_OrdensServicosNewStatus that the stock rules (available stock, stock reports) read, written from their SQL and
-// users; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_OrdensServicosNewStatus that the stock rules (available stock, stock reports) read; the map leaves them to
+// EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_OrdensServicosNewStatus

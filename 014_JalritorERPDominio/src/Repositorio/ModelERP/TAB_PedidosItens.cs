@@ -1,4 +1,3 @@
-// Entity class written from its map (6_52d94d32e27b106f20a68d5bf2742224226d2277f06eb394bafdd9b478c764f7.TAB_PedidosItensMap.cs) and its users.
 using System;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;

@@ -1,5 +1,5 @@
-// Members of TAB_PreVenda that the PDV (Calterio) API's auxiliary sale documents (DAV-OR) and the automatic cancelling of pre-sales read, written from those users;
-// the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_PreVenda that the PDV (Calterio) API's auxiliary sale documents (DAV-OR) and the automatic cancelling of pre-sales read; the map leaves them to
+// EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,4 +1,3 @@
-// Entity class written from its map (6_952f4f1bcc28179a38be96aa0fd61cc0dc35cdc49e7dbf517414c7badcff2d36.TAB_PreVendaMap.cs) and its users.
 using System;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;

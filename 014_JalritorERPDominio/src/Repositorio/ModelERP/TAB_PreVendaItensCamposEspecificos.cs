@@ -1,4 +1,3 @@
-// Entity class written from its map (6_df33c51b128b6ccdbcac881e43b9a078ccefc54530baf7aeaa8c0b9026e6a1f1.TAB_PreVendaItensCamposEspecificosMap.cs) and its users.
 using System;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;

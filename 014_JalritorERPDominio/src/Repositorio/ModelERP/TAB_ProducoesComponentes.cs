@@ -1,4 +1,3 @@
-// Entity class written from its map (6_f506e5631b067701699c9b4837e5d81cff9e38ac7783ab1152d7b84cbcf3ecaa.TAB_ProducoesComponentesMap.cs) and its users.
 using System;
 using System.Collections.Generic;
 using System.Data.Entity.Spatial;

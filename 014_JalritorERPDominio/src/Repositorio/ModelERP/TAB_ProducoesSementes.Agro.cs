@@ -1,5 +1,5 @@
-// Members of TAB_ProducoesSementes that the seed production report (Relatorios/ProducoesSementes) reads and filters by,
-// written from its users; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_ProducoesSementes that the seed production report (Relatorios/ProducoesSementes) reads and filters by;
+// the map leaves them to EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

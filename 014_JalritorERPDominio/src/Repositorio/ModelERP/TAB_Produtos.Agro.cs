@@ -1,6 +1,5 @@
 // Members of TAB_Produtos that the prescription portal import (RegrasDeNegocio/IntegracaoAgrotoxicosPortal)
-// writes for a pesticide product, written from those users; the map leaves the columns to EF's
-// conventions.
+// writes for a pesticide product; the map leaves the columns to EF's conventions.
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_Produtos

@@ -1,5 +1,5 @@
-// Members of TAB_Produtos that the product importer (RegrasDeNegocio/ImportadorDados/Produtos) writes,
-// written from that user; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_Produtos that the product importer (RegrasDeNegocio/ImportadorDados/Produtos) writes;
+// the map leaves them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_Produtos

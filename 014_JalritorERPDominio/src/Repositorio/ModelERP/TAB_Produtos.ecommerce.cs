@@ -1,5 +1,5 @@
-// A member of TAB_Produtos that the customer portal's product queries read, written from those users;
-// the map leaves it to EF's conventions (a column of the same name).
+// A member of TAB_Produtos that the customer portal's product queries read; the map leaves it to EF's
+// conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_Produtos

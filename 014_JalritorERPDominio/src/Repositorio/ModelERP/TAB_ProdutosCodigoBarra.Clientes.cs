@@ -1,5 +1,5 @@
-// Members of TAB_ProdutosCodigoBarra that the product importer (RegrasDeNegocio/ImportadorDados/Produtos) reads and writes,
-// written from that user; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_ProdutosCodigoBarra that the product importer (RegrasDeNegocio/ImportadorDados/Produtos) reads and writes;
+// the map leaves them to EF's conventions (a column of the same name).
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

@@ -1,5 +1,5 @@
-// Members of TAB_ProdutosCodigoBarra that the mobile API's barcodes read, written from that user and
-// 001's scripts (Tipo tinyint); the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_ProdutosCodigoBarra that the mobile API's barcodes read; the map leaves them to
+// EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,6 +1,6 @@
-// Members of TAB_ProdutosECommerce that the store integrations read (the store-specific fields of a
-// product's link: its categories there, ad type, category attributes and ad status), written from those users with
-// the types of 018's store product; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_ProdutosECommerce that the store integrations read (the store-specific fields of a product's
+// link: its categories there, ad type, category attributes and ad status); the map leaves them to EF's conventions
+// (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public partial class TAB_ProdutosECommerce

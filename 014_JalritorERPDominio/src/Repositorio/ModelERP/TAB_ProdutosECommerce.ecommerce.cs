@@ -1,6 +1,5 @@
 // Members of TAB_ProdutosECommerce (a product's link to a store) that the store integrations read and
-// write, written from those users (the product association, integration and listing); the map leaves
-// them to EF's conventions (a column of the same name).
+// write; the map leaves them to EF's conventions (a column of the same name).
 using System;
 using Jalritor.Util;
 

@@ -1,6 +1,5 @@
 // Members of TAB_ProdutosECommerceVariantes (a product variant's link to a store) that the store
-// integrations read and write, written from those users and the variant's view model
-// (MV_ProdutosECommerceVariantes); the map leaves them to EF's conventions (a column of the same name).
+// integrations read and write; the map leaves them to EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,6 +1,5 @@
 // Members of TAB_ProdutosEcommerceImagens (an image's link to a store) that the product integration
-// reads and writes, written from that user and its view model (MV_ProdutosECommerceImagens); the map
-// leaves them to EF's conventions (a column of the same name).
+// reads and writes; the map leaves them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_ProdutosEcommerceImagens

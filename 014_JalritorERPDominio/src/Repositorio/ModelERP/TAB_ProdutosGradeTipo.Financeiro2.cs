@@ -1,6 +1,6 @@
 // Members of TAB_ProdutosGradeTipo that the product grids import writes (whether the row and the
-// column of a size are active), written from that user; the map leaves them to EF's conventions.
-// Validar with no arguments runs the inclusion rules of the base class.
+// column of a size are active); the map leaves them to EF's conventions. Validar with no arguments
+// runs the inclusion rules of the base class.
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,5 +1,5 @@
 // Members of TAB_ProdutosGrupos that the product importer (RegrasDeNegocio/ImportadorDados/Produtos)
-// calls, written from that user.
+// calls.
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

@@ -1,5 +1,5 @@
 // Members of TAB_ProdutosGrupos that the store's categories read when they follow the product groups
-// (RegrasDeNegocio/ECommerce/Categorias), written from those users; the map leaves them to EF's conventions.
+// (RegrasDeNegocio/ECommerce/Categorias); the map leaves them to EF's conventions.
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_ProdutosGrupos

@@ -1,5 +1,5 @@
 // Members of TAB_ProdutosICMS that the product importer (RegrasDeNegocio/ImportadorDados/Produtos) and the PAF files API
-// read and write, written from those users; the map leaves them to EF's conventions (a column of the same name).
+// read and write; the map leaves them to EF's conventions (a column of the same name).
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

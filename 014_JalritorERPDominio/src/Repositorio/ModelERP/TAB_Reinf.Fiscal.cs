@@ -1,6 +1,6 @@
 // Columns of TAB_Reinf that the REINF rules (GravarReinf, ConsultarReinf, Reinf) and the Funrural/Senar
-// report read and write, written from those users; the map leaves them to EF's conventions (a column of
-// the same name). Validar runs the rules' validation of the base class.
+// report read and write; the map leaves them to EF's conventions (a column of the same name). Validar
+// runs the rules' validation of the base class.
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

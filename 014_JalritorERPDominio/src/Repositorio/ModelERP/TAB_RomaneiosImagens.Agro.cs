@@ -1,7 +1,7 @@
 // Members of TAB_RomaneiosImagens that the ticket image rules (RegrasDeNegocio/Graos/Romaneio/Imagens)
-// read and write, written from those users; the map leaves the columns to EF's conventions. An image
-// waiting for its ticket keeps its bytes, user and temporary date here; once the ticket exists it is
-// written to the ticket's folder under NomeArquivo.
+// read and write; the map leaves the columns to EF's conventions. An image waiting for its ticket
+// keeps its bytes, user and temporary date here; once the ticket exists it is written to the ticket's
+// folder under NomeArquivo.
 using System;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;

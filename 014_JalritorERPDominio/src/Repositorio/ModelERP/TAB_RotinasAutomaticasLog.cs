@@ -1,4 +1,3 @@
-// Entity class written from its map (TAB_RotinasAutomaticasLogMap.cs) and its users.
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

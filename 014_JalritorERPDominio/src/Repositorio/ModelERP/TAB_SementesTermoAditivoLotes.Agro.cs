@@ -1,6 +1,6 @@
 // Members of TAB_SementesTermoAditivoLotes that the seed additive term rules
-// (RegrasDeNegocio/Sementes/TermoAditivo) read and write, written from those users; the map leaves the
-// columns to EF's conventions.
+// (RegrasDeNegocio/Sementes/TermoAditivo) read and write; the map leaves the columns to EF's
+// conventions.
 using System;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;

@@ -1,6 +1,6 @@
 // Members of TAB_SementesTermosConformidade that the seed conformity term rules
-// (RegrasDeNegocio/Sementes/TermosDeConformidade) read and write, written from those users; the map
-// leaves the columns to EF's conventions.
+// (RegrasDeNegocio/Sementes/TermosDeConformidade) read and write; the map leaves the columns to
+// EF's conventions.
 using System;
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;

@@ -1,6 +1,5 @@
 // Members of TAB_SementesTermosConformidadeLotes that the seed conformity term rules
-// (RegrasDeNegocio/Sementes) read and write, written from those users; the map leaves the column to
-// EF's conventions.
+// (RegrasDeNegocio/Sementes) read and write; the map leaves the column to EF's conventions.
 using Evvavex.Util;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

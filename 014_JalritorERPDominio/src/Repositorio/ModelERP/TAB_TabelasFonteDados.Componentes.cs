@@ -1,5 +1,5 @@
-// Members of TAB_TabelasFonteDados that the combo box fillers (RegrasDeNegocio/Componentes) read, written from those
-// users; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_TabelasFonteDados that the combo box fillers (RegrasDeNegocio/Componentes) read; the map leaves
+// them to EF's conventions (a column of the same name).
 using System;
 using Jalritor.Util.UI;
 

@@ -1,6 +1,6 @@
-// Members of TAB_Tarefas that the task rules (RegrasDeNegocio/Tarefas) read, written from those
-// users; the map leaves the column to EF's conventions. StatusTarefa is the status a task is
-// confirmed, rescheduled or cancelled with (no value: none of these yet).
+// Members of TAB_Tarefas that the task rules (RegrasDeNegocio/Tarefas) read; the map leaves the
+// column to EF's conventions. StatusTarefa is the status a task is confirmed, rescheduled or
+// cancelled with (no value: none of these yet).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     public partial class TAB_Tarefas

@@ -1,6 +1,6 @@
 // Members of TAB_Tarefas that the task rules (GravarTarefas) and the Azure DevOps task webhook
-// write and read, written from those users; the map leaves the columns to EF's conventions. The
-// task validates itself before it is saved.
+// write and read; the map leaves the columns to EF's conventions. The task validates itself before
+// it is saved.
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;

@@ -1,6 +1,6 @@
 // Members of TAB_TarefasTempos that the task rules (GravarTarefas, GravarTarefasTempos) read and
-// write, written from those users: one time entry of a task, from start date/time to end date/time
-// (times as "HH:mm" text), and its length in minutes; the map leaves the columns to EF's conventions.
+// write: one time entry of a task, from start date/time to end date/time (times as "HH:mm" text), and
+// its length in minutes; the map leaves the columns to EF's conventions.
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,5 +1,5 @@
-// Members of TAB_Telefones that the APIs' customer phones (the table a phone belongs to, by name) read, written from those users;
-// the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_Telefones that the APIs' customer phones (the table a phone belongs to, by name) read; the map leaves them to
+// EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

@@ -1,5 +1,5 @@
 // Members of TAB_Telefones that the SMS sending to a client's phones reads (whether the phone takes SMS and for which
-// purpose: general, sales or invoices), written from that user; the map leaves them to EF's conventions.
+// purpose: general, sales or invoices); the map leaves them to EF's conventions.
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public partial class TAB_Telefones

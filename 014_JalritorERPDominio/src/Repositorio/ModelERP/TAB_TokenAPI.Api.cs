@@ -1,6 +1,5 @@
 // Members of TAB_TokenAPI that the Web API reads and writes (the token issue and check, the mobile
-// sign-in), written from those users; the map leaves the columns to EF's conventions (a column of
-// the same name).
+// sign-in); the map leaves the columns to EF's conventions (a column of the same name).
 using Jalritor.ERP.Dominio.ApiControllers;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Evvavex.Util;

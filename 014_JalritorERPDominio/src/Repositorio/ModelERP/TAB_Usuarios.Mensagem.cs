@@ -1,5 +1,5 @@
-// Members of TAB_Usuarios that the Azure DevOps integration (the user's personal access token) and
-// the internal messages (the user's e-mail) read, written from those users; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_Usuarios that the Azure DevOps integration (the user's personal access token) and the internal messages (the user's e-mail)
+// read; the map leaves them to EF's conventions (a column of the same name).
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
 	public partial class TAB_Usuarios

@@ -1,5 +1,5 @@
-// Members of TAB_UsuariosRastreamento that the mobile API's user tracking reads and writes,
-// written from those users; the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_UsuariosRastreamento that the mobile API's user tracking reads and writes; the map
+// leaves them to EF's conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP

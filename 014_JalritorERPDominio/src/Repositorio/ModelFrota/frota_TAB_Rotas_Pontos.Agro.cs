@@ -1,5 +1,5 @@
 // Members of frota_TAB_Rotas_Pontos that the route stop rules (RegrasDeNegocio/Frota/Rotas/Pontos)
-// read and write, written from those users; the map leaves the columns to EF's conventions.
+// read and write; the map leaves the columns to EF's conventions.
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;
 using Evvavex.Util;

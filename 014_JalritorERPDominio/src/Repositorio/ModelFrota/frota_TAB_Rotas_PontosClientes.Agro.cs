@@ -1,6 +1,6 @@
 // Members of frota_TAB_Rotas_PontosClientes that the route stop customer rules
-// (RegrasDeNegocio/Frota/Rotas/Pontos/Clientes) read and write, written from those users; the map
-// leaves the column to EF's conventions.
+// (RegrasDeNegocio/Frota/Rotas/Pontos/Clientes) read and write; the map leaves the column to EF's
+// conventions.
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
 using Jalritor.Util;
 using Evvavex.Util;

@@ -1,5 +1,5 @@
-// The date a customer informed its stock, written from its users: the sell-out stock API records it
-// and the sell-out view reads it as the informed stock's date.
+// The date a customer informed its stock: the sell-out stock API records it and the sell-out view
+// reads it as the informed stock's date.
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelSellOut

@@ -1,5 +1,5 @@
-// Written from its caller (the sell-out stock API): one customer's product with its purchases,
-// returns, open balances, sales and the stock it last informed.
+// One customer's product with its purchases, returns, open balances, sales and the stock it last
+// informed.
 using System;
 
 namespace Jalritor.ERP.Dominio.ApiControllers.SellOut.Entidades

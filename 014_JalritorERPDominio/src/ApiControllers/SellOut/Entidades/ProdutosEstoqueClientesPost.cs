@@ -1,4 +1,4 @@
-// Written from its caller (the sell-out stock API): the stock a customer informs of a product.
+// The stock a customer informs of a product.
 namespace Jalritor.ERP.Dominio.ApiControllers.SellOut.Entidades
 {
     public class ProdutosEstoqueClientesPost

@@ -1,5 +1,5 @@
-// Written from its caller (the Azure DevOps work item webhook, AtividadesAzureDevopsController): an
-// interaction on CRM activities, which moves them to a status and a responsible user and logs it.
+// An interaction on CRM activities, which moves them to a status and a responsible user and logs
+// it.
 using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;

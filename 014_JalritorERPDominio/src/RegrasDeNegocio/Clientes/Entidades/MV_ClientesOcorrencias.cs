@@ -1,5 +1,4 @@
-// Written from its caller (the automatic message routine): a customer occurrence as the rules
-// record it.
+// A customer occurrence as the rules record it.
 using System;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 

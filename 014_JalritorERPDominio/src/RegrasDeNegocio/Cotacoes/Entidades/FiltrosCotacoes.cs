@@ -1,4 +1,4 @@
-// The filter of the currency quotes (ConsultarCotacoes), written from its users.
+// The filter of the currency quotes (ConsultarCotacoes).
 using System;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Cotacoes

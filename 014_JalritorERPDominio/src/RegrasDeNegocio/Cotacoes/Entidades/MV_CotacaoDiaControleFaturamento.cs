@@ -1,5 +1,4 @@
-// The day's quote and maximum bonus of a grain billing (ConsultarCotacoes.RetornaCotacaoDiaControleFaturamento),
-// written from its users.
+// The day's quote and maximum bonus of a grain billing (ConsultarCotacoes.RetornaCotacaoDiaControleFaturamento).
 using System;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Cotacoes

@@ -1,4 +1,4 @@
-// A currency quote as the quotes screen lists it (ConsultarCotacoes), written from its users.
+// A currency quote as the quotes screen lists it (ConsultarCotacoes).
 using System;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Cotacoes

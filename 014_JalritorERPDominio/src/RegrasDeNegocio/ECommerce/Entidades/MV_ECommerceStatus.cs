@@ -1,8 +1,7 @@
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.Entidades
 {
     /// <summary>
-    /// One system status of the store's orders (written from MV_ECommerce's list and the columns
-    /// of TAB_ECommerceStatus it stands for): the order status or the pre-sale status.
+    /// One system status of the store's orders: the order status or the pre-sale status.
     /// </summary>
     public class MV_ECommerceStatus
     {

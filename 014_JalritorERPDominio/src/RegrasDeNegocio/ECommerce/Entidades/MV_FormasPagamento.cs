@@ -1,8 +1,7 @@
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.Entidades
 {
     /// <summary>
-    /// One payment method of the store (written from MV_ECommerce's list and the columns of
-    /// TAB_EcommerceFormasPagamento it stands for): the bank and card brand it is received with.
+    /// One payment method of the store: the bank and card brand it is received with.
     /// </summary>
     public class MV_FormasPagamento
     {

@@ -1,6 +1,4 @@
-// The invoice lookup MensagemNota's Enviar calls (absent from the first commit), written from it and the
-// invoice tags ([emp_Descricao], [nt_Numero], [cli_Descricao], [nat_Descricao], [nt_DataHoraEmissao],
-// [nt_QuantidadeTotal], [nt_ValorTotal], [nt_Placa], [nt_ChaveNFe]).
+// The invoice lookup MensagemNota's Enviar calls.
 using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas

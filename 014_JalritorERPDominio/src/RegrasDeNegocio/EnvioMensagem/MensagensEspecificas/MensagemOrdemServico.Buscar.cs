@@ -1,6 +1,4 @@
-// The service-order lookup MensagemOrdemServico's Enviar calls (absent from the first commit), written from
-// it and the service-order tags ([os_Empresa], [os_Numero], [os_NumeroControle], [os_cli_Descricao],
-// [os_DataAbertura], [os_DataPrevisao], [os_fn_Descricao], [os_ValorTotal], [os_Veiculo], [os_Objeto]).
+// The service-order lookup MensagemOrdemServico's Enviar calls.
 using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas

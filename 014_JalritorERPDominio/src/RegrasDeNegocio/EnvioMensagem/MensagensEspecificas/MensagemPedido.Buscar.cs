@@ -1,6 +1,4 @@
-// The order lookup MensagemPedido's Enviar and RetornaParametrosEnvioMensagem call (absent from the first
-// commit), written from them and the order tags ([ped_Empresa], [ped_Numero], [ped_NumeroOrigem],
-// [ped_cli_Descricao], [ped_cli_NomeFantasia], [ped_Data], [ped_DataEntrega], [ped_fn_Descricao], [ped_ValorTotal]).
+// The order lookup MensagemPedido's Enviar and RetornaParametrosEnvioMensagem call.
 using System;
 using System.Linq;
 

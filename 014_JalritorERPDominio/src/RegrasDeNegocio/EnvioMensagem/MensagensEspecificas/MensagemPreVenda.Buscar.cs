@@ -1,7 +1,4 @@
-// The pre-sale lookup MensagemPreVenda's Enviar and RetornaParametrosEnvioMensagem call (absent from the
-// first commit), written from them and the pre-sale tags ([pv_Empresa], [pv_Numero], [pv_NumeroOrigem],
-// [pv_cli_Descricao], [pv_cli_ConsumidorFinal], [pv_cli_NomeFantasia], [pv_Data], [pv_fn_Descricao],
-// [pv_ValorTotal]).
+// The pre-sale lookup MensagemPreVenda's Enviar and RetornaParametrosEnvioMensagem call.
 using System;
 using System.Linq;
 

@@ -1,7 +1,4 @@
-// The weighing ticket lookup MensagemRomaneio's Enviar calls (absent from the first commit), written from it
-// and the ticket tags ([rom_Tipo], [emp_Descricao], [rom_Numero], [rom_Safra], [rom_DataHoraEntrada],
-// [rom_DataHoraSaida], [rom_Placa], [rom_PlacaAdicional1/2], [cli_Descricao], [rom_NFP], [prod_Descricao],
-// [rom_PercentualUmidade], [rom_UmidadeKG], [rom_PercentualImpureza], [rom_ImpurezaKG], the four weights).
+// The weighing ticket lookup MensagemRomaneio's Enviar calls.
 using System;
 using System.Linq;
 

@@ -1,5 +1,4 @@
-// The visit lookup MensagemVisita's Enviar calls (absent from the first commit), written from it and the
-// visit tags ([vs_cli_Descricao], [vs_DataAgendamento], [vs_DataVisita], [os_fn_Descricao], [vs_Objetivo]).
+// The visit lookup MensagemVisita's Enviar calls.
 using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecificas

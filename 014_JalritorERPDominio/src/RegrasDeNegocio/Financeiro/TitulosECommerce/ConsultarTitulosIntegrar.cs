@@ -1,5 +1,5 @@
-// Written from its caller (the bills' store integration, IntegrarTitulos): the chosen bills as the store
-// receives them, with their link to the store and the customer's code there when they have one.
+// The chosen bills as the store receives them, with their link to the store and the customer's code
+// there when they have one.
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Titulos.Entidades;

@@ -1,5 +1,4 @@
-// Written from its caller (the bills' store integration, IntegrarTitulos): a bill's link to a store saved
-// with the code the store gave it, beside ExcluirTitulo that removes it.
+// A bill's link to a store saved with the code the store gave it, beside ExcluirTitulo that removes it.
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Titulos.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

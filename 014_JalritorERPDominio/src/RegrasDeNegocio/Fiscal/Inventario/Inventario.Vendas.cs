@@ -1,6 +1,5 @@
 // The products left out of the motive-02 inventory, which SQLInventarioEFD reads through
-// BuscaProdutosVendasDentroEstadoICMSTributado; written from that caller and its comment (products the
-// company sells inside its state with the ICMS debited take no credit on the stock).
+// BuscaProdutosVendasDentroEstadoICMSTributado.
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -1,6 +1,6 @@
 // The notes the REINF events read that the other parts of Reinf call for: the services the contributor
 // provided (R-2020), its notes with their withholdings (the selection grid), and the cash entries that
-// paid notes (R-4010/R-4020, filtered by MontaFiltrosNotasBancosCaixa). Written from those callers.
+// paid notes (R-4010/R-4020, filtered by MontaFiltrosNotasBancosCaixa).
 using System.Collections.Generic;
 using System.Linq;
 using LinqKit;

@@ -1,7 +1,7 @@
-// The product queries of ConsultaProdutos, written from their callers in ConsultaProdutos.cs: the
-// products with their link to the store, whole (without grade) or one row per grade variant (with
-// grade, the variants linked to the store or those not linked yet), with or without their available
-// stock in the store's companies; and the origin's own filter.
+// The product queries of ConsultaProdutos: the products with their link to the store, whole
+// (without grade) or one row per grade variant (with grade, the variants linked to the store or
+// those not linked yet), with or without their available stock in the store's companies; and the
+// origin's own filter.
 using System;
 using System.Linq;
 using System.Linq.Expressions;

@@ -1,6 +1,5 @@
-// Written from its caller (the product integration of the stores): a product's images with their link
-// to the store's product, and the linked images the product no longer has (to be removed from the
-// store).
+// A product's images with their link to the store's product, and the linked images the product no
+// longer has (to be removed from the store).
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;

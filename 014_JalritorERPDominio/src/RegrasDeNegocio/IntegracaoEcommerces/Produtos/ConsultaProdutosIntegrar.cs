@@ -1,6 +1,6 @@
-// Written from its callers (the product and ad integrations of the stores): the selected products as
-// the store receives them, with their link to the store, the store's prices and the stock of the
-// store's companies; and the completion of a selection with the variants already on the store.
+// The selected products as the store receives them, with their link to the store, the store's prices
+// and the stock of the store's companies; and the completion of a selection with the variants
+// already on the store.
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades;

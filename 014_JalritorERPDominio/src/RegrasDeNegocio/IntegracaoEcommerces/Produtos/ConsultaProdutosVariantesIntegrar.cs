@@ -1,7 +1,7 @@
-// Written from its caller (the product integration of the stores): the variants of the selected
-// products as the store receives them: a grade product's grade types (those the selection names, or
-// all of its grade when it names none), a product without grade as one variant (grade type 0), each
-// with its link to the store and the stock of the store's companies.
+// The variants of the selected products as the store receives them: a grade product's grade types
+// (those the selection names, or all of its grade when it names none), a product without grade as
+// one variant (grade type 0), each with its link to the store and the stock of the store's
+// companies.
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce;

@@ -1,6 +1,5 @@
-// Written from its callers (the product integration of the stores, when the store no longer knows a
-// product, a variant or an image): undoes what AssociarProdutos and the integration recorded, a
-// variant's link, an image's link, or the product's link with everything hanging from it.
+// Undoes what AssociarProdutos and the integration recorded, a variant's link, an image's link, or
+// the product's link with everything hanging from it.
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
 

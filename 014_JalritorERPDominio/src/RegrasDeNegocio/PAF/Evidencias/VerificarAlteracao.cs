@@ -1,5 +1,4 @@
-// Written from its caller (the PAF files API for the PDV, ArquivosPAFCalterioController): the check
-// side of the PAF-ECF change control whose signing side is Repositorio.IndicarAlteracao.
+// The check side of the PAF-ECF change control whose signing side is Repositorio.IndicarAlteracao.
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
 

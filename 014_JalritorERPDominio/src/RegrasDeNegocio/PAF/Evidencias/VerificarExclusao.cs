@@ -1,5 +1,4 @@
-// Written from its caller (the PAF files API for the PDV, ArquivosPAFCalterioController): finds
-// records removed outside the program, the deletion side of the PAF-ECF change control.
+// Finds records removed outside the program, the deletion side of the PAF-ECF change control.
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;

@@ -1,5 +1,4 @@
-// Written from its caller (the automatic cancellation routine): the pre-sale change CancelarPreVenda
-// applies.
+// The pre-sale change CancelarPreVenda applies.
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.PreVenda.Entidades
 {
     public class MV_PreVenda

@@ -1,6 +1,6 @@
 // The forms of the stock adjustment the data importers (ImportadorDados: stock and costs, grids,
-// products) call, written from those callers: the adjustment with the choice to save, and the details
-// (manufacture and expiry) of a product's lot.
+// products) call: the adjustment with the choice to save, and the details (manufacture and expiry) of
+// a product's lot.
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
 {
     using System;

@@ -1,4 +1,4 @@
-// The lots the automatic lot insertion takes from, written from its caller (RetornaLotesProduto).
+// The lots the automatic lot insertion takes from.
 using System;
 using System.Collections.Generic;
 using System.Linq;

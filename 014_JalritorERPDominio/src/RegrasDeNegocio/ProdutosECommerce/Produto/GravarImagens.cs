@@ -1,5 +1,4 @@
-// Written from its caller (the product integration of the stores), like GravarVariantes: records an
-// image's link to a store's product with the image's code there.
+// Records an image's link to a store's product with the image's code there.
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.Produto.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

@@ -1,5 +1,4 @@
-// Written from its callers (the product's ad status change, association and integration of the stores):
-// the local ad status of a product's link to a store, like the ads' own AlterarStatusAnuncioIntegracao,
+// The local ad status of a product's link to a store, like the ads' own AlterarStatusAnuncioIntegracao,
 // and the link itself.
 using System.Data.Entity;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.Produto.Entidades;

@@ -1,5 +1,4 @@
-// Written from its caller (the product link edit of the store integrations), like the catalogs' and
-// ads' own Pesquisar: a product's link to a store by its code.
+// A product's link to a store by its code.
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;

@@ -1,5 +1,4 @@
-// Written from its callers (the product association and integration of the stores), like the ad
-// variants' GravarAnuncioVariantes: records a product variant's link to a store.
+// Records a product variant's link to a store.
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.ProdutoVariante.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;

@@ -1,4 +1,4 @@
-// Written from its caller (the sell-out stock API): records the stock a customer informs of a product.
+// Records the stock a customer informs of a product.
 using Jalritor.ERP.Dominio.RegrasDeNegocio.SellOut.ProdutosEstoqueClientes.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelSellOut;

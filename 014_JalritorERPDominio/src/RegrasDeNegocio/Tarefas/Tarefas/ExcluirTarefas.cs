@@ -1,4 +1,4 @@
-// Written from its callers (the Azure DevOps task webhook): deletes tasks with what hangs on them.
+// Deletes tasks with what hangs on them.
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;

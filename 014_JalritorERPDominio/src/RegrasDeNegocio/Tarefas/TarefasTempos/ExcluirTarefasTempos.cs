@@ -1,4 +1,4 @@
-// Written from its caller (GravarTarefas, the Azure DevOps time sync): removes a task's time entry.
+// Removes a task's time entry.
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.UI.Mensagens.Exception;
 

@@ -1,4 +1,4 @@
-// Written from its caller (GravarTarefas, the Azure DevOps time sync): records a task's time entry.
+// Records a task's time entry.
 using System;
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;

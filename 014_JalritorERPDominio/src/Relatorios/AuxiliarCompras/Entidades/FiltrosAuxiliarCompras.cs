@@ -1,5 +1,4 @@
-// The purchase assistant's filter, rows and session state, written from its grid helper
-// (Componentes) and loader (AuxiliarCompras).
+// The purchase assistant's filter, rows and session state.
 using System.Collections.Generic;
 
 namespace Jalritor.ERP.Dominio.Relatorios.AuxiliarCompras.Entidades

@@ -1,5 +1,5 @@
 // The periods of the purchase assistant (AuxiliarCompras): the periods the filter asks for, the months
-// they cover and the quantities grouped by month, written from their users.
+// they cover and the quantities grouped by month.
 using System;
 
 namespace Jalritor.ERP.Dominio.Relatorios.AuxiliarCompras.Entidades

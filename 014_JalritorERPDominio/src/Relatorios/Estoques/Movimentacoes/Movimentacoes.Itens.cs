@@ -1,6 +1,6 @@
-// The loaders of the stock movements report, written from the pieces that read their lists: the invoice
-// items of the filter (one row per item, with its invoice, client, nature of operation, salesperson
-// and product), the items' lots and grid cells, the invoices' payment forms and their cost centres.
+// The loaders of the stock movements report: the invoice items of the filter (one row per item, with
+// its invoice, client, nature of operation, salesperson and product), the items' lots and grid cells,
+// the invoices' payment forms and their cost centres.
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -1,5 +1,4 @@
-// The filter of the outgoing-notes report for Mato Grosso do Sul, written from RelatorioFiscalSaidasMS,
-// which reads each member.
+// The filter of the outgoing-notes report for Mato Grosso do Sul.
 using System;
 using Jalritor.Util;
 

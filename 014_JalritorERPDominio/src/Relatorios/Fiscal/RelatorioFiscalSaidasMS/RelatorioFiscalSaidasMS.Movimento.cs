@@ -1,7 +1,6 @@
-// The loaders of the outgoing-notes report for Mato Grosso do Sul that CarregarDados calls, written from
-// its view models, the nature-of-operation flag ListarRelatorioFiscalSaidasMS and the chart-of-accounts
-// flag IncluirCalculoPDAGROMS. An item's base type follows its ICMS tax situation (CST 00 full base,
-// CST 20 reduced base, any other without ICMS); a note whose nature has the NF-e purpose 4 is a return.
+// The loaders of the outgoing-notes report for Mato Grosso do Sul that CarregarDados calls. An item's
+// base type follows its ICMS tax situation (CST 00 full base, CST 20 reduced base, any other without
+// ICMS); a note whose nature has the NF-e purpose 4 is a return.
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFiscalSaidasMS.ModelView;

@@ -1,5 +1,4 @@
-// The notes the royalties report lists, which GerarRelatorio reads through CarregarDadosRelatorio;
-// written from the report's filter and view model.
+// The notes the royalties report lists, which GerarRelatorio reads through CarregarDadosRelatorio.
 using System.Linq;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.Royalties.ModelView;
 

@@ -1,6 +1,5 @@
-// The filters of the customers' stock follow-up report (sell-out), written from their users: the
-// report, its view query and the customer portal's stock API, which sets only some of them, so
-// the lists start empty.
+// The filters of the customers' stock follow-up report (sell-out): the report, its view query and
+// the customer portal's stock API, which sets only some of them, so the lists start empty.
 using Jalritor.Util;
 using System;
 using System.Collections.Generic;

@@ -1,6 +1,5 @@
-// Rows of the customers' stock follow-up report, written from the report's queries: one per
-// product and customer (its sellers listed), one per product, customer and seller, and the
-// sales the queries sum.
+// Rows of the customers' stock follow-up report: one per product and customer (its sellers listed),
+// one per product, customer and seller, and the sales the queries sum.
 using System;
 using System.Collections.Generic;
 

@@ -5,8 +5,8 @@ namespace Jalritor.Integracoes.Sigep.Impressao.Etiqueta
 {
     /// <summary>
     /// The label's report definition and the forwarding symbols of SEDEX, PAC and SEDEX Hoje,
-    /// built into the assembly. The original layout and symbols are not in the tree: these are a
-    /// plain definition (one text box per field) and plain framed squares.
+    /// built into the assembly: a plain definition (one text box per field) and plain framed
+    /// squares.
     /// </summary>
     internal static class Rec_Etiqueta
     {

@@ -4,8 +4,7 @@ namespace Jalritor.Integracoes.Sigep.Impressao.PreListagemPostagem
 {
     /// <summary>
     /// The posting list's report definitions (the list and its parcels), built into the assembly.
-    /// The original layouts are not in the tree: these are plain definitions, one text box per
-    /// field.
+    /// They are plain definitions, one text box per field.
     /// </summary>
     internal static class Rec_PreListagemPostagem
     {

@@ -3,8 +3,8 @@ using System.Collections.Generic;
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Culturas.Culturas.Entidades
 {
     /// <summary>
-    /// Crop record as the rules receive it (written from the prescription portal import): its type,
-    /// seed species, portal code and, for a new crop, the state integration codes saved with it.
+    /// Crop record as the rules receive it: its type, seed species, portal code and, for a new
+    /// crop, the state integration codes saved with it.
     /// </summary>
     public class Culturas
     {

@@ -1,8 +1,8 @@
-// The five sources of record 1601 (receipts through an electronic payment instrument) that Gerar unites:
-// written from Gerar, the movement row and the model. A receipt by card names its payment institution
-// through the card brand's client (TAB_BandeirasCartao.CodClientes); the model keeps no transaction
-// intermediary on these documents, so that code stays empty. Each source gives one row per document and
-// payment institution, so the set union in Gerar never merges two documents' amounts.
+// The five sources of record 1601 (receipts through an electronic payment instrument) that Gerar unites.
+// A receipt by card names its payment institution through the card brand's client
+// (TAB_BandeirasCartao.CodClientes); the model keeps no transaction intermediary on these documents, so
+// that code stays empty. Each source gives one row per document and payment institution, so the set
+// union in Gerar never merges two documents' amounts.
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 

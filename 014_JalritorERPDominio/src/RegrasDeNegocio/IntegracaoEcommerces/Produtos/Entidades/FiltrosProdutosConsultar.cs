@@ -1,5 +1,5 @@
-// Written from its user (ConsultaProdutos): the filters of the listing of the products to integrate
-// with a store, from the ERP's screen or from the PDV sync.
+// The filters of the listing of the products to integrate with a store, from the ERP's screen or
+// from the PDV sync.
 using System.Collections.Generic;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades

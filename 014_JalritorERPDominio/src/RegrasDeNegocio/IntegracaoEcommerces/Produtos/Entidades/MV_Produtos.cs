@@ -1,6 +1,5 @@
-// Written from its users (ConsultaProdutos' listing of the products to integrate with a store): one
-// product, or one grade variant of it (CodProdutosGradeTipo above 0), with its link to the store and,
-// when asked, its available stock.
+// One product, or one grade variant of it (CodProdutosGradeTipo above 0), with its link to the store
+// and, when asked, its available stock.
 using System;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades

@@ -1,5 +1,5 @@
-// Written from its caller (AssociarProdutos.Associar): a local product, or one of its grade
-// variants, to be tied to a product already on the store by the store's codes.
+// A local product, or one of its grade variants, to be tied to a product already on the store by
+// the store's codes.
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades

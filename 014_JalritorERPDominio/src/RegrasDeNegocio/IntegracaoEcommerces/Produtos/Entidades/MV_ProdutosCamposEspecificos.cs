@@ -2,8 +2,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Ent
 {
     /// <summary>
     /// The store-specific fields of a product's link to a store: its categories, ad type and the
-    /// category attributes as JSON (written from ConsultaProdutosCamposEspecificos and the
-    /// product and ad integrations that read it).
+    /// category attributes as JSON.
     /// </summary>
     public class MV_ProdutosCamposEspecificos
     {

@@ -1,7 +1,7 @@
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades
 {
     /// <summary>
-    /// A catalog entry of a product linked to a store (written from ConsultaProdutosCatalogosIntegrar).
+    /// A catalog entry of a product linked to a store.
     /// </summary>
     public class MV_ProdutosCatalogosIntegrar
     {

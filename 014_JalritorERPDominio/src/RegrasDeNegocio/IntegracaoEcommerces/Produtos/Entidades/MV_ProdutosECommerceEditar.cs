@@ -1,5 +1,5 @@
-// Written from its caller (AssociarProdutos.Editar): the fields of a product's link to a store that
-// the user edits; the warranty kinds come as the ids of their enums.
+// The fields of a product's link to a store that the user edits; the warranty kinds come as the ids
+// of their enums.
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades
 {
     public class MV_ProdutosECommerceEditar

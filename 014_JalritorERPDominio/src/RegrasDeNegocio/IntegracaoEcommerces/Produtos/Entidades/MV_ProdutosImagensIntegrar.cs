@@ -1,5 +1,5 @@
-// Written from its users (ConsultaProdutosImagens and the product integration): one image of a
-// product with its link to the store; Excluir marks a linked image the product no longer has.
+// One image of a product with its link to the store; Excluir marks a linked image the product no
+// longer has.
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades
 {
     public class MV_ProdutosImagensIntegrar

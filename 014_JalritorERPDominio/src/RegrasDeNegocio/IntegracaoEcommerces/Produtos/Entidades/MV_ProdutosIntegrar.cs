@@ -1,6 +1,4 @@
-// Written from its users (ConsultaProdutosIntegrar, which fills it, and the product and ad
-// integrations, which build the store's product from it): a product with its link to the store, its
-// prices, stock and the data the stores ask for.
+// A product with its link to the store, its prices, stock and the data the stores ask for.
 using System.Collections.Generic;
 using Jalritor.Util;
 

@@ -1,6 +1,5 @@
-// Written from its users (the variant queries of the product and ad integrations, which fill it, and
-// the integrations, which build the store's variants from it): one grade variant of a product (grade
-// type 0 for a product without grade) with its link to the store and its stock.
+// One grade variant of a product (grade type 0 for a product without grade) with its link to the
+// store and its stock.
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Produtos.Entidades
 {
     public class MV_ProdutosVarianteIntegrar

@@ -1,8 +1,8 @@
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Titulos.Entidades
 {
     /// <summary>
-    /// A bill's link to a store (written from IntegrarTitulos, which records each bill the store
-    /// returns): the link's code (0 for a new one), the store, the bill and its code at the store.
+    /// A bill's link to a store: the link's code (0 for a new one), the store, the bill and its
+    /// code at the store.
     /// </summary>
     public class MV_TitulosECommerce
     {

@@ -1,6 +1,5 @@
 // The components of a service order's product line (TAB_OrdensServicosNewProdutosComponentes), the
-// service-order side of the components screen (ConsultarProdutosComponentes), written from that caller
-// like the order items' side (Pedido.PedidosItens.PedidosItensComponentes).
+// service-order side of the components screen (ConsultarProdutosComponentes).
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosComponentes;

@@ -1,6 +1,6 @@
 // The components of an order item and of a product, as the components screen (ConsultarProdutosComponentes)
-// lists them, written from that caller: the item's components (TAB_PedidosItensComponentes) or, for a new
-// item, the product's registered components (TAB_ProdutosComponentes), each with its available stock.
+// lists them: the item's components (TAB_PedidosItensComponentes) or, for a new item, the product's
+// registered components (TAB_ProdutosComponentes), each with its available stock.
 using System.Collections.Generic;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque;

@@ -1,5 +1,5 @@
 // The stock types a nature of operation moves (TAB_NaturezaOperacao.TipoEstoque1..15: "+" adds to that
-// stock type, "-" takes from it), written from its caller, the automatic lot insertion.
+// stock type, "-" takes from it).
 using System.Linq;
 using Jalritor.ERP.Dominio.Repositorio;
 

@@ -1,5 +1,5 @@
-// Written from its callers (the product association and integration of the stores): a product's link
-// to a store as GravarProdutos records it. Editar false adds the link, true changes the link of Cod.
+// A product's link to a store as GravarProdutos records it. Editar false adds the link, true changes
+// the link of Cod.
 using System;
 using Jalritor.Util;
 

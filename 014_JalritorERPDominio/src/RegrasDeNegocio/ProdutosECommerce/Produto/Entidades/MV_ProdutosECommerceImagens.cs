@@ -1,5 +1,5 @@
-// Written from its caller (the product integration of the stores): an image's link to the store's
-// product as GravarImagens records it. Editar false adds the link, true changes the link of Cod.
+// An image's link to the store's product as GravarImagens records it. Editar false adds the link,
+// true changes the link of Cod.
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosECommerce.Produto.Entidades

@@ -1,5 +1,4 @@
-// Written from its caller (the sell-out stock API): a customer's informed stock of a product, as
-// GravarProdutosEstoqueClientes records it.
+// A customer's informed stock of a product, as GravarProdutosEstoqueClientes records it.
 using System;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 

@@ -1,4 +1,4 @@
-// Written from its caller (GravarTarefas): one time entry of a task as the task rules hand it on.
+// One time entry of a task as the task rules hand it on.
 using System;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 

@@ -1,6 +1,5 @@
 // The movements of the monthly ICMS-ST statement, which CarregarDados reads through
-// CarregarDadosMovimento; written from that caller, the view models and the ICMS-ST refund links
-// (TAB_NotasItensRessarcimentoICMSST) the sibling refund statement reads.
+// CarregarDadosMovimento.
 using System;
 using System.Linq;
 using Evvavex.Util;

@@ -1,6 +1,5 @@
 // The note items the ICMS-ST refund statement lists, which CarregarDadosMovimento reads through
-// QueryMovimentoNotasItensRessarcimento; written from that caller, the view model and the refund links
-// QueryNotasItensRessarcimento gives.
+// QueryMovimentoNotasItensRessarcimento.
 using System.Linq;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoRessarcimentoIcmsST.ModelView;
 

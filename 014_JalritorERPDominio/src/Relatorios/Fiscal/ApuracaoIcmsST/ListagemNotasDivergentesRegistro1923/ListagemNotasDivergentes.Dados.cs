@@ -1,6 +1,5 @@
 // The rows of the divergence listing (sale items of register 1923), which GerarRelatorio reads through
-// CarregarDados; written from that caller, the filter and the view models beside it and the ICMS-ST
-// refund links (TAB_NotasItensRessarcimentoICMSST) the sibling refund statement reads.
+// CarregarDados.
 using System;
 using System.Collections.Generic;
 using System.Linq;

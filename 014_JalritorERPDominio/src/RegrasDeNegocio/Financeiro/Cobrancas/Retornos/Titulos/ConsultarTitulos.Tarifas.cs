@@ -1,5 +1,4 @@
-// The bank fee panel of the collection returns (CarregarDadosTarifas), written from its caller (the
-// bank returns routine, which posts each fee it may) and the boleto panel beside it.
+// The bank fee panel of the collection returns (CarregarDadosTarifas).
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Titulos
 {
     using System;
