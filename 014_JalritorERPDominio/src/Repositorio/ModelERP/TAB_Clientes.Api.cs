@@ -1,5 +1,5 @@
-// Members of TAB_Clientes that the APIs (PDV, mobile, portal) read, written from those users;
-// the map leaves them to EF's conventions (a column of the same name).
+// Members of TAB_Clientes that the APIs (PDV, mobile, portal) read; the map leaves them to EF's
+// conventions (a column of the same name).
 using System;
 
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
@@ -27,6 +27,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string Renasem { get; set; }
         public DateTime? DataNascimento { get; set; }
         public DateTime? DataUltimaAlteracao { get; set; }
+        public DateTime? DataCadastro { get; set; }
         public int? CodBancos { get; set; }
         public int? CodCondicoes { get; set; }
         public int? CodNaturezaOperacao { get; set; }
