@@ -301,8 +301,20 @@ Partial Public Class MOD_PDV
 
     Public Function RetornaDadosNF(ByVal CodNotas As Integer) As DataSet
         If Configuracao.Rede = 0 Then Return WS.RetornaDadosNF(CodNotas)
-        Return modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_PreVenda WHERE Cod = @Cod", New SqlClient.SqlParameter("@Cod", CodNotas))
+        Return modiDB.ConsultaSQLDataSet(SqlDadosPreVenda, New SqlClient.SqlParameter("@Cod", CodNotas))
     End Function
+
+    ''' <summary>
+    ''' A sale of the local database under the names of the web service's note: its number, its
+    ''' customer, salesperson and operation nature by name, discount, surcharge, freight and note.
+    ''' </summary>
+    Private Const SqlDadosPreVenda As String = "SELECT pre.Cod, isnull(pre.NumeroCupom, '') AS NumeroNota, isnull(pre.DescontoValor, 0) AS ValorDesconto, " &
+                                               " isnull(pre.AcrescimoValor, 0) AS ValorAcrescimo, isnull(pre.Observacoes, '') AS Mensagem, isnull(pre.ValorFrete, 0) AS ValorFrete, " &
+                                               " isnull(nat.Descricao, '') AS Natureza, isnull(fun.Descricao, '') AS Funcionario, isnull(cli.Endereco, '') AS EnderecoCliente, " &
+                                               " isnull(nullif(pre.CNPJCPFCliente, ''), isnull(nullif(cli.CPF, ''), isnull(cli.CNPJ, ''))) AS CNPJCPFCliente, isnull(nullif(pre.DescricaoCliente, ''), isnull(cli.Descricao, '')) AS DescricaoCliente, " &
+                                               " convert(varchar(10), pre.CodClientes) + ' - ' + isnull(nullif(pre.DescricaoCliente, ''), isnull(cli.Descricao, '')) AS ClienteDescricaoCodigo " &
+                                               " FROM TAB_PreVenda pre LEFT JOIN TAB_Clientes cli ON cli.Cod = pre.CodClientes LEFT JOIN TAB_Funcionarios fun ON fun.Cod = pre.CodFuncionarios " &
+                                               " LEFT JOIN TAB_NaturezaOperacao nat ON nat.Cod = pre.CodNaturezaOperacao WHERE pre.Cod = @Cod"
 
     Public Function RetornaDadosNFItens(ByVal CodNotas As Integer) As List(Of Entidades.ItemVenda)
         If Configuracao.Rede = 0 Then Return ListaDe(Of Entidades.ItemVenda)(Tabela(WS.RetornaDadosNFItens(CodNotas)))

@@ -9,7 +9,8 @@ namespace Jalritor.Util.Forms.Impressao
 {
     /// <summary>
     /// Prints a report straight to a printer: the LocalReport is rendered as text when printing
-    /// starts and its lines are laid out page after page in a monospaced font.
+    /// starts and its lines are laid out page after page in a monospaced font, a line wider than
+    /// the page going on on the next.
     /// </summary>
     public class ReportPrintDocument : PrintDocument
     {
@@ -36,11 +37,22 @@ namespace Jalritor.Util.Forms.Impressao
         protected override void OnPrintPage(PrintPageEventArgs e)
         {
             base.OnPrintPage(e);
+            Pagina.Preparar(e);
             var area = e.MarginBounds;
             float altura = fonte.GetHeight(e.Graphics);
             float y = area.Top;
+            int colunas = Math.Max(1, (int)(area.Width * 100 / e.Graphics.MeasureString(new string('M', 100), fonte).Width));
             while (proximaLinha < linhas.Count && y + altura <= area.Bottom)
             {
+                // A line wider than the page goes on on the next, broken at a space where it has one.
+                var linha = linhas[proximaLinha];
+                if (linha.Length > colunas)
+                {
+                    int corte = linha.LastIndexOf(' ', colunas);
+                    if (corte <= 0) corte = colunas;
+                    linhas[proximaLinha] = linha.Substring(0, corte);
+                    linhas.Insert(proximaLinha + 1, linha.Substring(corte).TrimStart());
+                }
                 e.Graphics.DrawString(linhas[proximaLinha++], fonte, Brushes.Black, area.Left, y);
                 y += altura;
             }
