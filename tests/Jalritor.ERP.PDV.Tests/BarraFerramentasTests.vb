@@ -176,6 +176,42 @@ Public Class BarraFerramentasTests
     End Sub
 
     ''' <summary>
+    ''' Till withdrawal: on a till opened with 100,00, a withdrawal of 30,00 prints its receipt on the
+    ''' terminal's printer (the ESC/POS model has it printed rather than shown).
+    ''' </summary>
+    <Fact>
+    Public Sub Caixa_SangriaImprimeOComprovante()
+        Assert.Equal("", Banco.Db().ExecutaSQLDBLocal("Update TAB_ConfiguradorGeral Set NumeroViasSangria = 1 Where Cod = 1"))
+        Using Respostas As New Dialogos
+            Respostas.Quando(Of frmCaixaValores)(Sub(f)
+                                                     Campo(Of TextBox)(f, "txtValor").Text = "100,00"
+                                                     Chama(f, "btnAdicionar_Click")
+                                                 End Sub, "Informe o valor inicial do caixa")
+            Respostas.Quando(Of frmCaixaValores)(Sub(f)
+                                                     Campo(Of TextBox)(f, "txtValor").Text = "30,00"
+                                                     Campo(Of RadioButton)(f, "rbtDinheiro").Checked = True
+                                                     Chama(f, "btnAdicionar_Click")
+                                                 End Sub, "Informe o valor da sangria")
+            Dim Texto = ImpressaoTests.Impresso(Sub()
+                                                    Using Venda = Botao(Of frmCaixa)(Respostas, "tsbFechamentoCaixa", Sub(f)
+                                                                                                                          Chama(f, "btnAbrirCaixa_Click")
+                                                                                                                          Chama(f, "btnSangria_Click")
+                                                                                                                          Chama(f, "btnFecharCaixa_Click")
+                                                                                                                      End Sub, Sub(c)
+                                                                                                                                   c.ImpressoraNFCe = "PDF"
+                                                                                                                                   c.ModeloImpressora = Jalritor.NF_e.ModeloImpressora_NFCE.ESCPOS
+                                                                                                                               End Sub)
+                                                    End Using
+                                                End Sub)
+            Assert.Empty(Respostas.Erros)
+            Assert.Contains("Sangria realizado com sucesso!", Respostas.Mensagens)
+            ' Value, company, its CNPJ and cash (0) on the receipt, with the till's bank.
+            Assert.Contains("| 30,00 | | Loja | 11222333000181 | 0 |", Texto)
+            Assert.Contains("Caixa PDV", Texto)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Delivery: the one emitted sale not yet delivered is picked with its items when the screen
     ''' opens; confirming marks it delivered, and confirming again, with none left, gives the
     ''' screen's message.

@@ -18,7 +18,7 @@ Public Class ImpressaoTests
     ''' <summary>
     ''' The text of the PDFs the printer PDF wrote while Acao ran, its lines joined by a space.
     ''' </summary>
-    Private Shared Function Impresso(Acao As Action) As String
+    Friend Shared Function Impresso(Acao As Action) As String
         Dim Pasta = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
         Dim Inicio = Date.Now.AddSeconds(-1)
         Acao()

@@ -1,12 +1,16 @@
+using System;
+using System.Diagnostics;
 using System.Drawing;
 using System.Drawing.Printing;
 using System.IO;
+using System.Text;
 
 namespace Jalritor.Util.Forms.Impressao
 {
     /// <summary>
     /// Prints an image (the bytes of a PNG, JPEG or BMP the server rendered) on the named printer,
-    /// scaled down to the page's printable width when wider.
+    /// scaled down to the page's printable width when wider. A PDF (what the till renders from the
+    /// local database) goes to CUPS as it is on Unix, which prints PDF itself.
     /// </summary>
     public class ImagePrintDocument : PrintDocument
     {
@@ -20,6 +24,20 @@ namespace Jalritor.Util.Forms.Impressao
 
         public void Print(byte[] imagemBytes)
         {
+            if (Environment.OSVersion.Platform == PlatformID.Unix && imagemBytes.Length > 5 && Encoding.ASCII.GetString(imagemBytes, 0, 5) == "%PDF-")
+            {
+                var inicio = new ProcessStartInfo("lp", "-d \"" + PrinterSettings.PrinterName + "\"") { UseShellExecute = false, RedirectStandardInput = true, RedirectStandardOutput = true, CreateNoWindow = true };
+                using (var lp = Process.Start(inicio))
+                {
+                    lp.StandardInput.BaseStream.Write(imagemBytes, 0, imagemBytes.Length);
+                    lp.StandardInput.Close();
+                    lp.StandardOutput.ReadToEnd();
+                    lp.WaitForExit();
+                    if (lp.ExitCode != 0)
+                        throw new InvalidPrinterException(PrinterSettings);
+                }
+                return;
+            }
             using (var ms = new MemoryStream(imagemBytes))
             using (imagem = Image.FromStream(ms))
             {
