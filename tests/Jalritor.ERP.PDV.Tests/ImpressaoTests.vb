@@ -20,7 +20,8 @@ Public Class ImpressaoTests
     ''' </summary>
     Friend Shared Function Impresso(Acao As Action) As String
         Dim Pasta = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
-        Dim Inicio = Date.Now.AddSeconds(-1)
+        Dim Arquivos = Function() If(Directory.Exists(Pasta), Directory.GetFiles(Pasta, "*.pdf"), {})
+        Dim Anteriores = Arquivos()
         Acao()
         Dim Limite = Date.Now.AddSeconds(60)
         Do
@@ -31,7 +32,7 @@ Public Class ImpressaoTests
             If Pendentes.Trim() = "" OrElse Date.Now > Limite Then Exit Do
         Loop
         Dim Texto As String = ""
-        For Each Arquivo In If(Directory.Exists(Pasta), Directory.GetFiles(Pasta, "*.pdf"), {}).Where(Function(a) File.GetLastWriteTime(a) >= Inicio).OrderBy(Function(a) File.GetLastWriteTime(a))
+        For Each Arquivo In Arquivos().Except(Anteriores).OrderBy(Function(a) File.GetLastWriteTime(a))
             Dim Leitor = Process.Start(New ProcessStartInfo("pdftotext", """" & Arquivo & """ -") With {.RedirectStandardOutput = True, .UseShellExecute = False})
             Texto &= Leitor.StandardOutput.ReadToEnd()
             Leitor.WaitForExit()
@@ -43,8 +44,14 @@ Public Class ImpressaoTests
         Tela.GetType().GetMethod(Metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Tela, {Tela, If(e, EventArgs.Empty)})
     End Sub
 
+    ''' <summary>
+    ''' A sale on term to Maria Souza recorded on the closing screen (a pre-sale terminal; issued as
+    ''' the closing screen issues a finished sale), then its receipt printed as the closing screen
+    ''' prints a sale without a note, on the INNERPRINTER model: the receipt with its items and
+    ''' total, the instalment slip and the carnê.
+    ''' </summary>
     <Fact>
-    Public Sub ComprovanteVenda_ImprimeItensETotal()
+    Public Sub VendaAPrazo_ImprimeComprovanteEParcelas()
         Banco.Entra(Sub(c)
                         c.PreVenda = 1
                         c.ImpressoraNFCe = "PDF"
@@ -73,7 +80,6 @@ Public Class ImpressaoTests
             End Using
             Assert.Empty(Respostas.Erros)
         End Using
-        ' The sale recorded as the closing screen records a finished one: its number, then issued.
         Dim Cod = CInt(Banco.Db().ConsultaSQLDataSet("SELECT TOP 1 Cod FROM TAB_PreVenda ORDER BY Cod DESC").Tables(0).Rows(0)(0))
         Banco.Db().ExecutaSQLDBLocal("UPDATE TAB_PreVenda SET Serie = '1', NumeroCupom = '42' WHERE Cod = " & Cod)
         Assert.Equal("", New MOD_PDV().SetaStatusEmitido(Cod))
@@ -86,6 +92,34 @@ Public Class ImpressaoTests
         Assert.Contains("| 51,00 | 2,00 | 51,00 |", Texto)
         ' The instalment on the carnê.
         Assert.Contains("000042 | Maria Souza | 529.982.247-25 | " & Today.AddDays(30).ToString("dd/MM/yyyy") & " | 51,0000", Texto)
+    End Sub
+
+    ''' <summary>
+    ''' The closing screen's carnê of a sale on term, on the 80 mm layout of the TicketEpson model.
+    ''' </summary>
+    <Fact>
+    Public Sub Carne80mm_ImprimeAsParcelas()
+        Banco.Entra(Sub(c)
+                        c.ImpressoraNFCe = "PDF"
+                        c.ModeloImpressora = Jalritor.NF_e.ModeloImpressora_NFCE.TicketEpson
+                        c.LayoutCarne = 1
+                    End Sub)
+        Dim Carne As New clsCarne
+        Carne.Parcelas.ADD(New clsCarne.Parcela With {.CodClientes = 2, .Cliente = "Maria Souza", .Documento = "42", .pb = "01 de 02", .Vencimento = #2027-01-14#, .Valor = 25.5D, .ValorTotal = 51D, .Empresa = "Loja"})
+        Carne.Parcelas.ADD(New clsCarne.Parcela With {.CodClientes = 2, .Cliente = "Maria Souza", .Documento = "42", .pb = "02 de 02", .Vencimento = #2027-02-13#, .Valor = 25.5D, .ValorTotal = 51D, .Empresa = "Loja"})
+        Dim Texto = Impresso(Sub() Carne.GerarCarne())
+        Assert.Contains("| 2 | Maria Souza | | | 42 | 01 de 02 | 14/01/2027 00:00:00 | 25,5 | 51 | Loja |", Texto)
+        Assert.Contains("| 42 | 02 de 02 | 13/02/2027 00:00:00 | 25,5 | 51 |", Texto)
+    End Sub
+
+    ''' <summary>
+    ''' A plain receipt (a TEF voucher's text) line by line.
+    ''' </summary>
+    <Fact>
+    Public Sub Comprovante_ImprimeOTexto()
+        Banco.Entra(Sub(c) c.ImpressoraNFCe = "PDF")
+        Dim Texto = Impresso(Sub() Call New Impressao.Comprovante().Imprimir("VIA CLIENTE" & vbCrLf & "VALOR APROVADO 51,00", True))
+        Assert.Equal("VIA CLIENTE VALOR APROVADO 51,00", Texto.Trim())
     End Sub
 
 End Class
