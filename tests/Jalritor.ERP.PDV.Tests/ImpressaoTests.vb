@@ -26,14 +26,14 @@ Public Class ImpressaoTests
         Dim Limite = Date.Now.AddSeconds(60)
         Do
             Threading.Thread.Sleep(500)
-            Dim Fila = Process.Start(New ProcessStartInfo("lpstat", "-o PDF") With {.RedirectStandardOutput = True, .UseShellExecute = False})
+            Dim Fila = Process.Start(New ProcessStartInfo("lpstat", "-o PDF") With {.RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8, .UseShellExecute = False})
             Dim Pendentes = Fila.StandardOutput.ReadToEnd()
             Fila.WaitForExit()
             If Pendentes.Trim() = "" OrElse Date.Now > Limite Then Exit Do
         Loop
         Dim Texto As String = ""
         For Each Arquivo In Arquivos().Except(Anteriores).OrderBy(Function(a) File.GetLastWriteTime(a))
-            Dim Leitor = Process.Start(New ProcessStartInfo("pdftotext", """" & Arquivo & """ -") With {.RedirectStandardOutput = True, .UseShellExecute = False})
+            Dim Leitor = Process.Start(New ProcessStartInfo("pdftotext", """" & Arquivo & """ -") With {.RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8, .UseShellExecute = False})
             Texto &= Leitor.StandardOutput.ReadToEnd()
             Leitor.WaitForExit()
         Next

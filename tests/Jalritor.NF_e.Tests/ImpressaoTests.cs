@@ -39,6 +39,23 @@ namespace Jalritor.NF_e.Tests
             Assert.Contains("EMITIDA EM AMBIENTE DE HOMOLOGA", texto);
         }
 
+        /// <summary>
+        /// The DANFE NFC-e on the note's printer (NomeImpressora), the CUPS printer PDF.
+        /// </summary>
+        [Fact]
+        public void DanfeNFCeNaImpressora()
+        {
+            var nota = NotaTeste.Nota("65");
+            new EnvioNFCe().GerarNFCe_4_00(nota, NotaTeste.Certificado());
+            nota.NomeImpressora = "PDF";
+
+            var texto = ImpressoraPdf.Impresso(() => new ImpressaoReportViewer().ImprimirNFCe(nota, false, "Consumidor"));
+
+            Assert.Contains("ARROZ TIPO 1 5KG | 10063021 | 7 | | | 5102 | UN | 2 |", texto);
+            Assert.Contains(nota.Ide_ChaveAcessoNFe + " | Dinheiro | 21,00", texto);
+            Assert.Contains("EMITIDA EM AMBIENTE DE HOMOLOGAÇÃO", texto);
+        }
+
         [Fact]
         public void DanfeNFCeSemDescontosDosProdutosQuandoConfigurado()
         {

@@ -98,6 +98,24 @@ namespace Jalritor.SAT.Tests
             Assert.Contains("dts_cancelamento", extrato);
         }
 
+        /// <summary>
+        /// The CF-e receipt of an authorised sale on the note's printer (NomeImpressora), the CUPS
+        /// printer PDF.
+        /// </summary>
+        [Fact]
+        public void VendaImpressaNaImpressora()
+        {
+            var nfe = Venda();
+            var venda = new EnviarVenda().Enviar(nfe, Configuracao());
+            Assert.True(venda.Autorizado, venda.CodigoRetorno + " " + venda.Mensagem);
+            nfe.NomeImpressora = "PDF";
+
+            var texto = Jalritor.NF_e.Tests.ImpressoraPdf.Impresso(() => new ImpressaoCfe.Impressao().ImprimirCfe(nfe));
+
+            Assert.Contains("| 7 | 0001 00000007 ARROZ TIPO 1 5KG | | 2 | UN | 10,5 |", texto);
+            Assert.Contains("| Dinheiro | 21,00", texto);
+        }
+
         [Fact]
         public void CancelamentoDeOutroCupomRecusado()
         {
