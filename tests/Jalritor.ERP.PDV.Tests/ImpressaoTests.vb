@@ -16,7 +16,8 @@ Public Class ImpressaoTests
     End Sub
 
     ''' <summary>
-    ''' The text of the PDFs the printer PDF wrote while Acao ran, its lines joined by a space.
+    ''' The text of the PDFs the printer PDF wrote while Acao ran, its lines joined by a space, each
+    ''' image as [imagem WxH].
     ''' </summary>
     Friend Shared Function Impresso(Acao As Action) As String
         Dim Pasta = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
@@ -35,6 +36,11 @@ Public Class ImpressaoTests
         For Each Arquivo In Arquivos().Except(Anteriores).OrderBy(Function(a) File.GetLastWriteTime(a))
             Dim Leitor = Process.Start(New ProcessStartInfo("pdftotext", """" & Arquivo & """ -") With {.RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8, .UseShellExecute = False})
             Texto &= Leitor.StandardOutput.ReadToEnd()
+            Leitor.WaitForExit()
+            Leitor = Process.Start(New ProcessStartInfo("pdfimages", "-list """ & Arquivo & """") With {.RedirectStandardOutput = True, .UseShellExecute = False})
+            For Each Imagem In Leitor.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Skip(2).Select(Function(l) l.Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
+                Texto &= " [imagem " & Imagem(3) & "x" & Imagem(4) & "]"
+            Next
             Leitor.WaitForExit()
         Next
         Return Text.RegularExpressions.Regex.Replace(Texto, "\s+", " ")
@@ -120,6 +126,20 @@ Public Class ImpressaoTests
         Banco.Entra(Sub(c) c.ImpressoraNFCe = "PDF")
         Dim Texto = Impresso(Sub() Call New Impressao.Comprovante().Imprimir("VIA CLIENTE" & vbCrLf & "VALOR APROVADO 51,00", True))
         Assert.Equal("VIA CLIENTE VALOR APROVADO 51,00", Texto.Trim())
+    End Sub
+
+    ''' <summary>
+    ''' The Pix QR code of the payment screen, on the ElginI7 model.
+    ''' </summary>
+    <Fact>
+    Public Sub QrCodePix_ImprimeOQrCode()
+        Banco.Entra(Sub(c)
+                        c.ImpressoraNFCe = "PDF"
+                        c.ModeloImpressora = Jalritor.NF_e.ModeloImpressora_NFCE.ElginI7
+                    End Sub)
+        Using Tela As New frmQrCodePix("Loja", "51,00", "00020126360014br.gov.bcb.pix0114+5541999999999520400005303986540551.005802BR5904Loja6008Curitiba62070503***6304ABCD", "tx1", 0, "", 60)
+            Assert.Contains("[imagem 240x240]", Impresso(Sub() Chama(Tela, "btnImprimirQrCode_Click")))
+        End Using
     End Sub
 
 End Class

@@ -52,7 +52,6 @@ namespace Jalritor.Util.Forms.Impressao
             if (imagem == null)
                 return;
 
-            Pagina.Preparar(e);
             var area = e.MarginBounds;
             float escala = imagem.Width > area.Width ? (float)area.Width / imagem.Width : 1f;
             e.Graphics.DrawImage(imagem, area.Left, area.Top, imagem.Width * escala, imagem.Height * escala);

@@ -1,5 +1,5 @@
 using System;
-using System.Drawing.Printing;
+using System.Drawing;
 
 namespace Jalritor.Util.Forms.Impressao
 {
@@ -9,13 +9,17 @@ namespace Jalritor.Util.Forms.Impressao
     internal static class Pagina
     {
         /// <summary>
-        /// Mono's printer graphics (CUPS) draws in points while the page's bounds and the measured
-        /// text are in hundredths of an inch: the page is scaled to them.
+        /// Writes a line of text at a point of the page. Mono's printer graphics (CUPS) places and
+        /// sizes text in points while the page's bounds, its measured text and its images are in
+        /// hundredths of an inch: there the text is scaled to them.
         /// </summary>
-        internal static void Preparar(PrintPageEventArgs e)
+        internal static void Escrever(Graphics graphics, string texto, Font fonte, float x, float y)
         {
+            var estado = graphics.Save();
             if (Type.GetType("Mono.Runtime") != null)
-                e.Graphics.ScaleTransform(0.72f, 0.72f);
+                graphics.ScaleTransform(0.72f, 0.72f);
+            graphics.DrawString(texto, fonte, Brushes.Black, x, y);
+            graphics.Restore(estado);
         }
     }
 }
