@@ -119,13 +119,14 @@ Public Class ImpressaoTests
     End Sub
 
     ''' <summary>
-    ''' A plain receipt (a TEF voucher's text) line by line.
+    ''' A plain receipt (a TEF voucher's text) line by line, longer than a page.
     ''' </summary>
     <Fact>
     Public Sub Comprovante_ImprimeOTexto()
         Banco.Entra(Sub(c) c.ImpressoraNFCe = "PDF")
-        Dim Texto = Impresso(Sub() Call New Impressao.Comprovante().Imprimir("VIA CLIENTE" & vbCrLf & "VALOR APROVADO 51,00", True))
-        Assert.Equal("VIA CLIENTE VALOR APROVADO 51,00", Texto.Trim())
+        Dim Linhas = Enumerable.Range(1, 80).Select(Function(i) "VIA CLIENTE LINHA " & i)
+        Dim Texto = Impresso(Sub() Call New Impressao.Comprovante().Imprimir(String.Join(vbCrLf, Linhas), True))
+        Assert.Equal(String.Join(" ", Linhas), Texto.Trim())
     End Sub
 
     ''' <summary>

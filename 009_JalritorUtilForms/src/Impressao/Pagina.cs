@@ -6,14 +6,14 @@ namespace Jalritor.Util.Forms.Impressao
     /// <summary>
     /// The page a print document draws on.
     /// </summary>
-    internal static class Pagina
+    public static class Pagina
     {
         /// <summary>
         /// Writes a line of text at a point of the page. Mono's printer graphics (CUPS) places and
         /// sizes text in points while the page's bounds, its measured text and its images are in
         /// hundredths of an inch: there the text is scaled to them.
         /// </summary>
-        internal static void Escrever(Graphics graphics, string texto, Font fonte, float x, float y)
+        public static void Escrever(Graphics graphics, string texto, Font fonte, float x, float y)
         {
             var estado = graphics.Save();
             if (Type.GetType("Mono.Runtime") != null)

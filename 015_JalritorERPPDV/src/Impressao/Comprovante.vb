@@ -39,7 +39,7 @@ Public Class Comprovante
                 Dim y As Single = e.MarginBounds.Top
                 Dim altura = fonte.GetHeight(e.Graphics)
                 While proximaLinha < linhas.Length AndAlso y + altura <= e.MarginBounds.Bottom
-                    e.Graphics.DrawString(linhas(proximaLinha), fonte, Brushes.Black, e.MarginBounds.Left, y)
+                    Jalritor.Util.Forms.Impressao.Pagina.Escrever(e.Graphics, linhas(proximaLinha), fonte, e.MarginBounds.Left, y)
                     y += altura
                     proximaLinha += 1
                 End While
