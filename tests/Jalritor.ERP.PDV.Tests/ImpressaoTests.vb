@@ -16,8 +16,8 @@ Public Class ImpressaoTests
     End Sub
 
     ''' <summary>
-    ''' The text of the PDFs the printer PDF wrote while Acao ran, its lines joined by a space, each
-    ''' image as [imagem WxH].
+    ''' The text of the PDFs the printer PDF wrote while Acao ran (which are then deleted), its lines
+    ''' joined by a space, each image as [imagem WxH].
     ''' </summary>
     Friend Shared Function Impresso(Acao As Action) As String
         Dim Pasta = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
@@ -42,6 +42,7 @@ Public Class ImpressaoTests
                 Texto &= " [imagem " & Imagem(3) & "x" & Imagem(4) & "]"
             Next
             Leitor.WaitForExit()
+            File.Delete(Arquivo)
         Next
         Return Text.RegularExpressions.Regex.Replace(Texto, "\s+", " ")
     End Function

@@ -12,7 +12,8 @@ namespace Jalritor.NF_e.Tests
     internal static class ImpressoraPdf
     {
         /// <summary>
-        /// The text of the PDFs the printer wrote while the action ran, its lines joined by a space.
+        /// The text of the PDFs the printer wrote while the action ran (which are then deleted), its
+        /// lines joined by a space.
         /// </summary>
         public static string Impresso(Action acao)
         {
@@ -25,7 +26,9 @@ namespace Jalritor.NF_e.Tests
             {
                 System.Threading.Thread.Sleep(500);
             } while (Executar("lpstat", "-o PDF").Trim() != "" && DateTime.Now < limite);
-            var texto = string.Concat(arquivos().Except(anteriores).OrderBy(File.GetLastWriteTime).Select(a => Executar("pdftotext", "\"" + a + "\" -")));
+            var novos = arquivos().Except(anteriores).OrderBy(File.GetLastWriteTime).ToList();
+            var texto = string.Concat(novos.Select(a => Executar("pdftotext", "\"" + a + "\" -")));
+            novos.ForEach(File.Delete);
             return Regex.Replace(texto, @"\s+", " ");
         }
 
