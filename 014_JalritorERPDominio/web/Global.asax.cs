@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Configuration;
 using System.Data.SqlClient;
+using System.IO;
 using System.Web.Http;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire;
 using Owin;
@@ -10,7 +11,8 @@ namespace Jalritor.ERP.Web
 {
     /// <summary>
     /// The web application of the ERP's Web API: on start it registers the routes of the
-    /// ApiController classes of Jalritor.ERP.Dominio, starts the background job server of the
+    /// ApiController classes of Jalritor.ERP.Dominio, makes or updates the ERP's database through
+    /// the database updater (001), starts the background job server of the
     /// automatic routines on the ERP's database, runs the domain's OWIN start-up (job server and
     /// SignalR as the settings say) and schedules the routines the database holds; on end it stops
     /// the server.
@@ -32,9 +34,10 @@ namespace Jalritor.ERP.Web
             var conexao = new SqlConnectionStringBuilder(ConfigurationManager.ConnectionStrings["DataBaseEntities"].ConnectionString);
 
             // The rules and jobs read the installation's connection file (conn.xml) beside the application, which the
-            // database updater writes where the ERP is installed; without one, it is written from the same connection
+            // database updater writes where the ERP is installed (from an older conn.webinfo there); without either, it
+            // is written from the same connection
             var conn = new Jalritor.Util.Conn.Connection();
-            if (!conn.VerificaExistenciaArquivoConn())
+            if (!conn.VerificaExistenciaArquivoConn() && !File.Exists(Path.Combine(conn.DiretorioConn, "conn.webinfo")))
             {
                 conn.Server = conexao.DataSource;
                 conn.User = conexao.UserID;
@@ -42,6 +45,20 @@ namespace Jalritor.ERP.Web
                 conn.DataBase.Add(new Jalritor.Util.Conn.DataBase { DataBaseName = conexao.InitialCatalog });
                 conn.Write();
             }
+
+            // The database updater makes each database the connection file names, or brings it up to this version
+            // (ApplicationVersion); the API serves even when that fails
+            try
+            {
+                string atualizacao = new AtualizacaoDataBase.RealizaAtualizacao().Atualizar();
+                if (!string.IsNullOrEmpty(atualizacao))
+                    System.Diagnostics.Trace.TraceError("The database was not made or updated: {0}", atualizacao);
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Trace.TraceError("The database was not made or updated: {0}", ex);
+            }
+
             HangfireBootstrapper.Instance.Start(conexao.DataSource, conexao.InitialCatalog);
             new HangfireStartup().Configuration(new AppBuilder());
 

@@ -18,12 +18,12 @@ Namespace Scripts_ERP
 
             ' Rows that point at a menu code are deleted before the menu rows themselves. Codes of
             ' 1000000 and above are outside the code-defined set, so these deletes leave them
-            ' alone. An empty menu list would produce "not in ()", which is invalid SQL.
-            Scripts.Add(" Delete From TAB_UsuariosMenu Where CodMenu not in (" & String.Join(",", Modulos.Select(Function(x) x.Cod)) & ") and CodMenu < 1000000 ")
-            Scripts.Add(" Delete From TAB_UsuariosAcessos Where CodMenu not in (" & String.Join(",", Modulos.Select(Function(x) x.Cod)) & ") and CodMenu < 1000000 ")
-            Scripts.Add(" Delete From TAB_Acessos Where CodMenu not in (" & String.Join(",", Modulos.Select(Function(x) x.Cod)) & ") and CodMenu < 1000000 ")
+            ' alone. An empty menu list is written as code 0, which no menu has.
+            Scripts.Add(" Delete From TAB_UsuariosMenu Where CodMenu not in (" & String.Join(",", Modulos.Select(Function(x) x.Cod).DefaultIfEmpty()) & ") and CodMenu < 1000000 ")
+            Scripts.Add(" Delete From TAB_UsuariosAcessos Where CodMenu not in (" & String.Join(",", Modulos.Select(Function(x) x.Cod).DefaultIfEmpty()) & ") and CodMenu < 1000000 ")
+            Scripts.Add(" Delete From TAB_Acessos Where CodMenu not in (" & String.Join(",", Modulos.Select(Function(x) x.Cod).DefaultIfEmpty()) & ") and CodMenu < 1000000 ")
 
-            Scripts.Add(" Delete From TAB_Menu Where Cod not in (" & String.Join(",", Modulos.Select(Function(x) x.Cod)) & ") and Cod < 1000000 ")
+            Scripts.Add(" Delete From TAB_Menu Where Cod not in (" & String.Join(",", Modulos.Select(Function(x) x.Cod).DefaultIfEmpty()) & ") and Cod < 1000000 ")
 
             ' Menus are detached from obsolete subtypes before those subtypes are deleted. Rows
             ' whose CodMenuSubTipo is already null are not matched by "not in".

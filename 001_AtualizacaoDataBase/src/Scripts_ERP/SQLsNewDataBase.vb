@@ -28,18 +28,15 @@ Partial Class SQLsNewDataBase
     End Function
 
     ''' <summary>
-    ''' The base table of a new ERP database: the configuration row's table, on which the seed data
-    ''' and the numbered scripts (SQLsTabelas) build.
+    ''' The base tables of a new ERP database (SQLsNewDataBase.sql, a resource of this library): the
+    ''' tables and columns the ERP's model maps, keyed as it keys them, with the tables and columns
+    ''' the seed data (SQLsNewDataBaseDados) and the default values write; no foreign keys. The
+    ''' tables the updater fills with keys of its own (settings, seed data, menus, NCM) take them as given.
     ''' </summary>
     Private Function CarregaSQLNewDataBaseTable() As System.Text.StringBuilder
-        Dim Sql As New System.Text.StringBuilder
-
-        Sql.AppendLine(" CREATE TABLE [dbo].[TAB_ConfiguradorGeral]( ")
-        Sql.AppendLine("   [Cod] [int] NOT NULL, ")
-        Sql.AppendLine("   [CodigoAtualizacaoDB] [int] NULL, ")
-        Sql.AppendLine("  CONSTRAINT [PK_TAB_ConfiguradorGeral] PRIMARY KEY CLUSTERED ([Cod] ASC)) ON [PRIMARY]; ")
-
-        Return Sql
+        Using Leitor As New IO.StreamReader(GetType(SQLsNewDataBase).Assembly.GetManifestResourceStream("SQLsNewDataBase.sql"))
+            Return New System.Text.StringBuilder(Leitor.ReadToEnd())
+        End Using
     End Function
 
     Friend Function CarregaSQLNewDataBaseView() As List(Of Entidades.QuerySQL)

@@ -31,10 +31,14 @@ Friend Partial Class SQLsNewDataBaseDados
 
     ''' <summary>
     ''' Other seed rows: the configuration row (Cod 1) that PegaConfiguracao reads and the
-    ''' counters and default values update.
+    ''' counters and default values update. The base tables already hold what the retired scripts
+    ''' (Desativado) add, so their counters start past their last script.
     ''' </summary>
     Private Function CarregaSQLDiversos() As String
-        Return " IF NOT EXISTS (SELECT 1 FROM TAB_ConfiguradorGeral WHERE Cod = 1) Insert Into TAB_ConfiguradorGeral (Cod, CodigoAtualizacaoDB) values (1, 0); "
+        Return String.Format(" IF NOT EXISTS (SELECT 1 FROM TAB_ConfiguradorGeral WHERE Cod = 1) Insert Into TAB_ConfiguradorGeral (Cod, CodigoAtualizacaoDB, CodigoAtualizacaoDBCRM, CodigoAtualizacaoDBDSiFrota, CodigoAtualizacaoDBEXTPostos, CodigoAtualizacaoDBEXTAgro) values (1, {0}, {1}, {2}, {3}, {4}); ",
+                             New Desativado.SQLsTabelas().CarregaQuerySQL().Count, New Desativado.SQLSTabelasCRM().CarregaQuerySQL().Count,
+                             New Desativado.SQLsTabelasEvraLixFrota().CarregaQuerySQL().Count, New Desativado.SQLsTabelasPostos().CarregaQuerySQL().Count,
+                             New Desativado.SQLsTabelasAgro().CarregaQuerySQL().Count)
     End Function
 
     ''' <summary>
