@@ -1,7 +1,5 @@
-// The ERP's database on the SQL Server stand-in: its tables created from the Entity Framework
-// model of Jalritor.ERP.Dominio (the model's create script; the foreign keys, which the stand-in
-// keeps but does not enforce, are left out) and the rows the API tests read, saved through the
-// model: the general settings (no plan, two stock types), an API user, the API tokens of five kinds, a company and its
+// The rows the API tests read in the ERP's database that the web host's start made, saved through
+// the model of Jalritor.ERP.Dominio: the general settings (no plan, two stock types), an API user, the API tokens of five kinds, a company and its
 // city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, an order of today, a store with its categories, an automatic SQL routine, two employees, a crop and the
 // API user's and another user's price types; the Azure DevOps webhooks' rows are in BancoERP.Rotinas.
 using System;
@@ -47,36 +45,13 @@ namespace Jalritor.ERP.Web.Tests
             public string ResolveManifestToken(System.Data.Common.DbConnection connection) => "2008";
         }
 
-        public static void Criar(string master, string erp)
+        public static void Criar(string erp)
         {
             DbConfiguration.SetConfiguration(new Configuracao());
             ConexaoERP = erp;
 
-            using (var c = new SqlConnection(master))
-            {
-                c.Open();
-                new SqlCommand("CREATE DATABASE ERP", c).ExecuteNonQuery();
-            }
-
             using (var db = new DataBaseEntities(erp))
             {
-                string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
-                using (var c = new SqlConnection(erp))
-                {
-                    c.Open();
-                    // The ERP's own (dbo) tables first, so a table of another schema under the same name gives way to them,
-                    // then the CRM's (its activities, which the Azure DevOps webhooks move, over the farm's of the same name)
-                    foreach (var comando in script.Split(new[] { ";\r\n", ";\n" }, StringSplitOptions.RemoveEmptyEntries)
-                        .OrderBy(c => c.TrimStart().StartsWith("create table [dbo].", StringComparison.OrdinalIgnoreCase) ? 0
-                            : c.TrimStart().StartsWith("create table [crm].", StringComparison.OrdinalIgnoreCase) ? 1 : 2))
-                    {
-                        if (comando.Trim().Length == 0 || comando.TrimStart().StartsWith("alter table", StringComparison.OrdinalIgnoreCase))
-                            continue;
-                        try { new SqlCommand(comando, c).ExecuteNonQuery(); }
-                        catch (SqlException ex) when (ex.Number == 2714) { } // a table of another schema under the same name
-                    }
-                }
-
                 var usuario = new TAB_Usuarios { Descricao = "Integração", Login = LoginApi, Senha = AesHelper.EncryptText(SenhaApi), Ativo = true, CodFuncionarios = 1 };
                 db.TAB_Usuarios.Add(usuario);
                 db.TAB_Funcionarios.Add(new TAB_Funcionarios { Cod = 1, Descricao = "Ana Vendedora", CPF = "123.456.789-09", CodCidades = 0, Ativo = true });
@@ -86,12 +61,10 @@ namespace Jalritor.ERP.Web.Tests
                 var fazenda = db.TAB_Clientes.Add(new TAB_Clientes { Cod = 101, Descricao = "Fazenda Boa Vista", CPF = "11122233344", TipoPessoa = false, Cliente = true, Ativo = true, CodVendedores = 1 });
                 db.TAB_Clientes.Add(new TAB_Clientes { Cod = 102, Descricao = "Sitio Inativo", CPF = "55566677788", TipoPessoa = false, Cliente = true, Ativo = false, CodVendedores = 1 });
                 db.TAB_Clientes.Add(new TAB_Clientes { Cod = 103, Descricao = "Granja de Outro Vendedor", CPF = "99988877766", TipoPessoa = false, Cliente = true, Ativo = true, CodVendedores = 2 });
-                // The general settings, with no contracted plan, and stock types in slots 1 and 3
-                db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral
-                {
-                    TipoEstoque1 = "Próprio", TipoEstoque1Cli = "N",
-                    TipoEstoque3 = "Em poder de terceiros", TipoEstoque3Cli = "S", TipoEstoque3ControlarGradeLote = true
-                });
+                // The general settings (the row the database updater seeds), with no contracted plan, and stock types in slots 1 and 3
+                var geral = db.Set<TAB_ConfiguradorGeral>().Single();
+                geral.TipoEstoque1 = "Próprio"; geral.TipoEstoque1Cli = "N";
+                geral.TipoEstoque3 = "Em poder de terceiros"; geral.TipoEstoque3Cli = "S"; geral.TipoEstoque3ControlarGradeLote = true;
                 // A company in its city, and an auxiliary sale document (DAV-OS) of it not printed yet
                 var cidade = new TAB_Cidades { Descricao = "Passo Fundo", Estado = "RS", CodCidadeIBGE = 4314100, CodEstadoIBGE = 43 };
                 db.TAB_Cidades.Add(cidade);

@@ -1,6 +1,6 @@
-// The web host on the ERP's database: the SQL Server stand-in started on a free port, the database
-// ERP created from the domain's model with the rows the tests read (BancoERP), and the host
-// pointed at it.
+// The web host on the ERP's database: the SQL Server stand-in started on a free port, the host
+// pointed at it, whose start makes the database ERP through the database updater (001), and the
+// rows the tests read (BancoERP).
 using System;
 using SqlServer.Tests;
 using Xunit;
@@ -22,8 +22,8 @@ namespace Jalritor.ERP.Web.Tests
             sql = new SqlServerStub();
             try
             {
-                BancoERP.Criar(sql.ConnectionString() + ";Pooling=false", sql.ConnectionString("ERP") + ";Pooling=false");
                 Host = new WebHost("127.0.0.1," + sql.Port);
+                BancoERP.Criar(sql.ConnectionString("ERP") + ";Pooling=false");
             }
             catch
             {

@@ -34,7 +34,7 @@ namespace Jalritor.ERP.Web.Tests
             process.BeginOutputReadLine();
             process.BeginErrorReadLine();
             Client = new HttpClient { BaseAddress = new Uri("http://127.0.0.1:" + port + "/"), Timeout = TimeSpan.FromSeconds(120) };
-            var until = DateTime.UtcNow.AddSeconds(60);
+            var until = DateTime.UtcNow.AddSeconds(300); // the start makes the database when there is none
             while (true)
             {
                 try
