@@ -49,6 +49,8 @@ namespace SqlServerStandIn
 
         public Prepared Prepare(TSqlFragment statement, QueryExpression resultQuery)
         {
+            Rewrite(statement, InlineFunction);
+            Rewrite(statement, ForXmlPath);
             RewriteApplies(statement);
             CollectScope(statement);
             var p = new Prepared();
@@ -83,6 +85,69 @@ namespace SqlServerStandIn
             var q = new QuerySpecification();
             q.SelectElements.Add(new SelectScalarExpression { Expression = cse });
             return Prepare(q, null);
+        }
+
+        // ---------- user functions and FOR XML PATH ----------
+
+        /// <summary>Gives each child of node, its own children first, to f, and puts what f gives back in its place.</summary>
+        static void Rewrite(TSqlFragment node, Func<TSqlFragment, TSqlFragment> f)
+        {
+            foreach (var p in Props(node.GetType()))
+            {
+                var v = p.GetValue(node);
+                if (v is TSqlFragment c)
+                {
+                    Rewrite(c, f);
+                    var n = f(c);
+                    if (!ReferenceEquals(n, c) && p.CanWrite && p.PropertyType.IsInstanceOfType(n)) p.SetValue(node, n);
+                }
+                else if (v is IList list)
+                    for (int i = 0; i < list.Count; i++)
+                    {
+                        if (!(list[i] is TSqlFragment cx)) continue;
+                        Rewrite(cx, f);
+                        var n = f(cx);
+                        if (!ReferenceEquals(n, cx) && p.PropertyType.GetGenericArguments()[0].IsInstanceOfType(n)) list[i] = n;
+                    }
+            }
+        }
+
+        /// <summary>A call of a user scalar function (schema.name(...)) whose body returns one expression becomes that
+        /// expression, in parentheses, over the call's arguments; other bodies are not run.</summary>
+        TSqlFragment InlineFunction(TSqlFragment node)
+        {
+            if (!(node is FunctionCall fc) || !(fc.CallTarget is MultiPartIdentifierCallTarget)) return node;
+            var def = Catalog.Scalar(s.Conn(), "SELECT definition FROM __tsql_modules WHERE type = 'FN' AND name = " + Catalog.Lit(fc.FunctionName.Value)) as string;
+            if (def == null) throw new TsqlException(4121, "Cannot find either column \"dbo\" or the user-defined function or aggregate \"" + Session.Tsql(fc).Split('(')[0].Trim() + "\", or the name is ambiguous.");
+            var fn = new TSql160Parser(true).Parse(new StringReader(def), out IList<ParseError> errs) is TSqlScript sc
+                ? sc.Batches.SelectMany(b => b.Statements).OfType<FunctionStatementBody>().FirstOrDefault() : null;
+            var statements = fn?.StatementList?.Statements;
+            while (statements?.Count == 1 && statements[0] is BeginEndBlockStatement be) statements = be.StatementList.Statements;
+            if (!(fn?.ReturnType is ScalarFunctionReturnType) || statements?.Count != 1 || !(statements[0] is ReturnStatement ret) || ret.Expression == null)
+                throw new TsqlException(40000, "The SQL Server stand-in runs a user function only when its body returns one expression.");
+            if (fc.Parameters.Count != fn.Parameters.Count)
+                throw new TsqlException(313, "An insufficient number of arguments were supplied for the procedure or function " + fn.Name.BaseIdentifier.Value + ".");
+            var body = new ParenthesisExpression { Expression = new TSql160Parser(true).ParseExpression(new StringReader(Session.Tsql(ret.Expression)), out errs) };
+            Rewrite(body, n => n is VariableReference vr && fn.Parameters.Select(pp => pp.VariableName.Value).ToList().FindIndex(pn => pn.Equals(vr.Name, StringComparison.OrdinalIgnoreCase)) is int i && i >= 0
+                ? new TSql160Parser(true).ParseExpression(new StringReader("(" + Session.Tsql(fc.Parameters[i]) + ")"), out errs) : n);
+            Rewrite(body, InlineFunction);
+            return body;
+        }
+
+        /// <summary>A subquery of one unnamed expression FOR XML PATH('') gives its rows' values (XML-escaped, NULLs left
+        /// out) joined into one string, NULL when it has no rows: (SELECT group_concat(escaped v, '') FROM (the query) x).</summary>
+        TSqlFragment ForXmlPath(TSqlFragment node)
+        {
+            if (!(node is ScalarSubquery sq) || !(sq.QueryExpression is QuerySpecification q) || !(q.ForClause is XmlForClause x)) return node;
+            if (x.Options.Count != 1 || x.Options[0].OptionKind != XmlForClauseOptions.Path || x.Options[0].Value?.Value != "" ||
+                q.SelectElements.Count != 1 || !(q.SelectElements[0] is SelectScalarExpression e) || e.ColumnName != null || e.Expression is ColumnReferenceExpression)
+                throw new TsqlException(40000, "The SQL Server stand-in runs FOR XML only as PATH('') over one unnamed expression.");
+            q.ForClause = null;
+            e.ColumnName = new IdentifierOrValueExpression { Identifier = Id("v") };
+            var outer = new QuerySpecification { FromClause = new FromClause() };
+            outer.SelectElements.Add(new SelectScalarExpression { Expression = Template("group_concat(replace(replace(replace([x].[v], '&', '&amp;'), '<', '&lt;'), '>', '&gt;'), '')") });
+            outer.FromClause.TableReferences.Add(new QueryDerivedTable { QueryExpression = q, Alias = Id("x") });
+            return new ScalarSubquery { QueryExpression = outer };
         }
 
         // ---------- OUTER APPLY ----------

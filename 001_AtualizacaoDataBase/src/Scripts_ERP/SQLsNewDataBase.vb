@@ -257,6 +257,19 @@ Partial Class SQLsNewDataBase
         query.Query = strSQL
         list.Add(query)
 
+        ' The client's e-mails of one kind (TipoEmail) joined by ";", empty when there is none.
+        strSQL = " CREATE function [dbo].[FUN_EmailCliente](@CodClientes int, @Tipo int) "
+        strSQL &= " returns varchar(max) "
+        strSQL &= " as "
+        strSQL &= " begin "
+        strSQL &= " 	return isnull(stuff((select ';' + Email from TAB_ClientesEmail "
+        strSQL &= " 		where CodClientes = @CodClientes and Tipo = @Tipo and isnull(Email, '') <> '' for xml path('')), 1, 1, ''), '') "
+        strSQL &= " end "
+
+        query = New Entidades.QuerySQL
+        query.Query = strSQL
+        list.Add(query)
+
         Return list
     End Function
 
