@@ -59,6 +59,18 @@ namespace Jalritor.ERP.Web.Tests
         }
 
         [Fact]
+        public void Mobile_CustomersV3_SendTheSellersActiveOnesWithTheirEmailsByKind()
+        {
+            var r = Enviar(HttpMethod.Get, "api/v3/ClientesMobile?dataUltimaSincronizacao=", BancoERP.TokenMobile);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var cliente = Assert.Single(JArray.Parse(Corpo(r)));
+            Assert.Equal("Fazenda Boa Vista", (string)cliente["Descricao"]);
+            Assert.Equal("contato@boavista.test", (string)cliente["Email"]);
+            Assert.Equal("nfe@boavista.test;fiscal@boavista.test", (string)cliente["EmailNfe"]);
+        }
+
+        [Fact]
         public void Mobile_Titles_FirstSyncSendsTheOpenReceivables()
         {
             var r = Enviar(HttpMethod.Get, "api/v3/FinanceiroTitulosMobile?dataUltimaSincronizacao=", BancoERP.TokenMobile);

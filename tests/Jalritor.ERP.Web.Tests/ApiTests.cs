@@ -101,6 +101,17 @@ namespace Jalritor.ERP.Web.Tests
         }
 
         [Fact]
+        public void Calterio_Customers_ActiveOnesWithTheFirstInvoiceEmail()
+        {
+            var r = Get("api/Calterio/Clientes", BancoERP.TokenCorteva);
+
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            var clientes = JArray.Parse(Corpo(r));
+            Assert.DoesNotContain(clientes, c => (string)c["Nome"] == "Sitio Inativo");
+            Assert.Equal("nfe@boavista.test", (string)clientes.Single(c => (string)c["Nome"] == "Fazenda Boa Vista")["Email"]);
+        }
+
+        [Fact]
         public void Calterio_WithoutToken_IsUnauthorized()
         {
             Assert.Equal(HttpStatusCode.Unauthorized, Get("api/Calterio/Vendedores").StatusCode);

@@ -1,6 +1,6 @@
 // The rows the API tests read in the ERP's database that the web host's start made, saved through
 // the model of Jalritor.ERP.Dominio: the general settings (no plan, two stock types), an API user, the API tokens of five kinds, a company and its
-// city, a sale document of it, customers of the API user's seller (one inactive) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, an order of today, a store with its categories, an automatic SQL routine, two employees, a crop and the
+// city, a sale document of it, customers of the API user's seller (one inactive, one with e-mails) and of another seller, the API user's permissions (payables blocked), titles of a customer, a menu entry the user holds, an order of today, a store with its categories, an automatic SQL routine, two employees, a crop and the
 // API user's and another user's price types; the Azure DevOps webhooks' rows are in BancoERP.Rotinas.
 using System;
 using System.Linq;
@@ -69,6 +69,10 @@ namespace Jalritor.ERP.Web.Tests
                 var cidade = new TAB_Cidades { Descricao = "Passo Fundo", Estado = "RS", CodCidadeIBGE = 4314100, CodEstadoIBGE = 43 };
                 db.TAB_Cidades.Add(cidade);
                 db.SaveChanges();
+                // Two invoice e-mails and a general one of the first customer
+                db.TAB_ClientesEmail.Add(new TAB_ClientesEmail { CodClientes = fazenda.Cod, Tipo = TipoEmail.NotaFiscal, Email = "nfe@boavista.test" });
+                db.TAB_ClientesEmail.Add(new TAB_ClientesEmail { CodClientes = fazenda.Cod, Tipo = TipoEmail.NotaFiscal, Email = "fiscal@boavista.test" });
+                db.TAB_ClientesEmail.Add(new TAB_ClientesEmail { CodClientes = fazenda.Cod, Tipo = TipoEmail.Geral, Email = "contato@boavista.test" });
                 var empresa = new TAB_Empresas { Descricao = "Agro Loja", RazaoSocial = "Agro Loja Comercio de Insumos Ltda", CNPJ = "12345678000195", CodCidades = cidade.Cod, Ativo = true };
                 db.TAB_Empresas.Add(empresa);
                 db.SaveChanges();

@@ -33,10 +33,8 @@ namespace Jalritor.ERP.Web.Tests
         static string Corpo(HttpResponseMessage r) => r.Content.ReadAsStringAsync().Result;
 
         /// <summary>
-        /// The receivables' and customers' loaders of these routines select the customer's e-mail
-        /// through the database's function FUN_EmailCliente, which the SQL Server stand-in cannot
-        /// call; what runs here is the routine found by its code and its provider read, an SMS
-        /// routine whose provider is set to not in use ending without selecting or sending.
+        /// The routine is found by its code and its provider read: an SMS routine whose provider is
+        /// set to not in use ends without selecting or sending.
         /// </summary>
         [Theory]
         [InlineData("AlertaFinanceiro")]
