@@ -11,7 +11,8 @@ namespace Jalritor.ERP.Web.Tests
 {
     /// <summary>
     /// Through the started host over HTTP: the automatic routine that cancels pre-sales left too
-    /// long in their status, on a pre-sale past the configured time and one still within it.
+    /// long in their status, on a pre-sale past the configured time and one still within it; the
+    /// Fusion routine on an invoiced expedition of an order.
     /// </summary>
     [Collection(ServidorApi.Colecao)]
     public class RotinasApiTests
@@ -56,6 +57,29 @@ namespace Jalritor.ERP.Web.Tests
                 Assert.Contains(db.TAB_PreVendaInteracoes.Where(i => i.CodPreVenda == vencida).Select(i => i.Texto).ToList(), t => t == "Cancelado via rotinas automáticas");
                 Assert.Equal("N", db.TAB_PreVenda.Single(p => p.Cod == recente).Situacao);
             }
+        }
+
+        [Fact]
+        public void Fusion_InvoicedExpeditionOrder_IsReadUpToTheSend()
+        {
+            int cod;
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+            {
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Notas (NumeroNota, Serie, DataEmissao) VALUES (77, '1', GETDATE())");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Expedicao (CodEmpresas, CodExpedicaoStatus, Data) VALUES (@p0, 7, GETDATE())", BancoERP.CodEmpresa);
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_ExpedicaoItens (CodExpedicao, CodPedidos, CodProdutos, Quantidade, CodNotas) " +
+                    "SELECT (SELECT MAX(Cod) FROM TAB_Expedicao), Cod, 1, 2, (SELECT MAX(Cod) FROM TAB_Notas) FROM TAB_Pedidos WHERE Numero = 501");
+                cod = db.Database.SqlQuery<int>("INSERT INTO TAB_RotinasAutomaticasFusion (Login, Senha, CodEmpresas, CodExpedicaoStatus, TipoAmbiente) VALUES ('u', 'p', @p0, 7, 2); " +
+                    "SELECT CAST(SCOPE_IDENTITY() AS int)", BancoERP.CodEmpresa).Single();
+            }
+
+            var r = Enviar("api/RotinasAutomaticas/Fusion", BancoERP.TokenRotinas, cod.ToString());
+
+            // The order is read with its customer's e-mails and phones; no Fusion service address is set, so the send stops
+            Assert.Equal(HttpStatusCode.OK, r.StatusCode);
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+                Assert.Contains(db.TAB_RotinasAutomaticasLog.Where(l => l.Rotina == RotinaRotinasAutomaticas.IntegracaoFusion).Select(l => l.Descricao).ToList(),
+                    d => d.StartsWith("Envio não realizado"));
         }
 
         [Fact]

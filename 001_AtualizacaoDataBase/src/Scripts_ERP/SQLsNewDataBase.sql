@@ -956,6 +956,7 @@ if object_id(N'[dbo].[TAB_Clientes]') is null create table [dbo].[TAB_Clientes] 
     [TipoTributacaoContribuicaoPrevidenciaria] [int] null,
     [ContribuinteICMS] [tinyint] null,
     [OptantePeloSimples] [int] null,
+    [DataCadastro] [datetime] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_ClientesAreas]') is null create table [dbo].[TAB_ClientesAreas] (
@@ -1044,6 +1045,7 @@ if object_id(N'[dbo].[TAB_ClientesEnderecos]') is null create table [dbo].[TAB_C
     [Bairro] [nvarchar](max) null,
     [CodCidades] [int] null,
     [CEP] [nvarchar](max) null,
+    [PontoReferencia] [varchar](200) null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_ClientesFuncionarios]') is null create table [dbo].[TAB_ClientesFuncionarios] (
@@ -2673,6 +2675,7 @@ if object_id(N'[dbo].[TAB_ExpedicaoItens]') is null create table [dbo].[TAB_Expe
     [CodProdutos] [int] not null default 0,
     [CodPavimento] [int] not null default 0,
     [IntegradaFusion] [bit] null,
+    [CodNotas] [int] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_ExpedicaoStatus]') is null create table [dbo].[TAB_ExpedicaoStatus] (

@@ -30,8 +30,9 @@ Partial Class SQLsNewDataBase
     ''' <summary>
     ''' The base tables of a new ERP database (SQLsNewDataBase.sql, a resource of this library): the
     ''' tables and columns the ERP's model maps, keyed as it keys them, with the tables and columns
-    ''' the seed data (SQLsNewDataBaseDados) and the default values write; no foreign keys. The
-    ''' tables the updater fills with keys of its own (settings, seed data, menus, NCM) take them as given.
+    ''' the seed data (SQLsNewDataBaseDados), the default values and the menus write and the Fusion
+    ''' routine's query reads; no foreign keys. The tables the updater fills with keys of its own
+    ''' (settings, seed data, menus, NCM) take them as given.
     ''' </summary>
     Private Function CarregaSQLNewDataBaseTable() As System.Text.StringBuilder
         Using Leitor As New IO.StreamReader(GetType(SQLsNewDataBase).Assembly.GetManifestResourceStream("SQLsNewDataBase.sql"))
