@@ -28,18 +28,16 @@ Partial Class SQLsNewDataBase
     End Function
 
     ''' <summary>
-    ''' The base table of a new ERP database: the configuration row's table, on which the seed data
-    ''' and the numbered scripts (SQLsTabelas) build.
+    ''' The base tables of a new ERP database (SQLsNewDataBase.sql, a resource of this library): the
+    ''' tables and columns the ERP's model maps, keyed as it keys them, with the tables and columns
+    ''' the seed data (SQLsNewDataBaseDados), the default values and the menus write and the Fusion
+    ''' routine's query reads; no foreign keys. The tables the updater fills with keys of its own
+    ''' (settings, seed data, menus, NCM) take them as given.
     ''' </summary>
     Private Function CarregaSQLNewDataBaseTable() As System.Text.StringBuilder
-        Dim Sql As New System.Text.StringBuilder
-
-        Sql.AppendLine(" CREATE TABLE [dbo].[TAB_ConfiguradorGeral]( ")
-        Sql.AppendLine("   [Cod] [int] NOT NULL, ")
-        Sql.AppendLine("   [CodigoAtualizacaoDB] [int] NULL, ")
-        Sql.AppendLine("  CONSTRAINT [PK_TAB_ConfiguradorGeral] PRIMARY KEY CLUSTERED ([Cod] ASC)) ON [PRIMARY]; ")
-
-        Return Sql
+        Using Leitor As New IO.StreamReader(GetType(SQLsNewDataBase).Assembly.GetManifestResourceStream("SQLsNewDataBase.sql"))
+            Return New System.Text.StringBuilder(Leitor.ReadToEnd())
+        End Using
     End Function
 
     Friend Function CarregaSQLNewDataBaseView() As List(Of Entidades.QuerySQL)
@@ -255,6 +253,19 @@ Partial Class SQLsNewDataBase
         strSQL &= " 	return "
         strSQL &= " 	 "
         strSQL &= " 	END "
+
+        query = New Entidades.QuerySQL
+        query.Query = strSQL
+        list.Add(query)
+
+        ' The client's e-mails of one kind (TipoEmail) joined by ";", empty when there is none.
+        strSQL = " CREATE function [dbo].[FUN_EmailCliente](@CodClientes int, @Tipo int) "
+        strSQL &= " returns varchar(max) "
+        strSQL &= " as "
+        strSQL &= " begin "
+        strSQL &= " 	return isnull(stuff((select ';' + Email from TAB_ClientesEmail "
+        strSQL &= " 		where CodClientes = @CodClientes and Tipo = @Tipo and isnull(Email, '') <> '' for xml path('')), 1, 1, ''), '') "
+        strSQL &= " end "
 
         query = New Entidades.QuerySQL
         query.Query = strSQL
