@@ -133,9 +133,9 @@ namespace Jalritor.Util.Report
 
             string deviceInfo = DeviceInfo();
 
-            // Web and Download have no render format of their own and fall back to PDF; this
-            // changes ModoImpressao for later calls as well.
-            if (ModoImpressao == ModoImpressao.Web || ModoImpressao == ModoImpressao.Download)
+            // Web, Download and LocalReport have no render format of their own and fall back to
+            // PDF; this changes ModoImpressao for later calls as well.
+            if (ModoImpressao == ModoImpressao.Web || ModoImpressao == ModoImpressao.Download || ModoImpressao == ModoImpressao.LocalReport)
                 ModoImpressao = ModoImpressao.PDF;
 
             // The render format is the enum name in upper case, and Excel maps to EXCELOPENXML so

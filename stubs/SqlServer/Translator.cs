@@ -704,6 +704,17 @@ namespace SqlServerStandIn
                             qs.OffsetClause = new OffsetClause { OffsetExpression = new IntegerLiteral { Value = "0" }, FetchExpression = qs.TopRowFilter.Expression };
                         qs.TopRowFilter = null;
                     }
+                    // FOR XML PATH('') of one unnamed column: the rows' values, XML-escaped, joined into one string
+                    // (NULL when there are none).
+                    if (qs.ForClause is XmlForClause xf && xf.Options.Count == 1 && xf.Options[0].OptionKind == XmlForClauseOptions.Path
+                        && (xf.Options[0].Value == null || xf.Options[0].Value.Value == "") && qs.SelectElements.Count == 1
+                        && qs.SelectElements[0] is SelectScalarExpression xs && xs.ColumnName == null)
+                    {
+                        ScalarExpression v = xs.Expression;
+                        foreach (var e in new[] { new[] { "&", "&amp;" }, new[] { "<", "&lt;" }, new[] { ">", "&gt;" } }) v = Call("replace", v, Str(e[0]), Str(e[1]));
+                        xs.Expression = Call("group_concat", v, Str(""));
+                        qs.ForClause = null;
+                    }
                     return qs;
                 }
                 case BooleanComparisonExpression bc when operandTypes.TryGetValue(bc, out var ct):

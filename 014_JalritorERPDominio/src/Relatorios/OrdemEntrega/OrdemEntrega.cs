@@ -192,7 +192,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.OrdemEntrega
             Query.AppendLine("(CASE WHEN ISNULL(emp.MensagemOrdemEntrega, '') = '' THEN ");
             Query.AppendLine("(SELECT TOP 1 MsgOrdemEntrega FROM TAB_ConfiguradorGeral) ");
             Query.AppendLine("ELSE emp.MensagemOrdemEntrega END) AS ObservacaoCNF, ");
-            Query.AppendLine("nt.Mensagem AS Observacao, ");
+            Query.AppendLine("nt.MensagemNota AS Observacao, ");
             // Left empty here and filled after the copies loop with the pre-sale codes.
             Query.AppendLine("'' AS ObservacaoPV, ");            
             Query.AppendLine("ISNULL(nt.ValorRoyalties, 0) AS ValorRoyalties, ");
@@ -366,8 +366,8 @@ namespace Jalritor.ERP.Dominio.Relatorios.OrdemEntrega
         {
             StringBuilder Query = new StringBuilder();
 
-            // Only the else branch reads tit.CB. In this branch every CB is '', so no barcode
-            // image is ever produced under this setting.
+            // Only the else branch reads the title's bar code. In this branch every CB is '', so no
+            // barcode image is ever produced under this setting.
             if (_db.ConfGeral.UtilizaFormasPagamento == (byte)UtilizaFormasPagamento.FormaPagamento)
             {
                 Query.AppendLine("SELECT pag.Cod, ");
@@ -465,7 +465,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.OrdemEntrega
                 Query.AppendLine("tit.Valor, ");
                 Query.AppendLine("tit.DataVencimento AS Data, ");
                 Query.AppendLine("'Boleto' AS FormaPagamento, ");
-                Query.AppendLine("ISNULL(tit.CB, '') AS CB, ");
+                Query.AppendLine("ISNULL(tit.CodigoBarras, '') AS CB, ");
                 Query.AppendLine("'' AS CBIMG ");
                 Query.AppendLine("FROM TAB_FinanceiroTitulos tit ");
                 Query.AppendLine("INNER JOIN TAB_Bancos b ON b.Cod = tit.CodBancos ");

@@ -25,6 +25,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         public string DescricaoOrdem { get; set; }
         /// <summary>Copies printed of each delivery order (0: one).</summary>
         public int? ViasOrdemEntrega { get; set; }
+        /// <summary>Message of the delivery orders of a company that has none of its own.</summary>
+        public string MsgOrdemEntrega { get; set; }
         public bool? ImprimirDadosEmpresaOrdemEntrega { get; set; }
         public bool? NaoImprimirLocalAssinaturaOrdemEntrega { get; set; }
         public bool? ImprimirMarcaOrdemEntrega { get; set; }

@@ -1,0 +1,134 @@
+using System;
+using System.Collections.Generic;
+using System.Data.Entity.Infrastructure;
+using System.Data.SqlClient;
+using System.Linq;
+using System.Text;
+using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.Relatorios.OrdemEntrega;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using SqlServer.Tests;
+using Xunit;
+
+namespace Jalritor.ERP.Dominio.Tests
+{
+    /// <summary>
+    /// Reports whose plain layouts (Rec_*.resx) were added, built from their filters on rows of the
+    /// context over the SQL Server stand-in, read from the PDF they give.
+    /// </summary>
+    public class LayoutsRelatoriosTests : IClassFixture<SqlServerStub>
+    {
+        private readonly SqlServerStub _servidor;
+
+        public LayoutsRelatoriosTests(SqlServerStub servidor)
+        {
+            _servidor = servidor;
+            ContextoSemServidor.Abrir().Dispose();
+            using (var master = new SqlConnection(_servidor.ConnectionString()))
+            {
+                master.Open();
+                new SqlCommand("IF NOT EXISTS (SELECT name FROM sys.databases WHERE name = 'ERP') CREATE DATABASE ERP", master).ExecuteNonQuery();
+            }
+            using (var db = Abrir())
+            {
+                string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+                foreach (string tabela in new[] { "TAB_ConfiguradorGeral", "TAB_Empresas", "TAB_Cidades", "TAB_Clientes", "TAB_ClientesInscricoes", "TAB_Funcionarios",
+                    "TAB_Telefones", "TAB_NaturezaOperacao", "TAB_Notas", "TAB_NotasItens", "TAB_NotasItensLote", "TAB_NotasFormasPagamento", "TAB_PreVenda",
+                    "TAB_Produtos", "TAB_ProdutosGrupos", "TAB_ProdutosMarcas", "TAB_ProdutosGradeTipo", "TAB_ProdutosCodigoBarra", "TAB_Pedidos",
+                    "VIEW_ProdutosEstoqueLocalEstoque", "TAB_Bancos", "TAB_BandeirasCartao", "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosPagamentos",
+                    "TAB_FinanceiroTitulosSituacao" })
+                {
+                    var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                    Assert.True(criar.Success, tabela);
+                    db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+                }
+                if (!db.Set<TAB_ConfiguradorGeral>().Any())
+                {
+                    db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { ViasOrdemEntrega = 1 });
+                    db.SaveChanges();
+                }
+            }
+        }
+
+        private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
+
+        /// <summary>The PDF's text lines (the viewer writes one line of text a row, its cells joined by " | ").</summary>
+        private static List<string> Linhas(byte[] pdf)
+        {
+            return Regex.Matches(Encoding.GetEncoding("ISO-8859-1").GetString(pdf), @"\(([^\n]*)\) Tj").Cast<Match>().Select(m => m.Groups[1].Value).ToList();
+        }
+
+        private static string Linha(List<string> linhas, string celula)
+        {
+            return linhas.SingleOrDefault(l => (" | " + l + " | ").Contains(" | " + celula + " | "));
+        }
+
+        /// <summary>
+        /// A client and company in one city, a sale note of the two of them.
+        /// </summary>
+        private TAB_Notas Nota(DataBaseEntities db, long numero, string cliente)
+        {
+            var cidade = new TAB_Cidades { Descricao = "PASSO FUNDO", Estado = "RS" };
+            db.Set<TAB_Cidades>().Add(cidade);
+            db.SaveChanges();
+            var empresa = new TAB_Empresas { Descricao = "MATRIZ", RazaoSocial = "AGRO MATRIZ LTDA", Endereco = "RUA UM", EnderecoNr = "10", CodCidades = cidade.Cod };
+            var cli = new TAB_Clientes { Descricao = cliente, TipoPessoa = true, CNPJ = "11222333000181", CodCidades = cidade.Cod, Endereco = "RUA DOIS", EnderecoNumero = "20", EnderecoComplemento = "" };
+            var natureza = new TAB_NaturezaOperacao { Descricao = "VENDA DE MERCADORIAS" };
+            db.Set<TAB_Empresas>().Add(empresa);
+            db.Set<TAB_Clientes>().Add(cli);
+            db.Set<TAB_NaturezaOperacao>().Add(natureza);
+            db.SaveChanges();
+            var nota = new TAB_Notas { CodEmpresas = empresa.Cod, CodClientes = cli.Cod, CodNaturezaOperacao = natureza.Cod, NumeroNota = numero, DataEmissao = new DateTime(2026, 3, 2), Situacao = "N", Tipo = true };
+            db.Set<TAB_Notas>().Add(nota);
+            db.SaveChanges();
+            return nota;
+        }
+
+        [Fact]
+        public void OrdemEntregaTrazItensPagamentosETotaisDaNota()
+        {
+            int codNota, codEmpresa;
+            using (var db = Abrir())
+            {
+                var nota = Nota(db, 7301, "FAZENDA BOA VISTA");
+                codNota = nota.Cod;
+                codEmpresa = nota.CodEmpresas;
+                var mercadorias = new TAB_ProdutosGrupos { Descricao = "INSUMOS", Familia = "01" };
+                var servicos = new TAB_ProdutosGrupos { Descricao = "SERVICOS", Familia = "09" };
+                db.Set<TAB_ProdutosGrupos>().AddRange(new[] { mercadorias, servicos });
+                db.SaveChanges();
+                var adubo = new TAB_Produtos { Descricao = "ADUBO NPK", UnidadeVenda = "SC", CodProdutosGrupos = mercadorias.Cod };
+                var frete = new TAB_Produtos { Descricao = "APLICACAO", UnidadeVenda = "HA", CodProdutosGrupos = servicos.Cod };
+                db.Set<TAB_Produtos>().AddRange(new[] { adubo, frete });
+                db.SaveChanges();
+                db.Set<TAB_NotasItens>().AddRange(new[]
+                {
+                    new TAB_NotasItens { CodNotas = codNota, CodProdutos = adubo.Cod, QuantidadeLiquida = 10, ValorUnitario = 95m, ValorTotal = 950m },
+                    new TAB_NotasItens { CodNotas = codNota, CodProdutos = frete.Cod, QuantidadeLiquida = 5, ValorUnitario = 40m, ValorTotal = 200m }
+                });
+                db.Set<TAB_FinanceiroTitulos>().AddRange(new[]
+                {
+                    new TAB_FinanceiroTitulos { Tipo = "R", CodEmpresas = codEmpresa, CodClientes = nota.CodClientes, CodNotas = codNota, Numero = "7301/1", Valor = 650m, DataVencimento = new DateTime(2026, 4, 2) },
+                    new TAB_FinanceiroTitulos { Tipo = "R", CodEmpresas = codEmpresa, CodClientes = nota.CodClientes, CodNotas = codNota, Numero = "7301/2", Valor = 500m, DataVencimento = new DateTime(2026, 5, 2) }
+                });
+                db.SaveChanges();
+            }
+
+            List<string> linhas;
+            using (var db = Abrir())
+                linhas = Linhas(new OrdemEntrega(null, db).GerarBytes(new MV_FiltrosOrdemEntrega { CodNotas = codNota, CodEmpresas = codEmpresa.ToString() }));
+
+            // Goods 950 and the service group's (family 09) 200, net of the note's charges (none).
+            Assert.Contains(string.Format("ValorTotalProdutos: {0:N2}", 950m), linhas);
+            Assert.Contains(string.Format("ValorTotalServicos: {0:N2}", 200m), linhas);
+            Assert.Contains(string.Format("ValorLiquido: {0:N2}", 1150m), linhas);
+            Assert.Contains("| 7301 |", Linha(linhas, "1 - FAZENDA BOA VISTA"));
+            Assert.Contains(string.Format("| {0} |", 950.0000m), Linha(linhas, "ADUBO NPK"));
+            Assert.Contains(string.Format("| {0} |", 200.0000m), Linha(linhas, "APLICACAO"));
+            // The note's two term titles, as its payment forms.
+            Assert.Equal(new[] { string.Format("{0}", 650.0000m), string.Format("{0}", 500.0000m) },
+                linhas.Where(l => l.Contains("| À Prazo |")).Select(l => l.Split(new[] { " | " }, StringSplitOptions.None)[2]));
+        }
+    }
+}
