@@ -2,12 +2,15 @@ using System;
 using System.Collections.Generic;
 using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
+using System.IO;
 using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.ModelView;
+using Jalritor.ERP.Dominio.Relatorios.Notas.RelacaoNotas;
 using Jalritor.ERP.Dominio.Relatorios.OrdemEntrega;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using SqlServer.Tests;
@@ -39,7 +42,8 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_Telefones", "TAB_NaturezaOperacao", "TAB_Notas", "TAB_NotasItens", "TAB_NotasItensLote", "TAB_NotasFormasPagamento", "TAB_PreVenda",
                     "TAB_Produtos", "TAB_ProdutosGrupos", "TAB_ProdutosMarcas", "TAB_ProdutosGradeTipo", "TAB_ProdutosCodigoBarra", "TAB_Pedidos",
                     "VIEW_ProdutosEstoqueLocalEstoque", "TAB_Bancos", "TAB_BandeirasCartao", "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosPagamentos",
-                    "TAB_FinanceiroTitulosSituacao" })
+                    "TAB_FinanceiroTitulosSituacao", "TAB_Romaneios", "TAB_ClientesEnderecos", "TAB_Usuarios", "TAB_UsuariosEmpresas", "TAB_UsuariosGruposUsuarios",
+                    "TAB_UsuariosNaturezaOperacao", "TAB_UsuariosFuncionarios", "TAB_UsuariosPermissoes" })
                 {
                     var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                     Assert.True(criar.Success, tabela);
@@ -48,6 +52,13 @@ namespace Jalritor.ERP.Dominio.Tests
                 if (!db.Set<TAB_ConfiguradorGeral>().Any())
                 {
                     db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral { ViasOrdemEntrega = 1 });
+                    db.SaveChanges();
+                }
+                if (!db.Set<TAB_Usuarios>().Any())
+                {
+                    // The session's user 1, who sees every employee's records.
+                    db.Set<TAB_Usuarios>().Add(new TAB_Usuarios { Descricao = "OPERADOR" });
+                    db.Set<TAB_UsuariosPermissoes>().Add(new TAB_UsuariosPermissoes { CodUsuarios = 1, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios });
                     db.SaveChanges();
                 }
             }
@@ -149,6 +160,74 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Contains("Banco: BANCO DO SUL", linhas);
             Assert.Contains(string.Format("| 19/03/2026 00:00:00 | {0}", 1200.50m), Linha(linhas, "TRANSPORTES SUL"));
             Assert.Contains(string.Format("| 25/03/2026 00:00:00 | {0}", 310m), Linha(linhas, "ENERGIA OESTE"));
+        }
+
+        /// <summary>
+        /// The PDF a screen's report leaves in the session of its web request (the panel of a page,
+        /// where the report registers the script that opens the file).
+        /// </summary>
+        private static List<string> NaSessao(Action<System.Web.UI.UpdatePanel, DataBaseEntities> gerar, Func<DataBaseEntities> abrir)
+        {
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            var sessao = RequisicaoWeb.AbrirComSessao("layouts", "Relatorio.aspx");
+            try
+            {
+                using (var db = abrir())
+                {
+                    db.UsuarioAtivo = db.TAB_Usuarios.Find(1);
+                    db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = 1 };
+                    var pagina = new System.Web.UI.Page();
+                    var painel = new System.Web.UI.UpdatePanel();
+                    pagina.Controls.Add(painel);
+                    gerar(painel, db);
+                }
+                return Linhas(Enumerable.Range(0, sessao.Count).Select(i => sessao[i]).OfType<MemoryStream>().Single().ToArray());
+            }
+            finally
+            {
+                System.Web.HttpContext.Current = null;
+                configuracao();
+            }
+        }
+
+        [Fact]
+        public void RelacaoNotasSomaPesoEFreteDosRomaneiosPorTransportador()
+        {
+            int codEmpresa, codTransportador;
+            using (var db = Abrir())
+            {
+                var primeira = Nota(db, 8101, "CEREALISTA LESTE");
+                codEmpresa = primeira.CodEmpresas;
+                var transportador = new TAB_Clientes { Descricao = "TRANSPORTADORA RAPIDA" };
+                db.Set<TAB_Clientes>().Add(transportador);
+                db.SaveChanges();
+                codTransportador = transportador.Cod;
+                var segunda = new TAB_Notas { CodEmpresas = codEmpresa, CodClientes = primeira.CodClientes, CodNaturezaOperacao = primeira.CodNaturezaOperacao, NumeroNota = 8102, DataEmissao = new DateTime(2026, 3, 4), Situacao = "N", Tipo = true };
+                var outraEmpresa = new TAB_Notas { CodEmpresas = codEmpresa + 100, CodClientes = primeira.CodClientes, CodNaturezaOperacao = primeira.CodNaturezaOperacao, NumeroNota = 8103, DataEmissao = new DateTime(2026, 3, 4), Situacao = "N", Tipo = true };
+                db.Set<TAB_Notas>().AddRange(new[] { segunda, outraEmpresa });
+                db.SaveChanges();
+                foreach (var nota in new[] { primeira, segunda, outraEmpresa })
+                    nota.CodTransportadores = transportador.Cod;
+                db.Set<TAB_Romaneios>().AddRange(new[]
+                {
+                    new TAB_Romaneios { CodNotas = primeira.Cod, Placa = "ABC1D23", PesoLiquido = 25500, ValorFreteTonelada = 80m, DataEmissao = primeira.DataEmissao },
+                    new TAB_Romaneios { CodNotas = segunda.Cod, Placa = "XYZ9K88", PesoLiquido = 10000, ValorFreteTonelada = 80m, DataEmissao = segunda.DataEmissao },
+                    new TAB_Romaneios { CodNotas = outraEmpresa.Cod, Placa = "OUT0A00", PesoLiquido = 5000, ValorFreteTonelada = 80m, DataEmissao = outraEmpresa.DataEmissao }
+                });
+                db.SaveChanges();
+            }
+
+            var linhas = NaSessao((painel, db) => new RelacaoNotas(painel, db).Gerar(new FiltroRelacaoNotas
+            {
+                CodEmpresas = new List<int> { codEmpresa }, Empresas = new List<string> { "MATRIZ" }, DataInicial = new DateTime(2026, 3, 1), DataFinal = new DateTime(2026, 3, 31), Tipo = 3
+            }), Abrir);
+
+            // Each ticket's net kg at 80 per ton: 25,500 kg give 2,040.00 and 10,000 kg 800.00; the
+            // carrier's line sums them; the other company's note stays out.
+            Assert.Contains(linhas, l => l.Contains("| 8101 |") && l.Contains(string.Format("| ABC1D23 | {0} | {1} | {2} |", 25500.0000m, 80.00m, 2040.00m)));
+            Assert.Contains(linhas, l => l.Contains("| 8102 |") && l.Contains(string.Format("| XYZ9K88 | {0} | {1} | {2} |", 10000.0000m, 80.00m, 800.00m)));
+            Assert.Contains(string.Format("{0} | TRANSPORTADORA RAPIDA | {1} | {2}", codTransportador, 35500.0000m, 2840.00m), linhas);
+            Assert.DoesNotContain(linhas, l => l.Contains("| 8103 |"));
         }
     }
 }
