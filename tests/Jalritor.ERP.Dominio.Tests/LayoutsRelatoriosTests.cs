@@ -8,6 +8,7 @@ using System.Text;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.ModelView;
+using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes;
 using Jalritor.ERP.Dominio.Relatorios.Notas.RelacaoNotas;
 using Jalritor.ERP.Dominio.Relatorios.OrdemEntrega;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
@@ -43,7 +44,9 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_Produtos", "TAB_ProdutosGrupos", "TAB_ProdutosMarcas", "TAB_ProdutosGradeTipo", "TAB_ProdutosCodigoBarra", "TAB_Pedidos",
                     "VIEW_ProdutosEstoqueLocalEstoque", "TAB_Bancos", "TAB_BandeirasCartao", "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosPagamentos",
                     "TAB_FinanceiroTitulosSituacao", "TAB_Romaneios", "TAB_ClientesEnderecos", "TAB_Usuarios", "TAB_UsuariosEmpresas", "TAB_UsuariosGruposUsuarios",
-                    "TAB_UsuariosNaturezaOperacao", "TAB_UsuariosFuncionarios", "TAB_UsuariosPermissoes" })
+                    "TAB_UsuariosNaturezaOperacao", "TAB_UsuariosFuncionarios", "TAB_UsuariosPermissoes", "TAB_Aplicacoes", "TAB_Categorias", "TAB_CentrosCusto",
+                    "TAB_SubCentrosCusto", "TAB_Condicoes", "TAB_Motivos", "TAB_NotasCentrosCusto", "TAB_ProdutosAplicacoes", "TAB_ProdutosFornecedores", "TAB_ProdutosGrade",
+                    "TAB_ProdutosPrecosTipos", "VIEW_NotasItensPesos", "TAB_UsuariosCondicoes", "TAB_UsuariosBancos", "TAB_UsuariosProdutosPrecosTipos" })
                 {
                     var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                     Assert.True(criar.Success, tabela);
@@ -228,6 +231,48 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Contains(linhas, l => l.Contains("| 8102 |") && l.Contains(string.Format("| XYZ9K88 | {0} | {1} | {2} |", 10000.0000m, 80.00m, 800.00m)));
             Assert.Contains(string.Format("{0} | TRANSPORTADORA RAPIDA | {1} | {2}", codTransportador, 35500.0000m, 2840.00m), linhas);
             Assert.DoesNotContain(linhas, l => l.Contains("| 8103 |"));
+        }
+
+        [Fact]
+        public void MovimentacoesListaAsNotasDoPeriodoComSeusItensETotais()
+        {
+            int codEmpresa;
+            using (var db = Abrir())
+            {
+                var primeira = Nota(db, 9201, "SITIO PRIMAVERA");
+                codEmpresa = primeira.CodEmpresas;
+                var segunda = new TAB_Notas { CodEmpresas = codEmpresa, CodClientes = primeira.CodClientes, CodNaturezaOperacao = primeira.CodNaturezaOperacao, NumeroNota = 9202, DataEmissao = new DateTime(2026, 3, 9), Situacao = "N", Tipo = true };
+                var foraDoPeriodo = new TAB_Notas { CodEmpresas = codEmpresa, CodClientes = primeira.CodClientes, CodNaturezaOperacao = primeira.CodNaturezaOperacao, NumeroNota = 9203, DataEmissao = new DateTime(2026, 4, 9), Situacao = "N", Tipo = true };
+                db.Set<TAB_Notas>().AddRange(new[] { segunda, foraDoPeriodo });
+                var grupo = new TAB_ProdutosGrupos { Descricao = "SEMENTES", Familia = "01" };
+                db.Set<TAB_ProdutosGrupos>().Add(grupo);
+                db.SaveChanges();
+                var milho = new TAB_Produtos { Descricao = "SEMENTE MILHO", UnidadeVenda = "SC", CodProdutosGrupos = grupo.Cod };
+                var soja = new TAB_Produtos { Descricao = "SEMENTE SOJA", UnidadeVenda = "SC", CodProdutosGrupos = grupo.Cod };
+                db.Set<TAB_Produtos>().AddRange(new[] { milho, soja });
+                db.SaveChanges();
+                db.Set<TAB_NotasItens>().AddRange(new[]
+                {
+                    new TAB_NotasItens { CodNotas = primeira.Cod, CodProdutos = milho.Cod, QuantidadeLiquida = 4, ValorUnitario = 300m, ValorTotal = 1200m },
+                    new TAB_NotasItens { CodNotas = primeira.Cod, CodProdutos = soja.Cod, QuantidadeLiquida = 2, ValorUnitario = 250m, ValorTotal = 500m },
+                    new TAB_NotasItens { CodNotas = segunda.Cod, CodProdutos = soja.Cod, QuantidadeLiquida = 6, ValorUnitario = 250m, ValorTotal = 1500m },
+                    new TAB_NotasItens { CodNotas = foraDoPeriodo.Cod, CodProdutos = soja.Cod, QuantidadeLiquida = 1, ValorUnitario = 250m, ValorTotal = 250m }
+                });
+                db.SaveChanges();
+            }
+
+            var linhas = NaSessao((painel, db) => new Movimentacoes(painel, db).Gerar(new FiltrosMovimentacoes
+            {
+                CodEmpresas = new List<int> { codEmpresa }, Empresas = new List<string> { "MATRIZ" }, DataInicial = new DateTime(2026, 3, 1), DataFinal = new DateTime(2026, 3, 31),
+                Analise = "N", TipoAnalise = TipoAnalise.Analitica, Ordem = "0"
+            }), Abrir);
+
+            // Each note of March with its quantity and value summed over its items; April's note stays out.
+            Assert.Contains(linhas, l => l.Contains("| 9201 |") && l.EndsWith(string.Format("| {0} | {1}", 6.0000m, 1700.0000m)));
+            Assert.Contains(linhas, l => l.Contains("| 9202 |") && l.EndsWith(string.Format("| {0} | {1}", 6.0000m, 1500.0000m)));
+            Assert.Contains(linhas, l => l.Contains("| 9201 |") && l.Contains(string.Format("| SEMENTE MILHO | SC |  |  |  | False | False | {0} | {1} | {2} |", 4.0000m, 300m, 1200.0000m)));
+            Assert.Contains(linhas, l => l.Contains("| 9202 |") && l.Contains(string.Format("| SEMENTE SOJA | SC |  |  |  | False | False | {0} | {1} | {2} |", 6.0000m, 250m, 1500.0000m)));
+            Assert.DoesNotContain(linhas, l => l.Contains("| 9203 |"));
         }
     }
 }
