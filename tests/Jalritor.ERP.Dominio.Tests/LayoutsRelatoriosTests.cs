@@ -9,6 +9,7 @@ using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes;
+using Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria;
 using Jalritor.ERP.Dominio.Relatorios.Notas.RelacaoNotas;
 using Jalritor.ERP.Dominio.Relatorios.OrdemEntrega;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
@@ -46,7 +47,9 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_FinanceiroTitulosSituacao", "TAB_Romaneios", "TAB_ClientesEnderecos", "TAB_Usuarios", "TAB_UsuariosEmpresas", "TAB_UsuariosGruposUsuarios",
                     "TAB_UsuariosNaturezaOperacao", "TAB_UsuariosFuncionarios", "TAB_UsuariosPermissoes", "TAB_Aplicacoes", "TAB_Categorias", "TAB_CentrosCusto",
                     "TAB_SubCentrosCusto", "TAB_Condicoes", "TAB_Motivos", "TAB_NotasCentrosCusto", "TAB_ProdutosAplicacoes", "TAB_ProdutosFornecedores", "TAB_ProdutosGrade",
-                    "TAB_ProdutosPrecosTipos", "VIEW_NotasItensPesos", "TAB_UsuariosCondicoes", "TAB_UsuariosBancos", "TAB_UsuariosProdutosPrecosTipos" })
+                    "TAB_ProdutosPrecosTipos", "VIEW_NotasItensPesos", "TAB_UsuariosCondicoes", "TAB_UsuariosBancos", "TAB_UsuariosProdutosPrecosTipos",
+                    "TAB_FinanceiroBancosCaixa", "TAB_FinanceiroBancosCaixaExtratos", "TAB_FinanceiroBancosCaixaExtratosConciliacao", "TAB_FinanceiroTitulosCobranca",
+                    "TAB_ContabilidadePlanoContas" })
                 {
                     var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                     Assert.True(criar.Success, tabela);
@@ -273,6 +276,41 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Contains(linhas, l => l.Contains("| 9201 |") && l.Contains(string.Format("| SEMENTE MILHO | SC |  |  |  | False | False | {0} | {1} | {2} |", 4.0000m, 300m, 1200.0000m)));
             Assert.Contains(linhas, l => l.Contains("| 9202 |") && l.Contains(string.Format("| SEMENTE SOJA | SC |  |  |  | False | False | {0} | {1} | {2} |", 6.0000m, 250m, 1500.0000m)));
             Assert.DoesNotContain(linhas, l => l.Contains("| 9203 |"));
+        }
+
+        [Fact]
+        public void ConciliacaoBancariaCasaExtratoEBancoESomaOSaldoDoDia()
+        {
+            int codBanco;
+            var dia = new DateTime(2026, 3, 10);
+            using (var db = Abrir())
+            {
+                var banco = new TAB_Bancos { Descricao = "BANCO CONCILIADO" };
+                db.Set<TAB_Bancos>().Add(banco);
+                db.SaveChanges();
+                codBanco = banco.Cod;
+                var deposito = new TAB_FinanceiroBancosCaixaExtratos { CodBancos = codBanco, Data = dia, Documento = "D1", Historico = "DEP CLIENTE", Valor = 500m };
+                var tarifa = new TAB_FinanceiroBancosCaixaExtratos { CodBancos = codBanco, Data = dia, Documento = "T1", Historico = "TARIFA PACOTE", Valor = -120m };
+                var recebimento = new TAB_FinanceiroBancosCaixa { CodBancos = codBanco, Data = dia, Numero = "R1", Historico = "RECEBIMENTO TITULO", Valor = 500m, Tipo = true };
+                var pagamento = new TAB_FinanceiroBancosCaixa { CodBancos = codBanco, Data = dia, Numero = "P1", Historico = "PAGTO FORNECEDOR", Valor = 75m, Tipo = false };
+                db.Set<TAB_FinanceiroBancosCaixaExtratos>().AddRange(new[] { deposito, tarifa });
+                db.Set<TAB_FinanceiroBancosCaixa>().AddRange(new[] { recebimento, pagamento });
+                db.SaveChanges();
+                db.Set<TAB_FinanceiroBancosCaixaExtratosConciliacao>().Add(new TAB_FinanceiroBancosCaixaExtratosConciliacao { CodFinanceiroBancosCaixa = recebimento.Cod, CodFinanceiroBancosCaixaExtratos = deposito.Cod });
+                db.SaveChanges();
+            }
+
+            List<string> linhas;
+            using (var db = Abrir())
+                linhas = Linhas(new ConciliacaoBancaria(null, db).GerarBytes(new FiltrosConciliacaoBancaria { CodBancos = codBanco, Banco = "BANCO CONCILIADO", CodEmpresas = 1, DataInicial = dia, DataFinal = dia }));
+
+            Assert.EndsWith("| Conciliado", Linha(linhas, "DEP CLIENTE"));
+            Assert.Contains(string.Format("| RECEBIMENTO TITULO | R1 | 0 |  | {0:N2} |", 500m), Linha(linhas, "DEP CLIENTE"));
+            Assert.EndsWith("| NaoConciliado", Linha(linhas, "TARIFA PACOTE"));
+            Assert.EndsWith("| NaoConciliado", Linha(linhas, "PAGTO FORNECEDOR"));
+            // The day's statement 500 - 120 against the bank's 500 - 75.
+            Assert.Contains(string.Format("| Saldo do Dia 10/03/2026 |  | {0:N2} |", 380m), linhas.Single(l => l.EndsWith("| S | SaldoDiaDiferente")));
+            Assert.Contains(string.Format("| Saldo do Dia 10/03/2026 |  | 0 |  | {0:N2} |", 425m), linhas.Single(l => l.EndsWith("| S | SaldoDiaDiferente")));
         }
     }
 }
