@@ -10,6 +10,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes;
 using Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria;
+using Jalritor.ERP.Dominio.Relatorios.Fiscal.Royalties;
 using Jalritor.ERP.Dominio.Relatorios.Notas.RelacaoNotas;
 using Jalritor.ERP.Dominio.Relatorios.OrdemEntrega;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
@@ -311,6 +312,40 @@ namespace Jalritor.ERP.Dominio.Tests
             // The day's statement 500 - 120 against the bank's 500 - 75.
             Assert.Contains(string.Format("| Saldo do Dia 10/03/2026 |  | {0:N2} |", 380m), linhas.Single(l => l.EndsWith("| S | SaldoDiaDiferente")));
             Assert.Contains(string.Format("| Saldo do Dia 10/03/2026 |  | 0 |  | {0:N2} |", 425m), linhas.Single(l => l.EndsWith("| S | SaldoDiaDiferente")));
+        }
+
+        [Fact]
+        public void RoyaltiesListaAsVendasComRoyaltiesEOLiquido()
+        {
+            int codEmpresa;
+            using (var db = Abrir())
+            {
+                var primeira = Nota(db, 9501, "PRODUTOR ROYALTIES");
+                codEmpresa = primeira.CodEmpresas;
+                db.Set<TAB_NaturezaOperacao>().Find(primeira.CodNaturezaOperacao).Tipo = true;
+                primeira.ValorTotalProduto = 1000m;
+                primeira.ValorRoyalties = 30m;
+                var segunda = new TAB_Notas { CodEmpresas = codEmpresa, CodClientes = primeira.CodClientes, CodNaturezaOperacao = primeira.CodNaturezaOperacao, NumeroNota = 9502, DataEmissao = new DateTime(2026, 3, 5), Situacao = "N", ValorTotalProduto = 500m, ValorRoyalties = 15m };
+                var semRoyalties = new TAB_Notas { CodEmpresas = codEmpresa, CodClientes = primeira.CodClientes, CodNaturezaOperacao = primeira.CodNaturezaOperacao, NumeroNota = 9503, DataEmissao = new DateTime(2026, 3, 6), Situacao = "N", ValorTotalProduto = 800m };
+                db.Set<TAB_Notas>().AddRange(new[] { segunda, semRoyalties });
+                db.SaveChanges();
+                db.Set<TAB_NotasItens>().AddRange(new[]
+                {
+                    new TAB_NotasItens { CodNotas = primeira.Cod, CodProdutos = 1, QuantidadeLiquida = 12 },
+                    new TAB_NotasItens { CodNotas = primeira.Cod, CodProdutos = 2, QuantidadeLiquida = 8 },
+                    new TAB_NotasItens { CodNotas = segunda.Cod, CodProdutos = 1, QuantidadeLiquida = 10 }
+                });
+                db.SaveChanges();
+            }
+
+            List<string> linhas;
+            using (var db = Abrir())
+                linhas = Linhas(new Royalties(null, db).GerarBytes(new FiltrosRoyalties { CodEmpresas = codEmpresa, DataInicial = new DateTime(2026, 3, 1), DataFinal = new DateTime(2026, 3, 31), Tipo = TipoEntradaSaida.Saida }));
+
+            // Products less royalties, and the quantity of the note's items.
+            Assert.EndsWith(string.Format("| {0} | {1} | {2} | {3}", 30.0000m, 1000.0000m, 970.0000m, 20.0000m), Linha(linhas, "9501"));
+            Assert.EndsWith(string.Format("| {0} | {1} | {2} | {3}", 15.0000m, 500.0000m, 485.0000m, 10.0000m), Linha(linhas, "9502"));
+            Assert.Null(Linha(linhas, "9503"));
         }
     }
 }
