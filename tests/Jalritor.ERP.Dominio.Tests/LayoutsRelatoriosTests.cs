@@ -10,6 +10,7 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes;
 using Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria;
+using Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoRessarcimentoIcmsST;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.Royalties;
 using Jalritor.ERP.Dominio.Relatorios.Notas.RelacaoNotas;
 using Jalritor.ERP.Dominio.Relatorios.OrdemEntrega;
@@ -50,7 +51,7 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_SubCentrosCusto", "TAB_Condicoes", "TAB_Motivos", "TAB_NotasCentrosCusto", "TAB_ProdutosAplicacoes", "TAB_ProdutosFornecedores", "TAB_ProdutosGrade",
                     "TAB_ProdutosPrecosTipos", "VIEW_NotasItensPesos", "TAB_UsuariosCondicoes", "TAB_UsuariosBancos", "TAB_UsuariosProdutosPrecosTipos",
                     "TAB_FinanceiroBancosCaixa", "TAB_FinanceiroBancosCaixaExtratos", "TAB_FinanceiroBancosCaixaExtratosConciliacao", "TAB_FinanceiroTitulosCobranca",
-                    "TAB_ContabilidadePlanoContas" })
+                    "TAB_ContabilidadePlanoContas", "TAB_NotasItensRessarcimentoICMSST" })
                 {
                     var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                     Assert.True(criar.Success, tabela);
@@ -346,6 +347,40 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.EndsWith(string.Format("| {0} | {1} | {2} | {3}", 30.0000m, 1000.0000m, 970.0000m, 20.0000m), Linha(linhas, "9501"));
             Assert.EndsWith(string.Format("| {0} | {1} | {2} | {3}", 15.0000m, 500.0000m, 485.0000m, 10.0000m), Linha(linhas, "9502"));
             Assert.Null(Linha(linhas, "9503"));
+        }
+
+        [Fact]
+        public void DemonstrativoRessarcimentoIcmsSTRessarceOSTDaCompraMenosOIcmsProprio()
+        {
+            int codEmpresa;
+            using (var db = Abrir())
+            {
+                var venda = Nota(db, 9601, "MERCADO CENTRAL");
+                codEmpresa = venda.CodEmpresas;
+                var compra = new TAB_Notas { CodEmpresas = codEmpresa, CodClientes = venda.CodClientes, CodNaturezaOperacao = venda.CodNaturezaOperacao, NumeroNota = 9600, DataEmissao = new DateTime(2026, 2, 10), Situacao = "N" };
+                db.Set<TAB_Notas>().Add(compra);
+                var produto = new TAB_Produtos { Descricao = "CERVEJA LATA", UnidadeVenda = "CX" };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                // The purchase: 10 boxes, ICMS base 500 at 12%, ST base 800 at 18%.
+                var itemCompra = new TAB_NotasItens { CodNotas = compra.Cod, CodProdutos = produto.Cod, QuantidadeLiquida = 10, ValorTotal = 400m, ValorBase = 500m, PercentualAliquotaICM = "12", BaseCalculoICMSubstituicao = 800m, PercentualSubstituicaoTributaria = 18m };
+                var itemVenda = new TAB_NotasItens { CodNotas = venda.Cod, CodProdutos = produto.Cod, QuantidadeLiquida = 3, ValorTotal = 180m, CFOP = "5405", ItemSequencia = 1 };
+                db.Set<TAB_NotasItens>().AddRange(new[] { itemCompra, itemVenda });
+                db.SaveChanges();
+                db.Set<TAB_NotasItensRessarcimentoICMSST>().Add(new TAB_NotasItensRessarcimentoICMSST { CodNotas = venda.Cod, CodNotasItensSaida = itemVenda.Cod, CodNotasItensCompra = itemCompra.Cod, Quantidade = 3 });
+                db.SaveChanges();
+            }
+
+            List<string> linhas;
+            using (var db = Abrir())
+                linhas = Linhas(new DemonstrativoRessarcimentoIcmsST(null, db).GerarBytes(new FiltrosDemonstrativoRessarcimentoIcmsST
+                {
+                    CodEmpresas = codEmpresa, Empresa = "MATRIZ", DataInicial = new DateTime(2026, 3, 1), DataFinal = new DateTime(2026, 3, 31), TipoMovimento = TipoMovimento.Saidas
+                }));
+
+            // For the 3 boxes linked to the purchase: ST 240 x 18% = 43.20 less the ICMS 150 x 12% = 18.00.
+            Assert.Contains(string.Format("| CERVEJA LATA | 5405 | {0} | CX | {1} |", 3.0000m, 180.0000m), Linha(linhas, "9601"));
+            Assert.Contains(string.Format("|  | {0} |", 25.200m), Linha(linhas, "9601"));
         }
     }
 }

@@ -150,11 +150,12 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoRes
                         valorIcmsNormal = FormatHelper.ValorDecimal((movimento.BaseCalculoICMSCompra * Convert.ToDecimal(movimento.PercentualAliquotaICMSCompra)) / 100, 3, 2);
                     }
 
-                    if (Convert.ToDecimal(movimento.PercentualAliquotaICMSSTCompra) > 0)
+                    // The ST rate is the database's text of a decimal ("18.00"), whatever the culture.
+                    if (Convert.ToDecimal(movimento.PercentualAliquotaICMSSTCompra, System.Globalization.CultureInfo.InvariantCulture) > 0)
                     {
                         // The ST value uses the same formula on the ST base and rate. For example,
                         // a base of 150 at 18% gives 27.00.
-                        valorIcmsSubstituicao = FormatHelper.ValorDecimal((movimento.BaseCalculoICMSTCompra * Convert.ToDecimal(movimento.PercentualAliquotaICMSSTCompra)) / 100, 3, 2);
+                        valorIcmsSubstituicao = FormatHelper.ValorDecimal((movimento.BaseCalculoICMSTCompra * Convert.ToDecimal(movimento.PercentualAliquotaICMSSTCompra, System.Globalization.CultureInfo.InvariantCulture)) / 100, 3, 2);
                     }
 
                     // A refund is computed only when ST was charged on the purchase. Otherwise it
