@@ -10,6 +10,8 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes;
 using Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria;
+using Jalritor.ERP.Dominio.Relatorios.Fiscal.Apuracao.ImpressaoApuracao;
+using Jalritor.ERP.Dominio.Relatorios.Fiscal.Apuracao.ImpressaoApuracao.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.ApuracaoIcmsST.DemonstrativoRessarcimentoIcmsST;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.Royalties;
 using Jalritor.ERP.Dominio.Relatorios.Notas.RelacaoNotas;
@@ -381,6 +383,49 @@ namespace Jalritor.ERP.Dominio.Tests
             // For the 3 boxes linked to the purchase: ST 240 x 18% = 43.20 less the ICMS 150 x 12% = 18.00.
             Assert.Contains(string.Format("| CERVEJA LATA | 5405 | {0} | CX | {1} |", 3.0000m, 180.0000m), Linha(linhas, "9601"));
             Assert.Contains(string.Format("|  | {0} |", 25.200m), Linha(linhas, "9601"));
+        }
+
+        [Fact]
+        public void ImpressaoApuracaoFechaDebitosCreditosEOSaldoARecolher()
+        {
+            int codEmpresa;
+            using (var db = Abrir())
+            {
+                var empresa = new TAB_Empresas { Descricao = "FILIAL", RazaoSocial = "AGRO APURACAO LTDA", CNPJ = "11222333000181", InscricaoEstadual = "0960012345", CodigoAjusteApuracaoDebitoFCPICMS = "RS000001" };
+                db.Set<TAB_Empresas>().Add(empresa);
+                db.SaveChanges();
+                codEmpresa = empresa.Cod;
+            }
+            // Output debits of 1,000 of which 40 are the company's FCP adjustment, input credits of
+            // 600 and a previous credit balance of 50.
+            var apuracao = new MV_ValoresApuracao
+            {
+                ValorDebitoSaidas = 1000m, ValorCreditoEntradas = 600m, ValorSaldoCredorAnterior = 50m,
+                Ajustes = new List<MV_Ajustes>
+                {
+                    new MV_Ajustes { Codigo = "RS000001", Descricao = "FCP", Valor = 40m, TipoAjusteApuracao = TipoAjusteApuracao.OutrosDebitos },
+                    new MV_Ajustes { Codigo = "RS000002", Descricao = "DIFERENCA DE ALIQUOTA", Valor = 25m, TipoAjusteApuracao = TipoAjusteApuracao.OutrosDebitos },
+                    new MV_Ajustes { Codigo = "RS020001", Descricao = "CREDITO PRESUMIDO", Valor = 15m, TipoAjusteApuracao = TipoAjusteApuracao.OutrosCreditos }
+                },
+                ResumoCFOP = new List<MV_ResumoCFOP>
+                {
+                    new MV_ResumoCFOP { CFOP = "5102", ValorContabil = 5000m, BaseCalculo = 5000m, ValorImposto = 1000m },
+                    new MV_ResumoCFOP { CFOP = "1102", ValorContabil = 3000m, BaseCalculo = 3000m, ValorImposto = 600m }
+                },
+                DebitoDifal = new List<MV_DebitosDifal> { new MV_DebitosDifal { UFDestino = "SC", ValorDestino = 12m } }
+            };
+
+            List<string> linhas;
+            using (var db = Abrir())
+                linhas = Linhas(new ImpressaoApuracao(null, db).GerarBytes(apuracao, new FiltrosImpressaoApuracao { CodEmpresas = codEmpresa, DataInicial = new DateTime(2026, 3, 1), DataFinal = new DateTime(2026, 3, 31), Pagina = 1 }));
+
+            // Debits 960 (the FCP goes outside the assessment) + 65 of other debits; credits 50 + 600 + 15;
+            // 360 to pay; outside the assessment the FCP 40 and the DIFAL 12.
+            Assert.Contains(linhas, l => l.StartsWith("960 | 0 | 1025 | 600 | 50 | 615 | 665 | 360 | 360 | 0 | 0 | 52 | 12 |"));
+            Assert.Contains("5102 |  | 5000 | 5000 | 1000 | 0 | 0 | Saida", linhas);
+            Assert.Contains("1102 |  | 3000 | 3000 | 600 | 0 | 0 | Entrada", linhas);
+            Assert.Contains("RS020001 | CREDITO PRESUMIDO | 15 | OutrosCreditos", linhas);
+            Assert.Contains("CNPJ: 11.222.333/0001-81", linhas);
         }
     }
 }
