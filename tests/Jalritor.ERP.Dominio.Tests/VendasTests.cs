@@ -49,9 +49,9 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_RegrasPisCofins", "TAB_RegrasPisCofinsEmpresas", "TAB_RegrasPisCofinsNaturezaOperacao", "TAB_RegrasPisCofinsProdutosCategoriaFiscal", "TAB_RegrasPisCofinsNCM",
                     "TAB_RegrasPisCofinsRetencao", "TAB_ProdutosMarcas", "TAB_Funcionarios", "TAB_UsuariosPermissoes",
                     "TAB_ProdutosGrupos", "TAB_PreVendaItens", "TAB_PreVendaInteracoes", "TAB_PedidosItens", "TAB_OrdensServicosNewProdutos", "TAB_RegrasPromocoes", "TAB_RegrasPromocoesEmpresas",
-                    "TAB_ClientesLocaisAplicacao", "TAB_PedidosItensLote");
+                    "TAB_ClientesLocaisAplicacao", "TAB_PedidosItensLote", "TAB_Telefones", "TAB_Notas", "TAB_NotasItens");
                 // The sales view of the database, with the columns the sales panel reads.
-                db.Database.ExecuteSqlCommand("IF OBJECT_ID('V_Notas') IS NULL CREATE TABLE V_Notas (CodNotasItens int IDENTITY(1,1) PRIMARY KEY, CodEmpresas int NOT NULL, Empresa varchar(60) NULL, CodClientes int NOT NULL, CodProdutos int NOT NULL, CodCidades int NOT NULL, CodVendedor int NULL, CodVendedorAuxiliar int NULL, CodCulturas int NULL, CodProdutosKitPai int NULL, Produto varchar(60) NULL, DataEmissao datetime NOT NULL, Tipo bit NOT NULL, VendaMercadorias bit NOT NULL, PrestacaoServicos bit NOT NULL, DevolucaoNotaOrigem bit NOT NULL, QuantidadeLiquida decimal(19,4) NOT NULL, PesoBrutoProduto decimal(19,4) NOT NULL, PesoLiquidoProduto decimal(19,4) NOT NULL, Valor decimal(19,2) NOT NULL, ValorDevolucao decimal(19,2) NOT NULL, ValorTotalDescontoFinanceiro decimal(19,2) NULL, CustoMedio decimal(19,2) NOT NULL, CustoMedioDevolucao decimal(19,2) NOT NULL, ValorMedioComercial decimal(19,2) NOT NULL, ValorMedioComercialDevolucao decimal(19,2) NOT NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('V_Notas') IS NULL CREATE TABLE V_Notas (CodNotasItens int IDENTITY(1,1) PRIMARY KEY, CodEmpresas int NOT NULL, Empresa varchar(60) NULL, CodClientes int NOT NULL, Cliente varchar(60) NULL, CodProdutos int NOT NULL, CodCidades int NOT NULL, CodVendedor int NULL, CodVendedorAuxiliar int NULL, CodCulturas int NULL, CodProdutosKitPai int NULL, Produto varchar(60) NULL, DataEmissao datetime NOT NULL, Tipo bit NOT NULL, VendaMercadorias bit NOT NULL, PrestacaoServicos bit NOT NULL, DevolucaoNotaOrigem bit NOT NULL, QuantidadeLiquida decimal(19,4) NOT NULL, PesoBrutoProduto decimal(19,4) NOT NULL, PesoLiquidoProduto decimal(19,4) NOT NULL, Valor decimal(19,2) NOT NULL, ValorDevolucao decimal(19,2) NOT NULL, ValorTotalDescontoFinanceiro decimal(19,2) NULL, CustoMedio decimal(19,2) NOT NULL, CustoMedioDevolucao decimal(19,2) NOT NULL, ValorMedioComercial decimal(19,2) NOT NULL, ValorMedioComercialDevolucao decimal(19,2) NOT NULL)");
                 if (!db.Set<TAB_UsuariosPermissoes>().Any(p => p.CodUsuarios == 1))
                 {
                     db.Set<TAB_UsuariosPermissoes>().Add(new TAB_UsuariosPermissoes { CodUsuarios = 1, PermiteVisualizarRegistrosFuncionarios = PermiteVisualizarRegistrosFuncionarios.DeTodosFuncionarios });
@@ -238,6 +238,69 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Equal(900m, painel.FaturamentoTotal);
             Assert.Equal(77.78m, matriz.Perc);
             Assert.Equal(2, painel.CabecalhoTextos.Count);
+        }
+
+        [Fact]
+        public void PainelDeVendasPorClienteImprimeOsMesesDeCadaCliente()
+        {
+            int codCidade, codCliente, codOutro, codProduto;
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("DELETE FROM V_Notas");
+                var cidade = new TAB_Cidades { Descricao = "IJUI", Estado = "RS" };
+                db.Set<TAB_Cidades>().Add(cidade);
+                db.SaveChanges();
+                var cliente = new TAB_Clientes { Descricao = "GRANJA SAO PEDRO", TipoPessoa = false, CodCidades = cidade.Cod };
+                var outro = new TAB_Clientes { Descricao = "AGRICOLA OESTE", TipoPessoa = false, CodCidades = cidade.Cod };
+                db.Set<TAB_Clientes>().AddRange(new[] { cliente, outro });
+                var produto = new TAB_Produtos { Descricao = "CALCARIO" };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                codCidade = cidade.Cod; codCliente = cliente.Cod; codOutro = outro.Cod; codProduto = produto.Cod;
+
+                Venda(db, 71, "MATRIZ", codCliente, codProduto, codCidade, "10/01/2024", 300m);
+                Venda(db, 71, "MATRIZ", codCliente, codProduto, codCidade, "20/02/2024", 500m);
+                Venda(db, 71, "MATRIZ", codCliente, codProduto, codCidade, "21/02/2024", 100m, devolucao: true);
+                Venda(db, 71, "MATRIZ", codOutro, codProduto, codCidade, "15/02/2024", 200m);
+                Venda(db, 71, "MATRIZ", codOutro, codProduto, codCidade, "01/03/2024", 999m);
+                db.Database.ExecuteSqlCommand("UPDATE V_Notas SET Cliente = (SELECT Descricao FROM TAB_Clientes WHERE TAB_Clientes.Cod = V_Notas.CodClientes)");
+            }
+
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            var sessao = RequisicaoWeb.AbrirComSessao("vendas", "Relatorio.aspx");
+            string relatorio;
+            try
+            {
+                using (var db = Abrir())
+                {
+                    var pagina = new System.Web.UI.Page();
+                    var painel = new System.Web.UI.UpdatePanel();
+                    pagina.Controls.Add(painel);
+                    new Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Clientes.Clientes(painel, db).GerarImpressao(new MV_FiltrosConsultas
+                    {
+                        PainelTela = Enumerados.PainelTela.Clientes,
+                        NivelGrid = (int)Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Clientes.Enumerados.NivelGrid.Clientes,
+                        Agrupamento = Enumerados.Agrupamento.Mensal,
+                        AnaliseProdutos = Enumerados.AnaliseProdutos.Valor,
+                        DataInicial = "01/01/2024",
+                        DataFinal = "29/02/2024",
+                        CodEmpresas = "71",
+                        ConsiderarDevolucoes = true
+                    });
+                }
+                relatorio = System.Text.Encoding.GetEncoding("ISO-8859-1").GetString(Enumerable.Range(0, sessao.Count).Select(i => sessao[i]).OfType<System.IO.MemoryStream>().Single().ToArray());
+            }
+            finally
+            {
+                System.Web.HttpContext.Current = null;
+                configuracao();
+            }
+            // A line per customer and month of the PDF: January 300, February 500 less the 100 returned;
+            // the other customer's 200 of February; March's sale is out of the period.
+            Assert.Contains(string.Format("GRANJA SAO PEDRO |  | 01/01/1900 | Jan/24 | {0:N2} | 100% | {1:N1}%", 300m, 77.8m), relatorio);
+            Assert.Contains(string.Format("GRANJA SAO PEDRO |  | 01/01/1900 | Fev/24 | {0:N2} | 100% | {1:N1}%", 400m, 77.8m), relatorio);
+            Assert.Contains(string.Format("AGRICOLA OESTE |  | 01/01/1900 | Fev/24 | {0:N2} | 100% | {1:N1}%", 200m, 22.2m), relatorio);
+            Assert.DoesNotContain("Mar/24", relatorio);
         }
 
         [Fact]
