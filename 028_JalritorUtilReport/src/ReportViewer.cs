@@ -133,9 +133,10 @@ namespace Jalritor.Util.Report
 
             string deviceInfo = DeviceInfo();
 
-            // Web, Download and LocalReport have no render format of their own and fall back to
-            // PDF; this changes ModoImpressao for later calls as well.
-            if (ModoImpressao == ModoImpressao.Web || ModoImpressao == ModoImpressao.Download || ModoImpressao == ModoImpressao.LocalReport)
+            // Web, Download, LocalReport and Menu have no render format of their own and fall back
+            // to PDF; this changes ModoImpressao for later calls as well.
+            if (ModoImpressao == ModoImpressao.Web || ModoImpressao == ModoImpressao.Download || ModoImpressao == ModoImpressao.LocalReport
+                || ModoImpressao == ModoImpressao.Menu)
                 ModoImpressao = ModoImpressao.PDF;
 
             // The render format is the enum name in upper case, and Excel maps to EXCELOPENXML so

@@ -6,6 +6,8 @@ using System.IO;
 using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Impressao.Remessas;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Impressao.Remessas.ModelView;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes;
@@ -170,6 +172,28 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Contains("Banco: BANCO DO SUL", linhas);
             Assert.Contains(string.Format("| 19/03/2026 00:00:00 | {0}", 1200.50m), Linha(linhas, "TRANSPORTES SUL"));
             Assert.Contains(string.Format("| 25/03/2026 00:00:00 | {0}", 310m), Linha(linhas, "ENERGIA OESTE"));
+        }
+
+        [Fact]
+        public void RemessaCobrancaListaOsBoletosDaRemessaComOUsuario()
+        {
+            var boletos = new List<MV_RemessaCobranca>
+            {
+                new MV_RemessaCobranca { Data = new DateTime(2026, 3, 3), Numero = "4711/1", NossoNumero = "00012345", Cliente = "FAZENDA AURORA", Emissao = new DateTime(2026, 3, 2), Vencimento = new DateTime(2026, 4, 2), Valor = 750.25m },
+                new MV_RemessaCobranca { Data = new DateTime(2026, 3, 3), Numero = "4712/1", NossoNumero = "00012346", Cliente = "SITIO ALVORADA", Emissao = new DateTime(2026, 3, 2), Vencimento = new DateTime(2026, 4, 9), Valor = 99.75m }
+            };
+
+            List<string> linhas;
+            using (var db = Abrir())
+            {
+                db.UsuarioAtivo = db.TAB_Usuarios.Find(1);
+                linhas = Linhas(new Remessas(null, db).GerarBytes(new FiltrosRemessaCobranca { CodEmpresas = 1, Empresa = "MATRIZ", Banco = "BANCO DO SUL", NumeroRemessa = 58, RemessasCobranca = boletos }));
+            }
+
+            Assert.Contains("NumeroRemessa: 58", linhas);
+            Assert.Contains("Usuario: OPERADOR", linhas);
+            Assert.EndsWith(string.Format("| FAZENDA AURORA | 02/03/2026 00:00:00 | 02/04/2026 00:00:00 | {0}", 750.25m), Linha(linhas, "00012345"));
+            Assert.EndsWith(string.Format("| SITIO ALVORADA | 02/03/2026 00:00:00 | 09/04/2026 00:00:00 | {0}", 99.75m), Linha(linhas, "00012346"));
         }
 
         /// <summary>
