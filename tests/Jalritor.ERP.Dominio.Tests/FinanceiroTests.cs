@@ -53,7 +53,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 foreach (var tabela in new[] { typeof(TAB_Bancos), typeof(TAB_FinanceiroTitulos), typeof(TAB_FinanceiroOcorrencias),
                     typeof(TAB_FinanceiroTitulosPagamentosRetornos), typeof(TAB_FinanceiroTitulosCentrosCusto), typeof(TAB_FinanceiroTitulosCobranca), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria),
                     typeof(TAB_FinanceiroBancosCaixa), typeof(TAB_FinanceiroBancosCaixaExtratos), typeof(TAB_FinanceiroBancosCaixaExtratosConciliacao), typeof(TAB_ContabilidadePlanoContas), typeof(TAB_FinanceiroTitulosPagamentos),
-                    typeof(TAB_NotasFormasPagamento), typeof(TAB_BandeirasCartao), typeof(TAB_Usuarios), typeof(TAB_Empresas), typeof(TAB_GerenciadoresComunicacaoWeb) })
+                    typeof(TAB_NotasFormasPagamento), typeof(TAB_BandeirasCartao), typeof(TAB_Usuarios), typeof(TAB_Empresas), typeof(TAB_GerenciadoresComunicacaoWeb), typeof(TAB_Clientes) })
                     CriarTabela(db, tabela);
             }
         }
@@ -285,6 +285,35 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.NotEqual(true, db.TAB_NotasFormasPagamento.Single(f => f.Cod == codPagamento).TEFCancelado);
         }
 
+        [Fact]
+        public void RetornoDePagamentoCarregadoNaTelaImprimeOsTitulosDoArquivo()
+        {
+            var (codBancos, codTitulo) = NovoTitulo(150m);
+
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            RequisicaoWeb.AbrirComSessao("retorno", "Retorno.aspx");
+            string relatorio;
+            try
+            {
+                using (var db = Abrir())
+                {
+                    Importar(db, codBancos, Guid.NewGuid(), ValorCnab(150m), "00", pelaTela: true);
+                    relatorio = Encoding.GetEncoding("ISO-8859-1").GetString(new Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.Retorno.RetornoPagamento(null, db)
+                        .GerarBytes(new Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.Retorno.FiltrosRetornoPagamento { CodEmpresas = 1, Banco = "Itaú", CodBanco = codBancos }));
+                }
+            }
+            finally
+            {
+                System.Web.HttpContext.Current = null;
+                configuracao();
+            }
+
+            // The file's J segment: the supplier, due 10/03, paid 15/03, 150 of 150, settled.
+            Assert.Contains("| D" + codBancos + " |  |  | FORNECEDOR | " + CodigoBarras.Substring(0, 40) + codBancos.ToString("0000") + " |", relatorio);
+            Assert.Contains(string.Format("| 10/03/2024 00:00:00 | 16/03/2024 00:00:00 | 15/03/2024 00:00:00 | {0} | {0} |", 150m), relatorio);
+            Assert.Contains("|  | True | 00 - Pagamento Efetuado", relatorio);
+        }
+
         /// <summary>
         /// A bank of code 341 and a bill to pay through it, with a bar code of its own.
         /// </summary>
@@ -304,9 +333,10 @@ namespace Jalritor.ERP.Dominio.Tests
 
         /// <summary>
         /// A CNAB 240 payment return of bank 341 with one J segment (the title's bar code, due on
-        /// 10/03/2024, paid on 15/03/2024) carrying the given occurrence code.
+        /// 10/03/2024, paid on 15/03/2024) carrying the given occurrence code, imported as the
+        /// routines do or, <paramref name="pelaTela"/>, loaded as the return screen does.
         /// </summary>
-        private void Importar(DataBaseEntities db, int codBancos, Guid arquivo, string valor, string ocorrencia)
+        private void Importar(DataBaseEntities db, int codBancos, Guid arquivo, string valor, string ocorrencia, bool pelaTela = false)
         {
             var banco = db.TAB_Bancos.Find(codBancos);
             var titulo = db.TAB_FinanceiroTitulos.Single(t => t.CodBancos == codBancos);
@@ -333,7 +363,7 @@ namespace Jalritor.ERP.Dominio.Tests
             try
             {
                 var titulos = new List<Jalritor.Boleto.Pagamento.Entidades.Retorno>();
-                new RetornosPagamento(new MV_Filtros
+                var retornos = new RetornosPagamento(new MV_Filtros
                 {
                     TAB_Bancos = banco,
                     DiretorioArquivo = caminho,
@@ -341,7 +371,11 @@ namespace Jalritor.ERP.Dominio.Tests
                     NumeroBancoArquivo = 341,
                     IDGuid = arquivo,
                     TipoImportacao = TipoImportacao.IntegracoesBancariasCNAB
-                }, db).CarregarArquivoNovoFormato(ref titulos);
+                }, db);
+                if (pelaTela)
+                    retornos.CarregaArquivo();
+                else
+                    retornos.CarregarArquivoNovoFormato(ref titulos);
             }
             finally
             {
