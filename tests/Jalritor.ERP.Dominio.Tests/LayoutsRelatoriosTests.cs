@@ -113,11 +113,12 @@ namespace Jalritor.ERP.Dominio.Tests
         [Fact]
         public void OrdemEntregaTrazItensPagamentosETotaisDaNota()
         {
-            int codNota, codEmpresa;
+            int codNota, codEmpresa, codCliente;
             using (var db = Abrir())
             {
                 var nota = Nota(db, 7301, "FAZENDA BOA VISTA");
                 codNota = nota.Cod;
+                codCliente = nota.CodClientes;
                 codEmpresa = nota.CodEmpresas;
                 var mercadorias = new TAB_ProdutosGrupos { Descricao = "INSUMOS", Familia = "01" };
                 var servicos = new TAB_ProdutosGrupos { Descricao = "SERVICOS", Familia = "09" };
@@ -148,7 +149,7 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Contains(string.Format("ValorTotalProdutos: {0:N2}", 950m), linhas);
             Assert.Contains(string.Format("ValorTotalServicos: {0:N2}", 200m), linhas);
             Assert.Contains(string.Format("ValorLiquido: {0:N2}", 1150m), linhas);
-            Assert.Contains("| 7301 |", Linha(linhas, "1 - FAZENDA BOA VISTA"));
+            Assert.Contains("| 7301 |", Linha(linhas, codCliente + " - FAZENDA BOA VISTA"));
             Assert.Contains(string.Format("| {0} |", 950.0000m), Linha(linhas, "ADUBO NPK"));
             Assert.Contains(string.Format("| {0} |", 200.0000m), Linha(linhas, "APLICACAO"));
             // The note's two term titles, as its payment forms.
