@@ -53,7 +53,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 foreach (var tabela in new[] { typeof(TAB_Bancos), typeof(TAB_FinanceiroTitulos), typeof(TAB_FinanceiroOcorrencias),
                     typeof(TAB_FinanceiroTitulosPagamentosRetornos), typeof(TAB_FinanceiroTitulosCentrosCusto), typeof(TAB_FinanceiroTitulosCobranca), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria),
                     typeof(TAB_FinanceiroBancosCaixa), typeof(TAB_FinanceiroBancosCaixaExtratos), typeof(TAB_FinanceiroBancosCaixaExtratosConciliacao), typeof(TAB_ContabilidadePlanoContas), typeof(TAB_FinanceiroTitulosPagamentos),
-                    typeof(TAB_NotasFormasPagamento), typeof(TAB_BandeirasCartao), typeof(TAB_Usuarios), typeof(TAB_Empresas), typeof(TAB_GerenciadoresComunicacaoWeb), typeof(TAB_Clientes) })
+                    typeof(TAB_NotasFormasPagamento), typeof(TAB_BandeirasCartao), typeof(TAB_Usuarios), typeof(TAB_Empresas), typeof(TAB_GerenciadoresComunicacaoWeb), typeof(TAB_Clientes), typeof(TAB_Cidades) })
                     CriarTabela(db, tabela);
             }
         }
@@ -283,6 +283,60 @@ namespace Jalritor.ERP.Dominio.Tests
 
             using (var db = Abrir())
                 Assert.NotEqual(true, db.TAB_NotasFormasPagamento.Single(f => f.Cod == codPagamento).TEFCancelado);
+        }
+
+        [Fact]
+        public void RemessaDePagamentoGeradaNaTelaImprimeOResumoDosTitulos()
+        {
+            int codEmpresa, codTitulo;
+            using (var db = Abrir())
+            {
+                // A supplier's bill of 1,200.50, 200.00 of it paid, of a company of Chapecó.
+                var cidade = new TAB_Cidades { Descricao = "CHAPECO", Estado = "SC" };
+                db.Set<TAB_Cidades>().Add(cidade);
+                db.SaveChanges();
+                var empresa = new TAB_Empresas { Descricao = "MATRIZ", RazaoSocial = "AGRO PAGADORA LTDA", CNPJ = "11222333000181", Endereco = "RUA A", EnderecoNr = "1", Bairro = "CENTRO", CEP = "89800000", CodCidades = cidade.Cod };
+                var fornecedor = new TAB_Clientes { Descricao = "TRANSPORTES SUL", CNPJ = "33444555000166" };
+                db.Set<TAB_Empresas>().Add(empresa);
+                db.Set<TAB_Clientes>().Add(fornecedor);
+                db.SaveChanges();
+                var titulo = new TAB_FinanceiroTitulos { Tipo = "P", CodEmpresas = empresa.Cod, CodClientes = fornecedor.Cod, Numero = "880", Sequencia = 1, CodigoBarras = CodigoBarras,
+                    Valor = 1200.50m, ValorPago = 200m, DataEmissao = new DateTime(2026, 3, 1), DataVencimento = DateTime.Today.AddDays(5) };
+                db.TAB_FinanceiroTitulos.Add(titulo);
+                db.SaveChanges();
+                codEmpresa = empresa.Cod;
+                codTitulo = titulo.Cod;
+            }
+
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            var sessao = RequisicaoWeb.AbrirComSessao("remessa", "RemessaPagamento.aspx");
+            List<string> arquivos;
+            try
+            {
+                var pagina = new System.Web.UI.Page();
+                var painel = new System.Web.UI.UpdatePanel();
+                pagina.Controls.Add(painel);
+                using (var db = Abrir())
+                    new Remessas(db).Gerar(new MV_RemessaPagamento
+                    {
+                        Banco = new MV_Banco { NumeroBanco = 341, Descricao = "ITAU PAGAMENTOS", ConvenioPagamento = "123456", Agencia = "1234", Conta = "12345", DigitoConta = "6" },
+                        SequenciaArquivo = 1,
+                        UpdatePanel = painel,
+                        Titulos = new List<MV_ConsultaTitulos> { new MV_ConsultaTitulos { CodFinanceiroTitulos = codTitulo, NumeroSequencia = "880-1", DataPagamento = DateTime.Today, CodEmpresas = codEmpresa } }
+                    });
+                arquivos = Enumerable.Range(0, sessao.Count).Select(i => sessao[i]).OfType<MemoryStream>().Select(m => Encoding.GetEncoding("ISO-8859-1").GetString(m.ToArray())).ToList();
+            }
+            finally
+            {
+                System.Web.HttpContext.Current = null;
+                configuracao();
+            }
+
+            // Beside the remittance file, the summary's PDF: the title with what is left to pay
+            // (1,200.50 less 200.00 paid), scheduled for today.
+            string resumo = arquivos.Single(a => a.StartsWith("%PDF"));
+            Assert.Contains("(Banco: ITAU PAGAMENTOS) Tj", resumo);
+            Assert.Contains(string.Format("(880-1 | {0} | TRANSPORTES SUL | {1} | {2} | {3} | {4}) Tj", CodigoBarras, new DateTime(2026, 3, 1), DateTime.Today.AddDays(5), DateTime.Today, 1000.5000m), resumo);
         }
 
         [Fact]

@@ -8,8 +8,6 @@ using System.Text;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Impressao.Remessas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Impressao.Remessas.ModelView;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao;
-using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes;
 using Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.Apuracao.ImpressaoApuracao;
@@ -155,24 +153,6 @@ namespace Jalritor.ERP.Dominio.Tests
             // The note's two term titles, as its payment forms.
             Assert.Equal(new[] { string.Format("{0}", 650.0000m), string.Format("{0}", 500.0000m) },
                 linhas.Where(l => l.Contains("| À Prazo |")).Select(l => l.Split(new[] { " | " }, StringSplitOptions.None)[2]));
-        }
-
-        [Fact]
-        public void RemessaPagamentoListaOsTitulosDaRemessaDoBanco()
-        {
-            var titulos = new List<MV_RemessaPagamento>
-            {
-                new MV_RemessaPagamento { Numero = "NF880-1", Fornecedor = "TRANSPORTES SUL", CodigoBarras = "23790000000000012345", DataEmissao = new DateTime(2026, 3, 1), DataVencimento = new DateTime(2026, 3, 20), DataAgendamento = new DateTime(2026, 3, 19), Valor = 1200.50m },
-                new MV_RemessaPagamento { Numero = "NF881-1", Fornecedor = "ENERGIA OESTE", CodigoBarras = "83600000000000067890", DataEmissao = new DateTime(2026, 3, 2), DataVencimento = new DateTime(2026, 3, 25), DataAgendamento = new DateTime(2026, 3, 25), Valor = 310m }
-            };
-
-            List<string> linhas;
-            using (var db = Abrir())
-                linhas = Linhas(new RemessaPagamento(null, db).GerarBytes(new FiltrosRemessaPagamento { CodEmpresas = 1, Banco = "BANCO DO SUL", RemessaPagamentos = titulos }));
-
-            Assert.Contains("Banco: BANCO DO SUL", linhas);
-            Assert.Contains(string.Format("| 19/03/2026 00:00:00 | {0}", 1200.50m), Linha(linhas, "TRANSPORTES SUL"));
-            Assert.Contains(string.Format("| 25/03/2026 00:00:00 | {0}", 310m), Linha(linhas, "ENERGIA OESTE"));
         }
 
         [Fact]
