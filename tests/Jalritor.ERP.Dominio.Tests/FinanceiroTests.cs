@@ -53,7 +53,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 foreach (var tabela in new[] { typeof(TAB_Bancos), typeof(TAB_FinanceiroTitulos), typeof(TAB_FinanceiroOcorrencias),
                     typeof(TAB_FinanceiroTitulosPagamentosRetornos), typeof(TAB_FinanceiroTitulosCentrosCusto), typeof(TAB_FinanceiroTitulosCobranca), typeof(Jalritor.ERP.Dominio.Repositorio.ModelAuditoria.TAB_Auditoria),
                     typeof(TAB_FinanceiroBancosCaixa), typeof(TAB_FinanceiroBancosCaixaExtratos), typeof(TAB_FinanceiroBancosCaixaExtratosConciliacao), typeof(TAB_ContabilidadePlanoContas), typeof(TAB_FinanceiroTitulosPagamentos),
-                    typeof(TAB_NotasFormasPagamento), typeof(TAB_BandeirasCartao), typeof(TAB_Usuarios), typeof(TAB_Empresas), typeof(TAB_GerenciadoresComunicacaoWeb) })
+                    typeof(TAB_NotasFormasPagamento), typeof(TAB_BandeirasCartao), typeof(TAB_Usuarios), typeof(TAB_Empresas), typeof(TAB_GerenciadoresComunicacaoWeb), typeof(TAB_Clientes), typeof(TAB_Cidades) })
                     CriarTabela(db, tabela);
             }
         }
@@ -285,6 +285,89 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.NotEqual(true, db.TAB_NotasFormasPagamento.Single(f => f.Cod == codPagamento).TEFCancelado);
         }
 
+        [Fact]
+        public void RemessaDePagamentoGeradaNaTelaImprimeOResumoDosTitulos()
+        {
+            int codEmpresa, codTitulo;
+            using (var db = Abrir())
+            {
+                // A supplier's bill of 1,200.50, 200.00 of it paid, of a company of Chapecó.
+                var cidade = new TAB_Cidades { Descricao = "CHAPECO", Estado = "SC" };
+                db.Set<TAB_Cidades>().Add(cidade);
+                db.SaveChanges();
+                var empresa = new TAB_Empresas { Descricao = "MATRIZ", RazaoSocial = "AGRO PAGADORA LTDA", CNPJ = "11222333000181", Endereco = "RUA A", EnderecoNr = "1", Bairro = "CENTRO", CEP = "89800000", CodCidades = cidade.Cod };
+                var fornecedor = new TAB_Clientes { Descricao = "TRANSPORTES SUL", CNPJ = "33444555000166" };
+                db.Set<TAB_Empresas>().Add(empresa);
+                db.Set<TAB_Clientes>().Add(fornecedor);
+                db.SaveChanges();
+                var titulo = new TAB_FinanceiroTitulos { Tipo = "P", CodEmpresas = empresa.Cod, CodClientes = fornecedor.Cod, Numero = "880", Sequencia = 1, CodigoBarras = CodigoBarras,
+                    Valor = 1200.50m, ValorPago = 200m, DataEmissao = new DateTime(2026, 3, 1), DataVencimento = DateTime.Today.AddDays(5) };
+                db.TAB_FinanceiroTitulos.Add(titulo);
+                db.SaveChanges();
+                codEmpresa = empresa.Cod;
+                codTitulo = titulo.Cod;
+            }
+
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            var sessao = RequisicaoWeb.AbrirComSessao("remessa", "RemessaPagamento.aspx");
+            List<string> arquivos;
+            try
+            {
+                var pagina = new System.Web.UI.Page();
+                var painel = new System.Web.UI.UpdatePanel();
+                pagina.Controls.Add(painel);
+                using (var db = Abrir())
+                    new Remessas(db).Gerar(new MV_RemessaPagamento
+                    {
+                        Banco = new MV_Banco { NumeroBanco = 341, Descricao = "ITAU PAGAMENTOS", ConvenioPagamento = "123456", Agencia = "1234", Conta = "12345", DigitoConta = "6" },
+                        SequenciaArquivo = 1,
+                        UpdatePanel = painel,
+                        Titulos = new List<MV_ConsultaTitulos> { new MV_ConsultaTitulos { CodFinanceiroTitulos = codTitulo, NumeroSequencia = "880-1", DataPagamento = DateTime.Today, CodEmpresas = codEmpresa } }
+                    });
+                arquivos = Enumerable.Range(0, sessao.Count).Select(i => sessao[i]).OfType<MemoryStream>().Select(m => Encoding.GetEncoding("ISO-8859-1").GetString(m.ToArray())).ToList();
+            }
+            finally
+            {
+                System.Web.HttpContext.Current = null;
+                configuracao();
+            }
+
+            // Beside the remittance file, the summary's PDF: the title with what is left to pay
+            // (1,200.50 less 200.00 paid), scheduled for today.
+            string resumo = arquivos.Single(a => a.StartsWith("%PDF"));
+            Assert.Contains("(Banco: ITAU PAGAMENTOS) Tj", resumo);
+            Assert.Contains(string.Format("(880-1 | {0} | TRANSPORTES SUL | {1} | {2} | {3} | {4}) Tj", CodigoBarras, new DateTime(2026, 3, 1), DateTime.Today.AddDays(5), DateTime.Today, 1000.5000m), resumo);
+        }
+
+        [Fact]
+        public void RetornoDePagamentoCarregadoNaTelaImprimeOsTitulosDoArquivo()
+        {
+            var (codBancos, codTitulo) = NovoTitulo(150m);
+
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            RequisicaoWeb.AbrirComSessao("retorno", "Retorno.aspx");
+            string relatorio;
+            try
+            {
+                using (var db = Abrir())
+                {
+                    Importar(db, codBancos, Guid.NewGuid(), ValorCnab(150m), "00", pelaTela: true);
+                    relatorio = Encoding.GetEncoding("ISO-8859-1").GetString(new Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.Retorno.RetornoPagamento(null, db)
+                        .GerarBytes(new Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Impressao.Retorno.FiltrosRetornoPagamento { CodEmpresas = 1, Banco = "Itaú", CodBanco = codBancos }));
+                }
+            }
+            finally
+            {
+                System.Web.HttpContext.Current = null;
+                configuracao();
+            }
+
+            // The file's J segment: the supplier, due 10/03, paid 15/03, 150 of 150, settled.
+            Assert.Contains("| D" + codBancos + " |  |  | FORNECEDOR | " + CodigoBarras.Substring(0, 40) + codBancos.ToString("0000") + " |", relatorio);
+            Assert.Contains(string.Format("| 10/03/2024 00:00:00 | 16/03/2024 00:00:00 | 15/03/2024 00:00:00 | {0} | {0} |", 150m), relatorio);
+            Assert.Contains("|  | True | 00 - Pagamento Efetuado", relatorio);
+        }
+
         /// <summary>
         /// A bank of code 341 and a bill to pay through it, with a bar code of its own.
         /// </summary>
@@ -304,9 +387,10 @@ namespace Jalritor.ERP.Dominio.Tests
 
         /// <summary>
         /// A CNAB 240 payment return of bank 341 with one J segment (the title's bar code, due on
-        /// 10/03/2024, paid on 15/03/2024) carrying the given occurrence code.
+        /// 10/03/2024, paid on 15/03/2024) carrying the given occurrence code, imported as the
+        /// routines do or, <paramref name="pelaTela"/>, loaded as the return screen does.
         /// </summary>
-        private void Importar(DataBaseEntities db, int codBancos, Guid arquivo, string valor, string ocorrencia)
+        private void Importar(DataBaseEntities db, int codBancos, Guid arquivo, string valor, string ocorrencia, bool pelaTela = false)
         {
             var banco = db.TAB_Bancos.Find(codBancos);
             var titulo = db.TAB_FinanceiroTitulos.Single(t => t.CodBancos == codBancos);
@@ -333,7 +417,7 @@ namespace Jalritor.ERP.Dominio.Tests
             try
             {
                 var titulos = new List<Jalritor.Boleto.Pagamento.Entidades.Retorno>();
-                new RetornosPagamento(new MV_Filtros
+                var retornos = new RetornosPagamento(new MV_Filtros
                 {
                     TAB_Bancos = banco,
                     DiretorioArquivo = caminho,
@@ -341,7 +425,11 @@ namespace Jalritor.ERP.Dominio.Tests
                     NumeroBancoArquivo = 341,
                     IDGuid = arquivo,
                     TipoImportacao = TipoImportacao.IntegracoesBancariasCNAB
-                }, db).CarregarArquivoNovoFormato(ref titulos);
+                }, db);
+                if (pelaTela)
+                    retornos.CarregaArquivo();
+                else
+                    retornos.CarregarArquivoNovoFormato(ref titulos);
             }
             finally
             {

@@ -302,6 +302,7 @@ if object_id(N'[dbo].[TAB_AutorizacaoFaturamentoNewItens]') is null create table
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_Bancos]') is null create table [dbo].[TAB_Bancos] (
+    [TipoBanco] [nvarchar](max) null,
     [Cod] [int] not null identity,
     [EmiteBoleto] [bit] null,
     [IntermediadorPagamentoMulta] [decimal](5, 2) null,
@@ -1542,6 +1543,7 @@ if object_id(N'[dbo].[TAB_ConfiguradorFrete]') is null create table [dbo].[TAB_C
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_ConfiguradorGeral]') is null create table [dbo].[TAB_ConfiguradorGeral] (
+    [MsgOrdemEntrega] [nvarchar](max) null,
     [Cod] [int] not null,
     [ControlarProdutosLotesDetalhesEmpresas] [tinyint] null,
     [UtilizarGerenciadorComunicacaoWeb] [bit] null,
@@ -2468,6 +2470,7 @@ if object_id(N'[dbo].[TAB_Embalagens]') is null create table [dbo].[TAB_Embalage
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_Empresas]') is null create table [dbo].[TAB_Empresas] (
+    [MensagemOrdemEntrega] [nvarchar](max) null,
     [Cod] [int] not null identity,
     [TipoAmbienteSISDEV] [tinyint] not null default 0,
     [HashAcessoSISDEV] [nvarchar](max) null,
@@ -3130,6 +3133,7 @@ if object_id(N'[dbo].[TAB_FinanceiroTitulosRenegociacaoTitulos]') is null create
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_FinanceiroTitulosSituacao]') is null create table [dbo].[TAB_FinanceiroTitulosSituacao] (
+    [Tipo] [int] null,
     [Cod] [int] not null identity,
     [Descricao] [nvarchar](max) null,
     primary key ([Cod])
@@ -4065,6 +4069,8 @@ if object_id(N'[dbo].[TAB_NiveisPremiacoes]') is null create table [dbo].[TAB_Ni
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_Notas]') is null create table [dbo].[TAB_Notas] (
+    [HoraEmissao] [nvarchar](max) null,
+    [ValorDespesas] [decimal](18, 2) null,
     [Cod] [int] not null identity,
     [Modelo] [nvarchar](max) null,
     [CodVendedor] [int] null,
@@ -5082,6 +5088,7 @@ if object_id(N'[dbo].[TAB_Premiacoes]') is null create table [dbo].[TAB_Premiaco
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_PreVenda]') is null create table [dbo].[TAB_PreVenda] (
+    [CodNotas] [int] null,
     [Cod] [int] not null identity,
     [NumeroDAV] [int] null,
     [Data] [datetime] null,
