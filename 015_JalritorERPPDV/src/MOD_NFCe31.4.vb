@@ -447,11 +447,11 @@ Partial Public Class MOD_NFCe31
                         ' zero column acts as "any". TipoPessoa 2, ContribuinteICMS 2 and
                         ' InscricaoEstadual 2 also mean "any", and Origem 99 means any origin.
                         ' NCM and CEST match when the item's code starts with the rule's code.
-                        ' The left joins return one row per linked company, nature or NCM, so
+                        ' The left joins return one row per linked company, nature, client or NCM, so
                         ' one rule can appear several times.
                         SQL = " Select r.Cod, "
                         SQL += " isnull(remp.CodEmpresas,0) as CodEmpresas, "
-                        SQL += " isnull(r.CodClientes,0) as CodClientes, "
+                        SQL += " isnull(rcli.CodClientes,0) as CodClientes, "
                         SQL += " isnull(r.InscricaoEstadual,0) as InscricaoEstadual, "
                         SQL += " isnull(r.CodProdutos,0) as CodProdutos, "
                         SQL += " isnull(rnat.CodNaturezaOperacao,0) as CodNaturezaOperacao, "
@@ -499,10 +499,11 @@ Partial Public Class MOD_NFCe31
                         SQL += " Left Join TAB_RegrasICMSEmpresas remp on remp.CodRegrasICMS = r.Cod "
                         SQL += " Left Join TAB_RegrasICMSNaturezaOperacao rnat on rnat.CodRegrasICMS = r.Cod "
                         SQL += " Left Join TAB_RegrasICMSNCM rncm on rncm.CodRegrasICMS = r.Cod "
+                        SQL += " Left Join TAB_RegrasICMSClientes rcli on rcli.CodRegrasICMS = r.Cod "
                         SQL += " Where (isnull(remp.codEmpresas,0) = 0 or isnull(remp.codEmpresas,0) = " & CodEmpresa & ")"
                         SQL += " And r.Ativo = 1 "
                         SQL += " And (isnull(rnat.CodNaturezaOperacao,0) = 0 or rnat.CodNaturezaOperacao = " & CodNatureza & ")"
-                        SQL += " And (isnull(r.CodClientes,0) = 0 or r.CodClientes = " & CodCliente & ")"
+                        SQL += " And (isnull(rcli.CodClientes,0) = 0 or rcli.CodClientes = " & CodCliente & ")"
                         SQL += " And (isnull(r.CodProdutos,0) = 0 or r.CodProdutos = " & dt.Rows(rw)("CodProdutos") & ")"
                         SQL += " And (isnull(r.CFOP,'') = '' or r.CFOP = '" & Replace(CFOP, "'", "''") & "')"
                         SQL += " And (isnull(r.CodClientesAtividadeFiscal,0) = 0 or r.CodClientesAtividadeFiscal = " & dtCliente.Rows(0)("CodClientesAtividadeFiscal") & ")"
@@ -921,12 +922,6 @@ Partial Public Class MOD_NFCe31
                         arValues.Add(ValorISSQN)
                         arFields.Add("AliqISSQN")
                         arValues.Add(modiPDV.RetornaZero(dt.Rows(rw)("AliqISSQN")))
-                        arFields.Add("Servico")
-                        If CalcularISSQN Then
-                            arValues.Add(1)
-                        Else
-                            arValues.Add(0)
-                        End If
 
                         arFields.Add("AcrescimoValor")
                         arValues.Add(Format(ValorAcrescimoItem, "###,##0.00"))

@@ -156,9 +156,39 @@ Partial Public Class frmVendaFechamento
         CarregaParcelas()
     End Sub
 
+    ''' <summary>
+    ''' The buttons do what the keys shown on them do.
+    ''' </summary>
+    Private Sub btnTecla_Click(sender As Object, e As EventArgs) Handles btnFinalizaVenda.Click, btnFormaPagamentoDinheiro.Click, btnFormaPagamentoCartao.Click, btnFormaPagamentoAPrazo.Click, btnFormaPagamentoCheque.Click, btnFormaPagamentoCreditoAdiantamento.Click
+        Dim teclas As New Dictionary(Of Object, Keys) From {{btnFinalizaVenda, Keys.F2}, {btnFormaPagamentoDinheiro, Keys.F6}, {btnFormaPagamentoCartao, Keys.F7},
+                                                             {btnFormaPagamentoAPrazo, Keys.F8}, {btnFormaPagamentoCheque, Keys.F9}, {btnFormaPagamentoCreditoAdiantamento, Keys.F10}}
+        frmVendaFechamento_KeyDown(sender, New KeyEventArgs(teclas(sender)))
+    End Sub
+
+    ''' <summary>
+    ''' A double click on a parcel opens it for editing (cash above the total gives change).
+    ''' </summary>
+    Private Sub dgwParcelas_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgwParcelas.CellDoubleClick
+        If e.RowIndex < 0 OrElse e.RowIndex >= ParcelasVenda.Count Then Exit Sub
+        Using frm As New frmPagamentosModal(e.RowIndex, modiPDV.RetornaZero(lblValorLiquido.Text))
+            frm.ShowDialog(Me)
+        End Using
+        CarregaParcelas()
+    End Sub
+
 #End Region
 
 #Region "Cliente, vendedor auxiliar e frete"
+
+    Private Sub btnProcuraClientes_Click(sender As Object, e As EventArgs) Handles btnProcuraClientes.Click
+        Using frm As New frmPopUpClientes
+            frm.ShowDialog(Me)
+            If frm.CodClientes = 0 Then Exit Sub
+            txtCodClientes.Text = frm.CodClientes
+            Dim cliente = modiPDV.PegaDadosCliente(frm.CodClientes)
+            If cliente IsNot Nothing AndAlso cliente.Rows.Count > 0 Then txtDescricaoClientes.Text = modiPDV.RetornaBranco(cliente.Rows(0)("Descricao"))
+        End Using
+    End Sub
 
     Private Function ValidaCpfCnpj() As Boolean
         Dim documento = modiPDV.SomenteNumeros(txtCPFCNPJ.Text)

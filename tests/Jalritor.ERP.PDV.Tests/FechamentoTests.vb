@@ -190,4 +190,33 @@ Public Class FechamentoTests
         Assert.Equal((5D, 2), (Venda2.ValorFrete, Venda2.CodFuncionariosAuxiliar))
     End Sub
 
+    ''' <summary>
+    ''' A normal terminal, by mouse: Cash, then the parcel edited to 60,00 (double click on it)
+    ''' shows the change; Finish takes the consumer's ICMS rule and bills the pre-sale.
+    ''' </summary>
+    <Fact>
+    Public Sub TerminalNormal_DinheiroComTrocoPeloMouse()
+        Using Respostas As New Dialogos
+            Dim Troco As String = ""
+            Respostas.Quando(Of frmPagamentosModal)(Sub(m)
+                                                        Campo(Of TextBox)(m, "txtValor").Text = "60,00"
+                                                        Campo(Of Button)(m, "btnAlterar").PerformClick()
+                                                    End Sub)
+            Using Venda = Fecha(Respostas, Sub(f)
+                                               Campo(Of Button)(f, "btnFormaPagamentoDinheiro").PerformClick()
+                                               Chama(f, "dgwParcelas_CellDoubleClick", New DataGridViewCellEventArgs(0, 0))
+                                               Troco = Rotulo(f, "lblValorTroco")
+                                               Campo(Of Button)(f, "btnFinalizaVenda").PerformClick()
+                                           End Sub, Sub(c) c.Serie2 = "1")
+                Assert.Equal("9,00", Troco)
+                Assert.Empty(Respostas.Erros)
+                Assert.True(Not Respostas.Mensagens.Any(Function(m) m.Contains("Erro")), String.Join("|", Respostas.Mensagens))
+            End Using
+        End Using
+        Dim Gravada = PreVenda()
+        Assert.Equal("1", CStr(Gravada.Cabecalho("Serie")))
+        Assert.Equal(18D, CDec(Gravada.Itens.Rows(0)("PercentualAliquotaICM")))
+        Assert.Equal({(1, 51D)}, Gravada.Titulos.Rows.Cast(Of DataRow).Select(Function(r) (CInt(r("CodFormasPagamento")), CDec(r("Valor")))))
+    End Sub
+
 End Class

@@ -3,7 +3,8 @@ Imports Jalritor.ERP.PDV
 
 ''' <summary>
 ''' The SQL Server stand-in with a PDV database as formStart leaves it (created and updated by
-''' 001), a till user, and two products; the tests log in as that user.
+''' 001), a till user, two products and an ICMS rule for each of two clients; the tests log in as
+''' that user.
 ''' </summary>
 Public NotInheritable Class TerminalComBanco
     Implements IDisposable
@@ -33,7 +34,11 @@ Public NotInheritable Class TerminalComBanco
                          "Insert Into TAB_Bancos (Cod, Descricao, ControlarFechamentoCaixa) Values (3, 'Caixa PDV', 1)",
                          "Insert Into TAB_UsuariosBancos (CodUsuarios, CodBancos) Values (1, 3)",
                          "Insert Into TAB_UsuariosPermissoes (Cod, CodUsuarios, UsarControleFechamentoCaixa, UsarControleFechamentoCaixaPDVOffline) Values (1, 1, 1, 1)",
-                         "Insert Into TAB_NaturezaOperacao (Cod, Tipo, Descricao, ContasReceber, FormaPagamentoDinheiro, FormaPagamentoCheque, FormaPagamentoCartao, FormaPagamentoBoleto, FormaPagamentoAprazo) Values (1, 1, 'Venda', 1, 1, 1, 1, 1, 1)"}
+                         "Insert Into TAB_NaturezaOperacao (Cod, Tipo, Descricao, ContasReceber, FormaPagamentoDinheiro, FormaPagamentoCheque, FormaPagamentoCartao, FormaPagamentoBoleto, FormaPagamentoAprazo, CFOPDentro) Values (1, 1, 'Venda', 1, 1, 1, 1, 1, 1, '5102')",
+                         "Insert Into TAB_RegrasICMS (Cod, Ativo, PrecoAbaixoPauta, Origem, TipoPessoa, ContribuinteICMS, InscricaoEstadual, CST, Aliquota, Base) Values (1, 1, 0, 99, 2, 2, 2, '00', 18, 100)",
+                         "Insert Into TAB_RegrasICMS (Cod, Ativo, PrecoAbaixoPauta, Origem, TipoPessoa, ContribuinteICMS, InscricaoEstadual, CST, Aliquota, Base) Values (2, 1, 0, 99, 2, 2, 2, '00', 12, 100)",
+                         "Insert Into TAB_RegrasICMSClientes (Cod, CodRegrasICMS, CodClientes) Values (1, 1, 1)",
+                         "Insert Into TAB_RegrasICMSClientes (Cod, CodRegrasICMS, CodClientes) Values (2, 2, 2)"}
             Dim Retorno = Db.ExecutaSQLDBLocal(Comando)
             Assert.True(Retorno = "", Comando & ": " & Retorno)
         Next
