@@ -1006,6 +1006,7 @@ Partial Public Class frmVendaFechamento
                                         lblErrosVenda.Text = "Venda não permitida."
                                         Exit Sub
                                     End If
+                                    UsuarioLiberacaoLimiteCredito = frmLibCredito.UsuarioLiberacao
 
                                     'Armazena o valor que usuário que autorizou
                                     ValorLiberadoLimiteCredito = ValorLimiteCredito

@@ -219,4 +219,34 @@ Public Class FechamentoTests
         Assert.Equal({(1, 51D)}, Gravada.Titulos.Rows.Cast(Of DataRow).Select(Function(r) (CInt(r("CodFormasPagamento")), CDec(r("Valor")))))
     End Sub
 
+    ''' <summary>
+    ''' On term to a client over the credit limit (LimiteCredito 3): a supervisor releases the sale,
+    ''' and the pre-sale records who did; the client's own ICMS rule is taken.
+    ''' </summary>
+    <Fact>
+    Public Sub APrazo_LiberacaoDoLimiteGravaOSupervisor()
+        Using Respostas As New Dialogos
+            Respostas.Quando(Of frmSenhaLiberacao)(Sub(s)
+                                                       Campo(Of TextBox)(s, "txtLogin").Text = "caixa"
+                                                       Campo(Of TextBox)(s, "txtSenha").Text = "999"
+                                                       Campo(Of Button)(s, "btnOK").PerformClick()
+                                                   End Sub)
+            Using Venda = Fecha(Respostas, Sub(f)
+                                               Campo(Of TextBox)(f, "txtCodClientes").Text = "2"
+                                               Campo(Of Button)(f, "btnFormaPagamentoAPrazo").PerformClick()
+                                               Campo(Of Button)(f, "btnFinalizaVenda").PerformClick()
+                                           End Sub, Sub(c)
+                                                        c.Serie2 = "1"
+                                                        c.LimiteCredito = 3
+                                                    End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.Contains("Venda Liberada!", Respostas.Mensagens)
+            End Using
+        End Using
+        Dim Gravada = PreVenda()
+        Assert.Equal((2, "caixa"), (CInt(Gravada.Cabecalho("CodClientes")), CStr(Gravada.Cabecalho("UsuarioLiberacaoLimiteCredito"))))
+        Assert.Equal(12D, CDec(Gravada.Itens.Rows(0)("PercentualAliquotaICM")))
+        Assert.Equal({(5, 51D)}, Gravada.Titulos.Rows.Cast(Of DataRow).Select(Function(r) (CInt(r("CodFormasPagamento")), CDec(r("Valor")))))
+    End Sub
+
 End Class

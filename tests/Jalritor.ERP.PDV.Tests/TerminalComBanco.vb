@@ -17,7 +17,7 @@ Public NotInheritable Class TerminalComBanco
         Assert.Equal(String.Empty, New RealizaAtualizacao().CriarDataBasePDV(Db.StrSql, BaseDados))
         Db.StrSql = Servidor.StrSQL(BaseDados)
         Assert.Equal(String.Empty, New RealizaAtualizacao().AtualizarPDV(Db.StrSql))
-        For Each Comando In {"Insert Into TAB_Usuarios (Cod, Login, Senha, Ativo) Values (1, 'caixa', '123', 1)",
+        For Each Comando In {"Insert Into TAB_Usuarios (Cod, Login, Senha, Ativo, SenhaLiberacao) Values (1, 'caixa', '123', 1, '999')",
                          "Insert Into TAB_Produtos (Cod, Descricao, UnidadeVenda, Ativo, Referencia, Marca) Values (10, 'Arroz 5kg', 'UN', 1, 'ARZ5', 'Tio')",
                          "Insert Into TAB_Produtos (Cod, Descricao, UnidadeVenda, Ativo, Referencia, Marca) Values (11, 'Feijao 1kg', 'UN', 1, 'FJ1', 'Tio')",
                          "Update TAB_Produtos Set UsarPesoBalanca = 1 Where Cod = 11",
@@ -28,7 +28,7 @@ Public NotInheritable Class TerminalComBanco
                          "Insert Into TAB_Cidades (Cod, Descricao, Estado, CEP) Values (1, 'Curitiba', 'PR', '80000000')",
                          "Insert Into TAB_Empresas (Cod, Descricao, CodCidades, RazaoSocial, CNPJ, InscricaoEstadual) Values (1, 'Loja', 1, 'Loja Ltda', '11222333000181', '1234567890')",
                          "Insert Into TAB_Clientes (Cod, Descricao, TipoPessoa, CodCidades) Values (1, 'Consumidor Final', 0, 1)",
-                         "Insert Into TAB_Clientes (Cod, Descricao, TipoPessoa, CPF, LimiteCredito, CodCidades) Values (2, 'Maria Souza', 0, '52998224725', 1000, 1)",
+                         "Insert Into TAB_Clientes (Cod, Descricao, TipoPessoa, CPF, LimiteCredito, CodCidades) Values (2, 'Maria Souza', 0, '52998224725', 50, 1)",
                          "Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, CodEmpresas) Values (1, 'Ana Vendedora', 1, 1)",
                          "Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, CodEmpresas) Values (2, 'Rui Auxiliar', 1, 1)",
                          "Insert Into TAB_Bancos (Cod, Descricao, ControlarFechamentoCaixa) Values (3, 'Caixa PDV', 1)",
