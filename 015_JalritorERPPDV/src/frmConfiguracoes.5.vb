@@ -320,7 +320,9 @@ Partial Public Class frmConfiguracoes
 
     Private Sub btnGerarAssinaturaAC_Click(sender As Object, e As EventArgs) Handles btnGerarAssinaturaAC.Click
         Dim retorno = New MOD_SAT().GerarAssinaturaAC(CInt(Val(txtCodEmpresas.Text)))
-        MessageBox.Show(If(retorno = "", "Assinatura gerada.", retorno), "SAT", MessageBoxButtons.OK, If(modiPDV.VerificaErro(retorno) = "", MessageBoxIcon.Information, MessageBoxIcon.Error))
+        ' An empty answer means the SAT is off; otherwise it is the signature or the error.
+        If retorno = "" Then retorno = "Erro: PDV não configurado para usar o SAT"
+        MessageBox.Show(If(modiPDV.VerificaErro(retorno) = "", "Assinatura gerada.", retorno), "SAT", MessageBoxButtons.OK, If(modiPDV.VerificaErro(retorno) = "", MessageBoxIcon.Information, MessageBoxIcon.Error))
     End Sub
 
     Private Sub btnAssociarAssinaturaAC_Click(sender As Object, e As EventArgs) Handles btnAssociarAssinaturaAC.Click

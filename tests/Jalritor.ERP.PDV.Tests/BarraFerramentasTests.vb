@@ -295,4 +295,21 @@ Public Class BarraFerramentasTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Settings, SAT off: generating the AC signature says the PDV does not use the SAT, as
+    ''' associating it does.
+    ''' </summary>
+    <Fact>
+    Public Sub Configuracoes_AssinaturaACSemSAT()
+        Using Respostas As New Dialogos
+            Using Venda = Botao(Of frmConfiguracoes)(Respostas, "tsbConfig", Sub(f)
+                                                                                 Chama(f, "btnGerarAssinaturaAC_Click")
+                                                                                 Chama(f, "btnAssociarAssinaturaAC_Click")
+                                                                             End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.Equal({"Erro: PDV não configurado para usar o SAT", "Erro: PDV não configurado para usar o SAT"}, Respostas.Mensagens)
+            End Using
+        End Using
+    End Sub
+
 End Class
