@@ -145,7 +145,7 @@ Public Class MOD_DB
         Dim sql As String
         If Atualiza Then
             sql = "UPDATE " & Tabela & " SET " & String.Join(", ", campos.Select(Function(c, i) c & " = " & nomes(i)))
-            sql &= If(InStr(SQLFiltro, "WHERE", CompareMethod.Text) > 0, " " & SQLFiltro, " WHERE " & CodExterno & " = " & ValorAtualiza)
+            sql &= If(InStr(SQLFiltro, "WHERE", CompareMethod.Text) > 0, " " & SQLFiltro, " WHERE " & CodExterno & " = " & If(RetornaSQL, CStr(ValorAtualiza), "@Chave"))
         Else
             sql = "INSERT INTO " & Tabela & " (" & String.Join(", ", campos) & ") VALUES (" & String.Join(", ", nomes) & ")"
             If VariavelIdentity <> "" Then sql &= "; SET " & VariavelIdentity & " = SCOPE_IDENTITY()"
@@ -160,6 +160,7 @@ Public Class MOD_DB
                 For i = 0 To valores.Count - 1
                     cmd.Parameters.AddWithValue("@p" & i, If(valores(i), DBNull.Value))
                 Next
+                If sql.Contains("@Chave") Then cmd.Parameters.AddWithValue("@Chave", ValorAtualiza)
                 cmd.ExecuteNonQuery()
             Finally
                 If Transacao Is Nothing Then conexao.Close()

@@ -17,7 +17,7 @@ Public Class MOD_RegrasPromocoes
                 If modiPDV.Configuracao.Rede = 0 Then
                     ds = modiPDV.WS.RetornaRegrasPromocoes(modiPDV.Configuracao.CodEmpresas, "")
                 Else
-                    ds = modiPDV.PegaDataSetWS("SELECT * FROM TAB_RegrasPromocoes WHERE isnull(Ativo, 0) = 1 AND isnull(CodEmpresas, 0) IN (0, " & modiPDV.Configuracao.CodEmpresas & ")")
+                    ds = New MOD_DB().ConsultaSQLDataSet("SELECT * FROM TAB_RegrasPromocoes WHERE isnull(Ativo, 0) = 1 AND isnull(CodEmpresas, 0) IN (0, @CodEmpresas)", New SqlClient.SqlParameter("@CodEmpresas", modiPDV.Configuracao.CodEmpresas))
                 End If
                 _regras = New List(Of Evvavex.RegrasPromocoes.Entidades.Regras)
                 If ds IsNot Nothing AndAlso ds.Tables.Count > 0 Then

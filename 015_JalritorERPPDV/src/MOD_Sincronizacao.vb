@@ -65,29 +65,39 @@ Public Class MOD_Sincronizacao
             Where(Function(c) locais.Contains(c, StringComparer.OrdinalIgnoreCase) AndAlso Not ColunasLocais.Contains(c, StringComparer.OrdinalIgnoreCase) AndAlso Not (identity AndAlso c.Equals("Cod", StringComparison.OrdinalIgnoreCase))).ToList
         Dim porCodigo = Not identity AndAlso colunas.Contains("Cod", StringComparer.OrdinalIgnoreCase)
 
-        Dim lote As New List(Of String)
-        If Not porCodigo AndAlso tabela <> "TAB_ConfiguradorGeral" Then lote.Add("DELETE FROM " & tabela)
-        For Each linha As DataRow In recebida.Rows
-            Dim campos As New ArrayList
-            Dim valores As New ArrayList
-            For Each coluna In colunas.Where(Function(c) Not c.Equals("Cod", StringComparison.OrdinalIgnoreCase))
-                campos.Add(coluna)
-                valores.Add(If(IsDBNull(linha(coluna)), "NULL", linha(coluna)))
-            Next
-            Dim sql As String
-            If tabela = "TAB_ConfiguradorGeral" Then
-                sql = modiDB.GravaDados(tabela, True, 1, "", True, campos, valores, "Cod", False, False, "", Nothing)
-            ElseIf porCodigo Then
-                lote.Add("DELETE FROM " & tabela & " WHERE Cod = " & CInt(linha("Cod")))
-                sql = modiDB.GravaDados(tabela, False, CInt(linha("Cod")), "", True, campos, valores, "Cod", False, False, "", Nothing)
-            Else
-                sql = modiDB.GravaDados(tabela, False, 0, "", True, campos, valores, "Cod", False, True, "", Nothing)
-            End If
-            If modiPDV.VerificaErro(sql) <> "" Then Return tabela & ": " & sql
-            lote.Add(sql)
-        Next
-        Dim retorno = modiDB.VariasEtapasSQL(lote, False)
-        Return If(retorno = "", "", tabela & ": " & retorno)
+        ' One transaction: the rows go in with their values as parameters, all or none.
+        Using conexao As New SqlClient.SqlConnection(modiDB.StrSql)
+            conexao.Open()
+            Dim transacao = conexao.BeginTransaction()
+            Dim retorno As String = ""
+            Try
+                If Not porCodigo AndAlso tabela <> "TAB_ConfiguradorGeral" Then Call New SqlClient.SqlCommand("DELETE FROM " & tabela, conexao, transacao).ExecuteNonQuery()
+                For Each linha As DataRow In recebida.Rows
+                    Dim campos As New ArrayList
+                    Dim valores As New ArrayList
+                    For Each coluna In colunas.Where(Function(c) Not c.Equals("Cod", StringComparison.OrdinalIgnoreCase))
+                        campos.Add(coluna)
+                        valores.Add(If(IsDBNull(linha(coluna)), "NULL", linha(coluna)))
+                    Next
+                    If tabela = "TAB_ConfiguradorGeral" Then
+                        retorno = modiDB.GravaDados(tabela, True, 1, "", False, campos, valores, "Cod", False, False, "", transacao)
+                    ElseIf porCodigo Then
+                        Dim apaga As New SqlClient.SqlCommand("DELETE FROM " & tabela & " WHERE Cod = @Cod", conexao, transacao)
+                        apaga.Parameters.AddWithValue("@Cod", CInt(linha("Cod")))
+                        apaga.ExecuteNonQuery()
+                        retorno = modiDB.GravaDados(tabela, False, CInt(linha("Cod")), "", False, campos, valores, "Cod", False, False, "", transacao)
+                    Else
+                        retorno = modiDB.GravaDados(tabela, False, 0, "", False, campos, valores, "Cod", False, True, "", transacao)
+                    End If
+                    If modiPDV.VerificaErro(retorno) <> "" Then Exit For
+                Next
+                If retorno = "" Then transacao.Commit() Else transacao.Rollback()
+            Catch ex As Exception
+                transacao.Rollback()
+                retorno = "Erro: " & ex.Message
+            End Try
+            Return If(retorno = "", "", tabela & ": " & retorno)
+        End Using
     End Function
 
     ''' <summary>
