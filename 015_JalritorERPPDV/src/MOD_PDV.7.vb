@@ -178,7 +178,8 @@ Partial Public Class MOD_PDV
 
     Public Function RetornaPromocoesAtivas(ByVal Produto As String) As DataSet
         If Configuracao.Rede = 0 Then Return WS.RetornaPromocoesAtivas(Configuracao.CodEmpresas, Produto)
-        Return modiDB.ConsultaSQLDataSet("SELECT reg.*, isnull(pro.Descricao, '') AS Produto FROM TAB_RegrasPromocoes reg LEFT JOIN TAB_Produtos pro ON pro.Cod = reg.CodProdutos " &
+        Return modiDB.ConsultaSQLDataSet("SELECT reg.*, isnull(gru.Descricao, '') AS GrupoProdutos, isnull(pro.Descricao, '') AS Produto FROM TAB_RegrasPromocoes reg " &
+                                         "LEFT JOIN TAB_ProdutosGrupos gru ON gru.Cod = reg.CodProdutosGrupos LEFT JOIN TAB_Produtos pro ON pro.Cod = reg.CodProdutos " &
                                          "WHERE isnull(reg.Ativo, 0) = 1 AND (@Produto = '' OR pro.Descricao LIKE @Filtro)", New SqlClient.SqlParameter("@Produto", Produto), New SqlClient.SqlParameter("@Filtro", "%" & Produto & "%"))
     End Function
 

@@ -268,8 +268,21 @@ Partial Public Class frmVenda
             Exit Sub
         End If
 
+        ' A product under grade control takes the grade chosen in frmVendaGrade; none chosen adds nothing.
+        Dim grade As New Entidades.ItemVendaGrade
+        If modiPDV.RetornaZero(lblControlarGrade.Text) <> 0 Then
+            Using frm As New frmVendaGrade(CInt(lblCodProdutos.Text), quantidade)
+                frm.ShowDialog(Me)
+                grade = frm.ItemVendaGrade
+            End Using
+            If grade.Cod = 0 Then
+                txtQuantidade.Select()
+                Exit Sub
+            End If
+        End If
+
         Mensagem = modiPDV.GravaItemVenda(CInt(lblCodProdutos.Text), lblDescricaoProdutos.Text, lblUnidadeProdutos.Text, quantidade, preco, modiPDV.RetornaZero(txtDescontoAcrescimo.Text),
-                                          0, "", txtObservacoesNF.Text, CInt(modiPDV.RetornaZero(lblControlarLote.Text)), New List(Of Entidades.ItemVendaLotes), "",
+                                          grade.Cod, grade.Descricao, txtObservacoesNF.Text, CInt(modiPDV.RetornaZero(lblControlarLote.Text)), New List(Of Entidades.ItemVendaLotes), "",
                                           CInt(modiPDV.RetornaZero(lblCodProdutosGrupos.Text)), CInt(modiPDV.RetornaZero(cmbCodProdutosPrecosTipos.SelectedValue)), modiPDV.Configuracao.AgruparProdutosIguais,
                                           modiPDV.RetornaZero(lblPrecoTabela.Text), lblMarca.Text, 0, "", CInt(modiPDV.RetornaZero(lblControlarGrade.Text)),
                                           CodProdutosMarcas:=CInt(modiPDV.RetornaZero(lblCodProdutosMarcas.Text)))
@@ -389,6 +402,22 @@ Partial Public Class frmVenda
         Using frm As New frmNFCePendentes
             frm.ShowDialog(Me)
         End Using
+    End Sub
+
+    Private Sub tsbPromocoes_Click(sender As Object, e As EventArgs) Handles tsbPromocoes.Click
+        Using frm As New frmPromocoesAtivas
+            frm.ShowDialog(Me)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A pending pre-sale picked there becomes the sale in progress.
+    ''' </summary>
+    Private Sub tsbCuponsPendentes_Click(sender As Object, e As EventArgs) Handles tsbCuponsPendentes.Click
+        Using frm As New frmCuponsPendentes(Width, Height, Top, Left)
+            frm.ShowDialog(Me)
+        End Using
+        CarregaItensVenda()
     End Sub
 
     Private Sub tsbAbreGaveta_Click(sender As Object, e As EventArgs) Handles tsbAbreGaveta.Click

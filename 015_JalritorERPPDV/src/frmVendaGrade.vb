@@ -133,6 +133,7 @@ Public Class frmVendaGrade
 
 
         ' ItemVendaGrade is already set, so it holds the chosen grade once the dialog has closed.
+        modiPDV.HabilitaForm(Me)
         Me.Close()
 
         Return String.Empty

@@ -340,4 +340,42 @@ Public Class BarraFerramentasTests
         Assert.Equal({(2, 8D), (3, 7.5D)}, Linhas.Select(Function(r) (CInt(r("Cod")), CDec(r("Preco")))))
     End Sub
 
+    ''' <summary>
+    ''' Promotions: the toolbar button lists the active rules with their product group and product.
+    ''' </summary>
+    <Fact>
+    Public Sub Promocoes_ListaAsRegrasAtivas()
+        Using Respostas As New Dialogos
+            Dim Linha As String = ""
+            Using Venda = Botao(Of frmPromocoesAtivas)(Respostas, "tsbPromocoes", Sub(f)
+                                                                                      Dim Grade = Campo(Of DataGridView)(f, "dgwConsulta")
+                                                                                      Linha = Grade.Rows(0).Cells("GrupoProdutos").Value & " " & Grade.Rows(0).Cells("Produto").Value
+                                                                                  End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.Equal("Vestuario Camiseta", Linha)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Pending coupons: a pre-sale picked from the list becomes the sale on the sale screen.
+    ''' </summary>
+    <Fact>
+    Public Sub CuponsPendentes_AbreAPreVendaNaVenda()
+        Dim Db = Banco.Db()
+        For Each Comando In {"Insert Into TAB_PreVenda (Cod, CodNaturezaOperacao, CodClientes, CodFuncionarios, Emitido, Integrado, NumeroControle, CodEmpresas, CodTerminal, Data) Values (960, 1, 2, 1, 0, 0, 79, 1, 1, getdate())",
+                             "Insert Into TAB_PreVendaItens (Cod, CodProdutos, Quantidade, Preco, CodPreVenda, Total) Values (960, 11, 3, 8, 960, 24)"}
+            Dim Retorno = Db.ExecutaSQLDBLocal(Comando)
+            Assert.True(Retorno = "", Retorno)
+        Next
+        Using Respostas As New Dialogos
+            Using Venda = Botao(Of frmCuponsPendentes)(Respostas, "tsbCuponsPendentes", Sub(f) Chama(f, "dgwCupons_CellContentClick", New DataGridViewCellEventArgs(0, 0)))
+                Assert.Empty(Respostas.Erros)
+                Dim Itens = Campo(Of DataGridView)(Venda, "dgwVenda").Rows.Cast(Of DataGridViewRow).ToList
+                Assert.Equal(("11", "24,00"), (CStr(Itens.Single().Cells("Codigo").Value), CStr(Itens.Single().Cells("Total").Value)))
+            End Using
+        End Using
+        Assert.True(CBool(Db.PegaCampo("TAB_PreVenda", "VendaReservada", "960")))
+    End Sub
+
 End Class

@@ -3,8 +3,8 @@ Imports Jalritor.ERP.PDV
 
 ''' <summary>
 ''' The SQL Server stand-in with a PDV database as formStart leaves it (created and updated by
-''' 001), a till user, two products and an ICMS rule for each of two clients; the tests log in as
-''' that user.
+''' 001), a till user, three products (one under grade control, with a promotion) and an ICMS
+''' rule for each of two clients; the tests log in as that user.
 ''' </summary>
 Public NotInheritable Class TerminalComBanco
     Implements IDisposable
@@ -38,7 +38,13 @@ Public NotInheritable Class TerminalComBanco
                          "Insert Into TAB_RegrasICMS (Cod, Ativo, PrecoAbaixoPauta, Origem, TipoPessoa, ContribuinteICMS, InscricaoEstadual, CST, Aliquota, Base) Values (1, 1, 0, 99, 2, 2, 2, '00', 18, 100)",
                          "Insert Into TAB_RegrasICMS (Cod, Ativo, PrecoAbaixoPauta, Origem, TipoPessoa, ContribuinteICMS, InscricaoEstadual, CST, Aliquota, Base) Values (2, 1, 0, 99, 2, 2, 2, '00', 12, 100)",
                          "Insert Into TAB_RegrasICMSClientes (Cod, CodRegrasICMS, CodClientes) Values (1, 1, 1)",
-                         "Insert Into TAB_RegrasICMSClientes (Cod, CodRegrasICMS, CodClientes) Values (2, 2, 2)"}
+                         "Insert Into TAB_RegrasICMSClientes (Cod, CodRegrasICMS, CodClientes) Values (2, 2, 2)",
+                         "Insert Into TAB_ProdutosGrupos (Cod, Descricao) Values (1, 'Vestuario')",
+                         "Insert Into TAB_Produtos (Cod, Descricao, UnidadeVenda, Ativo, Referencia, Marca, CodProdutosGrupos, ControlarGrade) Values (12, 'Camiseta', 'UN', 1, 'CAM', 'Tio', 1, 1)",
+                         "Insert Into TAB_ProdutosPrecos (Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (3, 1, 12, 1, 30)",
+                         "Insert Into TAB_ProdutosGradeTipo (Cod, CodProdutosGrade, Linha, Coluna, OrdemLinha, OrdemColuna) Values (1, 1, 'P', 'Azul', 1, 1)",
+                         "Insert Into TAB_ProdutosEstoque (CodEmpresas, CodProdutos, EstoqueAtual, Lote) Values (1, 12, 5, 1)",
+                         "Insert Into TAB_RegrasPromocoes (CodRegrasPromocoes, CodEmpresas, CodProdutosGrupos, CodProdutos, DataInicial, DataFinal, QuantidadeMinima, PercentualDescontoUnitario, Ativo) Values (1, 1, 1, 12, getdate() - 1, getdate() + 30, 3, 10, 1)"}
             Dim Retorno = Db.ExecutaSQLDBLocal(Comando)
             Assert.True(Retorno = "", Comando & ": " & Retorno)
         Next

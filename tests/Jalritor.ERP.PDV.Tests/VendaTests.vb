@@ -173,4 +173,25 @@ Public Class VendaTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A product under grade control asks for its grade when added; the item carries it.
+    ''' </summary>
+    <Fact>
+    Public Sub ProdutoComGrade_PedeAGrade()
+        Using Respostas As New Dialogos, Tela = AbreVenda(Respostas)
+            Respostas.Quando(Of frmVendaGrade)(Sub(g)
+                                                   Campo(Of ComboBox)(g, "cmbCodGrade").SelectedIndex = Campo(Of ComboBox)(g, "cmbCodGrade").Items.Count - 1
+                                                   Chama(g, "btnAdicionar_Click")
+                                               End Sub)
+            Adiciona(Tela, "12", "1")
+            Assert.Empty(Respostas.Erros)
+            Assert.Empty(Respostas.Mensagens)
+            Assert.Empty(Respostas.Fechados)
+            Assert.Equal(1, Itens(Tela).Count)
+        End Using
+        Dim Salvos As New List(Of Entidades.ItemVenda)
+        Entidades.Serializacao(Of Entidades.ItemVenda).Deserialize(Salvos, Entidades.Enumerados.pathArquivo.ItemVenda)
+        Assert.Equal((12, 1), (Salvos.Single().CodProdutos, Salvos.Single().CodProdutosGradeTipo))
+    End Sub
+
 End Class
