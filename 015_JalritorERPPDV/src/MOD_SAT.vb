@@ -250,8 +250,8 @@ Public Class MOD_SAT
     Public Function GerarAssinaturaAC(Optional codEmpresas As Integer = 0) As String
         Dim modPDV As New MOD_PDV
 
-        ' With SAT disabled this returns an empty string, which callers read as no error.
-        ' AssociarAssinaturaAC returns an error message in the same case.
+        ' With SAT disabled this returns an empty string, where AssociarAssinaturaAC returns an
+        ' error message.
         If Not modPDV.Configuracao.UsaSat Then
             Return String.Empty
         End If
