@@ -211,7 +211,7 @@ Public Class frmCuponsPendentes
 
                 ' Example: visible columns totalling 900 give a grid of 943 and a form of 983. If
                 ' the originating screen is 950 wide, the form becomes 940 and the grid 900.
-                larguraColunas = dgwCupons.Columns.GetColumnsWidth(DataGridViewElementStates.Visible)
+                larguraColunas = dgwCupons.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Sum(Function(c) c.Width)
                 dgwCupons.Width = CInt(larguraColunas + 43)
                 Me.Width = dgwCupons.Width + 40
                 If _widthTelaOrigem < Me.Width Then

@@ -358,7 +358,8 @@ Public Class BarraFerramentasTests
     End Sub
 
     ''' <summary>
-    ''' Pending coupons: a pre-sale picked from the list becomes the sale on the sale screen.
+    ''' Pending coupons: the list is as wide as its columns; a pre-sale picked from it becomes the
+    ''' sale on the sale screen.
     ''' </summary>
     <Fact>
     Public Sub CuponsPendentes_AbreAPreVendaNaVenda()
@@ -369,8 +370,13 @@ Public Class BarraFerramentasTests
             Assert.True(Retorno = "", Retorno)
         Next
         Using Respostas As New Dialogos
-            Using Venda = Botao(Of frmCuponsPendentes)(Respostas, "tsbCuponsPendentes", Sub(f) Chama(f, "dgwCupons_CellContentClick", New DataGridViewCellEventArgs(0, 0)))
+            Dim Largura As Integer
+            Using Venda = Botao(Of frmCuponsPendentes)(Respostas, "tsbCuponsPendentes", Sub(f)
+                                                                                          Largura = Campo(Of DataGridView)(f, "dgwCupons").Width
+                                                                                          Chama(f, "dgwCupons_CellContentClick", New DataGridViewCellEventArgs(0, 0))
+                                                                                      End Sub)
                 Assert.Empty(Respostas.Erros)
+                Assert.True(Largura > 500, "grid " & Largura)
                 Dim Itens = Campo(Of DataGridView)(Venda, "dgwVenda").Rows.Cast(Of DataGridViewRow).ToList
                 Assert.Equal(("11", "24,00"), (CStr(Itens.Single().Cells("Codigo").Value), CStr(Itens.Single().Cells("Total").Value)))
             End Using
