@@ -331,4 +331,93 @@ Public Class BarraFerramentasTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Settings, SAT off: generating the AC signature says the PDV does not use the SAT, as
+    ''' associating it does.
+    ''' </summary>
+    <Fact>
+    Public Sub Configuracoes_AssinaturaACSemSAT()
+        Using Respostas As New Dialogos
+            Using Venda = Botao(Of frmConfiguracoes)(Respostas, "tsbConfig", Sub(f)
+                                                                                 Chama(f, "btnGerarAssinaturaAC_Click")
+                                                                                 Chama(f, "btnAssociarAssinaturaAC_Click")
+                                                                             End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.Equal({"Erro: PDV não configurado para usar o SAT", "Erro: PDV não configurado para usar o SAT"}, Respostas.Mensagens)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Manual sync, receiving prices: a price the ERP sends again replaces the terminal's row of
+    ''' that code, a new one is added.
+    ''' </summary>
+    <Fact>
+    Public Sub Sincronizacao_RecebeOsPrecos()
+        Dim Precos As New DataTable("TAB_ProdutosPrecos")
+        For Each Coluna In {"Cod", "CodProdutosPrecosTipos", "CodProdutos", "CodEmpresas"}
+            Precos.Columns.Add(Coluna, GetType(Integer))
+        Next
+        Precos.Columns.Add("Preco", GetType(Decimal))
+        Precos.Rows.Add(2, 1, 11, 1, 8D)
+        Precos.Rows.Add(3, 2, 11, 1, 7.5D)
+        Using Erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "CarregaPrecos", ServicoSoap.Tabela(Precos), ""))
+            Using Respostas As New Dialogos
+                Using Venda = Botao(Of frmSincronizacao)(Respostas, "tsbSincronizar", Sub(f)
+                                                                                          Campo(Of CheckBox)(f, "chkPrecos").Checked = True
+                                                                                          Chama(f, "btnIniciarRecebimento_Click")
+                                                                                      End Sub, Sub(c) c.URLWebService = Erp.Url)
+                    Assert.Empty(Respostas.Erros)
+                    Assert.Empty(Respostas.Mensagens)
+                End Using
+            End Using
+        End Using
+        Dim Linhas = Banco.Db().ConsultaSQLDataSet("SELECT Cod, Preco FROM TAB_ProdutosPrecos WHERE CodProdutos = 11 ORDER BY Cod").Tables(0).Rows.Cast(Of DataRow)
+        Assert.Equal({(2, 8D), (3, 7.5D)}, Linhas.Select(Function(r) (CInt(r("Cod")), CDec(r("Preco")))))
+    End Sub
+
+    ''' <summary>
+    ''' Promotions: the toolbar button lists the active rules with their product group and product.
+    ''' </summary>
+    <Fact>
+    Public Sub Promocoes_ListaAsRegrasAtivas()
+        Using Respostas As New Dialogos
+            Dim Linha As String = ""
+            Using Venda = Botao(Of frmPromocoesAtivas)(Respostas, "tsbPromocoes", Sub(f)
+                                                                                      Dim Grade = Campo(Of DataGridView)(f, "dgwConsulta")
+                                                                                      Linha = Grade.Rows(0).Cells("GrupoProdutos").Value & " " & Grade.Rows(0).Cells("Produto").Value
+                                                                                  End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.Equal("Vestuario Camiseta", Linha)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Pending coupons: the list is as wide as its columns; a pre-sale picked from it becomes the
+    ''' sale on the sale screen.
+    ''' </summary>
+    <Fact>
+    Public Sub CuponsPendentes_AbreAPreVendaNaVenda()
+        Dim Db = Banco.Db()
+        For Each Comando In {"Insert Into TAB_PreVenda (Cod, CodNaturezaOperacao, CodClientes, CodFuncionarios, Emitido, Integrado, NumeroControle, CodEmpresas, CodTerminal, Data) Values (960, 1, 2, 1, 0, 0, 79, 1, 1, getdate())",
+                             "Insert Into TAB_PreVendaItens (Cod, CodProdutos, Quantidade, Preco, CodPreVenda, Total) Values (960, 11, 3, 8, 960, 24)"}
+            Dim Retorno = Db.ExecutaSQLDBLocal(Comando)
+            Assert.True(Retorno = "", Retorno)
+        Next
+        Using Respostas As New Dialogos
+            Dim Largura As Integer
+            Using Venda = Botao(Of frmCuponsPendentes)(Respostas, "tsbCuponsPendentes", Sub(f)
+                                                                                          Largura = Campo(Of DataGridView)(f, "dgwCupons").Width
+                                                                                          Chama(f, "dgwCupons_CellContentClick", New DataGridViewCellEventArgs(0, 0))
+                                                                                      End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.True(Largura > 500, "grid " & Largura)
+                Dim Itens = Campo(Of DataGridView)(Venda, "dgwVenda").Rows.Cast(Of DataGridViewRow).ToList
+                Assert.Equal(("11", "24,00"), (CStr(Itens.Single().Cells("Codigo").Value), CStr(Itens.Single().Cells("Total").Value)))
+            End Using
+        End Using
+        Assert.True(CBool(Db.PegaCampo("TAB_PreVenda", "VendaReservada", "960")))
+    End Sub
+
 End Class
