@@ -92,6 +92,15 @@ namespace ERPWebServices
             return Convert.ToInt32(Valor(sql, campos.Select((c, i) => new KeyValuePair<string, object>("v" + i, c.Value))));
         }
 
+        /// <summary>Sets the values whose names are columns of the table on its row Cod.</summary>
+        public static void Atualiza(string tabela, int cod, IDictionary<string, object> valores)
+        {
+            var colunas = Colunas(tabela);
+            var campos = valores.Where(v => !v.Key.Equals("Cod", StringComparison.OrdinalIgnoreCase) && colunas.Contains(v.Key, StringComparer.OrdinalIgnoreCase)).ToList();
+            Executa("UPDATE " + tabela + " SET " + string.Join(", ", campos.Select((c, i) => c.Key + " = @v" + i)) + " WHERE Cod = @Cod",
+                    campos.Select((c, i) => new KeyValuePair<string, object>("v" + i, c.Value)).Concat(new[] { new KeyValuePair<string, object>("Cod", cod) }));
+        }
+
         /// <summary>The values of a row, by column name.</summary>
         public static Dictionary<string, object> Valores(DataRow linha)
         {

@@ -66,5 +66,472 @@ namespace ERPWebServices
             }
             catch (Exception ex) { return Erro(ex); }
         }
+
+        private static KeyValuePair<string, object> P(string nome, object valor) => new KeyValuePair<string, object>(nome, valor);
+
+        private static DataSet Conjunto(DataTable dt)
+        {
+            var ds = new DataSet();
+            ds.Tables.Add(dt);
+            return ds;
+        }
+
+        #region Consultas da venda
+
+        /// <summary>The user's permission Campo, from the user's own row or one of the user's groups ("0" when none).</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string VerificaPermissoesUsuario(string Campo, string TipoCampo, int CodUsuarios)
+        {
+            var valor = Banco.Valor("SELECT MAX(CAST(" + Campo + " AS INT)) FROM TAB_UsuariosPermissoes WHERE CodUsuarios = @CodUsuarios " +
+                                    "OR CodUsuariosGrupos IN (SELECT CodUsuariosGrupos FROM TAB_UsuariosGruposUsuarios WHERE CodUsuarios = @CodUsuarios)", new[] { P("CodUsuarios", CodUsuarios) });
+            return valor == null || valor is DBNull ? "0" : Convert.ToString(valor);
+        }
+
+        /// <summary>The user whose release password this is (0 when none).</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public int VerificaSenhaLiberacao(string Login, string Senha)
+        {
+            var valor = Banco.Valor("SELECT Cod FROM TAB_Usuarios WHERE Login = @Login AND SenhaLiberacao = @Senha AND isnull(SenhaLiberacao, '') <> ''", new[] { P("Login", Login), P("Senha", Senha) });
+            return valor == null || valor is DBNull ? 0 : Convert.ToInt32(valor);
+        }
+
+        /// <summary>
+        /// Active products by code (or scale code), words of the description, reference or bar code, with the
+        /// company's stock and the prices of the three price tables.
+        /// </summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaProdutos(int CodEmpresas, int CodTabelaPreco, int CodProdutos, string Descricao, string CodigoBarras, string Referencia, bool Estoque, int CodTabelaPreco2, int codTabelaPreco3, bool RetornaEstoqueDisponivel, bool LerProdutoCodigoGeradoBalanca, int codClientes)
+        {
+            var parametros = new List<KeyValuePair<string, object>> { P("CodEmpresas", CodEmpresas), P("Tabela1", CodTabelaPreco), P("Tabela2", CodTabelaPreco2), P("Tabela3", codTabelaPreco3) };
+            var estoque = "isnull((SELECT sum(est.EstoqueAtual) FROM TAB_ProdutosEstoque est WHERE est.CodProdutos = prod.Cod AND est.CodEmpresas = @CodEmpresas), 0)";
+            var preco = "(SELECT TOP 1 pr.Preco FROM TAB_ProdutosPrecos pr WHERE pr.CodProdutos = prod.Cod AND pr.CodProdutosPrecosTipos = @Tabela{0})";
+            var sql = "SELECT prod.Cod, prod.Descricao, prod.UnidadeVenda AS UN, " + estoque + " AS EstoqueAtual, " + estoque + " AS EstoqueDisponivel, " +
+                      string.Format(preco, 1) + " AS Preco, " + string.Format(preco, 2) + " AS Preco2, " + string.Format(preco, 3) + " AS Preco3, " +
+                      "prod.Marca, isnull(prod.CodProdutosMarcas, 0) AS CodProdutosMarcas, prod.Referencia, prod.PermiteVendaFracionada, isnull(prod.ControlarLote, 0) AS ControlarLote, " +
+                      "isnull(prod.ControlarGrade, 0) AS ControlarGrade, 0 AS ControlaLMC, isnull(prod.CodProdutosGrupos, 0) AS CodProdutosGrupos, isnull(prod.UsarPesoBalanca, 0) AS UsarPesoBalanca, " +
+                      "0 AS KitProdutos, isnull(prod.ObservacoesNF, '') AS ObservacoesNF, isnull(prod.DescricaoReduzida, '') AS DescricaoReduzida, " +
+                      "'' AS LoteSelecionar, 0.0 AS QuantidadeSelecionar, 0.0 AS PrecoSelecionar FROM TAB_Produtos prod WHERE prod.Ativo <> 0";
+            if (LerProdutoCodigoGeradoBalanca) { sql += " AND prod.CodigoProdutoBalanca = @CodProdutos"; parametros.Add(P("CodProdutos", CodProdutos)); }
+            else if (CodProdutos != 0) { sql += " AND prod.Cod = @CodProdutos"; parametros.Add(P("CodProdutos", CodProdutos)); }
+            var palavras = (Descricao ?? "").Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
+            if (palavras.Length > 0)
+            {
+                var filtro = palavras.Select((w, i) => { parametros.Add(P("D" + i, "%" + w + "%")); return i; }).ToList();
+                sql += " AND ((" + string.Join(" AND ", filtro.Select(i => "prod.Descricao LIKE @D" + i)) + ") OR (" + string.Join(" AND ", filtro.Select(i => "prod.DescricaoReduzida LIKE @D" + i)) +
+                       ") OR prod.Referencia LIKE @Ref)";
+                parametros.Add(P("Ref", "%" + Descricao + "%"));
+            }
+            if (!string.IsNullOrEmpty(Referencia)) { sql += " AND prod.Referencia = @Referencia"; parametros.Add(P("Referencia", Referencia)); }
+            if (!string.IsNullOrEmpty(CodigoBarras) && !LerProdutoCodigoGeradoBalanca)
+            {
+                sql += " AND prod.Cod IN (SELECT CodProdutos FROM TAB_ProdutosCodigoBarra WHERE CodigoBarra = @CodigoBarras)";
+                parametros.Add(P("CodigoBarras", CodigoBarras));
+            }
+            if (Estoque) sql += " AND " + estoque + " > 0";
+            return Conjunto(Banco.Tabela(sql + " ORDER BY prod.Descricao", parametros));
+        }
+
+        /// <summary>The company's stock of a product (of one lot when given).</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public decimal RetornaEstoque(int CodEmpresas, int CodProdutos, string Lote)
+        {
+            var valor = Banco.Valor("SELECT sum(EstoqueAtual) FROM TAB_ProdutosEstoque WHERE CodEmpresas = @CodEmpresas AND CodProdutos = @CodProdutos" + (string.IsNullOrEmpty(Lote) ? "" : " AND Lote = @Lote"),
+                                    new[] { P("CodEmpresas", CodEmpresas), P("CodProdutos", CodProdutos), P("Lote", Lote ?? "") });
+            return valor == null || valor is DBNull ? 0 : Convert.ToDecimal(valor);
+        }
+
+        /// <summary>"" when the product may be sold at that price and quantity, else the reason.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string TestaVendaProduto(int CodProdutos, decimal Quantidade, decimal ValorUnitario, int CodNaturezaOperacao, int CodEmpresas, int CodTabelaPrecoMinimo, bool ControlarSerieProduto, bool ValidaPrecoMinimo, bool ValidaEstoque, bool ValidaEstoqueDisponivel, int CodClientes, string Lote, bool PreVenda, int CodTabelaPreco, int PrazoMedio, string CodPreVendaEX, string CodPedidosItensEX, string CodOrdensServicosNewEX, bool ControlarGrade, string DataVencimento, string DataVencimentoPrazoMaximo, bool PermiteVendaValorZero, bool PermiteVendaQuantidadeZero, decimal ValorUnitarioOriginal, int CodRegrasPromocoes, decimal descontoUnitarioSenhaLiberacao, int codProdutosKitPai)
+        {
+            if (Banco.Tabela("SELECT Cod FROM TAB_Produtos WHERE Cod = @Cod AND Ativo <> 0", new[] { P("Cod", CodProdutos) }).Rows.Count == 0) return "Erro: Produto não encontrado ou inativo.";
+            if (Quantidade <= 0 && !PermiteVendaQuantidadeZero) return "Erro: Quantidade não informada.";
+            if (ValorUnitario <= 0 && !PermiteVendaValorZero) return "Erro: Valor unitário não informado.";
+            if (ValidaPrecoMinimo && ValorUnitario < PegaPrecoMinimoProduto(CodProdutos, CodNaturezaOperacao, CodEmpresas, CodTabelaPrecoMinimo, CodClientes, CodTabelaPreco, codProdutosKitPai))
+                return "Erro: Valor unitário abaixo do preço mínimo.";
+            if ((ValidaEstoque || ValidaEstoqueDisponivel) && RetornaEstoque(CodEmpresas, CodProdutos, Lote) < Quantidade) return "Erro: Estoque insuficiente.";
+            return "";
+        }
+
+        /// <summary>The product's price in the minimum price table (0 when it has none).</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public decimal PegaPrecoMinimoProduto(int codProdutos, int codNaturezaOperacao, int codEmpresas, int codTabelaPrecoMinimo, int codClientes, int codTabelaPrecoVenda, int codProdutosKitPai)
+        {
+            var valor = Banco.Valor("SELECT TOP 1 Preco FROM TAB_ProdutosPrecos WHERE CodProdutos = @CodProdutos AND CodProdutosPrecosTipos = @Tabela", new[] { P("CodProdutos", codProdutos), P("Tabela", codTabelaPrecoMinimo) });
+            return valor == null || valor is DBNull ? 0 : Convert.ToDecimal(valor);
+        }
+
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaVendedores() =>
+            Conjunto(Banco.Tabela("SELECT Cod, Descricao FROM TAB_Funcionarios WHERE isnull(Ativo, 1) = 1 ORDER BY Descricao"));
+
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string RetornaSenhaFuncionario(int CodFuncionarios) =>
+            Convert.ToString(Banco.Valor("SELECT isnull(Senha, '') FROM TAB_Funcionarios WHERE Cod = @Cod", new[] { P("Cod", CodFuncionarios) }) ?? "");
+
+        /// <summary>Active customers by code, or else whose name, CPF or CNPJ holds Descricao and Qualquer.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaClientes(int CodClientes, string Descricao, string Qualquer)
+        {
+            var sql = "SELECT cli.Cod, cli.Descricao, isnull(cli.Endereco, '') AS Endereco, isnull(cid.Descricao, '') AS Cidade, isnull(cid.Estado, '') AS UF, " +
+                      "isnull(cli.CPF, '') AS CPF, isnull(cli.CNPJ, '') AS CNPJ, isnull(cli.Telefone, '') AS Telefone " +
+                      "FROM TAB_Clientes cli LEFT JOIN TAB_Cidades cid ON cid.Cod = cli.CodCidades WHERE isnull(cli.Ativo, 1) = 1" +
+                      (CodClientes > 0 ? " AND cli.Cod = @Cod" : " AND (cli.Descricao LIKE @Qualquer OR cli.CPF LIKE @Qualquer OR cli.CNPJ LIKE @Qualquer)");
+            return Conjunto(Banco.Tabela(sql + " ORDER BY cli.Descricao", new[] { P("Cod", CodClientes), P("Qualquer", "%" + Descricao + Qualquer + "%") }));
+        }
+
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet DadosCliente(int CodClientes) => Banco.Carrega("TAB_Clientes", ("Cod", CodClientes));
+
+        /// <summary>The operation nature (all when Cod is 0).</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaNaturezas(int Cod, int CodEmpresas, int CodUsuarios) =>
+            Cod == 0 ? Banco.Carrega("TAB_NaturezaOperacao") : Banco.Carrega("TAB_NaturezaOperacao", ("Cod", Cod));
+
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaCondicoes(int Cod) =>
+            Conjunto(Banco.Tabela("SELECT Cod, Descricao, Parcelas, TaxaJuros, IntervaloDias, 0 AS Carencia FROM TAB_Condicoes WHERE Cod = @Cod", new[] { P("Cod", Cod) }));
+
+        /// <summary>The customer's credit limit less the open titles and this sale.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public decimal RetornaLimiteCredito(int codClientes, decimal ValorVenda)
+        {
+            var limite = Banco.Valor("SELECT isnull(LimiteCredito, 0) FROM TAB_Clientes WHERE Cod = @Cod", new[] { P("Cod", codClientes) });
+            return (limite == null || limite is DBNull ? 0 : Convert.ToDecimal(limite)) - RetornaSaldoDevedor(codClientes, 0, 0) - ValorVenda;
+        }
+
+        /// <summary>What the customer owes on open titles, those overdue more than the tolerance days apart.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public decimal RetornaSaldoDevedor(int CodClientes, int ToleranciaAtrazoTitulos, int tipoDiasToleranciaAtrasoTitulos)
+        {
+            var valor = Banco.Valor("SELECT sum(isnull(Valor, 0) - isnull(ValorPago, 0)) FROM TAB_FinanceiroTitulos WHERE CodClientes = @Cod AND isnull(Valor, 0) > isnull(ValorPago, 0)",
+                                    new[] { P("Cod", CodClientes) });
+            return valor == null || valor is DBNull ? 0 : Convert.ToDecimal(valor);
+        }
+
+        /// <summary>
+        /// The customer's financial position as the closing screen lists it: open titles, overdue titles, credit
+        /// limit and what is left of it (Descricao, Valor, Cor, DescricaoAjuda).
+        /// </summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataTable CarregaDadosPosicaoCliente(int CodClientes)
+        {
+            var titulos = Banco.Tabela("SELECT isnull(Valor, 0) - isnull(ValorPago, 0) AS Saldo, DataVencimento FROM TAB_FinanceiroTitulos WHERE CodClientes = @Cod AND isnull(Valor, 0) > isnull(ValorPago, 0)",
+                                       new[] { P("Cod", CodClientes) }).Rows.Cast<DataRow>().ToList();
+            var limite = Banco.Valor("SELECT isnull(LimiteCredito, 0) FROM TAB_Clientes WHERE Cod = @Cod", new[] { P("Cod", CodClientes) });
+            var valorLimite = limite == null || limite is DBNull ? 0 : Convert.ToDecimal(limite);
+            var aberto = titulos.Sum(t => Convert.ToDecimal(t["Saldo"]));
+            var vencidos = titulos.Where(t => !(t["DataVencimento"] is DBNull) && Convert.ToDateTime(t["DataVencimento"]) < DateTime.Today).ToList();
+            var dt = new DataTable("PosicaoCliente");
+            dt.Columns.Add("Descricao");
+            dt.Columns.Add("Valor");
+            dt.Columns.Add("Cor");
+            dt.Columns.Add("DescricaoAjuda");
+            dt.Rows.Add("Títulos em aberto (" + titulos.Count + ")", aberto.ToString("N2"), "DeepSkyBlue", "Soma do saldo dos títulos a receber do cliente");
+            dt.Rows.Add("Títulos vencidos (" + vencidos.Count + ")", vencidos.Sum(t => Convert.ToDecimal(t["Saldo"])).ToString("N2"), vencidos.Count > 0 ? "Red" : "Green", "Soma do saldo dos títulos vencidos");
+            dt.Rows.Add("Limite de crédito", valorLimite.ToString("N2"), "", "");
+            dt.Rows.Add("Limite disponível", (valorLimite - aberto).ToString("N2"), valorLimite - aberto < 0 ? "Red" : "Green", "Limite de crédito menos os títulos em aberto");
+            return dt;
+        }
+
+        #endregion
+
+        #region Cargas do terminal (sincronização)
+
+        // Each load answers the rows of the ERP table it names, filtered by its arguments (Banco.Carrega).
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaConfiguradorGeral() => Banco.Carrega("TAB_ConfiguradorGeral");
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaEmpresa(int CodEmpresa, DateTime DataUltima, bool certificadosDigitaisEmpresasConvertidos) => Banco.Carrega("TAB_Empresas", ("Cod", CodEmpresa), ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaNaturezaOperacaoEmpresas(int CodEmpresa) => Banco.Carrega("TAB_EmpresasNaturezaOperacao", ("CodEmpresas", CodEmpresa));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaBancos(DateTime DataUltima) => Banco.Carrega("TAB_Bancos", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaBancosEmpresas(DateTime DataUltima) => Banco.Carrega("TAB_BancosEmpresas", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaBandeirasCartao(int CodEmpresas) => Banco.Carrega("TAB_BandeirasCartao", ("CodEmpresas", CodEmpresas));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaCidades(DateTime DataUltima) => Banco.Carrega("TAB_Cidades", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaClientes(DateTime DataUltima) => Banco.Carrega("TAB_Clientes", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaClientesFuncionarios(DateTime DataUltima) => Banco.Carrega("TAB_ClientesFuncionarios", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaFuncionarios(DateTime DataUltima) => Banco.Carrega("TAB_Funcionarios", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaNaturezas(DateTime DataUltima) => Banco.Carrega("TAB_NaturezaOperacao", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaCondicoes(int codEmpresas) => Banco.Carrega("TAB_Condicoes", ("CodEmpresas", codEmpresas));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaGruposProdutos(DateTime DataUltima) => Banco.Carrega("TAB_ProdutosGrupos", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaProdutos(DateTime DataUltima, int codEmpresas) => Banco.Carrega("TAB_Produtos", ("DataUltima", DataUltima), ("CodEmpresas", codEmpresas));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaProdutosOrigemEmpresa(int codEmpresas) => Banco.Carrega("TAB_ProdutosOrigemEmpresa", ("CodEmpresas", codEmpresas));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaCodigoBarra(DateTime DataUltima) => Banco.Carrega("TAB_ProdutosCodigoBarra", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaProdutosGradeTipo(DateTime DataUltima) => Banco.Carrega("TAB_ProdutosGradeTipo", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaEstoque(DateTime DataUltima, int CodEmpresas) => Banco.Carrega("TAB_ProdutosEstoque", ("DataUltima", DataUltima), ("CodEmpresas", CodEmpresas));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaProdutosLotesDetalhes(DateTime DataUltima) => Banco.Carrega("TAB_ProdutosLotesDetalhes", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaRegrasPromocoes(DateTime DataUltima, int CodEmpresas) => Banco.Carrega("TAB_RegrasPromocoes", ("DataUltima", DataUltima), ("CodEmpresas", CodEmpresas));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaUsuarios(DateTime DataUltima) => Banco.Carrega("TAB_Usuarios", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaUsuariosGrupos(DateTime DataUltima) => Banco.Carrega("TAB_UsuariosGruposUsuarios", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaUsuariosPermissoes(DateTime DataUltima) => Banco.Carrega("TAB_UsuariosPermissoes", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaUsuariosBancos(DateTime DataUltima) => Banco.Carrega("TAB_UsuariosBancos", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaUsuariosFuncionarios(DateTime DataUltima) => Banco.Carrega("TAB_UsuariosFuncionarios", ("DataUltima", DataUltima));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaUsuariosCondicoes(int codEmpresas) => Banco.Carrega("TAB_UsuariosCondicoes", ("CodEmpresas", codEmpresas));
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaNaturezaOperacaoUsuarios(DateTime DataUltima) => Banco.Carrega("TAB_UsuariosNaturezaOperacao", ("DataUltima", DataUltima));
+        /// <summary>The prices of the price table, or of every table when TodosCodProdutosPrecosTipos is set.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet CarregaPrecos(DateTime DataUltima, int CodEmpresas, int CodProdutosPrecosTipos, string TodosCodProdutosPrecosTipos) =>
+            string.IsNullOrEmpty(TodosCodProdutosPrecosTipos) ? Banco.Carrega("TAB_ProdutosPrecos", ("DataUltima", DataUltima), ("CodEmpresas", CodEmpresas), ("CodProdutosPrecosTipos", CodProdutosPrecosTipos))
+                                                              : Banco.Carrega("TAB_ProdutosPrecos", ("DataUltima", DataUltima), ("CodEmpresas", CodEmpresas));
+
+        #endregion
+
+        #region Envio do terminal (sincronização)
+
+        /// <summary>
+        /// Queues a terminal's sale in the ERP's sales to sync (TAB_SincVendas, with its items, payments and lots by
+        /// IDVenda), which PDVSinc turns into invoices; a sale already there is refused.
+        /// </summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string GravaSinvVenda(int CodEmpresas, int CodClientes, string DescricaoCliente, string CNPJCPFCliente, int CodFuncionarios, string DataEmissao, string NumeroNota, string Serie, string Modelo, string Especie, int CodNaturezaOperacao, string ValorTotalProduto, string ValorTotalServico, string ValorTotalNota, string DescontoValor, string DescontoPercentual, string AcrescimoValor, string AcrescimoPercentual, string ValorBaseICM, string ValorICM, string ValorICMIsento, string ValorICMOutras, string ValorISSQN, string MensagemNota, int CodTerminal, string DataHoravenda, string DataHoraFaturamento, string DataHoraEntrega, string IDVenda, string NFeID, string NFeProtocoloEnvio, string NFeProtocoloCancelamento, string NFeLote, int NFeContingencia, string NFeTipoAmbiente, string NFeDataRecebimento, string NFeXMLDistribuicao, DataSet dsPedidosItens, DataSet dsFormasPagamento, string UsuarioLiberacaoLimiteCredito, int CodUsuariosCriacao, decimal ValorFrete, string DescricaoTransportador, string UsuarioLiberacaoSaldoDevedor, int CodPreVenda, DataSet dsPedidosItensLotes, int EmailEnviado, bool NaoEnviaCpfCnpjSefaz, int codNumericoChaveAcesso, int CFeNumero, string SerieEquipamentoSat, string CfeAssinaturaQrCode, string CfeXml, string CFeXmlCancelamento, int CodFuncionariosAuxiliar, int CodSincCaixaFechamento)
+        {
+            try
+            {
+                if (string.IsNullOrEmpty(IDVenda)) IDVenda = Guid.NewGuid().ToString();
+                else if (Banco.Tabela("SELECT Cod FROM TAB_SincVendas WHERE IDVenda = @IDVenda", new[] { P("IDVenda", IDVenda) }).Rows.Count > 0)
+                    return "Erro: Venda " + IDVenda + " já existe no servidor.";
+                var data = DateTime.TryParse(DataEmissao, out var d) ? d : DateTime.Now;
+                Banco.Insere("TAB_SincVendas", new Dictionary<string, object>
+                {
+                    ["IDVenda"] = IDVenda, ["CodEmpresas"] = CodEmpresas, ["CodClientes"] = CodClientes, ["DescricaoCliente"] = DescricaoCliente, ["CNPJCPFCliente"] = CNPJCPFCliente,
+                    ["CodFuncionarios"] = CodFuncionarios, ["DataEmissao"] = data.Date, ["HoraEmissao"] = data.ToString("HH:mm"), ["NumeroNota"] = NumeroNota, ["Serie"] = Serie, ["Modelo"] = Modelo,
+                    ["Especie"] = Especie, ["CodNaturezaOperacao"] = CodNaturezaOperacao, ["ValorTotalProduto"] = Valor(ValorTotalProduto), ["ValorTotalServico"] = Valor(ValorTotalServico),
+                    ["ValorTotalNota"] = Valor(ValorTotalNota), ["ValorDesconto"] = Valor(DescontoValor), ["PercentualDesconto"] = Valor(DescontoPercentual), ["ValorAcrescimo"] = Valor(AcrescimoValor),
+                    ["PercentualAcrescimo"] = Valor(AcrescimoPercentual), ["ValorBaseICM"] = Valor(ValorBaseICM), ["ValorICM"] = Valor(ValorICM), ["ValorICMIsento"] = Valor(ValorICMIsento),
+                    ["ValorICMOutras"] = Valor(ValorICMOutras), ["ValorISSQN"] = Valor(ValorISSQN), ["MensagemNota"] = MensagemNota, ["CodTerminal"] = CodTerminal, ["DataHoraVenda"] = DataHoravenda,
+                    ["DataHoraFaturamento"] = DataHoraFaturamento, ["DataHoraEntrega"] = DataHoraEntrega, ["NFeID"] = NFeID, ["NFeProtocoloEnvio"] = NFeProtocoloEnvio,
+                    ["NFeProtocoloCancelamento"] = NFeProtocoloCancelamento, ["NFeLote"] = NFeLote, ["NFeContingencia"] = NFeContingencia, ["NFeTipoAmbiente"] = NFeTipoAmbiente,
+                    ["NFeXMLDistribuicao"] = NFeXMLDistribuicao, ["CodUsuariosCriacao"] = CodUsuariosCriacao, ["ValorFrete"] = ValorFrete, ["DescricaoTransportador"] = DescricaoTransportador,
+                    ["CodPreVenda"] = CodPreVenda, ["EmailEnviado"] = EmailEnviado, ["AlvoLin"] = "True", ["Cancelamento"] = false, ["Atualizado"] = false
+                });
+                foreach (var linha in Banco.Linhas(dsPedidosItens))
+                {
+                    var item = Banco.Valores(linha);
+                    item["IDVenda"] = IDVenda;
+                    Apelido(item, "Unitario", "Preco");
+                    Apelido(item, "Unitario", "ValorUnitario");
+                    Apelido(item, "Total", "ValorTotal");
+                    Banco.Insere("TAB_SincVendasItens", item);
+                }
+                foreach (var linha in Banco.Linhas(dsFormasPagamento))
+                    Banco.Insere("TAB_SincVendasFormasPagamento", new Dictionary<string, object>(Banco.Valores(linha)) { ["IDVenda"] = IDVenda });
+                foreach (var linha in Banco.Linhas(dsPedidosItensLotes))
+                    Banco.Insere("TAB_SincVendasItensLote", new Dictionary<string, object>(Banco.Valores(linha)) { ["IDVenda"] = IDVenda });
+                return "";
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        /// <summary>A number the terminal sent as text (with a decimal point), 0 when empty.</summary>
+        private static decimal Valor(string texto) =>
+            decimal.TryParse(texto, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, out var v) ? v : 0;
+
+        /// <summary>Marks a queued sale cancelled, to be cancelled by PDVSinc.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string GravaSincVendaCancelada(string idVenda, string nfeProtocoloCancelamento, string xmlCancelamento, string motivo, bool denegada, int codUsuariosCriacao)
+        {
+            try
+            {
+                return Banco.Executa("UPDATE TAB_SincVendas SET Cancelamento = 1, Atualizado = 0, NFeProtocoloCancelamento = @Protocolo WHERE IDVenda = @IDVenda",
+                                     new[] { P("Protocolo", nfeProtocoloCancelamento ?? ""), P("IDVenda", idVenda) }) == 0 ? "Erro: Venda " + idVenda + " não encontrada no servidor." : "";
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        /// <summary>Opens the terminal's till in the ERP and answers its code there.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string GravaSincCaixaFechamento_Abertura(string idGuid, int codEmpresas, int codBancos, DateTime dataAbertura, string horaMinAbertura, int codUsuariosCriacao, DateTime dataCriacao)
+        {
+            try
+            {
+                var existente = Banco.Valor("SELECT Cod FROM TAB_FinanceiroBancosCaixaFechamento WHERE IDGuid = @IDGuid", new[] { P("IDGuid", idGuid) });
+                if (existente != null && !(existente is DBNull)) return Convert.ToString(existente);
+                return Banco.Insere("TAB_FinanceiroBancosCaixaFechamento", new Dictionary<string, object>
+                {
+                    ["IDGuid"] = idGuid, ["CodEmpresas"] = codEmpresas, ["CodBancos"] = codBancos, ["DataAbertura"] = dataAbertura, ["HoraAbertura"] = horaMinAbertura,
+                    ["CodUsuariosCriacao"] = codUsuariosCriacao, ["DataCriacao"] = dataCriacao, ["Status"] = 1
+                }).ToString();
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string GravaSincCaixaFechamento_Fechamento(int codSincCaixaFechamento, int status, DateTime? dataFechamento, string horaMinFechamento)
+        {
+            try
+            {
+                return Banco.Executa("UPDATE TAB_FinanceiroBancosCaixaFechamento SET Status = @Status, DataFechamento = @Data, HoraFechamento = @Hora WHERE Cod = @Cod",
+                                     new[] { P("Status", status), P("Data", dataFechamento), P("Hora", horaMinFechamento), P("Cod", codSincCaixaFechamento) }) == 0
+                    ? "Erro: Caixa " + codSincCaixaFechamento + " não encontrado." : "";
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string GravaSincCaixaFechamentoLancamento(string idGuid, int codSincCaixaFechamento, DateTime data, string hora, decimal valor, string observacao, bool tipoSangriaSuprimento, int tipoLancamento)
+        {
+            try
+            {
+                return Banco.Insere("TAB_FinanceiroBancosCaixaFechamentoLancamento", new Dictionary<string, object>
+                {
+                    ["IDGuid"] = idGuid, ["CodFinanceiroBancosCaixaFechamento"] = codSincCaixaFechamento, ["Data"] = data, ["Hora"] = hora, ["Valor"] = valor, ["Observacao"] = observacao,
+                    ["TipoSangriaSuprimento"] = tipoSangriaSuprimento, ["TipoLancamento"] = tipoLancamento
+                }).ToString();
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string GravaSincCaixaCego(string idGuid, int codSincCaixaFechamento, int codUsuarios, int codBancos, int codEmpresas, decimal valorDinheiro, decimal valorCheque, decimal valorCartaoCredito, decimal valorCartaoDebito, decimal valorAPrazo, decimal valorPix)
+        {
+            try
+            {
+                return Banco.Insere("TAB_FinanceiroBancosCaixaCego", new Dictionary<string, object>
+                {
+                    ["IDGuid"] = idGuid, ["CodFinanceiroBancosCaixaFechamento"] = codSincCaixaFechamento, ["CodUsuarios"] = codUsuarios, ["CodBancos"] = codBancos, ["CodEmpresas"] = codEmpresas,
+                    ["ValorDinheiro"] = valorDinheiro, ["ValorCheque"] = valorCheque, ["ValorCartaoCredito"] = valorCartaoCredito, ["ValorCartaoDebito"] = valorCartaoDebito,
+                    ["ValorAPrazo"] = valorAPrazo, ["ValorPix"] = valorPix
+                }).ToString();
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        #endregion
+
+        #region Pré-venda
+
+        /// <summary>
+        /// Records a pre-sale (a new one when CodPreVenda is 0, else replaces that one's items, parcels and lots)
+        /// and answers its code.
+        /// </summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string GravaPreVenda(int CodEmpresas, DateTime DataEmissao, int CodClientes, int CodTerminal, int CodVendedores, int CodPreVenda, string NumeroControle, string Observacoes, int codNaturezaOperacao, DataSet dsItens, DataSet dsParcelas, bool Imprime, string Origem, DataSet dsLotes, string DescricaoConsumidorFinal, string CPFCNPJConsumidorFinal, decimal ValorFrete, string CodStatusPreVenda, int FormasPagamento, int CodCondicoes, decimal ValorDesconto, decimal PercentualDesconto, decimal ValorAcrescimo, decimal PercentualAcrescimo, decimal ValorDescontoPromocoes, bool mobile, int codCondicoesPagamento, int CodVendedorAuxiliar, int CodUsuario)
+        {
+            try
+            {
+                var itens = Banco.Linhas(dsItens).ToList();
+                var cabecalho = new Dictionary<string, object>
+                {
+                    ["CodEmpresas"] = CodEmpresas, ["Data"] = DataEmissao, ["CodClientes"] = CodClientes, ["CodTerminal"] = CodTerminal, ["CodFuncionarios"] = CodVendedores,
+                    ["NumeroControle"] = NumeroControle, ["Observacoes"] = Observacoes, ["CodNaturezaOperacao"] = codNaturezaOperacao, ["Origem"] = Origem,
+                    ["DescricaoCliente"] = DescricaoConsumidorFinal, ["DescricaoConsumidorFinal"] = DescricaoConsumidorFinal, ["CNPJCPFCliente"] = CPFCNPJConsumidorFinal,
+                    ["ValorFrete"] = ValorFrete, ["CodCondicoes"] = CodCondicoes != 0 ? CodCondicoes : codCondicoesPagamento, ["DescontoValor"] = ValorDesconto, ["DescontoPercentual"] = PercentualDesconto,
+                    ["AcrescimoValor"] = ValorAcrescimo, ["AcrescimoPercentual"] = PercentualAcrescimo, ["ValorDescontoPromocoes"] = ValorDescontoPromocoes,
+                    ["CodFuncionariosAuxiliar"] = CodVendedorAuxiliar, ["CodUsuariosCriacao"] = CodUsuario != 0 ? CodUsuario : AuthenticationValue?.CodUsuario ?? 0,
+                    ["ValorTotalProdutos"] = itens.Sum(i => Numero(i, "ValorTotal", "Total")), ["Status"] = 0, ["Emitido"] = 0, ["Integrado"] = 0, ["IDVenda"] = Guid.NewGuid().ToString()
+                };
+                if (CodPreVenda > 0)
+                {
+                    cabecalho.Remove("IDVenda");
+                    Banco.Atualiza("TAB_PreVenda", CodPreVenda, cabecalho);
+                    Banco.Executa("DELETE FROM TAB_PreVendaItensLote WHERE CodPreVendaItens IN (SELECT Cod FROM TAB_PreVendaItens WHERE CodPreVenda = @Cod); " +
+                                  "DELETE FROM TAB_PreVendaItens WHERE CodPreVenda = @Cod; DELETE FROM TAB_PreVendaTitulos WHERE CodPreVenda = @Cod", new[] { P("Cod", CodPreVenda) });
+                }
+                else CodPreVenda = Banco.Insere("TAB_PreVenda", cabecalho);
+
+                var lotes = Banco.Linhas(dsLotes).ToList();
+                for (var n = 0; n < itens.Count; n++)
+                {
+                    var item = Banco.Valores(itens[n]);
+                    item["CodPreVenda"] = CodPreVenda;
+                    Apelido(item, "Preco", "ValorUnitario");
+                    Apelido(item, "Total", "ValorTotal");
+                    Apelido(item, "DescricaoProduto", "Descricao");
+                    var codItem = Banco.Insere("TAB_PreVendaItens", item);
+                    var numero = item.TryGetValue("Item", out var i) && !(i is DBNull) ? Convert.ToInt32(i) : n + 1;
+                    foreach (var lote in lotes.Where(l => Convert.ToInt32(l["Item"]) == numero))
+                        Banco.Insere("TAB_PreVendaItensLote", new Dictionary<string, object> { ["CodPreVendaItens"] = codItem, ["Lote"] = lote["Lote"], ["Quantidade"] = lote["Quantidade"] });
+                }
+                foreach (var parcela in Banco.Linhas(dsParcelas))
+                {
+                    var valores = Banco.Valores(parcela);
+                    valores["CodPreVenda"] = CodPreVenda;
+                    Banco.Insere("TAB_PreVendaTitulos", valores);
+                }
+                return CodPreVenda.ToString();
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        private static decimal Numero(DataRow linha, params string[] colunas)
+        {
+            var coluna = colunas.FirstOrDefault(c => linha.Table.Columns.Contains(c));
+            return coluna == null || linha[coluna] is DBNull ? 0 : Convert.ToDecimal(linha[coluna]);
+        }
+
+        /// <summary>Gives the value of the caller's column under the name of the ERP's column, when that is missing.</summary>
+        private static void Apelido(IDictionary<string, object> valores, string coluna, string doChamador)
+        {
+            if (!valores.ContainsKey(coluna) && valores.TryGetValue(doChamador, out var valor)) valores[coluna] = valor;
+        }
+
+        /// <summary>Marks the pre-sale finished by the terminal.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string SetaStatusEmitido(int CodPreVenda, int CodTerminal)
+        {
+            try
+            {
+                return Banco.Executa("UPDATE TAB_PreVenda SET Emitido = 1, Status = 1 WHERE Cod = @Cod", new[] { P("Cod", CodPreVenda) }) == 0 ? "Erro: Pré-venda " + CodPreVenda + " não encontrada." : "";
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        /// <summary>Pre-sales of the company not yet finished nor cancelled, with the columns of the pending list.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaPreVendasPendentes(int CodOrdensServicosStatus, int CodEmpresas, bool UsarNumeroAtendimento) =>
+            Conjunto(Banco.Tabela("SELECT pre.Cod, pre.NumeroControle, pre.NumeroControle AS NumeroControleOrdenacao, pre.CodClientes, isnull(cli.Descricao, pre.DescricaoCliente) AS Cliente, " +
+                                  "isnull(pre.CNPJCPFCliente, '') AS CPFCNPJ, pre.CodNaturezaOperacao, pre.CodFuncionarios, pre.CodFuncionariosAuxiliar, isnull(aux.Descricao, '') AS VendedorAux, " +
+                                  "isnull(pre.Observacoes, '') AS Observacao, 'PV' AS Origem, 0 AS FaturarPeloValorLiquido, 0 AS CodCondicoesPagamento, " +
+                                  "isnull(pre.ValorTotalProdutos, 0) AS TotalVenda, isnull(pre.ValorTotalProdutos, 0) - isnull(pre.DescontoValor, 0) + isnull(pre.AcrescimoValor, 0) + isnull(pre.ValorFrete, 0) AS ValorLiquido, " +
+                                  "isnull(pre.DescontoValor, 0) AS DescontoValor, isnull(pre.DescontoPercentual, 0) AS DescontoPercentual, isnull(pre.AcrescimoValor, 0) AS AcrescimoValor, " +
+                                  "isnull(pre.ValorFrete, 0) AS ValorFrete, isnull(pre.ValorDescontoPromocoes, 0) AS ValorDescontoPromocoes " +
+                                  "FROM TAB_PreVenda pre LEFT JOIN TAB_Clientes cli ON cli.Cod = pre.CodClientes LEFT JOIN TAB_Funcionarios aux ON aux.Cod = pre.CodFuncionariosAuxiliar " +
+                                  "WHERE isnull(pre.Emitido, 0) = 0 AND isnull(pre.Status, 0) = 0 AND pre.CodEmpresas = @CodEmpresas ORDER BY pre.Cod", new[] { P("CodEmpresas", CodEmpresas) }));
+
+        /// <summary>Items of a pre-sale under the names the terminal's sale items have.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaPreVendaItens(int CodPreVenda, string Origem, int CodEmpresas) =>
+            Conjunto(Banco.Tabela("SELECT it.*, it.Preco AS ValorUnitario, it.Total AS ValorTotal, it.DescontoValor AS ValorDesconto, isnull(it.DescricaoProduto, pro.Descricao) AS Descricao, " +
+                                  "isnull(pro.UnidadeVenda, '') AS Unidade FROM TAB_PreVendaItens it LEFT JOIN TAB_Produtos pro ON pro.Cod = it.CodProdutos WHERE it.CodPreVenda = @Cod ORDER BY it.Cod",
+                                  new[] { P("Cod", CodPreVenda) }));
+
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaPreVendaTitulos(int CodPreVenda, string Origem) =>
+            Conjunto(Banco.Tabela("SELECT * FROM TAB_PreVendaTitulos WHERE CodPreVenda = @Cod ORDER BY Data, Cod", new[] { P("Cod", CodPreVenda) }));
+
+        /// <summary>The pre-sale print layout of the ERP's settings.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public int RetornaLayoutPreVenda()
+        {
+            var conf = Banco.Carrega("TAB_ConfiguradorGeral").Tables[0];
+            return conf.Rows.Count == 0 || !conf.Columns.Contains("LayoutPreVenda") || conf.Rows[0]["LayoutPreVenda"] is DBNull ? 0 : Convert.ToInt32(conf.Rows[0]["LayoutPreVenda"]);
+        }
+
+        #endregion
     }
 }
