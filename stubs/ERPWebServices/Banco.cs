@@ -80,16 +80,24 @@ namespace ERPWebServices
         }
 
         /// <summary>
-        /// Writes one row into a table, with the values whose names are columns of it (Cod, given by the
-        /// database, aside), and answers its new Cod.
+        /// Writes one row into a table, with the values whose names are columns of it, and answers its new Cod: given
+        /// by the database where Cod is an identity, else the next after the greatest.
         /// </summary>
         public static int Insere(string tabela, IDictionary<string, object> valores)
         {
             var colunas = Colunas(tabela);
             var campos = valores.Where(v => !v.Key.Equals("Cod", StringComparison.OrdinalIgnoreCase) && colunas.Contains(v.Key, StringComparer.OrdinalIgnoreCase)).ToList();
-            var sql = "INSERT INTO " + tabela + " (" + string.Join(", ", campos.Select(c => c.Key)) + ") VALUES (" +
-                      string.Join(", ", campos.Select((c, i) => "@v" + i)) + "); SELECT CAST(SCOPE_IDENTITY() AS int)";
-            return Convert.ToInt32(Valor(sql, campos.Select((c, i) => new KeyValuePair<string, object>("v" + i, c.Value))));
+            var identidade = Convert.ToInt32(Valor("SELECT count(*) FROM sys.identity_columns WHERE object_id = OBJECT_ID(@Tabela) AND name = 'Cod'",
+                                                   new[] { new KeyValuePair<string, object>("Tabela", tabela) })) > 0;
+            if (!identidade && colunas.Contains("Cod", StringComparer.OrdinalIgnoreCase))
+            {
+                var cod = Convert.ToInt32(Valor("SELECT isnull(max(Cod), 0) + 1 FROM " + tabela));
+                campos.Insert(0, new KeyValuePair<string, object>("Cod", cod));
+            }
+            var sql = "INSERT INTO " + tabela + " (" + string.Join(", ", campos.Select(c => c.Key)) + ") VALUES (" + string.Join(", ", campos.Select((c, i) => "@v" + i)) + ")" +
+                      (identidade ? "; SELECT CAST(SCOPE_IDENTITY() AS int)" : "");
+            var novo = Valor(sql, campos.Select((c, i) => new KeyValuePair<string, object>("v" + i, c.Value)));
+            return identidade ? Convert.ToInt32(novo) : campos.Count > 0 && campos[0].Key == "Cod" ? (int)campos[0].Value : 0;
         }
 
         /// <summary>Sets the values whose names are columns of the table on its row Cod.</summary>

@@ -234,6 +234,22 @@ namespace ERPWebServices
             return dt;
         }
 
+        /// <summary>The company's active promotion rules (of the products listed, when given).</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaRegrasPromocoes(int CodEmpresas, string CodProdutos)
+        {
+            var produtos = (CodProdutos ?? "").Split(new[] { ',', ';' }, StringSplitOptions.RemoveEmptyEntries).Select(c => int.TryParse(c.Trim(), out var n) ? n : 0).ToList();
+            return Conjunto(Banco.Tabela("SELECT * FROM TAB_RegrasPromocoes WHERE isnull(Ativo, 0) = 1 AND isnull(CodEmpresas, 0) IN (0, @CodEmpresas)" +
+                                         (produtos.Count > 0 ? " AND CodProdutos IN (" + string.Join(", ", produtos) + ")" : ""), new[] { P("CodEmpresas", CodEmpresas) }));
+        }
+
+        /// <summary>The active promotions, of products whose description holds Produto.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaPromocoesAtivas(int CodEmpresas, string Produto) =>
+            Conjunto(Banco.Tabela("SELECT reg.*, isnull(pro.Descricao, '') AS Produto FROM TAB_RegrasPromocoes reg LEFT JOIN TAB_Produtos pro ON pro.Cod = reg.CodProdutos " +
+                                  "WHERE isnull(reg.Ativo, 0) = 1 AND isnull(reg.CodEmpresas, 0) IN (0, @CodEmpresas) AND (@Produto = '' OR pro.Descricao LIKE @Filtro)",
+                                  new[] { P("CodEmpresas", CodEmpresas), P("Produto", Produto ?? ""), P("Filtro", "%" + Produto + "%") }));
+
         #endregion
 
         #region Cargas do terminal (sincronização)
@@ -423,6 +439,117 @@ namespace ERPWebServices
 
         #endregion
 
+        #region Notas, pedidos e itens de pré-venda (PDVSinc)
+
+        /// <summary>Records a sale as an invoice of the ERP and answers its number.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string GravaCupomNFCe(int CodEmpresas, int CodClientes, string DescricaoCliente, string CNPJCPFCliente, string DataEmissao, string HoraEmissao, string NumeroNota, string Serie, int CodNaturezaOperacao, string DataSaida, string HoraSaida, string Especie, int CodFuncionarios, decimal DescontoValor, decimal AcrescimoValor, string MensagemNota, int CodTerminal, string CodPreVenda, DataSet dsItens, DataSet dsFormasPagamento, string Origem, string DataHoraVenda, string DataHoraFaturamento, string DataHoraEntrega, bool GerarNFCe, string NFeID, string NFeProtocoloEnvio, string NFeProtocoloCancelamento, string NFeLote, string NFeContingencia, string NFeTipoAmbiente, string NFeDataRecebimento, string NFeXMLDistribuicao, DataSet dsItensLote, bool SincronizaCupom, bool NaoBloquearVendaTitulosAtrasados, decimal ValorFrete, string Transportador, bool ValidaPrecoMinimo, bool VendaInterestadualRetiradaPresencial, string IDValePresente, bool OrigemNotaMobile, int CodECF, int CCF, bool enviaEmail, int EmailEnviado, int codCondicoes, bool NaoEnviaCpfCnpjSefaz, int codNumericoChaveAcesso, int validarQuantidadeItensRegraPromocoes, int CodFuncionarioAuxiliar, bool RetornarApenasNumeroNota, int CodEmpresasTransferencia, bool testaVendaTEF, int CodUsuario)
+        {
+            return GravaNota(new Dictionary<string, object>
+            {
+                ["CodEmpresas"] = CodEmpresas, ["CodClientes"] = CodClientes, ["NomeCli"] = DescricaoCliente, ["CNPJCPFCliente"] = CNPJCPFCliente, ["DataEmissao"] = DataEmissao,
+                ["HoraEmissao"] = HoraEmissao, ["NumeroNota"] = NumeroNota, ["Serie"] = Serie, ["CodNaturezaOperacao"] = CodNaturezaOperacao, ["Especie"] = Especie, ["CodVendedor"] = CodFuncionarios,
+                ["ValorDesconto"] = DescontoValor, ["ValorAcrescimo"] = AcrescimoValor, ["ValorFrete"] = ValorFrete, ["MensagemNota"] = MensagemNota, ["NFeID"] = NFeID,
+                ["NFeProtocoloEnvio"] = NFeProtocoloEnvio, ["CodVendedorAuxiliar"] = CodFuncionarioAuxiliar, ["CodUsuariosCriacao"] = CodUsuario != 0 ? CodUsuario : AuthenticationValue?.CodUsuario ?? 0,
+                ["Modelo"] = "65"
+            }, dsItens, dsFormasPagamento, dsItensLote);
+        }
+
+        /// <summary>
+        /// Writes an invoice (TAB_Notas, its items, payments and lots) numbered as given, or next in its company and
+        /// series, and answers its number; a number already used is refused.
+        /// </summary>
+        internal static string GravaNota(Dictionary<string, object> nota, DataSet itens, DataSet pagamentos, DataSet lotes)
+        {
+            try
+            {
+                var filtro = new[] { P("CodEmpresas", nota["CodEmpresas"]), P("Serie", Convert.ToString(nota["Serie"]) ?? "") };
+                if (!long.TryParse(Convert.ToString(nota["NumeroNota"]), out var numero) || numero == 0)
+                    numero = Convert.ToInt64(Banco.Valor("SELECT isnull(max(NumeroNota), 0) + 1 FROM TAB_Notas WHERE CodEmpresas = @CodEmpresas AND Serie = @Serie", filtro));
+                else if (Banco.Tabela("SELECT Cod FROM TAB_Notas WHERE CodEmpresas = @CodEmpresas AND Serie = @Serie AND NumeroNota = @Numero", filtro.Concat(new[] { P("Numero", numero) })).Rows.Count > 0)
+                    return "Erro: Nota " + numero + " da série " + nota["Serie"] + " já existe.";
+                nota["NumeroNota"] = numero;
+                nota["DataEmissao"] = DateTime.TryParse(Convert.ToString(nota["DataEmissao"]), out var data) ? data : DateTime.Now;
+                nota["Situacao"] = "N";
+                nota["EmissaoPropria"] = "S";
+                var linhas = Banco.Linhas(itens).ToList();
+                nota["ValorTotalProduto"] = linhas.Sum(l => ValorDe(l, "ValorTotal", "Total"));
+                nota["ValorContabil"] = (decimal)nota["ValorTotalProduto"] - Convert.ToDecimal(nota.TryGetValue("ValorDesconto", out var desconto) ? desconto : 0) +
+                                        Convert.ToDecimal(nota.TryGetValue("ValorAcrescimo", out var acrescimo) ? acrescimo : 0) + Convert.ToDecimal(nota.TryGetValue("ValorFrete", out var frete) ? frete : 0);
+                var codNotas = Banco.Insere("TAB_Notas", nota);
+                var codItens = new Dictionary<object, int>();
+                foreach (var linha in linhas)
+                {
+                    var item = Banco.Valores(linha);
+                    item["CodNotas"] = codNotas;
+                    Apelido(item, "ValorUnitario", "Unitario");
+                    Apelido(item, "ValorUnitario", "ValorUnidade");
+                    Apelido(item, "ValorUnitario", "Preco");
+                    Apelido(item, "ValorTotal", "Total");
+                    Apelido(item, "QuantidadeLiquida", "Quantidade");
+                    codItens[item.TryGetValue("CodProdutos", out var produto) ? Convert.ToString(produto) : ""] = Banco.Insere("TAB_NotasItens", item);
+                }
+                foreach (var linha in Banco.Linhas(pagamentos))
+                    Banco.Insere("TAB_NotasFormasPagamento", new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["CodNotas"] = codNotas });
+                foreach (var linha in Banco.Linhas(lotes).Where(l => l.Table.Columns.Contains("CodProdutos") && codItens.ContainsKey(Convert.ToString(l["CodProdutos"]))))
+                    Banco.Insere("TAB_NotasItensLote", new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["CodNotasItens"] = codItens[Convert.ToString(linha["CodProdutos"])] });
+                return numero.ToString();
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        /// <summary>Records an order (TAB_Pedidos and its items) and answers its code.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string GravaPedido(int CodEmpresas, int CodPedidos, int Numero, DateTime DataEmissao, char TipoPedido, int Status, int CodClientes, int CodNaturezaOperacao, int CodFuncionarios, string Observacoes, string NumeroOrigem, int CodBancos, int TipoFrete, decimal ValorFrete, int TipoEntrega, DataSet dsItens, int CodCondicoes, int CodUsuario)
+        {
+            try
+            {
+                var itens = Banco.Linhas(dsItens).ToList();
+                var cod = Banco.Insere("TAB_Pedidos", new Dictionary<string, object>
+                {
+                    ["CodEmpresas"] = CodEmpresas, ["Numero"] = Numero, ["DataEmissao"] = DataEmissao, ["Data"] = DataEmissao, ["Tipo"] = TipoPedido.ToString(), ["Status"] = Status,
+                    ["CodClientes"] = CodClientes, ["CodNaturezaOperacao"] = CodNaturezaOperacao, ["CodFuncionarios"] = CodFuncionarios, ["Observacoes"] = Observacoes, ["NumeroOrigem"] = NumeroOrigem,
+                    ["CodBancos"] = CodBancos, ["TipoFrete"] = TipoFrete, ["ValorFrete"] = ValorFrete, ["TipoEntrega"] = TipoEntrega, ["CodCondicoes"] = CodCondicoes, ["CodUsuariosCriacao"] = CodUsuario,
+                    ["ValorTotalProdutos"] = itens.Sum(i => ValorDe(i, "Quantidade") * ValorDe(i, "ValorUnidade"))
+                });
+                for (var n = 0; n < itens.Count; n++)
+                {
+                    var item = Banco.Valores(itens[n]);
+                    item["CodPedidos"] = cod;
+                    item["Item"] = n + 1;
+                    item["ValorTotal"] = ValorDe(itens[n], "Quantidade") * ValorDe(itens[n], "ValorUnidade");
+                    Banco.Insere("TAB_PedidosItens", item);
+                }
+                return cod.ToString();
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        /// <summary>Adds the items to the user's open pre-sale (a new one when there is none); "" when done.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string GravaItensPreVenda(DataSet ds, int CodUsuario)
+        {
+            try
+            {
+                var aberta = Banco.Valor("SELECT max(Cod) FROM TAB_PreVenda WHERE CodUsuariosCriacao = @Usuario AND isnull(Emitido, 0) = 0 AND isnull(Status, 0) = 0", new[] { P("Usuario", CodUsuario) });
+                var cod = aberta == null || aberta is DBNull
+                    ? Banco.Insere("TAB_PreVenda", new Dictionary<string, object> { ["Data"] = DateTime.Now, ["CodUsuariosCriacao"] = CodUsuario, ["Status"] = 0, ["Emitido"] = 0, ["Integrado"] = 0 })
+                    : Convert.ToInt32(aberta);
+                foreach (var linha in Banco.Linhas(ds))
+                {
+                    var item = Banco.Valores(linha);
+                    item["CodPreVenda"] = cod;
+                    Apelido(item, "Preco", "PrecoUnitario");
+                    Banco.Insere("TAB_PreVendaItens", item);
+                }
+                Banco.Executa("UPDATE TAB_PreVenda SET ValorTotalProdutos = (SELECT sum(Total) FROM TAB_PreVendaItens WHERE CodPreVenda = @Cod) WHERE Cod = @Cod", new[] { P("Cod", cod) });
+                return "";
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        #endregion
+
         #region Pré-venda
 
         /// <summary>
@@ -443,7 +570,7 @@ namespace ERPWebServices
                     ["ValorFrete"] = ValorFrete, ["CodCondicoes"] = CodCondicoes != 0 ? CodCondicoes : codCondicoesPagamento, ["DescontoValor"] = ValorDesconto, ["DescontoPercentual"] = PercentualDesconto,
                     ["AcrescimoValor"] = ValorAcrescimo, ["AcrescimoPercentual"] = PercentualAcrescimo, ["ValorDescontoPromocoes"] = ValorDescontoPromocoes,
                     ["CodFuncionariosAuxiliar"] = CodVendedorAuxiliar, ["CodUsuariosCriacao"] = CodUsuario != 0 ? CodUsuario : AuthenticationValue?.CodUsuario ?? 0,
-                    ["ValorTotalProdutos"] = itens.Sum(i => Numero(i, "ValorTotal", "Total")), ["Status"] = 0, ["Emitido"] = 0, ["Integrado"] = 0, ["IDVenda"] = Guid.NewGuid().ToString()
+                    ["ValorTotalProdutos"] = itens.Sum(i => ValorDe(i, "ValorTotal", "Total")), ["Status"] = int.TryParse(CodStatusPreVenda, out var status) ? status : 0, ["Emitido"] = 0, ["Integrado"] = 0, ["IDVenda"] = Guid.NewGuid().ToString()
                 };
                 if (CodPreVenda > 0)
                 {
@@ -478,7 +605,7 @@ namespace ERPWebServices
             catch (Exception ex) { return Erro(ex); }
         }
 
-        private static decimal Numero(DataRow linha, params string[] colunas)
+        private static decimal ValorDe(DataRow linha, params string[] colunas)
         {
             var coluna = colunas.FirstOrDefault(c => linha.Table.Columns.Contains(c));
             return coluna == null || linha[coluna] is DBNull ? 0 : Convert.ToDecimal(linha[coluna]);

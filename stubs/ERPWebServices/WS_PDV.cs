@@ -1,6 +1,7 @@
 // Stand-in for the ERP server's WS_PDV SOAP service (WS_PDV.asmx), which PDVSinc (016) calls: each operation with
 // the signature of the program's generated proxy, working on the ERP database.
 using System;
+using System.Collections.Generic;
 using System.Data;
 using System.Web.Services;
 
@@ -19,6 +20,37 @@ namespace ERPWebServices
             var ds = new DataSet();
             ds.Tables.Add(Banco.Tabela(SQL));
             return ds;
+        }
+
+        /// <summary>Records a terminal's sale as an invoice of the ERP and answers its number.</summary>
+        [WebMethod]
+        public string AtualizaCupomPDV(int Empresa, int Cliente, string DataEmissao, string NumeroNota, string Serie, int Natureza, string DataSaida, string HoraSaida, string Especie, string ValorTotalProduto, string ValorTotalServico, string ValorTotalNota, int Vendedor, int VendedorSuplente, string ValorFrete, int CodTransportadores, string ValorDesconto, string PercentualDesconto, string ValorAcrescimo, string PercentualAcrescimo, string ValorDespesas, string CodBancos, string CodPlanoContas, string MensagemNota, int codTerminal, string codPreVenda, DataSet dsItens, DataSet dsParcelas, int codCentrosCusto, string UsuarioLiberacao, string SenhaLiberacao, bool RetornaNumeroNota, DataSet dsServicos, decimal ValorIRRF, string Origem, string PercentualComissaoNota, string DataHoraVenda, string DataHoraFaturamento, string DataHoraEntrega, int CodClientesInscricoes, string DescricaoCliente, string CNPJCPFCliente, bool SincronizaCupom, string EmissaoPropria)
+        {
+            return WS_AlvoLin.GravaNota(new Dictionary<string, object>
+            {
+                ["CodEmpresas"] = Empresa, ["CodClientes"] = Cliente, ["NomeCli"] = DescricaoCliente, ["CNPJCPFCliente"] = CNPJCPFCliente, ["DataEmissao"] = DataEmissao,
+                ["NumeroNota"] = NumeroNota, ["Serie"] = Serie, ["CodNaturezaOperacao"] = Natureza, ["Especie"] = Especie, ["CodVendedor"] = Vendedor, ["CodTransportadores"] = CodTransportadores,
+                ["ValorDesconto"] = Numero(ValorDesconto), ["ValorAcrescimo"] = Numero(ValorAcrescimo), ["ValorFrete"] = Numero(ValorFrete), ["MensagemNota"] = MensagemNota,
+                ["CodClientesInscricoes"] = CodClientesInscricoes
+            }, dsItens, dsParcelas, null);
+        }
+
+        /// <summary>A number the caller sent as text, in either decimal form, 0 when empty.</summary>
+        private static decimal Numero(string texto) =>
+            decimal.TryParse((texto ?? "").Replace(",", "."), System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, out var v) ? v : 0;
+
+        /// <summary>Cancels the company's invoice of that number and series and answers its number.</summary>
+        [WebMethod]
+        public string CancelaCupom(int CodEmpresas, int NumeroCupom, string Serie, int CodTerminal, int Acao)
+        {
+            try
+            {
+                return Banco.Executa("UPDATE TAB_Notas SET Situacao = 'C', DataCancelamento = @Data WHERE CodEmpresas = @CodEmpresas AND NumeroNota = @Numero AND Serie = @Serie",
+                                     new[] { new KeyValuePair<string, object>("Data", DateTime.Now), new KeyValuePair<string, object>("CodEmpresas", CodEmpresas),
+                                             new KeyValuePair<string, object>("Numero", NumeroCupom), new KeyValuePair<string, object>("Serie", Serie ?? "") }) == 0
+                    ? "Erro: Nota " + NumeroCupom + " da série " + Serie + " não encontrada." : NumeroCupom.ToString();
+            }
+            catch (Exception ex) { return "Erro: " + ex.Message; }
         }
     }
 }

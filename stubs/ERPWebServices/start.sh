@@ -25,7 +25,8 @@ pid $tmp/nginx.pid;
 error_log $tmp/logs/error.log;
 events { worker_connections 64; }
 http {
-    access_log $tmp/logs/access.log;
+    log_format soap '\$remote_addr [\$time_local] "\$request" \$status \$http_soapaction';
+    access_log $tmp/logs/access.log soap;
     client_body_temp_path $tmp/client_body;
     fastcgi_temp_path $tmp/fastcgi;
     proxy_temp_path $tmp/proxy;

@@ -9,9 +9,13 @@ Public NotInheritable Class TerminalComBanco
     Implements IDisposable
 
     Public ReadOnly Servidor As New SqlServerStub
-    Public ReadOnly BaseDados As String = "PDV" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Public ReadOnly BaseDados As String
 
-    Public Sub New()
+    ''' <summary>
+    ''' BaseDados names the database (ERP for the ERP's, which the services' stand-in works on).
+    ''' </summary>
+    Public Sub New(Optional BaseDados As String = Nothing)
+        Me.BaseDados = If(BaseDados, "PDV" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim Db As New MOD_DB With {.StrSql = Servidor.StrSQL("master")}
         Assert.Equal(String.Empty, New RealizaAtualizacao().CriarDataBasePDV(Db.StrSql, BaseDados))
         Db.StrSql = Servidor.StrSQL(BaseDados)
