@@ -86,6 +86,7 @@ Public Class MOD_Sincronizacao
             If modiPDV.VerificaErro(sql) <> "" Then Return tabela & ": " & sql
             lote.Add(sql)
         Next
+        If lote.Count = 0 Then Return ""
         Dim retorno = modiDB.VariasEtapasSQL(lote, False)
         Return If(retorno = "", "", tabela & ": " & retorno)
     End Function

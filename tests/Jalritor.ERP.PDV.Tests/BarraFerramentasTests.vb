@@ -245,36 +245,6 @@ Public Class BarraFerramentasTests
     End Sub
 
     ''' <summary>
-    ''' Manual sync: the screen counts the emitted sales not yet sent; sending hands each to the
-    ''' ERP's SOAP service (GravaSinvVenda) and marks it sent.
-    ''' </summary>
-    <Fact>
-    Public Sub Sincronizacao_EnviaAsVendasAoERP()
-        Dim Db = Banco.Db()
-        For Each Comando In {"Insert Into TAB_PreVenda (Cod, CodNaturezaOperacao, CodClientes, CodFuncionarios, Emitido, Integrado, NumeroControle, CodEmpresas, CodTerminal, Data) Values (950, 1, 2, 1, 1, 0, 78, 1, 1, getdate())",
-                             "Insert Into TAB_PreVendaItens (Cod, CodProdutos, Quantidade, Preco, CodPreVenda, Total) Values (950, 10, 2, 25.5, 950, 51)"}
-            Dim Retorno = Db.ExecutaSQLDBLocal(Comando)
-            Assert.True(Retorno = "", Retorno)
-        Next
-        Using Erp As New ServicoSoap(Function(operacao, corpo) "")
-            Using Respostas As New Dialogos
-                Dim Pendentes As String = ""
-                Using Venda = Botao(Of frmSincronizacao)(Respostas, "tsbSincronizar", Sub(f)
-                                                                                          Pendentes = Campo(Of Label)(f, "lblVendasPendentes").Text
-                                                                                          Chama(f, "btnEnvio_Click")
-                                                                                      End Sub, Sub(c) c.URLWebService = Erp.Url)
-                    Assert.Empty(Respostas.Erros)
-                    Assert.Equal({"Envio concluído!"}, Respostas.Mensagens)
-                    Assert.Equal("1 Vendas", Pendentes)
-                End Using
-            End Using
-            Dim Enviada = Erp.Argumentos("GravaSinvVenda")
-            Assert.Equal("2", Enviada.Element(XName.Get("CodClientes", "http://tempuri.org/")).Value)
-        End Using
-        Assert.Equal("1", Db.PegaCampo("TAB_PreVenda", "Integrado", "950"))
-    End Sub
-
-    ''' <summary>
     ''' Settings, SAT signature: generating it needs the ERP's service (unreachable here), and
     ''' associating it needs a terminal that uses the SAT (a SAT model set); each refusal is the
     ''' code's message.

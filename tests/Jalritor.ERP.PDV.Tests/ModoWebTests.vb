@@ -1,14 +1,44 @@
+Imports AtualizacaoDataBase
 Imports Jalritor.ERP.PDV
 
 ''' <summary>
-''' The ERP's database (made as the PDV's, with TerminalComBanco's rows) on the SQL Server stand-in, and
-''' the stand-in of the ERP's SOAP services working on it.
+''' The ERP's database (made as the PDV's, with TerminalComBanco's rows, and the ERP's own tables of the
+''' sales to sync and of the tills) on the SQL Server stand-in, the stand-in of the ERP's SOAP services
+''' working on it, and a terminal's empty local database (Local).
 ''' </summary>
 Public NotInheritable Class ERPComServicos
     Implements IDisposable
 
     Public ReadOnly Banco As New TerminalComBanco("ERP")
     Public ReadOnly Servicos As New ServicosERP(Banco.Servidor.Porta)
+    Public ReadOnly Local As String = "PDV" & Guid.NewGuid().ToString("N").Substring(0, 8)
+
+    Public Sub New()
+        For Each Comando In {"DROP TABLE TAB_FinanceiroBancosCaixaFechamento", "DROP TABLE TAB_FinanceiroBancosCaixaFechamentoLancamento",
+                             "CREATE TABLE TAB_FinanceiroBancosCaixaFechamento (Cod int IDENTITY(1,1) NOT NULL, IDGuid uniqueidentifier NULL, CodEmpresas int NOT NULL, CodBancos int NOT NULL, " &
+                             "DataAbertura date NULL, HoraAbertura varchar(5) NULL, DataFechamento date NULL, HoraFechamento varchar(5) NULL, CodUsuariosCriacao int NOT NULL, DataCriacao datetime NULL, Status int NOT NULL)",
+                             "CREATE TABLE TAB_FinanceiroBancosCaixaFechamentoLancamento (Cod int IDENTITY(1,1) NOT NULL, CodFinanceiroBancosCaixaFechamento int NOT NULL, IDGuid uniqueidentifier NULL, " &
+                             "TipoSangriaSuprimento bit NOT NULL, Data date NULL, Hora varchar(5) NULL, Valor decimal(18,2) NOT NULL, Observacao varchar(200) NULL, TipoLancamento tinyint NULL)",
+                             "CREATE TABLE TAB_SincVendas (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodEmpresas int NULL, CodClientes int NULL, DataEmissao datetime NULL, HoraEmissao varchar(5) NULL, " &
+                             "NumeroNota varchar(20) NULL, Serie varchar(3) NULL, CodNaturezaOperacao int NULL, CodFuncionarios int NULL, ValorTotalProduto decimal(18,2) NULL, ValorTotalNota decimal(18,2) NULL, " &
+                             "CodTerminal int NULL, CodPreVenda int NULL, AlvoLin varchar(5) NULL, Cancelamento bit NULL, Atualizado bit NULL, Status varchar(200) NULL)",
+                             "CREATE TABLE TAB_SincVendasItens (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodProdutos int NULL, Quantidade decimal(18,4) NULL, Unitario decimal(18,4) NULL, Total decimal(18,2) NULL)",
+                             "CREATE TABLE TAB_SincVendasFormasPagamento (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodFormasPagamento int NULL, Valor decimal(18,2) NULL)",
+                             "CREATE TABLE TAB_SincVendasItensLote (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, Lote varchar(20) NULL, Quantidade decimal(18,4) NULL)"}
+            Dim Retorno = Banco.Db().ExecutaSQLDBLocal(Comando)
+            Assert.True(Retorno = "", Comando & ": " & Retorno)
+        Next
+        Dim Db As New MOD_DB With {.StrSql = Banco.Servidor.StrSQL("master")}
+        Assert.Equal(String.Empty, New RealizaAtualizacao().CriarDataBasePDV(Db.StrSql, Local))
+        Assert.Equal(String.Empty, New RealizaAtualizacao().AtualizarPDV(Banco.Servidor.StrSQL(Local)))
+    End Sub
+
+    ''' <summary>
+    ''' The terminal's local database.
+    ''' </summary>
+    Public Function DbLocal() As MOD_DB
+        Return New MOD_DB With {.StrSql = Banco.Servidor.StrSQL(Local)}
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Servicos.Dispose()
@@ -91,6 +121,54 @@ Public Class ModoWebTests
         Assert.Equal((10, 2D, 51D), (CInt(Item("CodProdutos")), CDec(Item("Quantidade")), CDec(Item("Total"))))
         Dim Titulo = Db.ConsultaSQLDataSet("SELECT * FROM TAB_PreVendaTitulos WHERE CodPreVenda = " & PreVenda("Cod")).Tables(0).Rows.Cast(Of DataRow).Single()
         Assert.Equal((1, 51D), (CInt(Titulo("CodFormasPagamento")), CDec(Titulo("Valor"))))
+    End Sub
+
+    ''' <summary>
+    ''' The sale screen's Sync of a terminal on its own database (Rede 1): Receive brings the ERP's
+    ''' users, products, prices and customers into the local database; Send records the terminal's
+    ''' till opening and finished sale in the ERP and marks them sent.
+    ''' </summary>
+    <Fact>
+    Public Sub Sincronizacao_RecebeOCadastroDoERPEEnviaAVendaEOCaixa()
+        Dim Db = Erp.DbLocal()
+        Terminal.Configura(Erp.Banco.Servidor, Erp.Local, Sub(c)
+                                                             c.URLWebService = Erp.Servicos.UrlAlvoLin
+                                                             c.CodTabelaPreco = 1
+                                                         End Sub)
+        For Each Comando In {"Insert Into TAB_Usuarios (Cod, Login, Senha, Ativo) Values (1, 'caixa', '123', 1)",
+                             "Insert Into TAB_FinanceiroBancosCaixaFechamento (IDGuid, CodEmpresas, CodBancos, DataAbertura, HoraAbertura, CodUsuariosCriacao, DataCriacao, Status, IntegradoAbertura, IntegradoFechamento) " &
+                             "Values ('0f8fad5b-d9cb-469f-a165-70867728950e', 1, 3, getdate(), '08:00', 1, getdate(), 1, 0, 0)",
+                             "Insert Into TAB_PreVenda (Cod, CodNaturezaOperacao, CodClientes, CodFuncionarios, Emitido, Integrado, NumeroControle, CodEmpresas, CodTerminal, Data, IDVenda, CodFinanceiroBancosCaixaFechamento) " &
+                             "Values (950, 1, 2, 1, 1, 0, 78, 1, 1, getdate(), 'A7', 1)",
+                             "Insert Into TAB_PreVendaItens (Cod, CodProdutos, Quantidade, Preco, CodPreVenda, Total) Values (950, 10, 2, 25.5, 950, 51)"}
+            Dim Retorno = Db.ExecutaSQLDBLocal(Comando)
+            Assert.True(Retorno = "", Comando & ": " & Retorno)
+        Next
+        Assert.Equal("", New MOD_PDV().VerificaUsuario("caixa", "123"))
+        Using Respostas As New Dialogos
+            Respostas.Quando(Of frmSincronizacao)(Sub(f)
+                                                      For Each Botao In {"btnIniciarRecebimento_Click", "btnEnvio_Click"}
+                                                          f.GetType().GetMethod(Botao, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+                                                      Next
+                                                      f.Close()
+                                                  End Sub)
+            Using Venda As New frmVenda
+                Venda.Show()
+                Campo(Of ToolStripButton)(Venda, "tsbSincronizar").PerformClick()
+            End Using
+            Assert.Empty(Respostas.Erros)
+            Assert.Equal({"Envio concluído!"}, Respostas.Mensagens)
+        End Using
+        Assert.Equal("Arroz 5kg", Db.PegaCampo("TAB_Produtos", "Descricao", "10"))
+        Assert.Equal("25.50", CDec(Db.PegaCampo("TAB_ProdutosPrecos", "Preco", "10", "", "", "CodProdutos")).ToString("0.00", Globalization.CultureInfo.InvariantCulture))
+        Assert.Equal("Maria Souza", Db.PegaCampo("TAB_Clientes", "Descricao", "2"))
+        Assert.Equal("caixa", Db.PegaCampo("TAB_Usuarios", "Login", "1"))
+        Dim ErpDb = Erp.Banco.Db()
+        Dim Caixa = ErpDb.PegaCampo("TAB_FinanceiroBancosCaixaFechamento", "Cod", "0", "WHERE IDGuid = '0f8fad5b-d9cb-469f-a165-70867728950e'")
+        Assert.Equal(Caixa, Db.PegaCampo("TAB_FinanceiroBancosCaixaFechamento", "CodSincCaixaFechamentoERP", "1"))
+        Assert.Equal("2", ErpDb.PegaCampo("TAB_SincVendas", "CodClientes", "A7", "", "", "IDVenda"))
+        Assert.Equal("51.00", CDec(ErpDb.PegaCampo("TAB_SincVendasItens", "Total", "A7", "", "", "IDVenda")).ToString("0.00", Globalization.CultureInfo.InvariantCulture))
+        Assert.Equal("1", Db.PegaCampo("TAB_PreVenda", "Integrado", "950"))
     End Sub
 
 End Class

@@ -11,11 +11,15 @@ Public NotInheritable Class TerminalComBanco
     Public ReadOnly Servidor As New SqlServerStub
     Public ReadOnly BaseDados As String
 
+    Public Sub New()
+        Me.New("PDV" & Guid.NewGuid().ToString("N").Substring(0, 8))
+    End Sub
+
     ''' <summary>
     ''' BaseDados names the database (ERP for the ERP's, which the services' stand-in works on).
     ''' </summary>
-    Public Sub New(Optional BaseDados As String = Nothing)
-        Me.BaseDados = If(BaseDados, "PDV" & Guid.NewGuid().ToString("N").Substring(0, 8))
+    Friend Sub New(BaseDados As String)
+        Me.BaseDados = BaseDados
         Dim Db As New MOD_DB With {.StrSql = Servidor.StrSQL("master")}
         Assert.Equal(String.Empty, New RealizaAtualizacao().CriarDataBasePDV(Db.StrSql, BaseDados))
         Db.StrSql = Servidor.StrSQL(BaseDados)
