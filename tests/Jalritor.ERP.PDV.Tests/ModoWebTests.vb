@@ -24,6 +24,9 @@ Public NotInheritable Class ERPComServicos
                              "CodTerminal int NULL, CodPreVenda int NULL, AlvoLin varchar(5) NULL, Cancelamento bit NULL, Atualizado bit NULL, Status varchar(200) NULL)",
                              "CREATE TABLE TAB_SincVendasItens (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodProdutos int NULL, Quantidade decimal(18,4) NULL, Unitario decimal(18,4) NULL, Total decimal(18,2) NULL)",
                              "CREATE TABLE TAB_SincVendasFormasPagamento (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodFormasPagamento int NULL, Valor decimal(18,2) NULL)",
+                             "CREATE TABLE TAB_FinanceiroTitulos (Cod int IDENTITY(1,1) NOT NULL, CodEmpresas int NULL, CodClientes int NULL, Valor decimal(18,2) NULL, ValorPago decimal(18,2) NULL, DataVencimento datetime NULL)",
+                             "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 120, 20, dateadd(day, -10, getdate()))",
+                             "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 50, NULL, dateadd(day, 20, getdate()))",
                              "CREATE TABLE TAB_SincVendasItensLote (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, Lote varchar(20) NULL, Quantidade decimal(18,4) NULL)"}
             Dim Retorno = Banco.Db().ExecutaSQLDBLocal(Comando)
             Assert.True(Retorno = "", Comando & ": " & Retorno)
@@ -121,6 +124,39 @@ Public Class ModoWebTests
         Assert.Equal((10, 2D, 51D), (CInt(Item("CodProdutos")), CDec(Item("Quantidade")), CDec(Item("Total"))))
         Dim Titulo = Db.ConsultaSQLDataSet("SELECT * FROM TAB_PreVendaTitulos WHERE CodPreVenda = " & PreVenda("Cod")).Tables(0).Rows.Cast(Of DataRow).Single()
         Assert.Equal((1, 51D), (CInt(Titulo("CodFormasPagamento")), CDec(Titulo("Valor"))))
+    End Sub
+
+    ''' <summary>
+    ''' The closing screen's financial position of the sale's customer lists the customer's open and
+    ''' overdue titles in the ERP, overdue in red.
+    ''' </summary>
+    <Fact>
+    Public Sub Fechamento_PosicaoFinanceiraMostraOsTitulosDoClienteNoERP()
+        ConfiguraWeb()
+        Assert.Equal("", New MOD_PDV().VerificaUsuario("caixa", "123"))
+        Dim Linhas As New List(Of String)
+        Using Respostas As New Dialogos
+            Respostas.Quando(Of frmPosicaoCliente)(Sub(f)
+                                                       For Each Linha As DataGridViewRow In Campo(Of DataGridView)(f, "dgwPosicaoCliente").Rows
+                                                           If Linha.Cells("Descricao").Value IsNot Nothing Then Linhas.Add(Linha.Cells("Descricao").Value & " " & Linha.Cells("Valor").Value & " " & Linha.Cells("Valor").Style.ForeColor.Name)
+                                                       Next
+                                                       f.Close()
+                                                   End Sub)
+            Respostas.Quando(Of frmVendaFechamento)(Sub(f)
+                                                        Campo(Of TextBox)(f, "txtCodClientes").Text = "2"
+                                                        f.GetType().GetMethod("picPosicaoFinanceira_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+                                                        f.Close()
+                                                    End Sub)
+            Using Venda As New frmVenda
+                Venda.Show()
+                Campo(Of TextBox)(Venda, "txtProduto").Text = "10"
+                Venda.GetType().GetMethod("txtProduto_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Venda, {Venda, New KeyPressEventArgs(ChrW(Keys.Enter))})
+                Campo(Of Button)(Venda, "btnAdicionar").PerformClick()
+                Campo(Of Button)(Venda, "btnFinalizaVenda").PerformClick()
+            End Using
+            Assert.Empty(Respostas.Erros)
+        End Using
+        Assert.Equal({"Títulos em aberto (2) 150,00 DeepSkyBlue", "Títulos vencidos (1) 100,00 Red"}, Linhas.Take(2))
     End Sub
 
     ''' <summary>
