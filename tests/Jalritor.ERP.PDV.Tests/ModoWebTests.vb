@@ -64,20 +64,16 @@ Public Class ModoWebTests
     End Sub
 
     ''' <summary>
-    ''' Web mode on the stand-in; the terminal's own database (PDV) is not there.
+    ''' Web mode on the stand-in, the sale files of a previous test gone, the user logged in; the
+    ''' terminal's own database (PDV) is not there.
     ''' </summary>
-    Private Sub ConfiguraWeb(Optional Ajuste As Action(Of Entidades.Configuracoes) = Nothing)
-        Terminal.Configura(Erp.Banco.Servidor, "PDV", Sub(c)
-                                                          c.Rede = 0
-                                                          c.URLWebService = Erp.Servicos.UrlAlvoLin
-                                                          c.PreVenda = 1
-                                                          c.CodTabelaPreco = 1
-                                                          c.CodClientesConsumidorFinal = 1
-                                                          c.CodVendedorPadrao = 1
-                                                          c.CodNaturezaOperacaoPadrao = 1
-                                                          c.Serie = "1"
-                                                          If Ajuste IsNot Nothing Then Ajuste(c)
-                                                      End Sub)
+    Private Sub EntraWeb()
+        Erp.Banco.Entra(Sub(c)
+                            c.Rede = 0
+                            c.URLWebService = Erp.Servicos.UrlAlvoLin
+                            c.PreVenda = 1
+                            c.BaseDados = "PDV"
+                        End Sub)
     End Sub
 
     ''' <summary>
@@ -86,7 +82,7 @@ Public Class ModoWebTests
     ''' </summary>
     <Fact>
     Public Sub FormStart_EntraEFinalizaAPreVendaNoERP()
-        ConfiguraWeb()
+        EntraWeb()
         Using Respostas As New Dialogos
             Respostas.Quando(Of frmLogin)(Sub(f)
                                               f.Controls.Find("txtLogin", True).Single().Text = "caixa"
@@ -132,8 +128,7 @@ Public Class ModoWebTests
     ''' </summary>
     <Fact>
     Public Sub Fechamento_PosicaoFinanceiraMostraOsTitulosDoClienteNoERP()
-        ConfiguraWeb()
-        Assert.Equal("", New MOD_PDV().VerificaUsuario("caixa", "123"))
+        EntraWeb()
         Dim Linhas As New List(Of String)
         Using Respostas As New Dialogos
             Respostas.Quando(Of frmPosicaoCliente)(Sub(f)
