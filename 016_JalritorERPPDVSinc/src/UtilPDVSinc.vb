@@ -1,10 +1,6 @@
-Imports Jalritor.Util.API
-Imports Newtonsoft.Json
-
 ''' <summary>
-''' Helpers shared by the screens: the folder picker of the settings panels, and the ERP REST
-''' calls of the types that reach the ERP through UrlSistema and TokenApi (SQL queries and the
-''' check of a contracted module).
+''' Helpers shared by the screens: the folder picker of the settings panels, and the ERP calls of
+''' the types that query the ERP's database and check a contracted module.
 ''' </summary>
 Public Module UtilPDVSinc
 
@@ -29,26 +25,20 @@ Public Module UtilPDVSinc
         End Using
     End Sub
 
-    Private Function ComunicacaoERP(apiUrl As String) As Comunicacao
-        Dim modi As New MOD_Modulo
-        Return New Comunicacao(modi.Configuracao.UrlSistema, apiUrl, "").asAuthenticationHeaderValue("Bearer", modi.Configuracao.TokenApi)
-    End Function
-
     ''' <summary>
-    ''' Runs a query on the ERP database through the ERP API and returns its rows.
+    ''' Runs a query on the ERP database through the ERP's SOAP service (GeraTabelaWeb) and returns its rows.
     ''' </summary>
     Public Function ConsultaSQLERP(sql As String) As DataTable
-        Dim retorno As String = ComunicacaoERP("api/ConsultaQuerySQL").PostJsonAsync(JsonConvert.SerializeObject(New With {.SQL = sql}))
-        Return JsonConvert.DeserializeObject(Of DataTable)(retorno)
+        Return New MOD_Modulo().WS_AlvoLin.GeraTabelaWeb(sql)
     End Function
 
     ''' <summary>
-    ''' Asks the ERP whether the module is contracted. When the ERP cannot answer, the screen is told
-    ''' with a RegraDeNegocioException and stays off.
+    ''' Asks the ERP's SOAP service whether the module is contracted. When the ERP cannot answer, the screen is
+    ''' told with a RegraDeNegocioException and stays off.
     ''' </summary>
     Public Function ModuloAtivoERP(modulo As Integer) As Boolean
         Try
-            Return JsonConvert.DeserializeObject(Of Boolean)(ComunicacaoERP("api/ModuloAtivo").GetAsync(modulo))
+            Return New MOD_Modulo().WS_AlvoLin.VerificarModuloAtivo(modulo)
         Catch ex As Exception
             Throw New Jalritor.Util.Forms.Menssagens.RegraDeNegocioException("Não foi possível verificar o módulo no ERP. " & ex.Message, ex)
         End Try

@@ -295,8 +295,8 @@ Public Class PDVSincTests
 
     <Fact>
     Public Sub TillSalesAreSentToTheERPAndMarkedAsUpdated()
-        Using sql As New SqlServerStub, erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "VerificaConexao", "true", "456"))
-            sql.Configura(New Configuracoes With {.UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url})
+        Using sql As New SqlServerStub, erp As New ServicosERP(sql.Porta)
+            sql.Configura(New Configuracoes With {.UrlWebServiceSQL = erp.UrlPDV, .UrlWebServiceEvraLixPDVSQL = erp.UrlAlvoLin})
             Dim db As New MOD_DB
             For Each comando In {
                 "Create Table TAB_SincVendas (Cod int, IDVenda varchar(40), CodEmpresas int, CodClientes int, DataEmissao datetime, HoraEmissao varchar(8), NumeroNota varchar(10), Serie varchar(3), " &
@@ -313,7 +313,11 @@ Public Class PDVSincTests
                 "Insert Into TAB_SincVendas (Cod, IDVenda, CodEmpresas, CodClientes, DataEmissao, NumeroNota, Serie, CodNaturezaOperacao, ValorTotalNota, CodFuncionarios, ValorFrete, " &
                 "CodTerminal, NFeDataRecebimento, AlvoLin, Cancelamento, EmailAlertaEnviado, CodUsuariosCriacao) Values (1, 'V-1', 1, 9, getdate(), '77', '1', 5, 25, 3, 0, 2, '', 'TRUE', 0, 0, 8)",
                 "Insert Into TAB_SincVendasItens Values ('V-1', 10, 2, 12.5, 25)",
-                "Insert Into TAB_SincVendasFormasPagamento Values ('V-1', 1, 25)"}
+                "Insert Into TAB_SincVendasFormasPagamento Values ('V-1', 1, 25)",
+                "Create Table TAB_Notas (Cod int IDENTITY(1,1), CodEmpresas int, CodClientes int, NumeroNota bigint, Serie varchar(3), DataEmissao datetime, CodNaturezaOperacao int, CodVendedor int, " &
+                "Situacao char(1), ValorTotalProduto money, ValorContabil money, CodUsuariosCriacao int)",
+                "Create Table TAB_NotasItens (Cod int IDENTITY(1,1), CodNotas int, CodProdutos int, Quantidade decimal(18,3), ValorUnitario money, ValorTotal money)",
+                "Create Table TAB_NotasFormasPagamento (Cod int IDENTITY(1,1), CodNotas int, Valor money)"}
                 Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
             Next
 
@@ -322,32 +326,33 @@ Public Class PDVSincTests
                 frm.ImportaNotas(frm.CarregaFilaVendasPDV())
             End Using
 
-            Dim cupom As XElement = erp.Argumentos("GravaCupomNFCe")
-            Dim campo = Function(nome As String) cupom.Element(XName.Get(nome, "http://tempuri.org/")).Value
-            Assert.Equal({"1", "9", "77", "5", "3", "2", "8"}, {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroNota"), campo("CodNaturezaOperacao"), campo("CodFuncionarios"), campo("CodTerminal"), campo("CodUsuario")})
-            Dim item As XElement = cupom.Descendants("it").Single()
-            Assert.Equal({"10", "12.5000", "25.0000"}, {"CodProdutos", "ValorUnitario", "ValorTotal"}.Select(Function(n) item.Element(n).Value))
+            Dim nota As DataRow = db.GeraTabela("Select * From TAB_Notas").Rows.Cast(Of DataRow).Single()
+            Assert.Equal({1, 9, 77, 5, 3, 8}, {"CodEmpresas", "CodClientes", "NumeroNota", "CodNaturezaOperacao", "CodVendedor", "CodUsuariosCriacao"}.Select(Function(n) CInt(nota(n))))
+            Dim item As DataRow = db.GeraTabela("Select * From TAB_NotasItens Where CodNotas = " & nota("Cod")).Rows.Cast(Of DataRow).Single()
+            Assert.Equal({10D, 12.5D, 25D}, {"CodProdutos", "ValorUnitario", "ValorTotal"}.Select(Function(n) CDec(item(n))))
+            Assert.Equal(25D, CDec(db.GeraTabela("Select Valor From TAB_NotasFormasPagamento Where CodNotas = " & nota("Cod")).Rows(0)(0)))
             Dim venda As DataRow = db.GeraTabela("Select Atualizado, NumeroNota From TAB_SincVendas").Rows(0)
             Assert.True(CBool(venda("Atualizado")))
-            Assert.Equal("456", venda("NumeroNota").ToString)
+            Assert.Equal("77", venda("NumeroNota").ToString)
         End Using
     End Sub
 
     <Fact>
     Public Sub QionOrdersAreSentToTheERPAndMarkedWithTheERPCodes()
-        Using sql As New SqlServerStub, erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "VerificaConexao", "true", "70"))
-            sql.Configura(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.Pedidos_Qion, .UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url})
+        Using sql As New SqlServerStub, erp As New ServicosERP(sql.Porta)
+            sql.Configura(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.Pedidos_Qion, .UrlWebServiceSQL = erp.UrlPDV, .UrlWebServiceEvraLixPDVSQL = erp.UrlAlvoLin})
             Dim db As New MOD_DB
             For Each comando In {
                 "Create Schema qion",
                 "Create Table qion.Qion_Pedido (idPedido int, numeroPedido int, observacaoPedido varchar(100), observacaoEntrega varchar(100), dataPedido datetime, idTipoPedido int, idLocal int, " &
                 "idUsuario int, idLocalFilialVenda int, IDCondicaoPagamento int, idnGravadoErp bit, dataHoraAtualizacaoErp datetime, numeroPedidoERP int, codigoERP int)",
                 "Create Table qion.Qion_PedidoProduto (idPedido int, idProduto int, idTabelaPreco int, precoVenda money, quantidade decimal(18,3), idnGravadoErp bit, dataHoraAtualizacaoErp datetime, codigoERP int)",
-                "Create Table TAB_PedidosItens (Cod int, CodPedidos int, CodProdutos int)",
+                "Create Table TAB_Pedidos (Cod int IDENTITY(1,1), CodEmpresas int, Numero bigint, Tipo varchar(1), Status int, CodClientes int, CodNaturezaOperacao int, CodFuncionarios int, " &
+                "Observacoes varchar(200), CodCondicoes int, ValorTotalProdutos money)",
+                "Create Table TAB_PedidosItens (Cod int IDENTITY(1,1), CodPedidos int, Item int, CodProdutos int, CodProdutosPrecosTipos int, Quantidade decimal(18,3), ValorUnidade money, ValorTotal money)",
                 "Insert Into qion.Qion_Pedido (idPedido, numeroPedido, observacaoPedido, observacaoEntrega, dataPedido, idTipoPedido, idLocal, idUsuario, idLocalFilialVenda, IDCondicaoPagamento) " &
                 "Values (4, 900, 'urgente', 'portaria', getdate(), 2, 9, 3, 1, 6)",
-                "Insert Into qion.Qion_PedidoProduto (idPedido, idProduto, idTabelaPreco, precoVenda, quantidade) Values (4, 10, 1, 12.5, 2)",
-                "Insert Into TAB_PedidosItens Values (81, 70, 10)"}
+                "Insert Into qion.Qion_PedidoProduto (idPedido, idProduto, idTabelaPreco, precoVenda, quantidade) Values (4, 10, 1, 12.5, 2)"}
                 Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
             Next
 
@@ -357,26 +362,27 @@ Public Class PDVSincTests
                 GetType(frmPrincipal).GetMethod("ImportaPedidosProjetoQion", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {fila})
             End Using
 
-            Dim pedido As XElement = erp.Argumentos("GravaPedido")
-            Dim campo = Function(nome As String) pedido.Element(XName.Get(nome, "http://tempuri.org/")).Value
-            Assert.Equal({"1", "900", "9", "2", "3", "urgente portaria", "6"}, {campo("CodEmpresas"), campo("Numero"), campo("CodClientes"), campo("CodNaturezaOperacao"), campo("CodFuncionarios"), campo("Observacoes"), campo("CodCondicoes")})
+            Dim pedido As DataRow = db.GeraTabela("Select * From TAB_Pedidos").Rows.Cast(Of DataRow).Single()
+            Assert.Equal({"1", "900", "9", "2", "3", "urgente portaria", "6", "V"}, {"CodEmpresas", "Numero", "CodClientes", "CodNaturezaOperacao", "CodFuncionarios", "Observacoes", "CodCondicoes", "Tipo"}.Select(Function(n) pedido(n).ToString))
+            Dim item As DataRow = db.GeraTabela("Select * From TAB_PedidosItens Where CodPedidos = " & pedido("Cod")).Rows.Cast(Of DataRow).Single()
+            Assert.Equal({10D, 2D, 12.5D, 25D}, {"CodProdutos", "Quantidade", "ValorUnidade", "ValorTotal"}.Select(Function(n) CDec(item(n))))
             Dim gravado As DataRow = db.GeraTabela("Select idnGravadoErp, numeroPedidoERP, codigoERP From qion.Qion_Pedido").Rows(0)
             Assert.True(CBool(gravado("idnGravadoErp")))
-            Assert.Equal({900, 70}, {CInt(gravado("numeroPedidoERP")), CInt(gravado("codigoERP"))})
-            Assert.Equal(81, CInt(db.GeraTabela("Select codigoERP From qion.Qion_PedidoProduto").Rows(0)("codigoERP")))
+            Assert.Equal({900, CInt(pedido("Cod"))}, {CInt(gravado("numeroPedidoERP")), CInt(gravado("codigoERP"))})
+            Assert.Equal(CInt(item("Cod")), CInt(db.GeraTabela("Select codigoERP From qion.Qion_PedidoProduto").Rows(0)("codigoERP")))
         End Using
     End Sub
 
     <Fact>
-    Public Sub UniagroExportWritesBranchesProductsAndStockReadThroughTheERPAPI()
+    Public Sub UniagroExportWritesBranchesProductsAndStockReadThroughTheERPService()
         Using erp As New ServicoSoap(
-            Function(caminho, corpo)
-                If corpo.Contains("TAB_Cidades") Then Return "[{""CNPJ"":""11.222.333/0001-44"",""RazaoSocial"":""Agro Ltda"",""NomeFantasia"":""Agro"",""Email"":""a@b.c"",""Endereco"":""Rua A"",""EnderecoNr"":""5"",""Complemento"":"""",""Bairro"":""Centro"",""CEP"":""89010-000"",""Cidade"":""Blumenau"",""Telefone"":""4733"",""Status"":""A""}]"
-                If corpo.Contains("SaldoPedidosVenda") Then Return "[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""SaldoPedidosVenda"":2.0,""SaldoVendaEntregaFutura"":0.0,""SaldoPreVenda"":1.0}]"
-                If corpo.Contains("ValidadeLote") Then Return "[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""Lote"":""L1"",""ValidadeLote"":""31/12/2027"",""EstoqueAtual"":12.0,""VolumeEmbalagemVenda"":4.0}]"
-                Return "[{""CodProdutos"":10,""Descricao"":""Herbicida 5L"",""CodigoUniAgro"":""U77"",""TipoEmbalagemVenda"":""GL"",""VolumeEmbalagemVenda"":5.0,""Status"":""A""}]"
-            End Function, False)
-            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .UrlSistema = erp.Url.Replace("ws.asmx", ""), .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
+            Function(operacao, corpo)
+                If corpo.Contains("TAB_Cidades") Then Return Tabela("[{""CNPJ"":""11.222.333/0001-44"",""RazaoSocial"":""Agro Ltda"",""NomeFantasia"":""Agro"",""Email"":""a@b.c"",""Endereco"":""Rua A"",""EnderecoNr"":""5"",""Complemento"":"""",""Bairro"":""Centro"",""CEP"":""89010-000"",""Cidade"":""Blumenau"",""Telefone"":""4733"",""Status"":""A""}]")
+                If corpo.Contains("SaldoPedidosVenda") Then Return Tabela("[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""SaldoPedidosVenda"":2.0,""SaldoVendaEntregaFutura"":0.0,""SaldoPreVenda"":1.0}]")
+                If corpo.Contains("ValidadeLote") Then Return Tabela("[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""Lote"":""L1"",""ValidadeLote"":""31/12/2027"",""EstoqueAtual"":12.0,""VolumeEmbalagemVenda"":4.0}]")
+                Return Tabela("[{""CodProdutos"":10,""Descricao"":""Herbicida 5L"",""CodigoUniAgro"":""U77"",""TipoEmbalagemVenda"":""GL"",""VolumeEmbalagemVenda"":5.0,""Status"":""A""}]")
+            End Function)
+            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .UrlWebServiceEvraLixPDVSQL = erp.Url}, Enumerados.pathArquivo.Configuracao)
 
             Using frm As New frmUniagro
                 GetType(frmUniagro).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
@@ -442,10 +448,10 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
-    Public Sub AcceraExportReadsTheERPThroughItsAPIAndWritesItsSixFiles()
-        Using erp As New ServicoSoap(Function(caminho, corpo) If(corpo.Contains("Select CNPJ From TAB_Empresas Where Cod"), "[{""CNPJ"":""11222333000144""}]", "[]"), False)
+    Public Sub AcceraExportReadsTheERPThroughItsServiceAndWritesItsSixFiles()
+        Using erp As New ServicoSoap(Function(operacao, corpo) Tabela(If(corpo.Contains("Select CNPJ From TAB_Empresas Where Cod"), "[{""CNPJ"":""11222333000144""}]", "[]")))
             Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodEmpresasMatriz = "1", .CodFornecedores = "50",
-                .UrlSistema = erp.Url.Replace("ws.asmx", ""), .TokenApi = "tk1", .SeqArquivo = "1"}, Enumerados.pathArquivo.Configuracao)
+                .UrlWebServiceEvraLixPDVSQL = erp.Url, .SeqArquivo = "1"}, Enumerados.pathArquivo.Configuracao)
 
             Using frm As New frmRalsarexAccera
                 GetType(frmRalsarexAccera).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
@@ -453,7 +459,7 @@ Public Class PDVSincTests
                 Assert.Equal("", GetType(frmRalsarexAccera).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
             End Using
 
-            Assert.All(erp.Pedidos, Sub(p) Assert.Contains("""SQL"":", p))
+            Assert.All(erp.Pedidos, Sub(p) Assert.Contains("<SQL>", p))
             For Each arquivo In {"ACC_CADSITE_", "ACC_PDVS_", "ACC_CADPROD_", "ACC_SELLOUT_", "ACC_POSESTQ_", "ACC_NFS_"}
                 Assert.True(File.Exists(Pasta & arquivo & Format(Today, "yyyyMMdd") & ".TXT"), arquivo)
             Next
@@ -565,7 +571,7 @@ Public Class PDVSincTests
 
     <Fact>
     Public Sub ModuleCheckRefusesWhenTheERPCannotAnswer()
-        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & PortaLivre(), .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.UrlWebServiceEvraLixPDVSQL = "http://127.0.0.1:" & PortaLivre() & "/WS_AlvoLin.asmx"}, Enumerados.pathArquivo.Configuracao)
 
         Assert.Throws(Of Jalritor.Util.Forms.Menssagens.RegraDeNegocioException)(Function() UtilPDVSinc.ModuloAtivoERP(UtilPDVSinc.ModulosERP.Uniagro))
     End Sub
@@ -594,6 +600,15 @@ Public Class PDVSincTests
                     servico.Close()
                 End Try
             End Function)
+    End Function
+
+    ''' <summary>
+    ''' The rows of a JSON array as GeraTabelaWeb returns them.
+    ''' </summary>
+    Private Shared Function Tabela(json As String) As String
+        Dim dados As DataTable = Newtonsoft.Json.JsonConvert.DeserializeObject(Of DataTable)(json)
+        dados.TableName = "Tabela"
+        Return ServicoSoap.Tabela(dados)
     End Function
 
     Private Shared Function PortaLivre() As Integer

@@ -23,6 +23,22 @@ Namespace WS_AlvoLin
             Return CType(results(0), Boolean)
         End Function
 
+        Public Event VerificarModuloAtivoCompleted As System.EventHandler(Of VerificarModuloAtivoCompletedEventArgs)
+
+        <System.Web.Services.Protocols.SoapHeaderAttribute("AuthenticationValue"),  _
+         System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/VerificarModuloAtivo", RequestNamespace:="http://tempuri.org/", ResponseNamespace:="http://tempuri.org/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function VerificarModuloAtivo(ByVal modulo As Integer) As Boolean
+            Dim results() As Object = Me.Invoke("VerificarModuloAtivo", New Object() {modulo})
+            Return CType(results(0), Boolean)
+        End Function
+
+        Public Sub VerificarModuloAtivoAsync(ByVal modulo As Integer, Optional ByVal userState As Object = Nothing)
+            Me.InvokeAsync("VerificarModuloAtivo", New Object() {modulo}, Sub(arg)
+                                                                             Dim invokeArgs = CType(arg, System.Web.Services.Protocols.InvokeCompletedEventArgs)
+                                                                             RaiseEvent VerificarModuloAtivoCompleted(Me, New VerificarModuloAtivoCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState))
+                                                                         End Sub, userState)
+        End Sub
+
         <System.Web.Services.Protocols.SoapHeaderAttribute("AuthenticationValue"),  _
          System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GeraTabelaWeb", RequestNamespace:="http://tempuri.org/", ResponseNamespace:="http://tempuri.org/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function GeraTabelaWeb(ByVal SQL As String) As System.Data.DataTable
