@@ -109,6 +109,17 @@ namespace ERPWebServices
                     campos.Select((c, i) => new KeyValuePair<string, object>("v" + i, c.Value)).Concat(new[] { new KeyValuePair<string, object>("Cod", cod) }));
         }
 
+        /// <summary>
+        /// A number the caller sent as text, with a decimal point or the Brazilian comma (and dots between
+        /// thousands); 0 when empty.
+        /// </summary>
+        public static decimal Numero(string texto)
+        {
+            texto = (texto ?? "").Trim();
+            if (texto.Contains(",")) texto = texto.Replace(".", "").Replace(",", ".");
+            return decimal.TryParse(texto, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, out var v) ? v : 0;
+        }
+
         /// <summary>The values of a row, by column name.</summary>
         public static Dictionary<string, object> Valores(DataRow linha)
         {

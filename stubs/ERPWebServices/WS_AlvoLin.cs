@@ -336,10 +336,10 @@ namespace ERPWebServices
                 {
                     ["IDVenda"] = IDVenda, ["CodEmpresas"] = CodEmpresas, ["CodClientes"] = CodClientes, ["DescricaoCliente"] = DescricaoCliente, ["CNPJCPFCliente"] = CNPJCPFCliente,
                     ["CodFuncionarios"] = CodFuncionarios, ["DataEmissao"] = data.Date, ["HoraEmissao"] = data.ToString("HH:mm"), ["NumeroNota"] = NumeroNota, ["Serie"] = Serie, ["Modelo"] = Modelo,
-                    ["Especie"] = Especie, ["CodNaturezaOperacao"] = CodNaturezaOperacao, ["ValorTotalProduto"] = Valor(ValorTotalProduto), ["ValorTotalServico"] = Valor(ValorTotalServico),
-                    ["ValorTotalNota"] = Valor(ValorTotalNota), ["ValorDesconto"] = Valor(DescontoValor), ["PercentualDesconto"] = Valor(DescontoPercentual), ["ValorAcrescimo"] = Valor(AcrescimoValor),
-                    ["PercentualAcrescimo"] = Valor(AcrescimoPercentual), ["ValorBaseICM"] = Valor(ValorBaseICM), ["ValorICM"] = Valor(ValorICM), ["ValorICMIsento"] = Valor(ValorICMIsento),
-                    ["ValorICMOutras"] = Valor(ValorICMOutras), ["ValorISSQN"] = Valor(ValorISSQN), ["MensagemNota"] = MensagemNota, ["CodTerminal"] = CodTerminal, ["DataHoraVenda"] = DataHoravenda,
+                    ["Especie"] = Especie, ["CodNaturezaOperacao"] = CodNaturezaOperacao, ["ValorTotalProduto"] = Banco.Numero(ValorTotalProduto), ["ValorTotalServico"] = Banco.Numero(ValorTotalServico),
+                    ["ValorTotalNota"] = Banco.Numero(ValorTotalNota), ["ValorDesconto"] = Banco.Numero(DescontoValor), ["PercentualDesconto"] = Banco.Numero(DescontoPercentual), ["ValorAcrescimo"] = Banco.Numero(AcrescimoValor),
+                    ["PercentualAcrescimo"] = Banco.Numero(AcrescimoPercentual), ["ValorBaseICM"] = Banco.Numero(ValorBaseICM), ["ValorICM"] = Banco.Numero(ValorICM), ["ValorICMIsento"] = Banco.Numero(ValorICMIsento),
+                    ["ValorICMOutras"] = Banco.Numero(ValorICMOutras), ["ValorISSQN"] = Banco.Numero(ValorISSQN), ["MensagemNota"] = MensagemNota, ["CodTerminal"] = CodTerminal, ["DataHoraVenda"] = DataHoravenda,
                     ["DataHoraFaturamento"] = DataHoraFaturamento, ["DataHoraEntrega"] = DataHoraEntrega, ["NFeID"] = NFeID, ["NFeProtocoloEnvio"] = NFeProtocoloEnvio,
                     ["NFeProtocoloCancelamento"] = NFeProtocoloCancelamento, ["NFeLote"] = NFeLote, ["NFeContingencia"] = NFeContingencia, ["NFeTipoAmbiente"] = NFeTipoAmbiente,
                     ["NFeXMLDistribuicao"] = NFeXMLDistribuicao, ["CodUsuariosCriacao"] = CodUsuariosCriacao, ["ValorFrete"] = ValorFrete, ["DescricaoTransportador"] = DescricaoTransportador,
@@ -362,10 +362,6 @@ namespace ERPWebServices
             }
             catch (Exception ex) { return Erro(ex); }
         }
-
-        /// <summary>A number the terminal sent as text (with a decimal point), 0 when empty.</summary>
-        private static decimal Valor(string texto) =>
-            decimal.TryParse(texto, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, out var v) ? v : 0;
 
         /// <summary>Marks a queued sale cancelled, to be cancelled by PDVSinc.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]

@@ -30,14 +30,10 @@ namespace ERPWebServices
             {
                 ["CodEmpresas"] = Empresa, ["CodClientes"] = Cliente, ["NomeCli"] = DescricaoCliente, ["CNPJCPFCliente"] = CNPJCPFCliente, ["DataEmissao"] = DataEmissao,
                 ["NumeroNota"] = NumeroNota, ["Serie"] = Serie, ["CodNaturezaOperacao"] = Natureza, ["Especie"] = Especie, ["CodVendedor"] = Vendedor, ["CodTransportadores"] = CodTransportadores,
-                ["ValorDesconto"] = Numero(ValorDesconto), ["ValorAcrescimo"] = Numero(ValorAcrescimo), ["ValorFrete"] = Numero(ValorFrete), ["MensagemNota"] = MensagemNota,
+                ["ValorDesconto"] = Banco.Numero(ValorDesconto), ["ValorAcrescimo"] = Banco.Numero(ValorAcrescimo), ["ValorFrete"] = Banco.Numero(ValorFrete), ["MensagemNota"] = MensagemNota,
                 ["CodClientesInscricoes"] = CodClientesInscricoes
             }, dsItens, dsParcelas, null);
         }
-
-        /// <summary>A number the caller sent as text, in either decimal form, 0 when empty.</summary>
-        private static decimal Numero(string texto) =>
-            decimal.TryParse((texto ?? "").Replace(",", "."), System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, out var v) ? v : 0;
 
         /// <summary>Cancels the company's invoice of that number and series and answers its number.</summary>
         [WebMethod]

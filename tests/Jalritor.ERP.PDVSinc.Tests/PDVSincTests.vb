@@ -230,64 +230,68 @@ Public Class PDVSincTests
 
     <Fact>
     Public Sub DJPDVSaleFileIsSentToTheERPAndMovedToLIDOS()
-        Dim porta As Integer = PortaLivre()
-        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodNaturezaOperacaoDJPDV = "5",
-            .BancoCaixaVendasDJPDV = "2", .CodUsuario = "4", .UrlWebServiceEvraLixPDVSQL = "http://127.0.0.1:" & porta & "/ws_alvolin.asmx"}, Enumerados.pathArquivo.Configuracao)
-        Directory.CreateDirectory(Pasta & "LIDOS")
-        Dim doc As String() = Enumerable.Repeat("", 32).ToArray()
-        doc(0) = "DOC" : doc(1) = "3" : doc(4) = "123" : doc(5) = "RV" : doc(7) = "20240305" : doc(12) = "9" : doc(17) = "12.50" : doc(18) = "-2.50"
-        doc(23) = "N" : doc(25) = "0" : doc(26) = "7" : doc(29) = "obrigado" : doc(31) = "2D"
-        Dim dit As String() = Enumerable.Repeat("", 14).ToArray()
-        dit(0) = "DIT" : dit(4) = "123" : dit(7) = "10" : dit(8) = "2.000" : dit(9) = "6.25" : dit(10) = "0" : dit(11) = "T" : dit(12) = "17.00" : dit(13) = "N"
-        File.WriteAllLines(Pasta & "cx1.djm", {String.Join("|", doc), String.Join("|", dit), "DPG|3||||123|DH||10.00", "FIM"})
+        Using sql As New SqlServerStub, erp As New ServicosERP(sql.Porta)
+            sql.Configura(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodNaturezaOperacaoDJPDV = "5",
+                .BancoCaixaVendasDJPDV = "2", .CodUsuario = "4", .UrlWebServiceEvraLixPDVSQL = erp.UrlAlvoLin})
+            Dim db As New MOD_DB
+            For Each comando In {"Create Table TAB_SincVendas (Cod int IDENTITY(1,1), IDVenda varchar(40), CodEmpresas int, CodClientes int, CodFuncionarios int, DataEmissao datetime, NumeroNota varchar(10), " &
+                                 "Serie varchar(3), Modelo varchar(5), CodNaturezaOperacao int, CodTerminal int, ValorTotalProduto money, ValorDesconto money, ValorTotalNota money, CodUsuariosCriacao int, AlvoLin varchar(5), Atualizado bit)",
+                                 "Create Table TAB_SincVendasItens (Cod int IDENTITY(1,1), IDVenda varchar(40), CodProdutos int, Quantidade decimal(18,3), Unitario money, Total money, CFOP varchar(5))",
+                                 "Create Table TAB_SincVendasFormasPagamento (Cod int IDENTITY(1,1), IDVenda varchar(40), Valor money)",
+                                 "Create Table TAB_SincVendasItensLote (Cod int IDENTITY(1,1), IDVenda varchar(40), Lote varchar(13))"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+            Directory.CreateDirectory(Pasta & "LIDOS")
+            Dim doc As String() = Enumerable.Repeat("", 32).ToArray()
+            doc(0) = "DOC" : doc(1) = "3" : doc(4) = "123" : doc(5) = "RV" : doc(7) = "20240305" : doc(12) = "9" : doc(17) = "12.50" : doc(18) = "-2.50"
+            doc(23) = "N" : doc(25) = "0" : doc(26) = "7" : doc(29) = "obrigado" : doc(31) = "2D"
+            Dim dit As String() = Enumerable.Repeat("", 14).ToArray()
+            dit(0) = "DIT" : dit(4) = "123" : dit(7) = "10" : dit(8) = "2.000" : dit(9) = "6.25" : dit(10) = "0" : dit(11) = "T" : dit(12) = "17.00" : dit(13) = "N"
+            File.WriteAllLines(Pasta & "cx1.djm", {String.Join("|", doc), String.Join("|", dit), "DPG|3||||123|DH||10.00", "FIM"})
 
-        Dim pedido = RespondeUmaVez(porta, "text/xml; charset=utf-8", "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
-            "<GravaSinvVendaResponse xmlns=""http://tempuri.org/""><GravaSinvVendaResult>1</GravaSinvVendaResult></GravaSinvVendaResponse></soap:Body></soap:Envelope>")
-        Using frm As New frmDJPDV
-            GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+            Using frm As New frmDJPDV
+                GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+            End Using
+
+            Dim venda As DataRow = db.GeraTabela("Select * From TAB_SincVendas").Rows.Cast(Of DataRow).Single()
+            Assert.Equal({"1", "9", "7", "123", "CF", "2D", "5", "3", "4", "True", "False"},
+                         {"CodEmpresas", "CodClientes", "CodFuncionarios", "NumeroNota", "Serie", "Modelo", "CodNaturezaOperacao", "CodTerminal", "CodUsuariosCriacao", "AlvoLin", "Atualizado"}.Select(Function(n) venda(n).ToString))
+            Assert.Equal(New Date(2024, 3, 5), CDate(venda("DataEmissao")))
+            Assert.Equal({12.5D, 2.5D, 10D}, {"ValorTotalProduto", "ValorDesconto", "ValorTotalNota"}.Select(Function(n) CDec(venda(n))))
+            Dim item As DataRow = db.GeraTabela("Select * From TAB_SincVendasItens Where IDVenda = '" & venda("IDVenda").ToString & "'").Rows.Cast(Of DataRow).Single()
+            Assert.Equal({"10", "2,000", "6,2500", "12,5000", "5.102"}, {"CodProdutos", "Quantidade", "Unitario", "Total", "CFOP"}.Select(Function(n) item(n).ToString))
+            Assert.Empty(Directory.GetFiles(Pasta, "*.djm"))
+            Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
         End Using
-        Assert.True(pedido.Wait(TimeSpan.FromSeconds(30)))
-
-        Dim envelope As XElement = XElement.Parse(pedido.Result(2))
-        Dim venda As XElement = envelope.Descendants(XName.Get("GravaSinvVenda", "http://tempuri.org/")).Single()
-        Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
-        Assert.Equal({"1", "9", "7", "05/03/2024", "123", "CF", "2D", "5", "3", "4"},
-                     {campo("CodEmpresas"), campo("CodClientes"), campo("CodFuncionarios"), campo("DataEmissao"), campo("NumeroNota"), campo("Serie"),
-                      campo("Modelo"), campo("CodNaturezaOperacao"), campo("CodTerminal"), campo("CodUsuariosCriacao")})
-        Assert.Equal({"12,50", "2,50", "10,00"}, {campo("ValorTotalProduto"), campo("DescontoValor"), campo("ValorTotalNota")})
-        Dim item As XElement = venda.Descendants("NotasItens").Single()
-        Assert.Equal({"10", "2.000", "6.250", "12.50", "17.00", "5.102"}, {"CodProdutos", "Quantidade", "Preco", "Total", "PercentualAliquotaICM", "CFOP"}.Select(Function(n) item.Element(n).Value))
-        Assert.Empty(Directory.GetFiles(Pasta, "*.djm"))
-        Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
     End Sub
 
     <Fact>
     Public Sub PreSaleFileIsLookedUpAndSentToTheERPAndMovedToLIDOS()
-        Using erp As New ServicoSoap(
-            Function(operacao, corpo)
-                If operacao = "VerificaConexao" Then Return "true"
-                If operacao <> "GeraTabelaWeb" Then Return "1"
-                Dim tabela As New DataTable("Tabela")
-                tabela.Columns.Add("Cod", GetType(Integer))
-                tabela.Columns.Add("Descricao", GetType(String))
-                If corpo.Contains("TAB_Clientes") Then tabela.Rows.Add(9, "Bar do Zé")
-                If corpo.Contains("TAB_Produtos") Then tabela.Rows.Add(10, "Bitter")
-                Return ServicoSoap.Tabela(tabela)
-            End Function)
-            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2",
-                .CodStatusPreVenda = "3", .CodUsuario = "4", .UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url}, Enumerados.pathArquivo.Configuracao)
+        Using sql As New SqlServerStub, erp As New ServicosERP(sql.Porta)
+            sql.Configura(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2",
+                .CodStatusPreVenda = "3", .CodUsuario = "4", .UrlWebServiceSQL = erp.UrlPDV, .UrlWebServiceEvraLixPDVSQL = erp.UrlAlvoLin})
+            Dim db As New MOD_DB
+            For Each comando In {"Create Table TAB_Clientes (Cod int, Descricao varchar(60), CPF varchar(14), CNPJ varchar(18))",
+                                 "Create Table TAB_Produtos (Cod int, Descricao varchar(60), CodExterno varchar(20))",
+                                 "Create Table TAB_PreVenda (Cod int IDENTITY(1,1), CodEmpresas int, Data datetime, CodClientes int, NumeroControle varchar(20), DescricaoCliente varchar(60), " &
+                                 "CNPJCPFCliente varchar(18), CodUsuariosCriacao int, Status int, ValorTotalProdutos money)",
+                                 "Create Table TAB_PreVendaItens (Cod int IDENTITY(1,1), CodPreVenda int, CodProdutos int, DescricaoProduto varchar(60), Quantidade decimal(18,3), Preco money, Total money, " &
+                                 "ObservacoesNF varchar(100), CodProdutosPrecosTipos int)",
+                                 "Insert Into TAB_Clientes Values (9, 'Bar do Zé', '12345678901', '')",
+                                 "Insert Into TAB_Produtos Values (10, 'Bitter', 'CP9')"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
             File.WriteAllLines(Pasta & "pv.txt", {"P000123;x;12345678901", "I;CP9;2.5;10.40;sem gelo"})
 
             Using frm As New frmImportacaoPreVenda
                 Assert.Equal("", GetType(frmImportacaoPreVenda).GetMethod("LerArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing))
             End Using
 
-            Dim venda As XElement = erp.Argumentos("GravaPreVenda")
-            Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
+            Dim venda As DataRow = db.GeraTabela("Select * From TAB_PreVenda").Rows.Cast(Of DataRow).Single()
             Assert.Equal({"1", "9", "123", "Bar do Zé", "12345678901", "4", "3"},
-                         {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroControle"), campo("DescricaoConsumidorFinal"), campo("CPFCNPJConsumidorFinal"), campo("CodUsuario"), campo("CodStatusPreVenda")})
-            Dim item As XElement = venda.Descendants("Itens").Single()
-            Assert.Equal({"10", "Bitter", "2.5", "10.40", "26.000", "sem gelo", "2"}, {"CodProdutos", "Descricao", "Quantidade", "ValorUnitario", "ValorTotal", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item.Element(n).Value))
+                         {"CodEmpresas", "CodClientes", "NumeroControle", "DescricaoCliente", "CNPJCPFCliente", "CodUsuariosCriacao", "Status"}.Select(Function(n) venda(n).ToString))
+            Dim item As DataRow = db.GeraTabela("Select * From TAB_PreVendaItens Where CodPreVenda = " & venda("Cod")).Rows.Cast(Of DataRow).Single()
+            Assert.Equal({"10", "Bitter", "2,500", "10,4000", "26,0000", "sem gelo", "2"}, {"CodProdutos", "DescricaoProduto", "Quantidade", "Preco", "Total", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item(n).ToString))
         End Using
         Assert.Empty(Directory.GetFiles(Pasta, "*.txt"))
         Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
