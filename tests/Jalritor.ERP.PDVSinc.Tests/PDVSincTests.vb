@@ -573,6 +573,29 @@ Public Class PDVSincTests
         Assert.Equal({"/api/aurynimportacao", "Bearer tk2", """"""}, pedidoAuryn.Result)
     End Sub
 
+    ''' <summary>
+    ''' Accera and Uniagro open with their jobs off: the ERP (the services' stand-in) answers that the
+    ''' module is not contracted.
+    ''' </summary>
+    <Theory>
+    <InlineData(Enumerados.TipoSincronizador.Accera, GetType(frmRalsarexAccera))>
+    <InlineData(Enumerados.TipoSincronizador.Uniagro, GetType(frmUniagro))>
+    Public Sub ModuleNotContractedKeepsTheScreenOff(tipo As Enumerados.TipoSincronizador, tela As Type)
+        Using sql As New SqlServerStub, erp As New ServicosERP(sql.Porta), start As New frmStart
+            sql.Configura(New Configuracoes With {.TipoSincronizador = tipo, .UrlWebServiceEvraLixPDVSQL = erp.UrlAlvoLin, .UrlSistema = erp.Url, .TokenApi = "tk1"})
+            GetType(frmStart).GetMethod("AbreTela", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(start, Nothing)
+            Dim aberta As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) Not TypeOf f Is frmStart)
+            Try
+                Assert.IsType(tela, aberta)
+                Assert.Equal("Módulo não contratado! Entre em contato com o suporte.", aberta.Controls.Find("msn", True).Single().Text)
+                Assert.False(aberta.Controls.Find("btnGerar", True).Single().Visible)
+            Finally
+                aberta.Hide()
+                aberta.Dispose()
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ModuleCheckRefusesWhenTheERPCannotAnswer()
         Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.UrlWebServiceEvraLixPDVSQL = "http://127.0.0.1:" & PortaLivre() & "/WS_AlvoLin.asmx"}, Enumerados.pathArquivo.Configuracao)
