@@ -53,7 +53,7 @@ stop() {
 }
 trap stop EXIT INT TERM
 
-fastcgi-mono-server4 --applications="/:$app" --socket="tcp:127.0.0.1:$fcgi" --printlog --loglevels=Error,Warning &
+MONO_IOMAP=all fastcgi-mono-server4 --applications="/:$app" --socket="tcp:127.0.0.1:$fcgi" --printlog --loglevels=Error,Warning &
 pids+=($!)
 nginx -p "$tmp" -c "$tmp/nginx.conf" -e "$tmp/logs/error.log" &
 pids+=($!)
