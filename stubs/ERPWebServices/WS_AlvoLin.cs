@@ -546,6 +546,93 @@ namespace ERPWebServices
 
         #endregion
 
+        #region Caixa do terminal em rede
+
+        private int Usuario => AuthenticationValue?.CodUsuario ?? 0;
+
+        /// <summary>The logged user's open till (Status 1).</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataTable RetornaCaixaAberto() =>
+            Banco.Tabela("SELECT Cod, CodEmpresas, CodBancos, DataAbertura, HoraAbertura, DataFechamento, HoraFechamento, CodUsuariosCriacao, DataCriacao, Status " +
+                         "FROM TAB_FinanceiroBancosCaixaFechamento WHERE Status = 1 AND CodUsuariosCriacao = @Usuario", new[] { P("Usuario", Usuario) });
+
+        /// <summary>Opens the logged user's till with its opening balance and answers its code.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string AbrirCaixa(int CodEmpresas, int CodBancos, decimal Valor)
+        {
+            try
+            {
+                if (CodEmpresas == 0) return "Erro: Empresa não Informada! Verifique.";
+                if (CodBancos == 0) return "Erro: Banco não Informado! Verifique.";
+                if (Valor < 0) return "Erro: Valor Informado para Abrir o Caixa é Inválido! Verifique.";
+                if (RetornaCaixaAberto().Rows.Count > 0) return "Erro: Usuário já possui um Caixa Aberto, Não é Possível Abrir Outro! Verifique.";
+                var cod = Banco.Insere("TAB_FinanceiroBancosCaixaFechamento", new Dictionary<string, object>
+                {
+                    ["IDGuid"] = Guid.NewGuid(), ["CodEmpresas"] = CodEmpresas, ["CodBancos"] = CodBancos, ["DataAbertura"] = DateTime.Today, ["HoraAbertura"] = DateTime.Now.ToString("HH:mm"),
+                    ["CodUsuariosCriacao"] = Usuario, ["DataCriacao"] = DateTime.Now, ["Status"] = 1
+                });
+                Lanca(cod, false, Valor, "Saldo Inicial Caixa", 0);
+                return cod.ToString();
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        private static void Lanca(int caixa, bool sangria, decimal valor, string observacao, int tipoLancamento) =>
+            Banco.Insere("TAB_FinanceiroBancosCaixaFechamentoLancamento", new Dictionary<string, object>
+            {
+                ["IDGuid"] = Guid.NewGuid(), ["CodFinanceiroBancosCaixaFechamento"] = caixa, ["TipoSangriaSuprimento"] = sangria, ["Data"] = DateTime.Today,
+                ["Hora"] = DateTime.Now.ToString("HH:mm"), ["Valor"] = valor, ["Observacao"] = observacao, ["TipoLancamento"] = tipoLancamento
+            });
+
+        /// <summary>The status of a till ("" when it is not there).</summary>
+        private static string Status(int caixa) =>
+            Convert.ToString(Banco.Valor("SELECT Status FROM TAB_FinanceiroBancosCaixaFechamento WHERE Cod = @Cod", new[] { P("Cod", caixa) }));
+
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string Suprimento(int CodFinanceiroBancosCaixaFechamento, decimal Valor, string Observacao, int TipoLancamento)
+        {
+            try
+            {
+                if (Valor <= 0) return "Erro: Valor Informado para o Suprimento é Inválido! Verifique.";
+                var status = Status(CodFinanceiroBancosCaixaFechamento);
+                if (status == "") return "Erro: Não Foi Encontrado o Caixa do Usuário. Tente novamente.";
+                if (status == "2") return "Erro: Não é Possível Lançar o Suprimento, pois o Caixa esta Fechado!";
+                Lanca(CodFinanceiroBancosCaixaFechamento, false, Valor, Observacao, TipoLancamento);
+                return "";
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        /// <summary>Closes the till (Status 2) now.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string FecharCaixa(int CodFinanceiroBancosCaixaFechamento)
+        {
+            try
+            {
+                var status = Status(CodFinanceiroBancosCaixaFechamento);
+                if (status == "") return "Erro: Não Foi Encontrado o Caixa do Usuário. Tente novamente.";
+                if (status == "2") return "Erro: O Caixa já está Fechado!";
+                Banco.Executa("UPDATE TAB_FinanceiroBancosCaixaFechamento SET Status = 2, DataFechamento = @Data, HoraFechamento = @Hora WHERE Cod = @Cod",
+                              new[] { P("Data", DateTime.Today), P("Hora", DateTime.Now.ToString("HH:mm")), P("Cod", CodFinanceiroBancosCaixaFechamento) });
+                return "";
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        /// <summary>The blind count of the till.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataTable RetornaCaixaCego(int codCaixa) =>
+            Banco.Tabela("SELECT CodUsuarios, CodFinanceiroBancosCaixaFechamento, CodBancos, CodEmpresas, ValorDinheiro, ValorCheque, ValorCartaoCredito, ValorCartaoDebito, ValorAPrazo, ValorPix " +
+                         "FROM TAB_FinanceiroBancosCaixaCego WHERE CodFinanceiroBancosCaixaFechamento = @Cod", new[] { P("Cod", codCaixa) });
+
+        /// <summary>The till with its user's and bank's names.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataTable PesquisaCaixaLançamento(int codCaixa) =>
+            Banco.Tabela("SELECT f.Cod, f.CodBancos, f.CodEmpresas, f.CodUsuariosCriacao, usu.Descricao AS DescricaoUsuarios, bc.Descricao AS DescricaoBancos FROM TAB_FinanceiroBancosCaixaFechamento f " +
+                         "INNER JOIN TAB_Usuarios usu ON usu.Cod = f.CodUsuariosCriacao INNER JOIN TAB_Bancos bc ON bc.Cod = f.CodBancos WHERE f.Cod = @Cod", new[] { P("Cod", codCaixa) });
+
+        #endregion
+
         #region Pré-venda
 
         /// <summary>

@@ -14,7 +14,7 @@ Public NotInheritable Class ERPComServicos
     Public ReadOnly Local As String = "PDV" & Guid.NewGuid().ToString("N").Substring(0, 8)
 
     Public Sub New()
-        For Each Comando In {"DROP TABLE TAB_FinanceiroBancosCaixaFechamento", "DROP TABLE TAB_FinanceiroBancosCaixaFechamentoLancamento",
+        For Each Comando In {"ALTER TABLE TAB_Bancos ADD IntegrarPDV bit NULL", "UPDATE TAB_Bancos SET IntegrarPDV = 1 WHERE Cod = 3", "DROP TABLE TAB_FinanceiroBancosCaixaFechamento", "DROP TABLE TAB_FinanceiroBancosCaixaFechamentoLancamento",
                              "CREATE TABLE TAB_FinanceiroBancosCaixaFechamento (Cod int IDENTITY(1,1) NOT NULL, IDGuid uniqueidentifier NULL, CodEmpresas int NOT NULL, CodBancos int NOT NULL, " &
                              "DataAbertura date NULL, HoraAbertura varchar(5) NULL, DataFechamento date NULL, HoraFechamento varchar(5) NULL, CodUsuariosCriacao int NOT NULL, DataCriacao datetime NULL, Status int NOT NULL)",
                              "CREATE TABLE TAB_FinanceiroBancosCaixaFechamentoLancamento (Cod int IDENTITY(1,1) NOT NULL, CodFinanceiroBancosCaixaFechamento int NOT NULL, IDGuid uniqueidentifier NULL, " &
@@ -155,6 +155,38 @@ Public Class ModoWebTests
     End Sub
 
     ''' <summary>
+    ''' Till in web mode: the till screen opens the logged user's till in the ERP with its starting
+    ''' value and closes it there.
+    ''' </summary>
+    <Fact>
+    Public Sub Caixa_AbreEFechaOCaixaNoERP()
+        EntraWeb()
+        Dim Aberto As Integer
+        Using Respostas As New Dialogos
+            Respostas.Quando(Of frmCaixaValores)(Sub(f)
+                                                     Campo(Of TextBox)(f, "txtValor").Text = "100,00"
+                                                     f.GetType().GetMethod("btnAdicionar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+                                                 End Sub)
+            Respostas.Quando(Of frmCaixa)(Sub(f)
+                                              For Each Botao In {"btnAbrirCaixa_Click", "btnFecharCaixa_Click"}
+                                                  f.GetType().GetMethod(Botao, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+                                                  If Aberto = 0 Then Aberto = New MOD_PDV().Configuracao.CodBancosCaixaAberto
+                                              Next
+                                              f.Close()
+                                          End Sub)
+            Using Venda As New frmVenda
+                Venda.Show()
+                Campo(Of ToolStripButton)(Venda, "tsbFechamentoCaixa").PerformClick()
+            End Using
+            Assert.Empty(Respostas.Erros)
+            Assert.Equal({"Caixa aberto com sucesso!", "Confirma o fechamento do caixa?", "Caixa fechado com sucesso!"}, Respostas.Mensagens)
+        End Using
+        Dim Caixa = Erp.Banco.Db().ConsultaSQLDataSet("SELECT * FROM TAB_FinanceiroBancosCaixaFechamento WHERE Cod = " & Aberto).Tables(0).Rows(0)
+        Assert.Equal((3, 1, 2), (CInt(Caixa("CodBancos")), CInt(Caixa("CodUsuariosCriacao")), CInt(Caixa("Status"))))
+        Assert.Equal("100,00", CDec(Erp.Banco.Db().PegaCampo("TAB_FinanceiroBancosCaixaFechamentoLancamento", "Valor", CStr(Aberto), "", "", "CodFinanceiroBancosCaixaFechamento")).ToString("0.00"))
+    End Sub
+
+    ''' <summary>
     ''' The sale screen's Sync of a terminal on its own database (Rede 1): Receive brings the ERP's
     ''' users, products, prices and customers into the local database; Send records the terminal's
     ''' till opening and finished sale in the ERP and marks them sent.
@@ -168,7 +200,7 @@ Public Class ModoWebTests
                                                          End Sub)
         For Each Comando In {"Insert Into TAB_Usuarios (Cod, Login, Senha, Ativo) Values (1, 'caixa', '123', 1)",
                              "Insert Into TAB_FinanceiroBancosCaixaFechamento (IDGuid, CodEmpresas, CodBancos, DataAbertura, HoraAbertura, CodUsuariosCriacao, DataCriacao, Status, IntegradoAbertura, IntegradoFechamento) " &
-                             "Values ('0f8fad5b-d9cb-469f-a165-70867728950e', 1, 3, getdate(), '08:00', 1, getdate(), 1, 0, 0)",
+                             "Values ('0f8fad5b-d9cb-469f-a165-70867728950e', 1, 3, getdate(), '08:00', 2, getdate(), 1, 0, 0)",
                              "Insert Into TAB_PreVenda (Cod, CodNaturezaOperacao, CodClientes, CodFuncionarios, Emitido, Integrado, NumeroControle, CodEmpresas, CodTerminal, Data, IDVenda, CodFinanceiroBancosCaixaFechamento) " &
                              "Values (950, 1, 2, 1, 1, 0, 78, 1, 1, getdate(), 'A7', 1)",
                              "Insert Into TAB_PreVendaItens (Cod, CodProdutos, Quantidade, Preco, CodPreVenda, Total) Values (950, 10, 2, 25.5, 950, 51)"}
