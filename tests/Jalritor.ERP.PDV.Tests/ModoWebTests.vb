@@ -27,6 +27,7 @@ Public NotInheritable Class ERPComServicos
                              "CREATE TABLE TAB_FinanceiroTitulos (Cod int IDENTITY(1,1) NOT NULL, CodEmpresas int NULL, CodClientes int NULL, Valor decimal(18,2) NULL, ValorPago decimal(18,2) NULL, DataVencimento datetime NULL)",
                              "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 120, 20, dateadd(day, -10, getdate()))",
                              "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 50, NULL, dateadd(day, 20, getdate()))",
+                             "CREATE TABLE TAB_PixConfirmadoWebhook (Cod int IDENTITY(1,1) NOT NULL, IDTransacaoPix varchar(50) NULL, Valor decimal(18,2) NULL, Data datetime NULL)",
                              "CREATE TABLE TAB_SincVendasItensLote (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, Lote varchar(20) NULL, Quantidade decimal(18,4) NULL)"}
             Dim Retorno = Banco.Db().ExecutaSQLDBLocal(Comando)
             Assert.True(Retorno = "", Comando & ": " & Retorno)
@@ -184,6 +185,29 @@ Public Class ModoWebTests
         Dim Caixa = Erp.Banco.Db().ConsultaSQLDataSet("SELECT * FROM TAB_FinanceiroBancosCaixaFechamento WHERE Cod = " & Aberto).Tables(0).Rows(0)
         Assert.Equal((3, 1, 2), (CInt(Caixa("CodBancos")), CInt(Caixa("CodUsuariosCriacao")), CInt(Caixa("Status"))))
         Assert.Equal("100,00", CDec(Erp.Banco.Db().PegaCampo("TAB_FinanceiroBancosCaixaFechamentoLancamento", "Valor", CStr(Aberto), "", "", "CodFinanceiroBancosCaixaFechamento")).ToString("0.00"))
+    End Sub
+
+    ''' <summary>
+    ''' Pix in web mode: the charge is created by the ERP's API and its QR code shown; once the ERP holds
+    ''' the charge's confirmation (written here, as the bank's notice would), the screen closes and the
+    ''' charge's id is the parcel's Pix transaction.
+    ''' </summary>
+    <Fact>
+    Public Sub Pix_CobrancaPagaNoERPConcluiOPagamento()
+        EntraWeb()
+        Dim TxId As String = Nothing
+        Dim Retorno As String
+        Using Respostas As New Dialogos
+            Respostas.Quando(Of frmQrCodePix)(Sub(f)
+                                                  TxId = CStr(f.GetType().GetField("_txId", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+                                                  Assert.Equal("", Erp.Banco.Db().ExecutaSQLDBLocal("INSERT INTO TAB_PixConfirmadoWebhook (IDTransacaoPix, Valor, Data) VALUES ('" & TxId & "', 51, getdate())"))
+                                              End Sub)
+            Retorno = New MOD_Pix(Nothing, 2).CriarCobrancaPix(5, 51D)
+            Assert.Empty(Respostas.Erros)
+            Assert.Empty(Respostas.Fechados)
+        End Using
+        Assert.False(String.IsNullOrEmpty(TxId))
+        Assert.Equal(TxId, Retorno)
     End Sub
 
     ''' <summary>
