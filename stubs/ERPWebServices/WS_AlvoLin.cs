@@ -633,6 +633,39 @@ namespace ERPWebServices
 
         #endregion
 
+        #region NFC-e do terminal em rede
+
+        /// <summary>
+        /// The company's NFC-e (model 65) invoices not yet authorised nor cancelled (of the terminal, when given),
+        /// with the columns of the pending list.
+        /// </summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaNFCePendentes(int CodEmpresas, int CodTerminal) =>
+            Conjunto(Banco.Tabela("SELECT n.Cod, n.NumeroNota, n.Modelo, n.DataEmissao, n.CodClientes, isnull(cli.Descricao, n.NomeCli) AS Cliente, n.ValorContabil " +
+                                  "FROM TAB_Notas n LEFT JOIN TAB_Clientes cli ON cli.Cod = n.CodClientes WHERE n.CodEmpresas = @CodEmpresas AND n.Modelo = '65' " +
+                                  "AND isnull(n.NFeProtocoloEnvio, '') = '' AND isnull(n.Situacao, 'N') <> 'C'" + (CodTerminal > 0 ? " AND n.CodTerminal = @CodTerminal" : "") + " ORDER BY n.NumeroNota",
+                                  new[] { P("CodEmpresas", CodEmpresas), P("CodTerminal", CodTerminal) }));
+
+        /// <summary>The customer's last invoice in the company.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaUltimaNotaCliente(int codClientes, int codEmpresas) =>
+            Conjunto(Banco.Tabela("SELECT TOP 1 * FROM TAB_Notas WHERE CodClientes = @CodClientes AND CodEmpresas = @CodEmpresas ORDER BY DataEmissao DESC, Cod DESC",
+                                  new[] { P("CodClientes", codClientes), P("CodEmpresas", codEmpresas) }));
+
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaDadosNF(int CodNotas) => Banco.Carrega("TAB_Notas", ("Cod", CodNotas));
+
+        /// <summary>The invoice's items under the names of the terminal's sale items.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaDadosNFItens(int CodNotas) =>
+            Conjunto(Banco.Tabela("SELECT it.*, isnull(pro.Descricao, '') AS Descricao, isnull(pro.UnidadeVenda, '') AS Unidade FROM TAB_NotasItens it " +
+                                  "LEFT JOIN TAB_Produtos pro ON pro.Cod = it.CodProdutos WHERE it.CodNotas = @Cod ORDER BY it.Cod", new[] { P("Cod", CodNotas) }));
+
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaDadosNFPagamentos(int CodNotas) => Banco.Carrega("TAB_NotasFormasPagamento", ("CodNotas", CodNotas));
+
+        #endregion
+
         #region Pré-venda
 
         /// <summary>

@@ -28,6 +28,10 @@ Public NotInheritable Class ERPComServicos
                              "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 120, 20, dateadd(day, -10, getdate()))",
                              "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 50, NULL, dateadd(day, 20, getdate()))",
                              "CREATE TABLE TAB_PixConfirmadoWebhook (Cod int IDENTITY(1,1) NOT NULL, IDTransacaoPix varchar(50) NULL, Valor decimal(18,2) NULL, Data datetime NULL)",
+                             "CREATE TABLE TAB_Notas (Cod int IDENTITY(1,1) NOT NULL, CodEmpresas int NULL, CodClientes int NULL, NomeCli varchar(60) NULL, NumeroNota bigint NULL, Serie varchar(3) NULL, " &
+                             "Modelo varchar(2) NULL, DataEmissao datetime NULL, Situacao char(1) NULL, NFeProtocoloEnvio varchar(20) NULL, ValorContabil decimal(18,2) NULL, CodTerminal int NULL)",
+                             "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil) VALUES (1, 2, 71, '1', '65', getdate(), 'N', '', 51)",
+                             "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil) VALUES (1, 2, 70, '1', '65', getdate(), 'N', '141', 8)",
                              "CREATE TABLE TAB_SincVendasItensLote (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, Lote varchar(20) NULL, Quantidade decimal(18,4) NULL)"}
             Dim Retorno = Banco.Db().ExecutaSQLDBLocal(Comando)
             Assert.True(Retorno = "", Comando & ": " & Retorno)
@@ -208,6 +212,32 @@ Public Class ModoWebTests
         End Using
         Assert.False(String.IsNullOrEmpty(TxId))
         Assert.Equal(TxId, Retorno)
+    End Sub
+
+    ''' <summary>
+    ''' Pending NFC-e in web mode: the screen lists the company's NFC-e in the ERP not yet authorised.
+    ''' </summary>
+    <Fact>
+    Public Sub NFCePendentes_ListaAsNotasNaoAutorizadasDoERP()
+        EntraWeb()
+        Dim Mensagem As String = ""
+        Dim Notas As New List(Of String)
+        Using Respostas As New Dialogos
+            Respostas.Quando(Of frmNFCePendentes)(Sub(f)
+                                                      Mensagem = f.Controls.OfType(Of Panel).Single().Controls.OfType(Of Label).Single().Text
+                                                      For Each Linha As DataGridViewRow In f.Controls.OfType(Of DataGridView).Single().Rows
+                                                          Notas.Add(Linha.Cells("NumeroNota").Value & " " & Linha.Cells("Cliente").Value)
+                                                      Next
+                                                      f.Close()
+                                                  End Sub)
+            Using Venda As New frmVenda
+                Venda.Show()
+                Campo(Of ToolStripButton)(Venda, "tsbNFCePendentes").PerformClick()
+            End Using
+            Assert.Empty(Respostas.Erros)
+        End Using
+        Assert.Equal("1 NFC-e pendente(s).", Mensagem)
+        Assert.Equal({"71 Maria Souza"}, Notas)
     End Sub
 
     ''' <summary>
