@@ -140,6 +140,20 @@ namespace ERPWebServices
             return valor == null || valor is DBNull ? 0 : Convert.ToDecimal(valor);
         }
 
+        /// <summary>The grade cells of the product with stock in the company.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaProdutosEstoqueGrade(int CodEmpresas, int CodProdutos) =>
+            Conjunto(Banco.Tabela("SELECT DISTINCT gt.Cod AS lote, gt.Linha + ' / ' + gt.Coluna AS Grade, isnull(lt.EstoqueAtual, 0) AS Estoque, isnull(lt.EstoqueAtual, 0) AS EstoqueDisponivel, " +
+                                  "gt.OrdemLinha, gt.OrdemColuna FROM TAB_ProdutosGradeTipo gt INNER JOIN TAB_ProdutosEstoque lt ON lt.CodProdutos = @CodProdutos AND lt.CodEmpresas = @CodEmpresas " +
+                                  "AND lt.Lote = gt.Cod WHERE isnull(lt.EstoqueAtual, 0) > 0 ORDER BY gt.OrdemColuna, gt.OrdemLinha", new[] { P("CodProdutos", CodProdutos), P("CodEmpresas", CodEmpresas) }));
+
+        /// <summary>The product's lots with stock in the company, with their validity.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public DataSet RetornaProdutosLotes(int CodProdutos, int CodEmpresas) =>
+            Conjunto(Banco.Tabela("SELECT DISTINCT CASE isnull(l.Validade, '') WHEN '' THEN est.Lote ELSE est.Lote + ' [Val.:' + convert(varchar(10), l.Validade, 103) + ']' END DescricaoLote, " +
+                                  "est.Lote AS Lote, est.EstoqueAtual FROM TAB_ProdutosEstoque est LEFT OUTER JOIN TAB_ProdutosLotesDetalhes l ON l.Lote = est.Lote AND l.CodProdutos = est.CodProdutos " +
+                                  "WHERE est.CodProdutos = @CodProdutos AND est.CodEmpresas = @CodEmpresas AND isnull(est.EstoqueAtual, 0) > 0 ORDER BY est.Lote", new[] { P("CodProdutos", CodProdutos), P("CodEmpresas", CodEmpresas) }));
+
         /// <summary>"" when the product may be sold at that price and quantity, else the reason.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
         public string TestaVendaProduto(int CodProdutos, decimal Quantidade, decimal ValorUnitario, int CodNaturezaOperacao, int CodEmpresas, int CodTabelaPrecoMinimo, bool ControlarSerieProduto, bool ValidaPrecoMinimo, bool ValidaEstoque, bool ValidaEstoqueDisponivel, int CodClientes, string Lote, bool PreVenda, int CodTabelaPreco, int PrazoMedio, string CodPreVendaEX, string CodPedidosItensEX, string CodOrdensServicosNewEX, bool ControlarGrade, string DataVencimento, string DataVencimentoPrazoMaximo, bool PermiteVendaValorZero, bool PermiteVendaQuantidadeZero, decimal ValorUnitarioOriginal, int CodRegrasPromocoes, decimal descontoUnitarioSenhaLiberacao, int codProdutosKitPai)
