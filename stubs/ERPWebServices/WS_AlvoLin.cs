@@ -24,6 +24,24 @@ namespace ERPWebServices
         public string Password;
     }
 
+    /// <summary>A blind cash count of a till, as the PDV sends it.</summary>
+    [XmlType(Namespace = "http://tempuri.org/")]
+    public class MV_LancamentosCaixaCego
+    {
+        public int Cod;
+        public int CodUsuarios;
+        public int CodFinanceiroBancosCaixaFechamento;
+        public int CodBancos;
+        public int CodEmpresas;
+        public decimal ValorDinheiro;
+        public decimal ValorCheque;
+        public decimal ValorCartaoCredito;
+        public decimal ValorCartaoDebito;
+        public decimal ValorBoleto;
+        public decimal ValorAPrazo;
+        public decimal ValorPix;
+    }
+
     [WebService(Namespace = "http://tempuri.org/")]
     [WebServiceBinding(Name = "WS_AlvoLinSoap", Namespace = "http://tempuri.org/")]
     public class WS_AlvoLin : WebService
@@ -628,6 +646,25 @@ namespace ERPWebServices
                 if (status == "2") return "Erro: O Caixa já está Fechado!";
                 Banco.Executa("UPDATE TAB_FinanceiroBancosCaixaFechamento SET Status = 2, DataFechamento = @Data, HoraFechamento = @Hora WHERE Cod = @Cod",
                               new[] { P("Data", DateTime.Today), P("Hora", DateTime.Now.ToString("HH:mm")), P("Cod", CodFinanceiroBancosCaixaFechamento) });
+                return "";
+            }
+            catch (Exception ex) { return Erro(ex); }
+        }
+
+        /// <summary>Records the blind count of an open till (replaces it when Cod is given); "" when done.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public string GravarLancamentoCaixaCego(MV_LancamentosCaixaCego mv_LancamentoCaixaCego)
+        {
+            try
+            {
+                var cego = mv_LancamentoCaixaCego;
+                if (cego.CodFinanceiroBancosCaixaFechamento <= 0) return "Erro: Caixa não informado.";
+                if (new[] { cego.ValorDinheiro, cego.ValorCheque, cego.ValorCartaoCredito, cego.ValorCartaoDebito, cego.ValorAPrazo, cego.ValorPix }.Any(v => v < 0))
+                    return "Erro: Forma de pagamento deve ser maior ou igual a zero.";
+                if (Status(cego.CodFinanceiroBancosCaixaFechamento) != "1") return "Erro: Caixa não encontrado para fazer lançamentos.";
+                var valores = typeof(MV_LancamentosCaixaCego).GetFields().ToDictionary(f => f.Name, f => f.GetValue(cego));
+                if (cego.Cod > 0) Banco.Atualiza("TAB_FinanceiroBancosCaixaCego", cego.Cod, valores);
+                else Banco.Insere("TAB_FinanceiroBancosCaixaCego", valores);
                 return "";
             }
             catch (Exception ex) { return Erro(ex); }
