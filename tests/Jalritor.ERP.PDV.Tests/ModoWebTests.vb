@@ -14,31 +14,37 @@ Public NotInheritable Class ERPComServicos
     Public ReadOnly Local As String = "PDV" & Guid.NewGuid().ToString("N").Substring(0, 8)
 
     Public Sub New()
-        For Each Comando In {"ALTER TABLE TAB_Bancos ADD IntegrarPDV bit NULL", "UPDATE TAB_Bancos SET IntegrarPDV = 1 WHERE Cod = 3", "DROP TABLE TAB_FinanceiroBancosCaixaFechamento", "DROP TABLE TAB_FinanceiroBancosCaixaFechamentoLancamento",
-                             "CREATE TABLE TAB_FinanceiroBancosCaixaFechamento (Cod int IDENTITY(1,1) NOT NULL, IDGuid uniqueidentifier NULL, CodEmpresas int NOT NULL, CodBancos int NOT NULL, " &
-                             "DataAbertura date NULL, HoraAbertura varchar(5) NULL, DataFechamento date NULL, HoraFechamento varchar(5) NULL, CodUsuariosCriacao int NOT NULL, DataCriacao datetime NULL, Status int NOT NULL)",
-                             "CREATE TABLE TAB_FinanceiroBancosCaixaFechamentoLancamento (Cod int IDENTITY(1,1) NOT NULL, CodFinanceiroBancosCaixaFechamento int NOT NULL, IDGuid uniqueidentifier NULL, " &
-                             "TipoSangriaSuprimento bit NOT NULL, Data date NULL, Hora varchar(5) NULL, Valor decimal(18,2) NOT NULL, Observacao varchar(200) NULL, TipoLancamento tinyint NULL)",
-                             "CREATE TABLE TAB_SincVendas (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodEmpresas int NULL, CodClientes int NULL, DataEmissao datetime NULL, HoraEmissao varchar(5) NULL, " &
-                             "NumeroNota varchar(20) NULL, Serie varchar(3) NULL, CodNaturezaOperacao int NULL, CodFuncionarios int NULL, ValorTotalProduto decimal(18,2) NULL, ValorTotalNota decimal(18,2) NULL, " &
-                             "CodTerminal int NULL, CodPreVenda int NULL, AlvoLin varchar(5) NULL, Cancelamento bit NULL, Atualizado bit NULL, Status varchar(200) NULL)",
-                             "CREATE TABLE TAB_SincVendasItens (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodProdutos int NULL, Quantidade decimal(18,4) NULL, Unitario decimal(18,4) NULL, Total decimal(18,2) NULL)",
-                             "CREATE TABLE TAB_SincVendasFormasPagamento (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodFormasPagamento int NULL, Valor decimal(18,2) NULL)",
-                             "CREATE TABLE TAB_FinanceiroTitulos (Cod int IDENTITY(1,1) NOT NULL, CodEmpresas int NULL, CodClientes int NULL, Valor decimal(18,2) NULL, ValorPago decimal(18,2) NULL, DataVencimento datetime NULL)",
-                             "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 120, 20, dateadd(day, -10, getdate()))",
-                             "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 50, NULL, dateadd(day, 20, getdate()))",
-                             "CREATE TABLE TAB_PixConfirmadoWebhook (Cod int IDENTITY(1,1) NOT NULL, IDTransacaoPix varchar(50) NULL, Valor decimal(18,2) NULL, Data datetime NULL)",
-                             "CREATE TABLE TAB_Notas (Cod int IDENTITY(1,1) NOT NULL, CodEmpresas int NULL, CodClientes int NULL, NomeCli varchar(60) NULL, NumeroNota bigint NULL, Serie varchar(3) NULL, " &
-                             "Modelo varchar(2) NULL, DataEmissao datetime NULL, Situacao char(1) NULL, NFeProtocoloEnvio varchar(20) NULL, ValorContabil decimal(18,2) NULL, CodTerminal int NULL)",
-                             "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil) VALUES (1, 2, 71, '1', '65', getdate(), 'N', '', 51)",
-                             "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil) VALUES (1, 2, 70, '1', '65', getdate(), 'N', '141', 8)",
-                             "CREATE TABLE TAB_SincVendasItensLote (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, Lote varchar(20) NULL, Quantidade decimal(18,4) NULL)"}
-            Dim Retorno = Banco.Db().ExecutaSQLDBLocal(Comando)
-            Assert.True(Retorno = "", Comando & ": " & Retorno)
-        Next
-        Dim Db As New MOD_DB With {.StrSql = Banco.Servidor.StrSQL("master")}
-        Assert.Equal(String.Empty, New RealizaAtualizacao().CriarDataBasePDV(Db.StrSql, Local))
-        Assert.Equal(String.Empty, New RealizaAtualizacao().AtualizarPDV(Banco.Servidor.StrSQL(Local)))
+        ' A fixture that fails to build is not disposed by the runner: stop what it started.
+        Try
+            For Each Comando In {"ALTER TABLE TAB_Bancos ADD IntegrarPDV bit NULL", "UPDATE TAB_Bancos SET IntegrarPDV = 1 WHERE Cod = 3", "DROP TABLE TAB_FinanceiroBancosCaixaFechamento", "DROP TABLE TAB_FinanceiroBancosCaixaFechamentoLancamento",
+                                 "CREATE TABLE TAB_FinanceiroBancosCaixaFechamento (Cod int IDENTITY(1,1) NOT NULL, IDGuid uniqueidentifier NULL, CodEmpresas int NOT NULL, CodBancos int NOT NULL, " &
+                                 "DataAbertura date NULL, HoraAbertura varchar(5) NULL, DataFechamento date NULL, HoraFechamento varchar(5) NULL, CodUsuariosCriacao int NOT NULL, DataCriacao datetime NULL, Status int NOT NULL)",
+                                 "CREATE TABLE TAB_FinanceiroBancosCaixaFechamentoLancamento (Cod int IDENTITY(1,1) NOT NULL, CodFinanceiroBancosCaixaFechamento int NOT NULL, IDGuid uniqueidentifier NULL, " &
+                                 "TipoSangriaSuprimento bit NOT NULL, Data date NULL, Hora varchar(5) NULL, Valor decimal(18,2) NOT NULL, Observacao varchar(200) NULL, TipoLancamento tinyint NULL)",
+                                 "CREATE TABLE TAB_SincVendas (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodEmpresas int NULL, CodClientes int NULL, DataEmissao datetime NULL, HoraEmissao varchar(5) NULL, " &
+                                 "NumeroNota varchar(20) NULL, Serie varchar(3) NULL, CodNaturezaOperacao int NULL, CodFuncionarios int NULL, ValorTotalProduto decimal(18,2) NULL, ValorTotalNota decimal(18,2) NULL, " &
+                                 "CodTerminal int NULL, CodPreVenda int NULL, AlvoLin varchar(5) NULL, Cancelamento bit NULL, Atualizado bit NULL, Status varchar(200) NULL)",
+                                 "CREATE TABLE TAB_SincVendasItens (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodProdutos int NULL, Quantidade decimal(18,4) NULL, Unitario decimal(18,4) NULL, Total decimal(18,2) NULL)",
+                                 "CREATE TABLE TAB_SincVendasFormasPagamento (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodFormasPagamento int NULL, Valor decimal(18,2) NULL)",
+                                 "CREATE TABLE TAB_FinanceiroTitulos (Cod int IDENTITY(1,1) NOT NULL, CodEmpresas int NULL, CodClientes int NULL, Valor decimal(18,2) NULL, ValorPago decimal(18,2) NULL, DataVencimento datetime NULL)",
+                                 "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 120, 20, dateadd(day, -10, getdate()))",
+                                 "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 50, NULL, dateadd(day, 20, getdate()))",
+                                 "CREATE TABLE TAB_PixConfirmadoWebhook (Cod int IDENTITY(1,1) NOT NULL, IDTransacaoPix varchar(50) NULL, Valor decimal(18,2) NULL, Data datetime NULL)",
+                                 "CREATE TABLE TAB_Notas (Cod int IDENTITY(1,1) NOT NULL, CodEmpresas int NULL, CodClientes int NULL, NomeCli varchar(60) NULL, NumeroNota bigint NULL, Serie varchar(3) NULL, " &
+                                 "Modelo varchar(2) NULL, DataEmissao datetime NULL, Situacao char(1) NULL, NFeProtocoloEnvio varchar(20) NULL, ValorContabil decimal(18,2) NULL, CodTerminal int NULL)",
+                                 "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil) VALUES (1, 2, 71, '1', '65', getdate(), 'N', '', 51)",
+                                 "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil) VALUES (1, 2, 70, '1', '65', getdate(), 'N', '141', 8)",
+                                 "CREATE TABLE TAB_SincVendasItensLote (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, Lote varchar(20) NULL, Quantidade decimal(18,4) NULL)"}
+                Dim Retorno = Banco.Db().ExecutaSQLDBLocal(Comando)
+                Assert.True(Retorno = "", Comando & ": " & Retorno)
+            Next
+            Dim Db As New MOD_DB With {.StrSql = Banco.Servidor.StrSQL("master")}
+            Assert.Equal(String.Empty, New RealizaAtualizacao().CriarDataBasePDV(Db.StrSql, Local))
+            Assert.Equal(String.Empty, New RealizaAtualizacao().AtualizarPDV(Banco.Servidor.StrSQL(Local)))
+        Catch
+            Dispose()
+            Throw
+        End Try
     End Sub
 
     ''' <summary>
