@@ -10,9 +10,17 @@ Public NotInheritable Class TerminalComBanco
     Implements IDisposable
 
     Public ReadOnly Servidor As New SqlServerStub
-    Public ReadOnly BaseDados As String = "PDV" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Public ReadOnly BaseDados As String
 
     Public Sub New()
+        Me.New("PDV" & Guid.NewGuid().ToString("N").Substring(0, 8))
+    End Sub
+
+    ''' <summary>
+    ''' BaseDados names the database (ERP for the ERP's, which the services' stand-in works on).
+    ''' </summary>
+    Friend Sub New(BaseDados As String)
+        Me.BaseDados = BaseDados
         Dim Db As New MOD_DB With {.StrSql = Servidor.StrSQL("master")}
         Assert.Equal(String.Empty, New RealizaAtualizacao().CriarDataBasePDV(Db.StrSql, BaseDados))
         Db.StrSql = Servidor.StrSQL(BaseDados)

@@ -230,64 +230,68 @@ Public Class PDVSincTests
 
     <Fact>
     Public Sub DJPDVSaleFileIsSentToTheERPAndMovedToLIDOS()
-        Dim porta As Integer = PortaLivre()
-        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodNaturezaOperacaoDJPDV = "5",
-            .BancoCaixaVendasDJPDV = "2", .CodUsuario = "4", .UrlWebServiceEvraLixPDVSQL = "http://127.0.0.1:" & porta & "/ws_alvolin.asmx"}, Enumerados.pathArquivo.Configuracao)
-        Directory.CreateDirectory(Pasta & "LIDOS")
-        Dim doc As String() = Enumerable.Repeat("", 32).ToArray()
-        doc(0) = "DOC" : doc(1) = "3" : doc(4) = "123" : doc(5) = "RV" : doc(7) = "20240305" : doc(12) = "9" : doc(17) = "12.50" : doc(18) = "-2.50"
-        doc(23) = "N" : doc(25) = "0" : doc(26) = "7" : doc(29) = "obrigado" : doc(31) = "2D"
-        Dim dit As String() = Enumerable.Repeat("", 14).ToArray()
-        dit(0) = "DIT" : dit(4) = "123" : dit(7) = "10" : dit(8) = "2.000" : dit(9) = "6.25" : dit(10) = "0" : dit(11) = "T" : dit(12) = "17.00" : dit(13) = "N"
-        File.WriteAllLines(Pasta & "cx1.djm", {String.Join("|", doc), String.Join("|", dit), "DPG|3||||123|DH||10.00", "FIM"})
+        Using sql As New SqlServerStub, erp As New ServicosERP(sql.Porta)
+            sql.Configura(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodNaturezaOperacaoDJPDV = "5",
+                .BancoCaixaVendasDJPDV = "2", .CodUsuario = "4", .UrlWebServiceEvraLixPDVSQL = erp.UrlAlvoLin})
+            Dim db As New MOD_DB
+            For Each comando In {"Create Table TAB_SincVendas (Cod int IDENTITY(1,1), IDVenda varchar(40), CodEmpresas int, CodClientes int, CodFuncionarios int, DataEmissao datetime, NumeroNota varchar(10), " &
+                                 "Serie varchar(3), Modelo varchar(5), CodNaturezaOperacao int, CodTerminal int, ValorTotalProduto money, ValorDesconto money, ValorTotalNota money, CodUsuariosCriacao int, AlvoLin varchar(5), Atualizado bit)",
+                                 "Create Table TAB_SincVendasItens (Cod int IDENTITY(1,1), IDVenda varchar(40), CodProdutos int, Quantidade decimal(18,3), Unitario money, Total money, CFOP varchar(5))",
+                                 "Create Table TAB_SincVendasFormasPagamento (Cod int IDENTITY(1,1), IDVenda varchar(40), Valor money)",
+                                 "Create Table TAB_SincVendasItensLote (Cod int IDENTITY(1,1), IDVenda varchar(40), Lote varchar(13))"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
+            Directory.CreateDirectory(Pasta & "LIDOS")
+            Dim doc As String() = Enumerable.Repeat("", 32).ToArray()
+            doc(0) = "DOC" : doc(1) = "3" : doc(4) = "123" : doc(5) = "RV" : doc(7) = "20240305" : doc(12) = "9" : doc(17) = "12.50" : doc(18) = "-2.50"
+            doc(23) = "N" : doc(25) = "0" : doc(26) = "7" : doc(29) = "obrigado" : doc(31) = "2D"
+            Dim dit As String() = Enumerable.Repeat("", 14).ToArray()
+            dit(0) = "DIT" : dit(4) = "123" : dit(7) = "10" : dit(8) = "2.000" : dit(9) = "6.25" : dit(10) = "0" : dit(11) = "T" : dit(12) = "17.00" : dit(13) = "N"
+            File.WriteAllLines(Pasta & "cx1.djm", {String.Join("|", doc), String.Join("|", dit), "DPG|3||||123|DH||10.00", "FIM"})
 
-        Dim pedido = RespondeUmaVez(porta, "text/xml; charset=utf-8", "<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body>" &
-            "<GravaSinvVendaResponse xmlns=""http://tempuri.org/""><GravaSinvVendaResult>1</GravaSinvVendaResult></GravaSinvVendaResponse></soap:Body></soap:Envelope>")
-        Using frm As New frmDJPDV
-            GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+            Using frm As New frmDJPDV
+                GetType(frmDJPDV).GetMethod("VerificaArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+            End Using
+
+            Dim venda As DataRow = db.GeraTabela("Select * From TAB_SincVendas").Rows.Cast(Of DataRow).Single()
+            Assert.Equal({"1", "9", "7", "123", "CF", "2D", "5", "3", "4", "True", "False"},
+                         {"CodEmpresas", "CodClientes", "CodFuncionarios", "NumeroNota", "Serie", "Modelo", "CodNaturezaOperacao", "CodTerminal", "CodUsuariosCriacao", "AlvoLin", "Atualizado"}.Select(Function(n) venda(n).ToString))
+            Assert.Equal(New Date(2024, 3, 5), CDate(venda("DataEmissao")))
+            Assert.Equal({12.5D, 2.5D, 10D}, {"ValorTotalProduto", "ValorDesconto", "ValorTotalNota"}.Select(Function(n) CDec(venda(n))))
+            Dim item As DataRow = db.GeraTabela("Select * From TAB_SincVendasItens Where IDVenda = '" & venda("IDVenda").ToString & "'").Rows.Cast(Of DataRow).Single()
+            Assert.Equal({"10", "2,000", "6,2500", "12,5000", "5.102"}, {"CodProdutos", "Quantidade", "Unitario", "Total", "CFOP"}.Select(Function(n) item(n).ToString))
+            Assert.Empty(Directory.GetFiles(Pasta, "*.djm"))
+            Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
         End Using
-        Assert.True(pedido.Wait(TimeSpan.FromSeconds(30)))
-
-        Dim envelope As XElement = XElement.Parse(pedido.Result(2))
-        Dim venda As XElement = envelope.Descendants(XName.Get("GravaSinvVenda", "http://tempuri.org/")).Single()
-        Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
-        Assert.Equal({"1", "9", "7", "05/03/2024", "123", "CF", "2D", "5", "3", "4"},
-                     {campo("CodEmpresas"), campo("CodClientes"), campo("CodFuncionarios"), campo("DataEmissao"), campo("NumeroNota"), campo("Serie"),
-                      campo("Modelo"), campo("CodNaturezaOperacao"), campo("CodTerminal"), campo("CodUsuariosCriacao")})
-        Assert.Equal({"12,50", "2,50", "10,00"}, {campo("ValorTotalProduto"), campo("DescontoValor"), campo("ValorTotalNota")})
-        Dim item As XElement = venda.Descendants("NotasItens").Single()
-        Assert.Equal({"10", "2.000", "6.250", "12.50", "17.00", "5.102"}, {"CodProdutos", "Quantidade", "Preco", "Total", "PercentualAliquotaICM", "CFOP"}.Select(Function(n) item.Element(n).Value))
-        Assert.Empty(Directory.GetFiles(Pasta, "*.djm"))
-        Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
     End Sub
 
     <Fact>
     Public Sub PreSaleFileIsLookedUpAndSentToTheERPAndMovedToLIDOS()
-        Using erp As New ServicoSoap(
-            Function(operacao, corpo)
-                If operacao = "VerificaConexao" Then Return "true"
-                If operacao <> "GeraTabelaWeb" Then Return "1"
-                Dim tabela As New DataTable("Tabela")
-                tabela.Columns.Add("Cod", GetType(Integer))
-                tabela.Columns.Add("Descricao", GetType(String))
-                If corpo.Contains("TAB_Clientes") Then tabela.Rows.Add(9, "Bar do Zé")
-                If corpo.Contains("TAB_Produtos") Then tabela.Rows.Add(10, "Bitter")
-                Return ServicoSoap.Tabela(tabela)
-            End Function)
-            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2",
-                .CodStatusPreVenda = "3", .CodUsuario = "4", .UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url}, Enumerados.pathArquivo.Configuracao)
+        Using sql As New SqlServerStub, erp As New ServicosERP(sql.Porta)
+            sql.Configura(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2",
+                .CodStatusPreVenda = "3", .CodUsuario = "4", .UrlWebServiceSQL = erp.UrlPDV, .UrlWebServiceEvraLixPDVSQL = erp.UrlAlvoLin})
+            Dim db As New MOD_DB
+            For Each comando In {"Create Table TAB_Clientes (Cod int, Descricao varchar(60), CPF varchar(14), CNPJ varchar(18))",
+                                 "Create Table TAB_Produtos (Cod int, Descricao varchar(60), CodExterno varchar(20))",
+                                 "Create Table TAB_PreVenda (Cod int IDENTITY(1,1), CodEmpresas int, Data datetime, CodClientes int, NumeroControle varchar(20), DescricaoCliente varchar(60), " &
+                                 "CNPJCPFCliente varchar(18), CodUsuariosCriacao int, Status int, ValorTotalProdutos money)",
+                                 "Create Table TAB_PreVendaItens (Cod int IDENTITY(1,1), CodPreVenda int, CodProdutos int, DescricaoProduto varchar(60), Quantidade decimal(18,3), Preco money, Total money, " &
+                                 "ObservacoesNF varchar(100), CodProdutosPrecosTipos int)",
+                                 "Insert Into TAB_Clientes Values (9, 'Bar do Zé', '12345678901', '')",
+                                 "Insert Into TAB_Produtos Values (10, 'Bitter', 'CP9')"}
+                Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
+            Next
             File.WriteAllLines(Pasta & "pv.txt", {"P000123;x;12345678901", "I;CP9;2.5;10.40;sem gelo"})
 
             Using frm As New frmImportacaoPreVenda
                 Assert.Equal("", GetType(frmImportacaoPreVenda).GetMethod("LerArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing))
             End Using
 
-            Dim venda As XElement = erp.Argumentos("GravaPreVenda")
-            Dim campo = Function(nome As String) venda.Element(XName.Get(nome, "http://tempuri.org/")).Value
+            Dim venda As DataRow = db.GeraTabela("Select * From TAB_PreVenda").Rows.Cast(Of DataRow).Single()
             Assert.Equal({"1", "9", "123", "Bar do Zé", "12345678901", "4", "3"},
-                         {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroControle"), campo("DescricaoConsumidorFinal"), campo("CPFCNPJConsumidorFinal"), campo("CodUsuario"), campo("CodStatusPreVenda")})
-            Dim item As XElement = venda.Descendants("Itens").Single()
-            Assert.Equal({"10", "Bitter", "2.5", "10.40", "26.000", "sem gelo", "2"}, {"CodProdutos", "Descricao", "Quantidade", "ValorUnitario", "ValorTotal", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item.Element(n).Value))
+                         {"CodEmpresas", "CodClientes", "NumeroControle", "DescricaoCliente", "CNPJCPFCliente", "CodUsuariosCriacao", "Status"}.Select(Function(n) venda(n).ToString))
+            Dim item As DataRow = db.GeraTabela("Select * From TAB_PreVendaItens Where CodPreVenda = " & venda("Cod")).Rows.Cast(Of DataRow).Single()
+            Assert.Equal({"10", "Bitter", "2,500", "10,4000", "26,0000", "sem gelo", "2"}, {"CodProdutos", "DescricaoProduto", "Quantidade", "Preco", "Total", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item(n).ToString))
         End Using
         Assert.Empty(Directory.GetFiles(Pasta, "*.txt"))
         Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
@@ -295,8 +299,8 @@ Public Class PDVSincTests
 
     <Fact>
     Public Sub TillSalesAreSentToTheERPAndMarkedAsUpdated()
-        Using sql As New SqlServerStub, erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "VerificaConexao", "true", "456"))
-            sql.Configura(New Configuracoes With {.UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url})
+        Using sql As New SqlServerStub, erp As New ServicosERP(sql.Porta)
+            sql.Configura(New Configuracoes With {.UrlWebServiceSQL = erp.UrlPDV, .UrlWebServiceEvraLixPDVSQL = erp.UrlAlvoLin})
             Dim db As New MOD_DB
             For Each comando In {
                 "Create Table TAB_SincVendas (Cod int, IDVenda varchar(40), CodEmpresas int, CodClientes int, DataEmissao datetime, HoraEmissao varchar(8), NumeroNota varchar(10), Serie varchar(3), " &
@@ -313,7 +317,11 @@ Public Class PDVSincTests
                 "Insert Into TAB_SincVendas (Cod, IDVenda, CodEmpresas, CodClientes, DataEmissao, NumeroNota, Serie, CodNaturezaOperacao, ValorTotalNota, CodFuncionarios, ValorFrete, " &
                 "CodTerminal, NFeDataRecebimento, AlvoLin, Cancelamento, EmailAlertaEnviado, CodUsuariosCriacao) Values (1, 'V-1', 1, 9, getdate(), '77', '1', 5, 25, 3, 0, 2, '', 'TRUE', 0, 0, 8)",
                 "Insert Into TAB_SincVendasItens Values ('V-1', 10, 2, 12.5, 25)",
-                "Insert Into TAB_SincVendasFormasPagamento Values ('V-1', 1, 25)"}
+                "Insert Into TAB_SincVendasFormasPagamento Values ('V-1', 1, 25)",
+                "Create Table TAB_Notas (Cod int IDENTITY(1,1), CodEmpresas int, CodClientes int, NumeroNota bigint, Serie varchar(3), DataEmissao datetime, CodNaturezaOperacao int, CodVendedor int, " &
+                "Situacao char(1), ValorTotalProduto money, ValorContabil money, CodUsuariosCriacao int)",
+                "Create Table TAB_NotasItens (Cod int IDENTITY(1,1), CodNotas int, CodProdutos int, Quantidade decimal(18,3), ValorUnitario money, ValorTotal money)",
+                "Create Table TAB_NotasFormasPagamento (Cod int IDENTITY(1,1), CodNotas int, Valor money)"}
                 Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
             Next
 
@@ -322,32 +330,33 @@ Public Class PDVSincTests
                 frm.ImportaNotas(frm.CarregaFilaVendasPDV())
             End Using
 
-            Dim cupom As XElement = erp.Argumentos("GravaCupomNFCe")
-            Dim campo = Function(nome As String) cupom.Element(XName.Get(nome, "http://tempuri.org/")).Value
-            Assert.Equal({"1", "9", "77", "5", "3", "2", "8"}, {campo("CodEmpresas"), campo("CodClientes"), campo("NumeroNota"), campo("CodNaturezaOperacao"), campo("CodFuncionarios"), campo("CodTerminal"), campo("CodUsuario")})
-            Dim item As XElement = cupom.Descendants("it").Single()
-            Assert.Equal({"10", "12.5000", "25.0000"}, {"CodProdutos", "ValorUnitario", "ValorTotal"}.Select(Function(n) item.Element(n).Value))
+            Dim nota As DataRow = db.GeraTabela("Select * From TAB_Notas").Rows.Cast(Of DataRow).Single()
+            Assert.Equal({1, 9, 77, 5, 3, 8}, {"CodEmpresas", "CodClientes", "NumeroNota", "CodNaturezaOperacao", "CodVendedor", "CodUsuariosCriacao"}.Select(Function(n) CInt(nota(n))))
+            Dim item As DataRow = db.GeraTabela("Select * From TAB_NotasItens Where CodNotas = " & nota("Cod")).Rows.Cast(Of DataRow).Single()
+            Assert.Equal({10D, 12.5D, 25D}, {"CodProdutos", "ValorUnitario", "ValorTotal"}.Select(Function(n) CDec(item(n))))
+            Assert.Equal(25D, CDec(db.GeraTabela("Select Valor From TAB_NotasFormasPagamento Where CodNotas = " & nota("Cod")).Rows(0)(0)))
             Dim venda As DataRow = db.GeraTabela("Select Atualizado, NumeroNota From TAB_SincVendas").Rows(0)
             Assert.True(CBool(venda("Atualizado")))
-            Assert.Equal("456", venda("NumeroNota").ToString)
+            Assert.Equal("77", venda("NumeroNota").ToString)
         End Using
     End Sub
 
     <Fact>
     Public Sub QionOrdersAreSentToTheERPAndMarkedWithTheERPCodes()
-        Using sql As New SqlServerStub, erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "VerificaConexao", "true", "70"))
-            sql.Configura(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.Pedidos_Qion, .UrlWebServiceSQL = erp.Url, .UrlWebServiceEvraLixPDVSQL = erp.Url})
+        Using sql As New SqlServerStub, erp As New ServicosERP(sql.Porta)
+            sql.Configura(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.Pedidos_Qion, .UrlWebServiceSQL = erp.UrlPDV, .UrlWebServiceEvraLixPDVSQL = erp.UrlAlvoLin})
             Dim db As New MOD_DB
             For Each comando In {
                 "Create Schema qion",
                 "Create Table qion.Qion_Pedido (idPedido int, numeroPedido int, observacaoPedido varchar(100), observacaoEntrega varchar(100), dataPedido datetime, idTipoPedido int, idLocal int, " &
                 "idUsuario int, idLocalFilialVenda int, IDCondicaoPagamento int, idnGravadoErp bit, dataHoraAtualizacaoErp datetime, numeroPedidoERP int, codigoERP int)",
                 "Create Table qion.Qion_PedidoProduto (idPedido int, idProduto int, idTabelaPreco int, precoVenda money, quantidade decimal(18,3), idnGravadoErp bit, dataHoraAtualizacaoErp datetime, codigoERP int)",
-                "Create Table TAB_PedidosItens (Cod int, CodPedidos int, CodProdutos int)",
+                "Create Table TAB_Pedidos (Cod int IDENTITY(1,1), CodEmpresas int, Numero bigint, Tipo varchar(1), Status int, CodClientes int, CodNaturezaOperacao int, CodFuncionarios int, " &
+                "Observacoes varchar(200), CodCondicoes int, ValorTotalProdutos money)",
+                "Create Table TAB_PedidosItens (Cod int IDENTITY(1,1), CodPedidos int, Item int, CodProdutos int, CodProdutosPrecosTipos int, Quantidade decimal(18,3), ValorUnidade money, ValorTotal money)",
                 "Insert Into qion.Qion_Pedido (idPedido, numeroPedido, observacaoPedido, observacaoEntrega, dataPedido, idTipoPedido, idLocal, idUsuario, idLocalFilialVenda, IDCondicaoPagamento) " &
                 "Values (4, 900, 'urgente', 'portaria', getdate(), 2, 9, 3, 1, 6)",
-                "Insert Into qion.Qion_PedidoProduto (idPedido, idProduto, idTabelaPreco, precoVenda, quantidade) Values (4, 10, 1, 12.5, 2)",
-                "Insert Into TAB_PedidosItens Values (81, 70, 10)"}
+                "Insert Into qion.Qion_PedidoProduto (idPedido, idProduto, idTabelaPreco, precoVenda, quantidade) Values (4, 10, 1, 12.5, 2)"}
                 Assert.DoesNotContain("Erro", db.ExecutaSQL(comando))
             Next
 
@@ -357,26 +366,27 @@ Public Class PDVSincTests
                 GetType(frmPrincipal).GetMethod("ImportaPedidosProjetoQion", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {fila})
             End Using
 
-            Dim pedido As XElement = erp.Argumentos("GravaPedido")
-            Dim campo = Function(nome As String) pedido.Element(XName.Get(nome, "http://tempuri.org/")).Value
-            Assert.Equal({"1", "900", "9", "2", "3", "urgente portaria", "6"}, {campo("CodEmpresas"), campo("Numero"), campo("CodClientes"), campo("CodNaturezaOperacao"), campo("CodFuncionarios"), campo("Observacoes"), campo("CodCondicoes")})
+            Dim pedido As DataRow = db.GeraTabela("Select * From TAB_Pedidos").Rows.Cast(Of DataRow).Single()
+            Assert.Equal({"1", "900", "9", "2", "3", "urgente portaria", "6", "V"}, {"CodEmpresas", "Numero", "CodClientes", "CodNaturezaOperacao", "CodFuncionarios", "Observacoes", "CodCondicoes", "Tipo"}.Select(Function(n) pedido(n).ToString))
+            Dim item As DataRow = db.GeraTabela("Select * From TAB_PedidosItens Where CodPedidos = " & pedido("Cod")).Rows.Cast(Of DataRow).Single()
+            Assert.Equal({10D, 2D, 12.5D, 25D}, {"CodProdutos", "Quantidade", "ValorUnidade", "ValorTotal"}.Select(Function(n) CDec(item(n))))
             Dim gravado As DataRow = db.GeraTabela("Select idnGravadoErp, numeroPedidoERP, codigoERP From qion.Qion_Pedido").Rows(0)
             Assert.True(CBool(gravado("idnGravadoErp")))
-            Assert.Equal({900, 70}, {CInt(gravado("numeroPedidoERP")), CInt(gravado("codigoERP"))})
-            Assert.Equal(81, CInt(db.GeraTabela("Select codigoERP From qion.Qion_PedidoProduto").Rows(0)("codigoERP")))
+            Assert.Equal({900, CInt(pedido("Cod"))}, {CInt(gravado("numeroPedidoERP")), CInt(gravado("codigoERP"))})
+            Assert.Equal(CInt(item("Cod")), CInt(db.GeraTabela("Select codigoERP From qion.Qion_PedidoProduto").Rows(0)("codigoERP")))
         End Using
     End Sub
 
     <Fact>
-    Public Sub UniagroExportWritesBranchesProductsAndStockReadThroughTheERPAPI()
+    Public Sub UniagroExportWritesBranchesProductsAndStockReadThroughTheERPService()
         Using erp As New ServicoSoap(
-            Function(caminho, corpo)
-                If corpo.Contains("TAB_Cidades") Then Return "[{""CNPJ"":""11.222.333/0001-44"",""RazaoSocial"":""Agro Ltda"",""NomeFantasia"":""Agro"",""Email"":""a@b.c"",""Endereco"":""Rua A"",""EnderecoNr"":""5"",""Complemento"":"""",""Bairro"":""Centro"",""CEP"":""89010-000"",""Cidade"":""Blumenau"",""Telefone"":""4733"",""Status"":""A""}]"
-                If corpo.Contains("SaldoPedidosVenda") Then Return "[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""SaldoPedidosVenda"":2.0,""SaldoVendaEntregaFutura"":0.0,""SaldoPreVenda"":1.0}]"
-                If corpo.Contains("ValidadeLote") Then Return "[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""Lote"":""L1"",""ValidadeLote"":""31/12/2027"",""EstoqueAtual"":12.0,""VolumeEmbalagemVenda"":4.0}]"
-                Return "[{""CodProdutos"":10,""Descricao"":""Herbicida 5L"",""CodigoUniAgro"":""U77"",""TipoEmbalagemVenda"":""GL"",""VolumeEmbalagemVenda"":5.0,""Status"":""A""}]"
-            End Function, False)
-            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .UrlSistema = erp.Url.Replace("ws.asmx", ""), .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
+            Function(operacao, corpo)
+                If corpo.Contains("TAB_Cidades") Then Return Tabela("[{""CNPJ"":""11.222.333/0001-44"",""RazaoSocial"":""Agro Ltda"",""NomeFantasia"":""Agro"",""Email"":""a@b.c"",""Endereco"":""Rua A"",""EnderecoNr"":""5"",""Complemento"":"""",""Bairro"":""Centro"",""CEP"":""89010-000"",""Cidade"":""Blumenau"",""Telefone"":""4733"",""Status"":""A""}]")
+                If corpo.Contains("SaldoPedidosVenda") Then Return Tabela("[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""SaldoPedidosVenda"":2.0,""SaldoVendaEntregaFutura"":0.0,""SaldoPreVenda"":1.0}]")
+                If corpo.Contains("ValidadeLote") Then Return Tabela("[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""Lote"":""L1"",""ValidadeLote"":""31/12/2027"",""EstoqueAtual"":12.0,""VolumeEmbalagemVenda"":4.0}]")
+                Return Tabela("[{""CodProdutos"":10,""Descricao"":""Herbicida 5L"",""CodigoUniAgro"":""U77"",""TipoEmbalagemVenda"":""GL"",""VolumeEmbalagemVenda"":5.0,""Status"":""A""}]")
+            End Function)
+            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .UrlWebServiceEvraLixPDVSQL = erp.Url}, Enumerados.pathArquivo.Configuracao)
 
             Using frm As New frmUniagro
                 GetType(frmUniagro).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
@@ -442,10 +452,10 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
-    Public Sub AcceraExportReadsTheERPThroughItsAPIAndWritesItsSixFiles()
-        Using erp As New ServicoSoap(Function(caminho, corpo) If(corpo.Contains("Select CNPJ From TAB_Empresas Where Cod"), "[{""CNPJ"":""11222333000144""}]", "[]"), False)
+    Public Sub AcceraExportReadsTheERPThroughItsServiceAndWritesItsSixFiles()
+        Using erp As New ServicoSoap(Function(operacao, corpo) Tabela(If(corpo.Contains("Select CNPJ From TAB_Empresas Where Cod"), "[{""CNPJ"":""11222333000144""}]", "[]")))
             Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodEmpresasMatriz = "1", .CodFornecedores = "50",
-                .UrlSistema = erp.Url.Replace("ws.asmx", ""), .TokenApi = "tk1", .SeqArquivo = "1"}, Enumerados.pathArquivo.Configuracao)
+                .UrlWebServiceEvraLixPDVSQL = erp.Url, .SeqArquivo = "1"}, Enumerados.pathArquivo.Configuracao)
 
             Using frm As New frmRalsarexAccera
                 GetType(frmRalsarexAccera).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
@@ -453,7 +463,7 @@ Public Class PDVSincTests
                 Assert.Equal("", GetType(frmRalsarexAccera).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
             End Using
 
-            Assert.All(erp.Pedidos, Sub(p) Assert.Contains("""SQL"":", p))
+            Assert.All(erp.Pedidos, Sub(p) Assert.Contains("<SQL>", p))
             For Each arquivo In {"ACC_CADSITE_", "ACC_PDVS_", "ACC_CADPROD_", "ACC_SELLOUT_", "ACC_POSESTQ_", "ACC_NFS_"}
                 Assert.True(File.Exists(Pasta & arquivo & Format(Today, "yyyyMMdd") & ".TXT"), arquivo)
             Next
@@ -563,9 +573,32 @@ Public Class PDVSincTests
         Assert.Equal({"/api/aurynimportacao", "Bearer tk2", """"""}, pedidoAuryn.Result)
     End Sub
 
+    ''' <summary>
+    ''' Accera and Uniagro open with their jobs off: the ERP (the services' stand-in) answers that the
+    ''' module is not contracted.
+    ''' </summary>
+    <Theory>
+    <InlineData(Enumerados.TipoSincronizador.Accera, GetType(frmRalsarexAccera))>
+    <InlineData(Enumerados.TipoSincronizador.Uniagro, GetType(frmUniagro))>
+    Public Sub ModuleNotContractedKeepsTheScreenOff(tipo As Enumerados.TipoSincronizador, tela As Type)
+        Using sql As New SqlServerStub, erp As New ServicosERP(sql.Porta), start As New frmStart
+            sql.Configura(New Configuracoes With {.TipoSincronizador = tipo, .UrlWebServiceEvraLixPDVSQL = erp.UrlAlvoLin, .UrlSistema = erp.Url, .TokenApi = "tk1"})
+            GetType(frmStart).GetMethod("AbreTela", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(start, Nothing)
+            Dim aberta As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) Not TypeOf f Is frmStart)
+            Try
+                Assert.IsType(tela, aberta)
+                Assert.Equal("Módulo não contratado! Entre em contato com o suporte.", aberta.Controls.Find("msn", True).Single().Text)
+                Assert.False(aberta.Controls.Find("btnGerar", True).Single().Visible)
+            Finally
+                aberta.Hide()
+                aberta.Dispose()
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ModuleCheckRefusesWhenTheERPCannotAnswer()
-        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & PortaLivre(), .TokenApi = "tk1"}, Enumerados.pathArquivo.Configuracao)
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.UrlWebServiceEvraLixPDVSQL = "http://127.0.0.1:" & PortaLivre() & "/WS_AlvoLin.asmx"}, Enumerados.pathArquivo.Configuracao)
 
         Assert.Throws(Of Jalritor.Util.Forms.Menssagens.RegraDeNegocioException)(Function() UtilPDVSinc.ModuloAtivoERP(UtilPDVSinc.ModulosERP.Uniagro))
     End Sub
@@ -594,6 +627,15 @@ Public Class PDVSincTests
                     servico.Close()
                 End Try
             End Function)
+    End Function
+
+    ''' <summary>
+    ''' The rows of a JSON array as GeraTabelaWeb returns them.
+    ''' </summary>
+    Private Shared Function Tabela(json As String) As String
+        Dim dados As DataTable = Newtonsoft.Json.JsonConvert.DeserializeObject(Of DataTable)(json)
+        dados.TableName = "Tabela"
+        Return ServicoSoap.Tabela(dados)
     End Function
 
     Private Shared Function PortaLivre() As Integer
