@@ -20,6 +20,12 @@ Partial Public Class frmVenda
         btnCancelaItem.BackColor = modiPDV.Cor3
         lblUsuario.Text = modiPDV.Configuracao.UltimoUsuarioLogin
         lblMensagemPDV.Text = modiPDV.Configuracao.MensagemPDV
+        ' Mono lays a ToolStrip out left to right whatever its RightToLeft: the toolbar's items, aligned right, take the places RightToLeft gives them.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            For Each item As ToolStripItem In ToolStrip1.Items
+                item.Alignment = ToolStripItemAlignment.Right
+            Next
+        End If
         modiPDV.CarregaComboTabelasPrecos(cmbCodProdutosPrecosTipos)
         dgwProdutos.Visible = False
         LimpaProduto()

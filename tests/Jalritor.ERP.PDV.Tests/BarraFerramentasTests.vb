@@ -377,7 +377,8 @@ Public Class BarraFerramentasTests
     End Sub
 
     ''' <summary>
-    ''' Promotions: the toolbar button lists the active rules with their product group and product.
+    ''' Promotions: the toolbar's buttons show (an image, or their text) inside the screen and clear of
+    ''' the logo; the promotions button lists the active rules with their product group and product.
     ''' </summary>
     <Fact>
     Public Sub Promocoes_ListaAsRegrasAtivas()
@@ -389,6 +390,10 @@ Public Class BarraFerramentasTests
                                                                                   End Sub)
                 Assert.Empty(Respostas.Erros)
                 Assert.Equal("Vestuario Camiseta", Linha)
+                Dim Barra = Campo(Of ToolStrip)(Venda, "ToolStrip1"), Logo = Campo(Of PictureBox)(Venda, "picLogoEvvavex")
+                Assert.All(Barra.Items.Cast(Of ToolStripItem), Sub(i) Assert.True(Venda.RectangleToScreen(Venda.ClientRectangle).Contains(Barra.RectangleToScreen(i.Bounds)) AndAlso
+                                                                                 Not Logo.RectangleToScreen(Logo.ClientRectangle).IntersectsWith(Barra.RectangleToScreen(i.Bounds)) AndAlso
+                                                                                 (i.DisplayStyle = ToolStripItemDisplayStyle.Text OrElse CType(i.Image, Bitmap).GetPixel(8, 8).A > 0), i.Name))
             End Using
         End Using
     End Sub
