@@ -52,20 +52,21 @@ Public Class ImpressaoTests
     End Sub
 
     ''' <summary>
-    ''' A sale on term to Maria Souza recorded on the closing screen (a pre-sale terminal; issued as
-    ''' the closing screen issues a finished sale), then its receipt printed as the closing screen
-    ''' prints a sale without a note, on the INNERPRINTER model: the receipt with its items and
-    ''' total, the instalment slip and the carnê.
+    ''' A sale on term to Maria Souza finished (F8, F2) on the closing screen of a normal terminal,
+    ''' without a note (its nature's EmiteNota 0), on the INNERPRINTER model: the receipt with its
+    ''' items and total, the instalment slip and the carnê.
     ''' </summary>
     <Fact>
     Public Sub VendaAPrazo_ImprimeComprovanteEParcelas()
         Banco.Entra(Sub(c)
-                        c.PreVenda = 1
+                        c.Serie2 = "1"
                         c.ImpressoraNFCe = "PDF"
                         c.ModeloImpressora = Jalritor.NF_e.ModeloImpressora_NFCE.INNERPRINTER
                         c.ImprimirComprovanteVenda = True
                         c.NumeroViasCompVenda = 1
                     End Sub)
+        Assert.Equal("", Banco.Db().ExecutaSQLDBLocal("Update TAB_NaturezaOperacao Set EmiteNota = 0 Where Cod = 1"))
+        Dim Texto As String = Nothing
         Using Respostas As New Dialogos
             Using Venda As New frmVenda
                 Venda.Show()
@@ -83,22 +84,15 @@ Public Class ImpressaoTests
                                                             Chama(f, "frmVendaFechamento_KeyDown", New KeyEventArgs(Keys.F8))
                                                             Chama(f, "frmVendaFechamento_KeyDown", New KeyEventArgs(Keys.F2))
                                                         End Sub)
-                Campo(Of Button)(Venda, "btnFinalizaVenda").PerformClick()
+                Texto = Impresso(Sub() Campo(Of Button)(Venda, "btnFinalizaVenda").PerformClick())
             End Using
             Assert.Empty(Respostas.Erros)
         End Using
-        Dim Cod = CInt(Banco.Db().ConsultaSQLDataSet("SELECT TOP 1 Cod FROM TAB_PreVenda ORDER BY Cod DESC").Tables(0).Rows(0)(0))
-        Banco.Db().ExecutaSQLDBLocal("UPDATE TAB_PreVenda SET Serie = '1', NumeroCupom = '42' WHERE Cod = " & Cod)
-        Assert.Equal("", New MOD_PDV().SetaStatusEmitido(Cod))
-        Cod = CInt(New MOD_PDV().RetornaNFCeConsulta(42).Tables(0).Rows(0)("Cod"))
-        Dim Retorno As String = Nothing
-        Dim Texto = Impresso(Sub() Retorno = New Impressao.ComprovanteVenda().Imprimir(Cod))
-        Assert.Equal("", Retorno)
         Assert.Contains("000010 ARROZ 5KG | | 2,0000 | UN | 25,50 | 51,0000", Texto)
         ' Subtotal, quantity and total of the sale.
         Assert.Contains("| 51,00 | 2,00 | 51,00 |", Texto)
         ' The instalment on the carnê.
-        Assert.Contains("000042 | Maria Souza | 529.982.247-25 | " & Today.AddDays(30).ToString("dd/MM/yyyy") & " | 51,0000", Texto)
+        Assert.Contains("000001 | Maria Souza | 529.982.247-25 | " & Today.AddDays(30).ToString("dd/MM/yyyy") & " | 51,0000", Texto)
     End Sub
 
     ''' <summary>
