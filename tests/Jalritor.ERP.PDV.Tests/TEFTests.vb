@@ -93,24 +93,26 @@ Public Class TEFTests
     ''' <summary>
     ''' Accipiens (type 0): the card key hands what is missing to the terminal (its stand-in, built
     ''' beside the tests), which answers in the exchange folder C:\ATEF; the card parcel is recorded
-    ''' from its answer with the brand, acquirer and NSU it sent.
+    ''' from its answer with the brand, acquirer and NSU it sent; F2 finishes the sale with that
+    ''' parcel and confirms the transaction, whose receipt the terminal's printer prints.
     ''' </summary>
     <Fact>
     Public Sub Accipiens_CartaoPassaPeloTerminal()
         Directory.CreateDirectory("C:/ATEF")
         Assert.Equal("", Banco.Db().ExecutaSQLDBLocal("Insert Into TAB_BandeirasCartao (Cod, Descricao, IdentificacaoTef, UtilizaTEF) Values (4, 'Visa', '|VISA|', 1)"))
+        Dim Texto As String = Nothing
         Using Respostas As New Dialogos
-            VendeNoCartao(Respostas, Sub(c)
-                                         c.UtilizaTef = True
-                                         c.TipoTEF = 0
-                                     End Sub, Keys.F7)
+            Texto = ImpressaoTests.Impresso(Sub() VendeNoCartao(Respostas, Sub(c)
+                                                                               c.UtilizaTef = True
+                                                                               c.TipoTEF = 0
+                                                                               c.ImpressoraNFCe = "PDF"
+                                                                           End Sub, Keys.F7, Keys.F2))
             Assert.Empty(Respostas.Erros)
         End Using
-        Dim Parcelas As New List(Of Entidades.ParcelasVenda)
-        Entidades.Serializacao(Of Entidades.ParcelasVenda).Deserialize(Parcelas, Entidades.Enumerados.pathArquivo.ParcelasVenda)
-        Dim Parcela = Parcelas.Single()
-        Assert.Equal((3, 51D, 4, "Visanet(Cielo)", True), (Parcela.CodFormasPagamento, Parcela.Valor, Parcela.CodBandeirasCartao, Parcela.RedeAdquirente, Parcela.UtilizaTef))
-        Assert.Matches("^[0-9]{9}$", Parcela.NSUCartao)
+        Dim Parcela = Banco.Db().ConsultaSQLDataSet("SELECT TOP 1 * FROM TAB_PreVendaTitulos ORDER BY Cod DESC").Tables(0).Rows(0)
+        Assert.Equal((3, 51D, 4, "Visanet(Cielo)"), (CInt(Parcela("CodFormasPagamento")), CDec(Parcela("Valor")), CInt(Parcela("CodBandeirasCartao")), CStr(Parcela("RedeAdquirenteTef"))))
+        Assert.Matches("^[0-9]{9}$", CStr(Parcela("NSUCartao")))
+        Assert.Contains("VENDA CONFIRMADA", Texto)
     End Sub
 
 End Class
