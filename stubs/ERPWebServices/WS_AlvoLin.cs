@@ -125,12 +125,11 @@ namespace ERPWebServices
             var preco = "(SELECT TOP 1 pr.Preco FROM TAB_ProdutosPrecos pr WHERE pr.CodProdutos = prod.Cod AND pr.CodProdutosPrecosTipos = @Tabela{0})";
             var sql = "SELECT prod.Cod, prod.Descricao, prod.UnidadeVenda AS UN, " + estoque + " AS EstoqueAtual, " + estoque + " AS EstoqueDisponivel, " +
                       string.Format(preco, 1) + " AS Preco, " + string.Format(preco, 2) + " AS Preco2, " + string.Format(preco, 3) + " AS Preco3, " +
-                      "prod.Marca, isnull(prod.CodProdutosMarcas, 0) AS CodProdutosMarcas, prod.Referencia, prod.PermiteVendaFracionada, isnull(prod.ControlarLote, 0) AS ControlarLote, " +
-                      "isnull(prod.ControlarGrade, 0) AS ControlarGrade, 0 AS ControlaLMC, isnull(prod.CodProdutosGrupos, 0) AS CodProdutosGrupos, isnull(prod.UsarPesoBalanca, 0) AS UsarPesoBalanca, " +
-                      "0 AS KitProdutos, isnull(prod.ObservacoesNF, '') AS ObservacoesNF, isnull(prod.DescricaoReduzida, '') AS DescricaoReduzida, " +
+                      "isnull((SELECT mar.Descricao FROM TAB_ProdutosMarcas mar WHERE mar.Cod = prod.CodProdutosMarcas), '') AS Marca, isnull(prod.CodProdutosMarcas, 0) AS CodProdutosMarcas, prod.Referencia, prod.PermiteVendaFracionada, isnull(prod.ControlarLote, 0) AS ControlarLote, " +
+                      "isnull(prod.ControlarGrade, 0) AS ControlarGrade, 0 AS ControlaLMC, isnull(prod.CodProdutosGrupos, 0) AS CodProdutosGrupos, 0 AS UsarPesoBalanca, " +
+                      "0 AS KitProdutos, '' AS ObservacoesNF, isnull(prod.DescricaoReduzida, '') AS DescricaoReduzida, " +
                       "'' AS LoteSelecionar, 0.0 AS QuantidadeSelecionar, 0.0 AS PrecoSelecionar FROM TAB_Produtos prod WHERE prod.Ativo <> 0";
-            if (LerProdutoCodigoGeradoBalanca) { sql += " AND prod.CodigoProdutoBalanca = @CodProdutos"; parametros.Add(P("CodProdutos", CodProdutos)); }
-            else if (CodProdutos != 0) { sql += " AND prod.Cod = @CodProdutos"; parametros.Add(P("CodProdutos", CodProdutos)); }
+            if (CodProdutos != 0) { sql += " AND prod.Cod = @CodProdutos"; parametros.Add(P("CodProdutos", CodProdutos)); }
             var palavras = (Descricao ?? "").Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
             if (palavras.Length > 0)
             {
@@ -206,7 +205,7 @@ namespace ERPWebServices
         public DataSet RetornaClientes(int CodClientes, string Descricao, string Qualquer)
         {
             var sql = "SELECT cli.Cod, cli.Descricao, isnull(cli.Endereco, '') AS Endereco, isnull(cid.Descricao, '') AS Cidade, isnull(cid.Estado, '') AS UF, " +
-                      "isnull(cli.CPF, '') AS CPF, isnull(cli.CNPJ, '') AS CNPJ, isnull(cli.Telefone, '') AS Telefone " +
+                      "isnull(cli.CPF, '') AS CPF, isnull(cli.CNPJ, '') AS CNPJ, '' AS Telefone " +
                       "FROM TAB_Clientes cli LEFT JOIN TAB_Cidades cid ON cid.Cod = cli.CodCidades WHERE isnull(cli.Ativo, 1) = 1" +
                       (CodClientes > 0 ? " AND cli.Cod = @Cod" : " AND (cli.Descricao LIKE @Qualquer OR cli.CPF LIKE @Qualquer OR cli.CNPJ LIKE @Qualquer)");
             return Conjunto(Banco.Tabela(sql + " ORDER BY cli.Descricao", new[] { P("Cod", CodClientes), P("Qualquer", "%" + Descricao + Qualquer + "%") }));
@@ -271,7 +270,7 @@ namespace ERPWebServices
         public DataSet RetornaRegrasPromocoes(int CodEmpresas, string CodProdutos)
         {
             var produtos = (CodProdutos ?? "").Split(new[] { ',', ';' }, StringSplitOptions.RemoveEmptyEntries).Select(c => int.TryParse(c.Trim(), out var n) ? n : 0).ToList();
-            return Conjunto(Banco.Tabela("SELECT * FROM TAB_RegrasPromocoes WHERE isnull(Ativo, 0) = 1 AND isnull(CodEmpresas, 0) IN (0, @CodEmpresas)" +
+            return Conjunto(Banco.Tabela("SELECT * FROM TAB_RegrasPromocoes WHERE isnull(Ativo, 0) = 1 AND (NOT EXISTS (SELECT 1 FROM TAB_RegrasPromocoesEmpresas e WHERE e.CodRegrasPromocoes = TAB_RegrasPromocoes.Cod) OR EXISTS (SELECT 1 FROM TAB_RegrasPromocoesEmpresas e WHERE e.CodRegrasPromocoes = TAB_RegrasPromocoes.Cod AND e.CodEmpresas = @CodEmpresas))" +
                                          (produtos.Count > 0 ? " AND CodProdutos IN (" + string.Join(", ", produtos) + ")" : ""), new[] { P("CodEmpresas", CodEmpresas) }));
         }
 
@@ -279,7 +278,7 @@ namespace ERPWebServices
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataSet RetornaPromocoesAtivas(int CodEmpresas, string Produto) =>
             Conjunto(Banco.Tabela("SELECT reg.*, isnull(pro.Descricao, '') AS Produto FROM TAB_RegrasPromocoes reg LEFT JOIN TAB_Produtos pro ON pro.Cod = reg.CodProdutos " +
-                                  "WHERE isnull(reg.Ativo, 0) = 1 AND isnull(reg.CodEmpresas, 0) IN (0, @CodEmpresas) AND (@Produto = '' OR pro.Descricao LIKE @Filtro)",
+                                  "WHERE isnull(reg.Ativo, 0) = 1 AND (NOT EXISTS (SELECT 1 FROM TAB_RegrasPromocoesEmpresas e WHERE e.CodRegrasPromocoes = reg.Cod) OR EXISTS (SELECT 1 FROM TAB_RegrasPromocoesEmpresas e WHERE e.CodRegrasPromocoes = reg.Cod AND e.CodEmpresas = @CodEmpresas)) AND (@Produto = '' OR pro.Descricao LIKE @Filtro)",
                                   new[] { P("CodEmpresas", CodEmpresas), P("Produto", Produto ?? ""), P("Filtro", "%" + Produto + "%") }));
 
         #endregion
@@ -559,9 +558,9 @@ namespace ERPWebServices
         {
             try
             {
-                var aberta = Banco.Valor("SELECT max(Cod) FROM TAB_PreVenda WHERE CodUsuariosCriacao = @Usuario AND isnull(Emitido, 0) = 0 AND isnull(Status, 0) = 0", new[] { P("Usuario", CodUsuario) });
+                var aberta = Banco.Valor("SELECT max(Cod) FROM TAB_PreVenda WHERE CodUsuariosUltimaAlteracao = @Usuario AND isnull(Emitido, 0) = 0 AND isnull(Status, 0) = 0", new[] { P("Usuario", CodUsuario) });
                 var cod = aberta == null || aberta is DBNull
-                    ? Banco.Insere("TAB_PreVenda", new Dictionary<string, object> { ["Data"] = DateTime.Now, ["CodUsuariosCriacao"] = CodUsuario, ["Status"] = 0, ["Emitido"] = 0, ["Integrado"] = 0 })
+                    ? Banco.Insere("TAB_PreVenda", new Dictionary<string, object> { ["Data"] = DateTime.Now, ["CodUsuariosUltimaAlteracao"] = CodUsuario, ["Status"] = 0, ["Emitido"] = 0 })
                     : Convert.ToInt32(aberta);
                 foreach (var linha in Banco.Linhas(ds))
                 {
@@ -570,7 +569,7 @@ namespace ERPWebServices
                     Apelido(item, "Preco", "PrecoUnitario");
                     Banco.Insere("TAB_PreVendaItens", item);
                 }
-                Banco.Executa("UPDATE TAB_PreVenda SET ValorTotalProdutos = (SELECT sum(Total) FROM TAB_PreVendaItens WHERE CodPreVenda = @Cod) WHERE Cod = @Cod", new[] { P("Cod", cod) });
+                Banco.Executa("UPDATE TAB_PreVenda SET TotalVenda = (SELECT sum(Total) FROM TAB_PreVendaItens WHERE CodPreVenda = @Cod) WHERE Cod = @Cod", new[] { P("Cod", cod) });
                 return "";
             }
             catch (Exception ex) { return Erro(ex); }
@@ -733,18 +732,16 @@ namespace ERPWebServices
                 {
                     ["CodEmpresas"] = CodEmpresas, ["Data"] = DataEmissao, ["CodClientes"] = CodClientes, ["CodTerminal"] = CodTerminal, ["CodFuncionarios"] = CodVendedores,
                     ["NumeroControle"] = NumeroControle, ["Observacoes"] = Observacoes, ["CodNaturezaOperacao"] = codNaturezaOperacao, ["Origem"] = Origem,
-                    ["DescricaoCliente"] = DescricaoConsumidorFinal, ["DescricaoConsumidorFinal"] = DescricaoConsumidorFinal, ["CNPJCPFCliente"] = CPFCNPJConsumidorFinal,
-                    ["ValorFrete"] = ValorFrete, ["CodCondicoes"] = CodCondicoes != 0 ? CodCondicoes : codCondicoesPagamento, ["DescontoValor"] = ValorDesconto, ["DescontoPercentual"] = PercentualDesconto,
-                    ["AcrescimoValor"] = ValorAcrescimo, ["AcrescimoPercentual"] = PercentualAcrescimo, ["ValorDescontoPromocoes"] = ValorDescontoPromocoes,
-                    ["CodFuncionariosAuxiliar"] = CodVendedorAuxiliar, ["CodUsuariosCriacao"] = CodUsuario != 0 ? CodUsuario : AuthenticationValue?.CodUsuario ?? 0,
-                    ["ValorTotalProdutos"] = itens.Sum(i => ValorDe(i, "ValorTotal", "Total")), ["Status"] = int.TryParse(CodStatusPreVenda, out var status) ? status : 0, ["Emitido"] = 0, ["Integrado"] = 0, ["IDVenda"] = Guid.NewGuid().ToString()
+                    ["DescricaoConsumidorFinal"] = DescricaoConsumidorFinal,
+                    ["ValorFrete"] = ValorFrete, ["CodCondicoes"] = CodCondicoes != 0 ? CodCondicoes : codCondicoesPagamento, ["ValorDesconto"] = ValorDesconto,
+                    ["CodUsuariosUltimaAlteracao"] = CodUsuario != 0 ? CodUsuario : AuthenticationValue?.CodUsuario ?? 0,
+                    ["TotalVenda"] = itens.Sum(i => ValorDe(i, "ValorTotal", "Total")), ["Status"] = int.TryParse(CodStatusPreVenda, out var status) ? status : 0, ["Emitido"] = 0
                 };
                 if (CodPreVenda > 0)
                 {
-                    cabecalho.Remove("IDVenda");
                     Banco.Atualiza("TAB_PreVenda", CodPreVenda, cabecalho);
                     Banco.Executa("DELETE FROM TAB_PreVendaItensLote WHERE CodPreVendaItens IN (SELECT Cod FROM TAB_PreVendaItens WHERE CodPreVenda = @Cod); " +
-                                  "DELETE FROM TAB_PreVendaItens WHERE CodPreVenda = @Cod; DELETE FROM TAB_PreVendaTitulos WHERE CodPreVenda = @Cod", new[] { P("Cod", CodPreVenda) });
+                                  "DELETE FROM TAB_PreVendaItens WHERE CodPreVenda = @Cod; DELETE FROM TAB_PreVendaFormasPagamento WHERE CodPreVenda = @Cod", new[] { P("Cod", CodPreVenda) });
                 }
                 else CodPreVenda = Banco.Insere("TAB_PreVenda", cabecalho);
 
@@ -765,7 +762,8 @@ namespace ERPWebServices
                 {
                     var valores = Banco.Valores(parcela);
                     valores["CodPreVenda"] = CodPreVenda;
-                    Banco.Insere("TAB_PreVendaTitulos", valores);
+                    Apelido(valores, "Tipo", "CodFormasPagamento");
+                    Banco.Insere("TAB_PreVendaFormasPagamento", valores);
                 }
                 return CodPreVenda.ToString();
             }
@@ -798,25 +796,25 @@ namespace ERPWebServices
         /// <summary>Pre-sales of the company not yet finished nor cancelled, with the columns of the pending list.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataSet RetornaPreVendasPendentes(int CodOrdensServicosStatus, int CodEmpresas, bool UsarNumeroAtendimento) =>
-            Conjunto(Banco.Tabela("SELECT pre.Cod, pre.NumeroControle, pre.NumeroControle AS NumeroControleOrdenacao, pre.CodClientes, isnull(cli.Descricao, pre.DescricaoCliente) AS Cliente, " +
-                                  "isnull(pre.CNPJCPFCliente, '') AS CPFCNPJ, pre.CodNaturezaOperacao, pre.CodFuncionarios, pre.CodFuncionariosAuxiliar, isnull(aux.Descricao, '') AS VendedorAux, " +
+            Conjunto(Banco.Tabela("SELECT pre.Cod, pre.NumeroControle, pre.NumeroControle AS NumeroControleOrdenacao, pre.CodClientes, isnull(cli.Descricao, pre.DescricaoConsumidorFinal) AS Cliente, " +
+                                  "isnull(cli.CNPJ, isnull(cli.CPF, '')) AS CPFCNPJ, pre.CodNaturezaOperacao, pre.CodFuncionarios, 0 AS CodFuncionariosAuxiliar, '' AS VendedorAux, " +
                                   "isnull(pre.Observacoes, '') AS Observacao, 'PV' AS Origem, 0 AS FaturarPeloValorLiquido, 0 AS CodCondicoesPagamento, " +
-                                  "isnull(pre.ValorTotalProdutos, 0) AS TotalVenda, isnull(pre.ValorTotalProdutos, 0) - isnull(pre.DescontoValor, 0) + isnull(pre.AcrescimoValor, 0) + isnull(pre.ValorFrete, 0) AS ValorLiquido, " +
-                                  "isnull(pre.DescontoValor, 0) AS DescontoValor, isnull(pre.DescontoPercentual, 0) AS DescontoPercentual, isnull(pre.AcrescimoValor, 0) AS AcrescimoValor, " +
-                                  "isnull(pre.ValorFrete, 0) AS ValorFrete, isnull(pre.ValorDescontoPromocoes, 0) AS ValorDescontoPromocoes " +
-                                  "FROM TAB_PreVenda pre LEFT JOIN TAB_Clientes cli ON cli.Cod = pre.CodClientes LEFT JOIN TAB_Funcionarios aux ON aux.Cod = pre.CodFuncionariosAuxiliar " +
+                                  "isnull(pre.TotalVenda, 0) AS TotalVenda, isnull(pre.TotalVenda, 0) - isnull(pre.ValorDesconto, 0) + isnull(pre.ValorFrete, 0) AS ValorLiquido, " +
+                                  "isnull(pre.ValorDesconto, 0) AS DescontoValor, 0 AS DescontoPercentual, 0 AS AcrescimoValor, " +
+                                  "isnull(pre.ValorFrete, 0) AS ValorFrete, 0 AS ValorDescontoPromocoes " +
+                                  "FROM TAB_PreVenda pre LEFT JOIN TAB_Clientes cli ON cli.Cod = pre.CodClientes " +
                                   "WHERE isnull(pre.Emitido, 0) = 0 AND isnull(pre.Status, 0) = 0 AND pre.CodEmpresas = @CodEmpresas ORDER BY pre.Cod", new[] { P("CodEmpresas", CodEmpresas) }));
 
         /// <summary>Items of a pre-sale under the names the terminal's sale items have.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataSet RetornaPreVendaItens(int CodPreVenda, string Origem, int CodEmpresas) =>
-            Conjunto(Banco.Tabela("SELECT it.*, it.Preco AS ValorUnitario, it.Total AS ValorTotal, it.DescontoValor AS ValorDesconto, isnull(it.DescricaoProduto, pro.Descricao) AS Descricao, " +
+            Conjunto(Banco.Tabela("SELECT it.*, it.Preco AS ValorUnitario, it.Total AS ValorTotal, it.DescontoValor AS ValorDesconto, isnull(pro.Descricao, '') AS Descricao, " +
                                   "isnull(pro.UnidadeVenda, '') AS Unidade FROM TAB_PreVendaItens it LEFT JOIN TAB_Produtos pro ON pro.Cod = it.CodProdutos WHERE it.CodPreVenda = @Cod ORDER BY it.Cod",
                                   new[] { P("Cod", CodPreVenda) }));
 
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataSet RetornaPreVendaTitulos(int CodPreVenda, string Origem) =>
-            Conjunto(Banco.Tabela("SELECT * FROM TAB_PreVendaTitulos WHERE CodPreVenda = @Cod ORDER BY Data, Cod", new[] { P("Cod", CodPreVenda) }));
+            Conjunto(Banco.Tabela("SELECT *, Tipo AS CodFormasPagamento FROM TAB_PreVendaFormasPagamento WHERE CodPreVenda = @Cod ORDER BY Data, Cod", new[] { P("Cod", CodPreVenda) }));
 
         /// <summary>The pre-sale print layout of the ERP's settings.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]

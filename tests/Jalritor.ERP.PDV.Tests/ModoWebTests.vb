@@ -34,7 +34,10 @@ Public NotInheritable Class ERPComServicos
                                  "Modelo varchar(2) NULL, DataEmissao datetime NULL, Situacao char(1) NULL, NFeProtocoloEnvio varchar(20) NULL, ValorContabil decimal(18,2) NULL, CodTerminal int NULL)",
                                  "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil) VALUES (1, 2, 71, '1', '65', getdate(), 'N', '', 51)",
                                  "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil) VALUES (1, 2, 70, '1', '65', getdate(), 'N', '141', 8)",
-                                 "CREATE TABLE TAB_SincVendasItensLote (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, Lote varchar(20) NULL, Quantidade decimal(18,4) NULL)"}
+                                 "CREATE TABLE TAB_SincVendasItensLote (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, Lote varchar(20) NULL, Quantidade decimal(18,4) NULL)",
+                                 "ALTER TABLE TAB_PreVenda ADD CodUsuariosUltimaAlteracao int NULL",
+                                 "CREATE TABLE TAB_RegrasPromocoesEmpresas (Cod int IDENTITY(1,1) NOT NULL, CodEmpresas int NOT NULL, CodRegrasPromocoes int NOT NULL)",
+                                 "CREATE TABLE TAB_PreVendaFormasPagamento (Cod int IDENTITY(1,1) NOT NULL, CodPreVenda int NULL, Tipo int NULL, Valor money NULL, Data datetime NULL, CodBancos int NULL)"}
                 Dim Retorno = Banco.Db().ExecutaSQLDBLocal(Comando)
                 Assert.True(Retorno = "", Comando & ": " & Retorno)
             Next
@@ -126,11 +129,11 @@ Public Class ModoWebTests
         End Using
         Dim Db = Erp.Banco.Db()
         Dim PreVenda = Db.ConsultaSQLDataSet("SELECT TOP 1 * FROM TAB_PreVenda ORDER BY Cod DESC").Tables(0).Rows(0)
-        Assert.Equal((1, 1), (CInt(PreVenda("CodClientes")), CInt(PreVenda("CodUsuariosCriacao"))))
+        Assert.Equal((1, 1), (CInt(PreVenda("CodClientes")), CInt(PreVenda("CodUsuariosUltimaAlteracao"))))
         Dim Item = Db.ConsultaSQLDataSet("SELECT * FROM TAB_PreVendaItens WHERE CodPreVenda = " & PreVenda("Cod")).Tables(0).Rows.Cast(Of DataRow).Single()
         Assert.Equal((10, 2D, 51D), (CInt(Item("CodProdutos")), CDec(Item("Quantidade")), CDec(Item("Total"))))
-        Dim Titulo = Db.ConsultaSQLDataSet("SELECT * FROM TAB_PreVendaTitulos WHERE CodPreVenda = " & PreVenda("Cod")).Tables(0).Rows.Cast(Of DataRow).Single()
-        Assert.Equal((1, 51D), (CInt(Titulo("CodFormasPagamento")), CDec(Titulo("Valor"))))
+        Dim Titulo = Db.ConsultaSQLDataSet("SELECT * FROM TAB_PreVendaFormasPagamento WHERE CodPreVenda = " & PreVenda("Cod")).Tables(0).Rows.Cast(Of DataRow).Single()
+        Assert.Equal((1, 51D), (CInt(Titulo("Tipo")), CDec(Titulo("Valor"))))
     End Sub
 
     ''' <summary>

@@ -273,8 +273,8 @@ Public Class PDVSincTests
             Dim db As New MOD_DB
             For Each comando In {"Create Table TAB_Clientes (Cod int, Descricao varchar(60), CPF varchar(14), CNPJ varchar(18))",
                                  "Create Table TAB_Produtos (Cod int, Descricao varchar(60), CodExterno varchar(20))",
-                                 "Create Table TAB_PreVenda (Cod int IDENTITY(1,1), CodEmpresas int, Data datetime, CodClientes int, NumeroControle varchar(20), DescricaoCliente varchar(60), " &
-                                 "CNPJCPFCliente varchar(18), CodUsuariosCriacao int, Status int, ValorTotalProdutos money)",
+                                 "Create Table TAB_PreVenda (Cod int IDENTITY(1,1), CodEmpresas int, Data datetime, CodClientes int, NumeroControle varchar(20), DescricaoConsumidorFinal varchar(60), " &
+                                 "CodUsuariosUltimaAlteracao int, Status int, TotalVenda money)",
                                  "Create Table TAB_PreVendaItens (Cod int IDENTITY(1,1), CodPreVenda int, CodProdutos int, DescricaoProduto varchar(60), Quantidade decimal(18,3), Preco money, Total money, " &
                                  "ObservacoesNF varchar(100), CodProdutosPrecosTipos int)",
                                  "Insert Into TAB_Clientes Values (9, 'Bar do Zé', '12345678901', '')",
@@ -288,8 +288,8 @@ Public Class PDVSincTests
             End Using
 
             Dim venda As DataRow = db.GeraTabela("Select * From TAB_PreVenda").Rows.Cast(Of DataRow).Single()
-            Assert.Equal({"1", "9", "123", "Bar do Zé", "12345678901", "4", "3"},
-                         {"CodEmpresas", "CodClientes", "NumeroControle", "DescricaoCliente", "CNPJCPFCliente", "CodUsuariosCriacao", "Status"}.Select(Function(n) venda(n).ToString))
+            Assert.Equal({"1", "9", "123", "Bar do Zé", "4", "3"},
+                         {"CodEmpresas", "CodClientes", "NumeroControle", "DescricaoConsumidorFinal", "CodUsuariosUltimaAlteracao", "Status"}.Select(Function(n) venda(n).ToString))
             Dim item As DataRow = db.GeraTabela("Select * From TAB_PreVendaItens Where CodPreVenda = " & venda("Cod")).Rows.Cast(Of DataRow).Single()
             Assert.Equal({"10", "Bitter", "2,500", "10,4000", "26,0000", "sem gelo", "2"}, {"CodProdutos", "DescricaoProduto", "Quantidade", "Preco", "Total", "ObservacoesNF", "CodProdutosPrecosTipos"}.Select(Function(n) item(n).ToString))
         End Using

@@ -707,6 +707,7 @@ if object_id(N'[dbo].[TAB_Bancos]') is null create table [dbo].[TAB_Bancos] (
     [VotorantimNumeroDiasProtesto] [int] null,
     [VotorantimSequenciaArquivo] [int] null,
     [VotorantimValorJurosMoraDia] [decimal](18, 2) null,
+    [IntegrarPDV] [bit] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_BancosCertificados]') is null create table [dbo].[TAB_BancosCertificados] (
@@ -1704,6 +1705,7 @@ if object_id(N'[dbo].[TAB_ConfiguradorGeral]') is null create table [dbo].[TAB_C
     [BaseCalculoJuros] [int] null,
     [CalculaDescontosPorAmortizacao] [bit] null,
     [MostrarQuantidadeXMLUNFatorConversao] [bit] null,
+    [UtilizarControleCondicaoPagamentoVendas] [bit] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_ConfiguradorGeralDescontoMaximoPrazoMedio]') is null create table [dbo].[TAB_ConfiguradorGeralDescontoMaximoPrazoMedio] (
@@ -2869,6 +2871,12 @@ if object_id(N'[dbo].[TAB_FinanceiroBancosCaixaFechamento]') is null create tabl
     [CodBancos] [int] not null default 0,
     [CodUsuariosCriacao] [int] not null default 0,
     [Status] [int] not null default 0,
+    [IDGuid] [uniqueidentifier] null,
+    [DataAbertura] [date] null,
+    [HoraAbertura] [nvarchar](5) null,
+    [DataFechamento] [date] null,
+    [HoraFechamento] [nvarchar](5) null,
+    [DataCriacao] [datetime] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_FinanceiroBancosCaixaFechamentoLancamento]') is null create table [dbo].[TAB_FinanceiroBancosCaixaFechamentoLancamento] (
@@ -2881,6 +2889,7 @@ if object_id(N'[dbo].[TAB_FinanceiroBancosCaixaFechamentoLancamento]') is null c
     [Observacao] [nvarchar](max) null,
     [TipoLancamento] [tinyint] null,
     [TAB_FinanceiroBancosCaixaFechamento_Cod] [int] null,
+    [IDGuid] [uniqueidentifier] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_FinanceiroDre]') is null create table [dbo].[TAB_FinanceiroDre] (
@@ -5115,6 +5124,9 @@ if object_id(N'[dbo].[TAB_PreVenda]') is null create table [dbo].[TAB_PreVenda] 
     [DataUltimaAlteracao] [datetime] null,
     [CodUsuariosUltimaAlteracao] [int] null,
     [TAB_Funcionarios_Cod] [int] null,
+    [NumeroControle] [nvarchar](max) null,
+    [Emitido] [bit] null,
+    [Entregue] [nvarchar](1) null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_PreVendaArquivos]') is null create table [dbo].[TAB_PreVendaArquivos] (
@@ -5497,6 +5509,7 @@ if object_id(N'[dbo].[TAB_Produtos]') is null create table [dbo].[TAB_Produtos] 
     [CSTPisSaida] [nvarchar](max) null,
     [CSTCofinsSaida] [nvarchar](max) null,
     [CalcularISSQN] [bit] null,
+    [ProdutoControlado] [bit] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_ProdutosAgrotoxicos]') is null create table [dbo].[TAB_ProdutosAgrotoxicos] (
@@ -7032,6 +7045,98 @@ if object_id(N'[dbo].[TAB_Setores]') is null create table [dbo].[TAB_Setores] (
     [Cod] [int] not null identity,
     primary key ([Cod])
 );
+if object_id(N'[dbo].[TAB_SincVendas]') is null create table [dbo].[TAB_SincVendas] (
+    [Cod] [int] not null identity,
+    [IDVenda] [nvarchar](50) null,
+    [CodEmpresas] [int] null,
+    [CodClientes] [int] null,
+    [DescricaoCliente] [nvarchar](60) null,
+    [CNPJCPFCliente] [nvarchar](18) null,
+    [DataEmissao] [datetime] null,
+    [HoraEmissao] [nvarchar](8) null,
+    [DataSaida] [datetime] null,
+    [HoraSaida] [nvarchar](8) null,
+    [NumeroNota] [nvarchar](20) null,
+    [Serie] [nvarchar](3) null,
+    [Modelo] [nvarchar](5) null,
+    [Especie] [nvarchar](5) null,
+    [CodNaturezaOperacao] [int] null,
+    [CodFuncionarios] [int] null,
+    [CodFuncionariosSuplente] [int] null,
+    [CodTransportadores] [int] null,
+    [DescricaoTransportador] [nvarchar](60) null,
+    [CodBancos] [int] null,
+    [CodPlanoContas] [int] null,
+    [CodCentrosCusto] [int] null,
+    [ValorTotalProduto] [money] null,
+    [ValorTotalServico] [money] null,
+    [ValorTotalNota] [money] null,
+    [ValorFrete] [money] null,
+    [ValorDesconto] [money] null,
+    [PercentualDesconto] [decimal](9, 2) null,
+    [ValorAcrescimo] [money] null,
+    [PercentualAcrescimo] [decimal](9, 2) null,
+    [ValorDespesas] [money] null,
+    [ValorIRRF] [money] null,
+    [ValorBaseICM] [money] null,
+    [ValorICM] [money] null,
+    [ValorICMIsento] [money] null,
+    [ValorICMOutras] [money] null,
+    [ValorISSQN] [money] null,
+    [PercentualComissaoNota] [decimal](9, 2) null,
+    [MensagemNota] [nvarchar](max) null,
+    [CodTerminal] [int] null,
+    [CodPreVenda] [int] null,
+    [UsuarioLiberacao] [nvarchar](20) null,
+    [SenhaLiberacao] [nvarchar](20) null,
+    [Origem] [nvarchar](10) null,
+    [DataHoraVenda] [nvarchar](20) null,
+    [DataHoraFaturamento] [nvarchar](20) null,
+    [DataHoraEntrega] [nvarchar](20) null,
+    [NFeID] [nvarchar](50) null,
+    [NFeProtocoloEnvio] [nvarchar](20) null,
+    [NFeProtocoloCancelamento] [nvarchar](20) null,
+    [NFeLote] [nvarchar](20) null,
+    [NFeContingencia] [int] null,
+    [NFeTipoAmbiente] [int] null,
+    [NFeDataRecebimento] [nvarchar](20) null,
+    [NFeXMLDistribuicao] [nvarchar](max) null,
+    [AlvoLin] [nvarchar](5) null,
+    [Cancelamento] [bit] null,
+    [EmailAlertaEnviado] [bit] null,
+    [EmailEnviado] [int] null,
+    [CodUsuariosCriacao] [int] null,
+    [Atualizado] [bit] null,
+    [Status] [nvarchar](200) null,
+    primary key ([Cod])
+);
+if object_id(N'[dbo].[TAB_SincVendasFormasPagamento]') is null create table [dbo].[TAB_SincVendasFormasPagamento] (
+    [Cod] [int] not null identity,
+    [IDVenda] [nvarchar](50) null,
+    [CodFormasPagamento] [int] null,
+    [CodBancos] [int] null,
+    [Data] [datetime] null,
+    [Valor] [money] null,
+    primary key ([Cod])
+);
+if object_id(N'[dbo].[TAB_SincVendasItens]') is null create table [dbo].[TAB_SincVendasItens] (
+    [Cod] [int] not null identity,
+    [IDVenda] [nvarchar](50) null,
+    [CodProdutos] [int] null,
+    [CodProdutosGradeTipo] [int] null,
+    [Quantidade] [decimal](18, 4) null,
+    [Unitario] [decimal](18, 4) null,
+    [Total] [money] null,
+    primary key ([Cod])
+);
+if object_id(N'[dbo].[TAB_SincVendasItensLote]') is null create table [dbo].[TAB_SincVendasItensLote] (
+    [Cod] [int] not null identity,
+    [IDVenda] [nvarchar](50) null,
+    [CodProdutos] [int] null,
+    [Lote] [nvarchar](20) null,
+    [Quantidade] [decimal](18, 4) null,
+    primary key ([Cod])
+);
 if object_id(N'[dbo].[TAB_SIGEPConfiguracoes]') is null create table [dbo].[TAB_SIGEPConfiguracoes] (
     [Cod] [int] not null identity,
     primary key ([Cod])
@@ -7287,6 +7392,8 @@ if object_id(N'[dbo].[TAB_Usuarios]') is null create table [dbo].[TAB_Usuarios] 
     [CodContatos] [int] not null default 0,
     [TokenPATAzureDevops] [nvarchar](max) null,
     [Email] [nvarchar](max) null,
+    [Senha] [nvarchar](max) null,
+    [SenhaLiberacao] [nvarchar](max) null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_UsuariosAcessos]') is null create table [dbo].[TAB_UsuariosAcessos] (
