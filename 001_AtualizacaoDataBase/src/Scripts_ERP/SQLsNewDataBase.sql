@@ -1620,7 +1620,7 @@ if object_id(N'[dbo].[TAB_ConfiguradorGeral]') is null create table [dbo].[TAB_C
     [HabilitaAssociacaoProdutosPorEmpresa] [bit] not null default 0,
     [ControleAprovacaoAlcadasOrdemCompra] [int] not null default 0,
     [HabilitarGeracaoArquivosRemessaRetornoBancarioNovoFormato] [bit] not null default 0,
-    [PlanoContratado] [nvarchar](max) null,
+    [PlanoContratado] [nvarchar](max) not null default '',
     [SistemaFranquiasLicenca] [bit] not null default 0,
     [DataInicialAcompanhamentoEstoquePortalCliente] [datetime] null,
     [DataFinalAcompanhamentoEstoquePortalCliente] [datetime] null,
