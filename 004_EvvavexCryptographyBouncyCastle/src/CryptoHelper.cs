@@ -161,13 +161,13 @@ namespace Evvavex.Cryptography.BouncyCastle
 
             // convert string to stream
             X509Certificate cert;
-            // The certificate bytes are first tried as UTF-8 PEM text. When no PEM object is found
-            // the reader returns null and the bytes are then parsed directly.
+            // The certificate bytes are first tried as UTF-8 PEM text when they start as PEM does
+            // ("-----"); otherwise, or when no PEM object is found, the bytes are parsed directly.
             using (StringReader parser = new StringReader(Encoding.UTF8.GetString(certificadoBytes)))
             {
                 var pr = new PemReader(parser);
 
-                var certPem = (X509Certificate)pr.ReadObject();
+                var certPem = parser.Peek() == '-' ? (X509Certificate)pr.ReadObject() : null;
                 cert = (X509Certificate)certPem;
             }
             if (cert == null)
