@@ -43,6 +43,19 @@ Public NotInheritable Class ServicosERP
         Loop
     End Sub
 
+    ''' <summary>
+    ''' Makes the database ERP on the SQL Server stand-in at the given port as the web host's start does: 001's
+    ''' RealizaAtualizacao.Atualizar on a connection file naming it.
+    ''' </summary>
+    Public Shared Sub CriaBancoERP(portaSql As Integer)
+        Dim pasta As String = Path.Combine(Path.GetTempPath(), "conn-" & Guid.NewGuid().ToString("N"))
+        Dim conn As New Jalritor.Util.Conn.Connection With {.DiretorioConn = pasta, .Server = "127.0.0.1," & portaSql, .User = "sa", .Password = "x"}
+        conn.DataBase.Add(New Jalritor.Util.Conn.DataBase With {.DataBaseName = "ERP"})
+        conn.Write()
+        Dim retorno As String = New AtualizacaoDataBase.RealizaAtualizacao With {.DiretorioConn = pasta}.Atualizar()
+        If retorno <> String.Empty Then Throw New InvalidOperationException(retorno)
+    End Sub
+
     Private Shared Function PortaLivre() As Integer
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         listener.Start()
