@@ -5,8 +5,11 @@
 # ERP_DATA_SOURCE=127.0.0.1,<port> runs it on another SQL Server (stand-in) than the Web.config's
 # 127.0.0.1,1433: the application is then served from a temporary folder holding a copy of the
 # Web.config with that Data Source, beside links to Global.asax and bin/.
+# stubs/ERPWebServices/start.sh serves its folder through this script, handing in WEB_DIR (the folder served),
+# WEB_FILES (the files linked), WEB_LOG (the access log's format: soap adds each request's SOAPAction) and
+# WEB_BODY (the largest request body).
 set -euo pipefail
-web="$(cd "$(dirname "$0")" && pwd)"
+web="${WEB_DIR:-$(cd "$(dirname "$0")" && pwd)}"
 port="${1:-8080}"
 fcgi="${2:-9000}"
 tmp="$(mktemp -d)"
@@ -17,8 +20,7 @@ app="$web"
 if [ -n "${ERP_DATA_SOURCE:-}" ]; then
     app="$tmp/app"
     mkdir -p "$app"
-    ln -s "$web/bin" "$app/bin"
-    ln -s "$web/Global.asax" "$app/Global.asax"
+    for f in ${WEB_FILES:-bin Global.asax}; do ln -s "$web/$f" "$app/$f"; done
     sed "s/Data Source=127\.0\.0\.1,1433;/Data Source=$ERP_DATA_SOURCE;/" "$web/Web.config" > "$app/Web.config"
 fi
 
@@ -29,10 +31,12 @@ pid $tmp/nginx.pid;
 error_log $tmp/logs/error.log;
 events { worker_connections 64; }
 http {
-    access_log $tmp/logs/access.log;
+    log_format soap '\$remote_addr [\$time_local] "\$request" \$status \$http_soapaction';
+    access_log $tmp/logs/access.log ${WEB_LOG:-combined};
     client_body_temp_path $tmp/client_body;
     fastcgi_temp_path $tmp/fastcgi;
     proxy_temp_path $tmp/proxy;
+    client_max_body_size ${WEB_BODY:-1m};
     server {
         listen 127.0.0.1:$port;
         root $app;
