@@ -517,7 +517,11 @@ namespace ERPWebServices
                     codItens[item.TryGetValue("CodProdutos", out var produto) ? Convert.ToString(produto) : ""] = Banco.Insere("TAB_NotasItens", item);
                 }
                 foreach (var linha in Banco.Linhas(pagamentos))
-                    Banco.Insere("TAB_NotasFormasPagamento", new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["CodNotas"] = codNotas });
+                {
+                    var pagamento = new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["CodNotas"] = codNotas };
+                    Apelido(pagamento, "Tipo", "CodFormasPagamento");
+                    Banco.Insere("TAB_NotasFormasPagamento", pagamento);
+                }
                 foreach (var linha in Banco.Linhas(lotes).Where(l => l.Table.Columns.Contains("CodProdutos") && codItens.ContainsKey(Convert.ToString(l["CodProdutos"]))))
                     Banco.Insere("TAB_NotasItensLote", new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["CodNotasItens"] = codItens[Convert.ToString(linha["CodProdutos"])] });
                 return numero.ToString();
@@ -686,15 +690,14 @@ namespace ERPWebServices
         #region NFC-e do terminal em rede
 
         /// <summary>
-        /// The company's NFC-e (model 65) invoices not yet authorised nor cancelled (of the terminal, when given),
-        /// with the columns of the pending list.
+        /// The company's NFC-e (model 65) invoices not yet authorised nor cancelled, with the columns of the pending
+        /// list (the ERP's invoice holds no terminal).
         /// </summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataSet RetornaNFCePendentes(int CodEmpresas, int CodTerminal) =>
-            Conjunto(Banco.Tabela("SELECT n.Cod, n.NumeroNota, n.Modelo, n.DataEmissao, n.CodClientes, isnull(cli.Descricao, n.NomeCli) AS Cliente, n.ValorContabil " +
+            Conjunto(Banco.Tabela("SELECT n.Cod, n.NumeroNota, n.Modelo, n.DataEmissao, n.CodClientes, isnull(cli.Descricao, '') AS Cliente, n.ValorContabil " +
                                   "FROM TAB_Notas n LEFT JOIN TAB_Clientes cli ON cli.Cod = n.CodClientes WHERE n.CodEmpresas = @CodEmpresas AND n.Modelo = '65' " +
-                                  "AND isnull(n.NFeProtocoloEnvio, '') = '' AND isnull(n.Situacao, 'N') <> 'C'" + (CodTerminal > 0 ? " AND n.CodTerminal = @CodTerminal" : "") + " ORDER BY n.NumeroNota",
-                                  new[] { P("CodEmpresas", CodEmpresas), P("CodTerminal", CodTerminal) }));
+                                  "AND isnull(n.NFeProtocoloEnvio, '') = '' AND isnull(n.Situacao, 'N') <> 'C' ORDER BY n.NumeroNota", new[] { P("CodEmpresas", CodEmpresas) }));
 
         /// <summary>The customer's last invoice in the company.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
@@ -708,11 +711,12 @@ namespace ERPWebServices
         /// <summary>The invoice's items under the names of the terminal's sale items.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataSet RetornaDadosNFItens(int CodNotas) =>
-            Conjunto(Banco.Tabela("SELECT it.*, isnull(pro.Descricao, '') AS Descricao, isnull(pro.UnidadeVenda, '') AS Unidade FROM TAB_NotasItens it " +
+            Conjunto(Banco.Tabela("SELECT it.*, it.QuantidadeLiquida AS Quantidade, isnull(pro.Descricao, '') AS Descricao, isnull(pro.UnidadeVenda, '') AS Unidade FROM TAB_NotasItens it " +
                                   "LEFT JOIN TAB_Produtos pro ON pro.Cod = it.CodProdutos WHERE it.CodNotas = @Cod ORDER BY it.Cod", new[] { P("Cod", CodNotas) }));
 
         [WebMethod, SoapHeader("AuthenticationValue")]
-        public DataSet RetornaDadosNFPagamentos(int CodNotas) => Banco.Carrega("TAB_NotasFormasPagamento", ("CodNotas", CodNotas));
+        public DataSet RetornaDadosNFPagamentos(int CodNotas) =>
+            Conjunto(Banco.Tabela("SELECT *, Tipo AS CodFormasPagamento FROM TAB_NotasFormasPagamento WHERE CodNotas = @Cod ORDER BY Data, Cod", new[] { P("Cod", CodNotas) }));
 
         #endregion
 
