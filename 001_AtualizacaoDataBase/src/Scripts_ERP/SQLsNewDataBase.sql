@@ -1706,6 +1706,17 @@ if object_id(N'[dbo].[TAB_ConfiguradorGeral]') is null create table [dbo].[TAB_C
     [CalculaDescontosPorAmortizacao] [bit] null,
     [MostrarQuantidadeXMLUNFatorConversao] [bit] null,
     [UtilizarControleCondicaoPagamentoVendas] [bit] null,
+    [BloquearNotasFormasPagamentoDiferente] [bit] null,
+    [BloquearVendaClienteDevedor] [tinyint] null,
+    [EnviarSemGtinEmProdutosSemCodigoBarras] [bit] null,
+    [FormasParcelamento] [tinyint] null,
+    [HabilitarControleFechamentoCaixaCego] [bit] null,
+    [ImprimirVendedorDanfe] [tinyint] null,
+    [NaoImprimirDescontosProdutosDanfeNfce] [bit] null,
+    [NaoImprimirEspacoDataPagamentoIdentificacaoCarne] [tinyint] null,
+    [NumeroViasSangria] [int] null,
+    [SomentePermitirTabelaPrecosPadraoCliente] [bit] null,
+    [TrocarCodigoProdutoPelaReferencia] [bit] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_ConfiguradorGeralDescontoMaximoPrazoMedio]') is null create table [dbo].[TAB_ConfiguradorGeralDescontoMaximoPrazoMedio] (
@@ -3164,6 +3175,7 @@ if object_id(N'[dbo].[TAB_Funcionarios]') is null create table [dbo].[TAB_Funcio
     [CodTipologia] [int] null,
     [NaoRealizaVendas] [tinyint] null,
     [Telefone] [nvarchar](max) null,
+    [Senha] [nvarchar](max) null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_FuncionariosFlex]') is null create table [dbo].[TAB_FuncionariosFlex] (
@@ -4040,6 +4052,8 @@ if object_id(N'[dbo].[TAB_NaturezaOperacao]') is null create table [dbo].[TAB_Na
     [ConsiderarValorDifAliquotaComAntecipacao] [bit] not null default 0,
     [CodTipoDocumentoCP] [int] null,
     [FormulaValorComercial] [nvarchar](max) null,
+    [EmiteOrdemEntrega] [bit] null,
+    [ObrigarInformarValePresente] [bit] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_NaturezaOperacaoGeradorRelatorios]') is null create table [dbo].[TAB_NaturezaOperacaoGeradorRelatorios] (
@@ -5127,6 +5141,9 @@ if object_id(N'[dbo].[TAB_PreVenda]') is null create table [dbo].[TAB_PreVenda] 
     [NumeroControle] [nvarchar](max) null,
     [Emitido] [bit] null,
     [Entregue] [nvarchar](1) null,
+    [Modelo] [nvarchar](3) null,
+    [VendaReservada] [bit] null,
+    [CodTerminalVendaReservada] [int] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_PreVendaArquivos]') is null create table [dbo].[TAB_PreVendaArquivos] (
@@ -7530,6 +7547,10 @@ if object_id(N'[dbo].[TAB_UsuariosPermissoes]') is null create table [dbo].[TAB_
     [PermiteCadastrarSenhaLiberacaoLimiteCredito] [int] null,
     [PermiteCadastrarSenhaLiberacaoNFNaturezaBloqueada] [int] null,
     [PermiteCadastrarSenhaLiberacaoPrecoMinimo] [int] null,
+    [UsarControleFechamentoCaixa] [tinyint] null,
+    [UsarControleFechamentoCaixaPDVOffline] [bit] null,
+    [PermiteRealizarConferenciaCaixaCego] [bit] null,
+    [PermiteRealizarImpressaoAposLancamentoCaixaCego] [bit] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_UsuariosPermissoesCRM]') is null create table [dbo].[TAB_UsuariosPermissoesCRM] (
