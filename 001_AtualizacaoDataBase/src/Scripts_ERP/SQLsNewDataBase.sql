@@ -779,6 +779,7 @@ if object_id(N'[dbo].[TAB_BandeirasCartaoTaxasCredito]') is null create table [d
     [CodEmpresas] [int] not null default 0,
     [Parcela] [tinyint] not null default 0,
     [PercentualTaxaAdministradora] [decimal](18, 2) not null default 0,
+    [DiasRecebimentoCreditoFaixaParcela] [int] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_BandeirasCartaoTaxasDebito]') is null create table [dbo].[TAB_BandeirasCartaoTaxasDebito] (
