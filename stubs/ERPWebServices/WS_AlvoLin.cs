@@ -387,8 +387,14 @@ namespace ERPWebServices
                 }
                 foreach (var linha in Banco.Linhas(dsFormasPagamento))
                     Banco.Insere("TAB_SincVendasFormasPagamento", new Dictionary<string, object>(Banco.Valores(linha)) { ["IDVenda"] = IDVenda });
+                // The terminal's lots name their item by its code there (CodPreVendaItens): the queue keeps its product.
+                var produtos = Banco.Linhas(dsPedidosItens).Where(l => l.Table.Columns.Contains("Cod")).ToDictionary(l => Convert.ToString(l["Cod"]), l => l["CodProdutos"]);
                 foreach (var linha in Banco.Linhas(dsPedidosItensLotes))
-                    Banco.Insere("TAB_SincVendasItensLote", new Dictionary<string, object>(Banco.Valores(linha)) { ["IDVenda"] = IDVenda });
+                {
+                    var lote = new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["IDVenda"] = IDVenda };
+                    if (!lote.ContainsKey("CodProdutos") && lote.TryGetValue("CodPreVendaItens", out var item) && produtos.TryGetValue(Convert.ToString(item), out var produto)) lote["CodProdutos"] = produto;
+                    Banco.Insere("TAB_SincVendasItensLote", lote);
+                }
                 return "";
             }
             catch (Exception ex) { return Erro(ex); }
@@ -514,7 +520,9 @@ namespace ERPWebServices
                     Apelido(item, "ValorUnitario", "Preco");
                     Apelido(item, "ValorTotal", "Total");
                     Apelido(item, "QuantidadeLiquida", "Quantidade");
-                    codItens[item.TryGetValue("CodProdutos", out var produto) ? Convert.ToString(produto) : ""] = Banco.Insere("TAB_NotasItens", item);
+                    var codItem = Banco.Insere("TAB_NotasItens", item);
+                    codItens[item.TryGetValue("CodProdutos", out var produto) ? Convert.ToString(produto) : ""] = codItem;
+                    codItens["Item " + (item.TryGetValue("Item", out var i) && !(i is DBNull) ? Convert.ToInt32(i) : linhas.IndexOf(linha) + 1)] = codItem;
                 }
                 foreach (var linha in Banco.Linhas(pagamentos))
                 {
@@ -522,8 +530,10 @@ namespace ERPWebServices
                     Apelido(pagamento, "Tipo", "CodFormasPagamento");
                     Banco.Insere("TAB_NotasFormasPagamento", pagamento);
                 }
-                foreach (var linha in Banco.Linhas(lotes).Where(l => l.Table.Columns.Contains("CodProdutos") && codItens.ContainsKey(Convert.ToString(l["CodProdutos"]))))
-                    Banco.Insere("TAB_NotasItensLote", new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["CodNotasItens"] = codItens[Convert.ToString(linha["CodProdutos"])] });
+                // A lot names its item by product (PDVSinc) or by item number (the PDV).
+                string Chave(DataRow l) => l.Table.Columns.Contains("CodProdutos") ? Convert.ToString(l["CodProdutos"]) : l.Table.Columns.Contains("Item") ? "Item " + l["Item"] : "";
+                foreach (var linha in Banco.Linhas(lotes).Where(l => codItens.ContainsKey(Chave(l))))
+                    Banco.Insere("TAB_NotasItensLote", new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["CodNotasItens"] = codItens[Chave(linha)] });
                 return numero.ToString();
             }
             catch (Exception ex) { return Erro(ex); }
