@@ -387,8 +387,14 @@ namespace ERPWebServices
                 }
                 foreach (var linha in Banco.Linhas(dsFormasPagamento))
                     Banco.Insere("TAB_SincVendasFormasPagamento", new Dictionary<string, object>(Banco.Valores(linha)) { ["IDVenda"] = IDVenda });
+                // The terminal's lots name their item by its code there (CodPreVendaItens): the queue keeps its product.
+                var produtos = Banco.Linhas(dsPedidosItens).Where(l => l.Table.Columns.Contains("Cod")).ToDictionary(l => Convert.ToString(l["Cod"]), l => l["CodProdutos"]);
                 foreach (var linha in Banco.Linhas(dsPedidosItensLotes))
-                    Banco.Insere("TAB_SincVendasItensLote", new Dictionary<string, object>(Banco.Valores(linha)) { ["IDVenda"] = IDVenda });
+                {
+                    var lote = new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["IDVenda"] = IDVenda };
+                    if (!lote.ContainsKey("CodProdutos") && lote.TryGetValue("CodPreVendaItens", out var item) && produtos.TryGetValue(Convert.ToString(item), out var produto)) lote["CodProdutos"] = produto;
+                    Banco.Insere("TAB_SincVendasItensLote", lote);
+                }
                 return "";
             }
             catch (Exception ex) { return Erro(ex); }
@@ -514,12 +520,20 @@ namespace ERPWebServices
                     Apelido(item, "ValorUnitario", "Preco");
                     Apelido(item, "ValorTotal", "Total");
                     Apelido(item, "QuantidadeLiquida", "Quantidade");
-                    codItens[item.TryGetValue("CodProdutos", out var produto) ? Convert.ToString(produto) : ""] = Banco.Insere("TAB_NotasItens", item);
+                    var codItem = Banco.Insere("TAB_NotasItens", item);
+                    codItens[item.TryGetValue("CodProdutos", out var produto) ? Convert.ToString(produto) : ""] = codItem;
+                    codItens["Item " + (item.TryGetValue("Item", out var i) && !(i is DBNull) ? Convert.ToInt32(i) : linhas.IndexOf(linha) + 1)] = codItem;
                 }
                 foreach (var linha in Banco.Linhas(pagamentos))
-                    Banco.Insere("TAB_NotasFormasPagamento", new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["CodNotas"] = codNotas });
-                foreach (var linha in Banco.Linhas(lotes).Where(l => l.Table.Columns.Contains("CodProdutos") && codItens.ContainsKey(Convert.ToString(l["CodProdutos"]))))
-                    Banco.Insere("TAB_NotasItensLote", new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["CodNotasItens"] = codItens[Convert.ToString(linha["CodProdutos"])] });
+                {
+                    var pagamento = new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["CodNotas"] = codNotas };
+                    Apelido(pagamento, "Tipo", "CodFormasPagamento");
+                    Banco.Insere("TAB_NotasFormasPagamento", pagamento);
+                }
+                // A lot names its item by product (PDVSinc) or by item number (the PDV).
+                string Chave(DataRow l) => l.Table.Columns.Contains("CodProdutos") ? Convert.ToString(l["CodProdutos"]) : l.Table.Columns.Contains("Item") ? "Item " + l["Item"] : "";
+                foreach (var linha in Banco.Linhas(lotes).Where(l => codItens.ContainsKey(Chave(l))))
+                    Banco.Insere("TAB_NotasItensLote", new Dictionary<string, object>(Banco.Valores(linha), StringComparer.OrdinalIgnoreCase) { ["CodNotasItens"] = codItens[Chave(linha)] });
                 return numero.ToString();
             }
             catch (Exception ex) { return Erro(ex); }
@@ -686,15 +700,14 @@ namespace ERPWebServices
         #region NFC-e do terminal em rede
 
         /// <summary>
-        /// The company's NFC-e (model 65) invoices not yet authorised nor cancelled (of the terminal, when given),
-        /// with the columns of the pending list.
+        /// The company's NFC-e (model 65) invoices not yet authorised nor cancelled, with the columns of the pending
+        /// list (the ERP's invoice holds no terminal).
         /// </summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataSet RetornaNFCePendentes(int CodEmpresas, int CodTerminal) =>
-            Conjunto(Banco.Tabela("SELECT n.Cod, n.NumeroNota, n.Modelo, n.DataEmissao, n.CodClientes, isnull(cli.Descricao, n.NomeCli) AS Cliente, n.ValorContabil " +
+            Conjunto(Banco.Tabela("SELECT n.Cod, n.NumeroNota, n.Modelo, n.DataEmissao, n.CodClientes, isnull(cli.Descricao, '') AS Cliente, n.ValorContabil " +
                                   "FROM TAB_Notas n LEFT JOIN TAB_Clientes cli ON cli.Cod = n.CodClientes WHERE n.CodEmpresas = @CodEmpresas AND n.Modelo = '65' " +
-                                  "AND isnull(n.NFeProtocoloEnvio, '') = '' AND isnull(n.Situacao, 'N') <> 'C'" + (CodTerminal > 0 ? " AND n.CodTerminal = @CodTerminal" : "") + " ORDER BY n.NumeroNota",
-                                  new[] { P("CodEmpresas", CodEmpresas), P("CodTerminal", CodTerminal) }));
+                                  "AND isnull(n.NFeProtocoloEnvio, '') = '' AND isnull(n.Situacao, 'N') <> 'C' ORDER BY n.NumeroNota", new[] { P("CodEmpresas", CodEmpresas) }));
 
         /// <summary>The customer's last invoice in the company.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
@@ -708,11 +721,12 @@ namespace ERPWebServices
         /// <summary>The invoice's items under the names of the terminal's sale items.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataSet RetornaDadosNFItens(int CodNotas) =>
-            Conjunto(Banco.Tabela("SELECT it.*, isnull(pro.Descricao, '') AS Descricao, isnull(pro.UnidadeVenda, '') AS Unidade FROM TAB_NotasItens it " +
+            Conjunto(Banco.Tabela("SELECT it.*, it.QuantidadeLiquida AS Quantidade, isnull(pro.Descricao, '') AS Descricao, isnull(pro.UnidadeVenda, '') AS Unidade FROM TAB_NotasItens it " +
                                   "LEFT JOIN TAB_Produtos pro ON pro.Cod = it.CodProdutos WHERE it.CodNotas = @Cod ORDER BY it.Cod", new[] { P("Cod", CodNotas) }));
 
         [WebMethod, SoapHeader("AuthenticationValue")]
-        public DataSet RetornaDadosNFPagamentos(int CodNotas) => Banco.Carrega("TAB_NotasFormasPagamento", ("CodNotas", CodNotas));
+        public DataSet RetornaDadosNFPagamentos(int CodNotas) =>
+            Conjunto(Banco.Tabela("SELECT *, Tipo AS CodFormasPagamento FROM TAB_NotasFormasPagamento WHERE CodNotas = @Cod ORDER BY Data, Cod", new[] { P("Cod", CodNotas) }));
 
         #endregion
 
