@@ -381,7 +381,8 @@ namespace SqlServerStandIn
                 case "float": case "real": return Values.ToDouble(v);
                 case "decimal": case "numeric": case "money": case "smallmoney":
                 {
-                    decimal d = Values.ToDecimal(v is string str ? str.Trim().TrimStart('$') : v);
+                    // money takes commas between digits, as SQL Server reads it
+                    decimal d = Values.ToDecimal(v is string str ? (t.Name.EndsWith("money") ? str.Replace(",", "") : str).Trim().TrimStart('$') : v);
                     int scale = t.Name.EndsWith("money") ? 4 : t.Scale;
                     d = Math.Round(d, scale, MidpointRounding.AwayFromZero);
                     if (t.IsExactNumeric && (t.Name == "decimal" || t.Name == "numeric") && t.Precision - t.Scale <= 28)

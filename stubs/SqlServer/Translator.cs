@@ -589,6 +589,10 @@ namespace SqlServerStandIn
                         break;
                     // the operands' types, kept under the predicate: the walk replaces rewritten operands
                     case BooleanComparisonExpression bc: operandTypes[bc] = new[] { Infer(bc.FirstExpression), Infer(bc.SecondExpression) }; break;
+                    // ISNULL answers in its first argument's type: a string literal replacement is converted to it
+                    case FunctionCall fi when fi.FunctionName.Value.Equals("isnull", StringComparison.OrdinalIgnoreCase) && fi.Parameters.Count == 2 && fi.Parameters[1] is StringLiteral:
+                        types[fi.Parameters[1]] = Infer(fi.Parameters[0]);
+                        break;
                     case BooleanTernaryExpression bt: operandTypes[bt] = new[] { Infer(bt.FirstExpression), Infer(bt.SecondExpression), Infer(bt.ThirdExpression) }; break;
                     case InPredicate ip: operandTypes[ip] = new[] { Infer(ip.Expression) }.Concat(ip.Values.Select(Infer)).ToArray(); break;
                 }
@@ -811,10 +815,11 @@ namespace SqlServerStandIn
         }
 
         /// <summary>A string compared with a date (or bit, uniqueidentifier) becomes that type, read by the session's
-        /// DATEFORMAT, as SQL Server converts it: a literal here, any other string when the query runs.</summary>
+        /// DATEFORMAT, as SQL Server converts it: a literal here, any other string when the query runs. A string
+        /// literal compared with an integer becomes that integer.</summary>
         ScalarExpression CoerceOperand(SqlType t, ScalarExpression value, SqlType valueType)
         {
-            if (t == null || t.IsString || !(t.IsDate || t.Name == "bit" || t.Name == "uniqueidentifier")) return value;
+            if (t == null || t.IsString || !(t.IsDate || t.Name == "bit" || t.Name == "uniqueidentifier" || (t.IsInteger && value is StringLiteral))) return value;
             if (value is StringLiteral sl)
             {
                 try
@@ -867,7 +872,10 @@ namespace SqlServerStandIn
             var ps = fc.Parameters;
             switch (name)
             {
-                case "isnull": fc.FunctionName = new Identifier { Value = "ifnull" }; return fc;
+                case "isnull":
+                    if (ps.Count == 2 && ps[1] is StringLiteral sn && types.TryGetValue(sn, out var tn) && tn != null && tn.IsNumeric)
+                        ps[1] = Call("t_convert", Str(tn.ToString()), sn, null, Str("varchar"), new IntegerLiteral { Value = "0" });
+                    fc.FunctionName = new Identifier { Value = "ifnull" }; return fc;
                 case "count_big": fc.FunctionName = new Identifier { Value = "count" }; return fc;
                 case "scope_identity": vars.Add("@__identity"); return new VariableReference { Name = "@__identity" };
                 case "object_id":
