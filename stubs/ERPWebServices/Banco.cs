@@ -109,6 +109,9 @@ namespace ERPWebServices
                     campos.Select((c, i) => new KeyValuePair<string, object>("v" + i, c.Value)).Concat(new[] { new KeyValuePair<string, object>("Cod", cod) }));
         }
 
+        /// <summary>The culture the programs send dates in as text (dd/MM/yyyy).</summary>
+        public static readonly System.Globalization.CultureInfo Brasil = new System.Globalization.CultureInfo("pt-BR");
+
         /// <summary>
         /// A number the caller sent as text, with a decimal point or the Brazilian comma (and dots between
         /// thousands); 0 when empty.

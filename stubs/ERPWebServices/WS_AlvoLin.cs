@@ -362,7 +362,7 @@ namespace ERPWebServices
                 if (string.IsNullOrEmpty(IDVenda)) IDVenda = Guid.NewGuid().ToString();
                 else if (Banco.Tabela("SELECT Cod FROM TAB_SincVendas WHERE IDVenda = @IDVenda", new[] { P("IDVenda", IDVenda) }).Rows.Count > 0)
                     return "Erro: Venda " + IDVenda + " já existe no servidor.";
-                var data = DateTime.TryParse(DataEmissao, out var d) ? d : DateTime.Now;
+                var data = DateTime.TryParse(DataEmissao, Banco.Brasil, System.Globalization.DateTimeStyles.None, out var d) ? d : DateTime.Now;
                 Banco.Insere("TAB_SincVendas", new Dictionary<string, object>
                 {
                     ["IDVenda"] = IDVenda, ["CodEmpresas"] = CodEmpresas, ["CodClientes"] = CodClientes, ["DescricaoCliente"] = DescricaoCliente, ["CNPJCPFCliente"] = CNPJCPFCliente,
@@ -373,7 +373,7 @@ namespace ERPWebServices
                     ["ValorICMOutras"] = Banco.Numero(ValorICMOutras), ["ValorISSQN"] = Banco.Numero(ValorISSQN), ["MensagemNota"] = MensagemNota, ["CodTerminal"] = CodTerminal, ["DataHoraVenda"] = DataHoravenda,
                     ["DataHoraFaturamento"] = DataHoraFaturamento, ["DataHoraEntrega"] = DataHoraEntrega, ["NFeID"] = NFeID, ["NFeProtocoloEnvio"] = NFeProtocoloEnvio,
                     ["NFeProtocoloCancelamento"] = NFeProtocoloCancelamento, ["NFeLote"] = NFeLote, ["NFeContingencia"] = NFeContingencia, ["NFeTipoAmbiente"] = NFeTipoAmbiente,
-                    ["NFeXMLDistribuicao"] = NFeXMLDistribuicao, ["CodUsuariosCriacao"] = CodUsuariosCriacao, ["ValorFrete"] = ValorFrete, ["DescricaoTransportador"] = DescricaoTransportador,
+                    ["NFeDataRecebimento"] = NFeDataRecebimento, ["NFeXMLDistribuicao"] = NFeXMLDistribuicao, ["CodUsuariosCriacao"] = CodUsuariosCriacao, ["ValorFrete"] = ValorFrete, ["DescricaoTransportador"] = DescricaoTransportador,
                     ["CodPreVenda"] = CodPreVenda, ["EmailEnviado"] = EmailEnviado, ["AlvoLin"] = "True", ["Cancelamento"] = false, ["Atualizado"] = false
                 });
                 foreach (var linha in Banco.Linhas(dsPedidosItens))
@@ -496,7 +496,7 @@ namespace ERPWebServices
                 else if (Banco.Tabela("SELECT Cod FROM TAB_Notas WHERE CodEmpresas = @CodEmpresas AND Serie = @Serie AND NumeroNota = @Numero", filtro.Concat(new[] { P("Numero", numero) })).Rows.Count > 0)
                     return "Erro: Nota " + numero + " da série " + nota["Serie"] + " já existe.";
                 nota["NumeroNota"] = numero;
-                nota["DataEmissao"] = DateTime.TryParse(Convert.ToString(nota["DataEmissao"]), out var data) ? data : DateTime.Now;
+                nota["DataEmissao"] = DateTime.TryParse(Convert.ToString(nota["DataEmissao"]), Banco.Brasil, System.Globalization.DateTimeStyles.None, out var data) ? data : DateTime.Now;
                 nota["Situacao"] = "N";
                 nota["EmissaoPropria"] = "S";
                 var linhas = Banco.Linhas(itens).ToList();
@@ -734,7 +734,7 @@ namespace ERPWebServices
                     ["NumeroControle"] = NumeroControle, ["Observacoes"] = Observacoes, ["CodNaturezaOperacao"] = codNaturezaOperacao, ["Origem"] = Origem,
                     ["DescricaoConsumidorFinal"] = DescricaoConsumidorFinal,
                     ["ValorFrete"] = ValorFrete, ["CodCondicoes"] = CodCondicoes != 0 ? CodCondicoes : codCondicoesPagamento, ["ValorDesconto"] = ValorDesconto,
-                    ["CodUsuariosUltimaAlteracao"] = CodUsuario != 0 ? CodUsuario : AuthenticationValue?.CodUsuario ?? 0,
+                    ["CodUsuariosUltimaAlteracao"] = CodUsuario != 0 ? CodUsuario : AuthenticationValue?.CodUsuario ?? 0, ["DataUltimaAlteracao"] = DateTime.Now,
                     ["TotalVenda"] = itens.Sum(i => ValorDe(i, "ValorTotal", "Total")), ["Status"] = int.TryParse(CodStatusPreVenda, out var status) ? status : 0, ["Emitido"] = 0
                 };
                 if (CodPreVenda > 0)
@@ -753,6 +753,7 @@ namespace ERPWebServices
                     Apelido(item, "Preco", "ValorUnitario");
                     Apelido(item, "Total", "ValorTotal");
                     Apelido(item, "DescricaoProduto", "Descricao");
+                    Apelido(item, "CodTabelaPreco", "CodProdutosPrecosTipos");
                     var codItem = Banco.Insere("TAB_PreVendaItens", item);
                     var numero = item.TryGetValue("Item", out var i) && !(i is DBNull) ? Convert.ToInt32(i) : n + 1;
                     foreach (var lote in lotes.Where(l => Convert.ToInt32(l["Item"]) == numero))

@@ -41,8 +41,8 @@ namespace ERPWebServices
         {
             try
             {
-                return Banco.Executa("UPDATE TAB_Notas SET Situacao = 'C', DataCancelamento = @Data WHERE CodEmpresas = @CodEmpresas AND NumeroNota = @Numero AND Serie = @Serie",
-                                     new[] { new KeyValuePair<string, object>("Data", DateTime.Now), new KeyValuePair<string, object>("CodEmpresas", CodEmpresas),
+                return Banco.Executa("UPDATE TAB_Notas SET Situacao = 'C' WHERE CodEmpresas = @CodEmpresas AND NumeroNota = @Numero AND Serie = @Serie",
+                                     new[] { new KeyValuePair<string, object>("CodEmpresas", CodEmpresas),
                                              new KeyValuePair<string, object>("Numero", NumeroCupom), new KeyValuePair<string, object>("Serie", Serie ?? "") }) == 0
                     ? "Erro: Nota " + NumeroCupom + " da série " + Serie + " não encontrada." : NumeroCupom.ToString();
             }

@@ -1,5 +1,6 @@
 ' Starts the SQL Server stand-in (stubs/SqlServer) on a free 127.0.0.1 port with a temporary data
-' folder, and writes the Configuracao.xml that points PDVSinc's MOD_DB at it.
+' folder and an empty database ERP (unless told not to), and writes the Configuracao.xml that points PDVSinc's
+' MOD_DB at it.
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading
@@ -12,7 +13,7 @@ Public NotInheritable Class SqlServerStub
     Private ReadOnly DataDir As String = Path.Combine(Path.GetTempPath(), "pdvsinc-sql-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly Property Porta As Integer
 
-    Public Sub New()
+    Public Sub New(Optional criaBanco As Boolean = True)
         Dim listener As New TcpListener(IPAddress.Loopback, 0)
         listener.Start()
         Porta = CType(listener.LocalEndpoint, IPEndPoint).Port
@@ -29,6 +30,7 @@ Public NotInheritable Class SqlServerStub
             Dispose()
             Throw New InvalidOperationException("the SQL Server stand-in did not start")
         End If
+        If Not criaBanco Then Return
         Using cn As New System.Data.SqlClient.SqlConnection("User ID=sa;Password=x;Initial Catalog=master;Data Source=127.0.0.1," & Porta)
             cn.Open()
             Call New System.Data.SqlClient.SqlCommand("Create Database ERP", cn).ExecuteNonQuery()
