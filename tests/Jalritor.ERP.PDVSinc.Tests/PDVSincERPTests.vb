@@ -4,7 +4,7 @@ Imports Jalritor.ERP.PDVSinc.Entidades
 
 ''' <summary>
 ''' The ERP's database as 001 makes it on the SQL Server stand-in, with a company, city, customer, seller,
-''' product and price made by hand, and the stand-in for the ERP's services working on it: made once for the
+''' product of supplier 50 with its price and stock made by hand, and the stand-in for the ERP's services working on it: made once for the
 ''' tests of a class.
 ''' </summary>
 Public NotInheritable Class BancoERP
@@ -15,13 +15,17 @@ Public NotInheritable Class BancoERP
 
     Public Sub New()
         ServicosERP.CriaBancoERP(Sql.Porta)
-        Executa("Set Identity_Insert TAB_Empresas On; Insert Into TAB_Empresas (Cod, RazaoSocial, Descricao, CNPJ, Ativo) Values (1, 'Loja Centro Ltda', 'Loja Centro', '11.222.333/0001-44', 1)",
+        Executa("Set Identity_Insert TAB_Empresas On; Insert Into TAB_Empresas (Cod, RazaoSocial, Descricao, CNPJ, Ativo, CodCidades, Email, Endereco, EnderecoNr, Bairro, CEP, Telefone) " &
+                "Values (1, 'Loja Centro Ltda', 'Loja Centro', '11.222.333/0001-44', 1, 1, 'a@b.c', 'Rua A', '5', 'Centro', '89010-000', '4733')",
                 "Set Identity_Insert TAB_Cidades On; Insert Into TAB_Cidades (Cod, Descricao, Estado, CodCidadeIBGE) Values (1, 'Blumenau', 'SC', 4202404)",
                 "Set Identity_Insert TAB_Clientes On; Insert Into TAB_Clientes (Cod, Descricao, Endereco, EnderecoNumero, EnderecoComplemento, Bairro, CEP, CodCidades, CPF, CNPJ, Ativo, DataUltimaAlteracao) " &
                 "Values (9, 'Bar do Zé', 'Rua A', '5', '', 'Centro', '89010-000', 1, '12345678901', '', 1, '20260305')",
                 "Set Identity_Insert TAB_Funcionarios On; Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, NaoRealizaVendas, DataUltimaAlteracao) Values (3, 'Vera', 1, 0, getdate())",
-                "Set Identity_Insert TAB_Produtos On; Insert Into TAB_Produtos (Cod, Descricao, CodExterno, Ativo, NCM, CEST, DataUltimaAlteracao) Values (10, 'Bitter 900ml', 909, 1, '22089000', '', getdate())",
-                "Insert Into TAB_ProdutosPrecos (CodEmpresas, CodProdutosPrecosTipos, CodProdutos, Preco, DataUltimaAlteracao) Values (1, 2, 10, 12.5, getdate())")
+                "Set Identity_Insert TAB_Produtos On; Insert Into TAB_Produtos (Cod, Descricao, CodExterno, Ativo, NCM, CEST, UnidadeVendaEmbalagem, QuantidadeProdutosEmbalagem, ControlarLote, DataUltimaAlteracao) " &
+                "Values (10, 'Bitter 900ml', 909, 1, '22089000', '', 'GL', 5, 0, getdate())",
+                "Insert Into TAB_ProdutosPrecos (CodEmpresas, CodProdutosPrecosTipos, CodProdutos, Preco, DataUltimaAlteracao) Values (1, 2, 10, 12.5, getdate())",
+                "Insert Into TAB_ProdutosFornecedores (CodClientes, CodProdutos) Values (50, 10)",
+                "Insert Into TAB_Kardex (CodProdutos, Lote, CodEmpresas, TipoEstoque, EstoqueAtual, Data) Values (10, 'L1', 1, 1, 12, getdate())")
         Servicos = New ServicosERP(Sql.Porta)
     End Sub
 
@@ -186,6 +190,30 @@ Public Class PDVSincERPTests
         Assert.Equal({10D, 2.5D, 10.4D, 26D, 2D}, {"CodProdutos", "Quantidade", "Preco", "Total", "CodTabelaPreco"}.Select(Function(n) CDec(item(n))))
         Assert.Empty(Directory.GetFiles(Pasta, "*.txt"))
         Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
+    End Sub
+
+    ''' <summary>
+    ''' The export behind Uniagro's module check (which the ERP refuses) reads the ERP through its service.
+    ''' </summary>
+    <Fact>
+    Public Sub UniagroExportWritesBranchesProductsAndStockReadThroughTheERPService()
+        Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50"})
+        Erp.Executa("Set Identity_Insert TAB_PreVendaConfiguradorStatus On; Insert Into TAB_PreVendaConfiguradorStatus (Cod, Descricao, Disponivel) Values (5, 'Aberta', 1)",
+                    "Insert Into TAB_PreVenda (CodEmpresas, Status, Situacao, Data) Values (1, 5, 'N', getdate())",
+                    "Insert Into TAB_PreVendaItens (CodPreVenda, CodProdutos, Quantidade) Select max(Cod), 10, 1 From TAB_PreVenda Where Status = 5")
+
+        Using frm As New frmUniagro
+            GetType(frmUniagro).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
+            Assert.Equal("", GetType(frmUniagro).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+        End Using
+
+        Dim hoje As String = Format(Today, "yyyyMMdd")
+        Assert.StartsWith("11222333000144;Loja Centro Ltda;Loja Centro;a@b.c;Rua A;5;;Centro;89010000;Blumenau;", File.ReadAllLines(Pasta & "UNIAGRO_CADFILIAL_" & hoje & ".txt").Single())
+        Assert.Contains("Bitter 900ml", File.ReadAllLines(Pasta & "UNIAGRO_CADPROD_" & hoje & ".txt").Single())
+        Dim estoque As String() = File.ReadAllLines(Pasta & "UNIAGRO_POSEST_" & hoje & ".txt")
+        Assert.Equal(2, estoque.Length)
+        Assert.StartsWith("EF", estoque(0))
+        Assert.StartsWith("EC", estoque(1))
     End Sub
 
     ''' <summary>

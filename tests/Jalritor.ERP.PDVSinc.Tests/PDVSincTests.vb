@@ -229,33 +229,6 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
-    Public Sub UniagroExportWritesBranchesProductsAndStockReadThroughTheERPService()
-        Using erp As New ServicoSoap(
-            Function(operacao, corpo)
-                If corpo.Contains("TAB_Cidades") Then Return Tabela("[{""CNPJ"":""11.222.333/0001-44"",""RazaoSocial"":""Agro Ltda"",""NomeFantasia"":""Agro"",""Email"":""a@b.c"",""Endereco"":""Rua A"",""EnderecoNr"":""5"",""Complemento"":"""",""Bairro"":""Centro"",""CEP"":""89010-000"",""Cidade"":""Blumenau"",""Telefone"":""4733"",""Status"":""A""}]")
-                If corpo.Contains("SaldoPedidosVenda") Then Return Tabela("[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""SaldoPedidosVenda"":2.0,""SaldoVendaEntregaFutura"":0.0,""SaldoPreVenda"":1.0}]")
-                If corpo.Contains("ValidadeLote") Then Return Tabela("[{""CodProdutos"":10,""CodigoDistribuidor"":""11222333000144"",""Lote"":""L1"",""ValidadeLote"":""31/12/2027"",""EstoqueAtual"":12.0,""VolumeEmbalagemVenda"":4.0}]")
-                Return Tabela("[{""CodProdutos"":10,""Descricao"":""Herbicida 5L"",""CodigoUniAgro"":""U77"",""TipoEmbalagemVenda"":""GL"",""VolumeEmbalagemVenda"":5.0,""Status"":""A""}]")
-            End Function)
-            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .UrlWebServiceEvraLixPDVSQL = erp.Url}, Enumerados.pathArquivo.Configuracao)
-
-            Using frm As New frmUniagro
-                GetType(frmUniagro).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
-                Assert.Equal("", GetType(frmUniagro).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
-            End Using
-
-            Assert.Equal(4, erp.Pedidos.Count)
-            Dim hoje As String = Format(Today, "yyyyMMdd")
-            Assert.StartsWith("11222333000144;Agro Ltda;Agro;a@b.c;Rua A;5;;Centro;89010000;Blumenau;", File.ReadAllLines(Pasta & "UNIAGRO_CADFILIAL_" & hoje & ".txt").Single())
-            Assert.Contains("Herbicida 5L", File.ReadAllLines(Pasta & "UNIAGRO_CADPROD_" & hoje & ".txt").Single())
-            Dim estoque As String() = File.ReadAllLines(Pasta & "UNIAGRO_POSEST_" & hoje & ".txt")
-            Assert.Equal(2, estoque.Length)
-            Assert.StartsWith("EF", estoque(0))
-            Assert.StartsWith("EC", estoque(1))
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub NeogridExportWritesItsReportsAndAdvancesTheFileSequence()
         Using sql As New SqlServerStub
             sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .SeqArquivo = "7", .HorarioSalvar = "23:59"})

@@ -5053,6 +5053,7 @@ if object_id(N'[dbo].[TAB_PedidosRupturas]') is null create table [dbo].[TAB_Ped
 if object_id(N'[dbo].[TAB_PedidosStatus]') is null create table [dbo].[TAB_PedidosStatus] (
     [Cod] [int] not null identity,
     [Descricao] [nvarchar](max) null,
+    [Disponivel] [bit] null,
     [AplicaRegraPromocao] [bit] null,
     [PermiteGerarFinanceiroFormasPagamento] [bit] null,
     primary key ([Cod])
