@@ -4,8 +4,8 @@ Imports Jalritor.ERP.PDVSinc.Entidades
 
 ''' <summary>
 ''' The ERP's database as 001 makes it on the SQL Server stand-in, with a company, city, customer, seller,
-''' product of supplier 50 with its price and stock made by hand, and the stand-in for the ERP's services working on it: made once for the
-''' tests of a class.
+''' supplier, product of that supplier with its price and stock made by hand, and the stand-in for the ERP's
+''' services working on it: made once for the tests of a class.
 ''' </summary>
 Public NotInheritable Class BancoERP
     Implements IDisposable
@@ -19,7 +19,8 @@ Public NotInheritable Class BancoERP
                 "Values (1, 'Loja Centro Ltda', 'Loja Centro', '11.222.333/0001-44', 1, 1, 'a@b.c', 'Rua A', '5', 'Centro', '89010-000', '4733')",
                 "Set Identity_Insert TAB_Cidades On; Insert Into TAB_Cidades (Cod, Descricao, Estado, CodCidadeIBGE) Values (1, 'Blumenau', 'SC', 4202404)",
                 "Set Identity_Insert TAB_Clientes On; Insert Into TAB_Clientes (Cod, Descricao, Endereco, EnderecoNumero, EnderecoComplemento, Bairro, CEP, CodCidades, CPF, CNPJ, Ativo, DataUltimaAlteracao) " &
-                "Values (9, 'Bar do Zé', 'Rua A', '5', '', 'Centro', '89010-000', 1, '12345678901', '', 1, '20260305')",
+                "Values (9, 'Bar do Zé', 'Rua A', '5', '', 'Centro', '89010-000', 1, '12345678901', '', 1, '20260305'); " &
+                "Insert Into TAB_Clientes (Cod, Descricao, CNPJ, Ativo) Values (50, 'Campari do Brasil', '55.666.777/0001-88', 1)",
                 "Set Identity_Insert TAB_Funcionarios On; Insert Into TAB_Funcionarios (Cod, Descricao, Ativo, NaoRealizaVendas, DataUltimaAlteracao) Values (3, 'Vera', 1, 0, getdate())",
                 "Set Identity_Insert TAB_Produtos On; Insert Into TAB_Produtos (Cod, Descricao, CodExterno, Ativo, NCM, CEST, UnidadeVendaEmbalagem, QuantidadeProdutosEmbalagem, ControlarLote, DataUltimaAlteracao) " &
                 "Values (10, 'Bitter 900ml', 909, 1, '22089000', '', 'GL', 5, 0, getdate())",
@@ -214,6 +215,26 @@ Public Class PDVSincERPTests
         Assert.Equal(2, estoque.Length)
         Assert.StartsWith("EF", estoque(0))
         Assert.StartsWith("EC", estoque(1))
+    End Sub
+
+    ''' <summary>
+    ''' The export behind Accera's module check (which the ERP refuses) reads the ERP through its service.
+    ''' </summary>
+    <Fact>
+    Public Sub AcceraExportReadsTheERPThroughItsServiceAndWritesItsSixFiles()
+        Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodEmpresasMatriz = "1", .CodFornecedores = "50", .SeqArquivo = "1"})
+
+        Using frm As New frmRalsarexAccera
+            GetType(frmRalsarexAccera).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
+            GetType(frmRalsarexAccera).GetField("DataMovimento", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today.AddDays(-1))
+            Assert.Equal("", GetType(frmRalsarexAccera).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+        End Using
+
+        For Each arquivo In {"ACC_CADSITE_", "ACC_PDVS_", "ACC_CADPROD_", "ACC_SELLOUT_", "ACC_POSESTQ_", "ACC_NFS_"}
+            Assert.True(File.Exists(Pasta & arquivo & Format(Today, "yyyyMMdd") & ".TXT"), arquivo)
+        Next
+        Assert.StartsWith("H;11.222.333/0001-44;" & Format(Today, "yyyyMMdd"), File.ReadAllText(Pasta & "ACC_CADSITE_" & Format(Today, "yyyyMMdd") & ".TXT"))
+        Assert.Contains("Bitter 900ml", File.ReadAllText(Pasta & "ACC_CADPROD_" & Format(Today, "yyyyMMdd") & ".TXT"))
     End Sub
 
     ''' <summary>

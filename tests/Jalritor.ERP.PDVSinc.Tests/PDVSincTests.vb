@@ -276,26 +276,6 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
-    Public Sub AcceraExportReadsTheERPThroughItsServiceAndWritesItsSixFiles()
-        Using erp As New ServicoSoap(Function(operacao, corpo) Tabela(If(corpo.Contains("Select CNPJ From TAB_Empresas Where Cod"), "[{""CNPJ"":""11222333000144""}]", "[]")))
-            Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodEmpresasMatriz = "1", .CodFornecedores = "50",
-                .UrlWebServiceEvraLixPDVSQL = erp.Url, .SeqArquivo = "1"}, Enumerados.pathArquivo.Configuracao)
-
-            Using frm As New frmRalsarexAccera
-                GetType(frmRalsarexAccera).GetField("DataCorrente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today)
-                GetType(frmRalsarexAccera).GetField("DataMovimento", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Today.AddDays(-1))
-                Assert.Equal("", GetType(frmRalsarexAccera).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
-            End Using
-
-            Assert.All(erp.Pedidos, Sub(p) Assert.Contains("<SQL>", p))
-            For Each arquivo In {"ACC_CADSITE_", "ACC_PDVS_", "ACC_CADPROD_", "ACC_SELLOUT_", "ACC_POSESTQ_", "ACC_NFS_"}
-                Assert.True(File.Exists(Pasta & arquivo & Format(Today, "yyyyMMdd") & ".TXT"), arquivo)
-            Next
-            Assert.Contains("11222333000144", File.ReadAllText(Pasta & "ACC_CADSITE_" & Format(Today, "yyyyMMdd") & ".TXT"))
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub ECommerceTriggerPostsTheShopSettingsToTheERPAndLogsTheResult()
         Dim porta As Integer = PortaLivre()
         Dim config As New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .ConfiguracoesECommerce = New List(Of ConfiguracaoECommerce) From {
@@ -390,15 +370,6 @@ Public Class PDVSincTests
                     servico.Close()
                 End Try
             End Function)
-    End Function
-
-    ''' <summary>
-    ''' The rows of a JSON array as GeraTabelaWeb returns them.
-    ''' </summary>
-    Private Shared Function Tabela(json As String) As String
-        Dim dados As DataTable = Newtonsoft.Json.JsonConvert.DeserializeObject(Of DataTable)(json)
-        dados.TableName = "Tabela"
-        Return ServicoSoap.Tabela(dados)
     End Function
 
     Private Shared Function PortaLivre() As Integer

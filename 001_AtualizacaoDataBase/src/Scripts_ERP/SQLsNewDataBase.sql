@@ -5462,6 +5462,7 @@ if object_id(N'[dbo].[TAB_Produtos]') is null create table [dbo].[TAB_Produtos] 
     [AliquotaCOFINS] [money] null,
     [BaseCalculoST] [money] null,
     [ConversorUnidadeVolumeEmbalagem] [money] null,
+    [NaoConverterQuantidadeEmbalagem] [bit] null,
     [PrecoPauta] [money] null,
     [TaxaCDO] [money] null,
     [QuantidadeProdutosEmbalagem] [money] null,
