@@ -386,7 +386,12 @@ namespace ERPWebServices
                     Banco.Insere("TAB_SincVendasItens", item);
                 }
                 foreach (var linha in Banco.Linhas(dsFormasPagamento))
-                    Banco.Insere("TAB_SincVendasFormasPagamento", new Dictionary<string, object>(Banco.Valores(linha)) { ["IDVenda"] = IDVenda });
+                {
+                    var parcela = new Dictionary<string, object>(Banco.Valores(linha)) { ["IDVenda"] = IDVenda };
+                    if (parcela.TryGetValue("Data", out var dataParcela) && dataParcela is string texto)
+                        parcela["Data"] = DateTime.TryParse(texto, Banco.Brasil, System.Globalization.DateTimeStyles.None, out var dp) ? (object)dp : DBNull.Value;
+                    Banco.Insere("TAB_SincVendasFormasPagamento", parcela);
+                }
                 foreach (var linha in Banco.Linhas(dsPedidosItensLotes))
                     Banco.Insere("TAB_SincVendasItensLote", new Dictionary<string, object>(Banco.Valores(linha)) { ["IDVenda"] = IDVenda });
                 return "";

@@ -154,7 +154,9 @@ Public Class PDVSincERPTests
         Assert.Equal({12.5D, 2.5D, 10D}, {"ValorTotalProduto", "ValorDesconto", "ValorTotalNota"}.Select(Function(n) CDec(venda(n))))
         Dim item As DataRow = Erp.Tabela("Select * From TAB_SincVendasItens Where IDVenda = '" & venda("IDVenda").ToString & "'").Rows.Cast(Of DataRow).Single()
         Assert.Equal({10D, 2D, 6.25D, 12.5D}, {"CodProdutos", "Quantidade", "Unitario", "Total"}.Select(Function(n) CDec(item(n))))
-        Assert.Equal(10D, CDec(Erp.Tabela("Select Valor From TAB_SincVendasFormasPagamento Where IDVenda = '" & venda("IDVenda").ToString & "'").Rows(0)(0)))
+        Dim pagamento As DataRow = Erp.Tabela("Select Data, Valor From TAB_SincVendasFormasPagamento Where IDVenda = '" & venda("IDVenda").ToString & "'").Rows(0)
+        Assert.Equal(New Date(2024, 3, 5), CDate(pagamento("Data")))
+        Assert.Equal(10D, CDec(pagamento("Valor")))
         Assert.Empty(Directory.GetFiles(Pasta, "*.djm"))
         Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
     End Sub
