@@ -5068,6 +5068,7 @@ if object_id(N'[dbo].[TAB_PedidosRupturas]') is null create table [dbo].[TAB_Ped
 if object_id(N'[dbo].[TAB_PedidosStatus]') is null create table [dbo].[TAB_PedidosStatus] (
     [Cod] [int] not null identity,
     [Descricao] [nvarchar](max) null,
+    [Disponivel] [bit] null,
     [AplicaRegraPromocao] [bit] null,
     [PermiteGerarFinanceiroFormasPagamento] [bit] null,
     primary key ([Cod])
@@ -5479,6 +5480,7 @@ if object_id(N'[dbo].[TAB_Produtos]') is null create table [dbo].[TAB_Produtos] 
     [AliquotaCOFINS] [money] null,
     [BaseCalculoST] [money] null,
     [ConversorUnidadeVolumeEmbalagem] [money] null,
+    [NaoConverterQuantidadeEmbalagem] [bit] null,
     [PrecoPauta] [money] null,
     [TaxaCDO] [money] null,
     [QuantidadeProdutosEmbalagem] [money] null,
