@@ -54,7 +54,8 @@ Public Class MOD_Sincronizacao
 
     ''' <summary>
     ''' Writes the rows the server sent into the local table, with the columns both have: a row
-    ''' whose Cod is already there is replaced, an identity table is replaced whole.
+    ''' whose Cod is already there is replaced, an identity table is replaced whole. A column the
+    ''' server sends empty keeps the local table's default.
     ''' </summary>
     Private Function GravaTabela(ByVal tabela As String, ByVal ds As DataSet) As String
         If ds Is Nothing OrElse ds.Tables.Count = 0 Then Return ""
@@ -75,9 +76,9 @@ Public Class MOD_Sincronizacao
                 For Each linha As DataRow In recebida.Rows
                     Dim campos As New ArrayList
                     Dim valores As New ArrayList
-                    For Each coluna In colunas.Where(Function(c) Not c.Equals("Cod", StringComparison.OrdinalIgnoreCase))
+                    For Each coluna In colunas.Where(Function(c) Not c.Equals("Cod", StringComparison.OrdinalIgnoreCase) AndAlso Not IsDBNull(linha(c)))
                         campos.Add(coluna)
-                        valores.Add(If(IsDBNull(linha(coluna)), "NULL", linha(coluna)))
+                        valores.Add(linha(coluna))
                     Next
                     If tabela = "TAB_ConfiguradorGeral" Then
                         retorno = modiDB.GravaDados(tabela, True, 1, "", False, campos, valores, "Cod", False, False, "", transacao)

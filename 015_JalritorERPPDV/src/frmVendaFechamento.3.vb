@@ -1229,7 +1229,7 @@ Partial Public Class frmVendaFechamento
                 'Pega a Serie se a Empresa tiver configurada sera apresentada 
                 Serie = modiPDV.Configuracao.Serie
                 If Serie = "" Then
-                    Serie = Natureza.Rows(0).Item("Serie")
+                    Serie = ConversorHelper.[String](Natureza.Rows(0).Item("Serie"))
                 End If
 
                 If modiPDV.Configuracao.Rede = 0 Then
@@ -1245,7 +1245,7 @@ Partial Public Class frmVendaFechamento
                 ' Without a note, Especie takes the Serie2 value as it stands.
                 Especie = modiPDV.Configuracao.Serie2
                 If Serie = "" Then
-                    Serie = Natureza.Rows(0).Item("Serie")
+                    Serie = ConversorHelper.[String](Natureza.Rows(0).Item("Serie"))
                 End If
             End If
 

@@ -5510,6 +5510,8 @@ if object_id(N'[dbo].[TAB_Produtos]') is null create table [dbo].[TAB_Produtos] 
     [CSTCofinsSaida] [nvarchar](max) null,
     [CalcularISSQN] [bit] null,
     [ProdutoControlado] [bit] null,
+    [BaseICM] [money] null,
+    [AliquotaICM] [money] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_ProdutosAgrotoxicos]') is null create table [dbo].[TAB_ProdutosAgrotoxicos] (
@@ -7530,6 +7532,10 @@ if object_id(N'[dbo].[TAB_UsuariosPermissoes]') is null create table [dbo].[TAB_
     [PermiteCadastrarSenhaLiberacaoLimiteCredito] [int] null,
     [PermiteCadastrarSenhaLiberacaoNFNaturezaBloqueada] [int] null,
     [PermiteCadastrarSenhaLiberacaoPrecoMinimo] [int] null,
+    [UsarControleFechamentoCaixa] [tinyint] null,
+    [UsarControleFechamentoCaixaPDVOffline] [bit] null,
+    [PermiteRealizarConferenciaCaixaCego] [bit] null,
+    [PermiteRealizarImpressaoAposLancamentoCaixaCego] [bit] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_UsuariosPermissoesCRM]') is null create table [dbo].[TAB_UsuariosPermissoesCRM] (
