@@ -476,7 +476,7 @@ namespace ERPWebServices
             {
                 ["CodEmpresas"] = CodEmpresas, ["CodClientes"] = CodClientes, ["NomeCli"] = DescricaoCliente, ["CNPJCPFCliente"] = CNPJCPFCliente, ["DataEmissao"] = DataEmissao,
                 ["HoraEmissao"] = HoraEmissao, ["NumeroNota"] = NumeroNota, ["Serie"] = Serie, ["CodNaturezaOperacao"] = CodNaturezaOperacao, ["Especie"] = Especie, ["CodVendedor"] = CodFuncionarios,
-                ["ValorDesconto"] = DescontoValor, ["ValorAcrescimo"] = AcrescimoValor, ["ValorFrete"] = ValorFrete, ["MensagemNota"] = MensagemNota, ["NFeID"] = NFeID,
+                ["ValorDesconto"] = DescontoValor, ["ValorAcrescimo"] = AcrescimoValor, ["ValorFrete"] = ValorFrete, ["MensagemNota"] = MensagemNota, ["CodTerminal"] = CodTerminal, ["NFeID"] = NFeID,
                 ["NFeProtocoloEnvio"] = NFeProtocoloEnvio, ["CodVendedorAuxiliar"] = CodFuncionarioAuxiliar, ["CodUsuariosCriacao"] = CodUsuario != 0 ? CodUsuario : AuthenticationValue?.CodUsuario ?? 0,
                 ["Modelo"] = "65"
             }, dsItens, dsFormasPagamento, dsItensLote);

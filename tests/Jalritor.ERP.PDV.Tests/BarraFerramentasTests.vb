@@ -319,34 +319,6 @@ Public Class BarraFerramentasTests
     End Sub
 
     ''' <summary>
-    ''' Manual sync, receiving prices: a price the ERP sends again replaces the terminal's row of
-    ''' that code, a new one is added.
-    ''' </summary>
-    <Fact>
-    Public Sub Sincronizacao_RecebeOsPrecos()
-        Dim Precos As New DataTable("TAB_ProdutosPrecos")
-        For Each Coluna In {"Cod", "CodProdutosPrecosTipos", "CodProdutos", "CodEmpresas"}
-            Precos.Columns.Add(Coluna, GetType(Integer))
-        Next
-        Precos.Columns.Add("Preco", GetType(Decimal))
-        Precos.Rows.Add(2, 1, 11, 1, 8D)
-        Precos.Rows.Add(3, 2, 11, 1, 7.5D)
-        Using Erp As New ServicoSoap(Function(operacao, corpo) If(operacao = "CarregaPrecos", ServicoSoap.Tabela(Precos), ""))
-            Using Respostas As New Dialogos
-                Using Venda = Botao(Of frmSincronizacao)(Respostas, "tsbSincronizar", Sub(f)
-                                                                                          Campo(Of CheckBox)(f, "chkPrecos").Checked = True
-                                                                                          Chama(f, "btnIniciarRecebimento_Click")
-                                                                                      End Sub, Sub(c) c.URLWebService = Erp.Url)
-                    Assert.Empty(Respostas.Erros)
-                    Assert.Empty(Respostas.Mensagens)
-                End Using
-            End Using
-        End Using
-        Dim Linhas = Banco.Db().ConsultaSQLDataSet("SELECT Cod, Preco FROM TAB_ProdutosPrecos WHERE CodProdutos = 11 ORDER BY Cod").Tables(0).Rows.Cast(Of DataRow)
-        Assert.Equal({(2, 8D), (3, 7.5D)}, Linhas.Select(Function(r) (CInt(r("Cod")), CDec(r("Preco")))))
-    End Sub
-
-    ''' <summary>
     ''' Promotions: the toolbar's buttons show (an image, or their text) inside the screen and clear of
     ''' the logo; the promotions button lists the active rules with their product group and product.
     ''' </summary>

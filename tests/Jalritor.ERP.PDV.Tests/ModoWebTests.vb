@@ -2,48 +2,54 @@ Imports AtualizacaoDataBase
 Imports Jalritor.ERP.PDV
 
 ''' <summary>
-''' The ERP's database (made as the PDV's, with TerminalComBanco's rows, and the ERP's own tables of the
-''' sales to sync and of the tills) on the SQL Server stand-in, the stand-in of the ERP's SOAP services
-''' working on it, and a terminal's empty local database (Local).
+''' The ERP's database as the web host's start makes it (001's Atualizar) on the SQL Server stand-in, with
+''' the rows the tests sell and sync with recorded by hand in its tables, the stand-in of the ERP's SOAP
+''' services working on it, and a terminal's empty local database (Local).
 ''' </summary>
 Public NotInheritable Class ERPComServicos
     Implements IDisposable
 
-    Public ReadOnly Banco As New TerminalComBanco("ERP")
-    Public ReadOnly Servicos As New ServicosERP(Banco.Servidor.Porta)
+    Public ReadOnly Servidor As New SqlServerStub
+    Public ReadOnly Servicos As ServicosERP
     Public ReadOnly Local As String = "PDV" & Guid.NewGuid().ToString("N").Substring(0, 8)
+
+    ''' <summary>
+    ''' An insert into a table whose Cod is an identity, with the code given.
+    ''' </summary>
+    Private Shared Function ComCodigo(Tabela As String, Insert As String) As String
+        Return "SET IDENTITY_INSERT " & Tabela & " ON; INSERT INTO " & Tabela & " " & Insert & "; SET IDENTITY_INSERT " & Tabela & " OFF"
+    End Function
 
     Public Sub New()
         ' A fixture that fails to build is not disposed by the runner: stop what it started.
         Try
-            For Each Comando In {"ALTER TABLE TAB_Bancos ADD IntegrarPDV bit NULL", "UPDATE TAB_Bancos SET IntegrarPDV = 1 WHERE Cod = 3", "DROP TABLE TAB_FinanceiroBancosCaixaFechamento", "DROP TABLE TAB_FinanceiroBancosCaixaFechamentoLancamento",
-                                 "CREATE TABLE TAB_FinanceiroBancosCaixaFechamento (Cod int IDENTITY(1,1) NOT NULL, IDGuid uniqueidentifier NULL, CodEmpresas int NOT NULL, CodBancos int NOT NULL, " &
-                                 "DataAbertura date NULL, HoraAbertura varchar(5) NULL, DataFechamento date NULL, HoraFechamento varchar(5) NULL, CodUsuariosCriacao int NOT NULL, DataCriacao datetime NULL, Status int NOT NULL)",
-                                 "CREATE TABLE TAB_FinanceiroBancosCaixaFechamentoLancamento (Cod int IDENTITY(1,1) NOT NULL, CodFinanceiroBancosCaixaFechamento int NOT NULL, IDGuid uniqueidentifier NULL, " &
-                                 "TipoSangriaSuprimento bit NOT NULL, Data date NULL, Hora varchar(5) NULL, Valor decimal(18,2) NOT NULL, Observacao varchar(200) NULL, TipoLancamento tinyint NULL)",
-                                 "CREATE TABLE TAB_SincVendas (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodEmpresas int NULL, CodClientes int NULL, DataEmissao datetime NULL, HoraEmissao varchar(5) NULL, " &
-                                 "NumeroNota varchar(20) NULL, Serie varchar(3) NULL, CodNaturezaOperacao int NULL, CodFuncionarios int NULL, ValorTotalProduto decimal(18,2) NULL, ValorTotalNota decimal(18,2) NULL, " &
-                                 "CodTerminal int NULL, CodPreVenda int NULL, AlvoLin varchar(5) NULL, Cancelamento bit NULL, Atualizado bit NULL, Status varchar(200) NULL)",
-                                 "CREATE TABLE TAB_SincVendasItens (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodProdutos int NULL, Quantidade decimal(18,4) NULL, Unitario decimal(18,4) NULL, Total decimal(18,2) NULL)",
-                                 "CREATE TABLE TAB_SincVendasFormasPagamento (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, CodFormasPagamento int NULL, Valor decimal(18,2) NULL)",
-                                 "CREATE TABLE TAB_FinanceiroTitulos (Cod int IDENTITY(1,1) NOT NULL, CodEmpresas int NULL, CodClientes int NULL, Valor decimal(18,2) NULL, ValorPago decimal(18,2) NULL, DataVencimento datetime NULL)",
+            ServicosERP.CriaBancoERP(Servidor.Porta)
+            For Each Comando In {ComCodigo("TAB_Usuarios", "(Cod, Login, Senha, Ativo, Descricao) Values (1, 'caixa', '123', 1, 'Caixa')"),
+                                 ComCodigo("TAB_Cidades", "(Cod, Descricao, Estado) Values (1, 'Curitiba', 'PR')"),
+                                 ComCodigo("TAB_Empresas", "(Cod, Descricao, CodCidades, RazaoSocial, CNPJ, InscricaoEstadual, Ativo) Values (1, 'Loja', 1, 'Loja Ltda', '11222333000181', '1234567890', 1)"),
+                                 ComCodigo("TAB_Produtos", "(Cod, Descricao, UnidadeVenda, Ativo, Referencia) Values (10, 'Arroz 5kg', 'UN', 1, 'ARZ5')"),
+                                 ComCodigo("TAB_Produtos", "(Cod, Descricao, UnidadeVenda, Ativo, Referencia) Values (11, 'Feijao 1kg', 'UN', 1, 'FJ1')"),
+                                 ComCodigo("TAB_ProdutosPrecos", "(Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (1, 1, 10, 1, 25.50)"),
+                                 ComCodigo("TAB_ProdutosPrecos", "(Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (2, 1, 11, 1, 8)"),
+                                 "INSERT INTO TAB_ProdutosEstoque (CodEmpresas, CodProdutos, EstoqueAtual) Values (1, 10, 100)",
+                                 ComCodigo("TAB_Clientes", "(Cod, Descricao, TipoPessoa, CodCidades, Ativo) Values (1, 'Consumidor Final', 0, 1, 1)"),
+                                 ComCodigo("TAB_Clientes", "(Cod, Descricao, TipoPessoa, CPF, LimiteCredito, CodCidades, Ativo) Values (2, 'Maria Souza', 0, '52998224725', 50, 1, 1)"),
+                                 ComCodigo("TAB_Funcionarios", "(Cod, Descricao, Ativo, CodEmpresas) Values (1, 'Ana Vendedora', 1, 1)"),
+                                 ComCodigo("TAB_Bancos", "(Cod, Descricao, ControlarFechamentoCaixa, IntegrarPDV) Values (3, 'Caixa PDV', 1, 1)"),
+                                 "INSERT INTO TAB_UsuariosBancos (CodUsuarios, CodBancos) Values (1, 3)",
+                                 "INSERT INTO TAB_UsuariosPermissoes (CodUsuarios, UsarControleFechamentoCaixa, UsarControleFechamentoCaixaPDVOffline) Values (1, 1, 1)",
+                                 ComCodigo("TAB_NaturezaOperacao", "(Cod, Tipo, Descricao, EmiteNota, FormaPagamentoDinheiro, FormaPagamentoCheque, FormaPagamentoCartao, FormaPagamentoBoleto, FormaPagamentoAprazo, CFOPDentro) Values (1, 1, 'Venda', 1, 1, 1, 1, 1, 1, '5102')"),
+                                 ComCodigo("TAB_NaturezaOperacao", "(Cod, Tipo, Descricao) Values (2, 1, 'Remessa')"),
                                  "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 120, 20, dateadd(day, -10, getdate()))",
                                  "INSERT INTO TAB_FinanceiroTitulos (CodEmpresas, CodClientes, Valor, ValorPago, DataVencimento) VALUES (1, 2, 50, NULL, dateadd(day, 20, getdate()))",
-                                 "CREATE TABLE TAB_PixConfirmadoWebhook (Cod int IDENTITY(1,1) NOT NULL, IDTransacaoPix varchar(50) NULL, Valor decimal(18,2) NULL, Data datetime NULL)",
-                                 "CREATE TABLE TAB_Notas (Cod int IDENTITY(1,1) NOT NULL, CodEmpresas int NULL, CodClientes int NULL, NomeCli varchar(60) NULL, NumeroNota bigint NULL, Serie varchar(3) NULL, " &
-                                 "Modelo varchar(2) NULL, DataEmissao datetime NULL, Situacao char(1) NULL, NFeProtocoloEnvio varchar(20) NULL, ValorContabil decimal(18,2) NULL, CodTerminal int NULL)",
-                                 "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil) VALUES (1, 2, 71, '1', '65', getdate(), 'N', '', 51)",
-                                 "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil) VALUES (1, 2, 70, '1', '65', getdate(), 'N', '141', 8)",
-                                 "CREATE TABLE TAB_SincVendasItensLote (Cod int IDENTITY(1,1) NOT NULL, IDVenda varchar(50) NULL, Lote varchar(20) NULL, Quantidade decimal(18,4) NULL)",
-                                 "ALTER TABLE TAB_PreVenda ADD CodUsuariosUltimaAlteracao int NULL",
-                                 "CREATE TABLE TAB_RegrasPromocoesEmpresas (Cod int IDENTITY(1,1) NOT NULL, CodEmpresas int NOT NULL, CodRegrasPromocoes int NOT NULL)",
-                                 "CREATE TABLE TAB_PreVendaFormasPagamento (Cod int IDENTITY(1,1) NOT NULL, CodPreVenda int NULL, Tipo int NULL, Valor money NULL, Data datetime NULL, CodBancos int NULL)"}
-                Dim Retorno = Banco.Db().ExecutaSQLDBLocal(Comando)
+                                 "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil, CodTerminal) VALUES (1, 2, 71, '1', '65', getdate(), 'N', '', 51, 1)",
+                                 "INSERT INTO TAB_Notas (CodEmpresas, CodClientes, NumeroNota, Serie, Modelo, DataEmissao, Situacao, NFeProtocoloEnvio, ValorContabil, CodTerminal) VALUES (1, 2, 70, '1', '65', getdate(), 'N', '141', 8, 1)"}
+                Dim Retorno = Db().ExecutaSQLDBLocal(Comando)
                 Assert.True(Retorno = "", Comando & ": " & Retorno)
             Next
-            Dim Db As New MOD_DB With {.StrSql = Banco.Servidor.StrSQL("master")}
-            Assert.Equal(String.Empty, New RealizaAtualizacao().CriarDataBasePDV(Db.StrSql, Local))
-            Assert.Equal(String.Empty, New RealizaAtualizacao().AtualizarPDV(Banco.Servidor.StrSQL(Local)))
+            Servicos = New ServicosERP(Servidor.Porta)
+            Assert.Equal(String.Empty, New RealizaAtualizacao().CriarDataBasePDV(Servidor.StrSQL("master"), Local))
+            Assert.Equal(String.Empty, New RealizaAtualizacao().AtualizarPDV(Servidor.StrSQL(Local)))
         Catch
             Dispose()
             Throw
@@ -51,15 +57,46 @@ Public NotInheritable Class ERPComServicos
     End Sub
 
     ''' <summary>
+    ''' Web mode on the stand-in (Configuracao.xml as TerminalComBanco.Entra writes it, with Rede 0 and the
+    ''' service's address), the sale files of a previous test gone, the ERP's user logged in; the terminal's
+    ''' own database (PDV) is not there.
+    ''' </summary>
+    Public Sub EntraWeb()
+        Terminal.Configura(Servidor, "PDV", Sub(c)
+                                                c.CodTabelaPreco = 1
+                                                c.CodClientesConsumidorFinal = 1
+                                                c.CodVendedorPadrao = 1
+                                                c.CodNaturezaOperacaoPadrao = 1
+                                                c.Serie = "1"
+                                                c.Rede = 0
+                                                c.URLWebService = Servicos.UrlAlvoLin
+                                                c.PreVenda = 1
+                                            End Sub)
+        For Each Arquivo In [Enum].GetValues(GetType(Entidades.Enumerados.pathArquivo)).Cast(Of Entidades.Enumerados.pathArquivo)
+            If Arquivo = Entidades.Enumerados.pathArquivo.Configuracao Then Continue For
+            Dim Caminho As String = Entidades.Serializacao(Of Object).CarregaPathArquivo(Arquivo)
+            If Caminho <> "" AndAlso IO.File.Exists(Caminho) Then IO.File.Delete(Caminho)
+        Next
+        Assert.Equal("", New MOD_PDV().VerificaUsuario("caixa", "123"))
+    End Sub
+
+    ''' <summary>
+    ''' The ERP's database.
+    ''' </summary>
+    Public Function Db() As MOD_DB
+        Return New MOD_DB With {.StrSql = Servidor.StrSQL("ERP")}
+    End Function
+
+    ''' <summary>
     ''' The terminal's local database.
     ''' </summary>
     Public Function DbLocal() As MOD_DB
-        Return New MOD_DB With {.StrSql = Banco.Servidor.StrSQL(Local)}
+        Return New MOD_DB With {.StrSql = Servidor.StrSQL(Local)}
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Servicos.Dispose()
-        Banco.Dispose()
+        If Servicos IsNot Nothing Then Servicos.Dispose()
+        Servidor.Dispose()
     End Sub
 
 End Class
@@ -78,25 +115,12 @@ Public Class ModoWebTests
     End Sub
 
     ''' <summary>
-    ''' Web mode on the stand-in, the sale files of a previous test gone, the user logged in; the
-    ''' terminal's own database (PDV) is not there.
-    ''' </summary>
-    Private Sub EntraWeb()
-        Erp.Banco.Entra(Sub(c)
-                            c.Rede = 0
-                            c.URLWebService = Erp.Servicos.UrlAlvoLin
-                            c.PreVenda = 1
-                            c.BaseDados = "PDV"
-                        End Sub)
-    End Sub
-
-    ''' <summary>
     ''' formStart finds the service, the user of the ERP logs in, sells 2 x 25,50 in cash on a
     ''' pre-sale terminal, and the pre-sale is in the ERP's database.
     ''' </summary>
     <Fact>
     Public Sub FormStart_EntraEFinalizaAPreVendaNoERP()
-        EntraWeb()
+        Erp.EntraWeb()
         Using Respostas As New Dialogos
             Respostas.Quando(Of frmLogin)(Sub(f)
                                               f.Controls.Find("txtLogin", True).Single().Text = "caixa"
@@ -127,7 +151,7 @@ Public Class ModoWebTests
             Assert.Empty(Respostas.Erros)
             Assert.Empty(Respostas.Mensagens)
         End Using
-        Dim Db = Erp.Banco.Db()
+        Dim Db = Erp.Db()
         Dim PreVenda = Db.ConsultaSQLDataSet("SELECT TOP 1 * FROM TAB_PreVenda ORDER BY Cod DESC").Tables(0).Rows(0)
         Assert.Equal((1, 1), (CInt(PreVenda("CodClientes")), CInt(PreVenda("CodUsuariosUltimaAlteracao"))))
         Dim Item = Db.ConsultaSQLDataSet("SELECT * FROM TAB_PreVendaItens WHERE CodPreVenda = " & PreVenda("Cod")).Tables(0).Rows.Cast(Of DataRow).Single()
@@ -142,7 +166,7 @@ Public Class ModoWebTests
     ''' </summary>
     <Fact>
     Public Sub Fechamento_PosicaoFinanceiraMostraOsTitulosDoClienteNoERP()
-        EntraWeb()
+        Erp.EntraWeb()
         Dim Linhas As New List(Of String)
         Using Respostas As New Dialogos
             Respostas.Quando(Of frmPosicaoCliente)(Sub(f)
@@ -174,7 +198,7 @@ Public Class ModoWebTests
     ''' </summary>
     <Fact>
     Public Sub Caixa_AbreEFechaOCaixaNoERP()
-        EntraWeb()
+        Erp.EntraWeb()
         Dim Aberto As Integer
         Using Respostas As New Dialogos
             Respostas.Quando(Of frmCaixaValores)(Sub(f)
@@ -195,9 +219,9 @@ Public Class ModoWebTests
             Assert.Empty(Respostas.Erros)
             Assert.Equal({"Caixa aberto com sucesso!", "Confirma o fechamento do caixa?", "Caixa fechado com sucesso!"}, Respostas.Mensagens)
         End Using
-        Dim Caixa = Erp.Banco.Db().ConsultaSQLDataSet("SELECT * FROM TAB_FinanceiroBancosCaixaFechamento WHERE Cod = " & Aberto).Tables(0).Rows(0)
+        Dim Caixa = Erp.Db().ConsultaSQLDataSet("SELECT * FROM TAB_FinanceiroBancosCaixaFechamento WHERE Cod = " & Aberto).Tables(0).Rows(0)
         Assert.Equal((3, 1, 2), (CInt(Caixa("CodBancos")), CInt(Caixa("CodUsuariosCriacao")), CInt(Caixa("Status"))))
-        Assert.Equal("100,00", CDec(Erp.Banco.Db().PegaCampo("TAB_FinanceiroBancosCaixaFechamentoLancamento", "Valor", CStr(Aberto), "", "", "CodFinanceiroBancosCaixaFechamento")).ToString("0.00"))
+        Assert.Equal("100,00", CDec(Erp.Db().PegaCampo("TAB_FinanceiroBancosCaixaFechamentoLancamento", "Valor", CStr(Aberto), "", "", "CodFinanceiroBancosCaixaFechamento")).ToString("0.00"))
     End Sub
 
     ''' <summary>
@@ -207,13 +231,13 @@ Public Class ModoWebTests
     ''' </summary>
     <Fact>
     Public Sub Pix_CobrancaPagaNoERPConcluiOPagamento()
-        EntraWeb()
+        Erp.EntraWeb()
         Dim TxId As String = Nothing
         Dim Retorno As String
         Using Respostas As New Dialogos
             Respostas.Quando(Of frmQrCodePix)(Sub(f)
                                                   TxId = CStr(f.GetType().GetField("_txId", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
-                                                  Assert.Equal("", Erp.Banco.Db().ExecutaSQLDBLocal("INSERT INTO TAB_PixConfirmadoWebhook (IDTransacaoPix, Valor, Data) VALUES ('" & TxId & "', 51, getdate())"))
+                                                  Assert.Equal("", Erp.Db().ExecutaSQLDBLocal("INSERT INTO TAB_PixConfirmadoWebhook (IDTransacaoPix, Valor, Data) VALUES ('" & TxId & "', 51, getdate())"))
                                               End Sub)
             Retorno = New MOD_Pix(Nothing, 2).CriarCobrancaPix(5, 51D)
             Assert.Empty(Respostas.Erros)
@@ -228,7 +252,7 @@ Public Class ModoWebTests
     ''' </summary>
     <Fact>
     Public Sub NFCePendentes_ListaAsNotasNaoAutorizadasDoERP()
-        EntraWeb()
+        Erp.EntraWeb()
         Dim Mensagem As String = ""
         Dim Notas As New List(Of String)
         Using Respostas As New Dialogos
@@ -251,17 +275,19 @@ Public Class ModoWebTests
 
     ''' <summary>
     ''' The sale screen's Sync of a terminal on its own database (Rede 1): Receive brings the ERP's
-    ''' users, products, prices and customers into the local database; Send records the terminal's
-    ''' till opening and finished sale in the ERP and marks them sent.
+    ''' users, products, prices (the terminal's price of the same code replaced, a new one added),
+    ''' customers and natures (an empty EmiteNota at the terminal's default) into the local database;
+    ''' Send records the terminal's till opening and finished sale in the ERP and marks them sent.
     ''' </summary>
     <Fact>
     Public Sub Sincronizacao_RecebeOCadastroDoERPEEnviaAVendaEOCaixa()
         Dim Db = Erp.DbLocal()
-        Terminal.Configura(Erp.Banco.Servidor, Erp.Local, Sub(c)
+        Terminal.Configura(Erp.Servidor, Erp.Local, Sub(c)
                                                              c.URLWebService = Erp.Servicos.UrlAlvoLin
                                                              c.CodTabelaPreco = 1
                                                          End Sub)
         For Each Comando In {"Insert Into TAB_Usuarios (Cod, Login, Senha, Ativo) Values (1, 'caixa', '123', 1)",
+                             "Insert Into TAB_ProdutosPrecos (Cod, CodProdutosPrecosTipos, CodProdutos, CodEmpresas, Preco) Values (1, 1, 10, 1, 20)",
                              "Insert Into TAB_FinanceiroBancosCaixaFechamento (IDGuid, CodEmpresas, CodBancos, DataAbertura, HoraAbertura, CodUsuariosCriacao, DataCriacao, Status, IntegradoAbertura, IntegradoFechamento) " &
                              "Values ('0f8fad5b-d9cb-469f-a165-70867728950e', 1, 3, getdate(), '08:00', 2, getdate(), 1, 0, 0)",
                              "Insert Into TAB_PreVenda (Cod, CodNaturezaOperacao, CodClientes, CodFuncionarios, Emitido, Integrado, NumeroControle, CodEmpresas, CodTerminal, Data, IDVenda, CodFinanceiroBancosCaixaFechamento) " &
@@ -286,10 +312,12 @@ Public Class ModoWebTests
             Assert.Equal({"Envio concluído!"}, Respostas.Mensagens)
         End Using
         Assert.Equal("Arroz 5kg", Db.PegaCampo("TAB_Produtos", "Descricao", "10"))
-        Assert.Equal("25.50", CDec(Db.PegaCampo("TAB_ProdutosPrecos", "Preco", "10", "", "", "CodProdutos")).ToString("0.00", Globalization.CultureInfo.InvariantCulture))
+        Dim Precos = Db.ConsultaSQLDataSet("SELECT Cod, Preco FROM TAB_ProdutosPrecos ORDER BY Cod").Tables(0).Rows.Cast(Of DataRow)
+        Assert.Equal({(1, 25.5D), (2, 8D)}, Precos.Select(Function(r) (CInt(r("Cod")), CDec(r("Preco")))))
+        Assert.Equal("True", Db.PegaCampo("TAB_NaturezaOperacao", "EmiteNota", "2"))
         Assert.Equal("Maria Souza", Db.PegaCampo("TAB_Clientes", "Descricao", "2"))
         Assert.Equal("caixa", Db.PegaCampo("TAB_Usuarios", "Login", "1"))
-        Dim ErpDb = Erp.Banco.Db()
+        Dim ErpDb = Erp.Db()
         Dim Caixa = ErpDb.PegaCampo("TAB_FinanceiroBancosCaixaFechamento", "Cod", "0", "WHERE IDGuid = '0f8fad5b-d9cb-469f-a165-70867728950e'")
         Assert.Equal(Caixa, Db.PegaCampo("TAB_FinanceiroBancosCaixaFechamento", "CodSincCaixaFechamentoERP", "1"))
         Assert.Equal("2", ErpDb.PegaCampo("TAB_SincVendas", "CodClientes", "A7", "", "", "IDVenda"))

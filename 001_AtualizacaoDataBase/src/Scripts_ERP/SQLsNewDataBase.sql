@@ -3164,6 +3164,7 @@ if object_id(N'[dbo].[TAB_Funcionarios]') is null create table [dbo].[TAB_Funcio
     [CodTipologia] [int] null,
     [NaoRealizaVendas] [tinyint] null,
     [Telefone] [nvarchar](max) null,
+    [Senha] [nvarchar](20) null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_FuncionariosFlex]') is null create table [dbo].[TAB_FuncionariosFlex] (
@@ -4141,6 +4142,8 @@ if object_id(N'[dbo].[TAB_Notas]') is null create table [dbo].[TAB_Notas] (
     [IntegradaGiver] [bit] null,
     [Tipo] [bit] null,
     [TAB_Funcionarios_Cod] [int] null,
+    [NomeCli] [nvarchar](60) null,
+    [CodTerminal] [int] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_NotasArquivos]') is null create table [dbo].[TAB_NotasArquivos] (
