@@ -687,11 +687,11 @@ namespace ERPWebServices
 
         /// <summary>
         /// The company's NFC-e (model 65) invoices not yet authorised nor cancelled (of the terminal, when given),
-        /// with the columns of the pending list.
+        /// with the columns of the pending list (the customer name typed on the note, else the customer's).
         /// </summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataSet RetornaNFCePendentes(int CodEmpresas, int CodTerminal) =>
-            Conjunto(Banco.Tabela("SELECT n.Cod, n.NumeroNota, n.Modelo, n.DataEmissao, n.CodClientes, isnull(cli.Descricao, n.NomeCli) AS Cliente, n.ValorContabil " +
+            Conjunto(Banco.Tabela("SELECT n.Cod, n.NumeroNota, n.Modelo, n.DataEmissao, n.CodClientes, CASE isnull(n.NomeCli, '') WHEN '' THEN cli.Descricao ELSE n.NomeCli END AS Cliente, n.ValorContabil " +
                                   "FROM TAB_Notas n LEFT JOIN TAB_Clientes cli ON cli.Cod = n.CodClientes WHERE n.CodEmpresas = @CodEmpresas AND n.Modelo = '65' " +
                                   "AND isnull(n.NFeProtocoloEnvio, '') = '' AND isnull(n.Situacao, 'N') <> 'C'" + (CodTerminal > 0 ? " AND n.CodTerminal = @CodTerminal" : "") + " ORDER BY n.NumeroNota",
                                   new[] { P("CodEmpresas", CodEmpresas), P("CodTerminal", CodTerminal) }));

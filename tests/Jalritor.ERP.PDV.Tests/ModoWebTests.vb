@@ -34,7 +34,7 @@ Public NotInheritable Class ERPComServicos
                                  "INSERT INTO TAB_ProdutosEstoque (CodEmpresas, CodProdutos, EstoqueAtual) Values (1, 10, 100)",
                                  ComCodigo("TAB_Clientes", "(Cod, Descricao, TipoPessoa, CodCidades, Ativo) Values (1, 'Consumidor Final', 0, 1, 1)"),
                                  ComCodigo("TAB_Clientes", "(Cod, Descricao, TipoPessoa, CPF, LimiteCredito, CodCidades, Ativo) Values (2, 'Maria Souza', 0, '52998224725', 50, 1, 1)"),
-                                 ComCodigo("TAB_Funcionarios", "(Cod, Descricao, Ativo, CodEmpresas) Values (1, 'Ana Vendedora', 1, 1)"),
+                                 ComCodigo("TAB_Funcionarios", "(Cod, Descricao, Ativo, CodEmpresas, Senha) Values (1, 'Ana Vendedora', 1, 1, '4321')"),
                                  ComCodigo("TAB_Bancos", "(Cod, Descricao, ControlarFechamentoCaixa, IntegrarPDV) Values (3, 'Caixa PDV', 1, 1)"),
                                  "INSERT INTO TAB_UsuariosBancos (CodUsuarios, CodBancos) Values (1, 3)",
                                  "INSERT INTO TAB_UsuariosPermissoes (CodUsuarios, UsarControleFechamentoCaixa, UsarControleFechamentoCaixaPDVOffline) Values (1, 1, 1)",
@@ -271,6 +271,28 @@ Public Class ModoWebTests
         End Using
         Assert.Equal("1 NFC-e pendente(s).", Mensagem)
         Assert.Equal({"71 Maria Souza"}, Notas)
+    End Sub
+
+    ''' <summary>
+    ''' The operator's release (asked before a pending pre-sale is deleted) checks the salesperson's
+    ''' password in the ERP: a wrong one is refused with the screen's message, the right one releases.
+    ''' </summary>
+    <Fact>
+    Public Sub Operador_ConfereASenhaDoVendedorNoERP()
+        Erp.EntraWeb()
+        Using Respostas As New Dialogos
+            Using Operador As New frmOperador
+                Operador.Show()
+                Campo(Of ComboBox)(Operador, "cmbVendedores").SelectedValue = 1
+                For Each Senha In {"1111", "4321"}
+                    Campo(Of TextBox)(Operador, "txtSenha").Text = Senha
+                    Operador.GetType().GetMethod("btnEntrar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Operador, {Operador, EventArgs.Empty})
+                Next
+                Assert.Equal((True, 1), (Operador.Liberado, Operador.CodVendedor))
+            End Using
+            Assert.Empty(Respostas.Erros)
+            Assert.Equal({"Senha Inválida! Verifique."}, Respostas.Mensagens)
+        End Using
     End Sub
 
     ''' <summary>
