@@ -487,7 +487,7 @@ namespace ERPWebServices
             {
                 ["CodEmpresas"] = CodEmpresas, ["CodClientes"] = CodClientes, ["NomeCli"] = DescricaoCliente, ["CNPJCPFCliente"] = CNPJCPFCliente, ["DataEmissao"] = DataEmissao,
                 ["HoraEmissao"] = HoraEmissao, ["NumeroNota"] = NumeroNota, ["Serie"] = Serie, ["CodNaturezaOperacao"] = CodNaturezaOperacao, ["Especie"] = Especie, ["CodVendedor"] = CodFuncionarios,
-                ["ValorDesconto"] = DescontoValor, ["ValorAcrescimo"] = AcrescimoValor, ["ValorFrete"] = ValorFrete, ["MensagemNota"] = MensagemNota, ["NFeID"] = NFeID,
+                ["ValorDesconto"] = DescontoValor, ["ValorAcrescimo"] = AcrescimoValor, ["ValorFrete"] = ValorFrete, ["MensagemNota"] = MensagemNota, ["CodTerminal"] = CodTerminal, ["NFeID"] = NFeID,
                 ["NFeProtocoloEnvio"] = NFeProtocoloEnvio, ["CodVendedorAuxiliar"] = CodFuncionarioAuxiliar, ["CodUsuariosCriacao"] = CodUsuario != 0 ? CodUsuario : AuthenticationValue?.CodUsuario ?? 0,
                 ["Modelo"] = "65"
             }, dsItens, dsFormasPagamento, dsItensLote);
@@ -705,14 +705,15 @@ namespace ERPWebServices
         #region NFC-e do terminal em rede
 
         /// <summary>
-        /// The company's NFC-e (model 65) invoices not yet authorised nor cancelled, with the columns of the pending
-        /// list (the ERP's invoice holds no terminal).
+        /// The company's NFC-e (model 65) invoices not yet authorised nor cancelled (of the terminal, when given),
+        /// with the columns of the pending list (the customer name typed on the note, else the customer's).
         /// </summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataSet RetornaNFCePendentes(int CodEmpresas, int CodTerminal) =>
-            Conjunto(Banco.Tabela("SELECT n.Cod, n.NumeroNota, n.Modelo, n.DataEmissao, n.CodClientes, isnull(cli.Descricao, '') AS Cliente, n.ValorContabil " +
+            Conjunto(Banco.Tabela("SELECT n.Cod, n.NumeroNota, n.Modelo, n.DataEmissao, n.CodClientes, CASE isnull(n.NomeCli, '') WHEN '' THEN cli.Descricao ELSE n.NomeCli END AS Cliente, n.ValorContabil " +
                                   "FROM TAB_Notas n LEFT JOIN TAB_Clientes cli ON cli.Cod = n.CodClientes WHERE n.CodEmpresas = @CodEmpresas AND n.Modelo = '65' " +
-                                  "AND isnull(n.NFeProtocoloEnvio, '') = '' AND isnull(n.Situacao, 'N') <> 'C' ORDER BY n.NumeroNota", new[] { P("CodEmpresas", CodEmpresas) }));
+                                  "AND isnull(n.NFeProtocoloEnvio, '') = '' AND isnull(n.Situacao, 'N') <> 'C'" + (CodTerminal > 0 ? " AND n.CodTerminal = @CodTerminal" : "") + " ORDER BY n.NumeroNota",
+                                  new[] { P("CodEmpresas", CodEmpresas), P("CodTerminal", CodTerminal) }));
 
         /// <summary>The customer's last invoice in the company.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]

@@ -4156,6 +4156,8 @@ if object_id(N'[dbo].[TAB_Notas]') is null create table [dbo].[TAB_Notas] (
     [IntegradaGiver] [bit] null,
     [Tipo] [bit] null,
     [TAB_Funcionarios_Cod] [int] null,
+    [NomeCli] [nvarchar](60) null,
+    [CodTerminal] [int] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_NotasArquivos]') is null create table [dbo].[TAB_NotasArquivos] (
@@ -5530,6 +5532,8 @@ if object_id(N'[dbo].[TAB_Produtos]') is null create table [dbo].[TAB_Produtos] 
     [CSTCofinsSaida] [nvarchar](max) null,
     [CalcularISSQN] [bit] null,
     [ProdutoControlado] [bit] null,
+    [BaseICM] [money] null,
+    [AliquotaICM] [money] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_ProdutosAgrotoxicos]') is null create table [dbo].[TAB_ProdutosAgrotoxicos] (
