@@ -253,15 +253,16 @@ namespace ERPWebServices
             var valorLimite = limite == null || limite is DBNull ? 0 : Convert.ToDecimal(limite);
             var aberto = titulos.Sum(t => Convert.ToDecimal(t["Saldo"]));
             var vencidos = titulos.Where(t => !(t["DataVencimento"] is DBNull) && Convert.ToDateTime(t["DataVencimento"]) < DateTime.Today).ToList();
+            // The ERP answers the amounts as text, formatted the Brazilian way.
             var dt = new DataTable("PosicaoCliente");
             dt.Columns.Add("Descricao");
             dt.Columns.Add("Valor");
             dt.Columns.Add("Cor");
             dt.Columns.Add("DescricaoAjuda");
-            dt.Rows.Add("Títulos em aberto (" + titulos.Count + ")", aberto.ToString("N2"), "DeepSkyBlue", "Soma do saldo dos títulos a receber do cliente");
-            dt.Rows.Add("Títulos vencidos (" + vencidos.Count + ")", vencidos.Sum(t => Convert.ToDecimal(t["Saldo"])).ToString("N2"), vencidos.Count > 0 ? "Red" : "Green", "Soma do saldo dos títulos vencidos");
-            dt.Rows.Add("Limite de crédito", valorLimite.ToString("N2"), "", "");
-            dt.Rows.Add("Limite disponível", (valorLimite - aberto).ToString("N2"), valorLimite - aberto < 0 ? "Red" : "Green", "Limite de crédito menos os títulos em aberto");
+            dt.Rows.Add("Títulos em aberto (" + titulos.Count + ")", aberto.ToString("N2", Banco.Brasil), "DeepSkyBlue", "Soma do saldo dos títulos a receber do cliente");
+            dt.Rows.Add("Títulos vencidos (" + vencidos.Count + ")", vencidos.Sum(t => Convert.ToDecimal(t["Saldo"])).ToString("N2", Banco.Brasil), vencidos.Count > 0 ? "Red" : "Green", "Soma do saldo dos títulos vencidos");
+            dt.Rows.Add("Limite de crédito", valorLimite.ToString("N2", Banco.Brasil), "", "");
+            dt.Rows.Add("Limite disponível", (valorLimite - aberto).ToString("N2", Banco.Brasil), valorLimite - aberto < 0 ? "Red" : "Green", "Limite de crédito menos os títulos em aberto");
             return dt;
         }
 
