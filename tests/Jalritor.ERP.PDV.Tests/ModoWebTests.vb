@@ -62,22 +62,11 @@ Public NotInheritable Class ERPComServicos
     ''' own database (PDV) is not there.
     ''' </summary>
     Public Sub EntraWeb()
-        Terminal.Configura(Servidor, "PDV", Sub(c)
-                                                c.CodTabelaPreco = 1
-                                                c.CodClientesConsumidorFinal = 1
-                                                c.CodVendedorPadrao = 1
-                                                c.CodNaturezaOperacaoPadrao = 1
-                                                c.Serie = "1"
-                                                c.Rede = 0
-                                                c.URLWebService = Servicos.UrlAlvoLin
-                                                c.PreVenda = 1
-                                            End Sub)
-        For Each Arquivo In [Enum].GetValues(GetType(Entidades.Enumerados.pathArquivo)).Cast(Of Entidades.Enumerados.pathArquivo)
-            If Arquivo = Entidades.Enumerados.pathArquivo.Configuracao Then Continue For
-            Dim Caminho As String = Entidades.Serializacao(Of Object).CarregaPathArquivo(Arquivo)
-            If Caminho <> "" AndAlso IO.File.Exists(Caminho) Then IO.File.Delete(Caminho)
-        Next
-        Assert.Equal("", New MOD_PDV().VerificaUsuario("caixa", "123"))
+        TerminalComBanco.Entra(Servidor, "PDV", Sub(c)
+                                                    c.Rede = 0
+                                                    c.URLWebService = Servicos.UrlAlvoLin
+                                                    c.PreVenda = 1
+                                                End Sub)
     End Sub
 
     ''' <summary>

@@ -63,6 +63,10 @@ Public NotInheritable Class TerminalComBanco
     ''' logged in through MOD_PDV.VerificaUsuario, as frmLogin does.
     ''' </summary>
     Public Sub Entra(Optional Ajuste As Action(Of Entidades.Configuracoes) = Nothing)
+        Entra(Servidor, BaseDados, Ajuste)
+    End Sub
+
+    Public Shared Sub Entra(Servidor As SqlServerStub, BaseDados As String, Ajuste As Action(Of Entidades.Configuracoes))
         Terminal.Configura(Servidor, BaseDados, Sub(c)
                                                      c.CodTabelaPreco = 1
                                                      c.CodClientesConsumidorFinal = 1
