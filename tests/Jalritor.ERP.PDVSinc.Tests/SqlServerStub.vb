@@ -68,6 +68,8 @@ Public NotInheritable Class SqlServerStub
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' Pooled connections to this server would be handed to a later one on the same port.
+        SqlClient.SqlConnection.ClearAllPools()
         Try
             If Not Processo.HasExited Then
                 Processo.Kill()

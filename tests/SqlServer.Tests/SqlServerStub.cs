@@ -72,6 +72,8 @@ namespace SqlServer.Tests
 
         public void Dispose()
         {
+            // Pooled connections to this server would be handed to a later one on the same port.
+            System.Data.SqlClient.SqlConnection.ClearAllPools();
             try { if (!process.HasExited) { process.Kill(); process.WaitForExit(5000); } } catch (InvalidOperationException) { }
             try { Directory.Delete(DataDir, true); } catch (IOException) { } catch (UnauthorizedAccessException) { }
         }
