@@ -43,6 +43,13 @@ namespace ERPWebServices
                 return Comando(cn, sql, parametros).ExecuteScalar();
         }
 
+        /// <summary>The first value of a query as a number; 0 when there is none.</summary>
+        public static decimal Decimal(string sql, IEnumerable<KeyValuePair<string, object>> parametros = null)
+        {
+            var valor = Valor(sql, parametros);
+            return valor == null || valor is DBNull ? 0 : Convert.ToDecimal(valor);
+        }
+
         public static int Executa(string sql, IEnumerable<KeyValuePair<string, object>> parametros = null)
         {
             using (var cn = Conexao())

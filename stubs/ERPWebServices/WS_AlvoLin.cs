@@ -62,12 +62,7 @@ namespace ERPWebServices
         public bool VerificarModuloAtivo(int modulo) => false;
 
         [WebMethod, SoapHeader("AuthenticationValue")]
-        public DataSet ConsultaSQLDataset(string SQL)
-        {
-            var ds = new DataSet();
-            ds.Tables.Add(Banco.Tabela(SQL));
-            return ds;
-        }
+        public DataSet ConsultaSQLDataset(string SQL) => Conjunto(Banco.Tabela(SQL));
 
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataTable GeraTabelaWeb(string SQL) => Banco.Tabela(SQL);
@@ -87,7 +82,7 @@ namespace ERPWebServices
 
         private static KeyValuePair<string, object> P(string nome, object valor) => new KeyValuePair<string, object>(nome, valor);
 
-        private static DataSet Conjunto(DataTable dt)
+        internal static DataSet Conjunto(DataTable dt)
         {
             var ds = new DataSet();
             ds.Tables.Add(dt);
@@ -150,12 +145,9 @@ namespace ERPWebServices
 
         /// <summary>The company's stock of a product (of one lot when given).</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
-        public decimal RetornaEstoque(int CodEmpresas, int CodProdutos, string Lote)
-        {
-            var valor = Banco.Valor("SELECT sum(EstoqueAtual) FROM TAB_ProdutosEstoque WHERE CodEmpresas = @CodEmpresas AND CodProdutos = @CodProdutos" + (string.IsNullOrEmpty(Lote) ? "" : " AND Lote = @Lote"),
-                                    new[] { P("CodEmpresas", CodEmpresas), P("CodProdutos", CodProdutos), P("Lote", Lote ?? "") });
-            return valor == null || valor is DBNull ? 0 : Convert.ToDecimal(valor);
-        }
+        public decimal RetornaEstoque(int CodEmpresas, int CodProdutos, string Lote) =>
+            Banco.Decimal("SELECT sum(EstoqueAtual) FROM TAB_ProdutosEstoque WHERE CodEmpresas = @CodEmpresas AND CodProdutos = @CodProdutos" + (string.IsNullOrEmpty(Lote) ? "" : " AND Lote = @Lote"),
+                          new[] { P("CodEmpresas", CodEmpresas), P("CodProdutos", CodProdutos), P("Lote", Lote ?? "") });
 
         /// <summary>The grade cells of the product with stock in the company.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
@@ -186,11 +178,8 @@ namespace ERPWebServices
 
         /// <summary>The product's price in the minimum price table (0 when it has none).</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
-        public decimal PegaPrecoMinimoProduto(int codProdutos, int codNaturezaOperacao, int codEmpresas, int codTabelaPrecoMinimo, int codClientes, int codTabelaPrecoVenda, int codProdutosKitPai)
-        {
-            var valor = Banco.Valor("SELECT TOP 1 Preco FROM TAB_ProdutosPrecos WHERE CodProdutos = @CodProdutos AND CodProdutosPrecosTipos = @Tabela", new[] { P("CodProdutos", codProdutos), P("Tabela", codTabelaPrecoMinimo) });
-            return valor == null || valor is DBNull ? 0 : Convert.ToDecimal(valor);
-        }
+        public decimal PegaPrecoMinimoProduto(int codProdutos, int codNaturezaOperacao, int codEmpresas, int codTabelaPrecoMinimo, int codClientes, int codTabelaPrecoVenda, int codProdutosKitPai) =>
+            Banco.Decimal("SELECT TOP 1 Preco FROM TAB_ProdutosPrecos WHERE CodProdutos = @CodProdutos AND CodProdutosPrecosTipos = @Tabela", new[] { P("CodProdutos", codProdutos), P("Tabela", codTabelaPrecoMinimo) });
 
         [WebMethod, SoapHeader("AuthenticationValue")]
         public DataSet RetornaVendedores() =>
@@ -225,20 +214,16 @@ namespace ERPWebServices
 
         /// <summary>The customer's credit limit less the open titles and this sale.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
-        public decimal RetornaLimiteCredito(int codClientes, decimal ValorVenda)
-        {
-            var limite = Banco.Valor("SELECT isnull(LimiteCredito, 0) FROM TAB_Clientes WHERE Cod = @Cod", new[] { P("Cod", codClientes) });
-            return (limite == null || limite is DBNull ? 0 : Convert.ToDecimal(limite)) - RetornaSaldoDevedor(codClientes, 0, 0) - ValorVenda;
-        }
+        public decimal RetornaLimiteCredito(int codClientes, decimal ValorVenda) => LimiteCredito(codClientes) - RetornaSaldoDevedor(codClientes, 0, 0) - ValorVenda;
+
+        private static decimal LimiteCredito(int codClientes) =>
+            Banco.Decimal("SELECT isnull(LimiteCredito, 0) FROM TAB_Clientes WHERE Cod = @Cod", new[] { P("Cod", codClientes) });
 
         /// <summary>What the customer owes on open titles, those overdue more than the tolerance days apart.</summary>
         [WebMethod, SoapHeader("AuthenticationValue")]
-        public decimal RetornaSaldoDevedor(int CodClientes, int ToleranciaAtrazoTitulos, int tipoDiasToleranciaAtrasoTitulos)
-        {
-            var valor = Banco.Valor("SELECT sum(isnull(Valor, 0) - isnull(ValorPago, 0)) FROM TAB_FinanceiroTitulos WHERE CodClientes = @Cod AND isnull(Valor, 0) > isnull(ValorPago, 0)",
-                                    new[] { P("Cod", CodClientes) });
-            return valor == null || valor is DBNull ? 0 : Convert.ToDecimal(valor);
-        }
+        public decimal RetornaSaldoDevedor(int CodClientes, int ToleranciaAtrazoTitulos, int tipoDiasToleranciaAtrasoTitulos) =>
+            Banco.Decimal("SELECT sum(isnull(Valor, 0) - isnull(ValorPago, 0)) FROM TAB_FinanceiroTitulos WHERE CodClientes = @Cod AND isnull(Valor, 0) > isnull(ValorPago, 0)",
+                          new[] { P("Cod", CodClientes) });
 
         /// <summary>
         /// The customer's financial position as the closing screen lists it: open titles, overdue titles, credit
@@ -249,8 +234,7 @@ namespace ERPWebServices
         {
             var titulos = Banco.Tabela("SELECT isnull(Valor, 0) - isnull(ValorPago, 0) AS Saldo, DataVencimento FROM TAB_FinanceiroTitulos WHERE CodClientes = @Cod AND isnull(Valor, 0) > isnull(ValorPago, 0)",
                                        new[] { P("Cod", CodClientes) }).Rows.Cast<DataRow>().ToList();
-            var limite = Banco.Valor("SELECT isnull(LimiteCredito, 0) FROM TAB_Clientes WHERE Cod = @Cod", new[] { P("Cod", CodClientes) });
-            var valorLimite = limite == null || limite is DBNull ? 0 : Convert.ToDecimal(limite);
+            var valorLimite = LimiteCredito(CodClientes);
             var aberto = titulos.Sum(t => Convert.ToDecimal(t["Saldo"]));
             var vencidos = titulos.Where(t => !(t["DataVencimento"] is DBNull) && Convert.ToDateTime(t["DataVencimento"]) < DateTime.Today).ToList();
             // The ERP answers the amounts as text, formatted the Brazilian way.

@@ -15,12 +15,7 @@ namespace ERPWebServices
         public bool VerificaConexao() => true;
 
         [WebMethod]
-        public DataSet ConsultaSQLDataset(string SQL)
-        {
-            var ds = new DataSet();
-            ds.Tables.Add(Banco.Tabela(SQL));
-            return ds;
-        }
+        public DataSet ConsultaSQLDataset(string SQL) => WS_AlvoLin.Conjunto(Banco.Tabela(SQL));
 
         /// <summary>Records a terminal's sale as an invoice of the ERP and answers its number.</summary>
         [WebMethod]

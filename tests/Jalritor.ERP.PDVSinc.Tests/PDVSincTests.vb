@@ -277,7 +277,7 @@ Public Class PDVSincTests
 
     <Fact>
     Public Sub ECommerceTriggerPostsTheShopSettingsToTheERPAndLogsTheResult()
-        Dim porta As Integer = PortaLivre()
+        Dim porta As Integer = ServicosERP.PortaLivre()
         Dim config As New Configuracoes With {.UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .ConfiguracoesECommerce = New List(Of ConfiguracaoECommerce) From {
             New ConfiguracaoECommerce With {.Cod = 3, .StatusPedidoIntegrar = "1;2", .IntegrarPedidos = True, .IntegrarProdutos = False, .DiasSincronizacaoPedidos = 15}}}
         Serializacao(Of Configuracoes).Serialize(config, Enumerados.pathArquivo.Configuracao)
@@ -295,8 +295,8 @@ Public Class PDVSincTests
 
     <Fact>
     Public Sub SigiPostsTheXmlFilesAndAurynTriggersItsImportThroughTheERPAPI()
-        Dim porta As Integer = PortaLivre()
-        Dim portaAuryn As Integer = PortaLivre()
+        Dim porta As Integer = ServicosERP.PortaLivre()
+        Dim portaAuryn As Integer = ServicosERP.PortaLivre()
         Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.SigiAuryn, .Diretorio = Pasta,
             .UrlSistema = "http://127.0.0.1:" & porta, .TokenApi = "tk1", .UrlSistemaAuryn = "http://127.0.0.1:" & portaAuryn, .TokenApiAuryn = "tk2", .IntervaloMinutos = "0"}, Enumerados.pathArquivo.Configuracao)
         File.WriteAllText(Pasta & "venda.xml", "<venda><numero>7</numero></venda>")
@@ -341,7 +341,7 @@ Public Class PDVSincTests
 
     <Fact>
     Public Sub ModuleCheckRefusesWhenTheERPCannotAnswer()
-        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.UrlWebServiceEvraLixPDVSQL = "http://127.0.0.1:" & PortaLivre() & "/WS_AlvoLin.asmx"}, Enumerados.pathArquivo.Configuracao)
+        Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.UrlWebServiceEvraLixPDVSQL = "http://127.0.0.1:" & ServicosERP.PortaLivre() & "/WS_AlvoLin.asmx"}, Enumerados.pathArquivo.Configuracao)
 
         Assert.Throws(Of Jalritor.Util.Forms.Menssagens.RegraDeNegocioException)(Function() UtilPDVSinc.ModuloAtivoERP(UtilPDVSinc.ModulosERP.Uniagro))
     End Sub
@@ -370,13 +370,6 @@ Public Class PDVSincTests
                     servico.Close()
                 End Try
             End Function)
-    End Function
-
-    Private Shared Function PortaLivre() As Integer
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
-        PortaLivre = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
-        listener.Stop()
     End Function
 
     ''' <summary>

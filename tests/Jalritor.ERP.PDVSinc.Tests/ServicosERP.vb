@@ -56,7 +56,7 @@ Public NotInheritable Class ServicosERP
         If retorno <> String.Empty Then Throw New InvalidOperationException(retorno)
     End Sub
 
-    Private Shared Function PortaLivre() As Integer
+    Public Shared Function PortaLivre() As Integer
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         listener.Start()
         PortaLivre = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
