@@ -17,7 +17,7 @@ Public Class clsDJPDVClientes
 
         modiDJPDV.ff = FreeFile()
         ' The folder is joined with no separator, so DiretorioGravacaoDJPDV must end in a
-        ' backslash; frmDJPDV creates its GERACAO subfolder before writing.
+        ' backslash, and its GERACAO subfolder must already exist.
         Dim arq As String = conf.DiretorioGravacaoDJPDV & "GERACAO\CLIENTE.txt"
         FileOpen(modiDJPDV.ff, arq, OpenMode.Output)
 

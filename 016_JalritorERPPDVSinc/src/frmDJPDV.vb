@@ -142,8 +142,6 @@ Public Class frmDJPDV
         Dim clsPreVendas As New clsDJPDVPreVenda
         Try
 
-            Directory.CreateDirectory(modi.Configuracao.DiretorioGravacaoDJPDV & "GERACAO\")
-
             GeraProdutos(clsProdutos)
 
             GeraClientes(clsClientes)
@@ -907,11 +905,10 @@ Public Class frmDJPDV
 
 
                 ' The path is built by plain concatenation, so DiretorioLeituraDJPDV must end with
-                ' a backslash; its LIDOS folder is created when missing. The stamp is day, month, year, minute
+                ' a backslash and contain a LIDOS folder. The stamp is day, month, year, minute
                 ' and second with no hour. For example, "cx1.djm" becomes "cx1_", then those
                 ' twelve digits, then ".txt".
                 Dim NomeArquivoLido As String = diretorio & "LIDOS\" & Arquivo.Name.Replace(Arquivo.Extension, "") & "_" & Format(DateTime.Now, "ddMMyyyymmss") & ".txt"
-                Directory.CreateDirectory(diretorio & "LIDOS\")
                 File.Move(NomeArquivoDJM, NomeArquivoLido)
                 Thread.Sleep(500)
 

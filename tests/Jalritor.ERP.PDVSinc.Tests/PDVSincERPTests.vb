@@ -164,6 +164,7 @@ Public Class PDVSincERPTests
     <Fact>
     Public Sub DJPDVExportWritesTheChangedCustomersSellersAndProductsReadThroughTheERPService()
         Configura(New Configuracoes With {.DiretorioGravacaoDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2"})
+        Directory.CreateDirectory(Pasta & "GERACAO")
 
         Using frm As New frmDJPDV
             Assert.Equal("", GetType(frmDJPDV).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing))
