@@ -1,5 +1,6 @@
 // Stand-in for SQL Server: the table catalog kept inside each SQLite file (declared T-SQL types, identity,
-// defaults, constraints, indexes), the SQLite tables built from it, and the sys.* / INFORMATION_SCHEMA views.
+// defaults, constraints, indexes; the types of views' columns), the SQLite tables built from it, and the sys.* /
+// INFORMATION_SCHEMA views.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -67,6 +68,7 @@ namespace SqlServerStandIn
             Exec(c, "CREATE TABLE IF NOT EXISTS __tsql_tables (name TEXT PRIMARY KEY COLLATE NOCASE, def TEXT NOT NULL)");
             Exec(c, "CREATE TABLE IF NOT EXISTS __tsql_ident (tbl TEXT PRIMARY KEY COLLATE NOCASE, seed INTEGER, incr INTEGER, last INTEGER)");
             Exec(c, "CREATE TABLE IF NOT EXISTS __tsql_modules (name TEXT PRIMARY KEY COLLATE NOCASE, type TEXT, definition TEXT)");
+            Exec(c, "CREATE TABLE IF NOT EXISTS __tsql_views (name TEXT PRIMARY KEY COLLATE NOCASE, def TEXT NOT NULL)");
         }
 
         public static void Exec(SqliteConnection c, string sql)
@@ -88,6 +90,18 @@ namespace SqlServerStandIn
                 var r = cmd.ExecuteScalar() as string;
                 return r == null ? null : JsonSerializer.Deserialize<TableDef>(r, Json);
             }
+        }
+
+        /// <summary>A view's columns of known T-SQL type, as its select gives them (SQLite keeps none for an expression).</summary>
+        public static TableDef GetView(SqliteConnection c, string view)
+        {
+            var r = Scalar(c, "SELECT def FROM __tsql_views WHERE name = " + Lit(view)) as string;
+            return r == null ? null : JsonSerializer.Deserialize<TableDef>(r, Json);
+        }
+
+        public static void SaveView(SqliteConnection c, TableDef v)
+        {
+            Exec(c, "INSERT OR REPLACE INTO __tsql_views (name, def) VALUES (" + Lit(v.Name) + ", " + Lit(JsonSerializer.Serialize(v, Json)) + ")");
         }
 
         public static List<TableDef> All(SqliteConnection c)
@@ -299,7 +313,7 @@ CREATE TEMP VIEW IF NOT EXISTS sysfiles AS SELECT 1 AS fileid, " + Lit(dbName) +
 CREATE TEMP VIEW IF NOT EXISTS sys_database_files AS SELECT 1 AS file_id, " + Lit(dbName) + @" AS name, 'ROWS' AS type_desc, " + Lit(dbName + ".mdf") + @" AS physical_name, 0 AS size, 0 AS max_size, 0 AS growth, 0 AS state;
 CREATE TEMP VIEW IF NOT EXISTS sys_dm_db_index_physical_stats AS SELECT 0 AS database_id, 0 AS object_id, 0 AS index_id, 0 AS partition_number, 'IN_ROW_DATA' AS alloc_unit_type_desc, 0.0 AS avg_fragmentation_in_percent, 0 AS page_count, 0 AS fragment_count WHERE 0;
 CREATE TEMP VIEW IF NOT EXISTS information_schema_tables AS SELECT " + Lit(dbName) + @" AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, name AS TABLE_NAME, 'BASE TABLE' AS TABLE_TYPE FROM sys_tables UNION ALL SELECT " + Lit(dbName) + @", 'dbo', name, 'VIEW' FROM sys_views;
-CREATE TEMP VIEW IF NOT EXISTS information_schema_columns AS SELECT " + Lit(dbName) + @" AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, t.name COLLATE TSQLCI AS TABLE_NAME, json_extract(c.value, '$.Name') COLLATE TSQLCI AS COLUMN_NAME, c.key + 1 AS ORDINAL_POSITION, json_extract(c.value, '$.Default') AS COLUMN_DEFAULT, CASE json_extract(c.value, '$.Nullable') WHEN 1 THEN 'YES' ELSE 'NO' END AS IS_NULLABLE, t_typeinfo(json_extract(c.value, '$.Type'), 'name') AS DATA_TYPE, t_typeinfo(json_extract(c.value, '$.Type'), 'char_length') AS CHARACTER_MAXIMUM_LENGTH, t_typeinfo(json_extract(c.value, '$.Type'), 'num_precision') AS NUMERIC_PRECISION, t_typeinfo(json_extract(c.value, '$.Type'), 'num_scale') AS NUMERIC_SCALE FROM main.__tsql_tables t, " + cols + @" c;
+CREATE TEMP VIEW IF NOT EXISTS information_schema_columns AS SELECT " + Lit(dbName) + @" AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, t.name COLLATE TSQLCI AS TABLE_NAME, json_extract(c.value, '$.Name') COLLATE TSQLCI AS COLUMN_NAME, c.key + 1 AS ORDINAL_POSITION, json_extract(c.value, '$.Default') AS COLUMN_DEFAULT, CASE json_extract(c.value, '$.Nullable') WHEN 1 THEN 'YES' ELSE 'NO' END AS IS_NULLABLE, t_typeinfo(json_extract(c.value, '$.Type'), 'name') AS DATA_TYPE, t_typeinfo(json_extract(c.value, '$.Type'), 'char_length') AS CHARACTER_MAXIMUM_LENGTH, t_typeinfo(json_extract(c.value, '$.Type'), 'num_precision') AS NUMERIC_PRECISION, t_typeinfo(json_extract(c.value, '$.Type'), 'num_scale') AS NUMERIC_SCALE FROM (SELECT name, def FROM main.__tsql_tables UNION ALL SELECT name, def FROM main.__tsql_views) t, " + cols + @" c;
 CREATE TEMP VIEW IF NOT EXISTS information_schema_table_constraints AS SELECT " + Lit(dbName) + @" AS CONSTRAINT_CATALOG, 'dbo' AS CONSTRAINT_SCHEMA, json_extract(k.value, '$.Name') COLLATE TSQLCI AS CONSTRAINT_NAME, " + Lit(dbName) + @" AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, t.name COLLATE TSQLCI AS TABLE_NAME, CASE json_extract(k.value, '$.Kind') WHEN 'PK' THEN 'PRIMARY KEY' WHEN 'UQ' THEN 'UNIQUE' WHEN 'FK' THEN 'FOREIGN KEY' ELSE 'CHECK' END AS CONSTRAINT_TYPE FROM main.__tsql_tables t, json_each(t.def, '$.Constraints') k;
 CREATE TEMP VIEW IF NOT EXISTS information_schema_views AS SELECT " + Lit(dbName) + @" AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, name AS TABLE_NAME FROM sys_views;
 CREATE TEMP VIEW IF NOT EXISTS information_schema_routines AS SELECT " + Lit(dbName) + @" AS ROUTINE_CATALOG, 'dbo' AS ROUTINE_SCHEMA, name AS ROUTINE_NAME, CASE type WHEN 'P' THEN 'PROCEDURE' ELSE 'FUNCTION' END AS ROUTINE_TYPE FROM main.__tsql_modules WHERE type <> 'TR';
