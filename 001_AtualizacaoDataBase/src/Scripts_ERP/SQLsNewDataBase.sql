@@ -7668,52 +7668,6 @@ if object_id(N'[dbo].[TAB_VendasMensal]') is null create table [dbo].[TAB_Vendas
     [Quantidade] [decimal](15, 2) not null default 0,
     primary key ([Cod])
 );
-if object_id(N'[dbo].[VIEW_EstoqueDisponivelSaldoCompraEntregaFutura]') is null create table [dbo].[VIEW_EstoqueDisponivelSaldoCompraEntregaFutura] (
-    [CodEmpresas] [int] not null,
-    [CodProdutos] [int] not null,
-    [Quantidade] [money] not null default 0,
-    primary key ([CodEmpresas], [CodProdutos])
-);
-if object_id(N'[dbo].[VIEW_EstoqueDisponivelSaldoPedidos]') is null create table [dbo].[VIEW_EstoqueDisponivelSaldoPedidos] (
-    [CodPedidosItens] [int] not null,
-    [CodEmpresas] [int] not null,
-    [CodProdutos] [int] not null,
-    [CodClientes] [int] not null default 0,
-    [Quantidade] [money] not null default 0,
-    [DataEmissao] [datetime] not null,
-    [Tipo] [nvarchar](max) null,
-    primary key ([CodPedidosItens], [CodEmpresas], [CodProdutos])
-);
-if object_id(N'[dbo].[VIEW_EstoqueDisponivelSaldoPedidosCompra]') is null create table [dbo].[VIEW_EstoqueDisponivelSaldoPedidosCompra] (
-    [CodPedidosItens] [int] not null,
-    [CodEmpresas] [int] not null,
-    [CodProdutos] [int] not null,
-    [Quantidade] [money] not null default 0,
-    primary key ([CodPedidosItens], [CodEmpresas], [CodProdutos])
-);
-if object_id(N'[dbo].[VIEW_EstoqueDisponivelSaldoPedidosVenda]') is null create table [dbo].[VIEW_EstoqueDisponivelSaldoPedidosVenda] (
-    [CodPedidosItens] [int] not null,
-    [CodEmpresas] [int] not null,
-    [CodProdutos] [int] not null,
-    [CodClientes] [int] not null default 0,
-    [Quantidade] [money] not null default 0,
-    [DataEmissao] [datetime] not null,
-    primary key ([CodPedidosItens], [CodEmpresas], [CodProdutos])
-);
-if object_id(N'[dbo].[VIEW_EstoqueDisponivelSaldoVendaEntregaFutura]') is null create table [dbo].[VIEW_EstoqueDisponivelSaldoVendaEntregaFutura] (
-    [CodEmpresas] [int] not null,
-    [CodProdutos] [int] not null,
-    [Quantidade] [money] not null default 0,
-    primary key ([CodEmpresas], [CodProdutos])
-);
-if object_id(N'[dbo].[VIEW_EstoqueDisponivelSaldoVendaEntregaFuturaClientes]') is null create table [dbo].[VIEW_EstoqueDisponivelSaldoVendaEntregaFuturaClientes] (
-    [CodEmpresas] [int] not null,
-    [CodProdutos] [int] not null,
-    [CodClientes] [int] not null,
-    [Quantidade] [money] not null default 0,
-    [DataEmissao] [datetime] not null,
-    primary key ([CodEmpresas], [CodProdutos], [CodClientes])
-);
 if object_id(N'[dbo].[VIEW_ExpedicaoItensPesos]') is null create table [dbo].[VIEW_ExpedicaoItensPesos] (
     [CodExpedicaoItens] [int] not null identity,
     [PesoBruto] [money] null,
@@ -7721,46 +7675,6 @@ if object_id(N'[dbo].[VIEW_ExpedicaoItensPesos]') is null create table [dbo].[VI
     [CodEmpresas] [int] not null default 0,
     [CodProdutos] [int] null,
     primary key ([CodExpedicaoItens])
-);
-if object_id(N'[dbo].[VIEW_NotasItensPesos]') is null create table [dbo].[VIEW_NotasItensPesos] (
-    [CodProdutos] [int] not null,
-    [CodNotasItens] [int] not null,
-    [CodEmpresas] [int] not null default 0,
-    [PesoBruto] [money] not null default 0,
-    [PesoLiquido] [money] not null default 0,
-    primary key ([CodProdutos], [CodNotasItens])
-);
-if object_id(N'[dbo].[VIEW_PedidoItemSaldo]') is null create table [dbo].[VIEW_PedidoItemSaldo] (
-    [Cod] [int] not null identity,
-    [CodPedidos] [int] not null default 0,
-    [CodProdutos] [int] not null default 0,
-    [Quantidade] [money] not null default 0,
-    [QuantidadeEntregue] [money] not null default 0,
-    [Saldo] [money] not null default 0,
-    primary key ([Cod])
-);
-if object_id(N'[dbo].[VIEW_PedidosItensPesos]') is null create table [dbo].[VIEW_PedidosItensPesos] (
-    [CodPedidosItens] [int] not null identity,
-    [PesoBruto] [money] null,
-    [PesoLiquido] [money] null,
-    [CodEmpresas] [int] not null default 0,
-    [CodProdutos] [int] null,
-    primary key ([CodPedidosItens])
-);
-if object_id(N'[dbo].[VIEW_ProdutosEstoque]') is null create table [dbo].[VIEW_ProdutosEstoque] (
-    [CodProdutos] [int] not null,
-    [CodProdutosGrupos] [int] not null,
-    [CodEmpresas] [int] not null,
-    [TipoEstoque] [tinyint] not null,
-    [EstoqueAtual] [money] not null default 0,
-    [Custo] [decimal](38, 6) not null default 0,
-    [CustoMedio] [decimal](38, 6) not null default 0,
-    [EstoqueMinimo] [decimal](19, 4) not null default 0,
-    [DataUltimaCompra] [datetime] null,
-    [CustoCotacaoLiquido] [decimal](38, 6) not null default 0,
-    [CustoBaseAVista] [decimal](38, 6) not null default 0,
-    [LocalEstoque] [nvarchar](max) null,
-    primary key ([CodProdutos], [CodProdutosGrupos], [CodEmpresas], [TipoEstoque])
 );
 if object_id(N'[dbo].[VIEW_ProdutosEstoqueClientes]') is null create table [dbo].[VIEW_ProdutosEstoqueClientes] (
     [CodProdutos] [int] not null,
@@ -7773,28 +7687,6 @@ if object_id(N'[dbo].[VIEW_ProdutosEstoqueClientes]') is null create table [dbo]
     [CustoCotacaoLiquido] [decimal](38, 6) not null default 0,
     [CustoBaseAVista] [decimal](38, 6) not null default 0,
     primary key ([CodProdutos], [CodEmpresas], [TipoEstoque], [CodClientes])
-);
-if object_id(N'[dbo].[VIEW_ProdutosEstoqueLocalEstoque]') is null create table [dbo].[VIEW_ProdutosEstoqueLocalEstoque] (
-    [CodProdutos] [int] not null,
-    [CodProdutosGrupos] [int] not null,
-    [CodEmpresas] [int] not null,
-    [TipoEstoque] [tinyint] not null,
-    [LocalEstoque] [nvarchar](128) not null,
-    primary key ([CodProdutos], [CodProdutosGrupos], [CodEmpresas], [TipoEstoque], [LocalEstoque])
-);
-if object_id(N'[dbo].[VIEW_ProdutosEstoqueLote]') is null create table [dbo].[VIEW_ProdutosEstoqueLote] (
-    [CodProdutos] [int] not null,
-    [CodProdutosGrupos] [int] not null,
-    [CodEmpresas] [int] not null,
-    [TipoEstoque] [tinyint] not null,
-    [Lote] [nvarchar](128) not null,
-    [EstoqueAtual] [money] not null default 0,
-    [Custo] [decimal](38, 6) not null default 0,
-    [CustoMedio] [decimal](38, 6) not null default 0,
-    [CustoCotacaoLiquido] [decimal](38, 6) not null default 0,
-    [CustoBaseAVista] [decimal](38, 6) not null default 0,
-    [LocalEstoque] [nvarchar](max) null,
-    primary key ([CodProdutos], [CodProdutosGrupos], [CodEmpresas], [TipoEstoque], [Lote])
 );
 if object_id(N'[dbo].[VIEW_ProdutosEstoqueLoteClientes]') is null create table [dbo].[VIEW_ProdutosEstoqueLoteClientes] (
     [CodProdutos] [int] not null,
@@ -7820,26 +7712,11 @@ if object_id(N'[dbo].[VIEW_SenhasLiberacaoValida]') is null create table [dbo].[
     [Cod] [int] not null identity,
     primary key ([Cod])
 );
-if object_id(N'[dbo].[VIEW_TipoEstoqueControlarCliente]') is null create table [dbo].[VIEW_TipoEstoqueControlarCliente] (
-    [TipoEstoque] [int] not null,
-    [ControlaCliente] [nvarchar](128) not null,
-    primary key ([TipoEstoque], [ControlaCliente])
-);
-if object_id(N'[dbo].[VIEW_TipoEstoqueControlarGradeLote]') is null create table [dbo].[VIEW_TipoEstoqueControlarGradeLote] (
-    [TipoEstoque] [int] not null,
-    [ControlarGradeLote] [int] not null,
-    primary key ([TipoEstoque], [ControlarGradeLote])
-);
 if object_id(N'[dbo].[VIEW_TipoEstoqueNaturezaOperacao]') is null create table [dbo].[VIEW_TipoEstoqueNaturezaOperacao] (
     [CodNaturezaOperacao] [int] not null,
     [TipoEstoque] [int] not null,
     [ControlarEstoque] [nvarchar](128) not null,
     primary key ([CodNaturezaOperacao], [TipoEstoque], [ControlarEstoque])
-);
-if object_id(N'[dbo].[VIEW_TiposEstoque]') is null create table [dbo].[VIEW_TiposEstoque] (
-    [Cod] [int] not null,
-    [Descricao] [nvarchar](128) not null,
-    primary key ([Cod], [Descricao])
 );
 if object_id(N'[dbo].[TAB_ContabilidadePlano]') is null create table [dbo].[TAB_ContabilidadePlano] (
     [Cod] [int] not null,
@@ -8486,12 +8363,6 @@ if object_id(N'[crm].[TAB_UsuariosCRM]') is null create table [crm].[TAB_Usuario
     [CodUsuariosGrupos] [int] null,
     [CodUsuarios] [int] not null default 0,
     [CodUsuariosCRM] [int] not null default 0,
-    primary key ([Cod])
-);
-if object_id(N'[crm].[V_Contas]') is null create table [crm].[V_Contas] (
-    [Cod] [int] not null identity,
-    [Ativo] [bit] not null default 0,
-    [Descricao] [nvarchar](max) null,
     primary key ([Cod])
 );
 if object_id(N'[crm].[VIEW_ContatosResponsaveis]') is null create table [crm].[VIEW_ContatosResponsaveis] (

@@ -46,6 +46,8 @@ Partial Class SQLsNewDataBase
 
         Dim strSQL As String
 
+        list.AddRange(CarregaSQLNewDataBaseViewModelo())
+
         strSQL = " Create VIEW [dbo].[V_NotasPrazoMedio] as "
         ' Value-weighted average of days from issue to due date. For example, titles of 100 at 30
         ' days and 100 at 60 days on a 200 invoice give (3000+6000)/200 = 45.

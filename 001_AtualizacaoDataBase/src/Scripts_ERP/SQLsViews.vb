@@ -15,9 +15,10 @@ Namespace Scripts_ERP
             Dim Lista As New List(Of Entidades.QuerySQL)
 
             For Each View In New SQLsNewDataBase().CarregaSQLNewDataBaseView()
-                Dim Nome As String = Regex.Match(View.Query, "VIEW\s+(?:\[?dbo\]?\.)?\[?(\w+)\]?", RegexOptions.IgnoreCase).Groups(1).Value
+                Dim Nome As Match = Regex.Match(View.Query, "VIEW\s+(?:\[?(\w+)\]?\.)?\[?(\w+)\]?", RegexOptions.IgnoreCase)
+                Dim Esquema As String = If(Nome.Groups(1).Success, Nome.Groups(1).Value, "dbo")
 
-                Lista.Add(New Entidades.QuerySQL With {.Cod = Lista.Count + 1, .Query = " IF OBJECT_ID('dbo." & Nome & "', 'V') IS NOT NULL DROP VIEW [dbo].[" & Nome & "] "})
+                Lista.Add(New Entidades.QuerySQL With {.Cod = Lista.Count + 1, .Query = " IF OBJECT_ID('" & Esquema & "." & Nome.Groups(2).Value & "', 'V') IS NOT NULL DROP VIEW [" & Esquema & "].[" & Nome.Groups(2).Value & "] "})
                 Lista.Add(New Entidades.QuerySQL With {.Cod = Lista.Count + 1, .Query = View.Query})
             Next
 
