@@ -196,6 +196,36 @@ Public Class PDVSincERPTests
     End Sub
 
     ''' <summary>
+    ''' Neogrid's daily run lists the active sellers (a filled CEP is sent as the seller's code) and today's invoice
+    ''' of the supplier's product, with its freight type and item.
+    ''' </summary>
+    <Fact>
+    Public Sub NeogridExportWritesTheSellersAndTodaysSalesOfTheSupplier()
+        Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .CodTabelaPrecos = "2", .SeqArquivo = "7", .HorarioSalvar = "23:59"})
+        Erp.Executa("Update TAB_Funcionarios Set CEP = '777' Where Cod = 3",
+                    "Set Identity_Insert TAB_ClientesAtividadeFiscal On; Insert Into TAB_ClientesAtividadeFiscal (Cod, Descricao) Values (1, 'Revenda'); Update TAB_Clientes Set CodClientesAtividadeFiscal = 1 Where Cod = 9",
+                    "Set Identity_Insert TAB_NaturezaOperacao On; Insert Into TAB_NaturezaOperacao (Cod, Descricao, VendaMercadorias, Tipo) Values (6, 'Venda', 1, 1)",
+                    "Set Identity_Insert TAB_Notas On; Insert Into TAB_Notas (Cod, CodEmpresas, CodClientes, CodNaturezaOperacao, CodVendedor, NumeroNota, Serie, Modelo, Tipo, Situacao, DataEmissao, TipoFrete) " &
+                    "Values (900, 1, 9, 6, 3, 1234, '1', '55', 1, 'N', getdate(), 1)",
+                    "Insert Into TAB_NotasItens (CodNotas, CodProdutos, QuantidadeLiquida, ValorTotal, ValorDesconto, ValorIPI, ValorPIS, ValorSubstituicaoTributaria, ValorICM) Values (900, 10, 12, 150, 15, 0, 2.5, 0, 18)")
+
+        Using frm As New frmNeogrid
+            Assert.Equal("", GetType(frmNeogrid).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+        End Using
+
+        Dim relatorio = Function(nome As String) File.ReadAllLines(Directory.GetFiles(Pasta, nome & "_11222333000144_*").Single())
+        Assert.Equal("02|Vera|777||0||0|A|" & Format(Today, "yyyyMMdd") & "|", relatorio("RELVEN").Skip(1).Single())
+        Dim vendas As String() = relatorio("VENDAS")
+        Assert.Equal(3, vendas.Length)
+        Assert.StartsWith("02|02|1234|1|01|" & Format(Today, "yyyyMMdd"), vendas(1))
+        Assert.EndsWith("|3|12345678901|SC|89010000|SC|89010000|CIF|0|", vendas(1))
+        Assert.Equal("03|1234|1|01|10|12.00000|12.50|N|150.00|135.00|0.00|2.50|0.00|18.00|15.00|", vendas(2))
+        Dim config As New Configuracoes
+        Serializacao(Of Configuracoes).Deserialize(config, Enumerados.pathArquivo.Configuracao)
+        Assert.Equal("8", config.SeqArquivo)
+    End Sub
+
+    ''' <summary>
     ''' The export behind Uniagro's module check (which the ERP refuses) reads the ERP through its service.
     ''' </summary>
     <Fact>

@@ -229,26 +229,6 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
-    Public Sub NeogridExportWritesItsReportsAndAdvancesTheFileSequence()
-        Using sql As New SqlServerStub
-            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .SeqArquivo = "7", .HorarioSalvar = "23:59"})
-            CriaVendaDoFornecedor()
-
-            Using frm As New frmNeogrid
-                Assert.Equal("", GetType(frmNeogrid).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
-            End Using
-
-            Dim arquivos As String() = Directory.GetFiles(Pasta).Select(Function(f) Path.GetFileName(f)).ToArray()
-            For Each relatorio In {"RELCLI_11222333000144_", "RELVEN_11222333000144_", "RELPRO_11222333000144_", "RELEST_11222333000144_", "VENDAS_11222333000144_"}
-                Assert.Contains(arquivos, Function(f) f.StartsWith(relatorio))
-            Next
-            Dim config As New Configuracoes
-            Serializacao(Of Configuracoes).Deserialize(config, Enumerados.pathArquivo.Configuracao)
-            Assert.Equal("8", config.SeqArquivo)
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub SettingsScreenShowsAndSavesTheSettingsOfTheSyncType()
         Serializacao(Of Configuracoes).Serialize(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.TELTENIX, .Diretorio = "C:\antes\", .ValorLimiteCredito = 250}, Enumerados.pathArquivo.Configuracao)
         Dim campo = Function(dono As Object, nome As String) CType(dono.GetType().GetProperty(nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dono), Control)
