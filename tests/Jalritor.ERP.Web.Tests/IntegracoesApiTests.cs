@@ -15,7 +15,7 @@ namespace Jalritor.ERP.Web.Tests
     /// <summary>
     /// Through the started host over HTTP: the card conciliation routine and the printing platform's
     /// order import, with input the code works on and with a request it rejects. Neither reaches an
-    /// outside service.
+    /// outside service; the e-commerce sync reaches a store answering on 127.0.0.1.
     /// </summary>
     [Collection(ServidorApi.Colecao)]
     public class IntegracoesApiTests
@@ -124,6 +124,43 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Equal(HttpStatusCode.BadRequest, r.StatusCode);
             Assert.Equal("Não há novos pedidos para serem sincronizados.", r.Content.ReadAsStringAsync().Result);
             Assert.Equal(HttpStatusCode.Unauthorized, recusada.StatusCode);
+        }
+
+        [Fact]
+        public void ECommerceSync_LojaIntegradaStore_SavesTheOrdersOfItsFirstPage()
+        {
+            const string token = "e1c0a5f2-lojaintegrada";
+            const string detalhe = "{{\"numero\":{0},\"data_criacao\":\"2026-03-02T10:00:00\",\"valor_total\":\"30.00\",\"valor_desconto\":\"0.00\",\"envios\":[],\"pagamentos\":[],"
+                + "\"situacao\":{{\"id\":2,\"nome\":\"Pago\"}},\"cliente\":{{\"nome\":\"Fazenda Boa Vista\",\"cpf\":\"111.222.333-44\"}},"
+                + "\"endereco_entrega\":{{\"endereco\":\"Rua Um\",\"cidade\":\"Passo Fundo\",\"estado\":\"RS\"}},"
+                + "\"itens\":[{{\"nome\":\"Semente\",\"produto\":\"/api/v1/produto/77\",\"quantidade\":\"3.000\",\"preco_venda\":\"10.00\"}}]}}";
+            // The store's order list: at most 20 a query, from the offset asked for
+            using (var loja = new Jalritor.Integracoes.Tests.ServidorLocal((metodo, caminho) =>
+                !caminho.StartsWith("/api/v1/pedido/search") ? Tuple.Create(200, string.Format(detalhe, caminho.Substring(15, 4)))
+                : !caminho.Contains("limit=20&offset=0&") ? Tuple.Create(200, "{\"meta\":{\"limit\":20,\"offset\":20,\"total_count\":2},\"objects\":[]}")
+                : Tuple.Create(200, "{\"meta\":{\"limit\":20,\"offset\":0,\"total_count\":2},\"objects\":[{\"numero\":7001,\"situacao\":{\"id\":2}},{\"numero\":7002,\"situacao\":{\"id\":2}}]}")))
+            {
+                int cod;
+                using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+                {
+                    db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = 1, TipoAPI = TipoAPI.Integracao_ECommerce, Token = token });
+                    var ecommerce = db.TAB_ECommerce.Add(new TAB_ECommerce { Tipo = TipoECommerce.LojaIntegrada, IntegraCom = IntegraCom.Pedido, CodEmpresas = BancoERP.CodEmpresa, WebService = loja.Url + "api/v1", ChaveAPILojaIntegrada = "api", ChaveAplicacaoLojaIntegrada = "app" });
+                    db.SaveChanges();
+                    cod = ecommerce.Cod;
+                    db.TAB_ProdutosECommerce.Add(new TAB_ProdutosECommerce { CodProdutos = 1, CodECommerce = cod, CodigoProdutoIntegracao = "77" });
+                    db.SaveChanges();
+                }
+
+                var r = Enviar("api/v2/IntegracaoECommerce", token, "[{\"Cod\":" + cod + ",\"StatusPedidoIntegrar\":[\"\"],\"IntegrarPedidos\":true,\"IntegrarProdutos\":false,\"DiasSincronizacaoPedidos\":15}]");
+
+                Assert.Equal("2", r.Content.ReadAsStringAsync().Result);
+                // Both of the existing customer found by the buyer's CPF
+                using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+                {
+                    int cliente = db.TAB_Clientes.Single(c => c.CPF == "11122233344").Cod;
+                    Assert.Equal(new[] { "7001", "7002" }, db.TAB_Pedidos.Where(p => p.CodECommerce == cod && p.CodClientes == cliente).Select(p => p.IntegracaoID).OrderBy(x => x).ToArray());
+                }
+            }
         }
 }
 }

@@ -90,12 +90,12 @@ namespace Jalritor.ERP.Dominio.ApiControllers.IntegracaoECommerce
         /// </summary>
         private int IntegrarPedidos(DataBaseEntities db, ConfiguracaoECommerce configuracao, ECommerces integracao, List<string> erros)
         {
-            const int porPagina = 50;
+            const int porPagina = 20;
             int integrados = 0;
 
             foreach (string status in (configuracao.StatusPedidoIntegrar ?? new List<string>()).Where(s => !string.IsNullOrWhiteSpace(s)).DefaultIfEmpty(null))
             {
-                for (int pagina = 1; ; pagina++)
+                for (int pagina = 0; ; pagina++)
                 {
                     var retorno = integracao.RetornaPedidos(new PedidoFiltros
                     {
@@ -124,7 +124,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.IntegracaoECommerce
                         }
                     }
 
-                    if (retorno.ListaPedidos.Count == 0 || pagina * porPagina >= retorno.TotalPedidos)
+                    if (retorno.ListaPedidos.Count == 0 || (pagina + 1) * porPagina >= retorno.TotalPedidos)
                         break;
                 }
             }
