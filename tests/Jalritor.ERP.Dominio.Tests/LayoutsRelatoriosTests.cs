@@ -246,6 +246,25 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void RelacaoNotasListaANotaSemTransportadorSobOCodigoZero()
+        {
+            int codEmpresa;
+            using (var db = Abrir())
+                codEmpresa = Nota(db, 8201, "ARMAZEM SUL").CodEmpresas;
+
+            var linhas = NaSessao((painel, db) => new RelacaoNotas(painel, db).Gerar(new FiltroRelacaoNotas
+            {
+                CodEmpresas = new List<int> { codEmpresa }, Empresas = new List<string> { "MATRIZ" }, DataInicial = new DateTime(2026, 3, 1), DataFinal = new DateTime(2026, 3, 31), Tipo = 3
+            }), Abrir);
+
+            // Listed in the carrier's subreport of code 0, not only in the grand total after it
+            int transportador = linhas.FindIndex(l => l.StartsWith("0 | Transporte Sem Cadastro |"));
+            int total = linhas.IndexOf("TotalGeral / MV_MovimentoTransportador");
+            Assert.InRange(transportador, 0, total);
+            Assert.Contains(linhas.GetRange(transportador, total - transportador), l => l.Contains("| 8201 |"));
+        }
+
+        [Fact]
         public void MovimentacoesListaAsNotasDoPeriodoComSeusItensETotais()
         {
             int codEmpresa;

@@ -287,7 +287,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Notas.RelacaoNotas
                 // subreport parameter.
                 var CodTransportadores = e.Parameters["CodTransportadores"].Values[0].Int();
                 // Each carrier's movements are listed by emission date.
-                e.DataSources.Add(new Microsoft.Reporting.WebForms.ReportDataSource("MV_MovimentoTransportador", listaMovimento.Where(x => x.CodTransportadores == CodTransportadores).OrderBy(x => x.DataEmissao).ToList()));
+                e.DataSources.Add(new Microsoft.Reporting.WebForms.ReportDataSource("MV_MovimentoTransportador", listaMovimento.Where(x => x.CodTransportadores.GetValueOrDefault() == CodTransportadores).OrderBy(x => x.DataEmissao).ToList()));
             }
             else if (e.ReportPath == "TotalGeral")
             {
