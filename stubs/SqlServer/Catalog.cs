@@ -67,6 +67,8 @@ namespace SqlServerStandIn
             Exec(c, "CREATE TABLE IF NOT EXISTS __tsql_tables (name TEXT PRIMARY KEY COLLATE NOCASE, def TEXT NOT NULL)");
             Exec(c, "CREATE TABLE IF NOT EXISTS __tsql_ident (tbl TEXT PRIMARY KEY COLLATE NOCASE, seed INTEGER, incr INTEGER, last INTEGER)");
             Exec(c, "CREATE TABLE IF NOT EXISTS __tsql_modules (name TEXT PRIMARY KEY COLLATE NOCASE, type TEXT, definition TEXT)");
+            // each view's columns with the types its query gives them (SQLite leaves a computed one untyped)
+            Exec(c, "CREATE TABLE IF NOT EXISTS __tsql_views (name TEXT PRIMARY KEY COLLATE NOCASE, def TEXT NOT NULL)");
         }
 
         public static void Exec(SqliteConnection c, string sql)
@@ -79,11 +81,11 @@ namespace SqlServerStandIn
             using (var cmd = c.CreateCommand()) { cmd.CommandText = sql; return cmd.ExecuteScalar(); }
         }
 
-        public static TableDef Get(SqliteConnection c, string table)
+        public static TableDef Get(SqliteConnection c, string table, string store = "__tsql_tables")
         {
             using (var cmd = c.CreateCommand())
             {
-                cmd.CommandText = "SELECT def FROM __tsql_tables WHERE name = $n";
+                cmd.CommandText = "SELECT def FROM " + store + " WHERE name = $n";
                 cmd.Parameters.AddWithValue("$n", table);
                 var r = cmd.ExecuteScalar() as string;
                 return r == null ? null : JsonSerializer.Deserialize<TableDef>(r, Json);
@@ -112,11 +114,11 @@ namespace SqlServerStandIn
             }
         }
 
-        static void Save(SqliteConnection c, TableDef t)
+        static void Save(SqliteConnection c, TableDef t, string store = "__tsql_tables")
         {
             using (var cmd = c.CreateCommand())
             {
-                cmd.CommandText = "INSERT OR REPLACE INTO __tsql_tables (name, def) VALUES ($n, $d)";
+                cmd.CommandText = "INSERT OR REPLACE INTO " + store + " (name, def) VALUES ($n, $d)";
                 cmd.Parameters.AddWithValue("$n", t.Name);
                 cmd.Parameters.AddWithValue("$d", JsonSerializer.Serialize(t, Json));
                 cmd.ExecuteNonQuery();
@@ -154,7 +156,7 @@ namespace SqlServerStandIn
                     string.Join(", ", ix.Columns.Select(Q)) + ")");
         }
 
-        public static void SaveDef(SqliteConnection c, TableDef t) { Save(c, t); }
+        public static void SaveDef(SqliteConnection c, TableDef t, string store = "__tsql_tables") { Save(c, t, store); }
 
         static string CreateSql(TableDef t, string sqliteName, Func<string, string> translateExpr)
         {

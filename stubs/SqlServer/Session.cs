@@ -109,6 +109,9 @@ namespace SqlServerStandIn
             return d;
         }
 
+        /// <summary>A view's columns typed by its query (CREATE VIEW keeps them).</summary>
+        public TableDef ViewDef(string name) { return name == null ? null : Catalog.Get(Conn(), name.TrimEnd(' '), "__tsql_views"); }
+
         public bool TryGetVariableType(string name, out SqlType t)
         {
             t = null;
@@ -436,6 +439,7 @@ namespace SqlServerStandIn
                             throw new TsqlException(3701, "Cannot drop the view '" + n + "', because it does not exist or you do not have permission.");
                         }
                         Catalog.Exec(Conn(), "DROP VIEW " + Catalog.Q(n));
+                        Catalog.Exec(Conn(), "DELETE FROM __tsql_views WHERE name = " + Catalog.Lit(n));
                     }
                     return Flow.Normal;
                 case TruncateTableStatement tt:

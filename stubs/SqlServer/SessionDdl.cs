@@ -337,10 +337,14 @@ namespace SqlServerStandIn
             bool exists = Catalog.Scalar(Conn(), "SELECT 1 FROM sqlite_schema WHERE type = 'view' AND name = " + Catalog.Lit(n) + " COLLATE NOCASE") != null;
             if (exists && !replace) throw new TsqlException(2714, "There is already an object named '" + n + "' in the database.");
             if (!exists && Catalog.ObjectExists(Conn(), n)) throw new TsqlException(2714, "There is already an object named '" + n + "' in the database.");
-            var p = new Translator(this).Prepare(select, null);
+            var p = new Translator(this).Prepare(select, select.QueryExpression);
             if (exists) Catalog.Exec(Conn(), "DROP VIEW " + Catalog.Q(n));
             string cols = columns != null && columns.Count > 0 ? " (" + string.Join(", ", columns.Select(c => Catalog.Q(c.Value))) + ")" : "";
             Catalog.Exec(Conn(), "CREATE VIEW " + Catalog.Q(n) + cols + " AS " + p.Sql);
+            var def = new TableDef { Name = n };
+            for (int i = 0; !p.HasStar && p.ColumnTypes != null && i < p.ColumnTypes.Count; i++)
+                if (p.ColumnTypes[i] != null) def.Columns.Add(new ColumnDef { Name = columns != null && i < columns.Count ? columns[i].Value : p.ColumnNames[i], Type = p.ColumnTypes[i].ToString() });
+            Catalog.SaveDef(Conn(), def, "__tsql_views");
         }
 
         void StoreModule(TSqlStatement body)

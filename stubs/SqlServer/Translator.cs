@@ -250,7 +250,7 @@ namespace SqlServerStandIn
             {
                 string name = BaseName(t.SchemaObject);
                 if (name == null) continue;
-                var def = s.TableDef(name);
+                var def = s.TableDef(name) ?? s.ViewDef(name);
                 if (def == null) continue;
                 scope[name] = def;
                 if (t.Alias != null) scope[t.Alias.Value] = def;
