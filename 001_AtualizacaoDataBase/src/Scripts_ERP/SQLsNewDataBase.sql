@@ -4146,6 +4146,7 @@ if object_id(N'[dbo].[TAB_Notas]') is null create table [dbo].[TAB_Notas] (
     [Especie] [nvarchar](max) null,
     [Safra] [int] null,
     [CodVendedorAuxiliar] [int] null,
+    [CodCidades] [int] null,
     [CodClientesInscricoes] [int] null,
     [IntegradaConciliadorasCartoes] [bit] not null default 0,
     [Serie] [nvarchar](max) null,

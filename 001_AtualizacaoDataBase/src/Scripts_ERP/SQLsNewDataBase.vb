@@ -49,7 +49,7 @@ Partial Class SQLsNewDataBase
         strSQL = " Create VIEW [dbo].[V_NotasPrazoMedio] as "
         ' Value-weighted average of days from issue to due date. For example, titles of 100 at 30
         ' days and 100 at 60 days on a 200 invoice give (3000+6000)/200 = 45.
-        strSQL &= " select nt.cod, sum(tit.valor * DATEDIFF(D,tit.dataemissao, tit.DataVencimento)) / nt.valorcontabil as PrazoMedio  "
+        strSQL &= " select nt.cod, nt.valorcontabil as Valor, sum(tit.valor * DATEDIFF(D,tit.dataemissao, tit.DataVencimento)) / nt.valorcontabil as PrazoMedio  "
         strSQL &= " from TAB_Notas nt "
         strSQL &= " inner join TAB_FinanceiroTitulos tit on tit.CodNotas = nt.Cod "
         ' Filtering out zero values keeps the division defined. The inner join leaves out invoices
@@ -79,9 +79,15 @@ Partial Class SQLsNewDataBase
         strSQL &= " cid.Estado as Estado,"
         strSQL &= " nt.CodVendedor,"
         strSQL &= " fun.Descricao as Vendedor,"
+        strSQL &= " nt.CodVendedorAuxiliar,"
+        strSQL &= " aux.Descricao as VendedorAuxiliar,"
         strSQL &= " it.CodProdutos,"
         strSQL &= " prod.Descricao as Produto,"
         strSQL &= " prod.CodProdutosGrupos,"
+        strSQL &= " prod.PesoLiquido as PesoLiquidoProduto,"
+        strSQL &= " prod.PesoBruto as PesoBrutoProduto,"
+        strSQL &= " prod.CodCategorias,"
+        strSQL &= " it.CodProdutosKitPai,"
         strSQL &= " gr.Nivel as NivelGrupo,"
         strSQL &= " nt.CodNaturezaOperacao,"
         strSQL &= " nat.Descricao as Natureza,"
@@ -89,6 +95,9 @@ Partial Class SQLsNewDataBase
         strSQL &= " nat.CompraMercadorias,"
         strSQL &= " nat.DevolucaoNotaOrigem,"
         strSQL &= " nat.PrestacaoServicos,"
+        strSQL &= " nat.AquisicaoServicos,"
+        strSQL &= " it.QuantidadeLiquida,"
+        strSQL &= " it.CodCulturas,"
         ' A line counts in Valor or in ValorDevolucao, never both, according to
         ' DevolucaoNotaOrigem.
         strSQL &= " case nat.DevolucaoNotaOrigem when 0 then"
@@ -109,9 +118,26 @@ Partial Class SQLsNewDataBase
         strSQL &= "   ISNULL(it.QuantidadeLiquida,0) * ISNULL(it.ValorCustoMedio,0)"
         strSQL &= " else"
         strSQL &= "   0"
-        strSQL &= " end CustoMedio"
-        ' Every join is inner, so a line whose invoice lacks a salesperson, client, city or other
-        ' lookup row is left out.
+        strSQL &= " end CustoMedio,"
+        strSQL &= " case nat.DevolucaoNotaOrigem when 1 then "
+        strSQL &= "   ISNULL(it.QuantidadeLiquida,0) * ISNULL(it.ValorCustoMedio,0)"
+        strSQL &= " else"
+        strSQL &= "   0"
+        strSQL &= " end CustoMedioDevolucao,"
+        strSQL &= " case nat.VendaMercadorias when 1 then "
+        strSQL &= "   ISNULL(it.QuantidadeLiquida,0) * ISNULL(it.ValorMedioComercial,0)"
+        strSQL &= " else"
+        strSQL &= "   0"
+        strSQL &= " end ValorMedioComercial,"
+        strSQL &= " case nat.DevolucaoNotaOrigem when 1 then "
+        strSQL &= "   ISNULL(it.QuantidadeLiquida,0) * ISNULL(it.ValorMedioComercial,0)"
+        strSQL &= " else"
+        strSQL &= "   0"
+        strSQL &= " end ValorMedioComercialDevolucao,"
+        strSQL &= " it.ValorTotalDescontoFinanceiro, it.ValorICM, it.ValorICMSSN, it.ValorPis, it.ValorCofins, it.ValorISSQN, it.ValorIRRF, it.ValorINSS, it.ValorCSLL,"
+        strSQL &= " it.ValorDiferencialAliquota, it.ValorFCP, it.ValorFCPICMS"
+        ' Every join but the auxiliary salesperson's is inner, so a line whose invoice lacks a
+        ' salesperson, client, city or other lookup row is left out.
         strSQL &= " FROM dbo.TAB_Notas nt "
         strSQL &= " INNER JOIN dbo.TAB_NotasItens it on it.codNotas = nt.cod "
         strSQL &= " INNER JOIN dbo.TAB_NaturezaOperacao nat on nat.Cod = nt.CodNaturezaOperacao"
@@ -119,6 +145,7 @@ Partial Class SQLsNewDataBase
         strSQL &= " INNER JOIN dbo.TAB_ProdutosGrupos gr on gr.Cod = prod.CodProdutosGrupos"
         strSQL &= " INNER JOIN dbo.TAB_Empresas emp on emp.Cod = nt.CodEmpresas"
         strSQL &= " INNER JOIN dbo.TAB_Funcionarios fun on fun.cod = nt.codVendedor"
+        strSQL &= " LEFT JOIN dbo.TAB_Funcionarios aux on aux.cod = nt.CodVendedorAuxiliar"
         strSQL &= " INNER JOIN dbo.TAB_Clientes cli on cli.cod = nt.CodClientes"
         strSQL &= " INNER JOIN dbo.TAB_Cidades cid on cid.Cod = nt.CodCidades"
         strSQL &= " where (nat.VendaMercadorias = 1 or nat.PrestacaoServicos = 1 or nat.CompraMercadorias =1 or nat.DevolucaoNotaOrigem = 1) "
