@@ -53,7 +53,6 @@ namespace Jalritor.SAT.ImpressaoCfe
         {
             using (var documento = new ReportPrintDocument(report, impressora))
             {
-                documento.PrinterSettings.PrinterName = impressora;
                 documento.Print();
             }
         }
