@@ -151,7 +151,7 @@ Public Class MOD_SAT
                 lstCampos.Add("NFeId") : lstValores.Add(dadoscfe.Chave.Replace("CFe", ""))
             End If
 
-            lstCampos.Add("Situacao") : lstValores.Add(dadoscfe.Situacao)
+            lstCampos.Add("Status") : lstValores.Add(If(dadoscfe.Situacao = "C", 2, 0))
 
             Dim db As New MOD_DB
             Dim ret As Object = db.GravaDados("TAB_PreVenda", True, dadoscfe.CodNota, "", False, lstCampos, lstValores, "Cod", False, False, "", Nothing)

@@ -249,4 +249,37 @@ Public Class FechamentoTests
         Assert.Equal({(5, 51D)}, Gravada.Titulos.Rows.Cast(Of DataRow).Select(Function(r) (CInt(r("CodFormasPagamento")), CDec(r("Valor")))))
     End Sub
 
+    ''' <summary>
+    ''' A terminal with the SAT (the emulator) and a nature that emits the note on a series numbered
+    ''' as model 59: F6 and F2, the emulator authorises the CF-e, the sale keeps its key and XML and
+    ''' the receipt is printed.
+    ''' </summary>
+    <Fact>
+    Public Sub SAT_GravaChaveEXmlDoCFe()
+        For Each Comando In {"Insert Into TAB_NaturezaOperacao (Cod, Tipo, Descricao, ContasReceber, FormaPagamentoDinheiro, FormaPagamentoCheque, FormaPagamentoCartao, FormaPagamentoBoleto, FormaPagamentoAprazo, CFOPDentro, EmiteNota) Values (2, 1, 'Venda SAT', 1, 1, 1, 1, 1, 1, '5102', 1)",
+                             "Insert Into TAB_ConfiguradorNumeracoes (Cod, CodEmpresas, Serie, Numero, Modelo) Values (59, 1, '5', 0, '59')",
+                             "Update TAB_Produtos Set NCM = '10063021' Where Cod = 10"}
+            Assert.Equal("", Banco.Db().ExecutaSQLDBLocal(Comando))
+        Next
+        Dim Recibo = ImpressaoTests.Impresso(Sub()
+                                                 Using Respostas As New Dialogos, Venda = Fecha(Respostas, Sub(f)
+                                                                                                               Tecla(f, Keys.F6)
+                                                                                                               Tecla(f, Keys.F2)
+                                                                                                           End Sub, Sub(c)
+                                                                                                                        c.CodNaturezaOperacaoPadrao = 2
+                                                                                                                        c.Serie = "5"
+                                                                                                                        c.ModeloSat = "Emulador"
+                                                                                                                        c.CodigoAtivacaoSat = "123456789"
+                                                                                                                        c.AssinaturaAc = "SGR-SAT SISTEMA DE GESTAO E RETAGUARDA DO SAT"
+                                                                                                                    End Sub)
+                                                     Assert.Empty(Respostas.Erros)
+                                                     Assert.Empty(Respostas.Mensagens)
+                                                 End Using
+                                             End Sub)
+        Dim Chave = CStr(PreVenda().Cabecalho("NFeID"))
+        Assert.Matches("^[0-9]{44}$", Chave)
+        Assert.Contains("<infCFe Id='CFe" & Chave & "'", CStr(PreVenda().Cabecalho("CfeXml")))
+        Assert.Contains(Text.RegularExpressions.Regex.Replace(Chave, "(.{4})(?!$)", "$1 "), Recibo)
+    End Sub
+
 End Class
