@@ -49,7 +49,7 @@ namespace SqlServerStandIn
                 {
                     case NullableConstraintDefinition n: col.Nullable = n.Nullable; break;
                     case UniqueConstraintDefinition u:
-                        def.Constraints.Add(new ConstraintDef { Name = u.ConstraintIdentifier?.Value ?? AutoName(u.IsPrimaryKey ? "PK" : "UQ", def.Name), Kind = u.IsPrimaryKey ? "PK" : "UQ", Columns = { col.Name } });
+                        def.Constraints.Add(new ConstraintDef { Name = u.ConstraintIdentifier?.Value ?? AutoName(u.IsPrimaryKey ? "PK" : "UQ", def.Name), Kind = u.IsPrimaryKey ? "PK" : "UQ", Columns = u.Columns.Count > 0 ? u.Columns.Select(x => x.Column.MultiPartIdentifier.Identifiers.Last().Value).ToList() : new List<string> { col.Name } });
                         if (u.IsPrimaryKey) col.Nullable = false;
                         break;
                     case ForeignKeyConstraintDefinition fk:

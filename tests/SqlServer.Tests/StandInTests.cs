@@ -208,5 +208,19 @@ namespace SqlServer.Tests
                 Assert.Equal(2714, exists.Number);
             }
         }
+
+        [Fact]
+        public void KeyWrittenAfterTheLastColumnWithoutACommaIsOnItsOwnColumns()
+        {
+            using (var c = Open())
+            {
+                // as 001 writes TAB_NotasCanceladas
+                Exec(c, "CREATE TABLE TAB_Canceladas ([Cod] [int] IDENTITY(1,1) NOT NULL, [Integrado] [bit] NOT NULL CONSTRAINT [PK_TAB_Canceladas] PRIMARY KEY CLUSTERED ([Cod] ASC)) ON [PRIMARY]");
+                Exec(c, "insert into TAB_Canceladas (Integrado) values (0)");
+                Exec(c, "insert into TAB_Canceladas (Integrado) values (0)");
+                Assert.Equal(2, Scalar(c, "select count(*) from TAB_Canceladas"));
+                Assert.Equal(2627, Assert.Throws<SqlException>(() => Exec(c, "set identity_insert TAB_Canceladas on; insert into TAB_Canceladas (Cod, Integrado) values (1, 1)")).Number);
+            }
+        }
     }
 }
