@@ -42,6 +42,10 @@ namespace ERPWebServices
         public decimal ValorPix;
     }
 
+    /// <summary>The print mode the PDV sends with a withdrawal.</summary>
+    [XmlType(Namespace = "http://tempuri.org/")]
+    public enum ModoImpressao { PDF, WORD, EXCEL, IMAGE, _80mm, _80mmtxt }
+
     [WebService(Namespace = "http://tempuri.org/")]
     [WebServiceBinding(Name = "WS_AlvoLinSoap", Namespace = "http://tempuri.org/")]
     public class WS_AlvoLin : WebService
@@ -624,15 +628,25 @@ namespace ERPWebServices
             Convert.ToString(Banco.Valor("SELECT Status FROM TAB_FinanceiroBancosCaixaFechamento WHERE Cod = @Cod", new[] { P("Cod", caixa) }));
 
         [WebMethod, SoapHeader("AuthenticationValue")]
-        public string Suprimento(int CodFinanceiroBancosCaixaFechamento, decimal Valor, string Observacao, int TipoLancamento)
+        public string Suprimento(int CodFinanceiroBancosCaixaFechamento, decimal Valor, string Observacao, int TipoLancamento) =>
+            LancaNoCaixa(CodFinanceiroBancosCaixaFechamento, false, Valor, Observacao, TipoLancamento);
+
+        /// <summary>A withdrawal from the till; no receipt is rendered, so "" when done.</summary>
+        [WebMethod, SoapHeader("AuthenticationValue")]
+        public object Sangria(int CodFinanceiroBancosCaixaFechamento, decimal Valor, string Observacao, int TipoLancamento, ModoImpressao ModoImpressao, int numeroViasSangria) =>
+            LancaNoCaixa(CodFinanceiroBancosCaixaFechamento, true, Valor, Observacao, TipoLancamento);
+
+        /// <summary>A supply or withdrawal of a till that is there and not closed; "" when done.</summary>
+        private static string LancaNoCaixa(int caixa, bool sangria, decimal valor, string observacao, int tipoLancamento)
         {
+            var lancamento = sangria ? "a Sangria" : "o Suprimento";
             try
             {
-                if (Valor <= 0) return "Erro: Valor Informado para o Suprimento é Inválido! Verifique.";
-                var status = Status(CodFinanceiroBancosCaixaFechamento);
+                if (valor <= 0) return "Erro: Valor Informado para " + lancamento + " é Inválido! Verifique.";
+                var status = Status(caixa);
                 if (status == "") return "Erro: Não Foi Encontrado o Caixa do Usuário. Tente novamente.";
-                if (status == "2") return "Erro: Não é Possível Lançar o Suprimento, pois o Caixa esta Fechado!";
-                Lanca(CodFinanceiroBancosCaixaFechamento, false, Valor, Observacao, TipoLancamento);
+                if (status == "2") return "Erro: Não é Possível Lançar " + lancamento + ", pois o Caixa esta Fechado!";
+                Lanca(caixa, sangria, valor, observacao, tipoLancamento);
                 return "";
             }
             catch (Exception ex) { return Erro(ex); }

@@ -214,6 +214,38 @@ Public Class ModoWebTests
     End Sub
 
     ''' <summary>
+    ''' Withdrawal in web mode: the till screen opens the till in the ERP and takes 30,00 out of it in
+    ''' cash, which the ERP records as a withdrawal of the till, and closes it.
+    ''' </summary>
+    <Fact>
+    Public Sub Caixa_SangriaNoERP()
+        Erp.EntraWeb()
+        Dim Aberto As Integer
+        Using Respostas As New Dialogos
+            Respostas.Quando(Of frmCaixaValores)(Sub(f)
+                                                     Campo(Of TextBox)(f, "txtValor").Text = If(Aberto = 0, "100,00", "30,00")
+                                                     Campo(Of RadioButton)(f, "rbtDinheiro").Checked = True
+                                                     f.GetType().GetMethod("btnAdicionar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+                                                 End Sub)
+            Respostas.Quando(Of frmCaixa)(Sub(f)
+                                              For Each Botao In {"btnAbrirCaixa_Click", "btnSangria_Click", "btnFecharCaixa_Click"}
+                                                  f.GetType().GetMethod(Botao, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+                                                  If Aberto = 0 Then Aberto = New MOD_PDV().Configuracao.CodBancosCaixaAberto
+                                              Next
+                                              f.Close()
+                                          End Sub)
+            Using Venda As New frmVenda
+                Venda.Show()
+                Campo(Of ToolStripButton)(Venda, "tsbFechamentoCaixa").PerformClick()
+            End Using
+            Assert.Empty(Respostas.Erros)
+            Assert.Equal({"Caixa aberto com sucesso!", "Sangria realizado com sucesso!", "Confirma o fechamento do caixa?", "Caixa fechado com sucesso!"}, Respostas.Mensagens)
+        End Using
+        Dim Sangria = Erp.Db().ConsultaSQLDataSet("SELECT Valor FROM TAB_FinanceiroBancosCaixaFechamentoLancamento WHERE TipoSangriaSuprimento = 1 AND CodFinanceiroBancosCaixaFechamento = " & Aberto).Tables(0)
+        Assert.Equal({30D}, Sangria.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("Valor"))))
+    End Sub
+
+    ''' <summary>
     ''' Pix in web mode: the charge is created by the ERP's API and its QR code shown; once the ERP holds
     ''' the charge's confirmation (written here, as the bank's notice would), the screen closes and the
     ''' charge's id is the parcel's Pix transaction.
