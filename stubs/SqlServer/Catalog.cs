@@ -81,27 +81,17 @@ namespace SqlServerStandIn
             using (var cmd = c.CreateCommand()) { cmd.CommandText = sql; return cmd.ExecuteScalar(); }
         }
 
-        public static TableDef Get(SqliteConnection c, string table)
+        /// <summary>A table's definition, or (store __tsql_views) a view's columns of known T-SQL type, as its select
+        /// gives them (SQLite keeps none for an expression).</summary>
+        public static TableDef Get(SqliteConnection c, string table, string store = "__tsql_tables")
         {
             using (var cmd = c.CreateCommand())
             {
-                cmd.CommandText = "SELECT def FROM __tsql_tables WHERE name = $n";
+                cmd.CommandText = "SELECT def FROM " + store + " WHERE name = $n";
                 cmd.Parameters.AddWithValue("$n", table);
                 var r = cmd.ExecuteScalar() as string;
                 return r == null ? null : JsonSerializer.Deserialize<TableDef>(r, Json);
             }
-        }
-
-        /// <summary>A view's columns of known T-SQL type, as its select gives them (SQLite keeps none for an expression).</summary>
-        public static TableDef GetView(SqliteConnection c, string view)
-        {
-            var r = Scalar(c, "SELECT def FROM __tsql_views WHERE name = " + Lit(view)) as string;
-            return r == null ? null : JsonSerializer.Deserialize<TableDef>(r, Json);
-        }
-
-        public static void SaveView(SqliteConnection c, TableDef v)
-        {
-            Exec(c, "INSERT OR REPLACE INTO __tsql_views (name, def) VALUES (" + Lit(v.Name) + ", " + Lit(JsonSerializer.Serialize(v, Json)) + ")");
         }
 
         public static List<TableDef> All(SqliteConnection c)
@@ -126,11 +116,11 @@ namespace SqlServerStandIn
             }
         }
 
-        static void Save(SqliteConnection c, TableDef t)
+        static void Save(SqliteConnection c, TableDef t, string store = "__tsql_tables")
         {
             using (var cmd = c.CreateCommand())
             {
-                cmd.CommandText = "INSERT OR REPLACE INTO __tsql_tables (name, def) VALUES ($n, $d)";
+                cmd.CommandText = "INSERT OR REPLACE INTO " + store + " (name, def) VALUES ($n, $d)";
                 cmd.Parameters.AddWithValue("$n", t.Name);
                 cmd.Parameters.AddWithValue("$d", JsonSerializer.Serialize(t, Json));
                 cmd.ExecuteNonQuery();
@@ -168,7 +158,7 @@ namespace SqlServerStandIn
                     string.Join(", ", ix.Columns.Select(Q)) + ")");
         }
 
-        public static void SaveDef(SqliteConnection c, TableDef t) { Save(c, t); }
+        public static void SaveDef(SqliteConnection c, TableDef t, string store = "__tsql_tables") { Save(c, t, store); }
 
         static string CreateSql(TableDef t, string sqliteName, Func<string, string> translateExpr)
         {

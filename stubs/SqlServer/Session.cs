@@ -109,7 +109,7 @@ namespace SqlServerStandIn
             return d;
         }
 
-        public TableDef ViewDef(string name) { return name == null ? null : Catalog.GetView(Conn(), name.TrimEnd(' ')); }
+        public TableDef ViewDef(string name) { return name == null ? null : Catalog.Get(Conn(), name.TrimEnd(' '), "__tsql_views"); }
 
         public bool TryGetVariableType(string name, out SqlType t)
         {

@@ -347,7 +347,7 @@ namespace SqlServerStandIn
                 string c = columns != null && i < columns.Count ? columns[i].Value : p.ColumnNames[i];
                 if (p.ColumnTypes[i] != null && c.Length > 0) view.Columns.Add(new ColumnDef { Name = c, Type = p.ColumnTypes[i].ToString() });
             }
-            Catalog.SaveView(Conn(), view);
+            Catalog.SaveDef(Conn(), view, "__tsql_views");
         }
 
         void StoreModule(TSqlStatement body)
