@@ -12,30 +12,29 @@ Partial Class SQLsNewDataBase
         Dim list As New List(Of Entidades.QuerySQL)
         Dim strSQL As String
 
+        ' The stock rows with their product's group, keyed by product, group, company and stock type.
+        Dim chaveEstoque As String = " est.CodProdutos, isnull(prod.CodProdutosGrupos, 0) as CodProdutosGrupos, est.CodEmpresas, isnull(est.TipoEstoque, 1) as TipoEstoque"
+        Dim deEstoque As String = " from dbo.TAB_ProdutosEstoque est inner join dbo.TAB_Produtos prod on prod.Cod = est.CodProdutos "
+        Dim agrupaEstoque As String = " group by est.CodProdutos, prod.CodProdutosGrupos, est.CodEmpresas, isnull(est.TipoEstoque, 1)"
+
         ' One row per product, company and stock type: the stock of its lots and clients summed.
         strSQL = " Create VIEW [dbo].[VIEW_ProdutosEstoque] as "
-        strSQL &= " select est.CodProdutos, isnull(prod.CodProdutosGrupos, 0) as CodProdutosGrupos, est.CodEmpresas, isnull(est.TipoEstoque, 1) as TipoEstoque, "
+        strSQL &= " select" & chaveEstoque & ", "
         strSQL &= " sum(isnull(est.EstoqueAtual, 0)) as EstoqueAtual, max(isnull(est.Custo, 0)) as Custo, max(isnull(est.CustoMedio, 0)) as CustoMedio, "
         strSQL &= " max(isnull(est.EstoqueMinimo, 0)) as EstoqueMinimo, max(est.DataAquisicao) as DataUltimaCompra, "
         strSQL &= " max(isnull(est.CustoCotacaoLiquido, 0)) as CustoCotacaoLiquido, max(isnull(est.CustoBaseAVista, 0)) as CustoBaseAVista, max(est.LocalEstoque) as LocalEstoque "
-        strSQL &= " from dbo.TAB_ProdutosEstoque est "
-        strSQL &= " inner join dbo.TAB_Produtos prod on prod.Cod = est.CodProdutos "
-        strSQL &= " group by est.CodProdutos, prod.CodProdutosGrupos, est.CodEmpresas, isnull(est.TipoEstoque, 1) "
+        strSQL &= deEstoque & agrupaEstoque
         list.Add(New Entidades.QuerySQL With {.Query = strSQL})
 
         strSQL = " Create VIEW [dbo].[VIEW_ProdutosEstoqueLote] as "
-        strSQL &= " select est.CodProdutos, isnull(prod.CodProdutosGrupos, 0) as CodProdutosGrupos, est.CodEmpresas, isnull(est.TipoEstoque, 1) as TipoEstoque, isnull(est.Lote, '') as Lote, "
+        strSQL &= " select" & chaveEstoque & ", isnull(est.Lote, '') as Lote, "
         strSQL &= " sum(isnull(est.EstoqueAtual, 0)) as EstoqueAtual, max(isnull(est.Custo, 0)) as Custo, max(isnull(est.CustoMedio, 0)) as CustoMedio, "
         strSQL &= " max(isnull(est.CustoCotacaoLiquido, 0)) as CustoCotacaoLiquido, max(isnull(est.CustoBaseAVista, 0)) as CustoBaseAVista, max(est.LocalEstoque) as LocalEstoque "
-        strSQL &= " from dbo.TAB_ProdutosEstoque est "
-        strSQL &= " inner join dbo.TAB_Produtos prod on prod.Cod = est.CodProdutos "
-        strSQL &= " group by est.CodProdutos, prod.CodProdutosGrupos, est.CodEmpresas, isnull(est.TipoEstoque, 1), isnull(est.Lote, '') "
+        strSQL &= deEstoque & agrupaEstoque & ", isnull(est.Lote, '') "
         list.Add(New Entidades.QuerySQL With {.Query = strSQL})
 
         strSQL = " Create VIEW [dbo].[VIEW_ProdutosEstoqueLocalEstoque] as "
-        strSQL &= " select distinct est.CodProdutos, isnull(prod.CodProdutosGrupos, 0) as CodProdutosGrupos, est.CodEmpresas, isnull(est.TipoEstoque, 1) as TipoEstoque, est.LocalEstoque "
-        strSQL &= " from dbo.TAB_ProdutosEstoque est "
-        strSQL &= " inner join dbo.TAB_Produtos prod on prod.Cod = est.CodProdutos "
+        strSQL &= " select distinct" & chaveEstoque & ", est.LocalEstoque " & deEstoque
         strSQL &= " where isnull(est.LocalEstoque, '') <> '' "
         list.Add(New Entidades.QuerySQL With {.Query = strSQL})
 
