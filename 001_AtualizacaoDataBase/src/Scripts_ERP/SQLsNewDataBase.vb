@@ -2,8 +2,8 @@ Namespace Scripts_ERP
 Partial Class SQLsNewDataBase
 
     ''' <summary>
-    ''' The table script is added first and the functions last, so views and functions are created
-    ''' only after the tables they read.
+    ''' The table script is added first, then the functions and last the views, so functions and views
+    ''' are created only after the tables they read and views after the functions they call.
     ''' </summary>
     Public Function CarregaSQLNewDataBase() As List(Of Entidades.QuerySQL)
         Dim list As New List(Of Entidades.QuerySQL)
@@ -14,12 +14,12 @@ Partial Class SQLsNewDataBase
         query.Query = CarregaSQLNewDataBaseTable().ToString
         list.Add(query)
 
-        liTemp = CarregaSQLNewDataBaseView()
+        liTemp = CarregaSQLNewDataBaseFunction()
         For Each it In liTemp
             list.Add(it)
         Next
 
-        liTemp = CarregaSQLNewDataBaseFunction()
+        liTemp = CarregaSQLNewDataBaseView()
         For Each it In liTemp
             list.Add(it)
         Next
@@ -156,6 +156,8 @@ Partial Class SQLsNewDataBase
         query = New Entidades.QuerySQL
         query.Query = strSQL
         list.Add(query)
+
+        list.AddRange(CarregaSQLNewDataBaseViewFornecedores())
 
         Return list
     End Function
@@ -294,6 +296,69 @@ Partial Class SQLsNewDataBase
         strSQL &= " begin "
         strSQL &= " 	return isnull(stuff((select ';' + Email from TAB_ClientesEmail "
         strSQL &= " 		where CodClientes = @CodClientes and Tipo = @Tipo and isnull(Email, '') <> '' for xml path('')), 1, 1, ''), '') "
+        strSQL &= " end "
+
+        query = New Entidades.QuerySQL
+        query.Query = strSQL
+        list.Add(query)
+
+        ' The parts of a text between the separators, trimmed, as the rows of column Cod; an empty
+        ' part gives no row. For example, ('1, 3,', ',') gives 1 and 3.
+        strSQL = " CREATE function [dbo].[FUN_SplitString](@Texto varchar(max), @Separador varchar(10)) "
+        strSQL &= " returns @Retorno table (Cod varchar(max)) "
+        strSQL &= " as "
+        strSQL &= " begin "
+        strSQL &= " 	declare @Posicao int "
+        strSQL &= " 	while len(isnull(@Texto, '')) > 0 "
+        strSQL &= " 	begin "
+        strSQL &= " 		set @Posicao = charindex(@Separador, @Texto) "
+        strSQL &= " 		if @Posicao = 0 set @Posicao = len(@Texto) + 1 "
+        strSQL &= " 		if ltrim(rtrim(left(@Texto, @Posicao - 1))) <> '' "
+        strSQL &= " 			insert into @Retorno (Cod) values (ltrim(rtrim(left(@Texto, @Posicao - 1)))) "
+        strSQL &= " 		set @Texto = substring(@Texto, @Posicao + len(@Separador), len(@Texto)) "
+        strSQL &= " 	end "
+        strSQL &= " 	return "
+        strSQL &= " end "
+
+        query = New Entidades.QuerySQL
+        query.Query = strSQL
+        list.Add(query)
+
+        ' The digits of a text, in their order ('(54) 3311-2200' gives '5433112200'); NULL stays NULL.
+        strSQL = " CREATE function [dbo].[FUN_SomenteNumeros](@Texto varchar(max)) "
+        strSQL &= " returns varchar(max) "
+        strSQL &= " as "
+        strSQL &= " begin "
+        strSQL &= " 	declare @Retorno varchar(max) "
+        strSQL &= " 	declare @Posicao int "
+        strSQL &= " 	if @Texto is null return null "
+        strSQL &= " 	set @Retorno = '' "
+        strSQL &= " 	set @Posicao = 1 "
+        strSQL &= " 	while @Posicao <= len(@Texto) "
+        strSQL &= " 	begin "
+        strSQL &= " 		if substring(@Texto, @Posicao, 1) between '0' and '9' set @Retorno = @Retorno + substring(@Texto, @Posicao, 1) "
+        strSQL &= " 		set @Posicao = @Posicao + 1 "
+        strSQL &= " 	end "
+        strSQL &= " 	return @Retorno "
+        strSQL &= " end "
+
+        query = New Entidades.QuerySQL
+        query.Query = strSQL
+        list.Add(query)
+
+        ' The companies in Corteva's integration: those listed in the general settings'
+        ' EmpresasIntegracaoCorteva (codes separated by commas), or every company when it is NULL.
+        strSQL = " CREATE function [corteva].[FUN_EmpresasIntegracaoCorteva]() "
+        strSQL &= " returns @Retorno table (Cod int) "
+        strSQL &= " as "
+        strSQL &= " begin "
+        strSQL &= " 	declare @EmpresasIntegracao varchar(max) "
+        strSQL &= " 	set @EmpresasIntegracao = (select top 1 EmpresasIntegracaoCorteva from dbo.TAB_ConfiguradorGeral) "
+        strSQL &= " 	insert into @Retorno (Cod) "
+        strSQL &= " 	select Cod from dbo.TAB_Empresas where @EmpresasIntegracao is null "
+        strSQL &= " 	union all "
+        strSQL &= " 	select Cod from dbo.FUN_SplitString(@EmpresasIntegracao, ',') "
+        strSQL &= " 	return "
         strSQL &= " end "
 
         query = New Entidades.QuerySQL
