@@ -484,7 +484,7 @@ namespace ERPWebServices
 
         /// <summary>
         /// Writes an invoice (TAB_Notas, its items, payments and lots) numbered as given, or next in its company and
-        /// series, and answers its number; a number already used is refused.
+        /// series, in the city of its client, and answers its number; a number already used is refused.
         /// </summary>
         internal static string GravaNota(Dictionary<string, object> nota, DataSet itens, DataSet pagamentos, DataSet lotes)
         {
@@ -499,6 +499,7 @@ namespace ERPWebServices
                 nota["DataEmissao"] = DateTime.TryParse(Convert.ToString(nota["DataEmissao"]), Banco.Brasil, System.Globalization.DateTimeStyles.None, out var data) ? data : DateTime.Now;
                 nota["Situacao"] = "N";
                 nota["EmissaoPropria"] = "S";
+                nota["CodCidades"] = Banco.Valor("SELECT CodCidades FROM TAB_Clientes WHERE Cod = @Cod", new[] { P("Cod", nota["CodClientes"]) });
                 var linhas = Banco.Linhas(itens).ToList();
                 nota["ValorTotalProduto"] = linhas.Sum(l => ValorDe(l, "ValorTotal", "Total"));
                 nota["ValorContabil"] = (decimal)nota["ValorTotalProduto"] - Convert.ToDecimal(nota.TryGetValue("ValorDesconto", out var desconto) ? desconto : 0) +

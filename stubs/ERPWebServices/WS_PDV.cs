@@ -24,7 +24,7 @@ namespace ERPWebServices
             return WS_AlvoLin.GravaNota(new Dictionary<string, object>
             {
                 ["CodEmpresas"] = Empresa, ["CodClientes"] = Cliente, ["NomeCli"] = DescricaoCliente, ["CNPJCPFCliente"] = CNPJCPFCliente, ["DataEmissao"] = DataEmissao,
-                ["NumeroNota"] = NumeroNota, ["Serie"] = Serie, ["CodNaturezaOperacao"] = Natureza, ["Especie"] = Especie, ["CodVendedor"] = Vendedor, ["CodTransportadores"] = CodTransportadores,
+                ["NumeroNota"] = NumeroNota, ["Serie"] = Serie, ["CodNaturezaOperacao"] = Natureza, ["Especie"] = Especie, ["CodVendedor"] = Vendedor, ["CodVendedorAuxiliar"] = VendedorSuplente, ["CodTransportadores"] = CodTransportadores,
                 ["ValorDesconto"] = Banco.Numero(ValorDesconto), ["ValorAcrescimo"] = Banco.Numero(ValorAcrescimo), ["ValorFrete"] = Banco.Numero(ValorFrete), ["MensagemNota"] = MensagemNota,
                 ["CodClientesInscricoes"] = CodClientesInscricoes
             }, dsItens, dsParcelas, null);

@@ -194,4 +194,27 @@ Public Class VendaTests
         Assert.Equal((12, 1), (Salvos.Single().CodProdutos, Salvos.Single().CodProdutosGradeTipo))
     End Sub
 
+    ''' <summary>
+    ''' The list of price tables shows the active ones of the terminal's company that the user is not kept from; an
+    ''' item added with the second chosen carries it.
+    ''' </summary>
+    <Fact>
+    Public Sub TabelaDePrecoEscolhida_VaiComOItem()
+        For Each Comando In {"Insert Into TAB_ProdutosPrecosTipos (Cod, Descricao, Inativo) Values (1, 'A vista', 0), (2, 'Atacado', 0), (3, 'Filial', 0), (4, 'Gerente', 0), (5, 'Antiga', 1)",
+                             "Insert Into TAB_ProdutosPrecosTiposEmpresas (Cod, CodProdutosPrecosTipos, CodEmpresas) Values (1, 2, 1), (2, 3, 2)",
+                             "Insert Into TAB_UsuariosProdutosPrecosTipos (Cod, CodUsuarios, CodProdutosPrecosTipos) Values (1, 1, 4)"}
+            Assert.Equal("", Banco.Db().ExecutaSQLDBLocal(Comando))
+        Next
+        Using Respostas As New Dialogos, Tela = AbreVenda(Respostas)
+            Dim Lista = Campo(Of ComboBox)(Tela, "cmbCodProdutosPrecosTipos")
+            Assert.Equal({"A vista", "Atacado"}, Lista.Items.Cast(Of DataRowView).Select(Function(r) r("Descricao").ToString))
+            Lista.SelectedIndex = 1
+            Adiciona(Tela, "10", "1")
+            Assert.Empty(Respostas.Erros)
+        End Using
+        Dim Salvos As New List(Of Entidades.ItemVenda)
+        Entidades.Serializacao(Of Entidades.ItemVenda).Deserialize(Salvos, Entidades.Enumerados.pathArquivo.ItemVenda)
+        Assert.Equal(2, Salvos.Single().CodProdutosPrecosTipos)
+    End Sub
+
 End Class

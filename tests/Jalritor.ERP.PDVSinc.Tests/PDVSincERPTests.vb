@@ -110,6 +110,31 @@ Public Class PDVSincERPTests
         Assert.Equal({"77", "78", "78"}, vendas.Rows.Cast(Of DataRow).Select(Function(r) r("NumeroNota").ToString))
     End Sub
 
+    ''' <summary>
+    ''' A till sale sent as an invoice (WS_PDV.AtualizaCupomPDV) is listed by the ERP's sales view V_Notas, which the
+    ''' sales reports read: in its client's city, with its salesperson and auxiliary salesperson.
+    ''' </summary>
+    <Fact>
+    Public Sub TillSaleSentToTheERPIsListedInTheSalesView()
+        Configura(New Configuracoes)
+        Erp.Executa("Set Identity_Insert TAB_Funcionarios On; Insert Into TAB_Funcionarios (Cod, Descricao, Ativo) Values (4, 'Rui', 1)",
+                    "Set Identity_Insert TAB_NaturezaOperacao On; Insert Into TAB_NaturezaOperacao (Cod, Descricao, VendaMercadorias, DevolucaoNotaOrigem) Values (8, 'Venda PDV', 1, 0)",
+                    "Set Identity_Insert TAB_ProdutosGrupos On; Insert Into TAB_ProdutosGrupos (Cod, Descricao, Nivel) Values (1, 'Bebidas', '01')",
+                    "Set Identity_Insert TAB_Produtos On; Insert Into TAB_Produtos (Cod, Descricao, CodProdutosGrupos, Ativo) Values (11, 'Tonica 350ml', 1, 1)",
+                    "Insert Into TAB_SincVendas (IDVenda, CodEmpresas, CodClientes, DataEmissao, HoraEmissao, NumeroNota, Serie, CodNaturezaOperacao, CodFuncionarios, CodFuncionariosSuplente, " &
+                    "CodTerminal, NFeDataRecebimento, Cancelamento, EmailAlertaEnviado) Values ('V-3', 1, 9, getdate(), '11:00', '90', '8', 8, 3, 4, 2, '', 0, 0)",
+                    "Insert Into TAB_SincVendasItens (IDVenda, CodProdutos, Quantidade, Unitario, Total) Values ('V-3', 11, 2, 4, 8)")
+
+        Using frm As New frmPrincipal
+            GetType(frmPrincipal).GetMethod("MudaStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing)
+            frm.ImportaNotas(frm.CarregaFilaVendasPDV())
+        End Using
+
+        Dim venda As DataRow = Erp.Tabela("Select Cliente, Cidade, Vendedor, VendedorAuxiliar, Produto, Valor From V_Notas Where NumeroNota = 90").Rows.Cast(Of DataRow).Single()
+        Assert.Equal({"Bar do Zé", "Blumenau", "Vera", "Rui", "Tonica 350ml"}, venda.ItemArray.Take(5).Select(Function(v) CStr(v)))
+        Assert.Equal(8D, CDec(venda("Valor")))
+    End Sub
+
     <Fact>
     Public Sub QionOrdersAreSentToTheERPAndMarkedWithTheERPCodes()
         Configura(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.Pedidos_Qion})

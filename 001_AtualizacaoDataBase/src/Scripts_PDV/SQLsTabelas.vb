@@ -1570,6 +1570,39 @@ Namespace Scripts_PDV
             ' dropped.
             ListaQuery.Add(" ALTER TABLE TAB_RegrasICMS DROP COLUMN CodClientes; ")
 
+            ' The sale screen's list of price tables reads these: the active tables, the companies a
+            ' table is limited to (none: every company), and the users and user groups it is hidden from.
+            QuaryNew = " CREATE TABLE [dbo].[TAB_ProdutosPrecosTipos](" &
+                       " 	[Cod] [int] NOT NULL," &
+                       " 	[Descricao] [varchar](100) NULL," &
+                       " 	[Inativo] [bit] NULL," &
+                       " CONSTRAINT [PK_TAB_ProdutosPrecosTipos] PRIMARY KEY CLUSTERED " &
+                       " ( " &
+                       " 	[Cod] ASC " &
+                       " )) ON [PRIMARY] "
+            ListaQuery.Add(QuaryNew)
+
+            QuaryNew = " CREATE TABLE [dbo].[TAB_ProdutosPrecosTiposEmpresas](" &
+                       " 	[Cod] [int] NOT NULL," &
+                       " 	[CodProdutosPrecosTipos] [int] NOT NULL," &
+                       " 	[CodEmpresas] [int] NULL," &
+                       " CONSTRAINT [PK_TAB_ProdutosPrecosTiposEmpresas] PRIMARY KEY CLUSTERED " &
+                       " ( " &
+                       " 	[Cod] ASC " &
+                       " )) ON [PRIMARY] "
+            ListaQuery.Add(QuaryNew)
+
+            QuaryNew = " CREATE TABLE [dbo].[TAB_UsuariosProdutosPrecosTipos](" &
+                       " 	[Cod] [int] NOT NULL," &
+                       " 	[CodUsuariosGrupos] [int] NULL," &
+                       " 	[CodUsuarios] [int] NULL," &
+                       " 	[CodProdutosPrecosTipos] [int] NOT NULL," &
+                       " CONSTRAINT [PK_TAB_UsuariosProdutosPrecosTipos] PRIMARY KEY CLUSTERED " &
+                       " ( " &
+                       " 	[Cod] ASC " &
+                       " )) ON [PRIMARY] "
+            ListaQuery.Add(QuaryNew)
+
             ' The returned list is new on every call, so callers can change it without affecting
             ' later calls.
             Return ListaQuery
