@@ -144,6 +144,7 @@ namespace SqlServerStandIn
             F(c, "t_serverproperty", a => ServerProperty(Str(a[0])));
             F(c, "t_databasepropertyex", a => Str(a[1]).Equals("Collation", StringComparison.OrdinalIgnoreCase) ? "Latin1_General_CI_AS" : Str(a[1]).Equals("Status", StringComparison.OrdinalIgnoreCase) ? "ONLINE" : null);
             F(c, "t_error", a => throw new TsqlException(50000, Str(a[0])));
+            F(c, "t_udf", a => s.CallScalarFunction(Str(a[0]), a.Skip(1).ToArray()));
         }
 
         static void F(SqliteConnection c, string name, Func<object[], object> f)

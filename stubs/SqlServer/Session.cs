@@ -223,6 +223,7 @@ namespace SqlServerStandIn
                 }
                 catch (BatchAbort) { }
             }
+            DropTableVariables(variables, null);
         }
 
         sealed class BatchAbort : Exception { }
@@ -242,7 +243,7 @@ namespace SqlServerStandIn
             defCache.Clear();
             try
             {
-                var f = Execute(st, output, inTry);
+                var f = ExecuteBound(st, output, inTry);
                 lastError = 0;
                 return f;
             }

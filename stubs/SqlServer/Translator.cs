@@ -21,7 +21,7 @@ namespace SqlServerStandIn
         public bool HasStar;
     }
 
-    public sealed class Translator
+    public sealed partial class Translator
     {
         readonly Session s;
         readonly Dictionary<string, TableDef> scope = new Dictionary<string, TableDef>(StringComparer.OrdinalIgnoreCase);
@@ -90,7 +90,7 @@ namespace SqlServerStandIn
         // ---------- user functions and FOR XML PATH ----------
 
         /// <summary>Gives each child of node, its own children first, to f, and puts what f gives back in its place.</summary>
-        static void Rewrite(TSqlFragment node, Func<TSqlFragment, TSqlFragment> f)
+        internal static void Rewrite(TSqlFragment node, Func<TSqlFragment, TSqlFragment> f)
         {
             foreach (var p in Props(node.GetType()))
             {
@@ -113,7 +113,8 @@ namespace SqlServerStandIn
         }
 
         /// <summary>A call of a user scalar function (schema.name(...)) whose body returns one expression becomes that
-        /// expression, in parentheses, over the call's arguments; other bodies are not run.</summary>
+        /// expression, in parentheses, over the call's arguments; another body runs per call, through the SQLite function
+        /// t_udf (Session.CallScalarFunction), its value cast to the function's type.</summary>
         TSqlFragment InlineFunction(TSqlFragment node)
         {
             if (!(node is FunctionCall fc) || !(fc.CallTarget is MultiPartIdentifierCallTarget)) return node;
@@ -123,10 +124,12 @@ namespace SqlServerStandIn
                 ? sc.Batches.SelectMany(b => b.Statements).OfType<FunctionStatementBody>().FirstOrDefault() : null;
             var statements = fn?.StatementList?.Statements;
             while (statements?.Count == 1 && statements[0] is BeginEndBlockStatement be) statements = be.StatementList.Statements;
-            if (!(fn?.ReturnType is ScalarFunctionReturnType) || statements?.Count != 1 || !(statements[0] is ReturnStatement ret) || ret.Expression == null)
-                throw new TsqlException(40000, "The SQL Server stand-in runs a user function only when its body returns one expression.");
+            if (!(fn?.ReturnType is ScalarFunctionReturnType rt))
+                throw new TsqlException(4121, "Cannot find either column \"dbo\" or the user-defined function or aggregate \"" + Session.Tsql(fc).Split('(')[0].Trim() + "\", or the name is ambiguous.");
             if (fc.Parameters.Count != fn.Parameters.Count)
                 throw new TsqlException(313, "An insufficient number of arguments were supplied for the procedure or function " + fn.Name.BaseIdentifier.Value + ".");
+            if (statements?.Count != 1 || !(statements[0] is ReturnStatement ret) || ret.Expression == null)
+                return new CastCall { DataType = rt.DataType, Parameter = Call("t_udf", new ScalarExpression[] { Str(fc.FunctionName.Value) }.Concat(fc.Parameters).ToArray()) };
             var body = new ParenthesisExpression { Expression = new TSql160Parser(true).ParseExpression(new StringReader(Session.Tsql(ret.Expression)), out errs) };
             Rewrite(body, n => n is VariableReference vr && fn.Parameters.Select(pp => pp.VariableName.Value).ToList().FindIndex(pn => pn.Equals(vr.Name, StringComparison.OrdinalIgnoreCase)) is int i && i >= 0
                 ? new TSql160Parser(true).ParseExpression(new StringReader("(" + Session.Tsql(fc.Parameters[i]) + ")"), out errs) : n);
@@ -152,9 +155,10 @@ namespace SqlServerStandIn
 
         // ---------- OUTER APPLY ----------
 
-        /// <summary>SQLite has no APPLY. An OUTER APPLY over a correlated TOP 1 subquery gives each outer row that
-        /// subquery's one row (or NULLs), so each column read from it becomes the same subquery selecting that column alone.
-        /// Inner queries go first, so a subquery copied out already holds no APPLY.</summary>
+        /// <summary>SQLite has no APPLY. An OUTER APPLY over a correlated subquery that gives at most one row per outer row
+        /// (see AtMostOneRow) gives each outer row that row (or NULLs), so each column read from it becomes the same
+        /// subquery selecting that column alone; a CROSS APPLY also keeps only the outer rows for which the subquery
+        /// EXISTS. Inner queries go first, so a subquery copied out already holds no APPLY.</summary>
         void RewriteApplies(TSqlFragment statement)
         {
             foreach (var spec in Descendants(statement).OfType<QuerySpecification>().Reverse().ToList())
@@ -163,35 +167,38 @@ namespace SqlServerStandIn
                 for (int i = 0; i < spec.FromClause.TableReferences.Count; i++)
                 {
                     var applies = new List<QueryDerivedTable>();
-                    spec.FromClause.TableReferences[i] = DropApplies(spec.FromClause.TableReferences[i], applies);
+                    var crossed = new HashSet<QueryDerivedTable>();
+                    spec.FromClause.TableReferences[i] = DropApplies(spec.FromClause.TableReferences[i], applies, crossed);
                     for (int k = 0; k < applies.Count; k++)
                     {
                         ReplaceApplyColumns(spec, applies[k].Alias.Value, (QuerySpecification)applies[k].QueryExpression);
                         // a later apply may read an earlier one's columns
                         for (int m = k + 1; m < applies.Count; m++) ReplaceApplyColumns(applies[m], applies[k].Alias.Value, (QuerySpecification)applies[k].QueryExpression);
+                        if (crossed.Contains(applies[k])) KeepRowsWhereExists(spec, (QuerySpecification)applies[k].QueryExpression);
                     }
                 }
             }
         }
 
-        static TableReference DropApplies(TableReference t, List<QueryDerivedTable> applies)
+        TableReference DropApplies(TableReference t, List<QueryDerivedTable> applies, HashSet<QueryDerivedTable> crossed)
         {
             switch (t)
             {
-                case UnqualifiedJoin uj when uj.UnqualifiedJoinType == UnqualifiedJoinType.OuterApply:
+                case UnqualifiedJoin uj when uj.UnqualifiedJoinType == UnqualifiedJoinType.OuterApply || uj.UnqualifiedJoinType == UnqualifiedJoinType.CrossApply:
                 {
-                    var first = DropApplies(uj.FirstTableReference, applies);
-                    if (!(uj.SecondTableReference is QueryDerivedTable d) || d.Alias == null || !(d.QueryExpression is QuerySpecification q) || !IsTopOne(q))
-                        throw new TsqlException(40000, "The SQL Server stand-in runs OUTER APPLY only over a subquery of TOP 1.");
+                    var first = DropApplies(uj.FirstTableReference, applies, crossed);
+                    if (!(uj.SecondTableReference is QueryDerivedTable d) || d.Alias == null || !(d.QueryExpression is QuerySpecification q) || !AtMostOneRow(q))
+                        throw new TsqlException(40000, "The SQL Server stand-in runs OUTER APPLY and CROSS APPLY only over a subquery that gives at most one row per outer row (TOP 1, an aggregate without GROUP BY, no FROM, or one table matched on a key).");
                     applies.Add(d);
+                    if (uj.UnqualifiedJoinType == UnqualifiedJoinType.CrossApply) crossed.Add(d);
                     return first;
                 }
                 case JoinTableReference j:
-                    j.FirstTableReference = DropApplies(j.FirstTableReference, applies);
-                    j.SecondTableReference = DropApplies(j.SecondTableReference, applies);
+                    j.FirstTableReference = DropApplies(j.FirstTableReference, applies, crossed);
+                    j.SecondTableReference = DropApplies(j.SecondTableReference, applies, crossed);
                     return j;
                 case JoinParenthesisTableReference jp:
-                    jp.Join = DropApplies(jp.Join, applies);
+                    jp.Join = DropApplies(jp.Join, applies, crossed);
                     return jp;
             }
             return t;

@@ -1,5 +1,5 @@
-// Tests of the SQL Server stand-in on the T-SQL forms of 014's inventory and Auryn queries: OUTER APPLY over a
-// correlated TOP 1 subquery, and a date variable declared and set before a CTE query in the same batch.
+// Tests of the SQL Server stand-in on the T-SQL forms of 014's inventory, Auryn and Implanta queries: OUTER and CROSS
+// APPLY over a correlated subquery of one row per outer row, and a date variable declared and set before a CTE query.
 using System;
 using System.Data.SqlClient;
 using Xunit;
@@ -61,6 +61,40 @@ namespace SqlServer.Tests
                 Assert.True(r.IsDBNull(2));
                 Assert.True(r.IsDBNull(3));
                 Assert.False(r.Read());
+            }
+        }
+
+        [Fact]
+        public void ApplyOverASubqueryOfOneRowPerOuterRowRunsAndOneOfSeveralRowsIsRefused()
+        {
+            using (var c = Open())
+            {
+                // Implanta's forms: a total (aggregate), the outer row's own table matched on its key, no FROM
+                using (var cmd = new SqlCommand(
+                    "select prod.Cod, tot.Estoque, nome.Descricao, dt.Dobro from TAB_Prod prod " +
+                    "outer apply (select sum(k.EstoqueAtual) as Estoque from TAB_Kardex k where k.CodProdutos = prod.Cod and k.Data < '2024-02-01') as tot " +
+                    "outer apply (select p2.Descricao from TAB_Prod as p2 where prod.Cod = p2.Cod) as nome " +
+                    "outer apply (select prod.Cod * 2 as Dobro) as dt " +
+                    "where nome.Descricao is not null order by dt.Dobro", c))
+                using (var r = cmd.ExecuteReader())
+                {
+                    Assert.True(r.Read());
+                    Assert.Equal(new object[] { 1, 23m, "Arroz", 2 }, new[] { r.GetValue(0), r.GetValue(1), r.GetValue(2), r.GetValue(3) });
+                    Assert.True(r.Read());
+                    Assert.Equal(new object[] { 2, DBNull.Value, "Feijao", 4 }, new[] { r.GetValue(0), r.GetValue(1), r.GetValue(2), r.GetValue(3) });
+                    Assert.False(r.Read());
+                }
+                // CROSS APPLY keeps only the outer rows its subquery gives a row for: kardex 3 exists, kardex 6 does not
+                using (var cmd = new SqlCommand("select prod.Cod, k.Data from TAB_Prod prod cross apply (select k.Data from TAB_Kardex k where k.Cod = prod.Cod * 3) k", c))
+                using (var r = cmd.ExecuteReader())
+                {
+                    Assert.True(r.Read());
+                    Assert.Equal(1, r.GetInt32(0));
+                    Assert.Equal(new DateTime(2024, 1, 31, 10, 0, 0), r.GetDateTime(1));
+                    Assert.False(r.Read());
+                }
+                var e = Assert.Throws<SqlException>(() => new SqlCommand("select prod.Cod, p.Preco from TAB_Prod prod outer apply (select p.Preco from TAB_Precos p where p.CodProdutos = prod.Cod) p", c).ExecuteScalar());
+                Assert.Contains("at most one row per outer row", e.Message);
             }
         }
 

@@ -16,7 +16,7 @@ namespace SqlServer.Tests
 
         public PdvScriptsTests(SqlServerStub stub) { this.stub = stub; }
 
-        static string ScriptsFolder()
+        internal static string ScriptsFolder()
         {
             var dir = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
             while (dir != null)
@@ -29,7 +29,7 @@ namespace SqlServer.Tests
         }
 
         /// <summary>The VB file's statements with comments dropped and continued lines joined.</summary>
-        static IEnumerable<string> LogicalLines(string file)
+        internal static IEnumerable<string> LogicalLines(string file)
         {
             var buf = new StringBuilder();
             foreach (var raw in File.ReadAllLines(file))
@@ -53,7 +53,7 @@ namespace SqlServer.Tests
 
         static readonly Regex Token = new Regex("\"(?:[^\"]|\"\")*\"|QuaryNew");
 
-        static string Evaluate(string expr, string quaryNew)
+        internal static string Evaluate(string expr, string quaryNew)
         {
             var sb = new StringBuilder();
             foreach (Match m in Token.Matches(expr))
