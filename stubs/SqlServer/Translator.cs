@@ -880,7 +880,7 @@ namespace SqlServerStandIn
             switch (name)
             {
                 case "isnull":
-                    if (ps.Count == 2 && ps[1] is StringLiteral sn && types.TryGetValue(sn, out var tn) && tn != null && tn.IsNumeric)
+                    if (ps.Count == 2 && ps[1] is StringLiteral sn && types.TryGetValue(sn, out var tn) && tn != null && (tn.IsNumeric || tn.IsDate))
                         ps[1] = Call("t_convert", Str(tn.ToString()), sn, null, Str("varchar"), new IntegerLiteral { Value = "0" });
                     fc.FunctionName = new Identifier { Value = "ifnull" }; return fc;
                 case "count_big": fc.FunctionName = new Identifier { Value = "count" }; return fc;

@@ -69,19 +69,20 @@ namespace SqlServer.Tests
         {
             using (var c = Open())
             {
-                // Implanta's forms: a total (aggregate), the outer row's own table matched on its key, no FROM
+                // Implanta's forms: totals (aggregates), the outer row's own table matched on its key, no FROM (over a
+                // date that ISNULL(date, '') = '' finds missing)
                 using (var cmd = new SqlCommand(
-                    "select prod.Cod, tot.Estoque, nome.Descricao, dt.Dobro from TAB_Prod prod " +
-                    "outer apply (select sum(k.EstoqueAtual) as Estoque from TAB_Kardex k where k.CodProdutos = prod.Cod and k.Data < '2024-02-01') as tot " +
+                    "select prod.Cod, tot.Estoque, nome.Descricao, dt.Dobro, dt.Situacao from TAB_Prod prod " +
+                    "outer apply (select sum(k.EstoqueAtual) as Estoque, max(k.Data) as Ultima from TAB_Kardex k where k.CodProdutos = prod.Cod and k.Data < '2024-02-01') as tot " +
                     "outer apply (select p2.Descricao from TAB_Prod as p2 where prod.Cod = p2.Cod) as nome " +
-                    "outer apply (select prod.Cod * 2 as Dobro) as dt " +
+                    "outer apply (select prod.Cod * 2 as Dobro, case when isnull(tot.Ultima, '') = '' then 'sem movimento' else 'com movimento' end as Situacao) as dt " +
                     "where nome.Descricao is not null order by dt.Dobro", c))
                 using (var r = cmd.ExecuteReader())
                 {
                     Assert.True(r.Read());
-                    Assert.Equal(new object[] { 1, 23m, "Arroz", 2 }, new[] { r.GetValue(0), r.GetValue(1), r.GetValue(2), r.GetValue(3) });
+                    Assert.Equal(new object[] { 1, 23m, "Arroz", 2, "com movimento" }, new[] { r.GetValue(0), r.GetValue(1), r.GetValue(2), r.GetValue(3), r.GetValue(4) });
                     Assert.True(r.Read());
-                    Assert.Equal(new object[] { 2, DBNull.Value, "Feijao", 4 }, new[] { r.GetValue(0), r.GetValue(1), r.GetValue(2), r.GetValue(3) });
+                    Assert.Equal(new object[] { 2, DBNull.Value, "Feijao", 4, "sem movimento" }, new[] { r.GetValue(0), r.GetValue(1), r.GetValue(2), r.GetValue(3), r.GetValue(4) });
                     Assert.False(r.Read());
                 }
                 // CROSS APPLY keeps only the outer rows its subquery gives a row for: kardex 3 exists, kardex 6 does not
