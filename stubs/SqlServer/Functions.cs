@@ -27,6 +27,7 @@ namespace SqlServerStandIn
             F(c, "t_getutcdate", a => Values.FormatDate(Values.RoundDateTime(DateTime.UtcNow)));
             F(c, "t_sysdatetime", a => Values.FormatDate(DateTime.Now));
             F(c, "t_convert", a => Convert(s, Str(a[0]), a[1], a.Length > 2 && !IsNull(a[2]) ? (int)Values.ToInt64(a[2]) : -1, a.Length > 3 ? Str(a[3]) : null, a.Length > 4 && Values.ToBool(a[4])));
+            F(c, "t_tonumber", a => a[0] is string str ? Convert(s, Str(a[1]), str, -1, "varchar", false) : a[0]);
             F(c, "t_add", a => Add(a[0], a[1], a.Length > 2 ? Str(a[2]) : null, a.Length > 3 ? Str(a[3]) : null));
             F(c, "t_sub", a => Sub(a[0], a[1], a.Length > 2 ? Str(a[2]) : null));
             F(c, "t_div", a =>

@@ -298,20 +298,20 @@ namespace SqlServerStandIn
             if (msg.Contains("UNIQUE constraint failed:"))
             {
                 var cols = after("UNIQUE constraint failed:").Split(',').Select(x => x.Trim()).ToList();
-                string table = cols[0].Contains('.') ? cols[0].Substring(0, cols[0].IndexOf('.')) : "";
-                var colNames = cols.Select(x => x.Contains('.') ? x.Substring(x.IndexOf('.') + 1) : x).ToList();
+                string table = cols[0].Contains('.') ? cols[0].Substring(0, cols[0].LastIndexOf('.')) : "";
+                var colNames = cols.Select(x => x.Contains('.') ? x.Substring(x.LastIndexOf('.') + 1) : x).ToList();
                 var def = table.Length > 0 ? TableDef(table) : null;
                 var k = def?.Constraints.FirstOrDefault(x => (x.Kind == "PK" || x.Kind == "UQ") && x.Columns.Count == colNames.Count && x.Columns.All(cn => colNames.Contains(cn, StringComparer.OrdinalIgnoreCase)));
                 if (k != null)
-                    return new TsqlException(2627, "Violation of " + (k.Kind == "PK" ? "PRIMARY KEY" : "UNIQUE KEY") + " constraint '" + k.Name + "'. Cannot insert duplicate key in object 'dbo." + def.Name + "'.", 14);
+                    return new TsqlException(2627, "Violation of " + (k.Kind == "PK" ? "PRIMARY KEY" : "UNIQUE KEY") + " constraint '" + k.Name + "'. Cannot insert duplicate key in object '" + Schemas.Display(def.Name) + "'.", 14);
                 var ix = def?.Indexes.FirstOrDefault(x => x.Unique && x.Columns.Count == colNames.Count && x.Columns.All(cn => colNames.Contains(cn, StringComparer.OrdinalIgnoreCase)));
-                return new TsqlException(2601, "Cannot insert duplicate key row in object 'dbo." + table + "' with unique index '" + (ix?.Name ?? "?") + "'.", 14);
+                return new TsqlException(2601, "Cannot insert duplicate key row in object '" + Schemas.Display(table) + "' with unique index '" + (ix?.Name ?? "?") + "'.", 14);
             }
             if (msg.Contains("NOT NULL constraint failed:"))
             {
                 string tc = after("NOT NULL constraint failed:");
-                string t = tc.Contains('.') ? tc.Substring(0, tc.IndexOf('.')) : tc, c = tc.Contains('.') ? tc.Substring(tc.IndexOf('.') + 1) : tc;
-                return new TsqlException(515, "Cannot insert the value NULL into column '" + c + "', table '" + Database + ".dbo." + t + "'; column does not allow nulls. INSERT fails.");
+                string t = tc.Contains('.') ? tc.Substring(0, tc.LastIndexOf('.')) : tc, c = tc.Contains('.') ? tc.Substring(tc.LastIndexOf('.') + 1) : tc;
+                return new TsqlException(515, "Cannot insert the value NULL into column '" + c + "', table '" + Database + "." + Schemas.Display(t) + "'; column does not allow nulls. INSERT fails.");
             }
             if (msg.Contains("CHECK constraint failed:"))
                 return new TsqlException(547, "The statement conflicted with the CHECK constraint \"" + after("CHECK constraint failed:") + "\". The conflict occurred in database \"" + Database + "\".");
@@ -431,7 +431,7 @@ namespace SqlServerStandIn
                 case DropViewStatement dv2:
                     foreach (var o in dv2.Objects)
                     {
-                        string n = o.BaseIdentifier.Value;
+                        string n = Stored(o);
                         if (Catalog.Scalar(Conn(), "SELECT 1 FROM sqlite_schema WHERE type = 'view' AND name = " + Catalog.Lit(n) + " COLLATE NOCASE") == null)
                         {
                             if (dv2.IsIfExists) continue;
@@ -443,7 +443,7 @@ namespace SqlServerStandIn
                     return Flow.Normal;
                 case TruncateTableStatement tt:
                 {
-                    string n = tt.TableName.BaseIdentifier.Value;
+                    string n = Stored(tt.TableName);
                     if (TableDef(n) == null) throw new TsqlException(4701, "Cannot find the object \"" + n + "\" because it does not exist or you do not have permissions.");
                     Catalog.Exec(Conn(), "DELETE FROM " + Catalog.Q(n));
                     Catalog.Exec(Conn(), "UPDATE __tsql_ident SET last = NULL WHERE tbl = " + Catalog.Lit(n));
@@ -477,13 +477,19 @@ namespace SqlServerStandIn
                     return Flow.Normal;
                 case SetIdentityInsertStatement sii:
                 {
-                    string n = sii.Table.BaseIdentifier.Value;
+                    string n = Stored(sii.Table);
                     var def = TableDef(n);
                     if (def == null) throw new TsqlException(208, "Invalid object name '" + n + "'.", 16, true);
                     if (def.Identity == null) throw new TsqlException(8106, "Table '" + n + "' does not have the identity property. Cannot perform SET operation.");
                     if (sii.IsOn) identityInsert.Add(n); else identityInsert.Remove(n);
                     return Flow.Normal;
                 }
+                case CreateSchemaStatement cs: CreateSchema(cs); return Flow.Normal;
+                case CreateLoginStatement cl: CreateLogin(cl); return Flow.Normal;
+                case CreateUserStatement cu: CreateUser(cu); return Flow.Normal;
+                case DropUserStatement du: DropUser(du); return Flow.Normal;
+                case DropLoginStatement dl: DropLogin(dl); return Flow.Normal;
+                case AlterAuthorizationStatement aa: AlterAuthorization(aa); return Flow.Normal;
                 case SetTransactionIsolationLevelStatement _:
                 case SetRowCountStatement _:
                 case SetTextSizeStatement _:
@@ -491,10 +497,8 @@ namespace SqlServerStandIn
                 case SetOnOffStatement _:
                 case SetErrorLevelStatement _:
                 case DeclareCursorStatement _:
-                case CreateSchemaStatement _:
                 case GrantStatement _: case RevokeStatement _: case DenyStatement _:
-                case CreateLoginStatement _: case AlterLoginStatement _: case CreateUserStatement _: case AlterUserStatement _:
-                case AlterAuthorizationStatement _: case AlterRoleStatement _: case DropUserStatement _: case DropLoginStatement _:
+                case AlterLoginStatement _: case AlterUserStatement _: case AlterRoleStatement _:
                 case WaitForStatement _:
                 case KillStatement _:
                     Log.Write(spid, "ignored: " + st.GetType().Name);
@@ -738,7 +742,7 @@ namespace SqlServerStandIn
 
         void SelectInto(SelectStatement sel, IOutput output)
         {
-            string name = sel.Into.BaseIdentifier.Value;
+            string name = Stored(sel.Into);
             sel.Into = null;
             var p = new Translator(this).Prepare(sel, sel.QueryExpression);
             var (cols, rows) = Query(p);
@@ -894,7 +898,7 @@ namespace SqlServerStandIn
         {
             var spec = ins.InsertSpecification;
             var target = spec.Target as NamedTableReference;
-            string name = target == null ? null : Translator.BaseName(target.SchemaObject);
+            string name = target == null ? null : Stored(target.SchemaObject);
             var def = TableDef(name);
             if (target != null && def == null && !name.StartsWith("#") && !Catalog.ObjectExists(Conn(), name))
                 throw new TsqlException(208, "Invalid object name '" + name + "'.", 16, true);
@@ -950,7 +954,7 @@ namespace SqlServerStandIn
             var spec = upd.UpdateSpecification;
             var tr = new Translator(this);
             var target = spec.Target as NamedTableReference;
-            string name = target == null ? null : Translator.BaseName(target.SchemaObject);
+            string name = target == null ? null : Stored(target.SchemaObject);
             if (spec.FromClause != null && target != null) name = RewriteUpdateFrom(spec, target);
             var def = TableDef(name);
             if (def != null)
@@ -991,7 +995,7 @@ namespace SqlServerStandIn
             foreach (var t in spec.FromClause.TableReferences) Flatten(t);
             NamedTableReference match = flat.OfType<NamedTableReference>().FirstOrDefault(t => t.Alias != null && t.Alias.Value.Equals(targetName, StringComparison.OrdinalIgnoreCase))
                                         ?? flat.OfType<NamedTableReference>().FirstOrDefault(t => Translator.BaseName(t.SchemaObject).Equals(targetName, StringComparison.OrdinalIgnoreCase));
-            if (match == null) return targetName;
+            if (match == null) return Stored(target.SchemaObject);
             if (!ok) throw new TsqlException(40000, "The SQL Server stand-in runs UPDATE ... FROM only with inner joins to the updated table.");
             flat.Remove(match);
             spec.Target = new NamedTableReference { SchemaObject = match.SchemaObject, Alias = match.Alias };
@@ -1005,7 +1009,7 @@ namespace SqlServerStandIn
                 spec.FromClause = new FromClause();
                 foreach (var t in flat) spec.FromClause.TableReferences.Add(t);
             }
-            return Translator.BaseName(match.SchemaObject);
+            return Stored(match.SchemaObject);
         }
 
         void Delete(DeleteStatement del, IOutput output)
@@ -1015,9 +1019,9 @@ namespace SqlServerStandIn
             {
                 // DELETE a FROM t a JOIN ... → DELETE FROM t WHERE rowid IN (SELECT a.rowid FROM t a JOIN ... WHERE ...)
                 string targetName = Translator.BaseName(target.SchemaObject);
-                string baseTable = targetName;
+                var baseTable = target.SchemaObject;
                 foreach (var nt in Translator.Descendants(spec.FromClause).OfType<NamedTableReference>())
-                    if (nt.Alias != null && nt.Alias.Value.Equals(targetName, StringComparison.OrdinalIgnoreCase)) baseTable = Translator.BaseName(nt.SchemaObject);
+                    if (nt.Alias != null && nt.Alias.Value.Equals(targetName, StringComparison.OrdinalIgnoreCase)) baseTable = nt.SchemaObject;
                 var q = new QuerySpecification { FromClause = spec.FromClause, WhereClause = spec.WhereClause };
                 var rid = new ColumnReferenceExpression { MultiPartIdentifier = new MultiPartIdentifier() };
                 rid.MultiPartIdentifier.Identifiers.Add(new Identifier { Value = targetName, QuoteType = QuoteType.SquareBracket });
@@ -1025,7 +1029,7 @@ namespace SqlServerStandIn
                 q.SelectElements.Add(new SelectScalarExpression { Expression = rid });
                 var inPred = new InPredicate { Expression = ColRef("rowid"), Subquery = new ScalarSubquery { QueryExpression = q } };
                 spec.FromClause = null;
-                spec.Target = new NamedTableReference { SchemaObject = OneName(baseTable) };
+                spec.Target = new NamedTableReference { SchemaObject = baseTable };
                 spec.WhereClause = new WhereClause { SearchCondition = inPred };
             }
             var p = new Translator(this).Prepare(del, null);

@@ -15,6 +15,7 @@ namespace SqlServerStandIn
 
         static string AutoName(string prefix, string table, string col = null)
         {
+            table = table.Substring(table.IndexOf('.') + 1);
             return prefix + "__" + (table.Length > 8 ? table.Substring(0, 8) : table) + (col == null ? "" : "__" + (col.Length > 8 ? col.Substring(0, 8) : col)) + "__" + Guid.NewGuid().ToString("N").Substring(0, 16).ToUpperInvariant();
         }
 
@@ -53,7 +54,7 @@ namespace SqlServerStandIn
                         if (u.IsPrimaryKey) col.Nullable = false;
                         break;
                     case ForeignKeyConstraintDefinition fk:
-                        def.Constraints.Add(new ConstraintDef { Name = fk.ConstraintIdentifier?.Value ?? AutoName("FK", def.Name), Kind = "FK", Columns = { col.Name }, RefTable = fk.ReferenceTableName.BaseIdentifier.Value, RefColumns = fk.ReferencedTableColumns.Select(x => x.Value).ToList() });
+                        def.Constraints.Add(new ConstraintDef { Name = fk.ConstraintIdentifier?.Value ?? AutoName("FK", def.Name), Kind = "FK", Columns = { col.Name }, RefTable = Stored(fk.ReferenceTableName), RefColumns = fk.ReferencedTableColumns.Select(x => x.Value).ToList() });
                         break;
                     case CheckConstraintDefinition ck:
                         def.Constraints.Add(new ConstraintDef { Name = ck.ConstraintIdentifier?.Value ?? AutoName("CK", def.Name), Kind = "CK", Check = Tsql(ck.CheckCondition) });
@@ -92,7 +93,7 @@ namespace SqlServerStandIn
                     break;
                 }
                 case ForeignKeyConstraintDefinition fk:
-                    def.Constraints.Add(new ConstraintDef { Name = name ?? AutoName("FK", def.Name), Kind = "FK", Columns = fk.Columns.Select(x => x.Value).ToList(), RefTable = fk.ReferenceTableName.BaseIdentifier.Value, RefColumns = fk.ReferencedTableColumns.Select(x => x.Value).ToList() });
+                    def.Constraints.Add(new ConstraintDef { Name = name ?? AutoName("FK", def.Name), Kind = "FK", Columns = fk.Columns.Select(x => x.Value).ToList(), RefTable = Stored(fk.ReferenceTableName), RefColumns = fk.ReferencedTableColumns.Select(x => x.Value).ToList() });
                     break;
                 case CheckConstraintDefinition ck:
                     def.Constraints.Add(new ConstraintDef { Name = name ?? AutoName("CK", def.Name), Kind = "CK", Check = Tsql(ck.CheckCondition) });
@@ -129,7 +130,7 @@ namespace SqlServerStandIn
 
         void CreateTable(CreateTableStatement ct)
         {
-            string name = ct.SchemaObjectName.BaseIdentifier.Value.TrimEnd(' ');
+            string name = Stored(ct.SchemaObjectName);
             if (Catalog.ObjectExists(Conn(), name)) throw new TsqlException(2714, "There is already an object named '" + name + "' in the database.");
             var def = new TableDef { Name = name };
             foreach (var cd in ct.Definition.ColumnDefinitions)
@@ -159,7 +160,7 @@ namespace SqlServerStandIn
 
         void AlterAdd(AlterTableAddTableElementStatement at)
         {
-            string name = at.SchemaObjectName.BaseIdentifier.Value;
+            string name = Stored(at.SchemaObjectName);
             var old = RequireTable(name);
             var def = Clone(old);
             var copy = KeepAll(old);
@@ -183,7 +184,7 @@ namespace SqlServerStandIn
 
         void AlterColumn(AlterTableAlterColumnStatement ac)
         {
-            string name = ac.SchemaObjectName.BaseIdentifier.Value;
+            string name = Stored(ac.SchemaObjectName);
             var old = RequireTable(name);
             var def = Clone(old);
             string cn = ac.ColumnIdentifier.Value;
@@ -206,7 +207,7 @@ namespace SqlServerStandIn
             if (ac.AlterTableAlterColumnOption == AlterTableAlterColumnOption.Null) col.Nullable = true;
             else if (ac.AlterTableAlterColumnOption == AlterTableAlterColumnOption.NotNull) col.Nullable = false;
             if (!col.Nullable && ExistingNulls(old, col.Name))
-                throw new TsqlException(515, "Cannot insert the value NULL into column '" + col.Name + "', table '" + Database + ".dbo." + name + "'; column does not allow nulls. UPDATE fails.");
+                throw new TsqlException(515, "Cannot insert the value NULL into column '" + col.Name + "', table '" + Database + "." + Schemas.Display(name) + "'; column does not allow nulls. UPDATE fails.");
             if (def.Indexes.Any(i => i.Columns.Contains(col.Name, StringComparer.OrdinalIgnoreCase)) && ac.DataType != null && old.Column(cn).Type != col.Type)
             {
                 var ix = def.Indexes.First(i => i.Columns.Contains(col.Name, StringComparer.OrdinalIgnoreCase));
@@ -217,7 +218,7 @@ namespace SqlServerStandIn
 
         void AlterDrop(AlterTableDropTableElementStatement ad)
         {
-            string name = ad.SchemaObjectName.BaseIdentifier.Value;
+            string name = Stored(ad.SchemaObjectName);
             var old = RequireTable(name);
             var def = Clone(old);
             var copy = KeepAll(old);
@@ -266,7 +267,7 @@ namespace SqlServerStandIn
         {
             foreach (var o in dt.Objects)
             {
-                string n = o.BaseIdentifier.Value;
+                string n = Stored(o);
                 if (TableDef(n) == null)
                 {
                     if (n.StartsWith("#") && Catalog.Scalar(Conn(), "SELECT 1 FROM sqlite_temp_master WHERE name = " + Catalog.Lit(n)) != null) { Catalog.Exec(Conn(), "DROP TABLE temp." + Catalog.Q(n)); continue; }
@@ -280,14 +281,14 @@ namespace SqlServerStandIn
 
         void CreateIndex(CreateIndexStatement ci)
         {
-            string table = ci.OnName.BaseIdentifier.Value;
+            string table = Stored(ci.OnName);
             var def = RequireTable(table, 1088);
             string n = ci.Name.Value;
             var existing = def.Indexes.FirstOrDefault(x => x.Name.Equals(n, StringComparison.OrdinalIgnoreCase));
             bool dropExisting = ci.IndexOptions.OfType<IndexStateOption>().Any(o => o.OptionKind == IndexOptionKind.DropExisting && o.OptionState == OptionState.On);
             if (existing != null)
             {
-                if (!dropExisting) throw new TsqlException(1913, "The operation failed because an index or statistics with name '" + n + "' already exists on table 'dbo." + def.Name + "'.");
+                if (!dropExisting) throw new TsqlException(1913, "The operation failed because an index or statistics with name '" + n + "' already exists on table '" + Schemas.Display(def.Name) + "'.");
                 Catalog.Exec(Conn(), "DROP INDEX " + Catalog.Q(def.Name + "__" + existing.Name));
                 def.Indexes.Remove(existing);
             }
@@ -300,7 +301,7 @@ namespace SqlServerStandIn
             }
             catch (SqliteException e) when (e.Message.Contains("UNIQUE"))
             {
-                throw new TsqlException(1505, "The CREATE UNIQUE INDEX statement terminated because a duplicate key was found for the object name 'dbo." + def.Name + "' and the index name '" + n + "'.");
+                throw new TsqlException(1505, "The CREATE UNIQUE INDEX statement terminated because a duplicate key was found for the object name '" + Schemas.Display(def.Name) + "' and the index name '" + n + "'.");
             }
             def.Indexes.Add(ix);
             Catalog.SaveDef(Conn(), def);
@@ -311,11 +312,11 @@ namespace SqlServerStandIn
             foreach (var clause in di.DropIndexClauses)
             {
                 string table, index;
-                if (clause is DropIndexClause d) { index = d.Index.Value; table = d.Object.BaseIdentifier.Value; }
+                if (clause is DropIndexClause d) { index = d.Index.Value; table = Stored(d.Object); }
                 else if (clause is BackwardsCompatibleDropIndexClause b)
                 {
                     var ids = b.Index.Identifiers;
-                    index = ids.Last().Value; table = ids.Count > 1 ? ids[ids.Count - 2].Value : "";
+                    index = ids.Last().Value; table = ids.Count > 1 ? Stored(ids.Count > 2 ? ids[ids.Count - 3].Value : null, ids[ids.Count - 2].Value) : "";
                 }
                 else continue;
                 var def = TableDef(table);
@@ -333,7 +334,7 @@ namespace SqlServerStandIn
 
         void CreateView(SchemaObjectName name, IList<Identifier> columns, SelectStatement select, bool replace)
         {
-            string n = name.BaseIdentifier.Value;
+            string n = Stored(name);
             bool exists = Catalog.Scalar(Conn(), "SELECT 1 FROM sqlite_schema WHERE type = 'view' AND name = " + Catalog.Lit(n) + " COLLATE NOCASE") != null;
             if (exists && !replace) throw new TsqlException(2714, "There is already an object named '" + n + "' in the database.");
             if (!exists && Catalog.ObjectExists(Conn(), n)) throw new TsqlException(2714, "There is already an object named '" + n + "' in the database.");
@@ -355,9 +356,9 @@ namespace SqlServerStandIn
             string name, type;
             switch (body)
             {
-                case ProcedureStatementBody p: name = p.ProcedureReference.Name.BaseIdentifier.Value; type = "P"; break;
-                case FunctionStatementBody f: name = f.Name.BaseIdentifier.Value; type = "FN"; break;
-                case TriggerStatementBody t: name = t.Name.BaseIdentifier.Value; type = "TR"; break;
+                case ProcedureStatementBody p: name = Stored(p.ProcedureReference.Name); type = "P"; break;
+                case FunctionStatementBody f: name = Stored(f.Name); type = "FN"; break;
+                case TriggerStatementBody t: name = Stored(t.Name); type = "TR"; break;
                 default: throw new TsqlException(40000, "The SQL Server stand-in does not run " + body.GetType().Name + ".");
             }
             bool create = body is CreateProcedureStatement || body is CreateFunctionStatement || body is CreateTriggerStatement;
@@ -380,7 +381,7 @@ namespace SqlServerStandIn
         {
             foreach (var o in objects)
             {
-                string n = o.BaseIdentifier.Value;
+                string n = Stored(o);
                 if (Catalog.Scalar(Conn(), "SELECT 1 FROM __tsql_modules WHERE name = " + Catalog.Lit(n)) == null)
                 {
                     if (ifExists) continue;
@@ -395,7 +396,7 @@ namespace SqlServerStandIn
             var lits = dbcc.Literals;
             string table = lits.Count > 0 ? Values.ToStringValue(Eval(lits[0].Value)) : null;
             if (table == null) return;
-            var def = RequireTable(table.Split('.').Last().Trim('[', ']'), 2501);
+            var def = RequireTable(StoredWritten(table), 2501);
             if (lits.Count > 2)
             {
                 long seed = Values.ToInt64(Eval(lits[2].Value));
@@ -419,7 +420,7 @@ namespace SqlServerStandIn
             }
             if (entity is ExecutableProcedureReference pr)
             {
-                string name = pr.ProcedureReference?.ProcedureReference?.Name?.BaseIdentifier?.Value
+                string name = Stored(pr.ProcedureReference?.ProcedureReference?.Name)
                               ?? Values.ToStringValue(Eval(pr.ProcedureReference?.ProcedureVariable));
                 var args = pr.Parameters.Select(p => (p.Variable?.Name, Eval(p.ParameterValue))).ToList();
                 RunProcedure(name, args, output);
@@ -487,7 +488,7 @@ namespace SqlServerStandIn
             if (type == "COLUMN")
             {
                 if (parts.Count < 2) throw new TsqlException(15248, "Either the parameter @objname is ambiguous or the claimed @objtype (COLUMN) is wrong.");
-                string table = parts[parts.Count - 2], col = parts[parts.Count - 1];
+                string table = Stored(parts.Count > 2 ? parts[parts.Count - 3] : null, parts[parts.Count - 2]), col = parts[parts.Count - 1];
                 var old = TableDef(table);
                 var cd = old?.Column(col);
                 if (cd == null) throw new TsqlException(15248, "Either the parameter @objname is ambiguous or the claimed @objtype (COLUMN) is wrong.");
@@ -504,7 +505,7 @@ namespace SqlServerStandIn
             }
             else if (type == "INDEX")
             {
-                string table = parts.Count >= 2 ? parts[parts.Count - 2] : "", index = parts.Last();
+                string table = parts.Count >= 2 ? Stored(parts.Count > 2 ? parts[parts.Count - 3] : null, parts[parts.Count - 2]) : "", index = parts.Last();
                 var def = TableDef(table);
                 var ix = def?.Indexes.FirstOrDefault(x => x.Name.Equals(index, StringComparison.OrdinalIgnoreCase));
                 if (ix == null) throw new TsqlException(15248, "Either the parameter @objname is ambiguous or the claimed @objtype (INDEX) is wrong.");
@@ -515,10 +516,11 @@ namespace SqlServerStandIn
             }
             else
             {
-                string n = parts.Last();
+                string n = StoredWritten(objName);
                 var old = TableDef(n);
                 if (old != null)
                 {
+                    newName = Stored(parts.Count > 1 ? parts[parts.Count - 2] : null, newName);
                     if (Catalog.ObjectExists(Conn(), newName)) throw new TsqlException(15335, "Error: The new name '" + newName + "' is already in use as a object name and would cause a duplicate that is not permitted.");
                     var def = Clone(old);
                     def.Name = newName;
@@ -526,6 +528,7 @@ namespace SqlServerStandIn
                 }
                 else
                 {
+                    n = parts.Last();
                     var owner = Catalog.All(Conn()).FirstOrDefault(t => t.Constraints.Any(k => k.Name.Equals(n, StringComparison.OrdinalIgnoreCase)) || t.Columns.Any(c => n.Equals(c.DefaultName, StringComparison.OrdinalIgnoreCase)));
                     if (owner == null) throw new TsqlException(15248, "Either the parameter @objname is ambiguous or the claimed @objtype (" + (objType ?? "") + ") is wrong.");
                     foreach (var k in owner.Constraints.Where(k => k.Name.Equals(n, StringComparison.OrdinalIgnoreCase))) k.Name = newName;

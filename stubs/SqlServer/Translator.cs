@@ -21,7 +21,7 @@ namespace SqlServerStandIn
         public bool HasStar;
     }
 
-    public sealed class Translator
+    public sealed partial class Translator
     {
         readonly Session s;
         readonly Dictionary<string, TableDef> scope = new Dictionary<string, TableDef>(StringComparer.OrdinalIgnoreCase);
@@ -117,7 +117,7 @@ namespace SqlServerStandIn
         TSqlFragment InlineFunction(TSqlFragment node)
         {
             if (!(node is FunctionCall fc) || !(fc.CallTarget is MultiPartIdentifierCallTarget)) return node;
-            var def = Catalog.Scalar(s.Conn(), "SELECT definition FROM __tsql_modules WHERE type = 'FN' AND name = " + Catalog.Lit(fc.FunctionName.Value)) as string;
+            var def = Catalog.Scalar(s.Conn(), "SELECT definition FROM __tsql_modules WHERE type = 'FN' AND name = " + Catalog.Lit(s.Stored(((MultiPartIdentifierCallTarget)fc.CallTarget).MultiPartIdentifier.Identifiers.Last().Value, fc.FunctionName.Value))) as string;
             if (def == null) throw new TsqlException(4121, "Cannot find either column \"dbo\" or the user-defined function or aggregate \"" + Session.Tsql(fc).Split('(')[0].Trim() + "\", or the name is ambiguous.");
             var fn = new TSql160Parser(true).Parse(new StringReader(def), out IList<ParseError> errs) is TSqlScript sc
                 ? sc.Batches.SelectMany(b => b.Statements).OfType<FunctionStatementBody>().FirstOrDefault() : null;
@@ -250,7 +250,7 @@ namespace SqlServerStandIn
             {
                 string name = BaseName(t.SchemaObject);
                 if (name == null) continue;
-                var def = s.TableDef(name) ?? s.ViewDef(name);
+                var def = s.TableDef(s.Stored(t.SchemaObject)) ?? s.ViewDef(s.Stored(t.SchemaObject));
                 if (def == null) continue;
                 scope[name] = def;
                 if (t.Alias != null) scope[t.Alias.Value] = def;
@@ -259,7 +259,7 @@ namespace SqlServerStandIn
             foreach (var t in Descendants(f).OfType<InsertSpecification>().Select(i => i.Target).Concat(Descendants(f).OfType<UpdateSpecification>().Select(u => u.Target)).OfType<NamedTableReference>())
             {
                 string name = BaseName(t.SchemaObject);
-                var def = name == null ? null : s.TableDef(name);
+                var def = name == null ? null : s.TableDef(s.Stored(t.SchemaObject));
                 if (def != null && !scopeTables.Contains(def)) { scopeTables.Add(def); scope[name] = def; }
             }
             foreach (var d in Descendants(f).OfType<QueryDerivedTable>()) if (d.Alias != null) derived[d.Alias.Value] = d.QueryExpression;
@@ -542,7 +542,7 @@ namespace SqlServerStandIn
                 }
                 case "min": case "max": case "abs": case "round": case "floor": case "ceiling": return Infer(a0);
                 case "len": case "charindex": case "patindex": case "datalength": case "datediff": case "datepart": case "year": case "month":
-                case "day": case "ascii": case "unicode": case "isnumeric": case "isdate": case "db_id": case "object_id": case "sign": case "col_length":
+                case "day": case "ascii": case "unicode": case "isnumeric": case "isdate": case "db_id": case "object_id": case "sign": case "col_length": case "schema_id":
                     return SqlType.Int;
                 case "dateadd":
                 {
@@ -684,7 +684,7 @@ namespace SqlServerStandIn
             return f;
         }
 
-        public static string MapTableName(SchemaObjectName so)
+        public static string MapTableName(SchemaObjectName so, Session session = null)
         {
             var ids = so.Identifiers;
             string bas = so.BaseIdentifier.Value.TrimEnd(' ');
@@ -692,10 +692,10 @@ namespace SqlServerStandIn
             if (schema != null && schema.Equals("sys", StringComparison.OrdinalIgnoreCase)) return "sys_" + bas.ToLowerInvariant();
             if (schema != null && schema.Equals("information_schema", StringComparison.OrdinalIgnoreCase)) return "information_schema_" + bas.ToLowerInvariant();
             if (schema == null && bas.StartsWith("sys", StringComparison.OrdinalIgnoreCase) && SysLegacy.Contains(bas)) return bas.ToLowerInvariant();
-            return bas;
+            return session == null ? bas : session.Stored(schema, bas);
         }
 
-        static readonly HashSet<string> SysLegacy = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { "sysobjects", "syscolumns", "sysindexes", "sysusers", "sysfiles", "sysdatabases" };
+        static readonly HashSet<string> SysLegacy = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { "sysobjects", "syscolumns", "sysindexes", "sysusers", "sysfiles", "sysdatabases", "syslogins" };
 
         static SchemaObjectName OneName(string name)
         {
@@ -710,15 +710,18 @@ namespace SqlServerStandIn
             {
                 case NamedTableReference nt:
                 {
-                    string mapped = MapTableName(nt.SchemaObject);
+                    string mapped = MapTableName(nt.SchemaObject, s);
                     if (mapped.Equals("sys_databases", StringComparison.OrdinalIgnoreCase) || mapped.Equals("sysdatabases", StringComparison.OrdinalIgnoreCase)) s.RefreshDatabases();
+                    if (mapped.Equals("sys_syslogins", StringComparison.OrdinalIgnoreCase) || mapped.Equals("syslogins", StringComparison.OrdinalIgnoreCase)) s.RefreshLogins();
+                    // an object of another schema than dbo is read under its own name (crm.X.Col as X.Col)
+                    if (nt.Alias == null && mapped.Contains('.')) nt.Alias = Id(BaseName(nt.SchemaObject).TrimEnd(' '));
                     nt.SchemaObject = OneName(mapped);
                     nt.TableHints.Clear();
                     return nt;
                 }
                 case SchemaObjectFunctionTableReference sf:
                 {
-                    var nt = new NamedTableReference { SchemaObject = OneName(MapTableName(sf.SchemaObject)), Alias = sf.Alias };
+                    var nt = new NamedTableReference { SchemaObject = OneName(MapTableName(sf.SchemaObject, s)), Alias = sf.Alias };
                     return nt;
                 }
                 case ColumnReferenceExpression cr:
@@ -765,6 +768,9 @@ namespace SqlServerStandIn
                     if (bd.SecondExpression is NumericLiteral nl && decimal.TryParse(nl.Value, NumberStyles.Float, CultureInfo.InvariantCulture, out var dv) && dv != 0) return bd;
                     return Call("t_div", bd.FirstExpression, bd.SecondExpression);
                 case FunctionCall fc: return TransformFunction(fc);
+                case StatementWithCtesAndXmlNamespaces sw:
+                    sw.OptimizerHints.Clear();   // OPTION (MAXRECURSION 0, LOOP JOIN, OPTIMIZE FOR ...): SQLite takes no query hints
+                    return sw;
                 case QuerySpecification qs:
                 {
                     if (qs.TopRowFilter != null)
@@ -782,14 +788,17 @@ namespace SqlServerStandIn
                     return bc;
                 }
                 case BooleanTernaryExpression bt when operandTypes.TryGetValue(bt, out var tt):
+                    bt.FirstExpression = CoerceOperand(tt[1] ?? tt[2], bt.FirstExpression, tt[0]);
                     bt.SecondExpression = CoerceOperand(tt[0], bt.SecondExpression, tt[1]);
                     bt.ThirdExpression = CoerceOperand(tt[0], bt.ThirdExpression, tt[2]);
                     return bt;
                 case InPredicate ip when operandTypes.TryGetValue(ip, out var it) && it.Length == ip.Values.Count + 1:
                     for (int i = 0; i < ip.Values.Count; i++) ip.Values[i] = CoerceOperand(it[0], ip.Values[i], it[i + 1]);
+                    ip.Expression = CoerceOperand(it.Skip(1).Where(x => x != null && x.IsNumeric).OrderByDescending(x => x.Precedence).FirstOrDefault(), ip.Expression, it[0]);
                     return ip;
                 case InsertSpecification isp:
                     isp.InsertOption = InsertOption.Into;
+                    if (isp.Target is NamedTableReference into) into.Alias = null;
                     return isp;
                 case UpdateSpecification us:
                     foreach (var sc in us.SetClauses.OfType<AssignmentSetClause>())
@@ -814,24 +823,26 @@ namespace SqlServerStandIn
             return node;
         }
 
-        /// <summary>A string compared with a date (or bit, uniqueidentifier) becomes that type, read by the session's
-        /// DATEFORMAT, as SQL Server converts it: a literal here, any other string when the query runs. A string
-        /// literal compared with an integer becomes that integer.</summary>
+        /// <summary>A string compared with a date or a number (or uniqueidentifier) becomes that type, a date read by the
+        /// session's DATEFORMAT, as SQL Server converts it by type precedence: a literal here, any other string when the
+        /// query runs (one that is no number fails with 245); a value of a type not worked out here, when it is a string.</summary>
         ScalarExpression CoerceOperand(SqlType t, ScalarExpression value, SqlType valueType)
         {
-            if (t == null || t.IsString || !(t.IsDate || t.Name == "bit" || t.Name == "uniqueidentifier" || (t.IsInteger && value is StringLiteral))) return value;
+            if (t == null || t.IsString || !(t.IsDate || t.IsNumeric || t.Name == "uniqueidentifier")) return value;
             if (value is StringLiteral sl)
             {
                 try
                 {
                     var r = Functions.Convert(s, t.ToString(), sl.Value, -1, "varchar", false);
                     if (r is long l) return new IntegerLiteral { Value = l.ToString(CultureInfo.InvariantCulture) };
+                    if (r is double d) return new NumericLiteral { Value = d.ToString("R", CultureInfo.InvariantCulture) };
                     if (r is string str) return Str(str);
                 }
-                catch (TsqlException) { }
-                return value;
+                catch (TsqlException) { if (t.IsNumeric) valueType = Infer(sl); }
+                if (!t.IsNumeric || valueType == null) return value;
             }
-            if (t.IsDate && valueType != null && valueType.IsString)
+            if (t.IsNumeric && valueType == null && !(value is Literal)) return Call("t_tonumber", value, Str(t.ToString()));
+            if ((t.IsDate || t.IsNumeric) && valueType != null && valueType.IsString)
                 return Call("t_convert", Str(t.ToString()), value, null, Str(valueType.ToString()), new IntegerLiteral { Value = "0" });
             return value;
         }
@@ -884,18 +895,16 @@ namespace SqlServerStandIn
                         string n = StripSchema(ol.Value);
                         if (n.StartsWith("#") || ol.Value.StartsWith("tempdb", StringComparison.OrdinalIgnoreCase))
                             return Template("(SELECT t_objid(name) FROM sqlite_temp_master WHERE name = @__a0 AND type = 'table')", Str(n));
-                        return Template("(SELECT object_id FROM sys_objects WHERE name = @__a0)", Str(n));
                     }
-                    return Template("(SELECT object_id FROM sys_objects WHERE name = @__a0)", ps[0]);
+                    return Template("(SELECT object_id FROM sys_objects WHERE object_id = t_objid(@__a0))", StoredName(ps[0]));
                 case "object_name":
                     return Template("(SELECT name FROM sys_objects WHERE object_id = @__a0)", ps[0]);
-                case "schema_name": return Str("dbo");
-                case "schema_id": return new IntegerLiteral { Value = "1" };
+                case "schema_name": return ps.Count == 0 ? Str("dbo") : SchemaLookup(ps[0], true);
+                case "schema_id": return ps.Count == 0 ? new IntegerLiteral { Value = "1" } : SchemaLookup(ps[0], false);
                 case "ident_current":
-                    return Template("(SELECT last FROM __tsql_ident WHERE tbl = @__a0)", ps[0] is StringLiteral il ? Str(StripSchema(il.Value)) : ps[0]);
+                    return Template("(SELECT last FROM __tsql_ident WHERE tbl = @__a0)", StoredName(ps[0]));
                 case "col_length":
-                    return Template("(SELECT max_length FROM sys_columns WHERE object_id = (SELECT object_id FROM sys_objects WHERE name = @__a0) AND name = @__a1)",
-                                    ps[0] is StringLiteral cl ? Str(StripSchema(cl.Value)) : ps[0], ps[1]);
+                    return Template("(SELECT max_length FROM sys_columns WHERE object_id = t_objid(@__a0) AND name = @__a1)", StoredName(ps[0]), ps[1]);
                 case "columnproperty": case "objectproperty": case "indexproperty": return new NullLiteral { Value = "NULL" };
                 case "error_message": case "error_number": case "error_severity": case "error_state": case "error_line": case "error_procedure":
                 {
