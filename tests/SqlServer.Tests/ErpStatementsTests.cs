@@ -40,15 +40,15 @@ namespace SqlServer.Tests
         [Fact]
         public void NewDataBaseScriptKeepsEachSchemasTableApart()
         {
-            // the script's schemas, then its tables named TAB_Produtos and View_ProdutosEstoqueClientes (dbo's and crm's, dbo's and sellout's)
+            // the script's schemas, then its tables named TAB_Produtos and TAB_ART (dbo's and crm's, dbo's and agrotoxico's)
             var statements = Regex.Split(NewDataBaseScript(), @";\r?\n")
-                .Where(s => s.Contains("create schema") || Regex.IsMatch(s, @"\]\.\[(TAB_Produtos|View_ProdutosEstoqueClientes)\]'", RegexOptions.IgnoreCase)).ToList();
-            Assert.Equal(14, statements.Count);
+                .Where(s => s.Contains("create schema") || Regex.IsMatch(s, @"\]\.\[(TAB_Produtos|TAB_ART)\]'", RegexOptions.IgnoreCase)).ToList();
+            Assert.Equal(17, statements.Count);
             Scalar(string.Join(";\r\n", statements));
 
-            Assert.NotEqual(Scalar("SELECT OBJECT_ID('View_ProdutosEstoqueClientes')"), Scalar("SELECT OBJECT_ID('[sellout].[View_ProdutosEstoqueClientes]')"));
-            Assert.Equal(DBNull.Value, Scalar("SELECT COL_LENGTH('View_ProdutosEstoqueClientes', 'DataEstoque')"));
-            Assert.Equal(8, Scalar("SELECT COL_LENGTH('sellout.View_ProdutosEstoqueClientes', 'DataEstoque')"));
+            Assert.NotEqual(Scalar("SELECT OBJECT_ID('TAB_ART')"), Scalar("SELECT OBJECT_ID('[agrotoxico].[TAB_ART]')"));
+            Assert.Equal(DBNull.Value, Scalar("SELECT COL_LENGTH('TAB_ART', 'UsuarioIntegracoesEstaduais')"));
+            Assert.Equal(-1, Scalar("SELECT COL_LENGTH('agrotoxico.TAB_ART', 'UsuarioIntegracoesEstaduais')"));
             Scalar("INSERT INTO crm.TAB_Produtos DEFAULT VALUES");
             Assert.Equal(0, Scalar("SELECT COUNT(*) FROM TAB_Produtos"));
             Assert.Equal(1, Scalar("SELECT COUNT(*) FROM [crm].[TAB_Produtos]"));
