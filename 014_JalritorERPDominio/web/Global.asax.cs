@@ -1,32 +1,23 @@
 using System;
-using System.Collections.Generic;
 using System.Configuration;
 using System.Data.SqlClient;
 using System.IO;
 using System.Web.Http;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire;
-using Owin;
 
 namespace Jalritor.ERP.Web
 {
     /// <summary>
     /// The web application of the ERP's Web API: on start it registers the routes of the
     /// ApiController classes of Jalritor.ERP.Dominio, makes or updates the ERP's database through
-    /// the database updater (001), starts the background job server of the
-    /// automatic routines on the ERP's database, runs the domain's OWIN start-up (job server and
-    /// SignalR as the settings say) and schedules the routines the database holds; on end it stops
-    /// the server.
+    /// the database updater (001), makes the HangFire user when the database lacks it, starts the
+    /// background job server of the automatic routines on the ERP's database and schedules the
+    /// routines the database holds; on end it stops the server. The domain's OWIN start-up
+    /// (HangfireStartup: dashboard and job server, SignalR, as the settings say) is run by the OWIN
+    /// host for System.Web, which Web.config's owin:appStartup points at it.
     /// </summary>
     public class WebApiApplication : System.Web.HttpApplication
     {
-        /// <summary>
-        /// The application builder handed to the OWIN start-up.
-        /// </summary>
-        private class AppBuilder : IAppBuilder
-        {
-            public IDictionary<string, object> Properties { get; } = new Dictionary<string, object>();
-        }
-
         protected void Application_Start()
         {
             GlobalConfiguration.Configure(WebApiConfig.Register);
@@ -59,8 +50,19 @@ namespace Jalritor.ERP.Web
                 System.Diagnostics.Trace.TraceError("The database was not made or updated: {0}", ex);
             }
 
+            // The job server logs in as the HangFire user, made here when the database lacks it
+            try
+            {
+                var usuarioHangfire = new UsuarioHangfire();
+                if (!usuarioHangfire.VerificaUsuarioExiste())
+                    usuarioHangfire.CriarUsuario();
+            }
+            catch (Exception ex)
+            {
+                System.Diagnostics.Trace.TraceError("The HangFire user was not made: {0}", ex);
+            }
+
             HangfireBootstrapper.Instance.Start(conexao.DataSource, conexao.InitialCatalog);
-            new HangfireStartup().Configuration(new AppBuilder());
 
             // Schedules again every automatic routine the database holds (each as its plan module
             // allows); the API serves even when that fails

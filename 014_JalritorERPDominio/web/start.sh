@@ -4,7 +4,8 @@
 # Usage: start.sh [http-port (8080)] [fastcgi-port (9000)]. Ctrl-C or SIGTERM stops both.
 # ERP_DATA_SOURCE=127.0.0.1,<port> runs it on another SQL Server (stand-in) than the Web.config's
 # 127.0.0.1,1433: the application is then served from a temporary folder holding a copy of the
-# Web.config with that Data Source, beside links to Global.asax and bin/.
+# Web.config with that Data Source, beside links to Global.asax and bin/, and a copy of the installation's
+# connection file (conn.xml) when the folder has one, with that server.
 # stubs/ERPWebServices/start.sh serves its folder through this script, handing in WEB_DIR (the folder served),
 # WEB_FILES (the files linked), WEB_LOG (the access log's format: soap adds each request's SOAPAction) and
 # WEB_BODY (the largest request body).
@@ -22,6 +23,7 @@ if [ -n "${ERP_DATA_SOURCE:-}" ]; then
     mkdir -p "$app"
     for f in ${WEB_FILES:-bin Global.asax}; do ln -s "$web/$f" "$app/$f"; done
     sed "s/Data Source=127\.0\.0\.1,1433;/Data Source=$ERP_DATA_SOURCE;/" "$web/Web.config" > "$app/Web.config"
+    if [ -f "$web/conn.xml" ]; then sed "s|<Server>[^<]*</Server>|<Server>$ERP_DATA_SOURCE</Server>|" "$web/conn.xml" > "$app/conn.xml"; fi
 fi
 
 cat > "$tmp/nginx.conf" <<CONF

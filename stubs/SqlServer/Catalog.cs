@@ -32,6 +32,8 @@ namespace SqlServerStandIn
         public string Check { get; set; }           // T-SQL text
         public string RefTable { get; set; }
         public List<string> RefColumns { get; set; } = new List<string>();
+        /// <summary>IGNORE_DUP_KEY: an insert skips a row whose key is taken.</summary>
+        public bool IgnoreDupKey { get; set; }
     }
 
     public sealed class IndexDef
@@ -39,6 +41,7 @@ namespace SqlServerStandIn
         public string Name { get; set; }
         public bool Unique { get; set; }
         public List<string> Columns { get; set; } = new List<string>();
+        public bool IgnoreDupKey { get; set; }
     }
 
     public sealed class TableDef

@@ -26,6 +26,7 @@ namespace SqlServerStandIn
             F(c, "t_getdate", a => Values.FormatDate(Values.RoundDateTime(DateTime.Now)));
             F(c, "t_getutcdate", a => Values.FormatDate(Values.RoundDateTime(DateTime.UtcNow)));
             F(c, "t_sysdatetime", a => Values.FormatDate(DateTime.Now));
+            F(c, "t_sysutcdatetime", a => Values.FormatDate(DateTime.UtcNow));
             F(c, "t_convert", a => Convert(s, Str(a[0]), a[1], a.Length > 2 && !IsNull(a[2]) ? (int)Values.ToInt64(a[2]) : -1, a.Length > 3 ? Str(a[3]) : null, a.Length > 4 && Values.ToBool(a[4])));
             F(c, "t_add", a => Add(a[0], a[1], a.Length > 2 ? Str(a[2]) : null, a.Length > 3 ? Str(a[3]) : null));
             F(c, "t_sub", a => Sub(a[0], a[1], a.Length > 2 ? Str(a[2]) : null));
@@ -75,6 +76,15 @@ namespace SqlServerStandIn
                 if (start < 1 || start > str.Length + 1 || len < 0) return null;
                 len = Math.Min(len, str.Length - start + 1);
                 return str.Substring(0, start - 1) + (IsNull(a[3]) ? "" : Values.ToStringValue(a[3])) + str.Substring(start - 1 + len);
+            });
+            F(c, "t_quotename", a =>
+            {
+                if (IsNull(a[0])) return null;
+                string v = Values.ToStringValue(a[0]), q = a.Length > 1 && !IsNull(a[1]) ? Values.ToStringValue(a[1]) : "[";
+                int k = q.Length == 1 ? "[]()<>{}\"'`".IndexOf(q[0]) : -1;
+                if (k < 0 || v.Length > 128) return null;
+                char open = k < 8 ? "[]()<>{}"[k & ~1] : q[0], close = k < 8 ? "[]()<>{}"[k | 1] : q[0];
+                return open + v.Replace(close.ToString(), new string(close, 2)) + close;
             });
             F(c, "t_reverse", a => IsNull(a[0]) ? null : new string(Values.ToStringValue(a[0]).Reverse().ToArray()));
             F(c, "t_ltrim", a => IsNull(a[0]) ? null : Values.ToStringValue(a[0]).TrimStart(' '));

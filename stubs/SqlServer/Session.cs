@@ -26,6 +26,8 @@ namespace SqlServerStandIn
         byte[] tranDescriptor = new byte[8];
         long tranSeq;
         int lastError;
+        int returnStatus;
+        bool xactAbort;
         string errorMessage;
         int errorNumber;
         string lastSql;
@@ -76,6 +78,7 @@ namespace SqlServerStandIn
             {
                 if (tranCount > 0) { try { Catalog.Exec(tranConn, "ROLLBACK"); } catch (SqliteException) { } }
                 tranCount = 0; tranConn = null;
+                Locks.ReleaseAll(spid, false);
             }
             // #temp tables live in the database's file here: drop this session's ones
             foreach (var (db, table) in tempTables)
@@ -87,6 +90,7 @@ namespace SqlServerStandIn
             defCache.Clear();
             DateFormat = "mdy";
             noCount = false;
+            xactAbort = false;
             identityInsert.Clear();
             Database = loginDatabase;
             identity = DBNull.Value;
@@ -165,7 +169,9 @@ namespace SqlServerStandIn
             variables = new Dictionary<string, Variable>(StringComparer.OrdinalIgnoreCase);
             try
             {
+                returnStatus = 0;
                 RunProcedure(proc, args, output);
+                if (output is TokenWriter tw) tw.ReturnStatus = returnStatus;
             }
             catch (TsqlException e) { output.Error(e); }
             catch (SqliteException e) { output.Error(MapError(e)); }
@@ -270,7 +276,9 @@ namespace SqlServerStandIn
             lastError = e.Number;
             output.Error(e);
             output.Done(0, false);
-            if (e.AbortsBatch) throw new BatchAbort();
+            // SET XACT_ABORT ON: a failed statement rolls back the transaction and ends the batch
+            if (xactAbort && tranCount > 0) RollbackTransaction(output);
+            if (e.AbortsBatch || xactAbort) throw new BatchAbort();
         }
 
         public TsqlException MapError(SqliteException e)
@@ -337,6 +345,7 @@ namespace SqlServerStandIn
                 case InsertStatement ins: Insert(ins, output); return Flow.Normal;
                 case UpdateStatement upd: Update(upd, output); return Flow.Normal;
                 case DeleteStatement del: Delete(del, output); return Flow.Normal;
+                case MergeStatement mg: Merge(mg, output); return Flow.Normal;
                 case BeginEndBlockStatement be: return RunList(be.StatementList.Statements, output, inTry);
                 case IfStatement ifs:
                     if (Predicate(ifs.Predicate)) return ifs.ThenStatement == null ? Flow.Normal : RunNested(ifs.ThenStatement, output, inTry);
@@ -422,6 +431,7 @@ namespace SqlServerStandIn
                 case AlterTableAddTableElementStatement at: AlterAdd(at); return Flow.Normal;
                 case AlterTableAlterColumnStatement ac: AlterColumn(ac); return Flow.Normal;
                 case AlterTableDropTableElementStatement ad: AlterDrop(ad); return Flow.Normal;
+                case AlterTableRebuildStatement rb: AlterRebuild(rb); return Flow.Normal;
                 case DropTableStatement dt: DropTable(dt); return Flow.Normal;
                 case CreateIndexStatement ci: CreateIndex(ci); return Flow.Normal;
                 case DropIndexStatement di: DropIndex(di); return Flow.Normal;
@@ -457,6 +467,7 @@ namespace SqlServerStandIn
                 case ExecuteStatement ex: Exec(ex, output); return Flow.Normal;
                 case PredicateSetStatement pss:
                     if ((pss.Options & SetOptions.NoCount) != 0) noCount = pss.IsOn;
+                    if ((pss.Options & SetOptions.XactAbort) != 0) xactAbort = pss.IsOn;
                     return Flow.Normal;
                 case SetCommandStatement sc:
                     foreach (var cmd in sc.Commands.OfType<GeneralSetCommand>())
@@ -514,7 +525,6 @@ namespace SqlServerStandIn
                 case AlterTableConstraintModificationStatement _:
                 case AlterTableSetStatement _:
                 case AlterTableTriggerModificationStatement _:
-                case AlterTableRebuildStatement _:
                 case AlterTableChangeTrackingModificationStatement _:
                 case EnableDisableTriggerStatement _:
                     Log.Write(spid, "no-op: " + st.GetType().Name);
@@ -592,6 +602,7 @@ namespace SqlServerStandIn
             {
                 Catalog.Exec(tranConn, "COMMIT");
                 tranConn = null;
+                Locks.ReleaseAll(spid, true);
                 output.EnvTransaction(9, new byte[0], tranDescriptor);
             }
         }
@@ -602,6 +613,7 @@ namespace SqlServerStandIn
             tranCount = 0;
             Catalog.Exec(tranConn, "ROLLBACK");
             tranConn = null;
+            Locks.ReleaseAll(spid, true);
             output.EnvTransaction(10, new byte[0], tranDescriptor);
         }
 
@@ -712,28 +724,24 @@ namespace SqlServerStandIn
                 if (!variables.ContainsKey(sv.Variable.Name)) throw new TsqlException(137, "Must declare the scalar variable \"" + sv.Variable.Name + "\".", 15, true);
             spec.SelectElements.Clear();
             foreach (var sv in sets)
-            {
-                ScalarExpression e = sv.Expression;
-                if (sv.AssignmentKind != AssignmentKind.Equals)
-                    e = new BinaryExpression { FirstExpression = new VariableReference { Name = sv.Variable.Name }, SecondExpression = e, BinaryExpressionType = CompoundOp(sv.AssignmentKind) };
-                spec.SelectElements.Add(new SelectScalarExpression { Expression = e });
-            }
-            var p = new Translator(this).Prepare(sel, null);
-            long n = 0;
+                spec.SelectElements.Add(new SelectScalarExpression { Expression = sv.Expression });
+            var p = new Translator(this).Prepare(sel, spec);
+            var rows = new List<object[]>();
             using (var cmd = Command(p))
             using (var r = cmd.ExecuteReader())
-            {
                 while (r.Read())
+                    rows.Add(Enumerable.Range(0, sets.Count).Select(i => r.IsDBNull(i) ? DBNull.Value : r.GetValue(i)).ToArray());
+            // each row assigns in turn, so SELECT @v += x adds up the rows' values
+            foreach (var row in rows)
+                for (int i = 0; i < sets.Count; i++)
                 {
-                    n++;
-                    for (int i = 0; i < sets.Count; i++)
-                    {
-                        var v = variables[sets[i].Variable.Name];
-                        v.Value = Coerce(r.IsDBNull(i) ? DBNull.Value : r.GetValue(i), v.Type);
-                    }
+                    var v = variables[sets[i].Variable.Name];
+                    if (sets[i].AssignmentKind == AssignmentKind.Equals) { v.Value = Coerce(row[i], v.Type); continue; }
+                    variables["@__assigned"] = new Variable { Type = p.ColumnTypes?[i], Value = row[i] };
+                    v.Value = Coerce(Eval(new BinaryExpression { FirstExpression = new VariableReference { Name = sets[i].Variable.Name }, SecondExpression = new VariableReference { Name = "@__assigned" }, BinaryExpressionType = CompoundOp(sets[i].AssignmentKind) }), v.Type);
+                    variables.Remove("@__assigned");
                 }
-            }
-            rowCount = n;
+            rowCount = rows.Count;
         }
 
         void SelectInto(SelectStatement sel, IOutput output)
@@ -933,10 +941,13 @@ namespace SqlServerStandIn
                             se.Expression = WrapConvert(tr, se.Expression, ct);
                 }
             }
+            var outputs = TakeOutput(spec);
+            string ignored = def == null ? "" : IgnoredDupKeys(def, spec);
             var p = tr.Prepare(ins, null);
-            int n;
-            using (var cmd = Command(p)) n = cmd.ExecuteNonQuery();
+            p.Sql += ignored;
+            int n = RunDml(p, target == null ? null : Tsql(target.SchemaObject), outputs, false, output);
             rowCount = n;
+            if (ignored.Length > 0 && spec.InsertSource is ValuesInsertSource vs && n < vs.RowValues.Count) output.Info("Duplicate key was ignored.", 3604);
             if (def?.Identity != null && n > 0)
             {
                 var v = Catalog.Scalar(Conn(), "SELECT " + Catalog.Q(def.Identity.Name) + " FROM " + Catalog.Q(def.Name) + " WHERE rowid = last_insert_rowid()");
@@ -952,6 +963,7 @@ namespace SqlServerStandIn
             var target = spec.Target as NamedTableReference;
             string name = target == null ? null : Translator.BaseName(target.SchemaObject);
             if (spec.FromClause != null && target != null) name = RewriteUpdateFrom(spec, target);
+            UpdateTop(spec);
             var def = TableDef(name);
             if (def != null)
                 foreach (var sc in spec.SetClauses.OfType<AssignmentSetClause>())
@@ -959,9 +971,9 @@ namespace SqlServerStandIn
                         sc.NewValue = WrapConvert(tr, sc.NewValue, def.Column(sc.Column.MultiPartIdentifier.Identifiers.Last().Value)?.SqlType);
             if (spec.SetClauses.OfType<AssignmentSetClause>().Any(sc => sc.Variable != null))
                 throw new TsqlException(40000, "The SQL Server stand-in does not run UPDATE ... SET @variable.");
+            var outputs = TakeOutput(spec);
             var p = tr.Prepare(upd, null);
-            int n;
-            using (var cmd = Command(p)) n = cmd.ExecuteNonQuery();
+            int n = RunDml(p, (spec.Target as NamedTableReference)?.SchemaObject is SchemaObjectName so ? Tsql(so) : null, outputs, false, output);
             rowCount = n;
             output.Done(n, !noCount, 0xC5);
         }
@@ -1011,6 +1023,13 @@ namespace SqlServerStandIn
         void Delete(DeleteStatement del, IOutput output)
         {
             var spec = del.DeleteSpecification;
+            DeleteThroughCte(del);
+            // DELETE TOP (n) FROM t: the rows of the same query over t
+            if (spec.TopRowFilter != null && spec.FromClause == null && spec.Target is NamedTableReference top)
+            {
+                spec.FromClause = new FromClause();
+                spec.FromClause.TableReferences.Add(TableRef(top.SchemaObject, top.Alias));
+            }
             if (spec.FromClause != null && spec.Target is NamedTableReference target)
             {
                 // DELETE a FROM t a JOIN ... → DELETE FROM t WHERE rowid IN (SELECT a.rowid FROM t a JOIN ... WHERE ...)
@@ -1018,7 +1037,8 @@ namespace SqlServerStandIn
                 string baseTable = targetName;
                 foreach (var nt in Translator.Descendants(spec.FromClause).OfType<NamedTableReference>())
                     if (nt.Alias != null && nt.Alias.Value.Equals(targetName, StringComparison.OrdinalIgnoreCase)) baseTable = Translator.BaseName(nt.SchemaObject);
-                var q = new QuerySpecification { FromClause = spec.FromClause, WhereClause = spec.WhereClause };
+                var q = new QuerySpecification { FromClause = spec.FromClause, WhereClause = spec.WhereClause, TopRowFilter = spec.TopRowFilter };
+                spec.TopRowFilter = null;
                 var rid = new ColumnReferenceExpression { MultiPartIdentifier = new MultiPartIdentifier() };
                 rid.MultiPartIdentifier.Identifiers.Add(new Identifier { Value = targetName, QuoteType = QuoteType.SquareBracket });
                 rid.MultiPartIdentifier.Identifiers.Add(new Identifier { Value = "rowid" });
@@ -1028,9 +1048,9 @@ namespace SqlServerStandIn
                 spec.Target = new NamedTableReference { SchemaObject = OneName(baseTable) };
                 spec.WhereClause = new WhereClause { SearchCondition = inPred };
             }
+            var outputs = TakeOutput(spec);
             var p = new Translator(this).Prepare(del, null);
-            int n;
-            using (var cmd = Command(p)) n = cmd.ExecuteNonQuery();
+            int n = RunDml(p, (spec.Target as NamedTableReference)?.SchemaObject is SchemaObjectName so ? Tsql(so) : null, outputs, true, output);
             rowCount = n;
             output.Done(n, !noCount, 0xC4);
         }

@@ -49,7 +49,7 @@ namespace SqlServerStandIn
                 {
                     case NullableConstraintDefinition n: col.Nullable = n.Nullable; break;
                     case UniqueConstraintDefinition u:
-                        def.Constraints.Add(new ConstraintDef { Name = u.ConstraintIdentifier?.Value ?? AutoName(u.IsPrimaryKey ? "PK" : "UQ", def.Name), Kind = u.IsPrimaryKey ? "PK" : "UQ", Columns = u.Columns.Count > 0 ? u.Columns.Select(x => x.Column.MultiPartIdentifier.Identifiers.Last().Value).ToList() : new List<string> { col.Name } });
+                        def.Constraints.Add(new ConstraintDef { Name = u.ConstraintIdentifier?.Value ?? AutoName(u.IsPrimaryKey ? "PK" : "UQ", def.Name), Kind = u.IsPrimaryKey ? "PK" : "UQ", Columns = u.Columns.Count > 0 ? u.Columns.Select(x => x.Column.MultiPartIdentifier.Identifiers.Last().Value).ToList() : new List<string> { col.Name }, IgnoreDupKey = IgnoresDupKey(u.IndexOptions) });
                         if (u.IsPrimaryKey) col.Nullable = false;
                         break;
                     case ForeignKeyConstraintDefinition fk:
@@ -88,7 +88,7 @@ namespace SqlServerStandIn
                     }
                     if (u.IsPrimaryKey && def.Constraints.Any(x => x.Kind == "PK"))
                         throw new TsqlException(1779, "Table '" + def.Name + "' already has a primary key defined on it.");
-                    def.Constraints.Add(new ConstraintDef { Name = name ?? AutoName(u.IsPrimaryKey ? "PK" : "UQ", def.Name), Kind = u.IsPrimaryKey ? "PK" : "UQ", Columns = cols });
+                    def.Constraints.Add(new ConstraintDef { Name = name ?? AutoName(u.IsPrimaryKey ? "PK" : "UQ", def.Name), Kind = u.IsPrimaryKey ? "PK" : "UQ", Columns = cols, IgnoreDupKey = IgnoresDupKey(u.IndexOptions) });
                     break;
                 }
                 case ForeignKeyConstraintDefinition fk:
@@ -140,7 +140,7 @@ namespace SqlServerStandIn
             }
             foreach (var c in ct.Definition.TableConstraints) AddConstraint(def, c);
             foreach (var ix in ct.Definition.Indexes)
-                def.Indexes.Add(new IndexDef { Name = ix.Name.Value, Unique = ix.Unique, Columns = ix.Columns.Select(x => x.Column.MultiPartIdentifier.Identifiers.Last().Value).ToList() });
+                def.Indexes.Add(new IndexDef { Name = ix.Name.Value, Unique = ix.Unique, Columns = ix.Columns.Select(x => x.Column.MultiPartIdentifier.Identifiers.Last().Value).ToList(), IgnoreDupKey = IgnoresDupKey(ix.IndexOptions) });
             if (def.Columns.Count(c => c.IdentitySeed != null) > 1)
                 throw new TsqlException(2744, "Multiple identity columns specified for table '" + name + "'. Only one identity column per table is allowed.");
             Catalog.Create(Conn(), def, TranslateExpr);
@@ -177,7 +177,7 @@ namespace SqlServerStandIn
             }
             foreach (var c in at.Definition.TableConstraints) AddConstraint(def, c);
             foreach (var ix in at.Definition.Indexes)
-                def.Indexes.Add(new IndexDef { Name = ix.Name.Value, Unique = ix.Unique, Columns = ix.Columns.Select(x => x.Column.MultiPartIdentifier.Identifiers.Last().Value).ToList() });
+                def.Indexes.Add(new IndexDef { Name = ix.Name.Value, Unique = ix.Unique, Columns = ix.Columns.Select(x => x.Column.MultiPartIdentifier.Identifiers.Last().Value).ToList(), IgnoreDupKey = IgnoresDupKey(ix.IndexOptions) });
             Catalog.Rebuild(Conn(), old, def, copy, TranslateExpr);
         }
 
@@ -291,7 +291,7 @@ namespace SqlServerStandIn
                 Catalog.Exec(Conn(), "DROP INDEX " + Catalog.Q(def.Name + "__" + existing.Name));
                 def.Indexes.Remove(existing);
             }
-            var ix = new IndexDef { Name = n, Unique = ci.Unique, Columns = ci.Columns.Select(x => x.Column.MultiPartIdentifier.Identifiers.Last().Value).ToList() };
+            var ix = new IndexDef { Name = n, Unique = ci.Unique, Columns = ci.Columns.Select(x => x.Column.MultiPartIdentifier.Identifiers.Last().Value).ToList(), IgnoreDupKey = IgnoresDupKey(ci.IndexOptions) };
             foreach (var c in ix.Columns)
                 if (def.Column(c) == null) throw new TsqlException(1911, "Column name '" + c + "' does not exist in the target table or view.");
             try
@@ -303,6 +303,23 @@ namespace SqlServerStandIn
                 throw new TsqlException(1505, "The CREATE UNIQUE INDEX statement terminated because a duplicate key was found for the object name 'dbo." + def.Name + "' and the index name '" + n + "'.");
             }
             def.Indexes.Add(ix);
+            Catalog.SaveDef(Conn(), def);
+        }
+
+        static bool IgnoresDupKey(IList<IndexOption> options)
+        {
+            return options.OfType<IgnoreDupKeyIndexOption>().Any(o => o.OptionState == OptionState.On);
+        }
+
+        /// <summary>ALTER TABLE ... REBUILD WITH (IGNORE_DUP_KEY = ON | OFF) sets the option of the table's clustered key
+        /// (its primary key here); the rest of a rebuild changes nothing.</summary>
+        void AlterRebuild(AlterTableRebuildStatement rb)
+        {
+            var option = rb.IndexOptions.OfType<IgnoreDupKeyIndexOption>().LastOrDefault();
+            var def = RequireTable(rb.SchemaObjectName.BaseIdentifier.Value);
+            var pk = def.Constraints.FirstOrDefault(k => k.Kind == "PK");
+            if (option == null || pk == null) return;
+            pk.IgnoreDupKey = option.OptionState == OptionState.On;
             Catalog.SaveDef(Conn(), def);
         }
 
@@ -422,7 +439,14 @@ namespace SqlServerStandIn
                 string name = pr.ProcedureReference?.ProcedureReference?.Name?.BaseIdentifier?.Value
                               ?? Values.ToStringValue(Eval(pr.ProcedureReference?.ProcedureVariable));
                 var args = pr.Parameters.Select(p => (p.Variable?.Name, Eval(p.ParameterValue))).ToList();
+                returnStatus = 0;
                 RunProcedure(name, args, output);
+                // EXEC @status = procedure
+                if (ex.ExecuteSpecification.Variable is VariableReference rv)
+                {
+                    if (!variables.TryGetValue(rv.Name, out var v)) throw new TsqlException(137, "Must declare the scalar variable \"" + rv.Name + "\".", 15, true);
+                    v.Value = Coerce((long)returnStatus, v.Type);
+                }
                 return;
             }
             throw new TsqlException(40000, "The SQL Server stand-in does not run this EXECUTE form.");
@@ -463,6 +487,9 @@ namespace SqlServerStandIn
                 case "sp_addsrvrolemember": case "sp_droplogin": case "sp_dropuser": case "sp_defaultdb": case "sp_password": case "sp_setapprole":
                 case "sp_reset_connection": case "sp_flush_log": case "sp_detach_db":
                     Log.Write(spid, "no-op: " + name);
+                    return;
+                case "sp_getapplock": case "sp_releaseapplock":
+                    returnStatus = AppLock(name.ToLowerInvariant(), Arg);
                     return;
                 case "sp_helptext":
                 {

@@ -217,30 +217,47 @@ namespace SqlServerStandIn
         {
             var r = new TdsReader(msg, SkipAllHeaders(msg));
             var tw = new TokenWriter(true);
-            try
+            // a request may hold several RPCs, split by a batch flag: each runs in turn and ends with its RETURNSTATUS
+            // and DONEPROC
+            while (true)
             {
-                int nameLen = r.UShort();
                 string proc;
-                if (nameLen == 0xFFFF)
-                {
-                    int id = r.UShort();
-                    proc = id == 10 ? "sp_executesql" : id == 12 ? "sp_prepexec" : "proc#" + id;
-                }
-                else proc = r.Chars(nameLen);
-                r.UShort(); // option flags
                 var pars = new List<RpcParam>();
-                while (r.Pos < r.Length)
+                try
                 {
-                    byte b = r.Peek();
-                    if (b == 0x80 || b == 0xFF) break; // further RPCs in the batch are not supported
-                    pars.Add(r.Param());
+                    int nameLen = r.UShort();
+                    if (nameLen == 0xFFFF)
+                    {
+                        int id = r.UShort();
+                        proc = id == 10 ? "sp_executesql" : id == 12 ? "sp_prepexec" : "proc#" + id;
+                    }
+                    else proc = r.Chars(nameLen);
+                    r.UShort(); // option flags
+                    while (r.Pos < r.Length)
+                    {
+                        byte b = r.Peek();
+                        if (b == 0x80 || b == 0xFF) break;
+                        pars.Add(r.Param());
+                    }
                 }
-                session.ExecuteRpc(proc, pars, tw);
-            }
-            catch (TsqlException e)
-            {
-                tw.Error(e);
-                tw.Done(0, false);
+                catch (TsqlException e)
+                {
+                    tw.Error(e);
+                    tw.Done(0, false);
+                    break;
+                }
+                try
+                {
+                    session.ExecuteRpc(proc, pars, tw);
+                }
+                catch (TsqlException e)
+                {
+                    tw.Error(e);
+                    tw.Done(0, false);
+                }
+                if (r.Pos >= r.Length) break;
+                r.Byte();
+                tw.EndProc();
             }
             Send(0x04, tw.Finish());
         }

@@ -33,6 +33,8 @@ namespace SqlServerStandIn
         ushort pendingCmd;
         bool errorPending;
         public bool AnyError;
+        /// <summary>The RETURNSTATUS of the RPC being answered.</summary>
+        public int ReturnStatus;
 
         public TokenWriter(bool inProc = false)
         {
@@ -75,7 +77,7 @@ namespace SqlServerStandIn
             if (inProc)
             {
                 FlushDone(true);
-                w.Write((byte)0x79); w.Write(0);
+                w.Write((byte)0x79); w.Write(ReturnStatus);
                 w.Write((byte)0xFE); w.Write((ushort)(AnyError ? 0x02 : 0)); w.Write((ushort)0xE0); w.Write(0L);
             }
             else
@@ -85,6 +87,16 @@ namespace SqlServerStandIn
             }
             w.Flush();
             return ms.ToArray();
+        }
+
+        /// <summary>Ends one RPC of a request that holds several, with its RETURNSTATUS and a DONEPROC that more follows.</summary>
+        public void EndProc()
+        {
+            FlushDone(true);
+            w.Write((byte)0x79); w.Write(ReturnStatus);
+            w.Write((byte)0xFE); w.Write((ushort)(0x01 | (AnyError ? 0x02 : 0))); w.Write((ushort)0xE0); w.Write(0L);
+            ReturnStatus = 0;
+            AnyError = false;
         }
 
         public void Error(TsqlException e)

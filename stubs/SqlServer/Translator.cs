@@ -40,7 +40,7 @@ namespace SqlServerStandIn
             "unicode", "concat", "newid", "newsequentialid", "isnumeric", "isdate", "dateadd", "datediff", "datepart", "datename", "year",
             "month", "day", "eomonth", "datefromparts", "round", "floor", "ceiling", "power", "sqrt", "square", "sign", "log", "log10",
             "exp", "pi", "rand", "db_name", "db_id", "user_name", "suser_sname", "suser_name", "host_name", "app_name",
-            "serverproperty", "databasepropertyex", "sysutcdatetime", "current_timestamp",
+            "serverproperty", "databasepropertyex", "sysutcdatetime", "current_timestamp", "quotename",
         };
 
         static readonly HashSet<string> DatePartFirst = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { "dateadd", "datediff", "datediff_big", "datepart", "datename" };
@@ -51,6 +51,7 @@ namespace SqlServerStandIn
         {
             Rewrite(statement, InlineFunction);
             Rewrite(statement, ForXmlPath);
+            Rewrite(statement, DerivedColumns);
             RewriteApplies(statement);
             CollectScope(statement);
             var p = new Prepared();
@@ -148,6 +149,40 @@ namespace SqlServerStandIn
             outer.SelectElements.Add(new SelectScalarExpression { Expression = Template("group_concat(replace(replace(replace([x].[v], '&', '&amp;'), '<', '&lt;'), '>', '&gt;'), '')") });
             outer.FromClause.TableReferences.Add(new QueryDerivedTable { QueryExpression = q, Alias = Id("x") });
             return new ScalarSubquery { QueryExpression = outer };
+        }
+
+        /// <summary>SQLite names no derived table's columns after its alias: a VALUES table, (VALUES (...), (...)) AS t(a, b),
+        /// becomes the query of its rows, (SELECT ... AS a, ... AS b UNION ALL SELECT ...) AS t, and a query's own
+        /// columns take the names listed after its alias.</summary>
+        static TSqlFragment DerivedColumns(TSqlFragment node)
+        {
+            if (node is QueryDerivedTable d && d.Columns.Count > 0)
+            {
+                var first = d.QueryExpression;
+                while (first is BinaryQueryExpression bq) first = bq.FirstQueryExpression;
+                while (first is QueryParenthesisExpression qp) first = qp.QueryExpression;
+                if (first is QuerySpecification q && q.SelectElements.Count == d.Columns.Count && q.SelectElements.All(e => e is SelectScalarExpression))
+                {
+                    for (int i = 0; i < d.Columns.Count; i++)
+                        ((SelectScalarExpression)q.SelectElements[i]).ColumnName = new IdentifierOrValueExpression { Identifier = Id(d.Columns[i].Value) };
+                    d.Columns.Clear();
+                }
+                return d;
+            }
+            if (!(node is InlineDerivedTable v)) return node;
+            QueryExpression rows = null;
+            foreach (var row in v.RowValues)
+            {
+                var spec = new QuerySpecification();
+                for (int i = 0; i < row.ColumnValues.Count; i++)
+                    spec.SelectElements.Add(new SelectScalarExpression
+                    {
+                        Expression = row.ColumnValues[i],
+                        ColumnName = rows == null && i < v.Columns.Count ? new IdentifierOrValueExpression { Identifier = Id(v.Columns[i].Value) } : null
+                    });
+                rows = rows == null ? spec : new BinaryQueryExpression { BinaryQueryExpressionType = BinaryQueryExpressionType.Union, All = true, FirstQueryExpression = rows, SecondQueryExpression = spec };
+            }
+            return new QueryDerivedTable { QueryExpression = rows, Alias = v.Alias };
         }
 
         // ---------- OUTER APPLY ----------
@@ -559,6 +594,7 @@ namespace SqlServerStandIn
                     return t != null && t.IsString ? (t.Name == "char" ? SqlType.VarChar(t.Length) : t.Name == "nchar" ? SqlType.NVarChar(t.Length) : t.Name == "text" ? SqlType.VarChar(-1) : t) : SqlType.VarChar(8000);
                 }
                 case "space": return SqlType.VarChar(8000);
+                case "quotename": return SqlType.NVarChar(258);
                 case "str": return SqlType.VarChar(10);
                 case "char": return new SqlType("char", 1);
                 case "nchar": return new SqlType("nchar", 1);
@@ -725,7 +761,8 @@ namespace SqlServerStandIn
                 {
                     var ids = cr.MultiPartIdentifier?.Identifiers;
                     if (ids != null && ids.Count > 2) while (ids.Count > 2) ids.RemoveAt(0);
-                    
+                    // the database's collation is the columns' own
+                    if (cr.Collation?.Value.Equals("DATABASE_DEFAULT", StringComparison.OrdinalIgnoreCase) == true) cr.Collation = null;
                     return cr;
                 }
                 case StringLiteral sl:
