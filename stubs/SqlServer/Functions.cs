@@ -86,6 +86,16 @@ namespace SqlServerStandIn
                 char open = k < 8 ? "[]()<>{}"[k & ~1] : q[0], close = k < 8 ? "[]()<>{}"[k | 1] : q[0];
                 return open + v.Replace(close.ToString(), new string(close, 2)) + close;
             });
+            F(c, "t_processes", a => Session.Processes(s.Server));
+            // the pages (8 KB) of the database's file, or of its log (the SQLite write-ahead log)
+            F(c, "t_fileproperty", a =>
+            {
+                string file = Str(a[0]), path = s.Server.PathOf(s.Database);
+                if (!"SpaceUsed".Equals(Str(a[1]), StringComparison.OrdinalIgnoreCase)) return null;
+                if (file != null && file.Equals(s.Database + "_log", StringComparison.OrdinalIgnoreCase)) path += "-wal";
+                else if (!s.Database.Equals(file, StringComparison.OrdinalIgnoreCase)) return null;
+                return System.IO.File.Exists(path) ? new System.IO.FileInfo(path).Length / 8192 : 0L;
+            });
             F(c, "t_reverse", a => IsNull(a[0]) ? null : new string(Values.ToStringValue(a[0]).Reverse().ToArray()));
             F(c, "t_ltrim", a => IsNull(a[0]) ? null : Values.ToStringValue(a[0]).TrimStart(' '));
             F(c, "t_rtrim", a => IsNull(a[0]) ? null : Values.ToStringValue(a[0]).TrimEnd(' '));

@@ -41,7 +41,7 @@ namespace SqlServerStandIn
 
         enum Flow { Normal, Break, Continue, Return }
 
-        public Session(Server server, int spid) { Server = server; this.spid = spid; }
+        public Session(Server server, int spid) { Server = server; this.spid = spid; lock (Live) Live.Add(this); }
 
         // ---------- connections ----------
 
@@ -98,6 +98,7 @@ namespace SqlServerStandIn
 
         public void Dispose()
         {
+            lock (Live) Live.Remove(this);
             Reset();
             foreach (var c in conns.Values) c.Dispose();
             conns.Clear();

@@ -32,6 +32,7 @@ namespace SqlServerStandIn
                     byte[] msg = ReadMessage(out type, out status);
                     if (msg == null) return;
                     if ((status & 0x08) != 0) session.Reset(); else if ((status & 0x10) != 0) session.Reset(keepTransaction: true);
+                    session.Running = true;
                     switch (type)
                     {
                         case 0x12: PreLogin(); break;
@@ -50,6 +51,7 @@ namespace SqlServerStandIn
                             Log.Write(spid, "unknown packet type " + type);
                             return;
                     }
+                    session.Running = false;
                 }
             }
             finally

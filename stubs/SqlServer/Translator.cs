@@ -40,7 +40,7 @@ namespace SqlServerStandIn
             "unicode", "concat", "newid", "newsequentialid", "isnumeric", "isdate", "dateadd", "datediff", "datepart", "datename", "year",
             "month", "day", "eomonth", "datefromparts", "round", "floor", "ceiling", "power", "sqrt", "square", "sign", "log", "log10",
             "exp", "pi", "rand", "db_name", "db_id", "user_name", "suser_sname", "suser_name", "host_name", "app_name",
-            "serverproperty", "databasepropertyex", "sysutcdatetime", "current_timestamp", "quotename",
+            "serverproperty", "databasepropertyex", "sysutcdatetime", "current_timestamp", "quotename", "fileproperty",
         };
 
         static readonly HashSet<string> DatePartFirst = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { "dateadd", "datediff", "datediff_big", "datepart", "datename" };
@@ -731,7 +731,7 @@ namespace SqlServerStandIn
             return bas;
         }
 
-        static readonly HashSet<string> SysLegacy = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { "sysobjects", "syscolumns", "sysindexes", "sysusers", "sysfiles", "sysdatabases" };
+        static readonly HashSet<string> SysLegacy = new HashSet<string>(StringComparer.OrdinalIgnoreCase) { "sysobjects", "syscolumns", "sysindexes", "sysusers", "sysfiles", "sysdatabases", "sysprocesses" };
 
         static SchemaObjectName OneName(string name)
         {
