@@ -230,6 +230,7 @@ namespace SqlServerStandIn
                 }
                 catch (BatchAbort) { }
             }
+            DropTableVariables(variables, null);
         }
 
         sealed class BatchAbort : Exception { }
@@ -249,7 +250,7 @@ namespace SqlServerStandIn
             defCache.Clear();
             try
             {
-                var f = Execute(st, output, inTry);
+                var f = ExecuteBound(st, output, inTry);
                 lastError = 0;
                 return f;
             }
