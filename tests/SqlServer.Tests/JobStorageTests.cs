@@ -111,17 +111,22 @@ namespace SqlServer.Tests
                     }
                 Assert.Equal(new[] { "web:1|b", "web:2|c" }, Rows(c, "SELECT Id, Dados FROM Servidor ORDER BY Id"));
 
-                // counters added up into their aggregate, the later expiry kept
+                // counters taken out into a table variable and added up into their aggregate, the later expiry kept
                 Exec(c, "CREATE TABLE Agregado ([Key] nvarchar(100) NOT NULL PRIMARY KEY, [Value] bigint NOT NULL, ExpireAt datetime NULL)");
                 Exec(c, "CREATE TABLE Contador ([Key] nvarchar(100) NOT NULL, [Value] int NOT NULL, ExpireAt datetime NULL)");
                 Exec(c, "INSERT INTO Agregado VALUES ('ok', 10, '2030-01-01')");
                 Exec(c, "INSERT INTO Contador VALUES ('ok', 1, '2031-01-01'), ('ok', 2, NULL), ('falha', 5, NULL)");
-                Assert.Equal(2, Exec(c, "MERGE Agregado WITH (FORCESEEK, HOLDLOCK) AS [Target] USING (SELECT [Key], SUM([Value]) AS [Value], MAX(ExpireAt) AS ExpireAt FROM Contador GROUP BY [Key]) " +
+                Assert.Equal(5, Exec(c, "DECLARE @Contados TABLE ([Key] nvarchar(100) COLLATE DATABASE_DEFAULT NOT NULL, [Value] int NOT NULL, ExpireAt datetime NULL); " +
+                                        "SET XACT_ABORT ON; BEGIN TRAN; " +
+                                        "DELETE TOP (1000) C OUTPUT DELETED.[Key], DELETED.[Value], DELETED.ExpireAt INTO @Contados FROM Contador C WITH (READPAST, XLOCK, INDEX(0)); " +
+                                        "MERGE Agregado WITH (FORCESEEK, HOLDLOCK) AS [Target] USING (SELECT [Key], SUM([Value]) AS [Value], MAX(ExpireAt) AS ExpireAt FROM @Contados GROUP BY [Key]) " +
                                         "AS [Source] ([Key], [Value], ExpireAt) ON [Target].[Key] COLLATE DATABASE_DEFAULT = [Source].[Key] COLLATE DATABASE_DEFAULT " +
                                         "WHEN MATCHED THEN UPDATE SET [Target].[Value] = [Target].[Value] + [Source].[Value], " +
                                         "[Target].ExpireAt = (SELECT MAX(ExpireAt) FROM (VALUES ([Source].ExpireAt), ([Target].ExpireAt)) AS MaxExpireAt(ExpireAt)) " +
-                                        "WHEN NOT MATCHED THEN INSERT ([Key], [Value], ExpireAt) VALUES ([Source].[Key], [Source].[Value], [Source].ExpireAt);"));
+                                        "WHEN NOT MATCHED THEN INSERT ([Key], [Value], ExpireAt) VALUES ([Source].[Key], [Source].[Value], [Source].ExpireAt); " +
+                                        "COMMIT TRAN"));
                 Assert.Equal(new[] { "falha|5|", "ok|13|" + new DateTime(2031, 1, 1) }, Rows(c, "SELECT [Key], [Value], ExpireAt FROM Agregado ORDER BY [Key]"));
+                Assert.Equal(0, Scalar(c, "SELECT count(*) FROM Contador"));
             }
         }
 
