@@ -14,7 +14,8 @@ namespace Jalritor.ERP.Web
     /// background job server of the automatic routines on the ERP's database and schedules the
     /// routines the database holds; on end it stops the server. The domain's OWIN start-up
     /// (HangfireStartup: dashboard and job server, SignalR, as the settings say) is run by the OWIN
-    /// host for System.Web, which Web.config's owin:appStartup points at it.
+    /// host for System.Web, which Web.config's owin:appStartup points at it and whose handler serves
+    /// /hangfire and /signalr.
     /// </summary>
     public class WebApiApplication : System.Web.HttpApplication
     {

@@ -69,5 +69,13 @@ namespace Jalritor.ERP.Web.Tests
                 Assert.Empty(faltam);
             }
         }
+
+        [Fact]
+        public void StartMakesTheHangfireUserTheJobServerLogsInAs()
+        {
+            // the automatic routines' saves check this user before they schedule their jobs
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+                Assert.True(new Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.UsuarioHangfire(db).VerificaUsuarioExiste());
+        }
     }
 }
