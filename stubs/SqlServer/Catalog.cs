@@ -32,6 +32,8 @@ namespace SqlServerStandIn
         public string Check { get; set; }           // T-SQL text
         public string RefTable { get; set; }
         public List<string> RefColumns { get; set; } = new List<string>();
+        /// <summary>IGNORE_DUP_KEY: an insert skips a row whose key is taken.</summary>
+        public bool IgnoreDupKey { get; set; }
     }
 
     public sealed class IndexDef
@@ -39,6 +41,7 @@ namespace SqlServerStandIn
         public string Name { get; set; }
         public bool Unique { get; set; }
         public List<string> Columns { get; set; } = new List<string>();
+        public bool IgnoreDupKey { get; set; }
     }
 
     public sealed class TableDef
@@ -303,8 +306,11 @@ CREATE TEMP VIEW IF NOT EXISTS syscolumns AS SELECT object_id AS id, name, colum
 CREATE TEMP VIEW IF NOT EXISTS sysindexes AS SELECT object_id AS id, name, index_id AS indid FROM sys_indexes;
 CREATE TEMP VIEW IF NOT EXISTS sysusers AS SELECT * FROM sys_sysusers;
 CREATE TEMP VIEW IF NOT EXISTS sysfiles AS SELECT 1 AS fileid, " + Lit(dbName) + @" AS name, " + Lit(dbName + ".mdf") + @" AS filename, 0 AS size, 0 AS maxsize, 0 AS growth, 0 AS status WHERE 0;
-CREATE TEMP VIEW IF NOT EXISTS sys_database_files AS SELECT 1 AS file_id, " + Lit(dbName) + @" AS name, 'ROWS' AS type_desc, " + Lit(dbName + ".mdf") + @" AS physical_name, 0 AS size, 0 AS max_size, 0 AS growth, 0 AS state;
+CREATE TEMP VIEW IF NOT EXISTS sys_database_files AS SELECT 1 AS file_id, " + Lit(dbName) + @" AS name, 0 AS type, 'ROWS' AS type_desc, " + Lit(dbName + ".mdf") + @" AS physical_name, t_fileproperty(" + Lit(dbName) + @", 'SpaceUsed') AS size, -1 AS max_size, 0 AS growth, 0 AS state
+  UNION ALL SELECT 2, " + Lit(dbName + "_log") + @", 1, 'LOG', " + Lit(dbName + "_log.ldf") + @", t_fileproperty(" + Lit(dbName + "_log") + @", 'SpaceUsed'), -1, 0, 0;
 CREATE TEMP VIEW IF NOT EXISTS sys_dm_db_index_physical_stats AS SELECT 0 AS database_id, 0 AS object_id, 0 AS index_id, 0 AS partition_number, 'IN_ROW_DATA' AS alloc_unit_type_desc, 0.0 AS avg_fragmentation_in_percent, 0 AS page_count, 0 AS fragment_count WHERE 0;
+CREATE TEMP VIEW IF NOT EXISTS sys_sysprocesses AS SELECT json_extract(p.value, '$.spid') AS spid, json_extract(p.value, '$.dbid') AS dbid, json_extract(p.value, '$.status') AS status, json_extract(p.value, '$.open_tran') AS open_tran, 'sa' AS loginame, '' AS hostname, '' AS program_name, 0 AS blocked FROM json_each(t_processes()) p;
+CREATE TEMP VIEW IF NOT EXISTS sysprocesses AS SELECT * FROM sys_sysprocesses;
 CREATE TEMP VIEW IF NOT EXISTS information_schema_tables AS SELECT " + Lit(dbName) + @" AS TABLE_CATALOG, t_objschema(name) COLLATE TSQLCI AS TABLE_SCHEMA, t_objbase(name) COLLATE TSQLCI AS TABLE_NAME, 'BASE TABLE' AS TABLE_TYPE FROM main.__tsql_tables UNION ALL SELECT " + Lit(dbName) + @", t_objschema(name), t_objbase(name), 'VIEW' FROM main.sqlite_schema WHERE type = 'view';
 CREATE TEMP VIEW IF NOT EXISTS information_schema_columns AS SELECT " + Lit(dbName) + @" AS TABLE_CATALOG, t_objschema(t.name) COLLATE TSQLCI AS TABLE_SCHEMA, t_objbase(t.name) COLLATE TSQLCI AS TABLE_NAME, json_extract(c.value, '$.Name') COLLATE TSQLCI AS COLUMN_NAME, c.key + 1 AS ORDINAL_POSITION, json_extract(c.value, '$.Default') AS COLUMN_DEFAULT, CASE json_extract(c.value, '$.Nullable') WHEN 1 THEN 'YES' ELSE 'NO' END AS IS_NULLABLE, t_typeinfo(json_extract(c.value, '$.Type'), 'name') AS DATA_TYPE, t_typeinfo(json_extract(c.value, '$.Type'), 'char_length') AS CHARACTER_MAXIMUM_LENGTH, t_typeinfo(json_extract(c.value, '$.Type'), 'num_precision') AS NUMERIC_PRECISION, t_typeinfo(json_extract(c.value, '$.Type'), 'num_scale') AS NUMERIC_SCALE FROM (SELECT name, def FROM main.__tsql_tables UNION ALL SELECT name, def FROM main.__tsql_views) t, " + cols + @" c;
 CREATE TEMP VIEW IF NOT EXISTS information_schema_table_constraints AS SELECT " + Lit(dbName) + @" AS CONSTRAINT_CATALOG, t_objschema(t.name) COLLATE TSQLCI AS CONSTRAINT_SCHEMA, json_extract(k.value, '$.Name') COLLATE TSQLCI AS CONSTRAINT_NAME, " + Lit(dbName) + @" AS TABLE_CATALOG, t_objschema(t.name) COLLATE TSQLCI AS TABLE_SCHEMA, t_objbase(t.name) COLLATE TSQLCI AS TABLE_NAME, CASE json_extract(k.value, '$.Kind') WHEN 'PK' THEN 'PRIMARY KEY' WHEN 'UQ' THEN 'UNIQUE' WHEN 'FK' THEN 'FOREIGN KEY' ELSE 'CHECK' END AS CONSTRAINT_TYPE FROM main.__tsql_tables t, json_each(t.def, '$.Constraints') k;
