@@ -406,11 +406,21 @@ namespace SqlServerStandIn
                         d = Values.ParseDate(str, fmt);
                     }
                     else d = Values.ToDateTime(v);
+                    var small = t.Name == "smalldatetime" ? new DateTime(d.Ticks - d.Ticks % TimeSpan.TicksPerMinute).AddMinutes(d.Second >= 30 ? 1 : 0) : d;
+                    // datetime starts at 1753-01-01, smalldatetime holds 1900-01-01 to 2079-06-06 23:59: out of them a string,
+                    // date or datetime2 is error 242, a number, datetime or smalldatetime an arithmetic overflow
+                    if ((t.Name == "datetime" && d.Year < 1753) || (t.Name == "smalldatetime" && (small.Year < 1900 || small > new DateTime(2079, 6, 6, 23, 59, 0))))
+                    {
+                        string from = src?.Name ?? (v is string ? "varchar" : null);
+                        if (from == null || (src != null && src.IsNumeric) || from == "datetime" || from == "smalldatetime")
+                            throw new TsqlException(8115, "Arithmetic overflow error converting expression to data type " + t.Name + ".");
+                        throw new TsqlException(242, "The conversion of a " + from + " data type to a " + t.Name + " data type resulted in an out-of-range value.", 16, false, 3);
+                    }
                     switch (t.Name)
                     {
                         case "date": return Values.FormatDate(d.Date);
                         case "time": return d.TimeOfDay.ToString("c", Inv);
-                        case "smalldatetime": return Values.FormatDate(new DateTime(d.Ticks - d.Ticks % TimeSpan.TicksPerMinute).AddMinutes(d.Second >= 30 ? 1 : 0));
+                        case "smalldatetime": return Values.FormatDate(small);
                         case "datetime": return Values.FormatDate(Values.RoundDateTime(d));
                         default: return Values.FormatDate(d);
                     }

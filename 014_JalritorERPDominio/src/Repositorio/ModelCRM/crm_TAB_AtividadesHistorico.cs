@@ -29,5 +29,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 			_db = db;
 			Validar();
 		}
+
+		protected override void ValidarAoIncluir()
+		{
+			#region Campos Automáticos
+
+			// Set on insert: the latest entry by Data is the one the next entry compares with.
+			Data = DateTime.Now;
+
+			#endregion
+		}
 	}
 }
