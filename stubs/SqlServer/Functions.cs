@@ -414,7 +414,7 @@ namespace SqlServerStandIn
                         string from = src?.Name ?? (v is string ? "varchar" : null);
                         if (from == null || (src != null && src.IsNumeric) || from == "datetime" || from == "smalldatetime")
                             throw new TsqlException(8115, "Arithmetic overflow error converting expression to data type " + t.Name + ".");
-                        throw new TsqlException(242, "The conversion of a " + from + " data type to a " + t.Name + " data type resulted in an out-of-range value.", 16, false, 3);
+                        throw new TsqlException(242, "The conversion of a " + from + " data type to a " + t.Name + " data type resulted in an out-of-range value.");
                     }
                     switch (t.Name)
                     {

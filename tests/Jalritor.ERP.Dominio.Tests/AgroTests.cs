@@ -409,9 +409,10 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.Set<TAB_TarefasTipos>().Add(permite);
                 db.Set<TAB_TarefasTipos>().Add(naoPermite);
                 db.SaveChanges();
-                var livre = new TAB_Tarefas { CodTarefasTipos = permite.Cod, CodAtividadesGrupos = 1 };
-                var confirmada = new TAB_Tarefas { CodTarefasTipos = permite.Cod, CodAtividadesGrupos = 1, CodStatusTarefa = TAB_Tarefas.StatusTarefa.Confirmada };
-                var semConfirmacao = new TAB_Tarefas { CodTarefasTipos = naoPermite.Cod, CodAtividadesGrupos = 1 };
+                var hoje = DateTime.Today;
+                var livre = new TAB_Tarefas { CodTarefasTipos = permite.Cod, CodAtividadesGrupos = 1, Data = hoje, Previsao = hoje };
+                var confirmada = new TAB_Tarefas { CodTarefasTipos = permite.Cod, CodAtividadesGrupos = 1, Data = hoje, Previsao = hoje, CodStatusTarefa = TAB_Tarefas.StatusTarefa.Confirmada };
+                var semConfirmacao = new TAB_Tarefas { CodTarefasTipos = naoPermite.Cod, CodAtividadesGrupos = 1, Data = hoje, Previsao = hoje };
                 db.Set<TAB_Tarefas>().Add(livre);
                 db.Set<TAB_Tarefas>().Add(confirmada);
                 db.Set<TAB_Tarefas>().Add(semConfirmacao);

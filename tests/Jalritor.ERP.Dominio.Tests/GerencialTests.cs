@@ -107,7 +107,7 @@ namespace Jalritor.ERP.Dominio.Tests
                         Titulo = titulo, Descricao = "texto de " + titulo, CodUsuariosResponsavel = analista.Cod, DataPrevisao = new DateTime(2026, 1, 20) };
                     db.crm_TAB_Atividades.Add(atividade);
                     db.SaveChanges();
-                    var tarefa = new TAB_Tarefas { CodTarefasTipos = 1, CodAtividades = atividade.Cod, CodAtividadesGrupos = 1 };
+                    var tarefa = new TAB_Tarefas { CodTarefasTipos = 1, CodAtividades = atividade.Cod, CodAtividadesGrupos = 1, Data = new DateTime(2026, 1, 12), Previsao = new DateTime(2026, 1, 20) };
                     db.Set<TAB_Tarefas>().Add(tarefa);
                     db.SaveChanges();
                     foreach (var tempo in tempos)

@@ -4,6 +4,7 @@ using System.Net;
 using System.Net.Http;
 using System.Net.Http.Headers;
 using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Newtonsoft.Json.Linq;
 using Xunit;
@@ -13,8 +14,8 @@ namespace Jalritor.ERP.Web.Tests
     /// <summary>
     /// Through the started host over HTTP, up to where each job would reach an outside service: the
     /// financial alert and the message routines by SMS with their provider not in use, and the
-    /// Azure DevOps webhooks deleting a work item's task and moving an activity to the work item's
-    /// state.
+    /// Azure DevOps webhooks deleting a work item's task, moving an activity to the work item's
+    /// state and editing its description.
     /// </summary>
     [Collection(ServidorApi.Colecao)]
     public class RotinasJobsTests
@@ -106,6 +107,40 @@ namespace Jalritor.ERP.Web.Tests
                 var atividade = db.crm_TAB_Atividades.Single(a => a.Cod == cod);
                 Assert.Equal(BancoERP.StatusAtivo, atividade.Status);
                 Assert.Equal(BancoERP.CodContatoDesenvolvedor, atividade.CodUsuariosResponsavel);
+            }
+        }
+
+        [Fact]
+        public void AzureDevopsAtividades_TwoDescriptionEdits_LeaveTwoDatedHistoryEntriesTheLastWithTheSecondText()
+        {
+            int cod;
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+            {
+                var atividade = db.crm_TAB_Atividades.Add(new crm_TAB_Atividades { CodAtividadesGrupos = 1, Status = 10, CodUsuariosResponsavel = 2, Titulo = "Relatório", Descricao = "texto inicial" });
+                db.SaveChanges();
+                cod = atividade.Cod;
+                db.crm_TAB_AtividadesHistorico.Add(new crm_TAB_AtividadesHistorico { CodAtividades = cod, Titulo = "Relatório", Descricao = "texto inicial", Data = DateTime.Today.AddDays(-1), CodUsuarios = 2 });
+                db.SaveChanges();
+            }
+            JObject Edicao(string texto) => new JObject { ["resource"] = new JObject { ["revision"] = new JObject { ["fields"] = new JObject
+            {
+                ["CustomField.CRMActivityCode"] = cod,
+                ["System.ChangedBy"] = new JObject { ["uniqueName"] = BancoERP.UsuarioAzureDevops },
+                ["System.Description"] = texto
+            } } } };
+            var antes = DateTime.Now.AddSeconds(-1);
+
+            var primeira = Enviar("api/AzureDevops/Atividades/AlterarDescricao", BancoERP.TokenAzureDevops, Edicao("primeira versão").ToString());
+            var segunda = Enviar("api/AzureDevops/Atividades/AlterarDescricao", BancoERP.TokenAzureDevops, Edicao("segunda versão").ToString());
+
+            Assert.True(primeira.StatusCode == HttpStatusCode.OK, Corpo(primeira));
+            Assert.True(segunda.StatusCode == HttpStatusCode.OK, Corpo(segunda));
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+            {
+                var novas = db.crm_TAB_AtividadesHistorico.Where(h => h.CodAtividades == cod && h.Data >= antes).OrderBy(h => h.Data).ToList();
+                Assert.Equal(new[] { "primeira versão", "segunda versão" }, novas.Select(h => h.Descricao));
+                Assert.All(novas, h => Assert.Equal(BancoERP.CodContatoDesenvolvedor, h.CodUsuarios));
+                Assert.Equal("segunda versão", db.crm_TAB_Atividades.Single(a => a.Cod == cod).Descricao);
             }
         }
     }

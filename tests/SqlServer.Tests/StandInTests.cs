@@ -131,6 +131,37 @@ namespace SqlServer.Tests
             }
         }
 
+        /// <summary>
+        /// datetime starts at 1753-01-01 and smalldatetime holds 1900-01-01 to 2079-06-06 23:59: a value out of them
+        /// is refused whether it comes as a string or as a datetime2 parameter (as EF sends a DateTime), and nothing is written.
+        /// </summary>
+        [Fact]
+        public void DatesOutOfDatetimeAndSmalldatetimeRangeAreRefused()
+        {
+            using (var c = Open())
+            {
+                Exec(c, "CREATE TABLE TAB_Prazos (Cod int, Data datetime NOT NULL, Hora smalldatetime NULL)");
+                Exec(c, "insert into TAB_Prazos (Cod, Data, Hora) values (1, '1753-01-01', '2079-06-06 23:59')");
+                var literal = Assert.Throws<SqlException>(() => Exec(c, "insert into TAB_Prazos (Cod, Data) values (2, '0001-01-01')"));
+                Assert.Equal(242, literal.Number);
+                Assert.Equal("The conversion of a varchar data type to a datetime data type resulted in an out-of-range value.", literal.Errors[0].Message);
+                foreach (var sql in new[] { "insert into TAB_Prazos (Cod, Data) values (3, @Data)", "update TAB_Prazos set Data = @Data" })
+                    using (var cmd = new SqlCommand(sql, c))
+                    {
+                        cmd.Parameters.Add("@Data", SqlDbType.DateTime2).Value = DateTime.MinValue;
+                        var parametro = Assert.Throws<SqlException>(() => cmd.ExecuteNonQuery());
+                        Assert.Equal(242, parametro.Number);
+                        Assert.Equal("The conversion of a datetime2 data type to a datetime data type resulted in an out-of-range value.", parametro.Errors[0].Message);
+                    }
+                var pequena = Assert.Throws<SqlException>(() => Exec(c, "update TAB_Prazos set Hora = '2079-06-07'"));
+                Assert.Equal("The conversion of a varchar data type to a smalldatetime data type resulted in an out-of-range value.", pequena.Errors[0].Message);
+                // from a datetime it is an arithmetic overflow
+                Assert.Equal(8115, Assert.Throws<SqlException>(() => Scalar(c, "select cast(cast('1899-12-31' as datetime) as smalldatetime)")).Number);
+                Assert.Equal(new DateTime(1753, 1, 1), Scalar(c, "select Data from TAB_Prazos"));
+                Assert.Equal(new DateTime(2079, 6, 6, 23, 59, 0), Scalar(c, "select Hora from TAB_Prazos where Cod = 1 and (select count(*) from TAB_Prazos) = 1"));
+            }
+        }
+
         [Fact]
         public void DerivedTableKeepsTheTypeOfItsComputedColumn()
         {
