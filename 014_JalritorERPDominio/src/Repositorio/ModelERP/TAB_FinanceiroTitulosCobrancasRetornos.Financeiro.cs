@@ -1,6 +1,7 @@
 // Members of TAB_FinanceiroTitulosCobrancasRetornos that the financial rules (titles, bank remittances and returns, card
 // reconciliation, bank webhooks) read and write; the map leaves them to EF's conventions (a column of the same name).
-// Validar runs the rules' validation of the base class; a collection return another file already brought in is refused.
+// Validar runs the rules' validation of the base class: a new entry is dated with its import, and a collection return
+// another file already brought in is refused.
 using System;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio;
@@ -33,6 +34,12 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         /// </summary>
         protected override void ValidarAoIncluir()
         {
+            #region Campos Automáticos
+
+            DataImportacao = DateTime.Now;
+
+            #endregion
+
             bool importadoPorOutroArquivo = _db.TAB_FinanceiroTitulosCobrancasRetornos.Any(x =>
                 x.CodBancos == CodBancos && x.NossoNumero == NossoNumero && x.Numero == Numero &&
                 x.OcorrenciaCodigoRetorno == OcorrenciaCodigoRetorno && x.OcorrenciaCodigoMotivo == OcorrenciaCodigoMotivo &&
