@@ -31,12 +31,13 @@ namespace SqlServerStandIn
             F(c, "t_tonumber", a => a[0] is string str ? Convert(s, Str(a[1]), str, -1, "varchar", false) : a[0]);
             F(c, "t_add", a => Add(a[0], a[1], a.Length > 2 ? Str(a[2]) : null, a.Length > 3 ? Str(a[3]) : null));
             F(c, "t_sub", a => Sub(a[0], a[1], a.Length > 2 ? Str(a[2]) : null));
+            // a third argument: an operand is of a type other than int (decimal, money, float), so no whole division
             F(c, "t_div", a =>
             {
                 if (IsNull(a[0]) || IsNull(a[1])) return null;
                 object x = a[0] is string xs ? NumberFromString(xs) : a[0], y = a[1] is string ys ? NumberFromString(ys) : a[1];
                 if (Values.ToDouble(y) == 0) throw new TsqlException(8134, "Divide by zero error encountered.");
-                if (x is long lx && y is long ly) return lx / ly;
+                if (x is long lx && y is long ly && a.Length < 3) return lx / ly;
                 return Values.ToDouble(x) / Values.ToDouble(y);
             });
             F(c, "t_chklen", a =>

@@ -94,7 +94,7 @@ namespace SqlServerStandIn
         {
             if (node is VariableTableReference vt)
                 return new NamedTableReference { SchemaObject = OneName(TableVariable(vt.Variable.Name)), Alias = vt.Alias };
-            if (!(node is SchemaObjectFunctionTableReference sf) || !(Function(sf.SchemaObject.BaseIdentifier.Value) is FunctionStatementBody fn)) return node;
+            if (!(node is SchemaObjectFunctionTableReference sf) || !(Function(Stored(sf.SchemaObject)) is FunctionStatementBody fn)) return node;
             if (sf.Parameters.Any(p => Translator.Descendants(p).OfType<ColumnReferenceExpression>().Any()))
                 throw new TsqlException(40000, "The SQL Server stand-in runs a table-valued function in a FROM only over constants and variables.");
             string table = (string)RunFunction(fn, sf.Parameters.Select(Eval).ToList());

@@ -193,7 +193,8 @@ namespace SqlServerStandIn
         /// <summary>SQLite has no APPLY. An OUTER APPLY over a correlated subquery that gives at most one row per outer row
         /// (see AtMostOneRow) gives each outer row that row (or NULLs), so each column read from it becomes the same
         /// subquery selecting that column alone; a CROSS APPLY also keeps only the outer rows for which the subquery
-        /// EXISTS. Inner queries go first, so a subquery copied out already holds no APPLY.</summary>
+        /// EXISTS. Over another subquery, the APPLY becomes a join (ApplyAsJoin). Inner queries go first, so a subquery
+        /// copied out already holds no APPLY.</summary>
         void RewriteApplies(TSqlFragment statement)
         {
             foreach (var spec in Descendants(statement).OfType<QuerySpecification>().Reverse().ToList())
@@ -223,7 +224,8 @@ namespace SqlServerStandIn
                 {
                     var first = DropApplies(uj.FirstTableReference, applies, crossed);
                     if (!(uj.SecondTableReference is QueryDerivedTable d) || d.Alias == null || !(d.QueryExpression is QuerySpecification q) || !AtMostOneRow(q))
-                        throw new TsqlException(40000, "The SQL Server stand-in runs OUTER APPLY and CROSS APPLY only over a subquery that gives at most one row per outer row (TOP 1, an aggregate without GROUP BY, no FROM, or one table matched on a key).");
+                        return ApplyAsJoin(first, uj.SecondTableReference as QueryDerivedTable, uj.UnqualifiedJoinType == UnqualifiedJoinType.CrossApply)
+                            ?? throw new TsqlException(40000, "The SQL Server stand-in runs OUTER APPLY and CROSS APPLY only over a subquery that gives at most one row per outer row (TOP 1, an aggregate without GROUP BY, no FROM, or one table matched on a key), or over one without TOP that reads the outer row in its WHERE alone.");
                     applies.Add(d);
                     if (uj.UnqualifiedJoinType == UnqualifiedJoinType.CrossApply) crossed.Add(d);
                     return first;
@@ -317,8 +319,9 @@ namespace SqlServerStandIn
 
         /// <summary>Each alias.column read from a derived table, bound to the derived table of that alias in its own
         /// query's FROM (or an enclosing one): one statement may name several nested derived tables alike.</summary>
-        void BindDerived(TSqlFragment node, Dictionary<string, QueryExpression> visible)
+        void BindDerived(TSqlFragment node, Dictionary<string, QueryExpression> visible, Dictionary<string, QueryExpression> own = null)
         {
+            if (node is QuerySpecification) own = new Dictionary<string, QueryExpression>(StringComparer.OrdinalIgnoreCase);
             if (node is QuerySpecification qs && qs.FromClause != null)
             {
                 visible = new Dictionary<string, QueryExpression>(visible, StringComparer.OrdinalIgnoreCase);
@@ -327,7 +330,7 @@ namespace SqlServerStandIn
                 {
                     switch (pending.Pop())
                     {
-                        case QueryDerivedTable d when d.Alias != null: visible[d.Alias.Value] = d.QueryExpression; break;
+                        case QueryDerivedTable d when d.Alias != null: visible[d.Alias.Value] = own[d.Alias.Value] = d.QueryExpression; break;
                         case NamedTableReference nt when (nt.Alias?.Value ?? BaseName(nt.SchemaObject)) != null: visible.Remove(nt.Alias?.Value ?? BaseName(nt.SchemaObject)); break;
                         case JoinTableReference j: pending.Push(j.FirstTableReference); pending.Push(j.SecondTableReference); break;
                         case JoinParenthesisTableReference jp: pending.Push(jp.Join); break;
@@ -337,15 +340,21 @@ namespace SqlServerStandIn
             if (node is ColumnReferenceExpression cr && cr.MultiPartIdentifier?.Identifiers.Count >= 2 &&
                 visible.TryGetValue(cr.MultiPartIdentifier.Identifiers[cr.MultiPartIdentifier.Identifiers.Count - 2].Value, out var q))
                 boundDerived[cr] = q;
+            // a column named alone, by the one derived table of its query's FROM that names it (when no table has it)
+            else if (node is ColumnReferenceExpression one && one.MultiPartIdentifier?.Identifiers.Count == 1 && own != null &&
+                     own.Where(v => Ramos(v.Value).FirstOrDefault()?.SelectElements.OfType<SelectScalarExpression>().Any(e => string.Equals(one.MultiPartIdentifier.Identifiers[0].Value,
+                         e.ColumnName?.Value ?? (e.Expression as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers.Last().Value, StringComparison.OrdinalIgnoreCase)) == true).ToList() is var named && named.Count == 1)
+                unnamedDerived[one] = named[0];
             foreach (var p in Props(node.GetType()))
             {
                 var v = p.GetValue(node);
-                if (v is TSqlFragment c) BindDerived(c, visible);
-                else if (v is IEnumerable list) foreach (var x in list) if (x is TSqlFragment cx) BindDerived(cx, visible);
+                if (v is TSqlFragment c) BindDerived(c, visible, own);
+                else if (v is IEnumerable list) foreach (var x in list) if (x is TSqlFragment cx) BindDerived(cx, visible, own);
             }
         }
 
         readonly Dictionary<TSqlFragment, QueryExpression> boundDerived = new Dictionary<TSqlFragment, QueryExpression>();
+        readonly Dictionary<TSqlFragment, KeyValuePair<string, QueryExpression>> unnamedDerived = new Dictionary<TSqlFragment, KeyValuePair<string, QueryExpression>>();   // a column named alone: its derived table
 
         public SqlType ColumnType(ColumnReferenceExpression c)
         {
@@ -366,6 +375,7 @@ namespace SqlServerStandIn
                 if (found == null) found = cd.SqlType;
                 else if (found.ToString() != cd.SqlType.ToString()) return found;
             }
+            if (found == null && unnamedDerived.TryGetValue(c, out var ud)) return DerivedColumnType(ud.Key, ud.Value, col);
             if (found == null && s.TryGetVariableType(col, out var vt)) return vt;
             return found;
         }
@@ -630,6 +640,9 @@ namespace SqlServerStandIn
                         types[be.FirstExpression] = Infer(be.FirstExpression);
                         types[be.SecondExpression] = Infer(be.SecondExpression);
                         break;
+                    case BinaryExpression bd when bd.BinaryExpressionType == BinaryExpressionType.Divide:
+                        operandTypes[bd] = new[] { Infer(bd.FirstExpression), Infer(bd.SecondExpression) };
+                        break;
                     // the operands' types, kept under the predicate: the walk replaces rewritten operands
                     case BooleanComparisonExpression bc: operandTypes[bc] = new[] { Infer(bc.FirstExpression), Infer(bc.SecondExpression) }; break;
                     // ISNULL answers in its first argument's type: a string literal replacement is converted to it
@@ -808,6 +821,9 @@ namespace SqlServerStandIn
                     return Call("t_sub", be.FirstExpression, be.SecondExpression, Str(ta?.ToString()));
                 }
                 case BinaryExpression bd when bd.BinaryExpressionType == BinaryExpressionType.Divide:
+                    // only int by int divides whole; a decimal, money or float operand holding a whole number does not
+                    if (operandTypes.TryGetValue(bd, out var dt) && dt.Any(x => x != null && x.IsNumeric && !x.IsInteger && x.Name != "bit"))
+                        return Call("t_div", bd.FirstExpression, bd.SecondExpression, Str("float"));
                     if (bd.SecondExpression is IntegerLiteral il && il.Value != "0") return bd;
                     if (bd.SecondExpression is NumericLiteral nl && decimal.TryParse(nl.Value, NumberStyles.Float, CultureInfo.InvariantCulture, out var dv) && dv != 0) return bd;
                     return Call("t_div", bd.FirstExpression, bd.SecondExpression);

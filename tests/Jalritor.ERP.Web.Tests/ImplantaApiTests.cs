@@ -1,4 +1,5 @@
 using System;
+using System.Data;
 using System.Data.SqlClient;
 using System.Globalization;
 using System.Linq;
@@ -8,6 +9,7 @@ using System.Net.Http.Headers;
 using System.Text;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.ApiControllers;
+using Jalritor.ERP.Dominio.Integracoes.Implanta;
 using Jalritor.ERP.Dominio.Relatorios.SellOut.AcompanhamentoEstoquesClientes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
@@ -21,7 +23,9 @@ namespace Jalritor.ERP.Web.Tests
     /// Through the started host over HTTP, on the ERP's database that 001 makes (an ordinary client,
     /// code 0, so Corteva's and Basf's routes read 001's views): the agrochemical makers' feeds and
     /// the sell-out stock, over a company of their own, a farm that bought each maker's products
-    /// in November (the Corteva item in two lots), the Kardex and stock of the lots and an order.
+    /// in November (the Corteva item in two lots), the Kardex and stock of the lots and an order, and
+    /// the Syngenta product again in October from a salesperson. The Corteva class's own queries
+    /// (client 12327's) run on the same rows.
     /// </summary>
     [Collection(ServidorApi.Colecao)]
     public class ImplantaApiTests
@@ -30,7 +34,7 @@ namespace Jalritor.ERP.Web.Tests
         const string Periodo = "/2026-11-01/2026-11-30";
         // Made once; a failed set-up fails each test without being repeated
         static readonly Lazy<bool> dados = new Lazy<bool>(Criar);
-        static int codEmpresa, codFazenda, codProdutoCorteva, codProdutoBasf, codFornecedorCorteva;
+        static int codEmpresa, codFazenda, codProdutoCorteva, codProdutoBasf, codProdutoSyngenta, codFornecedorCorteva, codVendedor;
 
         readonly HttpClient client;
 
@@ -70,7 +74,7 @@ namespace Jalritor.ERP.Web.Tests
                     db.SaveChanges();
                     db.Database.ExecuteSqlCommand("INSERT INTO TAB_ConfiguracaoIntegracaoFornecedoresViews (CodClientes, Tipo) VALUES (@cli, @tipo)", new SqlParameter("@cli", fornecedor.Cod), new SqlParameter("@tipo", tipo));
                     db.TAB_ProdutosFornecedores.Add(new TAB_ProdutosFornecedores { CodClientes = fornecedor.Cod, CodProdutos = produto.Cod, CodUsuarios = 1 });
-                    var item = db.TAB_NotasItens.Add(new TAB_NotasItens { CodNotas = nota.Cod, CodProdutos = produto.Cod, CFOP = "5.102", QuantidadeLiquida = 10m, ValorUnitario = 5m, ValorTotal = 50m });
+                    var item = db.TAB_NotasItens.Add(new TAB_NotasItens { CodNotas = nota.Cod, CodProdutos = produto.Cod, CFOP = "5.102", QuantidadeLiquida = 10m, ValorUnitario = 5m, ValorTotal = 50m, ValorICM = 6m });
                     db.TAB_PedidosItens.Add(new TAB_PedidosItens { CodPedidos = pedido.Cod, Item = ++itemPedido, CodProdutos = produto.Cod, Quantidade = 3m, ValorUnidade = 5m, ValorTotal = 15m });
                     // 30 in on the 5th, the 10 sold out on the 10th
                     foreach (var (dia, saldo) in new[] { (5, 30m), (10, 20m) })
@@ -86,7 +90,15 @@ namespace Jalritor.ERP.Web.Tests
                     }
                     if (tipo == 2)
                         codProdutoBasf = produto.Cod;
+                    if (tipo == 8)
+                        codProdutoSyngenta = produto.Cod;
                 }
+                var vendedor = db.TAB_Funcionarios.Add(new TAB_Funcionarios { Descricao = "Vendedor Implanta" });
+                db.SaveChanges();
+                codVendedor = vendedor.Cod;
+                var outubro = db.TAB_Notas.Add(new TAB_Notas { NumeroNota = 8701, Serie = "1", Modelo = "55", Situacao = "N", Tipo = true, CodEmpresas = codEmpresa, CodClientes = codFazenda, CodNaturezaOperacao = natureza.Cod, CodVendedor = codVendedor, DataEmissao = new DateTime(2026, 10, 20) });
+                db.SaveChanges();
+                db.TAB_NotasItens.Add(new TAB_NotasItens { CodNotas = outubro.Cod, CodProdutos = codProdutoSyngenta, CFOP = "5.102", QuantidadeLiquida = 2m, ValorUnitario = 5m, ValorTotal = 10m });
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = 1, TipoAPI = TipoAPI.Integracao_Basf, Token = TokenBasf });
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = 1, TipoAPI = TipoAPI.Integracao_Ralsarex, Token = TokenRalsarex });
                 db.TAB_TokenAPI.Add(new TAB_TokenAPI { CodUsuarios = 1, TipoAPI = TipoAPI.Integracao_Syngenta, Token = TokenSyngenta });
@@ -113,12 +125,21 @@ namespace Jalritor.ERP.Web.Tests
             return JArray.Parse(JToken.Parse(corpo).ToString());
         }
 
+        // A query of a maker's class, as its route runs it for the client the class serves
+        static DataTable Consulta(string sql)
+        {
+            var tabela = new DataTable();
+            using (var adapter = new SqlDataAdapter(sql, BancoERP.ConexaoERP)) adapter.Fill(tabela);
+            return tabela;
+        }
+
         [Fact]
         public void Invoice_OfAnOrdinaryClient_TheMakersItemsByLot()
         {
             var linhas = Linhas("api/corteva/sendInvoice/" + codEmpresa + Periodo, BancoERP.TokenCorteva);
 
-            Assert.Equal(new[] { "L1:6.0", "L1B:4.0" }, linhas.Select(l => (string)l["lote_ivn"] + ":" + ((decimal)l["qtde_ivn"]).ToString("0.0", CultureInfo.InvariantCulture)).OrderBy(x => x));
+            // the item's ICMS of 6 shared by the lots' 6 and 4 of its 10
+            Assert.Equal(new[] { "L1:6.0:3.6", "L1B:4.0:2.4" }, linhas.Select(l => (string)l["lote_ivn"] + ":" + ((decimal)l["qtde_ivn"]).ToString("0.0", CultureInfo.InvariantCulture) + ":" + ((decimal)l["trib_ivn"]).ToString("0.0", CultureInfo.InvariantCulture)).OrderBy(x => x));
             Assert.All(linhas, l => Assert.Equal("8801", (string)l["nume_ven"]));
             Assert.All(linhas, l => Assert.Equal(codFornecedorCorteva.ToString(), (string)l["codi_fab"]));
             Assert.All(linhas, l => Assert.Null(l["data_filtro"]));
@@ -143,6 +164,8 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Equal(new[] { 0m, 30m, 30m, 30m, 30m, 30m, 20m, 20m }, saldos.OrderBy(s => s.Key).Select(s => s.Value));
             // The stock less the order's 3
             Assert.All(linhas, l => Assert.Equal(17m, (decimal)l["qtdi_pro"]));
+            var corteva = Consulta(Corteva.Stock(codEmpresa.ToString(), new DateTime(2026, 11, 4), new DateTime(2026, 11, 11))).Rows.Cast<DataRow>();
+            Assert.Equal(saldos.OrderBy(s => s.Key).Select(s => (s.Key, s.Value)), corteva.Select(l => ((string)l["date_pro"], (decimal)l["qtde_pro"])));
         }
 
         [Fact]
@@ -152,6 +175,7 @@ namespace Jalritor.ERP.Web.Tests
             var basf = Assert.Single(Linhas("api/basf/sendFinancialAndReceiving/" + codEmpresa, TokenBasf));
 
             Assert.Equal("52998224725", (string)corteva["cnpj_cli"]);
+            Assert.Equal("52998224725", Assert.Single(Consulta(Corteva.CliAndProp(codEmpresa.ToString())).Rows.Cast<DataRow>())["cnpj_cli"]);
             Assert.Equal("ISENTO", (string)corteva["insc_cli"]);
             Assert.Equal(codFazenda.ToString(), (string)basf["codi_cli"]);
             Assert.Equal("4306106", (string)basf["muni_cli"]);
@@ -207,6 +231,22 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Equal("Defensivo Basf", celulas[1]);
             Assert.Equal(10m, decimal.Parse(celulas[9], CultureInfo.CurrentCulture));
             Assert.Equal(7.5m, decimal.Parse(celulas[10], CultureInfo.CurrentCulture));
+
+            // Grouped by client (the default): the client's salespersons of the product, its sales of the period
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodEmpresa = codEmpresa };
+                var filtros = new FiltrosAcompanhamentoEstoquesClientes { CodProdutos = codProdutoSyngenta, DataInicial = new DateTime(2026, 11, 1), DataFinal = new DateTime(2026, 11, 30), ModoImpressao = Jalritor.Util.ModoImpressao.WORD };
+                filtros.CodClientes.Add(codFazenda);
+                relatorio = Encoding.UTF8.GetString(new AcompanhamentoEstoquesClientes(null, db).GerarBytes(filtros));
+            }
+            // Fields: ..., CodVendedor, Vendedor, CodVendedores, Vendedores, QuantidadeVendas, ...
+            linha = Regex.Matches(relatorio, "<tr>(.*?)</tr>", RegexOptions.Singleline).Cast<Match>().Single(m => m.Value.Contains("Fazenda Implanta")).Groups[1].Value;
+            celulas = Regex.Matches(linha, "<td>(.*?)</td>").Cast<Match>().Select(m => m.Groups[1].Value).ToList();
+            Assert.Equal("Defensivo Syngenta", celulas[1]);
+            Assert.Equal(new[] { "0", codVendedor.ToString() }, celulas[9].Split(new[] { ", " }, StringSplitOptions.None).OrderBy(v => v));
+            Assert.Contains("Vendedor Implanta", celulas[10]);
+            Assert.Equal(10m, decimal.Parse(celulas[11], CultureInfo.CurrentCulture));
         }
     }
 }

@@ -1,5 +1,6 @@
 // Tests of the SQL Server stand-in on the T-SQL forms of 014's inventory, Auryn and Implanta queries: OUTER and CROSS
-// APPLY over a correlated subquery of one row per outer row, and a date variable declared and set before a CTE query.
+// APPLY over a correlated subquery of one row per outer row, and of several (Entity Framework's lists read per row),
+// and a date variable declared and set before a CTE query.
 using System;
 using System.Data.SqlClient;
 using Xunit;
@@ -65,7 +66,7 @@ namespace SqlServer.Tests
         }
 
         [Fact]
-        public void ApplyOverASubqueryOfOneRowPerOuterRowRunsAndOneOfSeveralRowsIsRefused()
+        public void ApplyOverASubqueryOfOneRowPerOuterRowRuns()
         {
             using (var c = Open())
             {
@@ -94,7 +95,33 @@ namespace SqlServer.Tests
                     Assert.Equal(new DateTime(2024, 1, 31, 10, 0, 0), r.GetDateTime(1));
                     Assert.False(r.Read());
                 }
-                var e = Assert.Throws<SqlException>(() => new SqlCommand("select prod.Cod, p.Preco from TAB_Prod prod outer apply (select p.Preco from TAB_Precos p where p.CodProdutos = prod.Cod) p", c).ExecuteScalar());
+            }
+        }
+
+        static object[][] Rows(SqlConnection c, string sql)
+        {
+            var rows = new System.Collections.Generic.List<object[]>();
+            using (var cmd = new SqlCommand(sql, c))
+            using (var r = cmd.ExecuteReader())
+                while (r.Read()) { var row = new object[r.FieldCount]; r.GetValues(row); rows.Add(row); }
+            return rows.ToArray();
+        }
+
+        [Fact]
+        public void ApplyOverASubqueryOfSeveralRowsPerOuterRowGivesEachOuterRowItsRows()
+        {
+            using (var c = Open())
+            {
+                // Entity Framework's list read per row (the sell-out report's salespersons per client): a DISTINCT subquery
+                // correlated by equalities, OUTER APPLY keeping the outer row that gets none
+                Assert.Equal(new[] { new object[] { 1, 1 }, new object[] { 1, 2 }, new object[] { 2, DBNull.Value } }, Rows(c,
+                    "SELECT [Extent1].[Cod] AS [Cod], [Distinct1].[Tipo] AS [Tipo] FROM [dbo].[TAB_Prod] AS [Extent1] " +
+                    "OUTER APPLY (SELECT DISTINCT [Extent2].[Tipo] AS [Tipo] FROM [dbo].[TAB_Precos] AS [Extent2] " +
+                    "WHERE ([Extent2].[Preco] < 10) AND ([Extent1].[Cod] = [Extent2].[CodProdutos])) AS [Distinct1] ORDER BY [Cod], [Tipo]"));
+                // CROSS APPLY keeps the outer rows that get some; another predicate on the outer row reads each inner row
+                Assert.Equal(new[] { new object[] { 1, 7.5m } }, Rows(c,
+                    "select prod.Cod, x.Preco from TAB_Prod prod cross apply (select p.Preco from TAB_Precos p where p.CodProdutos = prod.Cod and p.Preco > prod.Cod * 6.5) x"));
+                var e = Assert.Throws<SqlException>(() => Rows(c, "select prod.Cod, x.Preco from TAB_Prod prod outer apply (select top (2) p.Preco from TAB_Precos p where p.CodProdutos = prod.Cod order by p.Preco) x"));
                 Assert.Contains("at most one row per outer row", e.Message);
             }
         }

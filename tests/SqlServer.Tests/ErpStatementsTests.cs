@@ -1,5 +1,6 @@
 // Tests of the SQL Server stand-in on T-SQL forms of the ERP: 001's new database script making one table name in two
-// schemas, the feeds' query hints and text codes compared with numbers, and 014's HangFire login, user and schema.
+// schemas, the feeds' query hints, text codes and days compared with numbers and dates, money shares, and 014's
+// HangFire login, user and schema.
 using System;
 using System.Data.SqlClient;
 using System.IO;
@@ -73,6 +74,26 @@ namespace SqlServer.Tests
             var e = Assert.Throws<SqlException>(() => Scalar("SELECT 1 WHERE CONVERT(VARCHAR(20), 'A7') = 7"));
             Assert.Equal(245, e.Number);
             Assert.Equal("Conversion failed when converting the varchar value 'A7' to data type int.", e.Errors[0].Message);
+        }
+
+        [Fact]
+        public void StringComparedWithDateBecomesTheDate()
+        {
+            // Corteva's stock: each day as text (date_pro) from a derived table, filtered by the dates asked for
+            Assert.Equal(2, Scalar("SET DATEFORMAT dmy; SELECT COUNT(*) FROM (SELECT CONVERT(VARCHAR, CONVERT(DATE, d, 126)) AS date_pro FROM " +
+                                   "(SELECT CONVERT(DATETIME, '2026-11-04T00:00:00', 126) AS d UNION ALL SELECT CONVERT(DATETIME, '2026-11-11T00:00:00', 126)) AS dias) Dados " +
+                                   "WHERE date_pro >= CONVERT(DATE, '04/11/2026', 103) AND date_pro <= CONVERT(DATE, '11/11/2026', 103)"));
+        }
+
+        [Fact]
+        public void MoneyDividedByMoneyKeepsTheFraction()
+        {
+            // Ralsarex's ICMS of a lot: the item's ICMS times the lot's share of its quantity (money columns); int by int stays whole
+            Scalar("IF OBJECT_ID('TAB_NotasItensLote') IS NULL CREATE TABLE TAB_NotasItensLote (Cod int PRIMARY KEY, ValorICM money, Quantidade money, QuantidadeLiquida money); " +
+                   "DELETE FROM TAB_NotasItensLote; INSERT INTO TAB_NotasItensLote VALUES (1, 6, 6, 10)");
+            Assert.Equal(3.6m, Scalar("SELECT CONVERT(NUMERIC(18, 4), (ISNULL(it.ValorICM, 0)) * CASE ISNULL(it.Quantidade, 0) WHEN 0 THEN 1 ELSE it.Quantidade / it.QuantidadeLiquida END) FROM TAB_NotasItensLote it"));
+            Assert.Equal(0.6m, Scalar("SELECT Quantidade / 10 FROM TAB_NotasItensLote"));
+            Assert.Equal(3, Scalar("SELECT Cod * 7 / 2 FROM TAB_NotasItensLote"));
         }
 
         [Fact]

@@ -138,6 +138,12 @@ namespace SqlServer.Tests
                 Assert.Equal(new object[] { 2, 7, 15 }, Column(c, string.Format(empresas, "'15,2,7'")));
                 Assert.Equal(new object[] { 1, 2 }, Column(c, string.Format(empresas, "NULL")));
                 Assert.Equal(new object[] { "geral@a.test" }, Column(c, "SELECT cli.Cod, e.Email FROM dbo.FUN_EmailsTipo(1) e JOIN TAB_Clientes cli ON cli.Cod = e.CodClientes"));
+                // 001's function of the schema corteva, as Corteva's clients join it
+                Exec(c, "CREATE SCHEMA corteva");
+                Exec(c, "CREATE TABLE TAB_Empresas (Cod int PRIMARY KEY); CREATE TABLE TAB_ConfiguradorGeral (Cod int PRIMARY KEY, EmpresasIntegracaoCorteva varchar(max)); " +
+                        "INSERT INTO TAB_Empresas VALUES (1), (2), (3); INSERT INTO TAB_ConfiguradorGeral VALUES (1, '3,1')");
+                Exec(c, ErpFunctions().Single(f => f.Contains("[corteva].[FUN_EmpresasIntegracaoCorteva]")));
+                Assert.Equal(new object[] { 1, 3 }, Column(c, "SELECT emp.Cod FROM TAB_Empresas emp INNER JOIN corteva.FUN_EmpresasIntegracaoCorteva() AS corteva ON emp.Cod = corteva.Cod ORDER BY emp.Cod"));
             }
         }
 
