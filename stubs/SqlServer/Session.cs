@@ -22,7 +22,7 @@ namespace SqlServerStandIn
         object identity = DBNull.Value;
         long rowCount;
         int tranCount;
-        SqliteConnection tranConn;
+        SqliteConnection tranConn;   // the SQLite transaction of the open T-SQL one, begun at its first write
         byte[] tranDescriptor = new byte[8];
         long tranSeq;
         int lastError;
@@ -76,7 +76,7 @@ namespace SqlServerStandIn
         {
             if (!keepTransaction)
             {
-                if (tranCount > 0) { try { Catalog.Exec(tranConn, "ROLLBACK"); } catch (SqliteException) { } }
+                if (tranConn != null) { try { Catalog.Exec(tranConn, "ROLLBACK"); } catch (SqliteException) { } }
                 tranCount = 0; tranConn = null;
                 Locks.ReleaseAll(spid, false);
             }
@@ -341,6 +341,7 @@ namespace SqlServerStandIn
 
         Flow Execute(TSqlStatement st, IOutput output, bool inTry)
         {
+            if (tranCount > 0 && tranConn == null && Writes(st)) BeginWrite();
             switch (st)
             {
                 case SelectStatement sel: Select(sel, output); return Flow.Normal;
@@ -410,10 +411,10 @@ namespace SqlServerStandIn
                 case BeginTransactionStatement _: BeginTransaction(output); return Flow.Normal;
                 case CommitTransactionStatement _: CommitTransaction(output); return Flow.Normal;
                 case RollbackTransactionStatement rb:
-                    if (rb.Name != null && tranCount > 0 && SavepointExists(rb.Name)) { Catalog.Exec(tranConn, "ROLLBACK TO " + Catalog.Q("sp_" + Values.ToStringValue(rb.Name.Value))); return Flow.Normal; }
+                    if (rb.Name != null && tranConn != null && SavepointExists(rb.Name)) { Catalog.Exec(tranConn, "ROLLBACK TO " + Catalog.Q("sp_" + Values.ToStringValue(rb.Name.Value))); return Flow.Normal; }
                     RollbackTransaction(output); return Flow.Normal;
                 case SaveTransactionStatement sv2:
-                    if (tranCount > 0) Catalog.Exec(tranConn, "SAVEPOINT " + Catalog.Q("sp_" + sv2.Name.Value));
+                    if (tranCount > 0) { if (tranConn == null) BeginWrite(); Catalog.Exec(tranConn, "SAVEPOINT " + Catalog.Q("sp_" + sv2.Name.Value)); }
                     return Flow.Normal;
                 case UseStatement us: Use(us.DatabaseName.Value, output); return Flow.Normal;
                 case CreateDatabaseStatement cd:
@@ -592,12 +593,50 @@ namespace SqlServerStandIn
         {
             if (tranCount == 0)
             {
-                tranConn = Conn();
-                Catalog.Exec(tranConn, "BEGIN");
+                tranConn = null;
                 tranDescriptor = BitConverter.GetBytes(((long)spid << 32) | ++tranSeq);
                 output.EnvTransaction(8, tranDescriptor, new byte[0]);
             }
             tranCount++;
+        }
+
+        /// <summary>
+        /// Begins the SQLite transaction of the open T-SQL one before its first write, as BEGIN IMMEDIATE: it waits for
+        /// the database's write lock and then reads the newest data. Until then each read of the transaction sees what is
+        /// committed when it runs, as READ COMMITTED does, and a write after those reads does not fail on their older
+        /// snapshot while another connection has written in between.
+        /// </summary>
+        void BeginWrite()
+        {
+            tranConn = Conn();
+            Catalog.Exec(tranConn, "BEGIN IMMEDIATE");
+        }
+
+        /// <summary>Whether a statement writes (or reads with an update lock) before its own nested statements run.</summary>
+        static bool Writes(TSqlStatement st)
+        {
+            switch (st)
+            {
+                case SelectStatement sel:
+                    if (sel.Into != null) return true;
+                    for (int i = Math.Max(sel.FirstTokenIndex, 0); sel.ScriptTokenStream != null && i <= sel.LastTokenIndex && i < sel.ScriptTokenStream.Count; i++)
+                    {
+                        string t = sel.ScriptTokenStream[i].Text;
+                        if (t.Equals("UPDLOCK", StringComparison.OrdinalIgnoreCase) || t.Equals("XLOCK", StringComparison.OrdinalIgnoreCase) || t.Equals("HOLDLOCK", StringComparison.OrdinalIgnoreCase)) return true;
+                    }
+                    return false;
+                case ExecuteStatement ex:
+                    if (!(ex.ExecuteSpecification.ExecutableEntity is ExecutableProcedureReference pr)) return false;
+                    string name = pr.ProcedureReference?.ProcedureReference?.Name?.BaseIdentifier?.Value ?? "";
+                    return !(name.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase) || name.Equals("sp_getapplock", StringComparison.OrdinalIgnoreCase) || name.Equals("sp_releaseapplock", StringComparison.OrdinalIgnoreCase));
+                case BeginEndBlockStatement _: case IfStatement _: case WhileStatement _: case TryCatchStatement _:
+                case BreakStatement _: case ContinueStatement _: case ReturnStatement _:
+                case DeclareVariableStatement _: case SetVariableStatement _: case PrintStatement _: case RaiseErrorStatement _: case ThrowStatement _:
+                case TransactionStatement _: case PredicateSetStatement _: case SetCommandStatement _: case SetTransactionIsolationLevelStatement _:
+                case SetRowCountStatement _: case SetOnOffStatement _: case UseStatement _:
+                    return false;
+            }
+            return true;
         }
 
         public void CommitTransaction(IOutput output)
@@ -606,7 +645,7 @@ namespace SqlServerStandIn
             tranCount--;
             if (tranCount == 0)
             {
-                Catalog.Exec(tranConn, "COMMIT");
+                if (tranConn != null) Catalog.Exec(tranConn, "COMMIT");
                 tranConn = null;
                 Locks.ReleaseAll(spid, true);
                 output.EnvTransaction(9, new byte[0], tranDescriptor);
@@ -617,7 +656,7 @@ namespace SqlServerStandIn
         {
             if (tranCount == 0) throw new TsqlException(3903, "The ROLLBACK TRANSACTION request has no corresponding BEGIN TRANSACTION.");
             tranCount = 0;
-            Catalog.Exec(tranConn, "ROLLBACK");
+            if (tranConn != null) Catalog.Exec(tranConn, "ROLLBACK");
             tranConn = null;
             Locks.ReleaseAll(spid, true);
             output.EnvTransaction(10, new byte[0], tranDescriptor);

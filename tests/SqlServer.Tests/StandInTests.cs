@@ -215,6 +215,28 @@ namespace SqlServer.Tests
         }
 
         [Fact]
+        public void TransactionWritesAfterItsReadsThoughAnotherConnectionWroteInBetween()
+        {
+            using (var a = Open())
+            using (var b = Open())
+            {
+                Exec(a, "CREATE TABLE TAB_Fila (Id int IDENTITY(1,1) PRIMARY KEY, Valor int)");
+                using (var t = a.BeginTransaction(IsolationLevel.ReadCommitted))
+                {
+                    using (var cmd = new SqlCommand("select count(*) from TAB_Fila", a, t))
+                        Assert.Equal(0, (int)cmd.ExecuteScalar());
+                    Exec(b, "INSERT INTO TAB_Fila (Valor) VALUES (1)");
+                    var inicio = DateTime.UtcNow;
+                    Exec(a, "INSERT INTO TAB_Fila (Valor) VALUES (2)", t);
+                    t.Commit();
+                    Assert.True(DateTime.UtcNow - inicio < TimeSpan.FromSeconds(5));
+                }
+                using (var cmd = new SqlCommand("select sum(Valor) from TAB_Fila", b))
+                    Assert.Equal(3, (int)cmd.ExecuteScalar());
+            }
+        }
+
+        [Fact]
         public void SysProceduresListsACreatedProcedureWithItsDates()
         {
             using (var c = Open())
