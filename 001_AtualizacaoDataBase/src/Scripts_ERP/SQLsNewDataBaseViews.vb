@@ -309,21 +309,26 @@ Partial Class SQLsNewDataBase
         strSQL &= " where isnull(grp.Classificacao, 0) <> 3 and" & integracaoCorteva("kar.CodEmpresas")
         list.Add(New Entidades.QuerySQL With {.Query = strSQL})
 
+        ' A client of the notes with the maker's products (ProdutosFornecedores) of the views below: its
+        ' document, address and city, and the notes (models 55, 65, 2D and 01) that bring it in.
+        Dim cnpjCliente As String = " convert(varchar(14), case isnull(cli.TipoPessoa, 0) when 0 then convert(varchar(14), cli.CPF) when 1 then convert(varchar(14), cli.CNPJ) end) as cnpj_cli, "
+        Dim enderecoCliente As String = " convert(varchar(65), cli.Descricao) as nome_cli, convert(varchar(60), cli.Endereco) as enco_cli, convert(varchar(10), null) as nume_cli, " &
+            " convert(varchar(40), cli.Bairro) as bair_cli, convert(varchar(60), null) as comp_cli, convert(varchar(9), dbo.FUN_SomenteNumeros(cli.CEP)) as cepc_cli, " &
+            " convert(char(7), cid.CodCidadeIBGE) as muni_cli "
+        Dim clientesNotas As String = " from dbo.TAB_Clientes cli " &
+            " inner join dbo.TAB_Notas nt on nt.CodClientes = cli.Cod and nt.Modelo in ('55', '65', '2D', '01') " &
+            " inner join dbo.TAB_NotasItens it on nt.Cod = it.CodNotas " &
+            " inner join ProdutosFornecedores pf on it.CodProdutos = pf.CodProdutos " &
+            " inner join dbo.TAB_Cidades cid on cli.CodCidades = cid.Cod "
+
         ' The clients of notes (models 55, 65, 2D and 01) with Corteva's products, per company of its
         ' integration, as Corteva.CliAndProp gives them.
         strSQL = " Create VIEW [dbo].[corteva_CLIENT] as "
         strSQL &= " with " & produtosFornecedor(1)
         strSQL &= " select distinct convert(varchar(20), nt.CodEmpresas) as codi_rev, convert(varchar(20), cli.Cod) as codi_cli, "
-        strSQL &= " convert(varchar(14), case isnull(cli.TipoPessoa, 0) when 0 then convert(varchar(14), cli.CPF) when 1 then convert(varchar(14), cli.CNPJ) end) as cnpj_cli, " & inscricao
-        strSQL &= " convert(varchar(65), cli.Descricao) as nome_cli, convert(varchar(60), cli.Endereco) as enco_cli, convert(varchar(10), null) as nume_cli, "
-        strSQL &= " convert(varchar(40), cli.Bairro) as bair_cli, convert(varchar(60), null) as comp_cli, convert(varchar(9), dbo.FUN_SomenteNumeros(cli.CEP)) as cepc_cli, "
-        strSQL &= " convert(char(7), cid.CodCidadeIBGE) as muni_cli, " & telefone(False) & " as tele_cli, convert(varchar(15), null) as tel2_cli, " & telefone(True) & " as celu_cli, " & email
+        strSQL &= cnpjCliente & inscricao & enderecoCliente & ", " & telefone(False) & " as tele_cli, convert(varchar(15), null) as tel2_cli, " & telefone(True) & " as celu_cli, " & email
         strSQL &= " convert(datetime, isnull(cli.DataUltimaAlteracao, '01/01/1900')) as duma_cli, convert(date, cli.DataNascimento, 126) as dnac_cli "
-        strSQL &= " from dbo.TAB_Clientes cli "
-        strSQL &= " inner join dbo.TAB_Notas nt on nt.CodClientes = cli.Cod and nt.Modelo in ('55', '65', '2D', '01') "
-        strSQL &= " inner join dbo.TAB_NotasItens it on nt.Cod = it.CodNotas "
-        strSQL &= " inner join ProdutosFornecedores pf on it.CodProdutos = pf.CodProdutos "
-        strSQL &= " inner join dbo.TAB_Cidades cid on cli.CodCidades = cid.Cod "
+        strSQL &= clientesNotas
         strSQL &= " where" & integracaoCorteva("nt.CodEmpresas")
         list.Add(New Entidades.QuerySQL With {.Query = strSQL})
 
@@ -404,15 +409,7 @@ Partial Class SQLsNewDataBase
         strSQL = " Create VIEW [Basf].[BASF_CLIENT] as "
         strSQL &= " with " & produtosFornecedor(2)
         strSQL &= " select distinct convert(varchar(20), nt.CodEmpresas) as codi_rev, convert(varchar(20), cli.Cod) as codi_cli, "
-        strSQL &= " convert(varchar(14), case isnull(cli.TipoPessoa, 0) when 0 then convert(varchar(14), cli.CPF) when 1 then convert(varchar(14), cli.CNPJ) end) as cnpj_cli, "
-        strSQL &= " convert(varchar(65), cli.Descricao) as nome_cli, convert(varchar(60), cli.Endereco) as enco_cli, convert(varchar(10), null) as nume_cli, "
-        strSQL &= " convert(varchar(40), cli.Bairro) as bair_cli, convert(varchar(60), null) as comp_cli, convert(varchar(9), dbo.FUN_SomenteNumeros(cli.CEP)) as cepc_cli, "
-        strSQL &= " convert(char(7), cid.CodCidadeIBGE) as muni_cli "
-        strSQL &= " from dbo.TAB_Clientes cli "
-        strSQL &= " inner join dbo.TAB_Notas nt on nt.CodClientes = cli.Cod and nt.Modelo in ('55', '65', '2D', '01') "
-        strSQL &= " inner join dbo.TAB_NotasItens it on nt.Cod = it.CodNotas "
-        strSQL &= " inner join ProdutosFornecedores pf on it.CodProdutos = pf.CodProdutos "
-        strSQL &= " inner join dbo.TAB_Cidades cid on cli.CodCidades = cid.Cod "
+        strSQL &= cnpjCliente & enderecoCliente & clientesNotas
         list.Add(New Entidades.QuerySQL With {.Query = strSQL})
 
         ' Syngenta: for each day with a movement of a lot of its products in a company's Kardex
