@@ -2952,11 +2952,13 @@ if object_id(N'[dbo].[TAB_FinanceiroOcorrencias]') is null create table [dbo].[T
     [CodBancos] [int] null,
     [CodFinanceiroTitulos] [int] null,
     [CodigoBarras] [nvarchar](max) null,
-    [NossoNumero] [nvarchar](max) null,
+    [NossoNumero] [nvarchar](50) null,
+    [IDTransacaoPix] [nvarchar](100) null,
     [Ocorrencia] [nvarchar](max) null,
     [Data] [datetime] null,
     primary key ([Cod])
 );
+if not exists (select 1 from sys.indexes where name = N'IDX_NossoNumero' and object_id = object_id(N'[dbo].[TAB_FinanceiroOcorrencias]')) create index [IDX_NossoNumero] on [dbo].[TAB_FinanceiroOcorrencias] ([NossoNumero]);
 if object_id(N'[dbo].[TAB_FinanceiroRecibosPagamentosCartao]') is null create table [dbo].[TAB_FinanceiroRecibosPagamentosCartao] (
     [Cod] [int] not null identity,
     [CodEmpresas] [int] not null default 0,
@@ -2989,6 +2991,11 @@ if object_id(N'[dbo].[TAB_FinanceiroRecibosPagamentosCartao]') is null create ta
 );
 if object_id(N'[dbo].[TAB_FinanceiroTipoDocumentos]') is null create table [dbo].[TAB_FinanceiroTipoDocumentos] (
     [Cod] [int] not null identity,
+    [TipoLancamento] [varchar](1) null,
+    [Tipo1] [varchar](1) null,
+    [CodPlanoContas1] [int] null,
+    [CodPlanoContas1CP] [int] null,
+    [CodPlanoContas7] [int] null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_FinanceiroTitulos]') is null create table [dbo].[TAB_FinanceiroTitulos] (
@@ -2999,8 +3006,11 @@ if object_id(N'[dbo].[TAB_FinanceiroTitulos]') is null create table [dbo].[TAB_F
     [DescontoPontualidade] [money] null,
     [DescontoPontualidadePercentual] [money] null,
     [DescontoPontualidadeValor] [money] null,
+    [DescontoValorRenegociacao] [money] null,
+    [Multa] [money] null,
     [Taxa] [money] null,
     [Valor] [money] null,
+    [ValorAdicional] [money] null,
     [ValorTaxaCartao] [money] null,
     [ValorPago] [money] null,
     [CodComexProcessosFinanceiroDespesas] [int] null,
@@ -3017,7 +3027,16 @@ if object_id(N'[dbo].[TAB_FinanceiroTitulos]') is null create table [dbo].[TAB_F
     [Adiantamento] [int] null,
     [ArquivoBoletoPDF] [nvarchar](max) null,
     [Boleto] [tinyint] null,
+    [BoletoAbatimento] [decimal](19, 4) null,
+    [BoletoCarteira] [nvarchar](max) null,
+    [BoletoDataGeracao] [datetime] null,
+    [BoletoGeradoAPI] [bit] null,
+    [BoletoJurosMora] [decimal](19, 4) null,
+    [BoletoMulta] [decimal](19, 4) null,
+    [BoletoNumeroAgrupamento] [nvarchar](max) null,
+    [BoletoProtesto] [tinyint] null,
     [CodBancos] [int] null,
+    [CodClientesAvalista] [int] null,
     [CodContratosGraos] [int] null,
     [CodContratosGraosCPR] [int] null,
     [CodContratosGraosCPRBaixas] [int] null,
@@ -3040,6 +3059,7 @@ if object_id(N'[dbo].[TAB_FinanceiroTitulos]') is null create table [dbo].[TAB_F
     [DataVencimento] [datetime] null,
     [DCAgencia] [nvarchar](max) null,
     [DCCOnta] [nvarchar](max) null,
+    [DCDataGeracao] [datetime] null,
     [DebitoConta] [bit] null,
     [EmailEnviado] [bit] null,
     [EmailRecebido] [bit] null,
@@ -3049,11 +3069,12 @@ if object_id(N'[dbo].[TAB_FinanceiroTitulos]') is null create table [dbo].[TAB_F
     [FormatoPagamento] [int] null,
     [IDCartao] [nvarchar](max) null,
     [IDTransacaoCartao] [nvarchar](max) null,
+    [IDTransacaoPix] [nvarchar](100) null,
     [IntegradoConciliadorasCartoes] [bit] not null default 0,
     [LinhaDigitavel] [nvarchar](max) null,
     [MensagemErroEnvioEmail] [nvarchar](max) null,
     [MetodoControleTaxaCartoes] [bit] null,
-    [NossoNumero] [nvarchar](max) null,
+    [NossoNumero] [nvarchar](50) null,
     [NSUCartao] [nvarchar](max) null,
     [Numero] [nvarchar](max) null,
     [NumeroControleOrigem] [nvarchar](max) null,
@@ -3071,6 +3092,7 @@ if object_id(N'[dbo].[TAB_FinanceiroTitulos]') is null create table [dbo].[TAB_F
     [TotalParcelasCartao] [tinyint] null,
     primary key ([Cod])
 );
+if not exists (select 1 from sys.indexes where name = N'IDX_CodBancosNossoNumero' and object_id = object_id(N'[dbo].[TAB_FinanceiroTitulos]')) create index [IDX_CodBancosNossoNumero] on [dbo].[TAB_FinanceiroTitulos] ([CodBancos], [NossoNumero]);
 if object_id(N'[dbo].[TAB_FinanceiroTitulosArquivos]') is null create table [dbo].[TAB_FinanceiroTitulosArquivos] (
     [Cod] [int] not null identity,
     [CodFinanceiroTitulos] [int] not null default 0,
@@ -3181,6 +3203,7 @@ if object_id(N'[dbo].[TAB_FinanceiroTitulosSituacao]') is null create table [dbo
     [Tipo] [int] null,
     [Cod] [int] not null identity,
     [Descricao] [nvarchar](max) null,
+    [Abreviatura] [nvarchar](max) null,
     primary key ([Cod])
 );
 if object_id(N'[dbo].[TAB_Funcionarios]') is null create table [dbo].[TAB_Funcionarios] (
@@ -4179,6 +4202,7 @@ if object_id(N'[dbo].[TAB_Notas]') is null create table [dbo].[TAB_Notas] (
     [Situacao] [nvarchar](max) null,
     [EmissaoPropria] [nvarchar](max) null,
     [NFeID] [nvarchar](max) null,
+    [NFSEID] [nvarchar](max) null,
     [NotaOrigem] [nvarchar](max) null,
     [CodNotaOrigem] [int] null,
     [DataCriacao] [datetime] null,
