@@ -65,10 +65,10 @@ namespace SqlServerStandIn
             errorPending = false;
         }
 
+        /// <summary>Acknowledges an ATTENTION: the response is one DONE with the ATTN flag.</summary>
         public void Attention()
         {
-            pendingDone = false;
-            w.Write((byte)0xFD); w.Write((ushort)0x20); w.Write((ushort)0); w.Write(0L);
+            pendingDone = true; pendingStatus = 0x20; pendingCmd = 0; pendingCount = 0;
         }
 
         /// <summary>Closes the response: the last DONE loses its MORE flag (RPCs end with RETURNSTATUS and DONEPROC).</summary>
