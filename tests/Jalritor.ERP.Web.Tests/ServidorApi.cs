@@ -1,6 +1,6 @@
 // The web host on the ERP's database: the SQL Server stand-in started on a free port, the host
-// pointed at it, whose start makes the database ERP through the database updater (001), and the
-// rows the tests read (BancoERP).
+// pointed at it with the automatic routines on, whose start makes the database ERP through the
+// database updater (001), and the rows the tests read (BancoERP).
 using System;
 using SqlServer.Tests;
 using Xunit;
@@ -22,7 +22,10 @@ namespace Jalritor.ERP.Web.Tests
             sql = new SqlServerStub();
             try
             {
-                Host = new WebHost("127.0.0.1," + sql.Port);
+                // The connection file beside Global.asax, with the automatic routines on (the dashboard at /hangfire)
+                var conexao = new Jalritor.Util.Conn.Connection { Server = "127.0.0.1," + sql.Port, User = "sa", Password = "x" };
+                conexao.DataBase.Add(new Jalritor.Util.Conn.DataBase { DataBaseName = "ERP", UtilizarRotinasAutomaticas = true });
+                Host = new WebHost("127.0.0.1," + sql.Port, conexao);
                 BancoERP.Criar(sql.ConnectionString("ERP") + ";Pooling=false");
             }
             catch

@@ -1,6 +1,7 @@
 // Starts the web host (014_JalritorERPDominio/web/start.sh: FastCGI server behind nginx) on free
 // 127.0.0.1 ports for the tests, on the SQL Server stand-in at dataSource when one is given, and
-// stops it with SIGTERM so the script stops both servers.
+// stops it with SIGTERM so the script stops both servers. With a connection file, the host's files
+// are served from a folder of links to them beside that file (start.sh's WEB_DIR).
 using System;
 using System.Diagnostics;
 using System.IO;
@@ -14,9 +15,10 @@ namespace Jalritor.ERP.Web.Tests
     public sealed class WebHost : IDisposable
     {
         readonly Process process;
+        readonly string pasta;
         public HttpClient Client { get; }
 
-        public WebHost(string dataSource)
+        public WebHost(string dataSource, Jalritor.Util.Conn.Connection conexao = null)
         {
             string script = FindScript();
             int port = FreePort(), fcgi = FreePort();
@@ -28,6 +30,16 @@ namespace Jalritor.ERP.Web.Tests
             };
             if (dataSource != null)
                 psi.EnvironmentVariables["ERP_DATA_SOURCE"] = dataSource;
+            if (conexao != null)
+            {
+                pasta = Path.Combine(Path.GetTempPath(), "webhost-" + Guid.NewGuid().ToString("N"));
+                string web = Path.GetDirectoryName(script);
+                conexao.DiretorioConn = pasta;
+                conexao.Write();
+                using (var ln = Process.Start("ln", "-s \"" + web + "/bin\" \"" + web + "/Global.asax\" \"" + web + "/Web.config\" \"" + pasta + "\""))
+                    ln.WaitForExit();
+                psi.EnvironmentVariables["WEB_DIR"] = pasta;
+            }
             process = Process.Start(psi);
             process.OutputDataReceived += (s, e) => { };
             process.ErrorDataReceived += (s, e) => { };
@@ -86,6 +98,9 @@ namespace Jalritor.ERP.Web.Tests
                 }
             }
             catch (InvalidOperationException) { }
+            // rm leaves the linked folders' contents alone
+            if (pasta != null)
+                using (var rm = Process.Start("rm", "-rf \"" + pasta + "\"")) rm.WaitForExit();
         }
     }
 }
