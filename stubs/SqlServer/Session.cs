@@ -837,6 +837,7 @@ namespace SqlServerStandIn
                         var cd = def?.Column(origin[i].column);
                         if (cd != null && (t == null || p.HasStar || IsDirectColumn(p, i))) { t = cd.SqlType; direct = true; }
                     }
+                    if (!direct && t == null && p.StarTypes != null) p.StarTypes.TryGetValue(name, out t);
                     if (!direct && t == null)
                     {
                         string decl = r.GetDataTypeName(i);

@@ -19,6 +19,7 @@ namespace SqlServerStandIn
         public List<SqlType> ColumnTypes;      // per select element (null when unknown or a * is present)
         public List<string> ColumnNames;       // per select element: alias, column name or "" for expressions
         public bool HasStar;
+        public Dictionary<string, SqlType> StarTypes;   // per column a * reads, its type (when a * is present)
     }
 
     public sealed partial class Translator
@@ -342,8 +343,7 @@ namespace SqlServerStandIn
                 boundDerived[cr] = q;
             // a column named alone, by the one derived table of its query's FROM that names it (when no table has it)
             else if (node is ColumnReferenceExpression one && one.MultiPartIdentifier?.Identifiers.Count == 1 && own != null &&
-                     own.Where(v => Ramos(v.Value).FirstOrDefault()?.SelectElements.OfType<SelectScalarExpression>().Any(e => string.Equals(one.MultiPartIdentifier.Identifiers[0].Value,
-                         e.ColumnName?.Value ?? (e.Expression as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers.Last().Value, StringComparison.OrdinalIgnoreCase)) == true).ToList() is var named && named.Count == 1)
+                     own.Where(v => Names(Ramos(v.Value).FirstOrDefault()).Contains(one.MultiPartIdentifier.Identifiers[0].Value, StringComparer.OrdinalIgnoreCase)).ToList() is var named && named.Count == 1)
                 unnamedDerived[one] = named[0];
             foreach (var p in Props(node.GetType()))
             {
@@ -380,7 +380,8 @@ namespace SqlServerStandIn
             return found;
         }
 
-        /// <summary>The type of a derived table's column: that of the select item of its (first) query named so.</summary>
+        /// <summary>The type of a derived table's column: that of the select item of its (first) query named so, or of the
+        /// column its * reads.</summary>
         SqlType DerivedColumnType(string alias, QueryExpression q, string col)
         {
             var original = q;
@@ -389,8 +390,38 @@ namespace SqlServerStandIn
             var item = elementos?.OfType<SelectScalarExpression>().FirstOrDefault(e => string.Equals(col,
                 e.ColumnName?.Value ?? (e.Expression as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers.Last().Value, StringComparison.OrdinalIgnoreCase));
             derived.Remove(alias);   // inside, the alias names no more this table (nor loops back to it)
-            try { return item == null || ramos.Count == 1 ? Infer(item?.Expression) : Highest(Coluna(ramos, elementos.IndexOf(item))); }
+            try { return item == null ? StarColumnType(ramos.FirstOrDefault(), col) : ramos.Count == 1 ? Infer(item.Expression) : Highest(Coluna(ramos, elementos.IndexOf(item))); }
             finally { derived[alias] = original; }
+        }
+
+        /// <summary>The columns each * of a query reads, under the alias they are read by: those of each table, view and
+        /// derived table of its FROM in turn (of the one a qualified * names).</summary>
+        IEnumerable<KeyValuePair<string, string>> StarColumns(QuerySpecification q)
+        {
+            IEnumerable<TableReferenceWithAlias> Sources(TableReference t) => t is JoinTableReference j ? Sources(j.FirstTableReference).Concat(Sources(j.SecondTableReference))
+                : t is JoinParenthesisTableReference jp ? Sources(jp.Join) : t is TableReferenceWithAlias a ? new[] { a } : Enumerable.Empty<TableReferenceWithAlias>();
+            foreach (var star in q?.SelectElements.OfType<SelectStarExpression>() ?? Enumerable.Empty<SelectStarExpression>())
+                foreach (var t in q.FromClause?.TableReferences.SelectMany(Sources) ?? Enumerable.Empty<TableReferenceWithAlias>())
+                {
+                    string a = t.Alias?.Value ?? BaseName((t as NamedTableReference)?.SchemaObject);
+                    if (a == null || (star.Qualifier != null && !a.Equals(star.Qualifier.Identifiers.Last().Value, StringComparison.OrdinalIgnoreCase))) continue;
+                    var names = scope.TryGetValue(a, out var def) ? def.Columns.Select(c => c.Name) : derived.TryGetValue(a, out var dq) && Ramos(dq).FirstOrDefault() != q ? Names(Ramos(dq).FirstOrDefault()) : Enumerable.Empty<string>();
+                    foreach (var n in names) yield return new KeyValuePair<string, string>(a, n);
+                }
+        }
+
+        /// <summary>The names of the columns a query gives: its select items', and those its * reads.</summary>
+        IEnumerable<string> Names(QuerySpecification q)
+        {
+            return q == null ? Enumerable.Empty<string>() : q.SelectElements.OfType<SelectScalarExpression>()
+                .Select(e => e.ColumnName?.Value ?? (e.Expression as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers.Last().Value).Concat(StarColumns(q).Select(c => c.Value));
+        }
+
+        /// <summary>The type of a column a query's * reads: that of the first table, view or derived table that has it.</summary>
+        SqlType StarColumnType(QuerySpecification q, string col)
+        {
+            var c = StarColumns(q).FirstOrDefault(x => x.Value.Equals(col, StringComparison.OrdinalIgnoreCase));
+            return c.Key == null ? null : scope.TryGetValue(c.Key, out var def) ? def.Column(col)?.SqlType : DerivedColumnType(c.Key, derived[c.Key], col);
         }
 
         /// <summary>The queries a UNION/EXCEPT/INTERSECT joins (the query itself when it joins none).</summary>
@@ -424,7 +455,11 @@ namespace SqlServerStandIn
                         name = cr.MultiPartIdentifier.Identifiers.Last().Value;
                     p.ColumnNames.Add(name ?? "");
                 }
-                else if (el is SelectStarExpression) { p.HasStar = true; }
+                else if (el is SelectStarExpression)
+                {
+                    p.HasStar = true;
+                    p.StarTypes = p.StarTypes ?? StarColumns(spec).Select(c => c.Value).Distinct(StringComparer.OrdinalIgnoreCase).ToDictionary(c => c, c => StarColumnType(spec, c), StringComparer.OrdinalIgnoreCase);
+                }
                 else { p.ColumnTypes.Add(null); p.ColumnNames.Add(""); }
             }
         }
@@ -571,6 +606,7 @@ namespace SqlServerStandIn
             switch (name)
             {
                 case "isnull": case "ifnull": return Infer(a0) ?? (fc.Parameters.Count > 1 ? Infer(fc.Parameters[1]) : null);
+                case "group_concat": return SqlType.NVarChar(-1);   // a FOR XML PATH('') list (ForXmlPath)
                 case "count": return SqlType.Int;
                 case "count_big": return SqlType.BigInt;
                 case "sum":
