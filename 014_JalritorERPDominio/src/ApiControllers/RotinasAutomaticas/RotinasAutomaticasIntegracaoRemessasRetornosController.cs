@@ -129,7 +129,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
                                                     TipoImportacao = RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados.TipoImportacao.RotinasAutomaticasAPI,
                                                     DescricaoRorinaAutomatica = string.Format("{0}-{1}", tabRotinasAutomaticasIntegracaoRemessasRetornos.Cod, tabRotinasAutomaticasIntegracaoRemessasRetornos.Descricao),
                                                 };
-                                                new RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Retornos(filtros, null).CarregarRetornosBoletos(ref titulosRetornos);
+                                                new RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Retornos(filtros, _db).CarregarRetornosBoletos(ref titulosRetornos);
                                             }
                                             catch (RegraDeNegocioException rex)
                                             {
