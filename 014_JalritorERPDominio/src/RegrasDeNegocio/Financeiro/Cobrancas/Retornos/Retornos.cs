@@ -181,9 +181,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
             if (dtTitulos != null && dtRetornoTitulos == null)  dtRetornoTitulos = dtTitulos.Clone();
             foreach (MV_Titulos titulo in titulos)
             {
-                // Cleared for every title so that an unmatched title leaves it empty and is caught
-                // by the check below.
-                dtRetornoTitulos?.Clear();
+                // Each matched title's rows are added to the ones kept before; a title that adds
+                // none is caught by the check below.
+                int linhasAnteriores = dtRetornoTitulos?.Rows.Count ?? 0;
                 if (dtTitulos != null)
                 {
                     DataRow[] drLinhas = dtTitulos.Select(AplicarFiltroTitulos(titulo.NossoNumero, titulo.IDTransacaoPix) ?? "");
@@ -200,17 +200,17 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
                             // The composed number is split as two characters of company code, the
                             // middle as the receivable number and the last two as sequence. For
                             // example, "0112345" gives company 1, number "123" and sequence 45. If
-                            // no row matches all three, the scratch table stays empty and the
-                            // title is sent to the occurrence lookup.
+                            // no row matches all three, none is added and the title is sent to
+                            // the occurrence lookup.
                             DataRow[] drRetornoLinhas = drLinhas.CopyToDataTable().Select($"CodEmpresas = {pCodigoEmpresa} And Numero = '{pNumero}' And Sequencia = {pSequencia}");
-                            if (drRetornoLinhas.Length != 0) dtRetornoTitulos = drRetornoLinhas.CopyToDataTable();
+                            if (drRetornoLinhas.Length != 0) dtRetornoTitulos.Merge(drRetornoLinhas.CopyToDataTable());
                         }
-                        else dtRetornoTitulos = drLinhas.CopyToDataTable();
+                        else dtRetornoTitulos.Merge(drLinhas.CopyToDataTable());
                     }
                 }
                 // Titles whose nosso número matched no receivable are searched again through
                 // TAB_FinanceiroOcorrencias.
-                if (dtRetornoTitulos == null || dtRetornoTitulos.Rows.Count == 0) titulosOcorrencia.Add(titulo);
+                if (dtRetornoTitulos == null || dtRetornoTitulos.Rows.Count == linhasAnteriores) titulosOcorrencia.Add(titulo);
             }
 
             if (titulosOcorrencia?.Count > 0)
