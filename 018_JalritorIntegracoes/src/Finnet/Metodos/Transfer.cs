@@ -170,7 +170,7 @@ namespace Jalritor.Integracoes.Finnet.Metodos
 
         private XmlDocument ComunicarAPI(string soapAction, XmlDocument xmlEnvio)
         {
-            ComunicacaoSOAP comunicacao = new ComunicacaoSOAP("https://webservice-edi.finnet.com.br");
+            ComunicacaoSOAP comunicacao = new ComunicacaoSOAP(_configuracao.UrlComunicacao);
             // The SOAPAction header is the base URN, then '#', then the operation name.
             comunicacao.asSOAPAction(_soapActionBase + "#" + soapAction).asContentType("text/xml; charset=utf-8");
             return comunicacao.Comunicar(xmlEnvio);
