@@ -4,7 +4,6 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Http;
-using System.Net.Http.Headers;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Xunit;
@@ -60,19 +59,12 @@ namespace Jalritor.ERP.Web.Tests
             }
         }
 
-        HttpResponseMessage Executar(int rotina)
-        {
-            var pedido = new HttpRequestMessage(HttpMethod.Post, "api/RotinasAutomaticas/IntegracaoRemessasRetornos") { Content = new StringContent(rotina.ToString(), System.Text.Encoding.UTF8, "application/json") };
-            pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", BancoERP.TokenRotinas);
-            return client.SendAsync(pedido).Result;
-        }
-
         [Fact]
         public void Remittance_SendsItsFileToTheMailbox_AndMarksTheTitleAndTheBank()
         {
             int rotina = Preparar("CX01", FinnetStub.Senha, out int titulo, out int banco);
 
-            Assert.Equal(HttpStatusCode.OK, Executar(rotina).StatusCode);
+            Assert.Equal(HttpStatusCode.OK, RemessasRetornosApiTests.Executar(client, rotina).StatusCode);
 
             string arquivo = Directory.GetFiles(Path.Combine(finnet.Pasta, "CX01", "enviados")).Single();
             Assert.StartsWith("COB.001.", Path.GetFileName(arquivo));
@@ -91,7 +83,7 @@ namespace Jalritor.ERP.Web.Tests
         {
             int rotina = Preparar("CX02", "errada", out int titulo, out _);
 
-            var resposta = Executar(rotina);
+            var resposta = RemessasRetornosApiTests.Executar(client, rotina);
 
             Assert.Equal(HttpStatusCode.InternalServerError, resposta.StatusCode);
             Assert.Contains("Falha na autenticação", resposta.Content.ReadAsStringAsync().Result);

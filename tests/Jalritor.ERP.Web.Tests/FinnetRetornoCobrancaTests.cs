@@ -4,7 +4,6 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Http;
-using System.Net.Http.Headers;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Xunit;
@@ -44,13 +43,6 @@ namespace Jalritor.ERP.Web.Tests
             return string.Join("\r\n", linhas.Select(l => l.PadRight(240))) + "\r\n";
         }
 
-        HttpResponseMessage Executar(int rotina)
-        {
-            var pedido = new HttpRequestMessage(HttpMethod.Post, "api/RotinasAutomaticas/IntegracaoRemessasRetornos") { Content = new StringContent(rotina.ToString(), System.Text.Encoding.UTF8, "application/json") };
-            pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", BancoERP.TokenRotinas);
-            return client.SendAsync(pedido).Result;
-        }
-
         [Fact]
         public void RetornoFinnet_TwoPaidTitles_AreImportedConfirmedAndSettledOnce()
         {
@@ -83,10 +75,10 @@ namespace Jalritor.ERP.Web.Tests
                 Directory.CreateDirectory(caixa);
                 File.WriteAllText(arquivo, Retorno(vencimento, titulos.ToArray()));
 
-                Assert.Equal(HttpStatusCode.OK, Executar(rotina).StatusCode);
+                Assert.Equal(HttpStatusCode.OK, RemessasRetornosApiTests.Executar(client, rotina).StatusCode);
                 Assert.Equal(new[] { Path.Combine(caixa, "baixados", "COB.001.0000770013.RET") }, Directory.GetFiles(caixa, "*", SearchOption.AllDirectories));
                 File.Copy(Path.Combine(caixa, "baixados", "COB.001.0000770013.RET"), arquivo);
-                Assert.Equal(HttpStatusCode.OK, Executar(rotina).StatusCode);
+                Assert.Equal(HttpStatusCode.OK, RemessasRetornosApiTests.Executar(client, rotina).StatusCode);
                 Assert.False(File.Exists(arquivo));
 
                 var codigos = titulos.Select(t => t.Cod).ToList();

@@ -4,7 +4,6 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Http;
-using System.Net.Http.Headers;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Xunit;
@@ -22,13 +21,6 @@ namespace Jalritor.ERP.Web.Tests
         readonly HttpClient client;
 
         public FinnetRetornoPagamentosTests(ServidorApi servidor) { client = servidor.Host.Client; }
-
-        HttpResponseMessage Executar(int rotina)
-        {
-            var pedido = new HttpRequestMessage(HttpMethod.Post, "api/RotinasAutomaticas/IntegracaoRemessasRetornos") { Content = new StringContent(rotina.ToString(), System.Text.Encoding.UTF8, "application/json") };
-            pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", BancoERP.TokenRotinas);
-            return client.SendAsync(pedido).Result;
-        }
 
         [Fact]
         public void PaymentsReturn_FromTheMailbox_IsImportedConfirmedAndSettlesEachPaidTitleOnce()
@@ -71,12 +63,12 @@ namespace Jalritor.ERP.Web.Tests
                 Directory.CreateDirectory(caixa);
                 File.WriteAllLines(arquivo, linhas);
 
-                Assert.Equal(HttpStatusCode.OK, Executar(rotina).StatusCode);
+                Assert.Equal(HttpStatusCode.OK, RemessasRetornosApiTests.Executar(client, rotina).StatusCode);
                 Assert.False(File.Exists(arquivo));
                 Assert.True(File.Exists(Path.Combine(caixa, "baixados", "PGF.001.440173.RET")));
                 // The bank sends the same return again
                 File.WriteAllLines(arquivo, linhas);
-                Assert.Equal(HttpStatusCode.OK, Executar(rotina).StatusCode);
+                Assert.Equal(HttpStatusCode.OK, RemessasRetornosApiTests.Executar(client, rotina).StatusCode);
 
                 using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
                 {

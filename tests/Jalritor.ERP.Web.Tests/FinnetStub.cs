@@ -3,9 +3,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
-using System.Net;
-using System.Net.Sockets;
-using System.Threading;
+using SqlServer.Tests;
 
 namespace Jalritor.ERP.Web.Tests
 {
@@ -18,29 +16,11 @@ namespace Jalritor.ERP.Web.Tests
 
         public FinnetStub()
         {
-            var l = new TcpListener(IPAddress.Loopback, 0);
-            l.Start();
-            int port = ((IPEndPoint)l.LocalEndpoint).Port;
-            l.Stop();
+            int port = SqlServerStub.FreePort();
             Url = "http://127.0.0.1:" + port + "/";
             Pasta = Path.Combine(Path.GetTempPath(), "finnet-" + Guid.NewGuid().ToString("N"));
-            string dll = Path.Combine(Path.GetDirectoryName(SqlServer.Tests.SqlServerStub.FindStubDll()), "..", "..", "..", "Finnet", "bin", "Debug", "Finnet.dll");
-            process = Process.Start(new ProcessStartInfo("dotnet", $"\"{dll}\" --port {port} --data \"{Pasta}\" --user {Usuario} --password {Senha}")
-            {
-                UseShellExecute = false,
-                RedirectStandardOutput = true,
-                RedirectStandardError = true,
-            });
-            var ready = new ManualResetEventSlim();
-            process.OutputDataReceived += (s, e) => { if (e.Data != null && e.Data.Contains("listening")) ready.Set(); };
-            process.ErrorDataReceived += (s, e) => { };
-            process.BeginOutputReadLine();
-            process.BeginErrorReadLine();
-            if (!ready.Wait(TimeSpan.FromSeconds(60)))
-            {
-                Dispose();
-                throw new InvalidOperationException("the Finnet stand-in did not start: " + dll);
-            }
+            string dll = Path.Combine(Path.GetDirectoryName(SqlServerStub.FindStubDll()), "..", "..", "..", "Finnet", "bin", "Debug", "Finnet.dll");
+            process = SqlServerStub.Start(dll, $"--port {port} --data \"{Pasta}\" --user {Usuario} --password {Senha}");
         }
 
         public void Dispose()

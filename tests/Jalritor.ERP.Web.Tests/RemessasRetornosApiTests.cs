@@ -69,7 +69,8 @@ namespace Jalritor.ERP.Web.Tests
             }
         }
 
-        HttpResponseMessage Executar(int rotina)
+        /// <summary>Runs a routine of bank remittances and returns through its route, as its scheduled job calls it.</summary>
+        internal static HttpResponseMessage Executar(HttpClient client, int rotina)
         {
             var pedido = new HttpRequestMessage(HttpMethod.Post, "api/RotinasAutomaticas/IntegracaoRemessasRetornos") { Content = new StringContent(rotina.ToString(), System.Text.Encoding.UTF8, "application/json") };
             pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", BancoERP.TokenRotinas);
@@ -84,7 +85,7 @@ namespace Jalritor.ERP.Web.Tests
             {
                 int rotina = Preparar(banco, false, out _, nosso);
 
-                Assert.Equal(HttpStatusCode.OK, Executar(rotina).StatusCode);
+                Assert.Equal(HttpStatusCode.OK, Executar(client, rotina).StatusCode);
                 using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
                     Assert.Equal(Valor(nosso), db.TAB_FinanceiroTitulosCobrancasRetornos.Single(r => r.NossoNumero == "31285570000000201").ValorPago);
             }
@@ -98,7 +99,7 @@ namespace Jalritor.ERP.Web.Tests
             {
                 int rotina = Preparar(banco, false, out _, nossos);
 
-                Assert.Equal(HttpStatusCode.OK, Executar(rotina).StatusCode);
+                Assert.Equal(HttpStatusCode.OK, Executar(client, rotina).StatusCode);
                 using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
                 {
                     var emissoes = db.TAB_FinanceiroTitulosCobrancasRetornos.Where(r => r.NossoNumero.StartsWith("3128557000000030")).OrderBy(r => r.NossoNumero).Select(r => r.DataEmissao).ToList();
@@ -124,11 +125,11 @@ namespace Jalritor.ERP.Web.Tests
                     db.SaveChanges();
                 }
 
-                Assert.Equal(HttpStatusCode.OK, Executar(rotina).StatusCode);
-                Assert.Equal(HttpStatusCode.OK, Executar(rotina).StatusCode);
+                Assert.Equal(HttpStatusCode.OK, Executar(client, rotina).StatusCode);
+                Assert.Equal(HttpStatusCode.OK, Executar(client, rotina).StatusCode);
                 // Then the bank answers no movements
                 pagos = new string[0];
-                Executar(rotina);
+                Executar(client, rotina);
 
                 using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
                 {

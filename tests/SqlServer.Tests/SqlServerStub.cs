@@ -17,20 +17,32 @@ namespace SqlServer.Tests
 
         public SqlServerStub()
         {
-            string dll = FindStubDll();
-            var l = new TcpListener(IPAddress.Loopback, 0);
-            l.Start();
-            Port = ((IPEndPoint)l.LocalEndpoint).Port;
-            l.Stop();
+            Port = FreePort();
             DataDir = Path.Combine(Path.GetTempPath(), "sqlstub-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(DataDir);
-            var psi = new ProcessStartInfo("dotnet", "\"" + dll + "\" --port " + Port + " --data \"" + DataDir + "\"")
+            try { process = Start(FindStubDll(), "--port " + Port + " --data \"" + DataDir + "\""); }
+            catch { Dispose(); throw; }
+        }
+
+        /// <summary>A port of 127.0.0.1 that nothing listens on.</summary>
+        public static int FreePort()
+        {
+            var l = new TcpListener(IPAddress.Loopback, 0);
+            l.Start();
+            int port = ((IPEndPoint)l.LocalEndpoint).Port;
+            l.Stop();
+            return port;
+        }
+
+        /// <summary>Starts a stand-in's dll under dotnet and waits up to 60 s for the line saying it is listening.</summary>
+        public static Process Start(string dll, string arguments)
+        {
+            var process = Process.Start(new ProcessStartInfo("dotnet", "\"" + dll + "\" " + arguments)
             {
                 UseShellExecute = false,
                 RedirectStandardOutput = true,
                 RedirectStandardError = true,
-            };
-            process = Process.Start(psi);
+            });
             var ready = new ManualResetEventSlim();
             process.OutputDataReceived += (s, e) => { if (e.Data != null && e.Data.Contains("listening")) ready.Set(); };
             process.ErrorDataReceived += (s, e) => { };
@@ -38,9 +50,10 @@ namespace SqlServer.Tests
             process.BeginErrorReadLine();
             if (!ready.Wait(TimeSpan.FromSeconds(60)))
             {
-                Dispose();
-                throw new InvalidOperationException("the SQL Server stand-in did not start: " + dll);
+                try { process.Kill(); process.WaitForExit(5000); } catch (InvalidOperationException) { }
+                throw new InvalidOperationException("the stand-in did not start: " + dll);
             }
+            return process;
         }
 
         /// <summary>SQLSERVER_STUB_DLL, else stubs/SqlServer/bin/*/SqlServer.dll above the test's folder.</summary>
@@ -74,7 +87,7 @@ namespace SqlServer.Tests
         {
             // Pooled connections to this server would be handed to a later one on the same port.
             System.Data.SqlClient.SqlConnection.ClearAllPools();
-            try { if (!process.HasExited) { process.Kill(); process.WaitForExit(5000); } } catch (InvalidOperationException) { }
+            try { if (process != null && !process.HasExited) { process.Kill(); process.WaitForExit(5000); } } catch (InvalidOperationException) { }
             try { Directory.Delete(DataDir, true); } catch (IOException) { } catch (UnauthorizedAccessException) { }
         }
     }
