@@ -1,5 +1,6 @@
 using Evvavex.Serialization.Json;
 using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
 using System;
 using System.Net.Http;
 
@@ -30,8 +31,9 @@ namespace Evvavex.ClienteInfo.ConsultaEndereco
                     response.EnsureSuccessStatusCode();
                     var content = response.Content.ReadAsStringAsync().Result;
                     // ViaCEP can answer an unknown CEP with a successful status and an "erro"
-                    // flag. Only the exact text with one space after the colon is caught here.
-                    if (content.Contains("\"erro\": true"))
+                    // flag. The flag is read from the parsed JSON, as a boolean or a quoted value.
+                    var erro = JObject.Parse(content)["erro"];
+                    if (erro != null && string.Equals(erro.ToString(), "true", StringComparison.OrdinalIgnoreCase))
                     {
                         throw new Exception("CEP não encontrado");
                     }
