@@ -51,6 +51,7 @@ namespace Evvavex.Compression
                     totalBytesToCompress += GetDirectorySize(pasta);
                 }
                 long totalBytesCompressedSoFar = 0;
+                long bytesEntradaAtual = 0;
 
                 // Criar o arquivo ZIP em memória
                 using (Ionic.Zip.ZipFile zip = new Ionic.Zip.ZipFile())
@@ -69,11 +70,18 @@ namespace Evvavex.Compression
                     zip.SaveProgress += (sender, e) =>
                     {
                         // The closure keeps one running total across all entries, so the
-                        // percentage covers the whole archive rather than the current entry.
+                        // percentage covers the whole archive rather than the current entry. Each
+                        // event counts the bytes read so far of its entry, so only the growth
+                        // since the entry's last event is added.
                         if (e.EventType == Ionic.Zip.ZipProgressEventType.Saving_EntryBytesRead)
                         {
-                            totalBytesCompressedSoFar += e.BytesTransferred;
+                            totalBytesCompressedSoFar += e.BytesTransferred - bytesEntradaAtual;
+                            bytesEntradaAtual = e.BytesTransferred;
                             FormatProgress(totalBytesCompressedSoFar, totalBytesToCompress);
+                        }
+                        else if (e.EventType == Ionic.Zip.ZipProgressEventType.Saving_AfterWriteEntry)
+                        {
+                            bytesEntradaAtual = 0;
                         }
                         else if (e.EventType == Ionic.Zip.ZipProgressEventType.Saving_Completed)
                         {
@@ -98,8 +106,9 @@ namespace Evvavex.Compression
                         List<Ionic.Zip.ZipEntry> excecoesEncontradas = new List<Ionic.Zip.ZipEntry>();
                         // Patterns are separated by ';'. A pattern containing "*." matches by
                         // extension: "*.log" compares ".log" with the text from the entry name's
-                        // last dot. Any other pattern matches the last path segment or a "name/"
-                        // inside the path, so "bin" matches "src/bin/a.dll".
+                        // last dot. Any other pattern matches the last path segment or a whole
+                        // folder name in the path, so "bin" matches "src/bin/a.dll" but not
+                        // "src/robin/a.dll".
                         String[] pastaExececoes = excecao.Split(';');
 
                         foreach (var item in zip)
@@ -132,7 +141,7 @@ namespace Evvavex.Compression
                                         directory = directory.Substring(directory.LastIndexOf('/') + 1);
                                     }
 
-                                    if (directory.Equals(pasta) || item.FileName.Contains(String.Format("{0}/", pasta)))
+                                    if (directory.Equals(pasta) || ("/" + item.FileName).Contains(String.Format("/{0}/", pasta)))
                                     {
                                         permissao = true;
                                         break;
