@@ -50,7 +50,7 @@ namespace Evvavex.DigitalSignature.X509Certificates
                             MakeSignature.SignDetached(pdfSignatureAppearance, februarySignature, chain, null, null, null, 0, CryptoStandard.Cms);
                         }
                     }
-                    return output;
+                    return new MemoryStream(output.ToArray());
                 }
             }
             catch (Exception ex)
@@ -122,8 +122,9 @@ namespace Evvavex.DigitalSignature.X509Certificates
         {
             var valores = dadosCertificado.Split(',').ToList();
             // Each subject part keeps only the text after its first '='. For example, "CN=Ana,
-            // O=X" becomes "Ana" and "X".
-            var valoresFormatados = valores.Select(x => x.Split('=').ToList()[1]).ToList();
+            // O=X" becomes "Ana" and "X". A part with no '=', the rest of a quoted value cut at
+            // its comma, is kept trimmed.
+            var valoresFormatados = valores.Select(x => x.Contains("=") ? x.Split('=').ToList()[1] : x.Trim()).ToList();
             return string.Join(", ", valoresFormatados);
         }
     }
