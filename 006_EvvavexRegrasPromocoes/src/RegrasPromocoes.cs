@@ -209,7 +209,8 @@ namespace Evvavex.RegrasPromocoes
                 // so rules are ordered by ConsiderarRegraPorProduto only; the QuantidadeMinima
                 // order survives only among rules with the same flag, because LINQ ordering is
                 // stable.
-                var regrasOrdenadas = regras.Where(x => x.CodProdutosGrupos == grupo.CodProdutosGruposFiltro &&
+                var regrasOrdenadas = regras.Where(x => x.CodProdutos == 0 &&
+                                                        x.CodProdutosGrupos == grupo.CodProdutosGruposFiltro &&
                                                         x.CodProdutosMarcas == grupo.CodProdutosMarcasFiltro &&
                                                         x.CodProdutosPrecosTipos == grupo.CodProdutosPrecosTiposFiltro)
                                                 .OrderByDescending(x => x.QuantidadeMinima)
