@@ -118,9 +118,8 @@ namespace Jalritor.DIME
             linha = x.Registro;
             linha += x.Quadro.ToString();
             linha += x.CPF.ToString();
-            // PadRight only pads: a name longer than 50 characters is kept whole and shifts every
-            // field after it.
-            linha += x.Nome.PadRight(50, espaco).ToString();
+            // The name is padded and cut to exactly 50 characters.
+            linha += x.Nome.PadRight(50, espaco).Substring(0, 50);
             // A short DataHora is padded on the right with zeros up to 14 characters.
             linha += x.DataHora.PadRight(14, '0').ToString();
             sb.AppendLine(linha);
@@ -138,7 +137,7 @@ namespace Jalritor.DIME
                 linha += x.NumeroInscricao.PadLeft(9, zero).ToString();
             else
                 linha += x.NumeroInscricao.ToString().Substring(x.NumeroInscricao.Length - 9, 9);
-            linha += x.NomeContribuinte.PadRight(50, espaco).ToString();
+            linha += x.NomeContribuinte.PadRight(50, espaco).Substring(0, 50);
             linha += x.PeriodoReferencia.ToString();
             linha += x.TipoDeclaracao.ToString();
             linha += x.RegimeApuracao.ToString();
