@@ -27,8 +27,9 @@ namespace Jalritor.Util.Forms
                 string linha = string.Empty;
 
                 // Adds one character at a time. When the line grows too wide, the last character
-                // is dropped and i is stepped back so that character starts the next line. i ==
-                // Length flushes the rest.
+                // is dropped and i is stepped back so that character starts the next line; a
+                // single character wider than the line stays on a line of its own. i == Length
+                // flushes the rest.
                 while (i <= texto.Length)
                 {
                     linha += Evvavex.Util.TextoHelper.Substring(texto, i, 1);
@@ -36,7 +37,7 @@ namespace Jalritor.Util.Forms
 
                     if (larguraLinha > larguraTotal || i == texto.Length)
                     {
-                        if (i < texto.Length)
+                        if (i < texto.Length && linha.Length > 1)
                         {
                             linha = Evvavex.Util.TextoHelper.Substring(linha, 0, linha.Length - 1);
                             i--;
