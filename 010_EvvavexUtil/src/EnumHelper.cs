@@ -145,9 +145,9 @@ namespace Evvavex.Util
         {
             IDictionary<string, string> dict = new Dictionary<string, string>();
             
-            foreach(Enum val in Enum.GetValues(typeof(T)))
+            foreach(string key in Enum.GetNames(typeof(T)))
             {
-                string key = val.ToString();
+                Enum val = (Enum)Enum.Parse(typeof(T), key);
                 string value = RetornaDescricaoDoEnumerado(val, descriptionAttribute);
                 // Add throws ArgumentException on a duplicate key; keys here are member names, so
                 // aliases that share a value still get separate entries.
