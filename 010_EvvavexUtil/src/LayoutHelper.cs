@@ -14,10 +14,10 @@ namespace Evvavex.Util
 
             int max = Math.Max(Math.Max(backgroundColor.R, backgroundColor.G), backgroundColor.B);
             int min = Math.Min(Math.Min(backgroundColor.R, backgroundColor.G), backgroundColor.B);
-            // This is the channel spread in the 0..255 range.
-            double saturation = max - min;
+            // This is the channel spread scaled to 0..1.
+            double saturation = (max - min) / 255.0;
 
-            if (saturation < 0.35) return Color.Black;
+            if (saturation < 0.35 && luminance > 0.5) return Color.Black;
             else return luminance > 0.5 ? Color.Black : Color.White; // Escolha mais clara ou escura
         }
     }
