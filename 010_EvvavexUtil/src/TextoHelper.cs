@@ -40,8 +40,8 @@ namespace Evvavex.Util
             var resultado = new StringBuilder(texto.Length);
             foreach (var character in texto)
             {
-                // && binds tighter than ||, so a space is kept only when tirarEspacos is true.
-                if (Char.IsLetterOrDigit(character) || tirarEspacos && character == ' ')
+                // && binds tighter than ||, so a space is kept only when tirarEspacos is false.
+                if (Char.IsLetterOrDigit(character) || !tirarEspacos && character == ' ')
                     resultado.Append(character);
             }
 

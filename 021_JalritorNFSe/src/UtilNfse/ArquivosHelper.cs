@@ -66,8 +66,8 @@ namespace Jalritor.NFS_e.UtilNfse
         /// </summary>
         internal static bool VerificaObservacoesDuplicadas(string mensagemAdicional, string mensagemAdicionalPrefeitura)
         {
-            // Both texts are upper-cased, HTML-decoded and reduced to letters and digits before
-            // comparing, so case, punctuation and spacing differences are ignored. A null argument
+            // Both texts are upper-cased, HTML-decoded and reduced to letters, digits and spaces
+            // before comparing, so case and punctuation differences are ignored. A null argument
             // throws here.
             mensagemAdicionalPrefeitura = Evvavex.Util.TextoHelper.SomenteLetrasNumeros(Evvavex.Util.TextoHelper.SubstituiCaracteresHTML(mensagemAdicionalPrefeitura.ToString().ToUpper()), false);
             mensagemAdicional = Evvavex.Util.TextoHelper.SomenteLetrasNumeros(Evvavex.Util.TextoHelper.SubstituiCaracteresHTML(mensagemAdicional.ToString().ToUpper()), false);
