@@ -118,10 +118,10 @@ namespace Jalritor.Boleto.Cobranca.Emissao
                 case "14":
                     // The wallet is prefixed and the number padded to 15 digits, e.g. 123 in
                     // wallet 14 becomes 14000000000000123.
-                    boleto.NossoNumero = "14" + string.Format("{0:000000000000000}", global::Evvavex.Util.ConversorHelper.Int(boleto.NossoNumero));
+                    boleto.NossoNumero = "14" + string.Format("{0:000000000000000}", global::Evvavex.Util.ConversorHelper.Decimal(boleto.NossoNumero));
                     break;
                 case "24":
-                    boleto.NossoNumero = "24" + string.Format("{0:000000000000000}", global::Evvavex.Util.ConversorHelper.Int(boleto.NossoNumero));
+                    boleto.NossoNumero = "24" + string.Format("{0:000000000000000}", global::Evvavex.Util.ConversorHelper.Decimal(boleto.NossoNumero));
                     break;
                 default:
                     throw new Exception(string.Format("Carteira {0} informada é inválida.", boleto.Carteira));
