@@ -168,7 +168,7 @@ namespace Jalritor.Boleto.Cobranca.Remessa.ABCBrasil.Layouts
             sb.Append(boleto.Carteira); // 44 a 47
             sb.Append(FuncoesHelper.FormataCampo(TextoHelper.SomenteNumeros(boleto.NossoNumero), 11, "0", AlinhametoValor.Direita)); // 48 a 58
             sb.Append("1"); // 59 Cobrança Simples
-            sb.Append("1");   // 60 a 61
+            sb.Append("01");   // 60 a 61
             sb.Append("2"); // 62 Escritural
 
             switch (boleto.Emitente)
@@ -222,10 +222,24 @@ namespace Jalritor.Boleto.Cobranca.Remessa.ABCBrasil.Layouts
                 switch (boleto.CodigoDesconto)
                 {
                     case (int)UtilBoleto.TiposDesconto.PontualidadeValor:
-                        // Only the fixed-value punctuality discount writes its amount; other
-                        // nonzero codes write the date without the 15-digit amount and shorten the
-                        // line.
+                        // Each code writes its amount in the 15-digit field: the fixed value (1),
+                        // the percentage (2), the monthly early-payment percentage of the value as
+                        // a daily amount (3 and 4) or as a daily percentage (5); other codes write
+                        // zeros.
                         sb.AppendFormat("{0:000000000000000}", (boleto.DescontoPontualidadeValor * 100)); // 153 a 167
+                        break;
+                    case (int)UtilBoleto.TiposDesconto.PontualidadePercentual:
+                        sb.AppendFormat("{0:000000000000000}", (boleto.DescontoPontualidadePercentual * 100)); // 153 a 167
+                        break;
+                    case (int)UtilBoleto.TiposDesconto.AntecipacaoValorDiaCorrido:
+                    case (int)UtilBoleto.TiposDesconto.AntecipacaoValorDiaUtil:
+                        sb.AppendFormat("{0:000000000000000}", ((boleto.Valor * boleto.DescontoAntecipacao / 100 / 30).Round(2) * 100)); // 153 a 167
+                        break;
+                    case (int)UtilBoleto.TiposDesconto.AntecipacaoPercentualDia:
+                        sb.AppendFormat("{0:000000000000000}", ((boleto.DescontoAntecipacao / 30).Round(2) * 100)); // 153 a 167
+                        break;
+                    default:
+                        sb.Append("000000000000000"); // 153 a 167
                         break;
                 }
             }
@@ -258,7 +272,7 @@ namespace Jalritor.Boleto.Cobranca.Remessa.ABCBrasil.Layouts
             sb.Append("2"); // 226
             sb.Append("000"); // 227 a 229
             sb.Append("09"); // 230 a 231
-            sb.Append("00000000000"); // 232 a 240 - CNAB em branco
+            sb.Append("000000000"); // 232 a 240 - CNAB em branco
 
             return sb.ToString();
         }
