@@ -230,8 +230,9 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Ailos.Layouts
                 sb.Append("000000000000000");
             }
             sb.Append(FuncoesHelper.FormataCampo(boleto.CodigoDesconto.ToString(), 1, "0", AlinhametoValor.Direita));
-            // The discount date is the due date itself; with any code other than 1 only the date
-            // is written and the value field is omitted, shortening the record.
+            // The discount date is the due date itself, followed by the code's amount: the fixed
+            // value (1), the percentage (2), the monthly early-payment percentage of the value as
+            // a daily amount (3 and 4) or as a daily percentage (5); other codes write zeros.
             if (boleto.CodigoDesconto > 0)
             {
                 sb.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento);
@@ -240,6 +241,19 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Ailos.Layouts
                     case 1:
                         //Valor fixo até a data informada	R$	3(c)
                         sb.AppendFormat("{0:000000000000000}", boleto.DescontoPontualidadeValor * 100);
+                        break;
+                    case 2:
+                        sb.AppendFormat("{0:000000000000000}", boleto.DescontoPontualidadePercentual * 100);
+                        break;
+                    case 3:
+                    case 4:
+                        sb.AppendFormat("{0:000000000000000}", ConversorHelper.Round(boleto.Valor * boleto.DescontoAntecipacao / 100 / 30, 2) * 100);
+                        break;
+                    case 5:
+                        sb.AppendFormat("{0:000000000000000}", ConversorHelper.Round(boleto.DescontoAntecipacao / 30, 2) * 100);
+                        break;
+                    default:
+                        sb.Append("000000000000000");
                         break;
                 }
             }
