@@ -242,13 +242,11 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BB.Layouts
                 registro.Append(FuncoesHelper.FormataCampo(boleto.CodigoJurosMora.ToString(), 1, "0", AlinhametoValor.Direita));
                 registro.Append("00000000");
 
-                // For code 1 the percentage is turned into a money amount and written back to
-                // JurosMora, so generating the file twice for the same slip would apply the
-                // percentage again. Example: value 200.00 and rate 2 give 4.00, written as 400.
+                // For code 1 the percentage is turned into a money amount for the file only;
+                // JurosMora keeps the rate. Example: value 200.00 and rate 2 give 4.00, written as 400.
                 if (boleto.CodigoJurosMora == 1)
                 {
-                    boleto.JurosMora = (boleto.Valor * boleto.JurosMora / 100M).Round(2);
-                    registro.AppendFormat("{0:000000000000000}", (boleto.JurosMora * 100));
+                    registro.AppendFormat("{0:000000000000000}", ((boleto.Valor * boleto.JurosMora / 100M).Round(2) * 100));
                 }
                 else
                 {
@@ -271,8 +269,7 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BB.Layouts
                 // Every discount code uses the due date as the discount limit date.
                 registro.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento);
 
-                // A code above 5 writes the date but no amount, leaving the record 15 columns
-                // short.
+                // A code above 5 writes the date and a zero amount.
                 switch (boleto.CodigoDesconto)
                 {
                     case 1:
@@ -294,6 +291,10 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BB.Layouts
                         // Monthly amount divided by 30 and rounded to two places: 45.00 gives
                         // 1.50, written as 150.
                         registro.AppendFormat("{0:000000000000000}", ((boleto.DescontoAntecipacao / 30M).Round(2) * 100));
+                        break;
+
+                    default:
+                        registro.Append("000000000000000");
                         break;
                 }
             }
