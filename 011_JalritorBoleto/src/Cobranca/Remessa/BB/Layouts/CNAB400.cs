@@ -144,11 +144,11 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BB.Layouts
             detalhe.Append("7");
             // Up to 11 characters counts as an individual (01), anything longer as a company (02).
             // A null document compares false and yields 02.
-            detalhe.Append((boleto.Cli_CPFCNPJ?.Length <= 11) ? "01" : "02");
+            detalhe.Append((boleto.Emi_CNPJ?.Length <= 11) ? "01" : "02");
             detalhe.Append(FuncoesHelper.FormataCampo(boleto.Emi_CNPJ, 14, "0", AlinhametoValor.Direita));
             detalhe.Append(FuncoesHelper.FormataCampo(boleto.Agencia, 4, "0", AlinhametoValor.Esquerda));
             detalhe.Append(FuncoesHelper.FormataCampo(boleto.DigitoAgencia, 1, "0", AlinhametoValor.Esquerda));
-            detalhe.Append(FuncoesHelper.FormataCampo(boleto.Conta, 8, "0", AlinhametoValor.Esquerda));
+            detalhe.Append(FuncoesHelper.FormataCampo(boleto.Conta, 8, "0", AlinhametoValor.Direita));
             detalhe.Append(FuncoesHelper.FormataCampo(boleto.DigitoConta, 1, "0", AlinhametoValor.Esquerda));
             detalhe.Append(FuncoesHelper.FormataCampo(boleto.Convenio, 7, "0", AlinhametoValor.Direita));
             detalhe.Append(FuncoesHelper.FormataCampo(" ", 25, " ", AlinhametoValor.Esquerda));
