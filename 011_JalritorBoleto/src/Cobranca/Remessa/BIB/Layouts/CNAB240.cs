@@ -252,7 +252,7 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BIB.Layouts
             }
 
             // Only the code's last digit fits the one-position field; codes above 5 write a date
-            // but no amount, so the record comes out short.
+            // and a zeroed amount.
             detalhe.Append(FuncoesHelper.FormataCampo(boleto.CodigoDesconto.ToString(), 1, "0", AlinhametoValor.Direita)); // [p.25] Código do desconto 1      
 
             if (boleto.CodigoDesconto > 0)
@@ -277,6 +277,9 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BIB.Layouts
                         // Here DescontoAntecipacao is taken as a monthly amount and divided by 30
                         // for a daily figure.
                         detalhe.AppendFormat("{0:000000000000000}", ConversorHelper.Round(boleto.DescontoAntecipacao / 30, 2) * 100); // [p.27] Valor/Percentual a ser concedido        
+                        break;
+                    default:
+                        detalhe.Append("000000000000000"); // [p.27] Valor/Percentual a ser concedido
                         break;
                 }
             }
