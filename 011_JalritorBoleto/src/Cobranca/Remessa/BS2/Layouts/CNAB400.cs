@@ -210,7 +210,7 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BS2.Layouts
 
             detalhe.Append(FuncoesHelper.FormataCampo(boleto.Mensagem, 40, " ", AlinhametoValor.Esquerda));//Mensagem
             if (boleto.Protesto)
-                detalhe.Append(FuncoesHelper.FormataCampo(boleto.NumeroDiasProtesto.ToString(), 2, " ", AlinhametoValor.Direita));
+                detalhe.Append(FuncoesHelper.FormataCampo(boleto.NumeroDiasProtesto.ToString(), 2, "0", AlinhametoValor.Direita));
             else
                 detalhe.Append("00");
             detalhe.Append("0");
