@@ -219,9 +219,9 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BancoNordeste.Layouts
             segmentoP.Append(FuncoesHelper.FormataCampo(boleto.Conta, 12, "0", AlinhametoValor.Direita));        // 010         Proprietário do serviço
             segmentoP.Append(FuncoesHelper.FormataCampo(boleto.DigitoConta, 1, " ", AlinhametoValor.Esquerda));  // 011         Dígito verificador - conta
             segmentoP.Append(" ");                                             // 012         Brancos
-            // Left-aligned with zero padding, so a short NossoNumero gets zeros on the right, not
-            // the left.
-            segmentoP.Append(FuncoesHelper.FormataCampo(boleto.NossoNumero, 8, "0", AlinhametoValor.Esquerda));        //  013         Nosso número               
+            // Right-aligned with zero padding, so a short NossoNumero gets zeros on the left, not
+            // the right.
+            segmentoP.Append(FuncoesHelper.FormataCampo(boleto.NossoNumero, 8, "0", AlinhametoValor.Direita));        //  013         Nosso número               
             segmentoP.Append(FuncoesHelper.FormataCampo(" ", 12, " ", AlinhametoValor.Esquerda));                // 015         Uso exclusivo FEBRABAN/CNAB                        
             // Carteira "41" marks the slip as pledged (2); any other value is simple collection
             // (1).
