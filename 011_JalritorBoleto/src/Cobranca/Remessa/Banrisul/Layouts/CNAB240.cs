@@ -263,10 +263,10 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Banrisul.Layouts
                 // per day. For example, Valor 200.00 at 1 gives 2.00, written as 000000000000200.
                 if (boleto.CodigoJurosMora == 1)
                 {
-                    // JurosMora is overwritten in place, so generating the file again from the
-                    // same objects applies the percentage a second time.
-                    boleto.JurosMora = ConversorHelper.Round((boleto.Valor * boleto.JurosMora) / 100, 2);
-                    stringBuilderRetorno.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100);
+                    // The amount is computed into a local, so JurosMora on the slip keeps the
+                    // percentage.
+                    var valorJurosMora = ConversorHelper.Round((boleto.Valor * boleto.JurosMora) / 100, 2);
+                    stringBuilderRetorno.AppendFormat("{0:000000000000000}", valorJurosMora * 100);
                 }
                 else
                 {
