@@ -333,7 +333,7 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Bradesco.Layouts
             detalhe.Append("00000");
 
             //012 - NOSSO NÚMERO – 13 (SEM DIGITO)
-            detalhe.Append(FuncoesHelper.FormataCampo(boleto.NossoNumero, 12, "0", AlinhametoValor.Esquerda));
+            detalhe.Append(FuncoesHelper.FormataCampo(boleto.NossoNumero, 12, "0", AlinhametoValor.Direita));
 
             //001 - Cód. Carteira: 1-Cobrança Simples
             detalhe.Append("1");
