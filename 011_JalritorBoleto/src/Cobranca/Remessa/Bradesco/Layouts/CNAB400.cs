@@ -321,10 +321,9 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Bradesco.Layouts
                         boletoRemessa.Append(boleto.Aval_CPFCNPJ);
                         break;
                     case 11:        // CPF
-                        // An 11-digit personal number is split as 9 digits, "0000", then 2 check
-                        // digits, giving 15 characters. That is one more than bank 12's 14-wide
-                        // field.
-                        boletoRemessa.Append(TextoHelper.Substring(boleto.Aval_CPFCNPJ, 0, 9) + "0000" + TextoHelper.Substring(boleto.Aval_CPFCNPJ, 9, 2));
+                        // An 11-digit personal number is zero-filled on the left to bank 12's
+                        // 14-wide field.
+                        boletoRemessa.Append(FuncoesHelper.FormataCampo(boleto.Aval_CPFCNPJ, 14, "0", AlinhametoValor.Direita));
                         break;
                     default:
                         boletoRemessa.Append(FuncoesHelper.FormataCampo(" ", 14, " ", AlinhametoValor.Direita));
