@@ -234,11 +234,10 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Caixa.Layouts
                     segP.Append("1");
                     segP.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento.AddDays(1));
                     // Here JurosMora is read as a percent of the slip value and becomes a daily
-                    // amount. For 1,000.00 at 0.33 it becomes 3.30. This overwrites the field on
-                    // the slip, so running it a second time on the same object compounds the
-                    // change.
-                    boleto.JurosMora = ConversorHelper.Round(boleto.Valor * boleto.JurosMora / 100, 2);
-                    segP.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100);
+                    // amount. For 1,000.00 at 0.33 it becomes 3.30. The field on the slip is left
+                    // as it was.
+                    var jurosMoraDia = ConversorHelper.Round(boleto.Valor * boleto.JurosMora / 100, 2);
+                    segP.AppendFormat("{0:000000000000000}", jurosMoraDia * 100);
                     break;
                 case 2: //Percentual Mensal
                     segP.Append("2");
