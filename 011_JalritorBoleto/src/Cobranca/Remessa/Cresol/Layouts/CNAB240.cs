@@ -207,13 +207,13 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Cresol.Layouts
             if (boleto.JurosMora > 0)
             {
                 remessa.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento.AddDays(1)); //DATA DO JURO DE MORA
-                // JurosMora is read as a percentage of the face value and overwritten with the
+                // JurosMora is read as a percentage of the face value and converted to the
                 // money amount. Example: 1000.00 at 0.033 gives 0.33 per day, written as 33 cents.
-                // Generating the same slip twice would apply the percentage again.
-                boleto.JurosMora = (boleto.Valor * boleto.JurosMora) / 100;
+                // The slip keeps its percentage, so generating it again gives the same amount.
+                var jurosMora = (boleto.Valor * boleto.JurosMora) / 100;
                 // Rounded to two places so the cents field holds a whole number.
-                boleto.JurosMora = ConversorHelper.Round(boleto.JurosMora, 2);
-                remessa.AppendFormat("{0:000000000000000}", (boleto.JurosMora * 100)); //JUROS DE MORA POR DIA/TAXA
+                jurosMora = ConversorHelper.Round(jurosMora, 2);
+                remessa.AppendFormat("{0:000000000000000}", (jurosMora * 100)); //JUROS DE MORA POR DIA/TAXA
             }
             else
             {
@@ -221,14 +221,15 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Cresol.Layouts
                 remessa.Append("000000000000000"); //JUROS DE MORA POR DIA/TAXA
             }
             remessa.Append(FuncoesHelper.FormataCampo(boleto.CodigoDesconto.ToString(), 1, "0", AlinhametoValor.Direita)); //CÓDIGO DO DESCONTO 1
-            // Discount date is always the due date. Only code 1 writes a value, so any other
-            // positive code leaves the 15-column value out and shifts every later column.
+            // Discount date is always the due date. Every positive code writes
+            // DescontoPontualidadeValor in the 15-column value/percentage field.
             if (boleto.CodigoDesconto > 0)
             {
                 remessa.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento); //DATA DE DESCONTO 1
                 switch (boleto.CodigoDesconto)
                 {
                     case 1:
+                    default:
                         remessa.AppendFormat("{0:000000000000000}", (boleto.DescontoPontualidadeValor * 100)); //VALOR/PERCENTUAL A SER CONCEDIDO
                         break;
                 }
