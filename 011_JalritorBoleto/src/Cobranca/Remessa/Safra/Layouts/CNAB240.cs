@@ -324,8 +324,7 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Safra.Layouts
             retorno.Append(FuncoesHelper.FormataCampo(boleto.CodigoDesconto.ToString(), 1, "0", AlinhametoValor.Direita));
             // Code values 1 and 2 send a fixed value or a percentage. Codes 3 and 4 send a daily
             // amount from a monthly rate on the title value; 5 sends the monthly rate split per
-            // day. Any other positive code writes a date but no value, which leaves the record
-            // short.
+            // day. Any other positive code writes a date and a zero value.
             if (boleto.CodigoDesconto > 0)
             {
                 //030 Data do Desconto 1
@@ -339,6 +338,7 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Safra.Layouts
                     // 30 = 1.50, written as 000000000000150.
                     case 3: case 4: retorno.AppendFormat("{0:000000000000000}", (boleto.Valor * boleto.DescontoAntecipacao / 100 / 30).Round(2) * 100); break;
                     case 5: retorno.AppendFormat("{0:000000000000000}", (boleto.DescontoAntecipacao / 30).Round(2) * 100); break;
+                    default: retorno.Append("000000000000000"); break;
                 }
             }
             else
