@@ -123,7 +123,7 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Santander.Layouts
             texto.Append(FuncoesHelper.FormataCampo(boleto.Emi_RazaoSocial, 30, " ", AlinhametoValor.Esquerda).ToUpper());
             texto.Append(FuncoesHelper.FormataCampo(boleto.Mensagem, 40, " ", AlinhametoValor.Esquerda).ToUpper());
             texto.Append(FuncoesHelper.FormataCampo(boleto.Mensagem2, 40, " ", AlinhametoValor.Esquerda).ToUpper());
-            texto.Append(FuncoesHelper.FormataCampo(boleto.NumeroRemessaRetorno, 8, "0", AlinhametoValor.Esquerda).ToUpper());
+            texto.Append(FuncoesHelper.FormataCampo(boleto.NumeroRemessaRetorno, 8, "0", AlinhametoValor.Direita).ToUpper());
             // An unset recording date (DateTime.MinValue) falls back to today, so the field never
             // holds 01010001.
             if (boleto.DataGravacaoRemessaRetorno == DateTime.MinValue) texto.AppendFormat("{0:ddMMyyyy}", DateTime.Now);
@@ -196,12 +196,11 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Santander.Layouts
                 texto.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento);
                 if (boleto.CodigoJurosMora == 1)
                 {
-                    // Code 1 converts a monthly percentage into a daily amount and overwrites
-                    // JurosMora. For example, Valor 1000 and 3% gives 1000*3/100/30 = 1.00,
-                    // written as 000000000000100. Generating the same slip twice would divide
-                    // again.
-                    boleto.JurosMora = ConversorHelper.Round(((boleto.Valor * boleto.JurosMora) / 100) / 30, 2);
-                    texto.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100);
+                    // Code 1 converts a monthly percentage into a daily amount without modifying
+                    // the slip. For example, Valor 1000 and 3% gives 1000*3/100/30 = 1.00,
+                    // written as 000000000000100.
+                    var jurosDiario = ConversorHelper.Round(((boleto.Valor * boleto.JurosMora) / 100) / 30, 2);
+                    texto.AppendFormat("{0:000000000000000}", jurosDiario * 100);
                 }
                 else
                 {
