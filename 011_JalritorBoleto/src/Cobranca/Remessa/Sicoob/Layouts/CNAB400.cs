@@ -240,8 +240,8 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Sicoob.Layouts
             sb.Append(FuncoesHelper.FormataCampo(boleto.Cli_NomeRazaoSocial, 40, " ", AlinhametoValor.Esquerda).ToUpper());
             sb.Append(FuncoesHelper.FormataCampo((boleto.Cli_Endereco + " " + boleto.Cli_Numero + " " + boleto.Cli_Complemento).Trim(), 37, " ", AlinhametoValor.Esquerda).ToUpper());
             sb.Append(FuncoesHelper.FormataCampo(boleto.Cli_Bairro, 15, " ", AlinhametoValor.Esquerda).ToUpper());
-            // Unlike the 240 layout, CEP is not stripped of punctuation here.
-            sb.Append(FuncoesHelper.FormataCampo(boleto.Cli_CEP, 8, "0", AlinhametoValor.Esquerda));
+            // As in the 240 layout, only the digits of the CEP are kept.
+            sb.Append(FuncoesHelper.FormataCampo(TextoHelper.SomenteNumeros(boleto.Cli_CEP), 8, "0", AlinhametoValor.Esquerda));
             sb.Append(FuncoesHelper.FormataCampo(boleto.Cli_Cidade, 15, " ", AlinhametoValor.Esquerda).ToUpper());
             sb.Append(FuncoesHelper.FormataCampo(boleto.Cli_Estado, 2, " ", AlinhametoValor.Esquerda));
             if (string.IsNullOrWhiteSpace(boleto.Aval_NomeRazaoSocial))
