@@ -232,11 +232,10 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Sicredi.Layouts
 			// 031 Valor Multa por Atraso
 			if (boleto.CodigoJurosMora == 1)
 			{
-				// The converted amount is stored back on the slip, so later readers of JurosMora,
-				// including the code-04 record for the same slip, see the money value instead of
-				// the percentage.
-				boleto.JurosMora = ConversorHelper.Round(boleto.Valor * boleto.JurosMora / 100, 2);
-				conteudo.AppendFormat("{0:0000000000000}", boleto.JurosMora * 100);
+				// The converted amount is kept local, so JurosMora on the slip stays a percentage
+				// for later records of the same slip.
+				var jurosMoraValor = ConversorHelper.Round(boleto.Valor * boleto.JurosMora / 100, 2);
+				conteudo.AppendFormat("{0:0000000000000}", jurosMoraValor * 100);
 			}
 			else
 			{
@@ -248,12 +247,13 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Sicredi.Layouts
 			// Valor Ponto Desconto
 			if (boleto.CodigoDesconto > 0)
 			{
-				// Only codes 1 (value) and 2 (percentage) write this field. Any other positive
-				// code adds no characters, which shortens the record.
+				// Codes 1 (value) and 2 (percentage) write their amount. Any other positive
+				// code writes zeros, keeping the record length.
 				switch (boleto.CodigoDesconto)
 				{
 					case 1: conteudo.AppendFormat("{0:0000000000000}", boleto.DescontoPontualidadeValor * 100); break;
 					case 2: conteudo.AppendFormat("{0:0000000000000}", boleto.DescontoPontualidadePercentual * 100); break;
+					default: conteudo.Append("0000000000000"); break;
 				}
 			}
 			else
