@@ -146,8 +146,8 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Sisprime.Layouts
                 sbSeguimentoP.Append(FuncoesHelper.FormataCampo(boleto.NossoNumero, 11, "0", AlinhametoValor.Direita)); // 17
 
                 // Check digit over the first 11 characters of NossoNumero plus the wallet; a
-                // shorter NossoNumero throws here.
-                sbSeguimentoP.Append(FuncoesHelper.FormataCampo((new Cobranca.UtilBoleto.DV_Modulo_11()).Sisprime(boleto.NossoNumero.Substring(0, 11), boleto.Carteira), 1, "0", AlinhametoValor.Direita)); // 18
+                // shorter NossoNumero is zero-padded on the left first.
+                sbSeguimentoP.Append(FuncoesHelper.FormataCampo((new Cobranca.UtilBoleto.DV_Modulo_11()).Sisprime(boleto.NossoNumero.PadLeft(11, '0').Substring(0, 11), boleto.Carteira), 1, "0", AlinhametoValor.Direita)); // 18
 
                 sbSeguimentoP.Append(FuncoesHelper.FormataCampo(" ", 10, " ", AlinhametoValor.Esquerda)); // 20
                 // Any other issuer value writes nothing and shifts every later column by one.
