@@ -191,8 +191,9 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Unavanti.Layouts
                 linha.Append(string.Format("{0:0000000000000}", boleto.ValorAbatimento * 100));
             else
                 linha.Append("0000000000000");
-            linha.Append(boleto.Cli_CPFCNPJ?.Length <= 11 ? "01" : "02");
-            linha.Append(FuncoesHelper.FormataCampo(boleto.Cli_CPFCNPJ, 14, "0", AlinhametoValor.Direita));
+            var cliCpfCnpj = TextoHelper.SomenteNumeros(boleto.Cli_CPFCNPJ);
+            linha.Append(cliCpfCnpj?.Length <= 11 ? "01" : "02");
+            linha.Append(FuncoesHelper.FormataCampo(cliCpfCnpj, 14, "0", AlinhametoValor.Direita));
             linha.Append(FuncoesHelper.FormataCampo(boleto.Cli_NomeRazaoSocial, 40, " ", AlinhametoValor.Esquerda).ToUpper());
             linha.Append(FuncoesHelper.FormataCampo((boleto.Cli_Endereco + " " + boleto.Cli_Numero + " " + boleto.Cli_Complemento).Trim(), 40, " ", AlinhametoValor.Esquerda).ToUpper());
             linha.Append(FuncoesHelper.FormataCampo(" ", 12, " ", AlinhametoValor.Esquerda));
