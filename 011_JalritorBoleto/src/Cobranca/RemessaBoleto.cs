@@ -658,12 +658,11 @@ namespace Jalritor.Boleto.Cobranca
 						if (item.CodigoJurosMora == 1)//Percentual
 						{
 							// A percentage rate is turned into a money amount before it is
-							// written, and the result overwrites item.JurosMora on the caller's
-							// object. With Valor 200.00 and JurosMora 2, this writes 4.00, shown
-							// as 000000000000400. Calling Gerar twice on the same list would apply
-							// the percentage again.
-							item.JurosMora = Evvavex.Util.ConversorHelper.Round((item.Valor * item.JurosMora / 100), 2);
-							linha += string.Format("{0:000000000000000}", item.JurosMora * 100);//115 VALOR A SER COBRADO EM JUROS DE MORA
+							// written, and item.JurosMora on the caller's object keeps the
+							// rate. With Valor 200.00 and JurosMora 2, this writes 4.00, shown
+							// as 000000000000400.
+							var valorJurosMora = Evvavex.Util.ConversorHelper.Round((item.Valor * item.JurosMora / 100), 2);
+							linha += string.Format("{0:000000000000000}", valorJurosMora * 100);//115 VALOR A SER COBRADO EM JUROS DE MORA
 						}
 						else//Valor ao dia
 						{
