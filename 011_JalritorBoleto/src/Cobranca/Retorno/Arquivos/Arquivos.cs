@@ -75,13 +75,14 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos
             List<string> codigosPadrao400 = null)
         {
             var retorno = new MV_CodigosLiquidacao();
-            // Blank entries are dropped and single digits are left-padded, so a setting of "6,
-            // ,17" gives "06" and "17". An empty or null setting gives an empty list.
+            // Blank entries are dropped, the others trimmed and single digits left-padded, so a
+            // setting of "6, ,17" or "6, 17" gives "06" and "17". An empty or null setting gives
+            // an empty list.
             var codigos = string.IsNullOrWhiteSpace(codigosLiquidacaoCadastro)
                 ? new List<string>()
                 : codigosLiquidacaoCadastro.Split(',')
                     .Where(x => !string.IsNullOrWhiteSpace(x))
-                    .Select(x => x.PadLeft(2, '0')).ToList();
+                    .Select(x => x.Trim().PadLeft(2, '0')).ToList();
 
             // A registered list replaces the defaults for both layouts. The per-layout defaults
             // apply only when nothing is registered, and a missing default becomes an empty list,
