@@ -128,7 +128,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                                     dataCredito = TextoHelper.Substring(strDados, 295, 2) + "/" + TextoHelper.Substring(strDados, 297, 2) + "/20" + TextoHelper.Substring(strDados, 299, 2);
 
                                     // caso não tenha a Data de credito vem com zeros
-                                    if (dataCredito == "00/00/0000" | dataCredito == "  /  /20  ")
+                                    if (dataCredito == "00/00/2000" | dataCredito == "  /  /20  ")
                                     {
                                         // posição do 111 a 116 Data efetiva da entrada (OCORRENCIA)
                                         dataCredito = TextoHelper.Substring(strDados, 110, 2) + "/" + TextoHelper.Substring(strDados, 112, 2) + "/20" + TextoHelper.Substring(strDados, 114, 2);
