@@ -91,7 +91,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                             strDataMovimento = string.Concat(TextoHelper.Substring(strLinha, 295, 2), @"/", TextoHelper.Substring(strLinha, 297, 2), @"/20", TextoHelper.Substring(strLinha, 299, 2));
                             // For code 15 the fallback date may arrive without the century, so
                             // "20" is prepended here too.
-                            if (strDataMovimento == "00/00/0000" || strDataMovimento == "  /  /20  ")
+                            if (strDataMovimento == "00/00/2000" || strDataMovimento == "  /  /20  ")
                                 strDataMovimento = string.Concat(TextoHelper.Substring(strLinha, 110, 2), @"/", TextoHelper.Substring(strLinha, 112, 2), @"/20", TextoHelper.Substring(strLinha, 114, 2)); //PODE FALTAR O 20 se o codigo retorno for 15 quando a baixa por cartorio foi confirmada no banco
 
                             try
