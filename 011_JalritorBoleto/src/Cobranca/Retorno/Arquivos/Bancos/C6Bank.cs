@@ -82,7 +82,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                                 valorPago /= 100m;
                             }
                             dataCreditoStr = TextoHelper.Substring(linha, 295, 2) + "/" + TextoHelper.Substring(linha, 297, 2) + "/20" + TextoHelper.Substring(linha, 299, 2);
-                            if (dataCreditoStr == "00/00/0000" || dataCreditoStr == "  /  /20  ")
+                            if (dataCreditoStr == "00/00/2000" || dataCreditoStr == "  /  /20  ")
                             {
                                 dataCreditoStr = TextoHelper.Substring(linha, 110, 2) + "/" + TextoHelper.Substring(linha, 112, 2) + "/20" + TextoHelper.Substring(linha, 114, 2);
                             }
