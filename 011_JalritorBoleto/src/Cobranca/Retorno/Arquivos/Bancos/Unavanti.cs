@@ -96,7 +96,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                             dtaCredito = TextoHelper.Substring(ln, 295, 2) + "/" + TextoHelper.Substring(ln, 297, 2) + "/20" + TextoHelper.Substring(ln, 299, 2);
                             // A missing credit date falls back to the occurrence date, and after
                             // that to today if it still does not parse.
-                            if ((dtaCredito == "00/00/0000") || (dtaCredito == "  /  /20  ")) dtaCredito = TextoHelper.Substring(ln, 110, 2) + "/" + TextoHelper.Substring(ln, 112, 2) + "/20" + TextoHelper.Substring(ln, 114, 2);
+                            if ((dtaCredito == "00/00/2000") || (dtaCredito == "  /  /20  ")) dtaCredito = TextoHelper.Substring(ln, 110, 2) + "/" + TextoHelper.Substring(ln, 112, 2) + "/20" + TextoHelper.Substring(ln, 114, 2);
                             // Re-formatting through DateTime normalises the text. A parse result
                             // of MinValue or an exception both fall back to today.
                             try
