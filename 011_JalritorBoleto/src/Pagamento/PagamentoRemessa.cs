@@ -152,8 +152,8 @@ namespace Jalritor.Boleto.Pagamento
                 linha += " ".PadLeft(10, ' ');
                 linha += "1"; // Arquivo Remessa (Cliente Banco) - Envio = 1 | Retorno = 2
                 linha += string.Format("{0:ddMMyyyy}", DateTime.Now);
-				// "hh" is a 12-hour clock, so 14:05:00 is written as 020500.
-				linha += string.Format("{0:hhmmss}", DateTime.Now);
+				// "HH" is a 24-hour clock, so 14:05:00 is written as 140500.
+				linha += string.Format("{0:HHmmss}", DateTime.Now);
 				switch (emitenteBanco.NumeroBanco)
 				{
 					case 341: //Itaú
