@@ -259,8 +259,7 @@ namespace Jalritor.Boleto.Pagamento
 			linha += "1";
 			//13 a 13 – C - POSIÇÃO 013 A 013 1 A 0 2 str
 			linha += "C";
-			// Service type by bank. A bank number not listed appends nothing here, and every later
-			// column shifts left by two.
+			// Service type by bank; "00" for any other bank, so later columns keep their place.
 			switch (emitenteBanco.NumeroBanco)
 			{
 				case 237: linha += "20"; break;
@@ -269,6 +268,7 @@ namespace Jalritor.Boleto.Pagamento
 				case 001: linha += "98"; break;
 				case 748: linha += "03"; break;
 				case 41: linha += "20"; break;
+				default: linha += "00"; break;
 			}
 			//Forma de pagamento - 30 títulos do próprio banco, 31 títulos de outros bancos
 			linha += formaPagamento;
