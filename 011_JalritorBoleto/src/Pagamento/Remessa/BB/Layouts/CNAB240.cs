@@ -156,7 +156,7 @@ namespace Jalritor.Boleto.Pagamento.Remessa.BB.Layouts
                 remessa.Append(GerarLote(pixQRCode, "47"));
 
             if (concessionariaTributo.Count > 0)
-                remessa.Append(GerarLoteConcessionariasTributos(concessionariaTributo,"31"));
+                remessa.Append(GerarLoteConcessionariasTributos(concessionariaTributo,"11"));
 
             remessa.AppendLine(GerarTrailer());
 
