@@ -117,10 +117,10 @@ namespace Jalritor.Boleto.Pagamento.Remessa.Banrisul.Layouts
                 stb.Append(GerarLote(titulosTransfrenciaPIX, "45"));
             if (titulosPagamentoQRCodePIX.Count > 0)
                 stb.Append(GerarLote(titulosPagamentoQRCodePIX, "47"));
-            // Utility and tax bills use the same form code "31" as other-bank slips, but they get
-            // their own batch built from O segments.
+            // Utility and tax bills use form code "11" and get their own batch built from O
+            // segments.
             if (titulosPagamentoConcessionariaTributos.Count > 0)
-                stb.Append(GerarLoteConcessionariasTributos(titulosPagamentoConcessionariaTributos, "31"));
+                stb.Append(GerarLoteConcessionariasTributos(titulosPagamentoConcessionariaTributos, "11"));
             stb.AppendLine(GerarTrailer());
 
             return stb.ToString();
