@@ -97,8 +97,8 @@ namespace Jalritor.Boleto.Pagamento.Remessa.Bradesco.Layouts
 				}
 			}
 			// The batches are written in a fixed order, and each is written only if it has titles,
-			// so batch numbers stay consecutive with no gaps. The utility and tax batch also uses
-			// form code "31" but is built from segment O instead of J and J52.
+			// so batch numbers stay consecutive with no gaps. The utility and tax batch uses
+			// form code "11" and is built from segment O instead of J and J52.
 			stringBuilder.AppendLine(GerarHeader());
 			if (list.Count > 0)
 			{
@@ -118,7 +118,7 @@ namespace Jalritor.Boleto.Pagamento.Remessa.Bradesco.Layouts
 			}
 			if (list5.Count > 0)
 			{
-				stringBuilder.Append(GerarLoteConcessionariasTributos(list5, "31"));
+				stringBuilder.Append(GerarLoteConcessionariasTributos(list5, "11"));
 			}
 			stringBuilder.AppendLine(GerarTrailer());
 			return stringBuilder.ToString();
