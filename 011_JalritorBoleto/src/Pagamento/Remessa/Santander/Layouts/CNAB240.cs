@@ -117,10 +117,10 @@ namespace Jalritor.Boleto.Pagamento.Remessa.Santander.Layouts
             if (pagamentoPixQR.Count > 0)
                 linha.Append(GerarLote(pagamentoPixQR, "47"));
 
-            // Utility and tax bills go in their own batch with segment O records, even though it
-            // uses the same "31" code as the other-bank batch.
+            // Utility and tax bills go in their own batch with segment O records, using the
+            // "11" code for utility and tax payments with bar code.
             if (concessionariasTributos.Count > 0)
-                linha.Append(GerarLoteConcessionariasTributos(concessionariasTributos, "31"));
+                linha.Append(GerarLoteConcessionariasTributos(concessionariasTributos, "11"));
 
             // Trailer must be built last: it reads the batch and record totals gathered by every
             // batch before it.
