@@ -144,10 +144,10 @@ namespace Jalritor.Boleto.Pagamento.Remessa.Sicredi.Layouts
                 remessa.Append(GerarLote(titulosOutroBancoPixTransferencia, "45"));
             if (titulosOutroBancoPixQRCode.Count > 0)
                 remessa.Append(GerarLote(titulosOutroBancoPixQRCode, "47"));
-            // Utility/tax titles use the same form code "31" as other-bank slips, but they get a
+            // Utility/tax titles use form code "11" (bills and taxes with barcode), and they get a
             // separate batch made of segment O records.
             if (titulosConcessionariasTributos.Count > 0)
-                remessa.Append(GerarLoteConcessionariasTributos(titulosConcessionariasTributos, "31"));
+                remessa.Append(GerarLoteConcessionariasTributos(titulosConcessionariasTributos, "11"));
 
             remessa.AppendLine(GerarTrailer());
 
