@@ -117,7 +117,7 @@ namespace Jalritor.Boleto.Pagamento.Remessa.Unicred.Layouts
                 remessa.Append(GerarLote(titulosPIX, "47"));
 
             if (titulosConcessionariasTributos.Count > 0)
-                remessa.Append(GerarLoteConcessionariasTributos(titulosConcessionariasTributos, "31"));
+                remessa.Append(GerarLoteConcessionariasTributos(titulosConcessionariasTributos, "11"));
 
             remessa.AppendLine(GerarTrailer());
 
