@@ -298,8 +298,8 @@ namespace Jalritor.Boleto.Pagamento.UtilPagamento
                         case "FD":
                             DescricaoMotivo = new KeyValuePair<string, string>("FD", "Pagamento Efetuado Através De Financiamento Descompror");
                             break;
-                        case "HÁ":
-                            DescricaoMotivo = new KeyValuePair<string, string>("HÁ", "Erro No Lote");
+                        case "HA":
+                            DescricaoMotivo = new KeyValuePair<string, string>("HA", "Erro No Lote");
                             break;
                         case "HM":
                             DescricaoMotivo = new KeyValuePair<string, string>("HM", "Erro No Registro Header De Arquivo");
