@@ -177,7 +177,7 @@ namespace Jalritor.CT_e
                         // A document is kept only when its service taker is the queried company;
                         // CNPJTomador stays null when the taker type is not recognised, so such
                         // documents are skipped.
-                        if (informacoes.CNPJTomador == DocFiscais.CNPJ)
+                        if (informacoes.CNPJTomador == DocFiscais.CNPJ.ToString().PadLeft(14, '0'))
                         {
                             // The access key decides duplicates, so the same document reached
                             // under a different NSU is added and saved once.
@@ -275,8 +275,8 @@ namespace Jalritor.CT_e
             informacoes.DataHoraEmissao = ConversorHelper.Date(cpocProc.CTe.infCte.ide.dhEmi);
             informacoes.Emit_CNPJCPF = cpocProc.CTe.infCte.emit.CNPJ;
             informacoes.Emit_NomeRazaoSocial = cpocProc.CTe.infCte.emit.xNome;
-            informacoes.Rem_NomeRazaoSocial = cpocProc.CTe.infCte.rem.xNome;
-            informacoes.Dest_NomeRazaoSocial = cpocProc.CTe.infCte.dest.xNome;
+            informacoes.Rem_NomeRazaoSocial = cpocProc.CTe.infCte.rem != null ? cpocProc.CTe.infCte.rem.xNome : "";
+            informacoes.Dest_NomeRazaoSocial = cpocProc.CTe.infCte.dest != null ? cpocProc.CTe.infCte.dest.xNome : "";
             informacoes.ValorPrestacao = ConversorHelper.Decimal_SeparadorPonto(cpocProc.CTe.infCte.vPrest.vTPrest);
             informacoes.Emit_UF = cpocProc.CTe.infCte.emit.enderEmit.UF.ToString();
             if (cpocProc.CTe.infCte.infCTeNorm != null)
