@@ -23,6 +23,7 @@ namespace Jalritor.CT_e
             {
                 string URLService = WebServiceURL_4_00.DefineURLEvento(cte);
                 Patch_Arquivos patch = new Patch_Arquivos();
+                cte.Motivo = motivo;
                 var xmlGerado = GerarXml(cte, certificado);
                 var xmlEnvelope = CriarEnvelopePrestacaoServicoDesacordo(xmlGerado, cte.Ide_CodUFEmitente.ToString());
 

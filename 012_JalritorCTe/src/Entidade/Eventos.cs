@@ -16,7 +16,7 @@ namespace Jalritor.CT_e.Entidade
 
         public int Situacao { get; set; }
         public string cStat { get; set; }
-        /// <summary>On the way in the taker's observation (xObs); on the way out the service's answer.</summary>
+        /// <summary>The service's answer; ManifestarPrestacaoServicoDesacordo sets it first to its motivo, sent as the observation (xObs).</summary>
         public string Motivo { get; set; }
         public string Protocolo { get; set; }
         public string DataHoraAutorizacao { get; set; }
