@@ -37,7 +37,7 @@ namespace Jalritor.CT_e.UtilCTe
                 //Escreve Xml
                 byte[] bytes;
                 //Converte o arquivo soap em array de bytes
-                bytes = System.Text.Encoding.ASCII.GetBytes((xmlSOAPEnvelope).InnerXml);
+                bytes = System.Text.Encoding.UTF8.GetBytes((xmlSOAPEnvelope).InnerXml);
 
                 //Seta o tamanho do arquivo
                 httpWebRequest.ContentLength = bytes.Length;
