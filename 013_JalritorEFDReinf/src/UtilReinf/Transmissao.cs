@@ -191,13 +191,13 @@ namespace Jalritor.EFDReinf.UtilReinf
                 try
                 {
                     // The error message is treated as the reply: if it is well-formed XML, it is
-                    // returned as a normal result; otherwise the parse error is thrown in its
-                    // place.
+                    // returned as a normal result; otherwise the original error is thrown,
+                    // wrapped with its message.
                     docReturn.LoadXml(err.Message.ToString());
                 }
                 catch (Exception errInternoNovo)
                 {
-                    throw new Exception(errInternoNovo.Message);
+                    throw new Exception(err.Message, err);
                 }
             }
 
