@@ -229,10 +229,10 @@ namespace Jalritor.ERP.Dominio.ApiControllers.AzureDevops
                 var statusAtual = db.crm_TAB_Atividades.Where(ati => ati.Cod == workItem_Story.CRMActivityCode && (ati.Finalizada ?? false) == false)
                     .Select(ati => new { CodStatusAtividade = ati.Status, CodUsuariosResponsavelAtividade = ati.CodUsuariosResponsavel }).FirstOrDefault();
 
-                // Nothing is recorded when the activity is missing or closed, or when both status
-                // and responsible already match. A notification that changes neither therefore
-                // adds no interaction.
-                if (statusAtual == null)
+                // Nothing is recorded when the activity is missing or closed, when its state has no
+                // configuration, or when both status and responsible already match. A notification
+                // that changes neither therefore adds no interaction.
+                if (statusAtual == null || configs == null)
                     return;
                 else if (configs.CodAtividadesStatus == statusAtual.CodStatusAtividade && codUsuarioResponsavel == statusAtual.CodUsuariosResponsavelAtividade)
                     return;
