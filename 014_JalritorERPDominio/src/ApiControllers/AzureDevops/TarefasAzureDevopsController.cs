@@ -337,7 +337,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.AzureDevops
 
             var result = query.FirstOrDefault();
             if(result == null)
-                throw new RegraDeNegocioException("Sprint não encontrada no CRM");
+                return new ConfiguracoesSprint { Cod = 0 };
 
             return result;
         }
