@@ -100,11 +100,12 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Calterio
                 if (finalidadeConsulta == FinalidadeConsulta.ImpressaoDAV)
                 {
                     DateTime hoje = new DateTime(DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day);
-                    // The window is only today at midnight, so a document printed on an earlier
+                    DateTime amanha = hoje.AddDays(1);
+                    // The window is the whole of today, so a document printed on an earlier
                     // day is excluded and one printed today stays listed; this matches a stored
-                    // DataImpressaoDAV only when it holds no time part, while the POST stores
+                    // DataImpressaoDAV at any time of today, as the POST stores
                     // DateTime.Now with its time.
-                    predicate = predicate.And(x => x.DataImpressaoDAV == null || x.DataImpressaoDAV == hoje);
+                    predicate = predicate.And(x => x.DataImpressaoDAV == null || (x.DataImpressaoDAV >= hoje && x.DataImpressaoDAV < amanha));
                 }
 
                 // AsExpandable lets Entity Framework translate the combined predicate, so the
