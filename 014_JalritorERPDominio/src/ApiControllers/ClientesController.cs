@@ -159,7 +159,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers
                                        CodCliente = tel.CodCadastro ?? 0,
                                        CodTelefonesTipos = tel.CodTelefonesTipos ?? 1,
                                        Telefone = tel.Descricao
-                                   }).DefaultIfEmpty().ToList(),
+                                   }).ToList(),
                                    DataNascimento = cli.DataNascimento,
                                    CodVendedores = cli.CodVendedores,
                                    Latitude = cli.Latitude,
