@@ -88,7 +88,8 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 						Cod = banco.Cod,
 						Descricao = banco.Descricao,
 						PossuiAcesso = bancoPossuiAcesso.Contains(banco.Cod),
-						EmiteBoleto = (banco.EmiteBoleto ?? false),
+						EmiteBoleto = (banco.EmiteBoleto ?? false) && db.TAB_UsuariosBancos.Any(ub => ub.CodBancos == banco.Cod && ub.EmissaoBoletos
+											&& (ub.CodUsuarios == codUsuario || db.TAB_UsuariosGruposUsuarios.Any(ug => ug.CodUsuariosGrupos == ub.CodUsuariosGrupos && ug.CodUsuarios == codUsuario))),
 						CodEmpresa = banco.CodEmpresas ?? 0
 					};
 
