@@ -103,7 +103,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 							CodTelefonesTipos = tel.CodTelefonesTipos ?? 0,
 							Telefone = tel.Descricao,
 							DescricaoTelefone = tel.DescricaoTelefone
-						}).DefaultIfEmpty().ToList(),
+						}).ToList(),
 						Emails = clienteConsulta.TAB_ClientesEmail.Select(email => new ClienteEmail()
 						{
 							Cod = email.Cod,
