@@ -58,13 +58,14 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                             {
                                 // Effective unit price spreads the item's extra charges and
                                 // discount over its quantity. Unit 10, quantity 4, freight 2, IPI
-                                // 4, discount 2 gives (2 + 4 - 2 + 40) / 4 = 11.
+                                // 4, discount 2 gives (2 + 4 - 2 + 40) / 4 = 11. An item of zero
+                                // quantity keeps its unit price.
                                 Cod = i.Cod,
                                 CodNota = n.Cod,
                                 CodProduto = prod.Cod,
                                 Quantidade = i.QuantidadeLiquida,
                                 CodPedido = i.CodPedidos ?? 0,
-                                ValorUnitario = (
+                                ValorUnitario = i.QuantidadeLiquida == 0 ? (i.ValorUnitario ?? 0) : (
                                     ((i.ValorDespesas ?? 0) +
                                     (i.ValorFrete ?? 0) +
                                     (i.ValorSubstituicaoTributaria ?? 0) +
