@@ -64,11 +64,10 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                 // for that row's company only.
                 if (filtraEmpresas)
                 {
-                    // Every product is paired with every user-company row whose company the
-                    // current user may access; a company linked to several users appears once per
-                    // link, which repeats its product rows.
+                    // Every product is paired once with each distinct company that the current
+                    // user may access.
                     empresasProdutos = (from p in db.TAB_Produtos
-                                        from usuEmp in db.TAB_UsuariosEmpresas.Where(x => empresasFiltradas.Contains(x.CodEmpresas))
+                                        from usuEmp in db.TAB_UsuariosEmpresas.Where(x => empresasFiltradas.Contains(x.CodEmpresas)).Select(x => new { x.CodEmpresas }).Distinct()
                                         select new ProdutoEstoqueDisponivel
                                         {
                                             Ativo = p.Ativo ?? false,
@@ -77,19 +76,19 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                                             CodProdutosGrupos = p.CodProdutosGrupos ?? 0,
                                             EstoqueDisponivel = (double?)queryDisp.Where(x => x.CodProdutos == p.Cod).Sum(x => x.Saldo) ?? 0,
 
-                                            EstoqueProprio = (double)(from est in db.VIEW_ProdutosEstoque
+                                            EstoqueProprio = (double?)(from est in db.VIEW_ProdutosEstoque
                                                                       where (est.CodProdutos == p.Cod
                                                                       && est.CodEmpresas == usuEmp.CodEmpresas
                                                                       && est.TipoEstoque == 1)
                                                                       select est).GroupBy(x => new { x.CodProdutos })
-                                                                      .Select(j => j.Sum(x => x.EstoqueAtual)).FirstOrDefault()
+                                                                      .Select(j => j.Sum(x => x.EstoqueAtual)).FirstOrDefault() ?? 0
                                         });
                 }
 
                 else
                 {
                     empresasProdutos = (from p in db.TAB_Produtos
-                                        from usuEmp in db.TAB_UsuariosEmpresas.Where(x => empresasFiltradas.Contains(x.CodEmpresas))
+                                        from usuEmp in db.TAB_UsuariosEmpresas.Where(x => empresasFiltradas.Contains(x.CodEmpresas)).Select(x => new { x.CodEmpresas }).Distinct()
                                         select new ProdutoEstoqueDisponivel
                                         {
                                             Ativo = p.Ativo ?? false,
@@ -100,12 +99,12 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                                                && x.CodEmpresas == usuEmp.CodEmpresas
                                                 ).Sum(x => x.Saldo) ?? 0,
 
-                                            EstoqueProprio = (double)(from est in db.VIEW_ProdutosEstoque
+                                            EstoqueProprio = (double?)(from est in db.VIEW_ProdutosEstoque
                                                                       where (est.CodProdutos == p.Cod
                                                                       && est.CodEmpresas == usuEmp.CodEmpresas
                                                                       && est.TipoEstoque == 1)
                                                                       select est).GroupBy(x => new { x.CodProdutos })
-                                                                      .Select(j => j.Sum(x => x.EstoqueAtual)).FirstOrDefault()
+                                                                      .Select(j => j.Sum(x => x.EstoqueAtual)).FirstOrDefault() ?? 0
                                         });
                 }
 
