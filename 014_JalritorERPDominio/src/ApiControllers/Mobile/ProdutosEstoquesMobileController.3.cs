@@ -74,8 +74,8 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                     .Where(predicate);
 
                 // A product passes when its group has NaoIntegrarMobile false or null. It also
-                // passes when no group row matches, because FirstOrDefault then yields false.
-                query = query.Where(p => db.TAB_ProdutosGrupos.Where(g => g.Cod == p.CodProdutosGrupos).Select(g => g.NaoIntegrarMobile ?? false).FirstOrDefault() == false);
+                // passes when no group row matches, because then no row has NaoIntegrarMobile true.
+                query = query.Where(p => !db.TAB_ProdutosGrupos.Any(g => g.Cod == p.CodProdutosGrupos && g.NaoIntegrarMobile == true));
 
                 if ((db.ConfGeral.UsarControleVendedorGrupos).Bool())
                 {
