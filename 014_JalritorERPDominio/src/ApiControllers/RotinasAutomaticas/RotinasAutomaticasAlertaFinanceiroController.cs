@@ -300,7 +300,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
                             // whole run in Post, and the history below is not written.
                             try
                             {
-                                new EnvioMensagem((Util.TipoProvedor)configuracao.CodConfiguradorProvedores, new ConfiguracoesEnvioMensagem((int)configuracao.CodConfiguradorProvedores), _db).EnviarMensagem(parametrosEnvio);
+                                new EnvioMensagem(configuracao.TAB_ConfiguradorProvedores.TipoProvedor, new ConfiguracoesEnvioMensagem((int)configuracao.CodConfiguradorProvedores), _db).EnviarMensagem(parametrosEnvio);
                             }
                             catch (Util.UI.Mensagens.Exception.RegraDeNegocioException) { }
                         }
@@ -692,9 +692,9 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
                 });
 
                 // History is written only after a send that did not throw. It uses
-                // mvEnvioSms.FinanceiroTitulos, not the financeiroTitulos argument.
+                // the financeiroTitulos argument.
                 if (mvEnvioSms.TAB_RotinasAutomaticasAlertaFinanceiro.GravarHistoricoCobrancaTitulo == true)
-                    GravarHistoricoCobrancaTitulos(mvEnvioSms, null);
+                    GravarHistoricoCobrancaTitulos(null, financeiroTitulos, mvEnvioSms.TAB_RotinasAutomaticasAlertaFinanceiro.Descricao);
             }
             catch (Util.UI.Mensagens.Exception.RegraDeNegocioException erro)
             {
