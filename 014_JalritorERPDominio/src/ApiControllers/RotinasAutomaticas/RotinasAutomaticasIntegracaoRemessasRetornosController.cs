@@ -276,6 +276,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
                 }
                 catch (RegraDeNegocioException)
                 {
+                    throw;
                 }
             }
         }
@@ -345,6 +346,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
                 }
                 catch (RegraDeNegocioException)
                 {
+                    throw;
                 }
             }
         }
