@@ -40,7 +40,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Whatsapp
             numeroRetornoWebhook = numeroRetornoWebhook.SomenteNumeros();
 
             //Adicionar o código do país ao numero, caso o número retornado pelo webhook não seja compatível
-            var verificaRegisto = new Regex(@"^55\d{10}$");
+            var verificaRegisto = new Regex(@"^55\d{10,11}$");
             if(!verificaRegisto.IsMatch(numeroRetornoWebhook)) numeroRetornoWebhook = "55" + numeroRetornoWebhook;
 
             //Remove o nove do número do retorno da api antes de realizar a comparação com o numero armazenado na base
