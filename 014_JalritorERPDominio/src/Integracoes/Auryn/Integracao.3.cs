@@ -261,9 +261,20 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                         foreach (MV_ProdutosCapaEstojo prod in lista)
                         {
                             // A book part with no mapping comes back as 0 and is dropped here, so
-                            // the check below it only sees negative codes.
+                            // the check below it only sees negative codes. The cover, or a case the
+                            // book has (idEstojo above 0), is logged too, so the order goes to
+                            // pending; a book without a case just has no case line.
                             if (prod.CodProdutos == 0)
+                            {
+                                if (prod.CodigoIntegracaoProduto == 1 || produto.estojo.idEstojo > 0)
+                                    Logs.Add(new Log()
+                                    {
+                                        Chave = string.Format("{0}|{1}|{2}|{3}", produto.idModelo, produto.tamanho.id, produto.capa.idCapa, produto.estojo.idEstojo),
+                                        Descricao = string.Format("Produto {0} {1} {2} {3} não está associado com o produto do ERP.", produto.nomeModelo, produto.tamanho.nome, produto.capa.nome, produto.estojo.nome),
+                                        TipoLog = TipoLog.Produto
+                                    });
                                 continue;
+                            }
 
                             // Lines are merged by system product only. A repeated product adds to
                             // the existing line and keeps that line's first unit price. For
