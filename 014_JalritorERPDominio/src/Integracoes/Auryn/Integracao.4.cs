@@ -27,6 +27,8 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                                   IdUsuario = pend.IdUsuario ?? 0,
                                   Pagamento = pend.ObservacaoCliente
                               }).FirstOrDefault();
+                if (pedido == null)
+                    throw new RegraDeNegocioException("Pendência ou cliente não foi encontrado, não foi possível realizar a integração.");
                 // This stays empty unless the order has print lines. It is set to "IMPRESSAO" only
                 // in the print branch.
                 string tipoProduto = "";
