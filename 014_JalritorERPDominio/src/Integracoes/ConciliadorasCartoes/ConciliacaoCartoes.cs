@@ -44,8 +44,9 @@ namespace Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes
             foreach (var titulo in extratos)
             {
                 // Identifiers match without regard to case, through either the transaction id or
-                // the NSU. The installment number and installment count must also match.
-                var extrato = extratosRetorno.TransacoesRetornos.Where(x => (x.IdTransacaoCartao.ToUpper() == titulo.IDTransacaoCartao.ToUpper() || x.NSUCartao.ToUpper() == titulo.IDTransacaoCartao.ToUpper() || x.NSUCartao.ToUpper() == titulo.NSUCartao.ToUpper()) && x.Parcela == titulo.ParcelaCartao && x.TotalParcelas == titulo.TotalParcelasCartao).FirstOrDefault();
+                // the NSU; an empty one on the title matches nothing. The installment number and
+                // installment count must also match.
+                var extrato = extratosRetorno.TransacoesRetornos.Where(x => ((!string.IsNullOrEmpty(titulo.IDTransacaoCartao) && (x.IdTransacaoCartao.ToUpper() == titulo.IDTransacaoCartao.ToUpper() || x.NSUCartao.ToUpper() == titulo.IDTransacaoCartao.ToUpper())) || (!string.IsNullOrEmpty(titulo.NSUCartao) && x.NSUCartao.ToUpper() == titulo.NSUCartao.ToUpper())) && x.Parcela == titulo.ParcelaCartao && x.TotalParcelas == titulo.TotalParcelasCartao).FirstOrDefault();
                 var codBanco = codBancos.Where(ban => ban.Banco.Contains(extrato.Banco) && ban.Agencia.Contains(extrato.Agencia) && ban.Conta.Contains(extrato.Conta)).Select(ban => ban.Cod).FirstOrDefault();
                 // A cod of 0 means no registered account matched the statement's bank, branch and
                 // account, so the title is not settled.
@@ -179,9 +180,9 @@ namespace Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes
                 // memory.
                 var matchingTitulos = query.Where(x => x.CodEmpresas.Any(cod => filtro.CodEmpresas.Contains(cod)) &&
                                                     x.DataEmissao == filtro.DataVenda &&
-                                                    (x.IDTransacaoCartao.Equals(filtro.IdTransacaoCartao) ||
-                                                     x.IDTransacaoCartao.Equals(filtro.NSUCartao) ||
-                                                     x.NSUCartao.Equals(filtro.NSUCartao)) &&
+                                                    ((filtro.IdTransacaoCartao != "" && x.IDTransacaoCartao.Equals(filtro.IdTransacaoCartao)) ||
+                                                     (filtro.NSUCartao != "" && x.IDTransacaoCartao.Equals(filtro.NSUCartao)) ||
+                                                     (filtro.NSUCartao != "" && x.NSUCartao.Equals(filtro.NSUCartao))) &&
                                                     x.ParcelaCartao == filtro.Parcela &&
                                                     x.TotalParcelasCartao == filtro.TotalParcelas)
                                         .ToList();
