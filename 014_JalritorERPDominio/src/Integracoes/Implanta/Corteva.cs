@@ -277,6 +277,8 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             // IntegrarCorteva = 1 are exported.
             sb.AppendLine("    ISNULL(grp.Classificacao, 0) <> 3");
             sb.AppendLine("    AND nat.IntegrarCorteva = 1");
+            if (codi_rev != null)
+                sb.AppendLine($"    AND nt.CodEmpresas = {CodigoRevenda(codi_rev)}");
             // Style 103 reads the literal as dd/mm/yyyy, so Data must produce that form. Both
             // bounds are inclusive.
             sb.AppendLine($"    AND oa_data_ven.data_ven >= CONVERT(DATE, '{Data(dataInicial)}', 103)");
@@ -505,7 +507,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             sb.AppendLine("               SELECT TOP 1 k1.EstoqueAtual");
             sb.AppendLine("               FROM TAB_Kardex k1");
             sb.AppendLine("               WHERE k1.CodProdutos = kar.CodProdutos");
-            sb.AppendLine("                 AND k1.Lote = kar.Lote");
+            sb.AppendLine("                 AND (k1.Lote = kar.Lote OR (k1.Lote IS NULL AND kar.Lote IS NULL))");
             sb.AppendLine("                 AND k1.CodEmpresas = kar.CodEmpresas");
             sb.AppendLine("                 AND k1.TipoEstoque = kar.TipoEstoque");
             sb.AppendLine("                 AND k1.Data <= CTE_Datas.dataAtual");
