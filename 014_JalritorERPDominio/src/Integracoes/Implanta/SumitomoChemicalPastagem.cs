@@ -169,15 +169,17 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta {
             str.AppendLine("         ) AS ValorTotal, ");
             // The net value adds expenses, freight, ST, IPI, FCPST and surcharge to the gross and
             // subtracts the discount. For an item without lots: 100 gross + 10 freight - 5
-            // discount = 105.
+            // discount = 105. A lot row takes these charges in its share of the item quantity.
             str.AppendLine("         SUM( ");
+            str.AppendLine("             ( ");
             str.AppendLine("             ISNULL(it.ValorDespesas, 0) + ");
             str.AppendLine("             ISNULL(it.ValorFrete, 0) + ");
             str.AppendLine("             ISNULL(it.ValorSubstituicaoTributaria, 0) + ");
             str.AppendLine("             ISNULL(it.ValorIPI, 0) + ");
             str.AppendLine("             ISNULL(it.ValorFCPST, 0) + ");
             str.AppendLine("             ISNULL(it.ValorAcrescimo, 0) - ");
-            str.AppendLine("             ISNULL(it.ValorDesconto, 0) + ");
+            str.AppendLine("             ISNULL(it.ValorDesconto, 0) ");
+            str.AppendLine("             ) * CASE WHEN itl.Quantidade IS NULL THEN 1 ELSE itl.Quantidade / it.QuantidadeLiquida END + ");
             str.AppendLine("             ( ");
             str.AppendLine("                 ISNULL(it.ValorUnitario, 0) * ");
             str.AppendLine("                 CASE  ");
@@ -258,9 +260,10 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta {
             str.AppendLine("     SUM(qtde_pro) AS qtde_pro, ");
             str.AppendLine("     qtdi_pro ");
             str.AppendLine(" FROM ( ");
-            // Every kardex movement of a lot yields the same balance for a given day. DISTINCT
-            // reduces those copies to one row before the sum.
+            // Every kardex movement of a lot and stock type yields the same balance for a given
+            // day. DISTINCT reduces those copies to one row before the sum.
             str.AppendLine("         SELECT DISTINCT ");
+            str.AppendLine("             kar.TipoEstoque AS tipo_est, ");
             str.AppendLine("             CONVERT(VARCHAR(20), est.CodEmpresas) AS codi_rev, ");
             str.AppendLine("             CONVERT(VARCHAR(20), prod.CodClientes) AS codi_fab, ");
             str.AppendLine("             CONVERT(VARCHAR(20), prod.CodProdutos) AS codi_pro, ");
