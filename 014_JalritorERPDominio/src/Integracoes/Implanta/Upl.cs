@@ -144,15 +144,17 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta {
             sql.AppendLine(" tab.lote_pro, ");
             sql.AppendLine(" tab.dven_pro, ");
             sql.AppendLine(" tab.barr_pro, ");
-            // Rows that differ only in quantities are summed. For example, two stock types holding
-            // 10 and 5 of one lot on one day export 15.
+            // Rows that differ only in stock type or quantities are summed. For example, two stock
+            // types holding 10 and 5 of one lot on one day export 15. The available quantity, the
+            // same on each of those rows, is taken once.
             sql.AppendLine(" isnull(sum(qtde_pro),0) as qtde_pro,   ");
-            sql.AppendLine(" sum(qtdi_pro) as qtdi_pro, ");
+            sql.AppendLine(" max(qtdi_pro) as qtdi_pro, ");
             sql.AppendLine(" sum(qtdt_pro) as qtdt_pro ");
 
             sql.AppendLine(" from ( ");
 
             sql.AppendLine(" Select distinct ");
+            sql.AppendLine(" convert(varchar(20), kar.TipoEstoque) as tipo_est, ");
             sql.AppendLine(" convert(varchar(20), kar.CodEmpresas) as codi_rev, ");
             sql.AppendLine(" convert(varchar(max), prodF.CodClientes) as codi_fab, ");
             sql.AppendLine(" convert(varchar(max), prod.Cod) as codi_pro, ");
