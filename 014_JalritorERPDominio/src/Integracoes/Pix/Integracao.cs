@@ -257,12 +257,13 @@ namespace Jalritor.ERP.Dominio.Integracoes.Pix
             configuracaoPix.SenhaCertificado = configuracao.IntermediadorPagamentoSenhaCertificadoDigital;
 
             // Any origin other than Outros takes the lifetime and deadline from the bank's active
-            // webhook. Outros uses the bank's own lifetime, which defaults to 1.5 when null.
+            // webhook. Outros, or a bank with no active webhook, uses the bank's own lifetime,
+            // which defaults to 1.5 when null.
             if (origem != Origem.Outros)
             {
                 var webhook = _db.TAB_BancosWebhooks.Where(web => web.CodBancos == configuracao.Cod && web.Ativo == true).FirstOrDefault();
-                configuracaoPix.TempoDuracaoQRCodePix = webhook.TempoDuracaoQRCodePixPedidosPreVenda;
-                if (!string.IsNullOrWhiteSpace(webhook.HorarioLimitePix))
+                configuracaoPix.TempoDuracaoQRCodePix = webhook?.TempoDuracaoQRCodePixPedidosPreVenda ?? configuracao.TempoDuracaoQRCodePix;
+                if (webhook != null && !string.IsNullOrWhiteSpace(webhook.HorarioLimitePix))
                 {
                     TimeSpan horaPix = TimeSpan.Zero;
                     // A deadline that does not parse is ignored, and the QR code keeps its full
