@@ -39,9 +39,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Agrotoxicos.UnidadesMedidas
 			System.Linq.Expressions.Expression<System.Func<Entidades.UnidadesMedidas, bool>> fsWhere = PredicateBuilder.True<Entidades.UnidadesMedidas>();
 			if (!string.IsNullOrWhiteSpace(filtroDescricao))
             {
-				// Spaces are stripped before matching, so "kg / ha" searches for "kg/ha".
+				// Spaces are stripped from both the term and the stored description before matching, so "kg / ha" matches "kg/ha".
 				filtroDescricao = filtroDescricao.Replace(" ", "");
-				fsWhere = fsWhere.And(x => (x.Descricao.Contains(filtroDescricao)));
+				fsWhere = fsWhere.And(x => (x.Descricao.Replace(" ", "").Contains(filtroDescricao)));
             }
 
             // Zero or negative means no type filter.
