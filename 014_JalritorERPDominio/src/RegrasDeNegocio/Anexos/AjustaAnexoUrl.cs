@@ -75,16 +75,16 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Anexos
 
                     string path = string.Empty;
 
-                    switch (_origem)
+                    switch (origem)
                     {
                         case OrigemAnexo.Atividades_Texto:
-                            path = pathCliente.CRMAtividadesImagens(_cod);
+                            path = pathCliente.CRMAtividadesImagens(cod);
                             break;
                         case OrigemAnexo.Biblioteca_Texto:
-                            path = pathCliente.CRMBibliotecaImagens(_cod);
+                            path = pathCliente.CRMBibliotecaImagens(cod);
                             break;
                         case OrigemAnexo.Biblioteca_Anexo:
-                            path = pathCliente.CRMBibliotecaAnexos(_cod);
+                            path = pathCliente.CRMBibliotecaAnexos(cod);
                             break;
 
                     }
