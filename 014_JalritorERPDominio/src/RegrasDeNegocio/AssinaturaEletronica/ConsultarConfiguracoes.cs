@@ -132,13 +132,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica
         }
         public bool VerificaConfiguracaoEnvioDocumentoUnicoDuplicatas(int codEmpresa)
         {
-            // Ascending order keeps the match with the lowest CodEmpresas. With no match, or a
-            // null flag, the result is false.
+            // Descending order puts the company's own row ahead of the shared null row. With no
+            // match, or a null flag, the result is false.
             var verifica = db.TAB_AssinaturasEletronicasConfiguracoes.Join(db.TAB_AssinaturasEletronicasConfiguracoesMensagens
                 , conf => conf.Cod, aecm => aecm.CodAssinaturasEletronicasConfiguracoes , (conf, aecm) => new { conf, aecm })
                 .Where(aecm => (aecm.conf.CodEmpresas == codEmpresa || aecm.conf.CodEmpresas == null)
                 && aecm.aecm.IntegraTipoDocumento == true && aecm.aecm.IdPasta > 0 && aecm.aecm.TipoDocumentoIntegrar == Enumerados.TipoDocumentoIntegrar.Duplicatas)
-                .OrderBy(aecm => aecm.conf.CodEmpresas)
+                .OrderByDescending(aecm => aecm.conf.CodEmpresas)
                 .Select(aecm => aecm.aecm.EnviarDocumentoUnico).FirstOrDefault();
 
             return verifica.GetValueOrDefault();
@@ -150,7 +150,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica
                 , conf => conf.Cod, aecm => aecm.CodAssinaturasEletronicasConfiguracoes, (conf, aecm) => new { conf, aecm })
                 .Where(aecm => (aecm.conf.CodEmpresas == codEmpresa || aecm.conf.CodEmpresas == null)
                 && aecm.aecm.IntegraTipoDocumento == true && aecm.aecm.IdPasta > 0 && aecm.aecm.TipoDocumentoIntegrar == Enumerados.TipoDocumentoIntegrar.Receituarios)
-                .OrderBy(aecm => aecm.conf.CodEmpresas)
+                .OrderByDescending(aecm => aecm.conf.CodEmpresas)
                 .Select(aecm => aecm.aecm.EnviarDocumentoUnico).FirstOrDefault();
 
             return verifica.GetValueOrDefault();
