@@ -50,6 +50,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades.Arquivos
 
                 foreach (ArquivosHelper.Arquivo arquivo in arquivos.Arquivos)
                 {
+                    caminho = string.Empty;
+                    nomeArquivo = string.Empty;
                     var atividadesArquivo = new ERP.Dominio.Repositorio.ModelCRM.crm_TAB_AtividadesArquivos();
                     atividadesArquivo.CodAtividades = arquivos.CodAtividade;
                     atividadesArquivo.CodUsuarios = arquivos.CodUsuarios;
