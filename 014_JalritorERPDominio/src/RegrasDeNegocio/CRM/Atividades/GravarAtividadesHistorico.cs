@@ -31,9 +31,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades
             {
                 // This becomes true if any one field differs from the latest entry.
                 bool validacao = false;
-                // An earlier entry must exist for the activity, because its fields are read below
-                // without a null check.
-                var historico = RetornaHistoricoAnterior(atividadesHistorico.CodAtividades);
+                // When no earlier entry exists, an empty one is used, so every informed field counts
+                // as a change.
+                var historico = RetornaHistoricoAnterior(atividadesHistorico.CodAtividades) ?? new HistoricoAnterior();
                 var entidade = new crm_TAB_AtividadesHistorico();
                 entidade.CodAtividades = atividadesHistorico.CodAtividades;
                 entidade.CodUsuarios = atividadesHistorico.CodUsuarios;
@@ -71,11 +71,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades
                 else entidade.Solucao = historico.Solucao;
 
                 entidade.Validar(TipoDeValidacao.Cadastro, _db);
-                _db.crm_TAB_AtividadesHistorico.Add(entidade);
 
-                // The entity is validated and added to the context before this check. A null
-                // return therefore still leaves it tracked as Added in _db.
+                // The entity is validated before this check and added to the context only when a
+                // field changed.
                 if (!validacao) return null;
+                _db.crm_TAB_AtividadesHistorico.Add(entidade);
 
                 // When false, the caller must call SaveChanges on the same context, so pass it in
                 // through the constructor.
