@@ -40,6 +40,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Bibliotecas.Anexos
                     bibliotecaCon = anexo.crm_TAB_BibliotecaConteudo;
                 foreach (var arq in anexo.Arquivos)
                 {
+                    pathTemp = String.Empty;
                     nomeArquivo = Path.GetFileName(arq.ArquivoPostado.FileName);
 
                     bibliotecaConAnx = new crm_TAB_BibliotecaConteudoAnexos();
