@@ -71,12 +71,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Entidades
                             HorasOrcadas = "0";
 
                         // Decimal.Parse follows the current culture and throws on text that is not
-                        // a number. Values above 1 are multiplied by 60 and others by 100: "2"
-                        // gives 120, "0.5" gives 50.
+                        // a number. The value in hours is multiplied by 60: "2" gives 120,
+                        // "0.5" gives 30.
                         decimal retorno = Decimal.Parse(HorasOrcadas);
-                        if (retorno >1)
-                            retorno *= 60;
-                        else retorno *= 100;
+                        retorno *= 60;
                         return retorno;
                     }
                     else  
