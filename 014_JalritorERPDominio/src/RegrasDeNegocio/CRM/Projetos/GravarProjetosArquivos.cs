@@ -69,6 +69,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos
                     // saved.
                     _db.SaveChanges();
 
+                    CaminhoBase = string.Empty;
+                    NomeArquivo = string.Empty;
+
                 }
             }
             catch(RegraDeNegocioException ex)
