@@ -44,6 +44,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Email
 
                 }
 
+                bool EraGeral = Email.Edit && tab_email.Tipo == TipoEmail.Geral;
                 // A client entity in the model takes precedence over CodClientes.
                 if (Email.TAB_Clientes != null)
                     tab_email.TAB_Clientes = Email.TAB_Clientes;
@@ -64,7 +65,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Email
 
 
                 // Nesse caso o importador cuida de atualizar o EmailGeral do cliente
-                if (tab_email.Tipo == TipoEmail.Geral && !importador)
+                if ((tab_email.Tipo == TipoEmail.Geral || EraGeral) && !importador)
                 {
                     // pesquisa e verificar se já vai existir o email do cliente
                     TAB_Clientes Cliente = new TAB_Clientes();
@@ -87,6 +88,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Email
                     // pega todos os emails gerias(excluindo o atual) e coloca no TAB_Cliente.Email
                     List<string> EmailsGerais = db.TAB_ClientesEmail.Where(e => e.CodClientes == tab_email.CodClientes
                     && e.Cod != tab_email.Cod && e.Tipo == TipoEmail.Geral).Select(e => e.Email).ToList();
+                    EmailsGerais.AddRange(db.TAB_ClientesEmail.Local.Where(e => e != tab_email
+                    && db.Entry(e).State == EntityState.Added && e.Tipo == TipoEmail.Geral
+                    && e.CodClientes == tab_email.CodClientes && e.TAB_Clientes == tab_email.TAB_Clientes).Select(e => e.Email));
 
 
                     string EmailsGeraisConcatenado = string.Join(";", EmailsGerais);
@@ -94,14 +98,17 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Email
                     EmailsGeraisConcatenado = string.IsNullOrEmpty(EmailsGeraisConcatenado) ?
                     "" : string.Format("{0};", EmailsGeraisConcatenado);
 
-                    // The current e-mail goes last, with a separator only when others exist. For
+                    // A general current e-mail goes last, with a separator only when others exist. For
                     // example, others "a@x" and "b@x" plus "c@x" give "a@x;b@x;c@x", and no others
                     // give "c@x".
-                    Cliente.Email = string.Format("{0}{1}", EmailsGeraisConcatenado, tab_email.Email);
+                    Cliente.Email = tab_email.Tipo == TipoEmail.Geral ?
+                    string.Format("{0}{1}", EmailsGeraisConcatenado, tab_email.Email) : string.Join(";", EmailsGerais);
                     // Attaching as Unchanged and then flagging Email updates only that column, so
                     // a stub with just Cod set overwrites nothing else.
-                    db.Entry(Cliente).State = EntityState.Unchanged;
-                    db.Entry(Cliente).Property(x => x.Email).IsModified = true;
+                    if (db.Entry(Cliente).State == EntityState.Detached)
+                        db.Entry(Cliente).State = EntityState.Unchanged;
+                    if (db.Entry(Cliente).State != EntityState.Added)
+                        db.Entry(Cliente).Property(x => x.Email).IsModified = true;
 
                 }
 
