@@ -8,7 +8,7 @@ using Evvavex.Serialization.Json;
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
 {
     /// <summary>
-    /// Keeps a grid's rows in the session as JSON, with one entry per active user.
+    /// Keeps a grid's rows in the session as JSON, with one entry per row type and active user.
     /// </summary>
     public abstract class GridViewSession<T> : IDisposable where T : class
     {
@@ -17,7 +17,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
 
         public GridViewSession(ref Page page, int codUsuarioAtivo)
         {
-            var t = "T";
+            var t = typeof(T).FullName;
             _page = page;
             SESSION_ID = $"{t}_{codUsuarioAtivo}";
         }
