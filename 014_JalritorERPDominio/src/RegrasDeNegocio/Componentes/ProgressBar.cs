@@ -43,7 +43,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
         public static void AtualizaStatusProgresso(string guidSessao,
             StatusProgresso statusProgresso, HttpContext contexto)
         {
-            contexto.Application.Add(guidSessao + "_StatusProgresso", statusProgresso);
+            contexto.Application[guidSessao + "_StatusProgresso"] = statusProgresso;
         }
 
         public static void LimpaStatusProgresso(string guidSessao, HttpContext contexto)
