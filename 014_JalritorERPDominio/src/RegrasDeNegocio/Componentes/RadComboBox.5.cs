@@ -75,13 +75,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
             // Packaging is filtered only when a packaging code is given and the product group
             // blocks sales in quantities differing from the packaging, has classification 2 and
             // uses packaging control.
-            if (codEmbalagens > 0 && produtoGrupo.ProdutoRequerBloqueioEmbalagem)
+            if (codEmbalagens > 0 && produtoGrupo != null && produtoGrupo.ProdutoRequerBloqueioEmbalagem)
             {
                 queryLoteDetalhe = queryLoteDetalhe.Where(x => x.CodEmbalagens == codEmbalagens);
             }
             
             //Descarregando na lista
-            var lstPorLoteDetalhe = produtoGrupo.Classificacao == 2
+            var lstPorLoteDetalhe = produtoGrupo != null && produtoGrupo.Classificacao == 2
                 ? queryLoteDetalhe.OrderBy(x => x.Lote).Distinct().ToList()
                 : queryLoteDetalhe.OrderBy(x => x.Validade).Distinct().ToList();
 
