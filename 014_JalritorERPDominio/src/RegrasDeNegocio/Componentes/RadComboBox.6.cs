@@ -44,16 +44,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
             {
                 if (tipoEstoqueMarcado > 0)
                 {
-                    // This block runs only when mostraCheckBox is true, so the condition always
-                    // holds and the 1-based slot number always becomes a 0-based item index. For
-                    // example, 3 checks Items[2].
-                    if (branco || mostraCheckBox)
-                        tipoEstoqueMarcado -= 1;
+                    // Items carry their slot number as value, so the item is found by that value
+                    // rather than by its position in the list. For example, 3 checks slot 3.
+                    RadComboBoxItem itemMarcado = radComboBox.Items.FindItemByValue(tipoEstoqueMarcado.ToString());
 
-                    // The index counts listed items, not slot numbers, so it points at slot n only
-                    // when slots 1 to n-1 are all filled. A value past the item count throws
-                    // ArgumentOutOfRangeException.
-                    radComboBox.Items[tipoEstoqueMarcado].Checked = true;
+                    // An empty slot has no item, so nothing is checked.
+                    if (itemMarcado != null)
+                        itemMarcado.Checked = true;
                 }
             }
         }
