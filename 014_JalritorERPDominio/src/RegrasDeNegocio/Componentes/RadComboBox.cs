@@ -18,12 +18,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
             drlCodClientes.Items.Clear();
             drlCodClientes.Text = string.Empty;
 
-            // Only active customers match. The query stays deferred until FirstOrDefault, so every
-            // filter runs in one database call.
+            // Only active customers match unless inactive ones are requested. The query stays
+            // deferred until FirstOrDefault, so every filter runs in one database call.
             var item = (
                 from cli in db.TAB_Clientes
                 where cli.Cod == codClientes &&
-                      cli.Ativo == true
+                      ( pesquisaInativos || cli.Ativo == true )
                 select new MV_ClienteComboBox
                 {
                     Cod = cli.Cod,
