@@ -95,9 +95,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Compras.OrdemCompra
                 if (consultarProdutosKit.ValidaProdutoKit(listaItensOC.Select(x=> x.CodProdutos).ToList()))
                     throw new RegraDeNegocioException("Não é possível gerar ordens de compra com produtos kit.");
 
-                // The status checked is the one passed in ordemCompra, not one re-read from the
-                // database.
-                if (EnumHelper.RetornaEnum<RequisicoesComprasStatus>(ConversorHelper.Int(ordemCompra.Status)) != RequisicoesComprasStatus.AguardandoCotacao)
+                // The status checked is the one re-read from the database, not the one passed in
+                // ordemCompra.
+                var statusRequisicao = _db.TAB_RequisicoesCompras.Where(rc => rc.Cod == ordemCompra.CodRequisicoesCompras).Select(rc => rc.Status).FirstOrDefault();
+                if (EnumHelper.RetornaEnum<RequisicoesComprasStatus>(ConversorHelper.Int(statusRequisicao)) != RequisicoesComprasStatus.AguardandoCotacao)
                     throw new RegraDeNegocioException(
                         "Para gerar Cotação de Compra a Requisição precisa estar no status Aguardando Cotação");
 

@@ -7,8 +7,8 @@ using System;
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Compras.OrdemCompra.Entidades
 {
     /// <summary>
-    /// Input for Gravar. Cod is ignored there, and Status must hold the requisition's status,
-    /// AguardandoCotacao.
+    /// Input for Gravar. Cod and Status are ignored there: the requisition's own status is read
+    /// from the database and must be AguardandoCotacao.
     /// </summary>
     public class MV_OrdemCompra
     {
