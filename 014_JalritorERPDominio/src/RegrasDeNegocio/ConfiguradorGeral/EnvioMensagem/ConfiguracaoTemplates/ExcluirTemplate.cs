@@ -44,7 +44,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
             }
             catch (Exception ex)
             {
-                if (!ex.Message.Contains("wasnt found for this account"))
+                if (!ex.Message.Contains("wasn't found for this account"))
                     throw new Exception(ex.Message);
             }
 
