@@ -40,7 +40,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
             else
             {
                 entidade = _db.TAB_TemplatesMensagens.Find(mvTemplatesMensagens.Cod);
-                entidade.TAB_TemplateMensagensComponentes = mvTemplatesMensagens.Componentes.Select(x => x.MapearEntidade()).ToList();
+                if (entidade != null)
+                    entidade.TAB_TemplateMensagensComponentes = mvTemplatesMensagens.Componentes.Select(x => x.MapearEntidade()).ToList();
             }
 
             if (entidade == null)
@@ -134,6 +135,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
                         // nothing to add.
                         entidade.IdUploadArquivo = criaTemplate.IdUploadArquivo;
                         entidade.IDTemplateWhatsapp = criaTemplate.IDTemplateWhatsapp;
+                        entidade.Corpo = mvTemplatesMensagens.Corpo;
+                        entidade.Nome = mvTemplatesMensagens.Nome;
                     }
                     else
                     {
