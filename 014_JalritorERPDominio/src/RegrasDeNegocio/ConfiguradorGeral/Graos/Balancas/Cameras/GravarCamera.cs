@@ -32,6 +32,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.Graos.Balancas.
             try
             {
                 var camera = new TAB_GraosBalancaCameras();
+                _tipoDeValidacao = TipoDeValidacao.Inserir;
 
                 if (mvCamera.Cod > 0)
                 {
