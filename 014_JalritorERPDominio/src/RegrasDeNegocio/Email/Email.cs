@@ -173,12 +173,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Email
 
             if (string.IsNullOrWhiteSpace(tabConfiguracaoSaida.Email))
             {
-                tabConfiguracaoSaida = RetornaOrigemEmail(tabConfiguracao.FirstOrDefault(x => x.CodEmpresas == codEmpresas && x.CodUsuarios == null), origemConfiguracao);
+                tabConfiguracaoSaida = RetornaOrigemEmail(tabConfiguracao.FirstOrDefault(x => x.CodEmpresas == codEmpresas && (x.CodUsuarios ?? 0) == 0), origemConfiguracao);
                 if (string.IsNullOrWhiteSpace(tabConfiguracaoSaida.Email))
                 {
-                    tabConfiguracaoSaida = RetornaOrigemEmail(tabConfiguracao.FirstOrDefault(x => x.CodEmpresas == null && x.CodUsuarios == codUsuarios), origemConfiguracao);
+                    tabConfiguracaoSaida = RetornaOrigemEmail(tabConfiguracao.FirstOrDefault(x => (x.CodEmpresas ?? 0) == 0 && x.CodUsuarios == codUsuarios), origemConfiguracao);
                     if (string.IsNullOrWhiteSpace(tabConfiguracaoSaida.Email))
-                        tabConfiguracaoSaida = RetornaOrigemEmail(tabConfiguracao.FirstOrDefault(x => x.CodEmpresas == null && x.CodUsuarios == null), origemConfiguracao);
+                        tabConfiguracaoSaida = RetornaOrigemEmail(tabConfiguracao.FirstOrDefault(x => (x.CodEmpresas ?? 0) == 0 && (x.CodUsuarios ?? 0) == 0), origemConfiguracao);
                 }
             }
 
