@@ -64,11 +64,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.ConfiguracoesEnvioM
         private IQueryable<MV_ConfiguracaoEnvioMensagemProvedores> MontaSelectConfiguracao(IQueryable<TAB_ConfiguradorEnvioMensagem> query)
         {
             // The inner join drops setups with no matching provider. The descending CodEmpresas
-            // order decides which row FirstOrDefault takes.
+            // order, then the descending CodStatusFinalidade order, decides which row
+            // FirstOrDefault takes.
             var consultaSql = from confEM in query
                               join confP in _db.TAB_ConfiguradorProvedores
                               on confEM.CodConfiguradorProvedores equals confP.Cod
-                              orderby confEM.CodEmpresas descending
+                              orderby confEM.CodEmpresas descending, confEM.CodStatusFinalidade descending
                               select new MV_ConfiguracaoEnvioMensagemProvedores
                               {
                                   // Null setup fields become defaults here: 0 for template and
