@@ -35,6 +35,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecifica
     public int PesoCheio { get; set; }
     public int PesoBruto { get; set; }
     public int PesoLiquido { get; set; }
-    public int CodEmpresas { get; set; }
+    public new int CodEmpresas { get { return base.CodEmpresas; } set { base.CodEmpresas = value; } }
   }
 }
