@@ -16,7 +16,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Expedicao.Canhotos
 
         public ExcluirExpedicaoCanhoto(DataBaseEntities db = null)
         {
-            _db = new DataBaseEntities();
+            _db = db ?? new DataBaseEntities();
         }
 
         /// <summary>
