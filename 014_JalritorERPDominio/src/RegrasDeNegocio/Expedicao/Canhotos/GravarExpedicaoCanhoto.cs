@@ -14,7 +14,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Expedicao.Canhotos
 
         public GravarExpedicaoCanhoto(DataBaseEntities db = null)
         {
-            _db = new DataBaseEntities();
+            _db = db ?? new DataBaseEntities();
         }
 
         /// <summary>
