@@ -159,8 +159,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Expedicao.MapaEntrega
                 // The map is centered on the origin city at zoom level 8.
                 mapa = new DadosJsonMapaWayPoint
                 {
-                    destino = new LatLng { Lat = cidadeOrigem.location.latLng.latitude, Lng = cidadeOrigem.location.latLng.longitude },
-                    origem = new LatLng { Lat = cidadeDestino.location.latLng.latitude, Lng = cidadeDestino.location.latLng.longitude },
+                    destino = new LatLng { Lat = cidadeDestino.location.latLng.latitude, Lng = cidadeDestino.location.latLng.longitude },
+                    origem = new LatLng { Lat = cidadeOrigem.location.latLng.latitude, Lng = cidadeOrigem.location.latLng.longitude },
                     //retorno o centro do mapa igual da origem
                     latInicial = cidadeOrigem.location.latLng.latitude,
                     lngInicial = cidadeOrigem.location.latLng.longitude,
