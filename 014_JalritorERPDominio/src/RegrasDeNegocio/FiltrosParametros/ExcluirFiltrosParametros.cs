@@ -33,7 +33,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros
            if (tabGeradorRelatoriosFiltrosParametros != null)
            {
                var erpEnvioRelatoriosFiltrosParametros = new RotinasAutomaticas.EnvioRelatorios.EnvioRelatoriosFiltrosParametros.ExcluirEnvioRelatoriosFiltrosParametros(_db);
-               erpEnvioRelatoriosFiltrosParametros.ExcluirFiltrosParametrosGeradorRelatorios(tabGeradorRelatoriosFiltrosParametros.Cod, true);
+               erpEnvioRelatoriosFiltrosParametros.ExcluirFiltrosParametrosGeradorRelatorios(tabGeradorRelatoriosFiltrosParametros.Cod, false);
            }
 
            Excluir(tabGeradorRelatoriosFiltrosParametros, persisteEntidade);
