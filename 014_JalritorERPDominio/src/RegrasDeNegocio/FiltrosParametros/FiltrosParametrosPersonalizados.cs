@@ -874,7 +874,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros
                 return string.Empty;
             }
 
-            if (listaItensConsulta.Count > 0)
+            if (listaItensConsulta != null && listaItensConsulta.Count > 0)
             {
 
                 var operadorSql = RetornaOperacaoSQL(tabFiltroParametrosPersonalizados.Operacao.GetValueOrDefault(OperacaoFiltrosParametros.Igual), tabFiltroParametrosPersonalizados.Componente);
@@ -1094,7 +1094,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros
 
                         if (!filtroParametroPersonalizado.Opcional && string.IsNullOrWhiteSpace(valorCampo)) throw new RegraDeNegocioException("Produto não informado.", new AttributeValidation { Name = "Produto" });
 
-                        condicao = filtroAlias + RetornaOperacaoSQL(filtroParametroPersonalizado.Operacao.GetValueOrDefault(OperacaoFiltrosParametros.Igual), filtroParametroPersonalizado.Componente) + "'" + TrataAspasSQL(valorCampo) + "'" + " ) ";
+                        if (!string.IsNullOrWhiteSpace(valorCampo))
+                            condicao = filtroAlias + RetornaOperacaoSQL(filtroParametroPersonalizado.Operacao.GetValueOrDefault(OperacaoFiltrosParametros.Igual), filtroParametroPersonalizado.Componente) + string.Join(",", valorCampo.Split(',').Select(x => "'" + TrataAspasSQL(x) + "'").ToArray()) + " ) ";
 
                         break;
                     default:
