@@ -69,10 +69,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.AnaliseFinanceiraClien
                 codSituacaoFinanceiraInadimplente = 2;
 
             // The outer select derives the percentages from the inner columns. For example, 7
-            // titles paid on time out of 9 overdue gives 700 / 9, cast to 77. Both percentages are
-            // 0 whenever TotalTitulosVencidosNaoPagos is 0.
+            // titles paid on time out of 9 overdue gives 700 / 9, cast to 77. PercentualPontualidade
+            // is 0 when TotalTitulosVencidos is 0; PercentualInadimplencia is 0 when
+            // TotalTitulosVencidosNaoPagos is 0.
             consultaSql.AppendLine(" select   Cod, Cliente,  TotalVendas, DataUltimaVenda, SaldoContasReceber, SaldoContasReceberVencidas,   SaldoLimiteCredito,  TotalTitulosVencidosPagosEmDia, PrazoMedioRecebimento,");
-            consultaSql.AppendLine(" Cast( Case WHEN TotalTitulosVencidosNaoPagos > 0  ");
+            consultaSql.AppendLine(" Cast( Case WHEN TotalTitulosVencidos > 0  ");
             consultaSql.AppendLine("  Then TotalTitulosVencidosPagosEmDia * 100 / TotalTitulosVencidos "); // Apurar % de títulos pagos em dia, dentre todos os títulos vencidos 
             consultaSql.AppendLine("  Else 0 End as integer)  as PercentualPontualidade,  ");
             consultaSql.AppendLine("  Cast(Case WHEN TotalTitulosVencidosNaoPagos > 0  ");
