@@ -47,6 +47,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ArquivosBancosCaixa
                     tabFinanceiroBancosCaixaArquivos.Arquivo = caminhoFisicoArquivo;
                     _db.Entry(tabFinanceiroBancosCaixaArquivos).State = System.Data.Entity.EntityState.Modified;
                     _db.SaveChanges();
+
+                    caminhoPastaBancosCaixa = string.Empty;
+                    caminhoFisicoArquivo = string.Empty;
                 }
             }
             catch (RegraDeNegocioException excessao)
