@@ -43,6 +43,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ChequesArquivos
                 {
                     // Passar os dados do ModelView para o Table.
                     financeiroArquivo = new TAB_ChequesArquivos();
+                    pastaDestino = string.Empty;
+                    arq = string.Empty;
                     // New uploads start unlinked, marked only by CodUsuarios. That is how
                     // CarregarDados with Cod 0 and ExcluirArquivosPendentes find them.
                     financeiroArquivo.CodCheques = null;
