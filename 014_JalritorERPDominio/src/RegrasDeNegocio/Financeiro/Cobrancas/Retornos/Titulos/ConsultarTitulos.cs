@@ -149,7 +149,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Tit
                         consulta.AppendLine(" From TAB_FinanceiroTitulos tit with (index(IDX_CodBancosNossoNumero)) ");
                         consulta.AppendLine(" Inner Join TAB_Clientes cli on cli.cod = tit.CodClientes ");
                         consulta.AppendLine(" Left Join TAB_FinanceiroTipoDocumentos td on td.Cod = tit.CodFinanceiroTipoDocumentos ");
-                        consulta.AppendLine(" Left Join TAB_FinanceiroTitulosSituacao sit on td.Cod = tit.CodFinanceiroTitulosSituacao ");
+                        consulta.AppendLine(" Left Join TAB_FinanceiroTitulosSituacao sit on sit.Cod = tit.CodFinanceiroTitulosSituacao ");
                         consulta.AppendLine(" Left Join TAB_Empresas emp on tit.CodEmpresas = emp.Cod ");
                         consulta.AppendLine($" Where tit.CodBancos = {boleto.CodBancos} ");
 
