@@ -111,15 +111,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.Con
                 {
                     // PadLeft mirrors the SQL padding above and never truncates longer values. The
                     // installment count is not compared for Banrisul.
-                    queryParcelas = queryParcelas.And(x => (x.IDTransacaoCartao != "" || x.NSUCartao != "") && ((x.IDTransacaoCartao.PadLeft(9, '0') == filtro.IDTransacaoCartao.PadLeft(9, '0')) || (x.NSUCartao.PadLeft(9, '0') == filtro.IDTransacaoCartao.PadLeft(9, '0'))));
+                    queryParcelas = queryParcelas.And(x => (x.IDTransacaoCartao != "" || x.NSUCartao != "") && ((x.IDTransacaoCartao.ToUpper().PadLeft(9, '0') == filtro.IDTransacaoCartao.PadLeft(9, '0')) || (x.NSUCartao.ToUpper().PadLeft(9, '0') == filtro.IDTransacaoCartao.PadLeft(9, '0'))));
                 }
                 else if (conciliadora == ConciliadoraCartao.BoaVista)
                 {
-                    queryParcelas = queryParcelas.And(x => (x.IDTransacaoCartao != "" && (x.IDTransacaoCartao.PadLeft(10, '0') == filtro.IDTransacaoCartao.PadLeft(10, '0') || x.IDTransacaoCartao == filtro.NSUCartao)) && x.TotalParcelasCartao == (int)filtro.TotalParcelasCartao);
+                    queryParcelas = queryParcelas.And(x => (x.IDTransacaoCartao != "" && (x.IDTransacaoCartao.ToUpper().PadLeft(10, '0') == filtro.IDTransacaoCartao.PadLeft(10, '0') || x.IDTransacaoCartao.ToUpper() == filtro.NSUCartao)) && x.TotalParcelasCartao == (int)filtro.TotalParcelasCartao);
                 }
                 else
                 {
-                    queryParcelas = queryParcelas.And(x => (x.IDTransacaoCartao != "" && (x.IDTransacaoCartao == filtro.IDTransacaoCartao || x.IDTransacaoCartao == filtro.NSUCartao)) && x.TotalParcelasCartao == (int)filtro.TotalParcelasCartao);
+                    queryParcelas = queryParcelas.And(x => (x.IDTransacaoCartao != "" && (x.IDTransacaoCartao.ToUpper() == filtro.IDTransacaoCartao || x.IDTransacaoCartao.ToUpper() == filtro.NSUCartao)) && x.TotalParcelasCartao == (int)filtro.TotalParcelasCartao);
                 }
 
                 // A title that matches several extract lines is added once for each of them.
