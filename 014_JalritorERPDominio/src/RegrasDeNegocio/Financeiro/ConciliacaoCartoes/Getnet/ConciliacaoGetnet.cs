@@ -135,7 +135,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.Get
                     TotalParcelasCartao = item.TotalParcelas,
                     TipoCartao = (item.Operacao),
                     ValorLiquido = item.ValorLiquido,
-                    ValorParcela = item.ValorLiquido,
+                    ValorParcela = item.ValorBruto,
                     ValorTaxaCartao = item.ValorTaxa,
                     Saldo = 0,
                 });
