@@ -53,7 +53,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos
 
             // Event keys are assigned here, not by the database. Each new event takes the next
             // number after the current maximum, and nothing is written until SaveChanges below.
-            int codOcorrencia = ConversorHelper.Int(db.TAB_FinanceiroOcorrencias.Max(x => x.Cod));
+            int codOcorrencia = ConversorHelper.Int(db.TAB_FinanceiroOcorrencias.Max(x => (int?)x.Cod) ?? 0);
             foreach (Retorno titulo in listaRetorno)
             {
                 // Looks for the title by the barcode stored on the title itself. If that finds
