@@ -51,6 +51,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Retornos
             var retornos = new Jalritor.Boleto.Pagamento.Retorno().CarregaRetorno(_filtros.DiretorioArquivo, _filtros.TAB_Bancos.NumeroBanco.GetValueOrDefault());
             if(retornos != null && retornos.Any())
             {
+                var idGuid = _filtros.IDGuid ?? System.Guid.NewGuid();
                 foreach(var retorno in retornos)
                 {
                     retorno.CodBancos = _filtros.TAB_Bancos.Cod;
@@ -59,7 +60,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Retornos
                     retorno.NumeroBancoArquivo = _filtros.NumeroBancoArquivo;
                     // Every entry from one file gets the same GUID: the one in the filters, or one
                     // new GUID made per call.
-                    retorno.IDGuid = _filtros.IDGuid ?? System.Guid.NewGuid();
+                    retorno.IDGuid = idGuid;
                 }
                 AjustarDadosTitulos(retornos);
                 if (titulosRetornos != null) titulosRetornos.AddRange(retornos);
@@ -276,7 +277,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Pagamentos.Retornos
                                          tit.CodigoBarras,
                                          ValorTitulo = tit.Valor,
                                          tit.ValorPago,
-                                         ValorSaldo = tit.Valor - tit.ValorPago,
+                                         ValorSaldo = tit.Valor - (tit.ValorPago ?? 0m),
                                          Numero = tit.Numero + "-" + (tit.Sequencia.ToString() ?? "")
                                      }).FirstOrDefault();
                 if(titulo != null)
