@@ -73,6 +73,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF
                 formasTEF = ConsultaFormasPagamentoAdiantamento(true, formasPagamento.NSUCartao);
                 // Pesquisa por codFormasPagamento mas pode existir mais de uma forma (que foi parcelada)
                 formasPagamento.Valor = formasTEF.GroupBy(x => x.NSUCartao).Select(x => x.Sum(y => y.Valor)).FirstOrDefault();
+                formasTEF = formasTEF.OrderBy(x => x.Cod != formasPagamento.Cod).ToList();
             }
             else 
             {
