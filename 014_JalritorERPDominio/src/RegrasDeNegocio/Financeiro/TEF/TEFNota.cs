@@ -110,10 +110,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF
 
             if (formasPagamento.Any())
             {
-                // Only the first row goes to the provider. For an open sale its Valor already
+                // Only the requested row goes to the provider. For an open sale its Valor already
                 // holds the NSU total.
                 string retCancelamento = base.CancelarTransacao(
-                    TEFHelper.ToFormaPagamentoTEF(formasPagamento.FirstOrDefault()), upp, vendaFinalizada);
+                    TEFHelper.ToFormaPagamentoTEF(_db.TAB_NotasFormasPagamento.Find(codFormasPagamento)), upp, vendaFinalizada);
 
                 // Rows are deleted only for an open sale. A finished sale keeps its rows.
                 if (!vendaFinalizada)
