@@ -65,6 +65,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TEF
                 // The found row takes the total of the first NSU group, e.g. rows of 30 and 20
                 // under one NSU give 50. With no rows, the total is 0.
                 hash.Valor = vendaFormasPagamento.GroupBy(x => x.NSUCartao).Select(x => x.Sum(y => y.Valor)).FirstOrDefault();
+                int indiceHash = vendaFormasPagamento.FindIndex(x => x.Cod == hash.Cod);
+                if (indiceHash >= 0)
+                {
+                    vendaFormasPagamento.RemoveAt(indiceHash);
+                    vendaFormasPagamento.Insert(0, hash);
+                }
             }
             else
             {
