@@ -35,8 +35,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosArquivos
             string pastaDestino = string.Empty;
             string arq = string.Empty;
 
-            // Only RegraDeNegocioException is caught. The file named in arq, the last one stored,
-            // is deleted and the message is rethrown. Rows saved in earlier iterations remain.
+            // Only RegraDeNegocioException is caught. The file named in arq, stored in the failing
+            // iteration, is deleted and the message is rethrown. Rows saved in earlier iterations remain.
             try
             {
                 TAB_FinanceiroTitulos financeiroTitulos = _db.TAB_FinanceiroTitulos.Find(mvTitulosArquivos.CodFinanceiroTitulos);
@@ -82,6 +82,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.TitulosArquivos
                     _db.Entry(financeiroArquivo).State = EntityState.Modified;
                     // The second save replaces the placeholder with the stored file name.
                     _db.SaveChanges();
+                    arq = string.Empty;
                 }
             }
             catch (RegraDeNegocioException ex)
