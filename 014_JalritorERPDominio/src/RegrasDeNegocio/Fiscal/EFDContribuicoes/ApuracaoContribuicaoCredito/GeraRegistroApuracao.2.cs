@@ -140,7 +140,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                 .Where(pis => pis.CodEmpresasMatriz == _codEmpresasMatriz
                 && pis.AnoMes <= _anoMes
                 && (int)pis.Tipo == 1
-                && (pis.ValorCredito - pis.ValorCreditoUsado - pis.ValorUsado) > 0
+                && (pis.ValorCredito - pis.ValorCreditoUsado) > 0
                 && !codigosCreditosSaldosUsadosPeriodoAnterior.Contains(pis.Cod))
                 .Select(pis => new SaldosCreditosAnteriores()
                 {
@@ -186,7 +186,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                 .Where(cof => cof.CodEmpresasMatriz == _codEmpresasMatriz
                 && cof.AnoMes <= _anoMes
                 && (int)cof.Tipo == 2
-                && (cof.ValorCredito - cof.ValorCreditoUsado - cof.ValorUsado) > 0
+                && (cof.ValorCredito - cof.ValorCreditoUsado) > 0
                 && !codigosCreditosSaldosUsadosPeriodoAnterior.Contains(cof.Cod))
                 .Select(cof => new SaldosCreditosAnteriores()
                 {
