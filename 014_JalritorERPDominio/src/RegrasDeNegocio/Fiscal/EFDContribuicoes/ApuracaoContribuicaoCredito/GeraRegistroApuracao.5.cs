@@ -243,7 +243,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                 codigos = tributadoNaoTributadoExportacao.Codigos.Where(x => x.Split('.').Contains(codigoCredito.ToString())).Select(x => x.Split('.').ToList()).FirstOrDefault();
                 codigos.RemoveAll(x => x.Contains(codigoCredito.ToString()));
             }
-            return codigos.ToList();
+            return codigos == null ? new List<string>() : codigos.ToList();
         }
     }
 }
