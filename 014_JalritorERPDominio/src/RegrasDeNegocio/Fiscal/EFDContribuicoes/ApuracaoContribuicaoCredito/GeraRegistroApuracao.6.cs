@@ -15,13 +15,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
         private void AtualizaApuracaoCredito()
         {
             // Runs only after the M100/M500 and detail lists are filled. Details join their line
-            // on code and rate, while adjustments join on code alone, so every line with that code
-            // gets all of its adjustments.
+            // on code and rate, while adjustments, which carry a code alone, join the first line
+            // of their code, the one whose totals count them.
             _apuracao.M100.AddRange(registroM100);
             foreach (MV_M100 item in _apuracao.M100)
             {
                 item.M105.AddRange(registroM105.Where(x => x.COD_CRED == item.COD_CRED && x.ALIQ_PIS == item.ALIQ).ToList());
-                item.M110.AddRange(registroM110.Where(x => x.CodigoCredito == item.COD_CRED).ToList());
+                if (ReferenceEquals(_apuracao.M100.First(x => x.COD_CRED == item.COD_CRED), item))
+                    item.M110.AddRange(registroM110.Where(x => x.CodigoCredito == item.COD_CRED).ToList());
             }
             // Same pairing as for M100, using the COFINS rate and the M510 adjustments.
             _apuracao.M500.AddRange(registroM500);
@@ -63,14 +64,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                     // 165.00, rounded to two decimals.
                     vlCred = (valor.BaseCalculo * valor.Aliquota / 100).Round(2);
                 }
+                bool ajustesJaGerados = registroM110.Any(x => x.CodigoCredito == codigoCredito);
                 List<TAB_EFDContribuicoesM110M510> ajusteReducao = listaTotal.Where(x => x.CodigoCredito == codigoCredito && x.IndicadorAjuste == IndicadorAjusteEFDContribuicoes.Reducao).ToList();
-                GeraRegistroM110(ref registroM110, ajusteReducao);
+                if (!ajustesJaGerados) GeraRegistroM110(ref registroM110, ajusteReducao);
                 List<TAB_EFDContribuicoesM110M510> ajusteAcrescimo = listaTotal.Where(x => x.CodigoCredito == codigoCredito && x.IndicadorAjuste == IndicadorAjusteEFDContribuicoes.Acrescimo).ToList();
-                GeraRegistroM110(ref registroM110, ajusteAcrescimo);
-                // These totals are read back from the shared M110 list, not from the rows just
-                // loaded.
-                decimal vlAjusReduc = registroM110.Where(x => x.CodigoCredito == codigoCredito && x.IND_AJ == IndicadorAjusteEFDContribuicoes.Reducao).Sum(x => x.VL_AJ);
-                decimal vlAjusAcres = registroM110.Where(x => x.CodigoCredito == codigoCredito && x.IND_AJ == IndicadorAjusteEFDContribuicoes.Acrescimo).Sum(x => x.VL_AJ);
+                if (!ajustesJaGerados) GeraRegistroM110(ref registroM110, ajusteAcrescimo);
+                // The adjustments of a code go to the line of its first rate only: a later rate
+                // finds them in the shared M110 list already and takes none.
+                decimal vlAjusReduc = ajustesJaGerados ? 0 : registroM110.Where(x => x.CodigoCredito == codigoCredito && x.IND_AJ == IndicadorAjusteEFDContribuicoes.Reducao).Sum(x => x.VL_AJ);
+                decimal vlAjusAcres = ajustesJaGerados ? 0 : registroM110.Where(x => x.CodigoCredito == codigoCredito && x.IND_AJ == IndicadorAjusteEFDContribuicoes.Acrescimo).Sum(x => x.VL_AJ);
                 // For example, a credit of 165.00 plus increases of 10.00 minus reductions of 5.00
                 // leaves 170.00 available. All of it is entered as used, so the balance stays
                 // zero.
@@ -94,7 +96,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             }
             // Adjustments whose code has no credit base still produce a line, with zero rate, base
             // and credit.
-            List<TAB_EFDContribuicoesM110M510> ajustesSemBaseCalculo = listaTotal.Where(a => !codigosCreditos.Contains(a.CodigoCredito)).ToList();
+            List<TAB_EFDContribuicoesM110M510> ajustesSemBaseCalculo = listaTotal.Where(a => !codigosCreditos.Contains(a.CodigoCredito)).GroupBy(a => a.CodigoCredito).Select(g => g.First()).ToList();
             foreach (TAB_EFDContribuicoesM110M510 ajuste in ajustesSemBaseCalculo)
             {
                 vlCred = 0;
