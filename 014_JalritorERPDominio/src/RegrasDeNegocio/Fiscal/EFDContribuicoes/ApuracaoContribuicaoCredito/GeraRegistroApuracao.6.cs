@@ -29,7 +29,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             foreach (MV_M500 item in _apuracao.M500)
             {
                 item.M505.AddRange(registroM505.Where(x => x.COD_CRED == item.COD_CRED && x.ALIQ_COFINS == item.ALIQ).ToList());
-                item.M510.AddRange(registroM510.Where(x => x.CodigoCredito == item.COD_CRED).ToList());
+                if (ReferenceEquals(_apuracao.M500.First(x => x.COD_CRED == item.COD_CRED), item))
+                    item.M510.AddRange(registroM510.Where(x => x.CodigoCredito == item.COD_CRED).ToList());
             }
         }
 

@@ -48,6 +48,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             foreach (var valor in M505Agrupado)
             {
                 var codigoCredito = valor.CodigoCredito;
+                var primeiraAliquota = ReferenceEquals(M505Agrupado.First(x => x.CodigoCredito == codigoCredito), valor);
 
                 valorCredito = 0;
 
@@ -59,17 +60,16 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                 }
 
                 //adiciona ajuste model
-                var ajustesAcrescimoReducao = ajustes.Where(a => a.CodigoCredito == valor.CodigoCredito && a.IndicadorAjuste == IndicadorAjusteEFDContribuicoes.Reducao).ToList();
+                var ajustesAcrescimoReducao = ajustes.Where(a => primeiraAliquota && a.CodigoCredito == valor.CodigoCredito && a.IndicadorAjuste == IndicadorAjusteEFDContribuicoes.Reducao).ToList();
                 GeraRegistroM510(ref registroM510, ajustesAcrescimoReducao);
 
-                var ajustesAcrescimo = ajustes.Where(a => a.CodigoCredito == valor.CodigoCredito && a.IndicadorAjuste == IndicadorAjusteEFDContribuicoes.Acrescimo).ToList();
+                var ajustesAcrescimo = ajustes.Where(a => primeiraAliquota && a.CodigoCredito == valor.CodigoCredito && a.IndicadorAjuste == IndicadorAjusteEFDContribuicoes.Acrescimo).ToList();
                 GeraRegistroM510(ref registroM510, ajustesAcrescimo);
 
-                // The totals are read back from registroM510 rather than from the adjustments just
-                // added. They therefore also count any M510 lines for this code that were already
-                // in the list.
-                var totalReducao = registroM510.Where(a => a.CodigoCredito == valor.CodigoCredito && a.IND_AJ == IndicadorAjusteEFDContribuicoes.Reducao).Sum(x => x.VL_AJ);
-                var totalAcrescimo = registroM510.Where(a => a.CodigoCredito == valor.CodigoCredito && a.IND_AJ == IndicadorAjusteEFDContribuicoes.Acrescimo).Sum(x => x.VL_AJ);
+                // The adjustments of a code go to the line of its first rate only; the totals are
+                // read back from registroM510, where each of them stands once.
+                var totalReducao = registroM510.Where(a => primeiraAliquota && a.CodigoCredito == valor.CodigoCredito && a.IND_AJ == IndicadorAjusteEFDContribuicoes.Reducao).Sum(x => x.VL_AJ);
+                var totalAcrescimo = registroM510.Where(a => primeiraAliquota && a.CodigoCredito == valor.CodigoCredito && a.IND_AJ == IndicadorAjusteEFDContribuicoes.Acrescimo).Sum(x => x.VL_AJ);
 
                 // For example, credit 76.00 plus increase 10.00 minus reduction 4.00 gives 82.00.
                 // The whole net value is taken in the same period, so available equals discounted
@@ -96,7 +96,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             }
 
             //ajustas os Códigos de créditos não encontrados na TAB_EFDContribuicoesM110M510
-            var outrosAjustes = ajustes.Where(a => !codigosCreditos.Contains(a.CodigoCredito)).ToList();
+            var outrosAjustes = ajustes.Where(a => !codigosCreditos.Contains(a.CodigoCredito)).GroupBy(a => a.CodigoCredito).Select(g => g.First()).ToList();
 
             foreach (var ajuste in outrosAjustes)
             {
