@@ -19,7 +19,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.FolhaSala
             get
             {
                 int AnoMes = ConversorHelper.Int(MesAno);
-                if (MesAno.Length == 6)
+                if (MesAno != null && MesAno.Length == 6)
                     AnoMes = ConversorHelper.Int(MesAno.Substring(2, 4) + MesAno.Substring(0, 2));
 
                 return AnoMes;
