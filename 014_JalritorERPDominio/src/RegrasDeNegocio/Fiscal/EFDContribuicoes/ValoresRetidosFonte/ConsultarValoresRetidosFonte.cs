@@ -42,7 +42,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ValoresRe
                     Tipo = svr.Tipo,
                     IndicadorNaturezaRetencao = svr.IndicadorNaturezaRetencao,
                     ValorTotalRetencao = svr.ValorTotalRetencao,
-                    ValorRetencaoDeduzida = svr.ValorRetencaoDeduzida
+                    ValorRetencaoDeduzida = svr.ValorRetencaoDeduzida,
+                    ValorSaldoRetencao = svr.ValorSaldoRetencao
                 });
 
             // Starts from an always-true predicate so each optional filter can be ANDed on. With
