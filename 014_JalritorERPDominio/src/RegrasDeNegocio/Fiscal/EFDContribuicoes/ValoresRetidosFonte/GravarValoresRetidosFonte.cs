@@ -119,7 +119,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ValoresRe
                 if (registro is null)
                     throw new RegraDeNegocioException("Registro referente a Valores Retido na Fonte não foi encontrado, não foi possível realizar a atualização. Realize a pesquisa novamente.");
 
-                registro.ValorRetencaoDeduzida += valorDeduzido;
+                registro.ValorRetencaoDeduzida = (registro.ValorRetencaoDeduzida ?? 0) + valorDeduzido;
 
                 // Only the deducted amount reduces the balance here. The restitution and
                 // compensation amounts do not enter this calculation.
