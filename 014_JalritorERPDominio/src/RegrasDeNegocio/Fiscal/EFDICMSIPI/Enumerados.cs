@@ -65,7 +65,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI
             TributadaReducaoBaseCalculo = 20,
 
             [Description("30 - Isenta ou não tributada e com cobrança do ICMS por substituição tributária")]
-            IsentaNaoTributadaCobrançaICMSST = 21,
+            IsentaNaoTributadaCobrançaICMSST = 30,
 
             [Description("40 - Isenta")]
             Isenta = 40,
