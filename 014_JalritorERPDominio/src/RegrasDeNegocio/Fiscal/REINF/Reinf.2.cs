@@ -205,7 +205,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                         prestador.ID = GeraID(i, reinf);
 
                         if (string.IsNullOrWhiteSpace(IdLote)) { IdLote = prestador.ID; }
-                        var documentosTomados = notasServicosTomados.Where(doc => doc.CNPJ == tomado.CNPJ).Select(doc => new { Serie = doc.Serie, Numeronota = doc.NumeroNota, Dataemissao = doc.DataEmissao, Valor = doc.ValorContabil, BaseCalculoINSS = doc.BaseCalculoINSS, ValorINSS = doc.ValorINSS, doc.CodigoTipoServicoEFDReinf }).ToList();
+                        var documentosTomados = notasServicosTomados.Where(doc => doc.CNPJ == tomado.CNPJ && doc.AliquotaINSS == tomado.AliquotaINSS).Select(doc => new { Serie = doc.Serie, Numeronota = doc.NumeroNota, Dataemissao = doc.DataEmissao, Valor = doc.ValorContabil, BaseCalculoINSS = doc.BaseCalculoINSS, ValorINSS = doc.ValorINSS, doc.CodigoTipoServicoEFDReinf }).ToList();
                         foreach (var docTomado in documentosTomados)
                         {
                             documento = new Documentos();
@@ -286,7 +286,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                         tomadorPasso.ID = GeraID(i, reinf);
 
                         if (string.IsNullOrWhiteSpace(IdLote)) { IdLote = tomadorPasso.ID; }
-                        var documentosPrestados = notasServicos.Where(doc => doc.CNPJ == tomador.CNPJ).Select(doc => new { Serie = doc.Serie, Numeronota = doc.NumeroNota, Dataemissao = doc.DataEmissao, Valor = doc.ValorContabil, BaseCalculoINSS = doc.BaseCalculoINSS, ValorINSS = doc.ValorINSS, doc.CodigoTipoServicoEFDReinf }).ToList();
+                        var documentosPrestados = notasServicos.Where(doc => doc.CNPJ == tomador.CNPJ && doc.AliquotaINSS == tomador.AliquotaINSS).Select(doc => new { Serie = doc.Serie, Numeronota = doc.NumeroNota, Dataemissao = doc.DataEmissao, Valor = doc.ValorContabil, BaseCalculoINSS = doc.BaseCalculoINSS, ValorINSS = doc.ValorINSS, doc.CodigoTipoServicoEFDReinf }).ToList();
                         foreach (var docPrestado in documentosPrestados)
                         {
                             documento = new Documentos();
@@ -418,7 +418,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                         reinf2.Contribuinte_nrInscricao = reinf.Contribuinte_nrInscricao;
                         reinf2.DataInicial = filtros.DataInicial ?? DateTime.Now;
                         reinf2.Evento_indicativoRetificacao = filtros.IndicadorRetificacao;
-                        reinf.Evento_ReciboRetificacao = filtros.ReciboRetificacao;
+                        reinf2.Evento_ReciboRetificacao = filtros.ReciboRetificacao;
                         reinf2.Evento_periodoApuracao = string.Format("{0:yyyy-MM}", filtros.DataInicial);
                         reinf2.RetificaoeSocial1250 = string.Empty;
                         reinf2.Contribuinte_CodEmpresas = filtros.EmpresaContribuinte;
