@@ -33,9 +33,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                          join nat in _db.TAB_NaturezaOperacao on h.nt.CodNaturezaOperacao equals nat.Cod
                          select new MV_NotasServicos
                          {
+                             CodNotas = h.nt.Cod,
                              CodFormPag = h.bc.CodFormPag,
                              DataEmissaoDate = h.bc.DataEmissao.ToString(),
-                             ValorBruto = h.bc.ValorBruto.Value,
+                             ValorBruto = h.bc.ValorBruto ?? 0,
                              CodPlanoCota = h.bc.CodPlanoCota,
                              CodEmpresas = h.bc.CodEmpresas,
                              NumeroNota = h.nt.NumeroNota,
@@ -87,11 +88,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
         private MV_NotasServicos RetornaValoresComercializacao(Filtros filtros)
         {
             var query = from nt in _db.TAB_Notas
-                        join it in _db.TAB_NotasItens on nt.Cod equals it.CodNotas
+                        where _db.TAB_NotasItens.Any(it => it.CodNotas == nt.Cod)
                         select new
                         {
-                            nt,
-                            it
+                            nt
                         };
 
             var query1 = from h in query
