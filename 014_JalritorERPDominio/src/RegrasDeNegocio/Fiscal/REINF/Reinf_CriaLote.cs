@@ -17,8 +17,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
             // Only layout version "2" goes on; any other value returns without touching a record.
             if (reinf.VersaoLeiaute.Equals("2"))//nesse caso 2 significa - D.01 - NRVerProcesso
             {
-                // A RegraDeNegocioException thrown anywhere below is swallowed and ends the loop
-                // early. SaveChanges is then skipped, but records already changed stay tracked in
+                // A RegraDeNegocioException thrown anywhere below ends the loop early and is passed
+                // on to the caller. SaveChanges is then skipped, but records already changed stay tracked in
                 // _db, so a later SaveChanges on the same context would still write them.
                 try
                 {
@@ -139,6 +139,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF
                 }
                 catch (RegraDeNegocioException)
                 {
+                    throw;
                 }
             }
         }
