@@ -57,7 +57,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.F
             // Rejects a new item whose Valor or Descricao already appears in the grid, and also a
             // second item with an empty or whitespace Valor. One blank Valor is allowed, two are
             // not.
-            if (itensGrid.Where(x => x.Valor.Equals(novoItem.Valor) || x.Descricao.Equals(novoItem.Descricao)).FirstOrDefault() != null || (itensGrid.Where(x => String.IsNullOrEmpty(x.Valor) || String.IsNullOrWhiteSpace(x.Valor)).Count() > 0 && (String.IsNullOrEmpty(novoItem.Valor) || String.IsNullOrWhiteSpace(novoItem.Valor))))
+            if (itensGrid.Where(x => String.Equals(x.Valor, novoItem.Valor) || String.Equals(x.Descricao, novoItem.Descricao)).FirstOrDefault() != null || (itensGrid.Where(x => String.IsNullOrEmpty(x.Valor) || String.IsNullOrWhiteSpace(x.Valor)).Count() > 0 && (String.IsNullOrEmpty(novoItem.Valor) || String.IsNullOrWhiteSpace(novoItem.Valor))))
             {
                 List<AttributeValidation> validacoes = new List<AttributeValidation>();
                 validacoes.Add(new AttributeValidation(ReflectionHelper.RecuperaNomeDaPropriedade<TAB_GeradorRelatoriosFiltrosParametrosItens>(x => x.Valor)));
