@@ -99,7 +99,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.I
                                                                   {
                                                                       fpi,
                                                                       fip
-                                                                  }).Where(h => h.fpi.CodFiltrosParametrosPersonalizados == h.fip.Cod).Select(h => new MV_FiltrosParametrosItens()
+                                                                  }).Where(h => h.fpi.CodFiltrosParametrosPersonalizados == h.fip.Cod && h.fip.CodGeradorRelatoriosVersoes == grv.Cod).Select(h => new MV_FiltrosParametrosItens()
                                                                   {
                                                                       CodFiltrosParametrosPersonalizados = h.fpi.CodFiltrosParametrosPersonalizados,
                                                                       Valor = h.fpi.Valor,
