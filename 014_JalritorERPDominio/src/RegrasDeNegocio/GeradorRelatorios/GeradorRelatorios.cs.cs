@@ -128,7 +128,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
         /// <param name="ex">Excecao do método a ser avaliada e tratada.</param>
         public void GerarExcecao(Exception ex)
         {
-            string mensagem = ex.InnerException.Message.Trim();
+            string mensagem = (ex.InnerException ?? ex).Message.Trim();
 
             if (!string.IsNullOrWhiteSpace(mensagem))
             {
@@ -140,7 +140,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
                 {
                     string excecao = string.Format("Definição do arquivo do relatório é inválido.{0}{1}", Environment.NewLine, mensagem);
 
-                    if (ex.InnerException.InnerException != null)
+                    if (ex.InnerException?.InnerException != null)
                         excecao += Environment.NewLine + ex.InnerException.InnerException.Message;
 
                     throw new RegraDeNegocioException(excecao);
@@ -424,7 +424,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
             {
                 DataTable dt = _db.GerarTabela(parametro.ConsultaSQLParametro, "tab");
 
-                if (dt != null && dt.Columns.Count > 0)
+                if (dt != null && dt.Columns.Count > 0 && dt.Rows.Count > 0)
                 {
                     valor = dt.Rows[0][0].ToString();
                 }
