@@ -34,8 +34,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
         }
 
         /// <summary>
-        /// This field keeps the last generated PDF. After an exception, Imprimir returns the copy
-        /// from the last pass that succeeded, or null.
+        /// This field keeps the last generated PDF. Imprimir clears it first, so after an exception
+        /// it returns the copy from the last pass of that call that succeeded, or null.
         /// </summary>
         private byte[] bytes = null;
         /// <summary>
@@ -45,6 +45,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
         /// </summary>
         public byte[] Imprimir(Entidades.MV_ImpressaoTela mvImpressaoTela, int CodLayout, UpdatePanel uppGeral)
         {
+            bytes = null;
             try
             {
                 var repoLayoutDocumento = new PesquisarArquivos(_db);
