@@ -43,9 +43,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GoogleMaps
             
             string url = MontaURL(markers, polyline, polygon);
 
-            // Only polyline points are thinned. Markers and polygon stay, and the result is not
-            // checked again, so it may still exceed 15192 characters.
-            if (!String.IsNullOrEmpty(url) && url.Length > 15192)
+            // Only polyline points are thinned, so without a polyline the URL stays as built.
+            // Markers and polygon stay, and the result is not checked again, so it may still
+            // exceed 15192 characters.
+            if (!String.IsNullOrEmpty(url) && url.Length > 15192 && polyline != null)
                 url = RemoveCaracteresUrl(url.Length - 15192, markers, polyline, polygon);
 
             return url.ToString();
