@@ -58,6 +58,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.AutorizacaoFaturamento
         {
             try
             {
+                if (statusBaixa == null)
+                    statusBaixa = new StatusBaixa();
+
                 _configuracao = _baixaCreditosRoyaltiesRalsarex.PopulaEntidadeConfiguracao();
 
                 var _baixaIntegracao = new BaixaCreditosRoyealtiesRalsarex()
