@@ -65,7 +65,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.ContratosGraos.ContratoGrao
                     _db.SaveChanges(); // Para recuperar o Codigo de Contratos de Grãos Arquivos
 
                     var pathCliente = new PathCliente(_db.SessionUser.CodigoCliente);
-                    rootFolder = pathCliente.ContratosGraosFolder(contratosGraosArquivos.CodContratosGraos);
+                    rootFolder = pathCliente.ContratosGraosFolder(modelERPArquivos.CodContratosGraos);
                     // The record's Cod is the file name base, so record 42 is stored under a name
                     // built from "42".
                     fileName = ArquivosHelper.SalvarArquivo(arquivo.ArquivoPostado, rootFolder, modelERPArquivos.Cod.ToString());
@@ -76,13 +76,16 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.ContratosGraos.ContratoGrao
                     // the real file name.
                     _db.Entry(modelERPArquivos).State = EntityState.Modified;
                     _db.SaveChanges();
+
+                    rootFolder = string.Empty;
+                    fileName = string.Empty;
                 }
             }
             catch (RegraDeNegocioException rnex)
             {
-                // Deletes the file named by the last values of rootFolder and fileName, then
-                // rethrows wrapping the original. Other exception types pass through without this
-                // cleanup.
+                // Deletes the file named by rootFolder and fileName, which hold only the current
+                // item's stored file and are empty again once an item is saved, then rethrows
+                // wrapping the original. Other exception types pass through without this cleanup.
                 ArquivosHelper.DeletarArquivo(rootFolder, fileName, null);
                 throw new RegraDeNegocioException(rnex.Message, rnex);
             }
