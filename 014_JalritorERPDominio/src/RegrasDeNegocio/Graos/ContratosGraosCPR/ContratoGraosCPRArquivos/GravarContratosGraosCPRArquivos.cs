@@ -55,13 +55,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.ContratosGraosCPR.ContratoG
                     // placeholder.
                     _db.Entry(contratosGraosCPRArquivo).State = System.Data.Entity.EntityState.Modified;
                     _db.SaveChanges();
+                    PathNomeArquivo = string.Empty;
+                    Arquivo = string.Empty;
                 }
 
             }
             catch (RegraDeNegocioException ex)
             {
-                // These hold only the latest stored file, and stay empty when the error comes
-                // before any file is stored.
+                // These hold only the current item's stored file, and stay empty when the error
+                // comes before that file is stored.
                 ArquivosHelper.DeletarArquivo(PathNomeArquivo, Arquivo);
 
                 throw new RegraDeNegocioException(ex.Message, ex);
