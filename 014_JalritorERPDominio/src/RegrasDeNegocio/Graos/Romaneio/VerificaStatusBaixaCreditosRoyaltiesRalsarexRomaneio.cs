@@ -27,7 +27,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Romaneio
         public VerificaStatusBaixaCreditosRoyaltiesRalsarexRomaneio(DataBaseEntities db = null)
         {
             _db = db ?? new DataBaseEntities();
-            _cancelaBaixaCreditosRoyaltiesRalsarex = new CancelaBaixaCreditosRoyaltiesRalsarexRomaneio(db);
+            _cancelaBaixaCreditosRoyaltiesRalsarex = new CancelaBaixaCreditosRoyaltiesRalsarexRomaneio(_db);
             _baixaCreditosRoyaltiesRalsarex = new BaixaCreditosRoyaltiesRalsarex(_db);
         }
 
@@ -66,6 +66,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Romaneio
                         for (var i = 0; i < listaRomaneio.Count; i++)
                         {
                             var romaneio = listaRomaneio[i];
+                            if (string.IsNullOrWhiteSpace(romaneio.IDBaixaCreditosRoyaltiesRalsarex))
+                                continue;
                             _baixaCreditosRoyealtiesRalsarexIntegracao.VerificarCreditosRoyalties(romaneio.IDBaixaCreditosRoyaltiesRalsarex, statusBaixa);
                             SalvarRomaneios(romaneio, statusBaixa, erros);
                         }
