@@ -33,7 +33,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire
                 // the job server.
                 HostingEnvironment.RegisterObject(this);
 
-                SqlServerStorageOptions options = new SqlServerStorageOptions { QueuePollInterval = TimeSpan.FromSeconds(5000)};
+                SqlServerStorageOptions options = new SqlServerStorageOptions { QueuePollInterval = TimeSpan.FromMilliseconds(5000)};
                 // Storage is set globally before the server is created, because
                 // BackgroundJobServer uses the global storage.
                 GlobalConfiguration.Configuration.UseSqlServerStorage($"Server={servidorSQL};Database={bancoDados};User Id=Hangfire;Password=YOUR_PASSWORD_HERE;", options);
