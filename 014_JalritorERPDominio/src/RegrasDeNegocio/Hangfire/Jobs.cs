@@ -730,7 +730,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire
             {
                 if (sw.Elapsed.TotalMinutes >= timeout)
                 {
-                    cancellationToken.ThrowIfCancellationRequested();
+                    throw new OperationCanceledException(cancellationToken);
                 }
                 Thread.Sleep(1000); //Verifica a cada segundo
             }
