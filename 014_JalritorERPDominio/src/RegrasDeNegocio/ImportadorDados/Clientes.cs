@@ -197,7 +197,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                                         StatusProgresso = ProgressBar.RetornaStatusProgresso(guidSessao, contexto);
                                         // Row 250 of 1000 shows 25%. The value is capped at 99 so
                                         // that 100 appears only after everything has been saved.
-                                        StatusProgresso.Percentual = ConversorHelper.Int((ConversorHelper.Decimal(linhasParaLer) / (decimal)qtdLinha) * 100);
+                                        StatusProgresso.Percentual = ConversorHelper.Int((ConversorHelper.Decimal(linhasParaLer) / (decimal)Math.Max(qtdLinha, 1)) * 100);
                                         StatusProgresso.Percentual = StatusProgresso.Percentual >= 100 ? 99 : StatusProgresso.Percentual;
                                         StatusProgresso.StatusAtual = string.Format("Importado cliente: {0} de {1} ", linhasParaLer, qtdLinha);
                                         ProgressBar.AtualizaStatusProgresso(guidSessao, StatusProgresso, contexto);
@@ -347,6 +347,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                                         if (ConversorHelper.Int(conteudo[21]) == 0 && ConversorHelper.Int(conteudo[22]) == 0 && ConversorHelper.Int(conteudo[23]) == 0)
                                         {
                                             cliente.Cliente = true;
+                                            cliente.Fornecedor = false;
+                                            cliente.Transportador = false;
                                         }
                                         else
                                         {
@@ -366,7 +368,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                                         }
 
                                         cliente.CodClientesAtividadeFiscal = 1; //CONSUMIDOR (CASO NÃO SEJA PREENCHIDO CONSIDERAR 1 (Consumidor))
-                                        if (!string.IsNullOrWhiteSpace(conteudo[24]) || ConversorHelper.Int(conteudo[24]) == 1)
+                                        if (!string.IsNullOrWhiteSpace(conteudo[24]) && ConversorHelper.Int(conteudo[24]) == 1)
                                             cliente.ContribuinteICMS = true;
                                         else
                                             cliente.ContribuinteICMS = false;
@@ -452,13 +454,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                                         // The failing row is logged with its code, description,
                                         // message and raw line, and the loop carries on with the
                                         // next row.
-                                        StatusProgresso.Log.AppendLine(string.Format("Cliente {0} - {1} [{2}] - [{3}] ", conteudo[0], conteudo[1], TextoHelper.RetirarTagHtml(reg.Message), linha));
+                                        StatusProgresso.Log.AppendLine(string.Format("Cliente {0} - {1} [{2}] - [{3}] ", conteudo.ElementAtOrDefault(0), conteudo.ElementAtOrDefault(1), TextoHelper.RetirarTagHtml(reg.Message), linha));
                                         ProgressBar.AtualizaStatusProgresso(guidSessao, StatusProgresso, contexto);
                                     }
                                     catch (Exception exc)
                                     {
                                         StatusProgresso = ProgressBar.RetornaStatusProgresso(guidSessao, contexto);
-                                        StatusProgresso.Log.AppendLine(string.Format("Cliente {0} - {1} [{2}] - [{3}] ", conteudo[0], conteudo[1], exc.Message, linha));
+                                        StatusProgresso.Log.AppendLine(string.Format("Cliente {0} - {1} [{2}] - [{3}] ", conteudo.ElementAtOrDefault(0), conteudo.ElementAtOrDefault(1), exc.Message, linha));
                                         ProgressBar.AtualizaStatusProgresso(guidSessao, StatusProgresso, contexto);
                                     }
                                 }
