@@ -104,7 +104,7 @@ public class ClientesInscricoes
             #region Quebra em colunas
 
             var colunas = linha.Split(new char[] { ';' });
-            if (colunas.Count() == 0)
+            if (colunas.Count() < 3)
               continue;
             #endregion Quebra em colunas
 
