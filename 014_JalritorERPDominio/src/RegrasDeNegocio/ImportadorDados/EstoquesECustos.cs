@@ -190,7 +190,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                         status = Componentes.ProgressBar.RetornaStatusProgresso(guidSessao, contexto);
                         status.StatusAtual = String.Format("Importando estoque/custo: {0} de {1} ", linha, totalRegistros);
                         // For row 50 of 200 this gives 25.
-                        status.Percentual = ConversorHelper.Int((ConversorHelper.Decimal(linha) / (decimal)totalRegistros) * 100);
+                        status.Percentual = ConversorHelper.Int((ConversorHelper.Decimal(linha) / (decimal)Math.Max(totalRegistros, linha)) * 100);
                         // 100 is kept for the final success status.
                         status.Percentual = status.Percentual >= 100 ? 99 : status.Percentual;
                         Componentes.ProgressBar.AtualizaStatusProgresso(guidSessao, status, contexto);
@@ -203,6 +203,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
 
                             // Created per row so it uses the current context after a reload.
                             var estoque = new Estoque(_db);
+                            atualizarPrece = new AtualizaProdutosPreco(this._db);
                             TAB_Produtos produto = null;
                             decimal? nova_quantidade = null;
                             decimal? nova_proe_estoMinimo = null;
