@@ -112,13 +112,17 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                                     var estoques = db.TAB_ProdutosEstoque.Where(est => !est.Lote.Equals(string.Empty)).ToList();
                                     var kardex = db.TAB_Kardex.Where(kar => !kar.Lote.Equals(string.Empty)).ToList();
 
-                                    db.TAB_ProdutosGrade.RemoveRange(db.TAB_ProdutosGrade.ToList());
-                                    db.SaveChanges();
+                                    // Products are unlinked from grades first. This SQL runs
+                                    // directly and does not go through the context.
+                                    db.Database.ExecuteSqlCommand("Update dbo.TAB_Produtos set CodProdutosGrade = null, ControlarGrade = 0;");
 
                                     // Barcodes point to grade variants, so those references are
                                     // cleared before the variants are removed.
                                     db.Database.ExecuteSqlCommand("UPDATE dbo.TAB_ProdutosCodigoBarra SET CodProdutosGradeTipo = null");
                                     db.TAB_ProdutosGradeTipo.RemoveRange(db.TAB_ProdutosGradeTipo.ToList());
+                                    db.SaveChanges();
+
+                                    db.TAB_ProdutosGrade.RemoveRange(db.TAB_ProdutosGrade.ToList());
                                     db.SaveChanges();
 
                                     db.TAB_ProdutosEstoque.RemoveRange(estoques);
@@ -131,20 +135,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
 
                                     db.TAB_Kardex.RemoveRange(kardex);
                                     db.SaveChanges();
-
-                                    // Products are unlinked from grades last, after all grade data
-                                    // is gone. This SQL runs directly and does not go through the
-                                    // context.
-                                    db.Database.ExecuteSqlCommand("Update dbo.TAB_Produtos set CodProdutosGrade = null, ControlarGrade = 0;");
                                 }
                             }
 
                             try
                             {
-                                // Rows with an empty column 4 are skipped and are not counted as
+                                // Rows with empty columns 4 and 5 are skipped and are not counted as
                                 // imported. A row with fewer than 7 columns throws an index
                                 // exception, which the generic catch below logs.
-                                if (string.IsNullOrEmpty(valores[4].Trim())) continue;
+                                if (string.IsNullOrEmpty(valores[4].Trim()) && string.IsNullOrEmpty(valores[5].Trim())) continue;
                                 // Skips the header row, recognised by the words in columns 0, 3,
                                 // 4, 5 and 6.
                                 if (valores[0].ToString().ToLower().Contains("produto") && valores[3].ToString().ToLower().Contains("grade") && valores[4].ToString().ToLower().Contains("linha") && valores[5].ToString().ToLower().Contains("coluna") && valores[6].ToString().ToLower().Contains("estoque")) continue;
@@ -154,7 +153,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                                 progresso.StatusAtual = string.Format("Importando grades: {0} de {1} ", QtdeLinhasImportadas, QtdeLinhasimportar);
                                 // The percentage is truncated to an integer. It is held at 99
                                 // below, and only the final step after the loop sets 100.
-                                progresso.Percentual = (decimal)(((Evvavex.Util.ConversorHelper.Decimal(QtdeLinhasImportadas) / (decimal)QtdeLinhasimportar) * 100).Int());
+                                progresso.Percentual = (decimal)(((Evvavex.Util.ConversorHelper.Decimal(QtdeLinhasImportadas) / (decimal)Math.Max(QtdeLinhasimportar, 1)) * 100).Int());
                                 progresso.Percentual = progresso.Percentual >= 100 ? 99 : progresso.Percentual;
                                 Componentes.ProgressBar.AtualizaStatusProgresso(guidSessao, progresso, contexto);
 
@@ -343,7 +342,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                             catch (Util.UI.Mensagens.Exception.RegraDeNegocioException ernd)
                             {
                                 // Business-rule errors are logged with the row's context and the
-                                // raw line, and the loop carries on with the next line.
+                                // raw line, and the loop carries on with the next line. The
+                                // context is recreated first, so a grade or variant the failed row
+                                // added is not saved with the next row.
+                                CarregarVariaveis(contexto);
+
                                 progresso = Componentes.ProgressBar.RetornaStatusProgresso(guidSessao, contexto);
                                 progresso.Log.AppendLine(string.Format("{0} - [{1}] [{2}] ", TextoInformações, ernd.Message.RetirarTagHtml(), linha));
                                 Componentes.ProgressBar.AtualizaStatusProgresso(guidSessao, progresso, contexto);
