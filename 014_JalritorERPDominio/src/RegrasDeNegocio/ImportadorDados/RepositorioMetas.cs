@@ -515,7 +515,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                         break;
 
                     case Indicadores.FonteDados.FinanceiroDRE:
-                        codIndicadoresNewRepositorioMetasAgrupamentos = EnumHelper.RetornaEnum<AgrupamentoIndicadorFinanceiroDre>(agrupamento.TipoAgrupamento).RetornaIdDoEnumerado();
+                        codIndicadoresNewRepositorioMetasAgrupamentos = EnumHelper.RetornaEnum<AgrupamentoIndicadorFinanceiroDre>(nomeColuna).RetornaIdDoEnumerado();
                         break;
 
                     default:
