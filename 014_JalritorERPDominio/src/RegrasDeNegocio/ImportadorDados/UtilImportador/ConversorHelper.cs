@@ -8,8 +8,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados.UtilImportador
 
         public static string AjustaValorString(string valor)
         {
-            // pt-BR reads "," as the decimal mark, so "1.5" becomes "1,5" and parses as 1.5.
-            return valor.Replace(".", ",");
+            // pt-BR reads "," as the decimal mark, so "1.5" becomes "1,5" and parses as 1.5. A
+            // value with a comma keeps its periods as thousands separators: "1.234,56" is 1234.56.
+            return valor.Contains(",") ? valor : valor.Replace(".", ",");
         }
 
         public static decimal Decimal(string valor)
