@@ -175,6 +175,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
                 entry.Property(x => x.ValorDifal).IsModified = true;
                 entry.Property(x => x.CodRegrasICMS).IsModified = true;
                 entry.Property(x => x.AliquotaICMSDiferido).IsModified = true;
+                entry.Property(x => x.ValorICMSDesonerado).IsModified = true;
+                entry.Property(x => x.ValorAbatimento).IsModified = true;
+                entry.Property(x => x.BaseCalculoICMSDesonerado).IsModified = true;
 
                 venda.AliquotaICMS = item.AliquotaICMS;
                 venda.ValorBaseCalculoICMS = item.BaseCalculoICMS;
