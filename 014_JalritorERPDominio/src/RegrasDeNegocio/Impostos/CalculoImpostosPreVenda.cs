@@ -39,77 +39,81 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
         public void CalcularImpostos(int codPreVenda, List<Entidades.ItemVenda> itensVenda = null)
         {
             db.Configuration.AutoDetectChangesEnabled = false;
-
-            // Nothing is calculated unless the company, the customer and the operation type are
-            // all positive.
-            if (!(this.CodClientes > 0 && this.CodEmpresas > 0) || !(this.CodNaturezaOperacao > 0))
-                return;
-
-            if (itensVenda == null)
-                itensVenda = new List<Entidades.ItemVenda>();
-
-            var faturarPeloValorBruto = ConversorHelper.Bool(db.ConfPreVenda.FaturarPeloValorBruto);
-
-            var _wherePredicate = PredicateBuilder.True<Entidades.ItemVenda>();
-
-            var _sql = (from it in db.TAB_PreVendaItens
-                        join prod in db.TAB_Produtos on it.CodProdutos equals prod.Cod
-                        join grup in db.TAB_ProdutosGrupos on prod.CodProdutosGrupos equals grup.Cod
-                        select new Entidades.ItemVenda
-                        {
-                            CodChave = it.Cod,
-                            CodEmpresa = it.CodEmpresas ?? 0,
-                            CodVenda = it.CodPreVenda ?? 0,
-                            CodUsuarios = it.CodUsuarios,
-                            CodProduto = it.CodProdutos ?? 0,
-                            Servico = grup.Familia.Equals("S") || grup.Familia.Equals("09"),
-                            Lote = (from lt in db.TAB_PreVendaItensLote
-                                    where lt.CodPreVendaItens == it.Cod
-                                    select lt.Lote).FirstOrDefault() ?? "",
-                            QuantidadeLiquida = it.Quantidade ?? 0,
-                            ValorUnitario = (faturarPeloValorBruto == true ? (it.Preco ?? 0) : (((it.Quantidade ?? 0) == 0 ? 0 : ((it.Total ?? 0) / (it.Quantidade ?? 0))))),
-                            ValorDescontoUnitario = (faturarPeloValorBruto == true ? (it.DescontoValor ?? 0) : 0),
-                            PercentualDesconto = (faturarPeloValorBruto == true ? (it.DescontoPercentual ?? 0) : 0),
-                            ValorAcrescimoUnitario = (faturarPeloValorBruto == true ? ((it.AcrescimoValor * it.Quantidade) ?? 0) : 0),
-                            ValorDescontoUnitarioRegraPromocao = it.ValorDescontoUnitarioRegraPromocao ?? 0,
-                            PercentualDescontoRegraPromocao = it.PercentualDescontoRegraPromocao ?? 0,
-                            CustoReposicao = prod.CustoCotacaoLiquido ?? 0,
-                        });
-
-            if (codPreVenda > 0)
-                _wherePredicate = _wherePredicate.And(x => x.CodVenda == codPreVenda);
-            else
-                _wherePredicate = _wherePredicate.And(x => x.CodVenda == 0 && x.CodUsuarios == db.SessionUser.Cod);
-
-            if (itensVenda.Count > 0)
+            try
             {
-                var codChaveItensVenda = itensVenda.Select(x => x.CodChave).ToList();
+                // Nothing is calculated unless the company, the customer and the operation type are
+                // all positive.
+                if (!(this.CodClientes > 0 && this.CodEmpresas > 0) || !(this.CodNaturezaOperacao > 0))
+                    return;
 
-                // Lines supplied by the caller take precedence. Database lines with the same
-                // CodChave are skipped, so no item is counted twice.
-                _wherePredicate = _wherePredicate.And(x => codChaveItensVenda.Contains(x.CodChave) == false);
+                if (itensVenda == null)
+                    itensVenda = new List<Entidades.ItemVenda>();
+
+                var faturarPeloValorBruto = ConversorHelper.Bool(db.ConfPreVenda.FaturarPeloValorBruto);
+
+                var _wherePredicate = PredicateBuilder.True<Entidades.ItemVenda>();
+
+                var _sql = (from it in db.TAB_PreVendaItens
+                            join prod in db.TAB_Produtos on it.CodProdutos equals prod.Cod
+                            join grup in db.TAB_ProdutosGrupos on prod.CodProdutosGrupos equals grup.Cod
+                            select new Entidades.ItemVenda
+                            {
+                                CodChave = it.Cod,
+                                CodEmpresa = it.CodEmpresas ?? 0,
+                                CodVenda = it.CodPreVenda ?? 0,
+                                CodUsuarios = it.CodUsuarios,
+                                CodProduto = it.CodProdutos ?? 0,
+                                Servico = grup.Familia.Equals("S") || grup.Familia.Equals("09"),
+                                Lote = (from lt in db.TAB_PreVendaItensLote
+                                        where lt.CodPreVendaItens == it.Cod
+                                        select lt.Lote).FirstOrDefault() ?? "",
+                                QuantidadeLiquida = it.Quantidade ?? 0,
+                                ValorUnitario = (faturarPeloValorBruto == true ? (it.Preco ?? 0) : (((it.Quantidade ?? 0) == 0 ? 0 : ((it.Total ?? 0) / (it.Quantidade ?? 0))))),
+                                ValorDescontoUnitario = (faturarPeloValorBruto == true ? (it.DescontoValor ?? 0) : 0),
+                                PercentualDesconto = (faturarPeloValorBruto == true ? (it.DescontoPercentual ?? 0) : 0),
+                                ValorAcrescimoUnitario = (faturarPeloValorBruto == true ? ((it.AcrescimoValor * it.Quantidade) ?? 0) : 0),
+                                ValorDescontoUnitarioRegraPromocao = it.ValorDescontoUnitarioRegraPromocao ?? 0,
+                                PercentualDescontoRegraPromocao = it.PercentualDescontoRegraPromocao ?? 0,
+                                CustoReposicao = prod.CustoCotacaoLiquido ?? 0,
+                            });
+
+                if (codPreVenda > 0)
+                    _wherePredicate = _wherePredicate.And(x => x.CodVenda == codPreVenda);
+                else
+                    _wherePredicate = _wherePredicate.And(x => x.CodVenda == 0 && x.CodUsuarios == db.SessionUser.Cod);
+
+                if (itensVenda.Count > 0)
+                {
+                    var codChaveItensVenda = itensVenda.Select(x => x.CodChave).ToList();
+
+                    // Lines supplied by the caller take precedence. Database lines with the same
+                    // CodChave are skipped, so no item is counted twice.
+                    _wherePredicate = _wherePredicate.And(x => codChaveItensVenda.Contains(x.CodChave) == false);
+                }
+
+                // AsExpandable lets Entity Framework translate the predicate combined with
+                // PredicateBuilder.
+                itensVenda.AddRange(_sql.AsExpandable().Where(_wherePredicate).ToList());
+
+                Entidades.Venda venda = new Entidades.Venda()
+                {
+                    CodClientes = this.CodClientes,
+                    CodClientesInscricoes = this.CodClientesInscricoes,
+                    CodEmpresas = this.CodEmpresas,
+                    CodNaturezaOperacao = this.CodNaturezaOperacao,
+                    ItensVenda = itensVenda,
+                    valorAcrescimoGlobal = 0,
+                    valorDescontoGlobal = valorDescontoGlobal,
+                    valorFreteGlobal = valorFreteGlobal
+                };
+
+                if (venda.ItensVenda.Count > 0)
+                    this.GravaImpostos(new CalculoImpostos(db).CalcularImpostos(venda));
             }
-
-            // AsExpandable lets Entity Framework translate the predicate combined with
-            // PredicateBuilder.
-            itensVenda.AddRange(_sql.AsExpandable().Where(_wherePredicate).ToList());
-
-            Entidades.Venda venda = new Entidades.Venda()
+            finally
             {
-                CodClientes = this.CodClientes,
-                CodClientesInscricoes = this.CodClientesInscricoes,
-                CodEmpresas = this.CodEmpresas,
-                CodNaturezaOperacao = this.CodNaturezaOperacao,
-                ItensVenda = itensVenda,
-                valorAcrescimoGlobal = 0,
-                valorDescontoGlobal = valorDescontoGlobal,
-                valorFreteGlobal = valorFreteGlobal
-            };
-
-            if (venda.ItensVenda.Count > 0)
-                this.GravaImpostos(new CalculoImpostos(db).CalcularImpostos(venda));
-
-            db.Configuration.AutoDetectChangesEnabled = true;
+                db.Configuration.AutoDetectChangesEnabled = true;
+            }
         }
 
         /// <summary>
