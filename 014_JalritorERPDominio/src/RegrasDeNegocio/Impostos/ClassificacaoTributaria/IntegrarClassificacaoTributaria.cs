@@ -14,11 +14,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.ClassificacaoTributaria
 {
     /// <summary>
     /// Replaces the whole tributacao.TAB_ClassificacaoTributaria table with the portal's list for
-    /// the session client, then records the check date in ConfGeral.
+    /// the session client, then, when nothing failed, records the check date in ConfGeral.
     /// </summary>
     public class IntegrarClassificacaoTributaria
     {
         private DataBaseEntities _db;
+        private bool _falhaIntegracao;
 
         /// <summary>
         /// A context passed in is shared, so SaveChanges calls here also write any changes the
@@ -43,10 +44,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.ClassificacaoTributaria
             // current month.
             if (!dataUltimaVerificacaoClassificacaoTributaria.HasValue || Date(dataUltimaVerificacaoClassificacaoTributaria).Month != DateTime.Now.Month)
             {
-                // RealizaIntegracao swallows its exceptions, so the date is written even after a
-                // failed fetch, and this method will not retry until the month changes.
+                // RealizaIntegracao swallows its exceptions, so the date is written only after a
+                // successful run, and a failed one is retried on the next call.
                 RealizaIntegracao(dataUltimaVerificacaoClassificacaoTributaria);
-                AtualizaDataUtilmaSoncronizacao();
+                if (!_falhaIntegracao)
+                    AtualizaDataUtilmaSoncronizacao();
             }
                
         }
@@ -58,11 +60,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.ClassificacaoTributaria
         {
             var dataUltimaVerificacaoClassificacaoTributaria = _db.ConfGeral.DataUltimaVerificacaoClassificacaoTributaria;
             RealizaIntegracao(dataUltimaVerificacaoClassificacaoTributaria);
-            AtualizaDataUtilmaSoncronizacao();
+            if (!_falhaIntegracao)
+                AtualizaDataUtilmaSoncronizacao();
         }
    
         private void RealizaIntegracao(DateTime? dataUltimaVerificacaoClassificacaoTributaria)
         {
+            _falhaIntegracao = false;
             try
             {
                 // Change detection is off during the bulk Add. The finally restores it even on
@@ -79,32 +83,36 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.ClassificacaoTributaria
                 // only when replacements arrived.
                 if (listaClassificacaoAT != null && listaClassificacaoAT.Count > 0)
                 {
-                    // Runs at once, separate from SaveChanges. If a later insert throws, the table
-                    // keeps only the rows saved so far.
-                    _db.Database.ExecuteSqlCommand(" Delete From tributacao.TAB_ClassificacaoTributaria ");
-                    foreach (MV_ClassificacaoTributaria itemAT in listaClassificacaoAT)
+                    // Runs in one transaction with the inserts. If a later insert throws, the
+                    // delete is rolled back and the table keeps its previous rows.
+                    using (var transacao = _db.Database.BeginTransaction())
                     {
-                        _db.tributacao_TAB_ClassificacaoTributaria.Add(new tributacao_TAB_ClassificacaoTributaria()
+                        _db.Database.ExecuteSqlCommand(" Delete From tributacao.TAB_ClassificacaoTributaria ");
+                        foreach (MV_ClassificacaoTributaria itemAT in listaClassificacaoAT)
                         {
-                            CST = itemAT.CST,
-                            CSTDescricao = itemAT.CSTDescricao,
-                            ClassificacaoTributaria = itemAT.ClassificacaoTributacao,
-                            ClassificacaoTributariaDescricao = itemAT.ClassificacaoTributariaDescricao,
-                            PercentualReducao = itemAT.PercentualReducao,
-                            DataInicioVigencia = itemAT.DataInicioVigencia,
-                            DataFimVigencia = itemAT.DataFimVigencia
-                        });
+                            _db.tributacao_TAB_ClassificacaoTributaria.Add(new tributacao_TAB_ClassificacaoTributaria()
+                            {
+                                CST = itemAT.CST,
+                                CSTDescricao = itemAT.CSTDescricao,
+                                ClassificacaoTributaria = itemAT.ClassificacaoTributacao,
+                                ClassificacaoTributariaDescricao = itemAT.ClassificacaoTributariaDescricao,
+                                PercentualReducao = itemAT.PercentualReducao,
+                                DataInicioVigencia = itemAT.DataInicioVigencia,
+                                DataFimVigencia = itemAT.DataFimVigencia
+                            });
 
 
-                        // Saves after each Add, one round trip per item.
-                        _db.SaveChanges();
+                            // Saves after each Add, one round trip per item.
+                            _db.SaveChanges();
+                        }
+                        transacao.Commit();
                     }
 
                    
                 }
             }
-            catch (RegraDeNegocioException) { }
-            catch (Exception) { }
+            catch (RegraDeNegocioException) { _falhaIntegracao = true; }
+            catch (Exception) { _falhaIntegracao = true; }
 
             finally
             {
