@@ -3,6 +3,7 @@ using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.AppPortal;
 using System;
 using System.Collections.Generic;
+using System.Data.Entity;
 using System.Linq;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
@@ -110,28 +111,44 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
                     //Verifica se houve atualização
                     if (atualizacoesNCM != null && atualizacoesNCM.Count > 0)
                     {
-                        //Elimina os dados do estado
-                        db.Database.ExecuteSqlCommand("Delete From TAB_NCM Where UF = {0}", estado.UF);
-                        //Grava as informações de NCM
-                        foreach (IntegrarNCMIBPT.NCMIBPT novoNCM in atualizacoesNCM)
+                        using (var transacao = db.Database.BeginTransaction())
                         {
-                            this.db.TAB_NCM.Add(new TAB_NCM()
+                            try
                             {
-                                Chave = novoNCM.Chave,
-                                NCM = novoNCM.NCM,
-                                Descricao = novoNCM.Descricao,
-                                Tipo  = novoNCM.Tipo,
-                                UF = novoNCM.UF,
-                                AliquotaMunicipal = novoNCM.AliquotaMunicipal,
-                                AliquotaEstadual = novoNCM.AliquotaEstadual,
-                                AliquotaFederal = novoNCM.AliquotaFederal,
-                                AliquotaFederalImportacao = novoNCM.AliquotaFederalImportacao,
-                                Fonte = novoNCM.Fonte,
-                                DataUltimaAlteracao = novoNCM.DataUltimaAlteracao
-                            });
+                                //Elimina os dados do estado
+                                db.Database.ExecuteSqlCommand("Delete From TAB_NCM Where UF = {0}", estado.UF);
+                                //Grava as informações de NCM
+                                foreach (IntegrarNCMIBPT.NCMIBPT novoNCM in atualizacoesNCM)
+                                {
+                                    this.db.TAB_NCM.Add(new TAB_NCM()
+                                    {
+                                        Chave = novoNCM.Chave,
+                                        NCM = novoNCM.NCM,
+                                        Descricao = novoNCM.Descricao,
+                                        Tipo  = novoNCM.Tipo,
+                                        UF = novoNCM.UF,
+                                        AliquotaMunicipal = novoNCM.AliquotaMunicipal,
+                                        AliquotaEstadual = novoNCM.AliquotaEstadual,
+                                        AliquotaFederal = novoNCM.AliquotaFederal,
+                                        AliquotaFederalImportacao = novoNCM.AliquotaFederalImportacao,
+                                        Fonte = novoNCM.Fonte,
+                                        DataUltimaAlteracao = novoNCM.DataUltimaAlteracao
+                                    });
 
-                            // Saved per row, so rows added before a failure stay committed.
-                            this.db.SaveChanges();
+                                    // Saved per row inside the state's transaction, which is
+                                    // committed only once every row is in.
+                                    this.db.SaveChanges();
+                                }
+                                transacao.Commit();
+                            }
+                            catch
+                            {
+                                // The rows still pending are dropped from the shared context,
+                                // so no later save writes them.
+                                foreach (var entrada in db.ChangeTracker.Entries<TAB_NCM>().Where(x => x.State == EntityState.Added).ToList())
+                                    entrada.State = EntityState.Detached;
+                                throw;
+                            }
                         }
                     }
                 }
