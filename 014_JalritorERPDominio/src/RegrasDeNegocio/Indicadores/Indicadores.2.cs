@@ -318,6 +318,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 
 					if (!string.IsNullOrWhiteSpace(indicador.SQLConsulta))
 					{
+						if (ValidacoesHelper.ValidaOperacoesSQL(indicador.SQLConsulta, true))
+							throw new Jalritor.Util.UI.Mensagens.Exception.RegraDeNegocioException("Não é permitido utilizar as palavras Alter, Delete, Drop, Insert, Update e Truncate na consulta SQL!");
+
 						try
 						{
 							marcadores = ConversorHelper.DataTableToList<MV_MarcadoresMapa>(_db.GerarTabela(AjustaFiltrosSQLConsulta(indicador), indicador.Titulo));
