@@ -150,7 +150,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 
                     builder.AppendLine(RetornaFiltrosIndicadores(indicador.FonteDados));
 
-                    if (!VerificaSePossuiCondicao(indicador, CondicoesNotas.NaturezaOperacao) && !VerificaSePossuiCondicao(indicador, CondicoesNotas.CompraMercadorias))
+                    if (!VerificaSePossuiCondicao(indicador, CondicoesNotas.NaturezaOperacao) && !VerificaSePossuiCondicao(indicador, CondicoesNotas.CompraMercadorias) && !VerificaSePossuiCondicao(indicador, CondicoesNotas.AquisicaoServicos))
                         builder.AppendLine(" AND (nt.VendaMercadorias = 1 OR nt.PrestacaoServicos = 1 OR (nt.DevolucaoNotaOrigem = 1 AND nt.Tipo = 0)) ");
 
                     if (naturezaOperacaoBloqueadas.Count > 0)
@@ -423,7 +423,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
                     }
                 }
 
-                if ((FonteDados)indicador.FonteDados != FonteDados.FinanceiroDRE)
+                if ((FonteDados)indicador.FonteDados != FonteDados.FinanceiroDRE && (FonteDados)indicador.FonteDados != FonteDados.OperacoesEntreIndicadores)
                 {
                     builder.AppendLine(" AND  convert(date, " + campoData + ", 103) >= convert(date, '" + dataInicial + "', 103) ");
                     builder.AppendLine(" AND  convert(date, " + campoData + ", 103) <= convert(date, '" + dataFinal + "', 103) ");
