@@ -308,13 +308,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
                 {
                     // A component token is Name_Cod or Name_Cod_Column, and it needs at least one
                     // "_" or the index access throws. For example, "Faturamento_12" becomes the
-                    // variable @Faturamento12 and reads column "Valor".
+                    // variable @Faturamento12Valor and reads column "Valor".
                     var splitFormula = itemFormula.Split(new char[] { '_' });
                     int codControle = ConversorHelper.Int(splitFormula[1]);
-                    auxiliar = "@" + new string(splitFormula[0].Where(char.IsLetterOrDigit).ToArray()) + codControle;
-                    // Only the first token for a given Cod adds an entry, so that occurrence fixes
-                    // the variable name and column used for the DECLARE and SET.
-                    if (lstComposicaoIndicador.Where(x => x.Cod == codControle).Count() == 0)
+                    auxiliar = "@" + new string(splitFormula[0].Where(char.IsLetterOrDigit).ToArray()) + codControle + new string((splitFormula.Count() == 3 ? splitFormula[2] : "Valor").Where(char.IsLetterOrDigit).ToArray());
+                    // Only the first token for a given Cod and column adds an entry, so that
+                    // occurrence fixes the variable name and column used for the DECLARE and SET.
+                    if (lstComposicaoIndicador.Where(x => x.VariavelSql == auxiliar).Count() == 0)
                     {
                         lstComposicaoIndicador.Add(new MV_SelecaoComposicao
                         {
