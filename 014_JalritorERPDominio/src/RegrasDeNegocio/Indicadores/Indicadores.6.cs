@@ -304,7 +304,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
                     break;
                 case PeriodoIntervalo.Semestre:
 
-                    if (DateTime.Now <= new DateTime(DateTime.Now.Year, 6, 30))
+                    if (DateTime.Now.Date <= new DateTime(DateTime.Now.Year, 6, 30))
                     {
                         periodoDataInicial = new DateTime(DateTime.Now.Year, 1, 1).ToString("dd/MM/yyyy");
                         periodoDataFinal = new DateTime(DateTime.Now.Year, 6, 30).ToString("dd/MM/yyyy");
@@ -319,7 +319,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 
                 case PeriodoIntervalo.Trimestre:
 
-                    if (DateTime.Now <= new DateTime(DateTime.Now.Year, 3, 31))
+                    if (DateTime.Now.Date <= new DateTime(DateTime.Now.Year, 3, 31))
                     {
                         periodoDataInicial = new DateTime(DateTime.Now.Year, 1, 1).ToString("dd/MM/yyyy");
                         periodoDataFinal = new DateTime(DateTime.Now.Year, 3, 31).ToString("dd/MM/yyyy");
@@ -327,14 +327,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
                     else
                     {
 
-                        if (DateTime.Now >= new DateTime(DateTime.Now.Year, 4, 1) && DateTime.Now <= new DateTime(DateTime.Now.Year, 6, 30))
+                        if (DateTime.Now >= new DateTime(DateTime.Now.Year, 4, 1) && DateTime.Now.Date <= new DateTime(DateTime.Now.Year, 6, 30))
                         {
                             periodoDataInicial = new DateTime(DateTime.Now.Year, 4, 1).ToString("dd/MM/yyyy");
                             periodoDataFinal = new DateTime(DateTime.Now.Year, 6, 30).ToString("dd/MM/yyyy");
                         }
                         else
                         {
-                            if (DateTime.Now >= new DateTime(DateTime.Now.Year, 7, 1) && DateTime.Now <= new DateTime(DateTime.Now.Year, 9, 30))
+                            if (DateTime.Now >= new DateTime(DateTime.Now.Year, 7, 1) && DateTime.Now.Date <= new DateTime(DateTime.Now.Year, 9, 30))
                             {
                                 periodoDataInicial = new DateTime(DateTime.Now.Year, 7, 1).ToString("dd/MM/yyyy");
                                 periodoDataFinal = new DateTime(DateTime.Now.Year, 9, 30).ToString("dd/MM/yyyy");
