@@ -8,7 +8,7 @@ using Evvavex.Util;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 {
-    public class Indicadores
+    public partial class Indicadores
     {
         /// <summary>
         /// Counts how many distinct tax or operation condition types, among those that apply to the
