@@ -92,11 +92,11 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                                 valorPago = valorPago / 100;
 
                             // The credit date year is prefixed with "20"; a zero or blank field
-                            // becomes "00/00/0000" or "  /  /20  ", and both fall back to the
+                            // becomes "00/00/2000" or "  /  /20  ", and both fall back to the
                             // occurrence date.
                             dtCredito = TextoHelper.Substring(conteudoArquivo, 295, 2) + "/" + TextoHelper.Substring(conteudoArquivo, 297, 2) + "/" + "20" + TextoHelper.Substring(conteudoArquivo, 299, 2);
 
-                            if ((dtCredito == "00/00/0000") || (dtCredito == "  /  /20  "))
+                            if ((dtCredito == "00/00/2000") || (dtCredito == "  /  /20  "))
                                 dtCredito = TextoHelper.Substring(conteudoArquivo, 110, 2) + "/" + TextoHelper.Substring(conteudoArquivo, 112, 2) + "/" + "20" + TextoHelper.Substring(conteudoArquivo, 114, 2);
 
                             // If the date still fails to parse, or parses to DateTime.MinValue,
