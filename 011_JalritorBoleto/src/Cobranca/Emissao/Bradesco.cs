@@ -102,7 +102,7 @@ namespace Jalritor.Boleto.Cobranca.Emissao
         {
             // Pads to 11 digits. The check digit is computed over the wallet's first two
             // characters followed by those 11 digits.
-            boleto.NossoNumero = string.Format("{0:00000000000}", global::Evvavex.Util.ConversorHelper.Int(boleto.NossoNumero));
+            boleto.NossoNumero = string.Format("{0:00000000000}", global::Evvavex.Util.ConversorHelper.Long(boleto.NossoNumero));
             boleto.NossoNumero += new global::Jalritor.Boleto.Cobranca.UtilBoleto.DV_Modulo_11().NossoNumero_Bradesco(boleto.Carteira.Substring(0, 2) + boleto.NossoNumero);
         }
 
