@@ -298,6 +298,36 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal(1.20m, entrada.ValorTarifa);
         }
 
+        [Theory]
+        [InlineData(237)]
+        [InlineData(274)]
+        [InlineData(329)]
+        [InlineData(336)]
+        [InlineData(460)]
+        public void RetornoCnab400SemDataDeCreditoCreditaNaDataDaOcorrencia(int banco)
+        {
+            string caminho = Path.GetTempFileName();
+            // Settled (command 06) on 15/07/25; the credit date field (296-301) is all zeros.
+            File.WriteAllLines(caminho, new[]
+            {
+                Linha400((1, "02RETORNO01COBRANCA")),
+                Linha400((1, "1"), (71, "000000000123"), (109, "06"), (111, "150725"), (117, "NF123     "),
+                         (147, "140725"), (153, "0000000015075"), (254, "0000000015075")),
+                Linha400((1, "9"))
+            });
+
+            var lista = new Cobranca.Retorno.Retorno().CarregarRetorno(new Cobranca.Retorno.Entidades.MV_FiltrosParametros
+            {
+                TipoRetorno = Cobranca.Retorno.TipoRetorno.Arquivo, NumeroBanco = banco, DiretorioArquivo = caminho
+            });
+            File.Delete(caminho);
+
+            var pago = Assert.Single(lista);
+            Assert.True(pago.Baixa);
+            Assert.Equal(new DateTime(2025, 7, 15), pago.DataCredito);
+            Assert.Equal(new DateTime(2025, 7, 15), pago.DataTarifa);
+        }
+
         [Fact]
         public void RetornoDeBancoSemLeitorEhRecusado()
         {
