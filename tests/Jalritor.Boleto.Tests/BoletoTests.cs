@@ -329,6 +329,15 @@ namespace Jalritor.Boleto.Tests
         }
 
         [Fact]
+        public void CodigosDeLiquidacaoCadastradosComEspacoDepoisDaVirgula()
+        {
+            var codigos = Cobranca.Retorno.Arquivos.Arquivos.RetornaCodigosLiquidacao("06, 9, 17");
+
+            Assert.Equal(new[] { "06", "09", "17" }, codigos.CodigosLiquidacao400);
+            Assert.Equal(new[] { "06", "09", "17" }, codigos.CodigosLiquidacao240);
+        }
+
+        [Fact]
         public void RetornoDeBancoSemLeitorEhRecusado()
         {
             var filtros = new Cobranca.Retorno.Entidades.MV_FiltrosParametros
