@@ -338,6 +338,22 @@ namespace Jalritor.Boleto.Tests
         }
 
         [Fact]
+        public void NossoNumeroAlemDoLimiteDeUmIntEhMantido()
+        {
+            var caixa = NovoBoleto(104);
+            caixa.Carteira = "14"; caixa.NossoNumero = "12345678901";
+            new Cobranca.Emissao.Caixa().GerarBoleto(ref caixa);
+            // Wallet, then the number in 15 digits, then its check digit.
+            Assert.Equal("14" + "000012345678901", caixa.NossoNumero.Substring(0, 17));
+
+            var bradesco = NovoBoleto(237);
+            bradesco.Carteira = "09"; bradesco.NossoNumero = "12345678901";
+            new Cobranca.Emissao.Bradesco().GerarBoleto(ref bradesco);
+            // The number in 11 digits, then its check digit.
+            Assert.Equal("12345678901", bradesco.NossoNumero.Substring(0, 11));
+        }
+
+        [Fact]
         public void RetornoDeBancoSemLeitorEhRecusado()
         {
             var filtros = new Cobranca.Retorno.Entidades.MV_FiltrosParametros
