@@ -21,7 +21,7 @@ namespace Evvavex.DigitalSignature.X509Certificates.Tests
         /// <summary>
         /// A self-signed certificate with its RSA key, made for the test.
         /// </summary>
-        private static X509Certificate2 CertificadoDeTeste()
+        private static X509Certificate2 CertificadoDeTeste(string titular = "CN=Empresa Teste, L=Recife, C=BR")
         {
             var geradorChaves = new RsaKeyPairGenerator();
             geradorChaves.Init(new KeyGenerationParameters(new SecureRandom(), 2048));
@@ -30,7 +30,7 @@ namespace Evvavex.DigitalSignature.X509Certificates.Tests
             var gerador = new X509V3CertificateGenerator();
             gerador.SetSerialNumber(BigInteger.One);
             gerador.SetIssuerDN(new X509Name("CN=Empresa Teste, L=Recife, C=BR"));
-            gerador.SetSubjectDN(new X509Name("CN=Empresa Teste, L=Recife, C=BR"));
+            gerador.SetSubjectDN(new X509Name(titular));
             gerador.SetNotBefore(DateTime.UtcNow.AddDays(-1));
             gerador.SetNotAfter(DateTime.UtcNow.AddDays(1));
             gerador.SetPublicKey(par.Public);
@@ -74,6 +74,17 @@ namespace Evvavex.DigitalSignature.X509Certificates.Tests
         }
 
         [Fact]
+        public void OPdfAssinadoPodeSerLidoDoStreamDevolvido()
+        {
+            using (var assinado = DigitalSignature.SignBytes(PdfDeTeste(), CertificadoDeTeste()))
+            using (var copia = new MemoryStream())
+            {
+                assinado.CopyTo(copia);
+                Assert.Single(new PdfReader(copia.ToArray()).AcroFields.GetSignatureNames());
+            }
+        }
+
+        [Fact]
         public void TextoDaAssinatura()
         {
             string texto = DigitalSignature.GetDigitalSignature(CertificadoDeTeste());
@@ -81,6 +92,16 @@ namespace Evvavex.DigitalSignature.X509Certificates.Tests
             Assert.StartsWith("Assinado digitalmente por: ", texto);
             Assert.Contains("Empresa Teste", texto);
             Assert.Contains(Environment.NewLine + "Data: ", texto);
+        }
+
+        [Fact]
+        public void TextoDaAssinaturaComVirgulaNoNomeDaEmpresa()
+        {
+            string texto = DigitalSignature.GetDigitalSignature(CertificadoDeTeste("CN=Ana, O=Empresa\\, Ltda, C=BR"));
+
+            Assert.StartsWith("Assinado digitalmente por: ", texto);
+            Assert.Contains("Ana", texto);
+            Assert.Contains("Ltda", texto);
         }
     }
 }
