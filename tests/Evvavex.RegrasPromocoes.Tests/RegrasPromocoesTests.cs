@@ -67,5 +67,20 @@ namespace Evvavex.RegrasPromocoes.Tests
 
             Assert.Throws<Exception>(() => new RegrasPromocoes().RetornaRegrasPromocoes(Itens, new List<Regras> { regra }, DateTime.Today.AddDays(45), Enumerados.ValidarQuantidadeItens.Validar));
         }
+
+        [Fact]
+        public void RegraPorTabelaDePrecoNaoAplicaARegraDeOutroProduto()
+        {
+            var itens = new List<Itens> { new Itens { ChaveRegistro = 1, CodProdutos = 10, CodProdutosPrecosTipos = 1, Quantidade = 5, DescricaoProduto = "Semente" } };
+            var daTabela = Regra(1, 1, 5);
+            daTabela.CodProdutos = 0; daTabela.CodProdutosGrupos = 0; daTabela.CodProdutosPrecosTipos = 1;
+            var deOutroProduto = Regra(2, 2, 30);
+            deOutroProduto.CodProdutos = 20; deOutroProduto.CodProdutosGrupos = 0; deOutroProduto.CodProdutosPrecosTipos = 1;
+
+            var retorno = new RegrasPromocoes().RetornaRegrasPromocoes(itens, new List<Regras> { daTabela, deOutroProduto }, DateTime.MinValue, Enumerados.ValidarQuantidadeItens.Validar).Single();
+
+            Assert.Equal(1, retorno.CodRegrasPromocoes);
+            Assert.Equal(5, retorno.PercentualDescontoRegraPromocao);
+        }
     }
 }
