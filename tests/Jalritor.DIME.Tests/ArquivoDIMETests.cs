@@ -55,5 +55,23 @@ namespace Jalritor.DIME.Tests
             Assert.Equal("98  00003", linhas[3]);
             Assert.Equal("99  0000500001", linhas[4]);
         }
+
+        [Fact]
+        public void NomesComMaisDe50CaracteresSaoCortadosNoSeuCampo()
+        {
+            var pasta = ContextoWeb();
+            string contador = "CONTADOR COM UM NOME BEM MAIS LONGO QUE O CAMPO DE CINQUENTA", empresa = "EMPRESA COM UMA RAZAO SOCIAL MAIS LONGA QUE O CAMPO DE CINQUENTA LTDA";
+            var dime = new Dime
+            {
+                Contador = new DadosContabilista { CPF = "12345678909", Nome = contador, DataHora = "05032024" },
+                Contribuinte = new DadosEmpresa { NumeroInscricao = "251234567", NomeContribuinte = empresa, PeriodoReferencia = "202403", QuantidadeTrabalhadores = "7" }
+            };
+
+            dime = new ArquivoDIME(dime).GerarArquivo();
+
+            var linhas = File.ReadAllLines(Path.Combine(pasta, "Arquivos", "DIME", dime.NomeArquivo.Nome));
+            Assert.Equal("20  12345678909" + contador.Substring(0, 50) + "05032024000000", linhas[0]);
+            Assert.StartsWith("2100251234567" + empresa.Substring(0, 50) + "202403", linhas[1]);
+        }
     }
 }
