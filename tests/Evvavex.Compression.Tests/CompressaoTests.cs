@@ -36,6 +36,23 @@ namespace Evvavex.Compression.Tests
         }
 
         [Fact]
+        public void ExcecaoDePastaNaoTiraPastaCujoNomeTerminaIgual()
+        {
+            Directory.CreateDirectory(Path.Combine(_pasta, "origem", "bin"));
+            Directory.CreateDirectory(Path.Combine(_pasta, "origem", "robin"));
+            File.WriteAllText(Path.Combine(_pasta, "origem", "bin", "a.dll"), "a");
+            File.WriteAllText(Path.Combine(_pasta, "origem", "robin", "b.txt"), "b");
+            string zip = Path.Combine(_pasta, "backup.zip");
+            string destino = Path.Combine(_pasta, "destino");
+
+            new ZipFile_Ionic().CompressDirectory(Path.Combine(_pasta, "origem"), zip, "bin");
+            new ZipFile_Ionic().DecompressFile(zip, destino);
+
+            Assert.False(File.Exists(Path.Combine(destino, "bin", "a.dll")));
+            Assert.Equal("b", File.ReadAllText(Path.Combine(destino, "robin", "b.txt")));
+        }
+
+        [Fact]
         public void CompactaArquivoEDescompacta()
         {
             string zip = Path.Combine(_pasta, "nota.zip");
