@@ -299,6 +299,11 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BancoNordeste.Layouts
                         // rounded to cents. For example, 1500.00 at 2% gives 1.00, written as 100.
                         segmentoP.AppendFormat("{0:000000000000000}", (ConversorHelper.Round(boleto.Valor * boleto.DescontoAntecipacao / 100 / 30, 2) * 100));  // 035         Valor/Percentual a ser concedido            
                         break;
+                    case 5:
+                        // Code 5 is a daily percentage: the monthly rate over 30, rounded to two
+                        // places. For example, 3% gives 0.10, written as 10.
+                        segmentoP.AppendFormat("{0:000000000000000}", (ConversorHelper.Round(boleto.DescontoAntecipacao / 30, 2) * 100));  // 035         Valor/Percentual a ser concedido
+                        break;
                 }
             }
             else
