@@ -248,6 +248,37 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal("9", l[5].Substring(7, 1));
         }
 
+        static string[] Remessa(Layout layout, MV_Boleto boleto) => Linhas(new Cobranca.Remessa.Remessa().Gerar(new MV_RemessaBoleto
+        {
+            Layout = layout, TipoArquivo = TipoArquivo.Sistema, GravarArquivo = false, SequenciaArquivo = 5, Boletos = { boleto }
+        }).Conteudo);
+
+        [Fact]
+        public void SegmentoPComDescontoTem240ColunasEOValorDoCodigo()
+        {
+            // ABC Brasil and Ailos take the general discount table (codes 1 to 5); Banco do
+            // Nordeste's table gives code 5, a daily percentage.
+            var abc = NovoBoleto(246);
+            abc.Carteira = "0017"; abc.CodigoDesconto = 2; abc.DescontoPontualidadePercentual = 2m;
+            var ailos = NovoBoleto(85);
+            ailos.CodigoDesconto = 3; ailos.DescontoAntecipacao = 3m;
+            var nordeste = NovoBoleto(4);
+            nordeste.CodigoDesconto = 5; nordeste.DescontoAntecipacao = 3m;
+
+            var l = Remessa(Layout.CNAB_240, abc);
+            Assert.All(l, x => Assert.Equal(240, x.Length));
+            // ABC's layout: simple collection, the two-column field 60-61, book-entry.
+            Assert.Equal("1012", l[2].Substring(58, 4));
+            Assert.Equal("2" + "14072025" + "000000000000200", l[2].Substring(143, 24));
+            l = Remessa(Layout.CNAB_240, ailos);
+            Assert.All(l, x => Assert.Equal(240, x.Length));
+            // 3% a month of 150.75 over 30 days: 0.15 a day.
+            Assert.Equal("3" + "14072025" + "000000000000015", l[2].Substring(141, 24));
+            l = Remessa(Layout.CNAB_240, nordeste);
+            Assert.All(l, x => Assert.Equal(240, x.Length));
+            Assert.Equal("5" + "14072025" + "000000000000010", l[2].Substring(141, 24));
+        }
+
         static string Linha400(params (int pos, string valor)[] campos)
         {
             var sb = new StringBuilder(new string('0', 400));
