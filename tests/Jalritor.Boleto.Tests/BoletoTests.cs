@@ -279,6 +279,14 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal("5" + "14072025" + "000000000000010", l[2].Substring(141, 24));
         }
 
+        [Fact]
+        public void RemessaCobrancaCnab400DoBancoDoBrasilIdentificaOEmitenteESuaConta()
+        {
+            // A company issuing to a person (CPF), with a six-digit account.
+            var d = Remessa(Layout.CNAB_400, NovoBoleto(1))[1];
+            Assert.Equal("02" + "12345678000195" + "3069" + "5" + "00123456" + "7", d.Substring(1, 30));
+        }
+
         static string Linha400(params (int pos, string valor)[] campos)
         {
             var sb = new StringBuilder(new string('0', 400));
