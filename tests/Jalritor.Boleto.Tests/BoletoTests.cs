@@ -287,6 +287,16 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal("02" + "12345678000195" + "3069" + "5" + "00123456" + "7", d.Substring(1, 30));
         }
 
+        [Fact]
+        public void RemessaCobrancaCnab400DoSicoobLevaSoOsDigitosDoCep()
+        {
+            var b = NovoBoleto(756);
+            b.Cli_CEP = "90000-123";
+            var l = Remessa(Layout.CNAB_400, b);
+            Assert.All(l, x => Assert.Equal(400, x.Length));
+            Assert.Equal("90000123", l[1].Substring(326, 8));
+        }
+
         static string Linha400(params (int pos, string valor)[] campos)
         {
             var sb = new StringBuilder(new string('0', 400));
