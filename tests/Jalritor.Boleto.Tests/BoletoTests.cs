@@ -297,6 +297,21 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal("90000123", l[1].Substring(326, 8));
         }
 
+        [Fact]
+        public void RemessaCobrancaCnab400DoSisprimeCompletaONossoNumeroCurto()
+        {
+            var curto = NovoBoleto(84);
+            curto.NossoNumero = "1234567";
+            var completo = NovoBoleto(84);
+            completo.NossoNumero = "00001234567";
+
+            var d = Remessa(Layout.CNAB_400, curto)[1];
+            Assert.Equal(400, d.Length);
+            // The number and its check digit are those of the number padded to 11 digits.
+            Assert.Equal("00001234567", d.Substring(70, 11));
+            Assert.Equal(Remessa(Layout.CNAB_400, completo)[1].Substring(70, 12), d.Substring(70, 12));
+        }
+
         static string Linha400(params (int pos, string valor)[] campos)
         {
             var sb = new StringBuilder(new string('0', 400));
