@@ -312,6 +312,23 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal(Remessa(Layout.CNAB_400, completo)[1].Substring(70, 12), d.Substring(70, 12));
         }
 
+        [Fact]
+        public void RemessaCobrancaCnab400DoSicrediRepeteOsJurosNoRegistroDeAbatimento()
+        {
+            // Interest code 1: 2% of 150.75 is 3.02 a day, in the slip's record and in the
+            // rebate record (movement 04) that follows it.
+            var b = NovoBoleto(748);
+            b.CodigoJurosMora = 1; b.JurosMora = 2m; b.ValorAbatimento = 10m;
+
+            var l = Remessa(Layout.CNAB_400, b);
+            Assert.Equal(4, l.Length);
+            Assert.All(l, x => Assert.Equal(400, x.Length));
+            Assert.Equal("04", l[2].Substring(108, 2));
+            Assert.Equal("0000000000302", l[1].Substring(160, 13));
+            Assert.Equal("0000000000302", l[2].Substring(160, 13));
+            Assert.Equal(2m, b.JurosMora);
+        }
+
         static string Linha400(params (int pos, string valor)[] campos)
         {
             var sb = new StringBuilder(new string('0', 400));
