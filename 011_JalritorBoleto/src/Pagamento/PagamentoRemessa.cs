@@ -464,8 +464,8 @@ namespace Jalritor.Boleto.Pagamento
 			return lote;
 		}
 		/// <summary>
-		/// The service type is written only for the listed banks. Any other bank gets no characters
-		/// there, which shifts every later field of the batch header.
+		/// The service type is written per bank, "00" for a bank not listed, so the later fields of
+		/// the batch header keep their place.
 		/// </summary>
 		private string GerarHeaderLote(string formaPagamento)
 		{
@@ -495,6 +495,9 @@ namespace Jalritor.Boleto.Pagamento
 					break;
 				case 341:
 					linha += "20";
+					break;
+				default:
+					linha += "00";
 					break;
 			}
 			linha += formaPagamento;
