@@ -256,8 +256,8 @@ namespace Jalritor.Boleto.Pagamento
 				if (titulosOutrosBancos.Count > 0) arquivo.Append(GerarLoteCNAB240(titulosOutrosBancos, "31")); //valor 31 para crédito em conta corrente em outra instituição
 				if (titulosPIXTransferencia.Count > 0) arquivo.Append(GerarLoteCNAB240(titulosPIXTransferencia, "45")); //valor 45 para PIX Transferencia
 				if (titulosPIXQRCode.Count > 0) arquivo.Append(GerarLoteCNAB240(titulosPIXQRCode, "47")); //valor 47 para PIX QR Code
-				// Utilities and taxes reuse code 31 but are written with segment O instead of J.
-				if (titulosConcessionariasTributos.Count > 0) arquivo.Append(GerarLoteConcessionariasTributosCNAB240(titulosConcessionariasTributos, "31")); //valor 31 para Concessionárias e Tributos
+				// Utilities and taxes take code 11 and are written with segment O instead of J.
+				if (titulosConcessionariasTributos.Count > 0) arquivo.Append(GerarLoteConcessionariasTributosCNAB240(titulosConcessionariasTributos, "11")); //valor 11 para Concessionárias e Tributos
 
 				this.TotalRegistrosArquivo++;
 				linha = string.Format("{0:000}", emitenteBanco.NumeroBanco);
