@@ -515,6 +515,38 @@ namespace Jalritor.Boleto.Tests
             Assert.EndsWith(".TXT", arquivo.Nome);
         }
 
+        static MV_Titulo NovaConta() => new MV_Titulo
+        {
+            CodigoBarras = "836200000011234500481000123456789012345678901234",
+            TipoCodigoBarrasPagamento = Pagamento.UtilPagamento.TipoCodigoBarrasPagamento.ConcessionariasTributos,
+            FornecedorNome = "Companhia de Energia", FornecedorCNPJCPF = "11222333000181",
+            DataVencimento = Vencimento, DataPagamento = Vencimento, ValorTitulo = 123.45m, ValorPagamento = 123.45m, NumeroSequencia = "56"
+        };
+
+        [Fact]
+        public void RemessaPagamentoDeContaComCodigoDeBarrasVaiEmLoteDeForma11()
+        {
+            // Banco do Brasil's FEBRABAN layout: the batch of segment O is declared as bills and
+            // taxes with barcode (positions 12-13).
+            var l = Linhas(RemessaPagamentoBB(NovaConta()).Conteudo);
+            Assert.Equal("11", l[1].Substring(11, 2));
+            Assert.Equal("O", l[2].Substring(13, 1));
+
+            // The older generator, for a bank its batch header names no service type for (136):
+            // every record keeps its 240 columns and the bill's batch is form 11 too.
+            var emitente = new MV_EmitenteBanco
+            {
+                NumeroBanco = 136, Emi_CNPJ = "12345678000195", Emi_RazaoSocial = "Empresa Teste", Emi_Endereco = "Rua A", Emi_Numero = "10",
+                Emi_Complemento = "", Emi_Bairro = "Centro", Emi_Cidade = "Porto Alegre", Emi_CEP = "90000-000", Emi_Estado = "RS",
+                Convenio = "123456", Agencia = "3069", DigitoAgencia = "5", Conta = "123456", DigitoConta = "7"
+            };
+            l = Linhas(new Pagamento.PagamentoRemessa().Gerar(new List<MV_Titulo> { NovaConta() }, emitente, 3).ToString());
+            Assert.Equal(5, l.Length);
+            Assert.All(l, x => Assert.Equal(240, x.Length));
+            Assert.Equal("11", l[1].Substring(11, 2));
+            Assert.Equal("O", l[2].Substring(13, 1));
+        }
+
         [Fact]
         public void RetornoPagamentoLeOsSegmentosJDoArquivoDoBanco()
         {
