@@ -548,6 +548,13 @@ namespace Jalritor.Boleto.Tests
         }
 
         [Fact]
+        public void RetornoPagamentoDoItauDescreveOErroNoLote()
+        {
+            var descricoes = Pagamento.UtilPagamento.FuncoesHelper.DescricaoMovimentoRetorno("HA", 341);
+            Assert.Equal("Erro No Lote", Assert.Single(descricoes).Value);
+        }
+
+        [Fact]
         public void RetornoPagamentoLeOsSegmentosJDoArquivoDoBanco()
         {
             // The bank answers with the file it was sent, marked as a return (143 = 2) with its
