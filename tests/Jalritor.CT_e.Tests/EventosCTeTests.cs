@@ -96,5 +96,31 @@ namespace Jalritor.CT_e.Tests
                 Assert.True(Directory.Exists(Path.Combine(_raiz, "CTe", "CartaCorrecao")));
             }
         }
+
+        /// <summary>
+        /// The taker's disagreement goes to the state's event service with the reason the caller
+        /// gives as its observation, accented letters as written (the body is UTF-8).
+        /// </summary>
+        [Fact]
+        public void DesacordoDoTomadorLevaOMotivoDado()
+        {
+            HttpContext.Current = new HttpContext(new SimpleWorkerRequest("default.aspx", "", new StringWriter()));
+            var motivo = "MERCADORIA N\u00C3O RECEBIDA PELO TOMADOR";
+            using (var sefaz = new ServicoFiscalLocal(p => Retorno("610110", "143240000000012")))
+            {
+                var desacordo = new CTeManifestarDesacordo
+                {
+                    Ide_ChaveAcessoCTe = Chave,
+                    Ide_CodUFEmitente = 43,
+                    Ide_Ambiente = 2,
+                    Emit_CNPJ = "61099008000141"
+                };
+                new ManifestacaoTomador().ManifestarPrestacaoServicoDesacordo(desacordo, motivo, CertificadoTeste.Certificado());
+
+                Assert.Equal("135 - Evento registrado e vinculado a CT-e", desacordo.Motivo);
+                Assert.Equal("143240000000012", desacordo.Protocolo);
+                Assert.Contains("<xObs>" + motivo + "</xObs>", Assert.Single(sefaz.Pedidos).Corpo);
+            }
+        }
     }
 }
