@@ -48,13 +48,14 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                               {
                                   // Unit value is the line's net total divided by net quantity.
                                   // Qty 2, unit 10, freight 3, discount 1 gives (3 - 1 + 20) / 2 =
-                                  // 11. For NFS invoices, withheld taxes are also subtracted.
+                                  // 11. For NFS invoices, withheld taxes are also subtracted. An
+                                  // item of zero quantity keeps its unit price.
                                   Cod = i.Cod,
                                   CodNota = n.Cod,
                                   CodProduto = prod.Cod,
                                   Quantidade = i.QuantidadeLiquida,
                                   CodPedido = i.CodPedidos ?? 0,
-                                  ValorUnitario = ((i.ValorDespesas ?? 0) + (i.ValorFrete ?? 0) + (i.ValorSubstituicaoTributaria ?? 0) + (i.ValorFCPST ?? 0) + (i.ValorIPI ?? 0) + (i.ValorAcrescimo ?? 0) - (i.ValorDesconto ?? 0) + ((i.ValorUnitario ?? 0) * i.QuantidadeLiquida) - (
+                                  ValorUnitario = i.QuantidadeLiquida == 0 ? (i.ValorUnitario ?? 0) : ((i.ValorDespesas ?? 0) + (i.ValorFrete ?? 0) + (i.ValorSubstituicaoTributaria ?? 0) + (i.ValorFCPST ?? 0) + (i.ValorIPI ?? 0) + (i.ValorAcrescimo ?? 0) - (i.ValorDesconto ?? 0) + ((i.ValorUnitario ?? 0) * i.QuantidadeLiquida) - (
                                         n.Modelo.Equals("NFS") ? (
                                         (i.ValorRetISSQN ?? 0) +
                                         (i.ValorIRRF ?? 0) +
