@@ -60,7 +60,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 
                 // Unit value spreads item charges over the quantity: (charges − discount + unit
                 // price × quantity) / quantity. E.g. price 10, quantity 4, freight 2, discount 6
-                // gives (2 − 6 + 40) / 4 = 9.
+                // gives (2 − 6 + 40) / 4 = 9. An item of zero quantity keeps its unit price.
                 var dados = consultaNotasAutorizadas.Select(cj => new Nota
                 {
                     Cod = cj.nt.Cod,
@@ -85,7 +85,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                             CodProduto = _cj.prod.Cod,
                             Quantidade = _cj.it.QuantidadeLiquida,
                             CodPedido = _cj.it.CodPedidos ?? 0,
-                            ValorUnitario = (((((((_cj.it.ValorDespesas ?? 0) + (_cj.it.ValorFrete ?? 0))
+                            ValorUnitario = _cj.it.QuantidadeLiquida == 0 ? (_cj.it.ValorUnitario ?? 0) : (((((((_cj.it.ValorDespesas ?? 0) + (_cj.it.ValorFrete ?? 0))
                                 + (_cj.it.ValorSubstituicaoTributaria ?? 0)) + (_cj.it.ValorFCPST ?? 0))
                                 + (_cj.it.ValorIPI ?? 0)) + (_cj.it.ValorAcrescimo ?? 0))
                                 - (_cj.it.ValorDesconto ?? 0)
