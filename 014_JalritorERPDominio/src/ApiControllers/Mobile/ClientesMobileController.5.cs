@@ -91,7 +91,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                         CodCliente = tel.CodCadastro ?? cli.Cod,
                         CodTelefonesTipos = tel.CodTelefonesTipos ?? 0,
                         Telefone = tel.Descricao
-                    }).DefaultIfEmpty().ToList(),
+                    }).ToList(),
                     PontosFidelidade = exibePontosFidelidade == true ? db.TAB_ClientesPontosFidelidade.Where(fid =>
                         fid.DataExpiracao >= hoje && fid.DataLiberacao <= hoje && fid.Tipo.Equals("C") && fid.Situacao.Equals("N") && fid.Pontos - (fid.PontosRetirados ?? 0m) > 0 && fid.CodClientes == cli.Cod).Select(fid => fid.Pontos - (fid.PontosRetirados ?? 0m)).Sum() ?? 0m : 0m,
                     Latitude = cli.Latitude,
