@@ -243,7 +243,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             script.AppendLine("               k1.Custo ");
             script.AppendLine("        FROM TAB_Kardex k1 ");
             script.AppendLine("        WHERE k1.CodProdutos = kar.CodProdutos ");
-            script.AppendLine("        AND k1.Lote = kar.Lote ");
+            script.AppendLine("        AND (k1.Lote = kar.Lote OR (k1.Lote IS NULL AND kar.Lote IS NULL)) ");
             script.AppendLine("        AND k1.CodEmpresas = kar.CodEmpresas ");
             script.AppendLine("        AND k1.TipoEstoque = kar.TipoEstoque ");
             script.AppendLine("        AND k1.Data <= CTE_Datas.DataAtual ");
