@@ -256,7 +256,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             sb.AppendLine("               k1.Custo ");
             sb.AppendLine("        FROM TAB_Kardex k1 ");
             sb.AppendLine("        WHERE k1.CodProdutos = kar.CodProdutos ");
-            sb.AppendLine("        AND k1.Lote = kar.Lote ");
+            sb.AppendLine("        AND (k1.Lote = kar.Lote OR (k1.Lote IS NULL AND kar.Lote IS NULL)) ");
             sb.AppendLine("        AND k1.CodEmpresas = kar.CodEmpresas ");
             sb.AppendLine("        AND k1.TipoEstoque = kar.TipoEstoque ");
             sb.AppendLine("        AND k1.Data <= CTE_Datas.DataAtual ");
