@@ -387,12 +387,12 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             sql.AppendLine("    CONVERT(VARCHAR(20), NULLIF(kar.Lote, '')) AS lote_pro,");
             sql.AppendLine("    -- Pega a quantidade atual do estoque na data, do lote.");
             // Takes the balance of the batch as of the day, from the newest entry by Cod and then
-            // Data on or before that date. A batch with no entry yet gives 0. k1.Lote = kar.Lote
-            // never matches a NULL batch, so NULL batches always report 0.
+            // Data on or before that date. A batch with no entry yet gives 0. A NULL batch
+            // matches the NULL batch rows.
             sql.AppendLine("    CONVERT(NUMERIC(18,3), ISNULL((SELECT TOP 1 k1.EstoqueAtual");
             sql.AppendLine("                                   FROM TAB_Kardex k1");
             sql.AppendLine("                                   WHERE k1.CodProdutos = kar.CodProdutos");
-            sql.AppendLine("                                     AND k1.Lote = kar.Lote");
+            sql.AppendLine("                                     AND (k1.Lote = kar.Lote OR (k1.Lote IS NULL AND kar.Lote IS NULL))");
             sql.AppendLine("                                     AND k1.CodEmpresas = kar.CodEmpresas");
             sql.AppendLine("                                     AND k1.TipoEstoque = kar.TipoEstoque");
             sql.AppendLine("                                     AND k1.Data <= CTE_Datas.dataAtual");
@@ -407,7 +407,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             sql.AppendLine("    CONVERT(NUMERIC(18,4), ISNULL((SELECT TOP 1 k1.CustoMedio");
             sql.AppendLine("                                   FROM TAB_Kardex k1");
             sql.AppendLine("                                   WHERE k1.CodProdutos = kar.CodProdutos");
-            sql.AppendLine("                                     AND k1.Lote = kar.Lote");
+            sql.AppendLine("                                     AND (k1.Lote = kar.Lote OR (k1.Lote IS NULL AND kar.Lote IS NULL))");
             sql.AppendLine("                                     AND k1.CodEmpresas = kar.CodEmpresas");
             sql.AppendLine("                                     AND k1.TipoEstoque = kar.TipoEstoque");
             sql.AppendLine("                                     AND k1.Data <= CTE_Datas.dataAtual");
