@@ -538,11 +538,11 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             // This is the balance at the end of the day: the last Kardex entry dated on or before
             // it for the same product, batch, company and stock type. Ordering by Cod first means
             // the most recently inserted entry wins, even over one with a later date. With no
-            // entry yet, or a null batch (k.Lote = NULL never matches), the balance is 0.
+            // entry yet the balance is 0; a null batch reads the null batch's entries.
             sql.AppendLine("            SELECT TOP 1 k.EstoqueAtual");
             sql.AppendLine("            FROM TAB_Kardex k");
             sql.AppendLine("            WHERE k.CodProdutos = kar.CodProdutos");
-            sql.AppendLine("              AND k.Lote = kar.Lote");
+            sql.AppendLine("              AND (k.Lote = kar.Lote OR (k.Lote IS NULL AND kar.Lote IS NULL))");
             sql.AppendLine("              AND k.CodEmpresas = kar.CodEmpresas");
             sql.AppendLine("              AND k.TipoEstoque = kar.TipoEstoque");
             sql.AppendLine("              AND k.Data <= CTE_Datas.dataAtual");
@@ -556,7 +556,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             sql.AppendLine("            SELECT TOP 1 k.CustoMedio");
             sql.AppendLine("            FROM TAB_Kardex AS k");
             sql.AppendLine("            WHERE k.CodProdutos = kar.CodProdutos");
-            sql.AppendLine("              AND k.Lote = kar.Lote");
+            sql.AppendLine("              AND (k.Lote = kar.Lote OR (k.Lote IS NULL AND kar.Lote IS NULL))");
             sql.AppendLine("              AND k.CodEmpresas = kar.CodEmpresas");
             sql.AppendLine("              AND k.TipoEstoque = kar.TipoEstoque");
             sql.AppendLine("              AND k.Data <= CTE_Datas.dataAtual");
