@@ -292,7 +292,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             message.AppendLine("                  k1.Custo ");
             message.AppendLine("              FROM TAB_Kardex k1 ");
             message.AppendLine("              WHERE k1.CodProdutos = kar.CodProdutos ");
-            message.AppendLine("                  AND k1.Lote = kar.Lote ");
+            message.AppendLine("                  AND (k1.Lote = kar.Lote OR (k1.Lote IS NULL AND kar.Lote IS NULL)) ");
             message.AppendLine("                  AND k1.CodEmpresas = kar.CodEmpresas ");
             message.AppendLine("                  AND k1.TipoEstoque = kar.TipoEstoque ");
             message.AppendLine("                  AND k1.Data <= CTE_Datas.DataAtual ");
