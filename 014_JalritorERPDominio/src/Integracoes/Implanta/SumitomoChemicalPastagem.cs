@@ -297,7 +297,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta {
             str.AppendLine("                  k1.Custo ");
             str.AppendLine("              FROM TAB_Kardex k1 ");
             str.AppendLine("              WHERE k1.CodProdutos = kar.CodProdutos ");
-            str.AppendLine("                  AND k1.Lote = kar.Lote ");
+            str.AppendLine("                  AND (k1.Lote = kar.Lote OR (k1.Lote IS NULL AND kar.Lote IS NULL)) ");
             str.AppendLine("                  AND k1.CodEmpresas = kar.CodEmpresas ");
             str.AppendLine("                  AND k1.TipoEstoque = kar.TipoEstoque ");
             str.AppendLine("                  AND k1.Data <= CTE_Datas.DataAtual ");
