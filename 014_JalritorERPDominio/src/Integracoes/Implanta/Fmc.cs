@@ -136,14 +136,19 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             sb.AppendLine("                             ELSE ISNULL(itl.Quantidade, 1) ");
             sb.AppendLine("                       END) AS ValorTotal, ");
             // Net value is gross plus expenses, freight, ST, IPI and surcharge, minus discount and
-            // rebate. For example, 50.00 + 3.00 freight − 2.00 discount = 51.00.
-            sb.AppendLine("                   SUM(ISNULL(it.ValorDespesas, 0) + ");
+            // rebate. For example, 50.00 + 3.00 freight − 2.00 discount = 51.00. A lot row takes
+            // these charges in its share of the item quantity, as the ICMS.
+            sb.AppendLine("                   SUM((ISNULL(it.ValorDespesas, 0) + ");
             sb.AppendLine("                       ISNULL(it.ValorFrete, 0) + ");
             sb.AppendLine("                       ISNULL(it.ValorSubstituicaoTributaria, 0) + ");
             sb.AppendLine("                       ISNULL(it.ValorIPI, 0) + ");
             sb.AppendLine("                       ISNULL(it.ValorAcrescimo, 0) - ");
             sb.AppendLine("                       ISNULL(it.ValorDesconto, 0) - ");
-            sb.AppendLine("                       ISNULL(it.ValorAbatimento, 0) + ");
+            sb.AppendLine("                       ISNULL(it.ValorAbatimento, 0)) * ");
+            sb.AppendLine("                       CASE WHEN itl.Quantidade IS NULL ");
+            sb.AppendLine("                             THEN 1 ");
+            sb.AppendLine("                             ELSE itl.Quantidade / it.QuantidadeLiquida ");
+            sb.AppendLine("                       END + ");
             sb.AppendLine("                       (ISNULL(it.ValorUnitario, 0) * ");
             sb.AppendLine("                        CASE WHEN itl.Quantidade IS NULL ");
             sb.AppendLine("                              THEN ISNULL(it.QuantidadeLiquida, 1) ");
