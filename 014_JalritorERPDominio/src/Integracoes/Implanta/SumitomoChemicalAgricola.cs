@@ -164,15 +164,18 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             message.AppendLine("             END ");
             message.AppendLine("         ) AS ValorTotal, ");
             // The net value is the gross value plus the item's expenses, freight, ST, IPI, FCP-ST
-            // and surcharge, minus its discount.
+            // and surcharge, minus its discount. A lot row takes these charges in its share of the
+            // item quantity.
             message.AppendLine("         SUM( ");
+            message.AppendLine("             ( ");
             message.AppendLine("             ISNULL(it.ValorDespesas, 0) + ");
             message.AppendLine("             ISNULL(it.ValorFrete, 0) + ");
             message.AppendLine("             ISNULL(it.ValorSubstituicaoTributaria, 0) + ");
             message.AppendLine("             ISNULL(it.ValorIPI, 0) + ");
             message.AppendLine("             ISNULL(it.ValorFCPST, 0) + ");
             message.AppendLine("             ISNULL(it.ValorAcrescimo, 0) - ");
-            message.AppendLine("             ISNULL(it.ValorDesconto, 0) + ");
+            message.AppendLine("             ISNULL(it.ValorDesconto, 0) ");
+            message.AppendLine("             ) * CASE WHEN itl.Quantidade IS NULL THEN 1 ELSE itl.Quantidade / it.QuantidadeLiquida END + ");
             message.AppendLine("             ( ");
             message.AppendLine("                 ISNULL(it.ValorUnitario, 0) * ");
             message.AppendLine("                 CASE  ");
