@@ -259,9 +259,11 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             message.AppendLine("     SUM(qtde_pro) AS qtde_pro, ");
             message.AppendLine("     qtdi_pro ");
             message.AppendLine(" FROM ( ");
-            // Joining TAB_Kardex yields one row per movement. DISTINCT collapses the repeats, and
-            // the outer SUM adds the distinct balances that remain for the same day and lot.
+            // Joining TAB_Kardex yields one row per movement. DISTINCT collapses the repeats of a
+            // stock type, and the outer SUM adds the balances of the stock types for the same day
+            // and lot.
             message.AppendLine("         SELECT DISTINCT ");
+            message.AppendLine("             kar.TipoEstoque AS tipo_est, ");
             message.AppendLine("             CONVERT(VARCHAR(20), est.CodEmpresas) AS codi_rev, ");
             message.AppendLine("             CONVERT(VARCHAR(20), prod.CodClientes) AS codi_fab, ");
             message.AppendLine("             CONVERT(VARCHAR(20), prod.CodProdutos) AS codi_pro, ");
