@@ -224,13 +224,14 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             sb.AppendLine("            * (CASE WHEN itl.Quantidade IS NULL THEN ISNULL(it.QuantidadeLiquida, 1)");
             sb.AppendLine("                ELSE ISNULL(itl.Quantidade, 1) END)");
             sb.AppendLine("        ) AS ValorTotal,");
-            sb.AppendLine("        SUM(ISNULL(it.ValorDespesas, 0) ");
+            sb.AppendLine("        SUM((ISNULL(it.ValorDespesas, 0) ");
             sb.AppendLine("            + ISNULL(it.ValorFrete, 0) ");
             sb.AppendLine("            + ISNULL(it.ValorSubstituicaoTributaria, 0) ");
             sb.AppendLine("            + ISNULL(it.ValorIPI, 0) ");
-            sb.AppendLine("            + ISNULL(it.ValorAcrescimo, 0) ");
-            // Discount and rebate are prorated by lot share in the same way as ICMS. A discount of
-            // 20 over lots of 6 and 4 of 10 units becomes 12 and 8.
+            sb.AppendLine("            + ISNULL(it.ValorAcrescimo, 0)) * CASE WHEN itl.Quantidade IS NULL THEN 1");
+            sb.AppendLine("                ELSE CONVERT(NUMERIC(19, 4), itl.Quantidade) / CONVERT(NUMERIC(19, 4), it.QuantidadeLiquida) END");
+            // The charges above, the discount and the rebate are prorated by lot share in the same
+            // way as ICMS. A discount of 20 over lots of 6 and 4 of 10 units becomes 12 and 8.
             sb.AppendLine("            - ISNULL(CONVERT(NUMERIC(19, 4), it.ValorDesconto) * CASE WHEN itl.Quantidade IS NULL THEN 1");
             sb.AppendLine("                ELSE CONVERT(NUMERIC(19, 4), itl.Quantidade) / CONVERT(NUMERIC(19, 4), it.QuantidadeLiquida) END, 0) ");
             sb.AppendLine("            - ISNULL(CONVERT(NUMERIC(19, 4), it.ValorAbatimento) * CASE WHEN itl.Quantidade IS NULL THEN 1");
