@@ -194,15 +194,16 @@ namespace Jalritor.ERP.Dominio.Integracoes.Implanta
             sql.AppendLine("        END)");
             sql.AppendLine("    ) AS pbru_ivn,");
             sql.AppendLine("    CONVERT(NUMERIC(18, 4),");
-            sql.AppendLine("        SUM(ISNULL(it.ValorDespesas, 0) ");
+            sql.AppendLine("        SUM((ISNULL(it.ValorDespesas, 0) ");
             sql.AppendLine("            + ISNULL(it.ValorFrete, 0) ");
             sql.AppendLine("            + ISNULL(it.ValorSubstituicaoTributaria, 0) ");
             sql.AppendLine("            + ISNULL(it.ValorIPI, 0) ");
-            sql.AppendLine("            + ISNULL(it.ValorAcrescimo, 0) ");
-            // Discount and abatement are scaled by the batch share, while expenses, freight, ST,
-            // IPI and surcharge are added in full. The casts to NUMERIC(19,4) make the share a
-            // decimal division regardless of the column types. Example: a discount of 20 on a
-            // batch of 40 out of 100 subtracts 20 × 0.4 = 8.
+            sql.AppendLine("            + ISNULL(it.ValorAcrescimo, 0)) * CASE WHEN lote.Quantidade IS NULL THEN 1");
+            sql.AppendLine("                ELSE CONVERT(NUMERIC(19, 4), lote.Quantidade) / CONVERT(NUMERIC(19, 4), it.QuantidadeLiquida) END");
+            // Expenses, freight, ST, IPI and surcharge, discount and abatement are scaled by the
+            // batch share. The casts to NUMERIC(19,4) make the share a decimal division regardless
+            // of the column types. Example: a discount of 20 on a batch of 40 out of 100 subtracts
+            // 20 × 0.4 = 8.
             sql.AppendLine("            - ISNULL(CONVERT(NUMERIC(19, 4), it.ValorDesconto) * CASE WHEN lote.Quantidade IS NULL THEN 1");
             sql.AppendLine("                ELSE CONVERT(NUMERIC(19, 4), lote.Quantidade) / CONVERT(NUMERIC(19, 4), it.QuantidadeLiquida) END, 0) ");
             sql.AppendLine("            - ISNULL(CONVERT(NUMERIC(19, 4), it.ValorAbatimento) * CASE WHEN lote.Quantidade IS NULL THEN 1");
