@@ -102,5 +102,28 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Equal(HttpStatusCode.BadRequest, nenhum.StatusCode);
             Assert.Contains("Nenhum Cliente encontrado.", nenhum.Content.ReadAsStringAsync().Result);
         }
+
+        /// <summary>
+        /// A customer with no phone rows (the farm of BancoERP) gets an empty phone list from the
+        /// registration API and from the mobile sync (v3 and v4), not one empty entry.
+        /// </summary>
+        [Fact]
+        public void Customers_WithoutPhones_AnEmptyPhoneList()
+        {
+            int cod;
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+                cod = db.TAB_Clientes.Single(c => c.Descricao == "Fazenda Boa Vista").Cod;
+            foreach (var url in new[] { "api/Clientes?codClientes=" + cod, "api/v3/ClientesMobile?dataUltimaSincronizacao=", "api/v4/ClientesMobile?dataUltimaSincronizacao=" })
+            {
+                var pedido = new HttpRequestMessage(HttpMethod.Get, url);
+                pedido.Headers.Authorization = new AuthenticationHeaderValue("Bearer", BancoERP.TokenMobile);
+                var r = client.SendAsync(pedido).Result;
+                string corpo = r.Content.ReadAsStringAsync().Result;
+
+                Assert.True(r.StatusCode == HttpStatusCode.OK, url + ": " + corpo);
+                var fazenda = JArray.Parse(corpo).Single(c => (int)c["Cod"] == cod);
+                Assert.Empty((JArray)fazenda["Telefones"]);
+            }
+        }
 }
 }
