@@ -3,6 +3,8 @@ using System.Linq;
 using System.Net;
 using System.Net.Http;
 using System.Net.Http.Headers;
+using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Newtonsoft.Json.Linq;
 using Xunit;
 
@@ -57,6 +59,44 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Equal(BancoERP.LinhaDigitavelBoleto, (string)pagamentos[2]["Boleto"]);
             Assert.Equal(DateTime.Today.AddDays(30), (DateTime)pagamentos[2]["Data"]);
             Assert.Equal(36m, pagamentos.Sum(p => (decimal)p["Valor"]));
+        }
+
+        /// <summary>
+        /// An invoice of the seller's customer with an item of no quantity (twenty days ago, out of
+        /// the other tests' windows): the v1 and v2 lists answer it, the item at its unit price.
+        /// </summary>
+        [Fact]
+        public void Invoices_AnItemOfNoQuantity_KeepsItsUnitPrice()
+        {
+            int codNota;
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+            {
+                var nota = db.TAB_Notas.Add(new TAB_Notas { NumeroNota = 9004, Situacao = "N", CodClientes = db.TAB_Clientes.Single(c => c.Descricao == "Fazenda Boa Vista").Cod, CodVendedor = 1, CodEmpresas = BancoERP.CodEmpresa, CodNaturezaOperacao = 1, DataEmissao = DateTime.Today.AddDays(-20) });
+                db.SaveChanges();
+                codNota = nota.Cod;
+                db.TAB_NotasItens.Add(new TAB_NotasItens { CodNotas = codNota, CodProdutos = db.TAB_Produtos.Where(p => p.Descricao == "Semente de Soja").Min(p => p.Cod), QuantidadeLiquida = 0m, ValorUnitario = 7m, ValorFrete = 1m });
+                db.SaveChanges();
+            }
+            try
+            {
+                foreach (var url in new[] { "api/NotasMobile?diasPermanencia=30", "api/v2/NotasMobile?diasPermanencia=30" })
+                {
+                    var r = Get(url);
+
+                    Assert.True(r.StatusCode == HttpStatusCode.OK, url + ": " + Corpo(r));
+                    var item = Assert.Single((JArray)JArray.Parse(Corpo(r)).Single(n => (long)n["Numero"] == 9004)["Itens"]);
+                    Assert.Equal(7m, (decimal)item["ValorUnitario"]);
+                }
+            }
+            finally
+            {
+                using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+                {
+                    db.TAB_NotasItens.RemoveRange(db.TAB_NotasItens.Where(i => i.CodNotas == codNota));
+                    db.TAB_Notas.Remove(db.TAB_Notas.Single(n => n.Cod == codNota));
+                    db.SaveChanges();
+                }
+            }
         }
 
         [Fact]
