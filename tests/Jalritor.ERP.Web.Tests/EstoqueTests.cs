@@ -65,6 +65,50 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Equal(10d, (double)estoque["EstoqueProprio"]);
         }
 
+        /// <summary>
+        /// The v2 stock with the company linked to the API user and to another user: each product
+        /// comes once for the company, one without own stock at 0.
+        /// </summary>
+        [Fact]
+        public void MobileStockV2_EachProductOncePerCompany_WithoutOwnStockAtZero()
+        {
+            int[] vinculos;
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+            {
+                int codUsuario = db.TAB_Usuarios.Single(u => u.Login == BancoERP.LoginApi).Cod;
+                var deste = db.TAB_UsuariosEmpresas.Add(new TAB_UsuariosEmpresas { CodUsuarios = codUsuario, CodEmpresas = BancoERP.CodEmpresa });
+                var doOutro = db.TAB_UsuariosEmpresas.Add(new TAB_UsuariosEmpresas { CodUsuarios = codUsuario + 1, CodEmpresas = BancoERP.CodEmpresa });
+                db.SaveChanges();
+                vinculos = new[] { deste.Cod, doOutro.Cod };
+            }
+            try
+            {
+                var pedidoHttp = new HttpRequestMessage(HttpMethod.Get, "api/v2/ProdutosEstoquesMobile");
+                pedidoHttp.Headers.Authorization = new AuthenticationHeaderValue("Bearer", BancoERP.TokenMobile);
+
+                var r = client.SendAsync(pedidoHttp).Result;
+
+                string corpo = r.Content.ReadAsStringAsync().Result;
+                Assert.True(r.StatusCode == HttpStatusCode.OK, corpo);
+                var produtos = JArray.Parse(corpo);
+                Assert.Equal(produtos.Count, produtos.Select(p => (int)p["CodProduto"] + "/" + (int)p["CodEmpresa"]).Distinct().Count());
+                int codSoja;
+                using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+                    codSoja = db.TAB_Produtos.Where(p => p.Descricao == "Semente de Soja").Min(p => p.Cod);
+                var soja = produtos.Single(p => (int)p["CodProduto"] == codSoja);
+                Assert.Equal(BancoERP.CodEmpresa, (int)soja["CodEmpresa"]);
+                Assert.Equal(0d, (double)soja["EstoqueProprio"]);
+            }
+            finally
+            {
+                using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+                {
+                    db.TAB_UsuariosEmpresas.RemoveRange(db.TAB_UsuariosEmpresas.Where(v => vinculos.Contains(v.Cod)));
+                    db.SaveChanges();
+                }
+            }
+        }
+
         [Fact]
         public void DeliveryOrder_ShowsTheItemsStockPlace()
         {
