@@ -168,6 +168,24 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Equal(saldos.OrderBy(s => s.Key).Select(s => (s.Key, s.Value)), corteva.Select(l => ((string)l["date_pro"], (decimal)l["qtde_pro"])));
         }
 
+        /// <summary>
+        /// Corteva's own invoice query for another dealer holds none of this dealer's notes.
+        /// </summary>
+        [Fact]
+        public void CortevaInvoice_OfAnotherDealer_NoneOfThisDealersNotes()
+        {
+            int outra;
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+            {
+                var empresa = db.TAB_Empresas.Add(new TAB_Empresas { Descricao = "Outra Revenda", RazaoSocial = "Outra Revenda Ltda", CNPJ = "04252011000110", CodCidades = db.TAB_Empresas.Find(codEmpresa).CodCidades, Ativo = true });
+                db.SaveChanges();
+                outra = empresa.Cod;
+            }
+
+            Assert.Equal(2, Consulta(Corteva.Invoice(codEmpresa.ToString(), new DateTime(2026, 11, 1), new DateTime(2026, 11, 30))).Rows.Count);
+            Assert.Empty(Consulta(Corteva.Invoice(outra.ToString(), new DateTime(2026, 11, 1), new DateTime(2026, 11, 30))).Rows);
+        }
+
         [Fact]
         public void Clients_OfAnOrdinaryClient_TheBuyersOfTheMakersProducts()
         {
