@@ -186,6 +186,30 @@ namespace Jalritor.ERP.Web.Tests
             Assert.Empty(Consulta(Corteva.Invoice(outra.ToString(), new DateTime(2026, 11, 1), new DateTime(2026, 11, 30))).Rows);
         }
 
+        /// <summary>
+        /// Corteva's own stock query for a product whose Kardex rows have no lot (in a company of
+        /// its own): the lot's balance of each day, not zero.
+        /// </summary>
+        [Fact]
+        public void CortevaStock_OfAProductWithoutLot_EachDaysBalance()
+        {
+            int empresaSemLote;
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+            {
+                var empresa = db.TAB_Empresas.Add(new TAB_Empresas { Descricao = "Revenda sem Lote", RazaoSocial = "Revenda sem Lote Ltda", CNPJ = "27865757000102", CodCidades = db.TAB_Empresas.Find(codEmpresa).CodCidades, Ativo = true });
+                db.SaveChanges();
+                empresaSemLote = empresa.Cod;
+                foreach (var (dia, saldo) in new[] { (5, 12m), (10, 9m) })
+                    db.TAB_Kardex.Add(new TAB_Kardex { CodEmpresas = empresaSemLote, CodClientes = 0, CodProdutos = codProdutoCorteva, TipoEstoque = 1, Lote = null, Data = new DateTime(2026, 11, dia), EstoqueAtual = saldo });
+                db.SaveChanges();
+            }
+
+            var linhas = Consulta(Corteva.Stock(empresaSemLote.ToString(), new DateTime(2026, 11, 4), new DateTime(2026, 11, 11))).Rows.Cast<DataRow>();
+
+            Assert.Equal(new[] { 0m, 12m, 12m, 12m, 12m, 12m, 9m, 9m }, linhas.OrderBy(l => (string)l["date_pro"]).Select(l => (decimal)l["qtde_pro"]));
+            Assert.All(linhas, l => Assert.Equal(DBNull.Value, l["lote_pro"]));
+        }
+
         [Fact]
         public void Clients_OfAnOrdinaryClient_TheBuyersOfTheMakersProducts()
         {
