@@ -15,7 +15,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Expedicao.Canhotos
 
         public DownloadArquivoCanhoto(UpdatePanel upp, DataBaseEntities db = null)
         {
-            _db = new DataBaseEntities();
+            _db = db ?? new DataBaseEntities();
             _upp = upp;
         }
 
