@@ -12,6 +12,8 @@ using System.Text.RegularExpressions;
 using System.Web;
 using System.Web.SessionState;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Email;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Email.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Entidades;
@@ -228,6 +230,31 @@ namespace Jalritor.ERP.Dominio.Tests
                 inexistente.Edit = true;
                 Assert.Throws<RegraDeNegocioException>(() => new GravarCliente(db).Gravar(inexistente, true));
             }
+        }
+
+        [Fact]
+        public void EmailsGeraisDoClienteFicamNaSuaListaEOQueDeixaDeSerGeralSai()
+        {
+            int cod;
+            using (var db = Abrir())
+            {
+                var mv = Novo("CASA AGRICOLA", "");
+                mv.Email = "compras@casaagricola.com.br;financeiro@casaagricola.com.br";
+                cod = new GravarCliente(db).Gravar(mv, true).Cod;
+            }
+
+            using (var db = Abrir())
+                Assert.Equal("compras@casaagricola.com.br;financeiro@casaagricola.com.br", db.TAB_Clientes.Single(c => c.Cod == cod).Email);
+
+            int codFinanceiro;
+            using (var db = Abrir())
+                codFinanceiro = db.TAB_ClientesEmail.Single(e => e.CodClientes == cod && e.Email == "financeiro@casaagricola.com.br").Cod;
+
+            using (var db = Abrir())
+                new GravarEmail(db).Gravar(new MV_Email { Edit = true, Cod = codFinanceiro, CodClientes = cod, Email = "financeiro@casaagricola.com.br", TipoEmail = TipoEmail.Financeiro }, true);
+
+            using (var db = Abrir())
+                Assert.Equal("compras@casaagricola.com.br", db.TAB_Clientes.Single(c => c.Cod == cod).Email);
         }
 
         [Fact]
