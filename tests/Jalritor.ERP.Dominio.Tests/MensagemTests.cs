@@ -559,8 +559,9 @@ namespace Jalritor.ERP.Dominio.Tests
     }
 
     /// <summary>
-    /// An order's message: the company's sending setup for orders, sent only when the order's
-    /// operation is marked to send messages.
+    /// An order's message: the company's sending setup for orders (the one of the order's status
+    /// ahead of the one for any status), sent only when the order's operation is marked to send
+    /// messages.
     /// </summary>
     public class MensagemPedidoTests : IClassFixture<SqlServerStub>
     {
@@ -623,6 +624,24 @@ namespace Jalritor.ERP.Dominio.Tests
 
                 var semEnvio = new MensagemPedido(db).RetornaParametrosEnvioMensagem(new MV_MensagemEspecifica { Cod = codNaoEnvia, CodEmpresas = 1, CodConfiguradorEnvioMensagem = codConfiguracao });
                 Assert.Null(semEnvio.ParametrosEnvioMensagem);
+            }
+        }
+
+        [Fact]
+        public void SetupDoStatusDoPedidoVemAntesDoSetupSemStatusDaEmpresa()
+        {
+            using (var db = Abrir())
+            {
+                var provedor = new Repositorio.ModelERP.TAB_ConfiguradorProvedores { TipoProvedor = TipoProvedor.Zenvia, Descricao = "SMS", TipoAmbiente = Repositorio.ModelERP.TipoAmbienteProvedor.Producao };
+                db.TAB_ConfiguradorProvedores.Add(provedor);
+                db.SaveChanges();
+                db.TAB_ConfiguradorEnvioMensagem.Add(new Repositorio.ModelERP.TAB_ConfiguradorEnvioMensagem { CodEmpresas = 2, CodConfiguradorProvedores = provedor.Cod, TipoConteudoMensagem = Repositorio.ModelERP.TipoConteudoMensagem.Pedido, TextoMensagem = "Recebemos seu pedido." });
+                db.SaveChanges();
+                db.TAB_ConfiguradorEnvioMensagem.Add(new Repositorio.ModelERP.TAB_ConfiguradorEnvioMensagem { CodEmpresas = 2, CodConfiguradorProvedores = provedor.Cod, TipoConteudoMensagem = Repositorio.ModelERP.TipoConteudoMensagem.Pedido, CodStatusFinalidade = 3, TextoMensagem = "Seu pedido foi faturado." });
+                db.SaveChanges();
+
+                var configuracao = new RegrasDeNegocio.EnvioMensagem.ConfiguracoesEnvioMensagem.PesquisarConfiguracaoEnvioMensagem(db).PesquisarConfiguracaoEnvioMensagemEmpresa(2, Repositorio.ModelERP.TipoConteudoMensagem.Pedido, codStatusFinalidade: 3);
+                Assert.Equal("Seu pedido foi faturado.", configuracao.TextoMensagem);
             }
         }
     }
