@@ -31,5 +31,15 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Equal(120m, orcada.HorasCobradasInt);
             Assert.Equal(0m, semOrcamento.HorasCobradasInt);
         }
+
+        [Fact]
+        public void UmaHoraEMeiaHoraOrcadasViramSessentaETrintaMinutos()
+        {
+            var umaHora = new Atividades { TipoContabilizacaoHorasProjeto = TipoContabilizacaoHorasProjeto.HorasOrcadas, HorasOrcadas = 1.00m.ToString() };
+            var meiaHora = new Atividades { TipoContabilizacaoHorasProjeto = TipoContabilizacaoHorasProjeto.HorasOrcadas, HorasOrcadas = 0.50m.ToString() };
+
+            Assert.Equal(60m, umaHora.HorasCobradasInt);
+            Assert.Equal(30m, meiaHora.HorasCobradasInt);
+        }
     }
 }
