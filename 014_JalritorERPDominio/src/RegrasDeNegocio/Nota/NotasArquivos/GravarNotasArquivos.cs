@@ -80,13 +80,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota.NotasArquivos
                     // file name.
                     _db.Entry(notaArquivo).State = System.Data.Entity.EntityState.Modified;
                     _db.SaveChanges();
+                    arquivoID = string.Empty;
                 }
             
             }
             catch (RegraDeNegocioException ex)
             {
-                // path and arquivoID refer to the last file written in the loop, or are empty if
-                // none was written.
+                // arquivoID names the file written in the failing iteration, or is empty if that
+                // iteration wrote none; the files of rows already saved stay.
                 ArquivosHelper.DeletarArquivo(path, arquivoID);
                 throw new RegraDeNegocioException(ex.Message, ex);
             }
