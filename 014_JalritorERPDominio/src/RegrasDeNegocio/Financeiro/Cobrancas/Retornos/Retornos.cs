@@ -92,15 +92,16 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos
         {
             if (titulos != null && titulos.Any())
             {
+                var idGuid = _filtros.IDGuid ?? Guid.NewGuid();
                 foreach (MV_Titulos item in titulos)
                 {
                     item.CodBancos = _filtros.TAB_Bancos.Cod;
                     item.Banco = _filtros.TAB_Bancos.Descricao;
                     item.NomeArquivo = _filtros.NomeArquivo;
                     item.NumeroBancoArquivo = _filtros.NumeroBancoArquivo;
-                    // Without an IDGuid in the filters, each item gets its own new Guid, so items
-                    // of one run are not grouped by it.
-                    item.IDGuid = _filtros.IDGuid ?? Guid.NewGuid();
+                    // Every item of one run gets the same Guid: the one in the filters, or one new
+                    // Guid made per run.
+                    item.IDGuid = idGuid;
                     if (item.Baixa)
                     {
                         // This runs before AjustarDadosTitulos fills Valor and ValorRecebido from
