@@ -88,7 +88,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro
             }
             StringBuilder sql = new StringBuilder();
 
-            sql.AppendLine(" Select isnull(sum(tit.Valor - tit.ValorPago),0) As SaldoTotal ");
+            sql.AppendLine(" Select isnull(sum(tit.Valor - isnull(tit.ValorPago,0)),0) As SaldoTotal ");
             sql.AppendLine(" From TAB_FinanceiroTitulos tit ");
             sql.AppendLine(" Inner Join TAB_Clientes cli On cli.Cod = tit.CodClientes ");
             sql.AppendLine(" Where tit.Tipo = '" + tipo.ToUpper() + "' ");
@@ -191,7 +191,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro
                 ControlarLimiteCreditoGrupoEconomico = false;
             }
             StringBuilder sql = new StringBuilder();
-            sql.AppendLine(" Select isnull(sum(tit.Valor - tit.ValorPago),0) As SaldoTotal  ");
+            sql.AppendLine(" Select isnull(sum(tit.Valor - isnull(tit.ValorPago,0)),0) As SaldoTotal  ");
             sql.AppendLine(" From TAB_FinanceiroTitulos tit" +
                            "  Inner Join TAB_Clientes cli On cli.Cod = tit.CodClientes  ");
 
