@@ -42,8 +42,8 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                                      c.Cliente == true
                                select new Entidades.FinanceiroTitulo
                                {
-                                   // Nulls become defaults. Saldo is null when Valor or ValorPago
-                                   // is null and then becomes 0; for example, Valor 100 and
+                                   // Nulls become defaults. A null ValorPago counts as 0 and a
+                                   // null Valor gives Saldo 0; for example, Valor 100 and
                                    // ValorPago 40 give 60.
                                    Cod = t.Cod,
                                    CodFuncionario = t.CodVendedores.Value,
@@ -54,7 +54,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                                    DataEmissao = t.DataEmissao ?? DateTime.MinValue,
                                    DataVencimento = t.DataProgramacao ?? DateTime.MinValue,
                                    DataPagamento = t.DataPagamento,
-                                   Saldo = (t.Valor - t.ValorPago) ?? 0
+                                   Saldo = (t.Valor - (t.ValorPago ?? 0)) ?? 0
                                };
 
                 DateTime? ultimaSincronizacao = dataUltimaSincronizacao.DateNull();
