@@ -36,8 +36,8 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                 if (db.UsuarioPermissoes.BloquearContasReceber == 0)
                 {
                     // Only titles with company, salesperson and client set are kept. The inner
-                    // join also drops titles whose client row is missing. Saldo is (Valor -
-                    // ValorPago) ?? 0, so a null difference counts as a settled title.
+                    // join also drops titles whose client row is missing. Saldo is Valor less
+                    // ValorPago, a null ValorPago counting as 0 and a null Valor giving 0.
                     qContasReceber = ConsultaTitulos(db, "R");
                 }
 
@@ -112,8 +112,8 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
         /// <summary>
         /// The titles of the kind (R receivables, P payables) that have company, salesperson and
         /// client set; the inner join also drops titles whose client row is missing. Saldo is
-        /// (Valor - ValorPago) ?? 0, so a null difference counts as a settled title. A null kind
-        /// gives no title.
+        /// Valor less ValorPago, a null ValorPago counting as 0 and a null Valor giving 0. A null
+        /// kind gives no title.
         /// </summary>
         private IQueryable<FinanceiroTitulo> ConsultaTitulos(DataBaseEntities db, string tipo)
         {
@@ -131,7 +131,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                     DataEmissao = (h.t.DataEmissao ?? DateTime.MinValue),
                     DataVencimento = (h.t.DataProgramacao ?? DateTime.MinValue),
                     DataPagamento = (h.t.DataPagamento),
-                    Saldo = (h.t.Valor - h.t.ValorPago ?? 0),
+                    Saldo = (h.t.Valor - (h.t.ValorPago ?? 0) ?? 0),
                     Tipo = h.t.Tipo,
                     CodNota = (h.t.CodNotas ?? 0),
                     DataCriacao = (h.t.DataCriacao),
