@@ -2,9 +2,12 @@ using System;
 using System.Data.SqlClient;
 using System.Text;
 using System.Linq;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI.Registro1601.Entidades;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFiscalSaidasMS;
 using Jalritor.ERP.Dominio.Repositorio;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using SqlServer.Tests;
 using Xunit;
 
@@ -45,6 +48,12 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_FinanceiroTitulos (Cod int PRIMARY KEY, CodEmpresas int NULL, CodClientes int NULL, CodNotas int NULL, CodConhecimentosTransporte int NULL, CodConhecimentosTransporteOS int NULL, CodBandeirasCartao int NULL, CodPlanoContas int NULL, Tipo varchar(1) NULL, DataEmissao datetime NULL, Valor money NULL)",
                     "TAB_FinanceiroRecibosPagamentosCartao (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodClientes int NOT NULL, CodBandeirasCartao int NULL, Valor decimal(19,4) NOT NULL, DataVencimento datetime NULL, TEFDataTransacao datetime NULL)",
                     "TAB_FinanceiroBancosCaixa (Cod int PRIMARY KEY, CodEmpresas int NOT NULL, CodBancos int NULL, Data datetime NULL, Tipo bit NULL, Historico varchar(100) NULL, CodFinanceiroTitulosPagamentos int NULL, CodNotas int NULL, Valor money NULL)",
+                    "TAB_EFDContribuicoesSaldosCreditos (Cod int IDENTITY(1,1) PRIMARY KEY, CodEmpresasMatriz int NULL, AnoMes int NOT NULL, Tipo tinyint NOT NULL, CodigoCredito int NOT NULL, ValorCredito money NULL, ValorCreditoUsado money NULL, ValorCreditoUsadoAnterior money NULL, ValorUsado money NULL, GeradoPelaApuracao bit NOT NULL, DataAlteracao datetime NOT NULL, CodUsuariosAlteracao int NOT NULL)",
+                    "TAB_EFDContribuicoesSaldosValoresRetidosFonte (Cod int IDENTITY(1,1) PRIMARY KEY, CodEmpresasMatriz int NULL, AnoMes int NOT NULL, Tipo tinyint NOT NULL, IndicadorNaturezaRetencao nvarchar(max) NULL, ValorTotalRetencao money NULL, ValorRetencaoDeduzida money NULL, ValorRetencaoPedidoRestituicao money NULL, ValorRetencaoDeclaracaoCompensacao money NULL, ValorSaldoRetencao money NULL)",
+                    "TAB_EFDContribuicoesM350 (Cod int IDENTITY(1,1) PRIMARY KEY, CodEmpresasMatriz int NULL, AnoMes int NOT NULL, ValorTotalFolhaSalario money NULL, ValorTotalExclusaoBaseCalculo money NULL, ValorTotalBaseCalculo money NULL, AliquotaPIS money NULL, ValorTotalContribuicaoFolhaSalario money NULL)",
+                    "TAB_EFDContribuicoesExclusaoBaseCooperativa (Cod int IDENTITY(1,1) PRIMARY KEY, CodEmpresasMatriz int NULL, Tipo tinyint NOT NULL, CodigoContribuicao tinyint NOT NULL, AnoMes int NOT NULL, ValorExclusaoGeral money NULL, ValorExclusaoEspecifico money NULL)",
+                    "TAB_EFDContribuicoesM110M510 (Cod int IDENTITY(1,1) PRIMARY KEY, CodEmpresasMatriz int NULL, Tipo tinyint NOT NULL, AnoMes int NOT NULL, IndicadorAjuste tinyint NOT NULL, CodigoCredito int NOT NULL, CodigoAjuste nvarchar(2) NULL, NumeroDocumento nvarchar(20) NULL, DescricaoAjuste nvarchar(50) NULL, DataReferencia datetime NULL, Valor money NULL)",
+                    "TAB_EFDContribuicoesM220M620 (Cod int IDENTITY(1,1) PRIMARY KEY, CodEmpresasMatriz int NULL, Tipo tinyint NOT NULL, AnoMes int NOT NULL, CodigoContribuicao tinyint NOT NULL, IndicadorAjuste tinyint NOT NULL, CodigoAjuste nvarchar(2) NULL, NumeroDocumento nvarchar(20) NULL, DescricaoAjuste nvarchar(50) NULL, DataReferencia datetime NULL, Valor money NULL)",
                 })
                 {
                     string nome = tabela.Substring(0, tabela.IndexOf(' '));
@@ -124,6 +133,45 @@ namespace Jalritor.ERP.Dominio.Tests
             // full-base ICMS: 300 - 30), the granted credit (15% of the reduced-base ICMS: 75) and the
             // PDAGRO credit (50).
             Assert.Contains(string.Format("RECOLHER:</td><td>0</td><td>0</td><td>{0}</td>", 1005.0000m), relatorio);
+        }
+
+        [Fact]
+        public void ApuracaoDeCreditosLancaOAjusteDoCodigoUmaVezMesmoComDuasAliquotas()
+        {
+            // A PIS and a COFINS increase of March for credit code 101, bought at two rates of each.
+            using (var db = Abrir())
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_EFDContribuicoesM110M510 (CodEmpresasMatriz, Tipo, AnoMes, IndicadorAjuste, CodigoCredito, CodigoAjuste, DescricaoAjuste, DataReferencia, Valor) VALUES " +
+                    "(7, 1, 202403, 1, 101, '01', 'Acordo', '2024-03-31', 10), (7, 2, 202403, 1, 101, '01', 'Acordo', '2024-03-31', 46)");
+
+            var apuracao = ApurarCreditos(Credito(TipoPISCOFINS.PIS, 50, 1.65m), Credito(TipoPISCOFINS.PIS, 50, 0.65m), Credito(TipoPISCOFINS.COFINS, 50, 7.6m), Credito(TipoPISCOFINS.COFINS, 50, 3m));
+
+            Assert.Equal(2, apuracao.M100.Count);
+            Assert.Equal(10m, apuracao.M100.Sum(m => m.VL_AJUS_ACRES));
+            Assert.Single(apuracao.M100.SelectMany(m => m.M110));
+            Assert.Equal(46m, apuracao.M500.Sum(m => m.VL_AJUS_ACRES));
+            Assert.Single(apuracao.M500.SelectMany(m => m.M510));
+        }
+
+        /// <summary>
+        /// A purchase item of credit code 101 with a base of 1,000 at the rate given.
+        /// </summary>
+        private static MV_Movimento Credito(TipoPISCOFINS tipo, int cst, decimal aliquota) => new MV_Movimento
+        {
+            Registro = "C170", TipoPisCofins = tipo, CodigoCredito = 101, CST = cst, NaturezaBaseCalculoCredito = "01", BaseCalculo = 1000m, Aliquota = aliquota, Valor = 10m * aliquota
+        };
+
+        /// <summary>
+        /// The PIS/COFINS calculation of March 2024 of head office 7, without its balances.
+        /// </summary>
+        private MV_Apuracao ApurarCreditos(params MV_Movimento[] movimento)
+        {
+            var apuracao = new MV_Apuracao();
+            using (var db = Abrir())
+                new GeraRegistroApuracao(db).GeraApuracao(ref apuracao, movimento.ToList(), new Filtros
+                {
+                    MesAno = "032024", CodEmpresasMatriz = 7, NaturezaPessoaJuridica = "00", GerarApuracao = true, RegimeApuracaoContribuicao = Jalritor.Util.RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo
+                });
+            return apuracao;
         }
     }
 }
