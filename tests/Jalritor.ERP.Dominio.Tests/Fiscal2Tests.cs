@@ -152,6 +152,14 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Single(apuracao.M500.SelectMany(m => m.M510));
         }
 
+        [Fact]
+        public void ApuracaoDeCreditosComCst67TrazSeuCredito()
+        {
+            var apuracao = ApurarCreditos(Credito(TipoPISCOFINS.PIS, 67, 1.65m));
+
+            Assert.Equal(16.5m, apuracao.M100.Single().VL_CRED);
+        }
+
         /// <summary>
         /// A purchase item of credit code 101 with a base of 1,000 at the rate given.
         /// </summary>
