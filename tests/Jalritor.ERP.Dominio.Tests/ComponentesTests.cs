@@ -216,6 +216,30 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void FiltroDeVersaoEmProducaoRecusadoMantemSeuValorNasRotinasDeEnvio()
+        {
+            int codFiltro;
+            using (var db = Abrir())
+            {
+                var producao = new TAB_GeradorRelatoriosVersoes { Versao = 3, Status = StatusVersaoGeradorRelatorios.Producao, CodUsuariosCriacao = 4, DataCriacao = DateTime.Now };
+                var filtro = new TAB_FiltrosParametrosPersonalizados { Nome = "$FiltroSafra()", Descricao = "Safra", Ordem = 1, Componente = ComponenteFiltrosParametros.Lista };
+                producao.TAB_FiltrosParametrosPersonalizados.Add(filtro);
+                db.TAB_GeradorRelatoriosVersoes.Add(producao);
+                db.SaveChanges();
+                codFiltro = filtro.Cod;
+                // A report mailing routine sends the report with this filter set to 24.
+                db.TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros.Add(new TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros { CodRotinasAutomaticasEnvioRelatorios = 9, CodFiltrosParametrosPersonalizados = codFiltro, Valor = "24" });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+                Assert.Throws<RegraDeNegocioException>(() => new ExcluirFiltrosParametros(db).Excluir(codFiltro));
+
+            using (var db = Abrir())
+                Assert.Equal("24", db.TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros.Single(v => v.CodFiltrosParametrosPersonalizados == codFiltro).Valor);
+        }
+
+        [Fact]
         public void VersaoDeProducaoCopiadaComSeusSQLsArquivosEFiltros()
         {
             int cod;
