@@ -7,6 +7,7 @@ using System.Linq;
 using System.Web;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios;
@@ -237,6 +238,20 @@ namespace Jalritor.ERP.Dominio.Tests
 
             using (var db = Abrir())
                 Assert.Equal("24", db.TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros.Single(v => v.CodFiltrosParametrosPersonalizados == codFiltro).Valor);
+        }
+
+        [Fact]
+        public void FiltroDeProdutosDoCRMPesquisaCadaProdutoEVazioNaoFiltra()
+        {
+            using (var db = Abrir())
+            {
+                var filtros = new FiltrosParametrosPersonalizados(db);
+                var produtos = new MV_ValoresComponentes { Descricao = "Produto", Componente = ComponenteFiltrosParametros.ListaCRMProdutos, Opcional = true, Valor = "3,7" };
+
+                Assert.Equal("p.CodProdutosCRM in ( '3','7' ) ", filtros.RetornaFiltroPersonalizado("p.CodProdutosCRM", produtos));
+                produtos.Valor = "";
+                Assert.Equal("1 = 1 ", filtros.RetornaFiltroPersonalizado("p.CodProdutosCRM", produtos));
+            }
         }
 
         [Fact]
