@@ -48,7 +48,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.ContratosGraosCPR.ContratoG
 
                     var cliente = new PathCliente(_db.SessionUser.CodigoCliente);
 
-                    PathNomeArquivo = cliente.ContratosGraosCPRFolder(contratosGraosCPRArquivos.CodContratosGraosCPR);
+                    PathNomeArquivo = cliente.ContratosGraosCPRFolder(contratosGraosCPRArquivo.CodContratosGraosCPR);
                     Arquivo = ArquivosHelper.SalvarArquivo(arquivo.ArquivoPostado, PathNomeArquivo, contratosGraosCPRArquivo.Cod.ToString());
                     contratosGraosCPRArquivo.Arquivo = Arquivo;
                     // Mark as modified so the second save writes the real stored name over the
