@@ -35,7 +35,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.AutorizacaoFaturamento
         public VerificaStatusBaixaCreditosRoyaltiesRalsarexAutorizacaoFaturamento(DataBaseEntities db = null)
         {
             _db = (db == null) ? new DataBaseEntities() : db;
-            _cancelaBaixaCreditosRoyaltiesRalsarex = new CancelaBaixaCreditosRoyaltiesRalsarexAutorizacaoFaturamento(db);
+            _cancelaBaixaCreditosRoyaltiesRalsarex = new CancelaBaixaCreditosRoyaltiesRalsarexAutorizacaoFaturamento(_db);
 
             _baixaCreditosRoyaltiesRalsarex = new BaixaCreditosRoyaltiesRalsarex(_db);
         }
@@ -89,6 +89,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.AutorizacaoFaturamento
                         for (int i = 0; i < _autorizacaoItens.Count; i++)
                         {
                             MV_BaixaCreditosRoyaltiesRalsarexRomaneio _autorizacaoItem = _autorizacaoItens[i];
+                            if (string.IsNullOrWhiteSpace(_autorizacaoItem.IDBaixaCreditosRoyaltiesRalsarex))
+                                continue;
                             _baixaIntegracao.VerificarCreditosRoyalties(_autorizacaoItem.IDBaixaCreditosRoyaltiesRalsarex, statusBaixa);
                             SalvarAutorizacaoFaturamentoItemLista(_autorizacaoItem.Cod, statusBaixa, _erros, _autorizacaoItem);
                         }
