@@ -40,71 +40,77 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos
         public void CalcularImpostos(int codPedidos, List<ItemVenda> itensVenda = null)
         {
             // Change detection stays off while items are queried and entries are flagged, and it
-            // is switched back on at the end.
+            // is switched back on at the end, also when the calculation throws.
             db.Configuration.AutoDetectChangesEnabled = false;
-            // If the company, customer or operation code is zero or negative, no items are loaded
-            // and no taxes are computed.
-            if (CodClientes > 0 && CodEmpresas > 0 && CodNaturezaOperacao > 0)
+            try
             {
-
-                if (itensVenda == null)
-                    itensVenda = new List<ItemVenda>();
-
-                // Starting from True lets each condition be combined with And.
-                var condicaoItensVenda = LinqKit.PredicateBuilder.True<ItemVenda>();
-
-                var consultaItensVenda =
-                from it in db.TAB_PedidosItens
-                join prod in db.TAB_Produtos
-                    on it.CodProdutos equals prod.Cod
-                join grup in db.TAB_ProdutosGrupos
-                    on prod.CodProdutosGrupos equals grup.Cod
-                select new ItemVenda()
+                // If the company, customer or operation code is zero or negative, no items are
+                // loaded and no taxes are computed.
+                if (CodClientes > 0 && CodEmpresas > 0 && CodNaturezaOperacao > 0)
                 {
-                    CodChave = it.Cod,
-                    CodVenda = it.CodPedidos ?? 0,
-                    CodUsuarios = it.CodUsuarios,
-                    CodProduto = it.CodProdutos ?? 0,
-                    Servico = grup.Familia.Equals("S") || grup.Familia.Equals("09"),
-                    Lote = db.TAB_PedidosItensLote.Where(lt => lt.CodPedidosItens == it.Cod).Select(lt => lt.Lote).FirstOrDefault() ?? "",
-                    QuantidadeLiquida = it.Quantidade ?? 0,
-                    ValorUnitario = it.ValorUnidade ?? 0,
-                    ValorDescontoUnitario = it.ValorDescontoUnitario ?? 0,
-                    PercentualDesconto = it.PercentualDesconto ?? 0,
-                    CodEmpresa = 0,
-                    PercentualDescontoRegraPromocao = (it.PercentualDescontoRegraPromocao ?? 0),
-                    ValorDescontoUnitarioRegraPromocao = (it.ValorDescontoUnitarioRegraPromocao ?? 0),
-                    CustoReposicao = (prod.CustoCotacaoLiquido ?? 0),
-                };
 
-                if (codPedidos > 0)
-                {
-                    condicaoItensVenda = condicaoItensVenda.And(x => x.CodVenda == codPedidos);
+                    if (itensVenda == null)
+                        itensVenda = new List<ItemVenda>();
+
+                    // Starting from True lets each condition be combined with And.
+                    var condicaoItensVenda = LinqKit.PredicateBuilder.True<ItemVenda>();
+
+                    var consultaItensVenda =
+                    from it in db.TAB_PedidosItens
+                    join prod in db.TAB_Produtos
+                        on it.CodProdutos equals prod.Cod
+                    join grup in db.TAB_ProdutosGrupos
+                        on prod.CodProdutosGrupos equals grup.Cod
+                    select new ItemVenda()
+                    {
+                        CodChave = it.Cod,
+                        CodVenda = it.CodPedidos ?? 0,
+                        CodUsuarios = it.CodUsuarios,
+                        CodProduto = it.CodProdutos ?? 0,
+                        Servico = grup.Familia.Equals("S") || grup.Familia.Equals("09"),
+                        Lote = db.TAB_PedidosItensLote.Where(lt => lt.CodPedidosItens == it.Cod).Select(lt => lt.Lote).FirstOrDefault() ?? "",
+                        QuantidadeLiquida = it.Quantidade ?? 0,
+                        ValorUnitario = it.ValorUnidade ?? 0,
+                        ValorDescontoUnitario = it.ValorDescontoUnitario ?? 0,
+                        PercentualDesconto = it.PercentualDesconto ?? 0,
+                        CodEmpresa = 0,
+                        PercentualDescontoRegraPromocao = (it.PercentualDescontoRegraPromocao ?? 0),
+                        ValorDescontoUnitarioRegraPromocao = (it.ValorDescontoUnitarioRegraPromocao ?? 0),
+                        CustoReposicao = (prod.CustoCotacaoLiquido ?? 0),
+                    };
+
+                    if (codPedidos > 0)
+                    {
+                        condicaoItensVenda = condicaoItensVenda.And(x => x.CodVenda == codPedidos);
+                    }
+                    else
+                    {
+                        // A draft order has no CodPedidos, which maps to 0, so only the session user's
+                        // unassigned items are selected.
+                        condicaoItensVenda = condicaoItensVenda.And(x => x.CodVenda == 0 && x.CodUsuarios == db.SessionUser.Cod);
+                    }
+
+                    // Items supplied by the caller take precedence. Database rows with the same key
+                    // are excluded so each item is computed only once, using the caller's values.
+                    if (itensVenda.Count() > 0)
+                    {
+                        var codChaveItensVenda = itensVenda.Select(x => x.CodChave).ToList();
+                        condicaoItensVenda = condicaoItensVenda.And(x => codChaveItensVenda.Contains(x.CodChave) == false);
+                    }
+
+                    // AsExpandable lets Entity Framework translate the predicate composed with
+                    // LinqKit.
+                    itensVenda.AddRange(
+                        consultaItensVenda.AsExpandable().Where(condicaoItensVenda).ToList()
+                    );
+
+                    CalcularImpostos(itensVenda);
                 }
-                else
-                {
-                    // A draft order has no CodPedidos, which maps to 0, so only the session user's
-                    // unassigned items are selected.
-                    condicaoItensVenda = condicaoItensVenda.And(x => x.CodVenda == 0 && x.CodUsuarios == db.SessionUser.Cod);
-                }
-
-                // Items supplied by the caller take precedence. Database rows with the same key
-                // are excluded so each item is computed only once, using the caller's values.
-                if (itensVenda.Count() > 0)
-                {
-                    var codChaveItensVenda = itensVenda.Select(x => x.CodChave).ToList();
-                    condicaoItensVenda = condicaoItensVenda.And(x => codChaveItensVenda.Contains(x.CodChave) == false);
-                }
-
-                // AsExpandable lets Entity Framework translate the predicate composed with
-                // LinqKit.
-                itensVenda.AddRange(
-                    consultaItensVenda.AsExpandable().Where(condicaoItensVenda).ToList()
-                );
-
-                CalcularImpostos(itensVenda);
             }
-            db.Configuration.AutoDetectChangesEnabled = true;
+            finally
+            {
+                db.Configuration.AutoDetectChangesEnabled = true;
+            }
         }
 
         /// <summary>
