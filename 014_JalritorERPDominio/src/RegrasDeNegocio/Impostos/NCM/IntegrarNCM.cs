@@ -20,6 +20,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
         /// it tracks.
         /// </summary>
         private DataBaseEntities db = null;
+        private bool _falhaIntegracao;
 
         public IntegrarNCM(DataBaseEntities db)
         {
@@ -35,13 +36,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
             if (db.SessionUser.CodigoCliente == 1000)
                 return;
 
-            // Runs at most once a month. Only the month number is compared, not the year.
+            // Runs once a month, and again after a failed run. Only the month number is compared,
+            // not the year.
             if (db.ConfGeral.DataUltimaVerificacaoNCM == null || this.db.ConfGeral.DataUltimaVerificacaoNCM.Value.Month != DateTime.Now.Month)
             {
                 this.RealizaIntegracao();
-                // The date is stamped even when nothing came back or an error occurred, since
-                // RealizaIntegracao returns normally on any exception.
-                AtualizaDataUtilmaSoncronizacao();
+                // RealizaIntegracao returns normally on any exception, so the date is stamped
+                // only when no error occurred, and a failed run is retried on the next call.
+                if (!_falhaIntegracao)
+                    AtualizaDataUtilmaSoncronizacao();
             }
         }
 
@@ -65,7 +68,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
         public void FornaAtualizacoNCM()
         {
             this.RealizaIntegracao();
-            AtualizaDataUtilmaSoncronizacao();
+            if (!_falhaIntegracao)
+                AtualizaDataUtilmaSoncronizacao();
         }
 
 
@@ -74,6 +78,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
         /// </summary>
         private void RealizaIntegracao(string UF = "")
         {
+            _falhaIntegracao = false;
             try
             {
                 // Off during the Add loop and restored in finally, so an early return or an
@@ -155,9 +160,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
             }
             catch (Util.UI.Mensagens.Exception.RegraDeNegocioException)
             {
+                _falhaIntegracao = true;
             }
             catch (Exception)
             {
+                _falhaIntegracao = true;
             }
             finally
             {
