@@ -397,5 +397,68 @@ namespace Jalritor.ERP.Dominio.Tests
                 restaurar();
             }
         }
+
+        /// <summary>
+        /// Each row's roles and ICMS contributor flag follow its own columns (0 is a non-contributor),
+        /// and a line without separators is logged while the rows after it are still imported.
+        /// </summary>
+        [Fact]
+        public void PlanilhaDeClientesComPapeisContribuinteELinhaSemSeparador()
+        {
+            using (var db = Abrir())
+            {
+                CriarTabelas(db, "TAB_Usuarios", "TAB_ClientesGrupoEconomico");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
+            }
+
+            Action restaurar = ContextoDoImportador();
+            try
+            {
+                using (var db = Abrir())
+                {
+                    var usuario = new TAB_Usuarios();
+                    db.Set<TAB_Usuarios>().Add(usuario);
+                    db.TAB_Cidades.Add(new TAB_Cidades { Descricao = "SANTA ROSA", Estado = "RS", CodCidadeIBGE = 4317202 });
+                    db.SaveChanges();
+                    HttpContext.Current.Items[DataBaseEntities.ChaveUsuarioApi] = usuario.Cod;
+
+                    string pasta = HttpContext.Current.Server.MapPath("~/Arquivos/Temp/");
+                    Directory.CreateDirectory(pasta);
+                    File.WriteAllLines(Path.Combine(pasta, "Planilha_Clientes_" + usuario.Cod + ".csv"), new[]
+                    {
+                        "Código;Descrição;Nome Fantasia;CPF/CNPJ;RG;Inscrição Estadual;IM;Nascimento;Endereço;Número;Complemento;Bairro;IBGE;Cidade;CEP;Referência;E-mail;Residenciais;Celulares;Vendedor;Ativo;Cliente;Fornecedor;Transportador;ICMS",
+                        "0;FORNECEDOR SUL;;318.456.027-90;;;;;RUA A;10;;CENTRO;4317202;;98780-000;;;;;;;0;1;1;1",
+                        "0;CLIENTE NORTE;;527.301.864-17;;;;;RUA B;20;;CENTRO;4317202;;98780-000;;;;;;;0;0;0;0",
+                        "LINHA SEM SEPARADOR",
+                        "0;CLIENTE LESTE;;649.120.583-51;;;;;RUA C;30;;CENTRO;4317202;;98780-000;;;;;;;1;0;0;"
+                    }, Encoding.UTF8);
+                }
+
+                string guid = "importacao_clientes_papeis";
+                new RegrasDeNegocio.ImportadorDados.Clientes().ImportarArquivo(guid, Acao.Importar, HttpContext.Current, Encoding.UTF8);
+
+                var status = ProgressBar.RetornaStatusProgresso(guid, HttpContext.Current);
+                Assert.Equal("Clientes importados com sucesso!", status.Mensagem);
+                Assert.Contains("LINHA SEM SEPARADOR", status.Log.ToString());
+                using (var db = Abrir())
+                {
+                    var fornecedor = db.TAB_Clientes.Single(c => c.CPF == "31845602790");
+                    Assert.True(fornecedor.Fornecedor);
+                    Assert.Equal((byte)1, fornecedor.ContribuinteICMS);
+
+                    var cliente = db.TAB_Clientes.Single(c => c.CPF == "52730186417");
+                    Assert.True(cliente.Cliente);
+                    Assert.False(cliente.Fornecedor);
+                    Assert.False(cliente.Transportador);
+                    Assert.Equal((byte)0, cliente.ContribuinteICMS);
+
+                    Assert.True(db.TAB_Clientes.Any(c => c.CPF == "64912058351"));
+                }
+            }
+            finally
+            {
+                restaurar();
+            }
+        }
     }
 }
