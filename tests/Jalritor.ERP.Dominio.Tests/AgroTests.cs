@@ -327,6 +327,63 @@ namespace Jalritor.ERP.Dominio.Tests
             }
         }
 
+        /// <summary>
+        /// The batch checks of the billing authorisation items (with their default arguments) and
+        /// of the loads query the service only for what has a write-off id, and update those.
+        /// </summary>
+        [Fact]
+        public void VerificacaoEmLoteDosCreditosRoyaltiesConsultaSoOQueTemIdentificador()
+        {
+            using (var servico = new ServicoRoyalties(caminho => "{\"status\":\"SUCCESS\",\"result\":[{\"status\":\"REGISTERED\",\"quantity\":\"12000\",\"creation_date\":\"2026-04-02\"}]}"))
+            {
+                int codItemSemId, codItemComId, codRomaneioSemId, codRomaneioComId;
+                using (var db = Abrir())
+                {
+                    db.Database.ExecuteSqlCommand("DELETE FROM TAB_ConfiguradorGraos");
+                    db.Database.ExecuteSqlCommand("UPDATE TAB_AutorizacaoFaturamentoNewItens SET StatusBaixaCreditosRoyaltiesRalsarex = 0");
+                    db.Database.ExecuteSqlCommand("UPDATE TAB_Romaneios SET RegistrarBaixaCreditosRoyaltiesRalsarex = 0");
+                    db.Set<TAB_ConfiguradorGraos>().Add(new TAB_ConfiguradorGraos { URLConsumoBaixaCreditosRoyaltiesRalsarex = servico.Url, AccessTokenBaixaCreditosRoyaltiesRalsarex = "token", UsuarioBaixaCreditosRoyaltiesRalsarex = "armazem" });
+                    var autorizacao = new TAB_AutorizacaoFaturamentoNew { CodEmpresas = 1, CodClientes = 1 };
+                    db.Set<TAB_AutorizacaoFaturamentoNew>().Add(autorizacao);
+                    db.SaveChanges();
+                    var semId = new TAB_AutorizacaoFaturamentoNewItens { CodAutorizacaoFaturamentoNew = autorizacao.Cod, Quantidade = 6000m, RegistrarBaixaCreditosRoyaltiesRalsarex = true,
+                        StatusBaixaCreditosRoyaltiesRalsarex = (byte)Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Status.ParaBaixar };
+                    var comId = new TAB_AutorizacaoFaturamentoNewItens { CodAutorizacaoFaturamentoNew = autorizacao.Cod, Quantidade = 12000m, RegistrarBaixaCreditosRoyaltiesRalsarex = true,
+                        StatusBaixaCreditosRoyaltiesRalsarex = (byte)Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Status.Aprovado, IDBaixaCreditosRoyaltiesRalsarex = "AF-40" };
+                    var romaneioSemId = new TAB_Romaneios { CodEmpresas = 1, CodClientes = 1, CodProdutos = 1, Numero = 601, Safra = 2026, DataEmissao = DateTime.Today, PesoLiquido = 6000,
+                        Status = (byte)Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Romaneio.Entidades.TAB_Status_Romaneios.Aprovado, RegistrarBaixaCreditosRoyaltiesRalsarex = true, StatusBaixaCreditosRoyaltiesRalsarex = 0 };
+                    var romaneioComId = new TAB_Romaneios { CodEmpresas = 1, CodClientes = 1, CodProdutos = 1, Numero = 602, Safra = 2026, DataEmissao = DateTime.Today, PesoLiquido = 12000,
+                        Status = (byte)Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.Romaneio.Entidades.TAB_Status_Romaneios.Aprovado, RegistrarBaixaCreditosRoyaltiesRalsarex = true, IDBaixaCreditosRoyaltiesRalsarex = "RM-60" };
+                    db.Set<TAB_AutorizacaoFaturamentoNewItens>().AddRange(new[] { semId, comId });
+                    db.Set<TAB_Romaneios>().AddRange(new[] { romaneioSemId, romaneioComId });
+                    db.SaveChanges();
+                    codItemSemId = semId.Cod;
+                    codItemComId = comId.Cod;
+                    codRomaneioSemId = romaneioSemId.Cod;
+                    codRomaneioComId = romaneioComId.Cod;
+                }
+
+                using (var db = Abrir())
+                    new VerificaStatusBaixaCreditosRoyaltiesRalsarexAutorizacaoFaturamento(db).Verificar();
+                var statusBaixa = new Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Entidades.StatusBaixa();
+                using (var db = Abrir())
+                    new VerificaStatusBaixaCreditosRoyaltiesRalsarexRomaneio(db).Verificar(0, ref statusBaixa);
+
+                Assert.Contains(servico.Requisicoes, r => r.StartsWith("GET /status/AF-40"));
+                Assert.Contains(servico.Requisicoes, r => r.StartsWith("GET /status/RM-60"));
+                byte confirmado = (byte)Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Status.ConfirmadoRegistro;
+                using (var db = Abrir())
+                {
+                    Assert.Equal(confirmado, db.TAB_AutorizacaoFaturamentoNewItens.Single(i => i.Cod == codItemComId).StatusBaixaCreditosRoyaltiesRalsarex);
+                    Assert.Equal((byte)Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Status.ParaBaixar, db.TAB_AutorizacaoFaturamentoNewItens.Single(i => i.Cod == codItemSemId).StatusBaixaCreditosRoyaltiesRalsarex);
+                    var romaneio = db.TAB_Romaneios.Single(r => r.Cod == codRomaneioComId);
+                    Assert.Equal(confirmado, romaneio.StatusBaixaCreditosRoyaltiesRalsarex);
+                    Assert.Equal(12000, romaneio.QuantidadeBaixaCreditosRoyaltiesRalsarex);
+                    Assert.Equal((byte)0, db.TAB_Romaneios.Single(r => r.Cod == codRomaneioSemId).StatusBaixaCreditosRoyaltiesRalsarex);
+                }
+            }
+        }
+
         [Fact]
         public void TalhaoDaAtividadeExigeOTalhaoEGravadoSaiPelaExclusao()
         {
