@@ -144,6 +144,44 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void ConfiguracaoExportadaLevaSoOsItensDosFiltrosDaSuaVersao()
+        {
+            int codVersao;
+            using (var db = Abrir())
+            {
+                TAB_GeradorRelatoriosVersoes versao = null;
+                foreach (var safra in new[] { "SAFRA VERAO", "SAFRA INVERNO" })
+                {
+                    versao = new GravarConfiguracoes(db).Gravar(NovaConfiguracao("Colheita " + safra, StatusVersaoGeradorRelatorios.Producao), true).TAB_GeradorRelatoriosVersoes.Single();
+                    var filtro = new TAB_FiltrosParametrosPersonalizados { Nome = "$FiltroSafra()", Descricao = "Safra", Ordem = 1, Componente = ComponenteFiltrosParametros.Lista };
+                    filtro.TAB_FiltrosParametrosPersonalizadosItens.Add(new TAB_FiltrosParametrosPersonalizadosItens { Descricao = safra, Valor = safra.Length.ToString() });
+                    versao.TAB_FiltrosParametrosPersonalizados.Add(filtro);
+                    db.SaveChanges();
+                }
+                codVersao = versao.Cod;
+            }
+
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            var sessao = RequisicaoWeb.AbrirComSessao("componentes", "Relatorio.aspx");
+            HttpContext.Current.Handler = new System.Web.UI.Page();
+            try
+            {
+                using (var db = Abrir())
+                    new Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.ImportacaoExportacao.Exportar(db).ExportarConfiguracao(codVersao);
+
+                // The file waits in the session for the download page.
+                string arquivo = System.Text.Encoding.UTF8.GetString((byte[])sessao[0]);
+                Assert.Contains("SAFRA INVERNO", arquivo);
+                Assert.DoesNotContain("SAFRA VERAO", arquivo);
+            }
+            finally
+            {
+                HttpContext.Current = null;
+                configuracao();
+            }
+        }
+
+        [Fact]
         public void RelatorioDeTelaExistenteSemTelaNaoEGravado()
         {
             var mv = NovaConfiguracao("Ficha", StatusVersaoGeradorRelatorios.Edicao);
