@@ -428,5 +428,31 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal("5102", item.CFOP);
             }
         }
+
+        /// <summary>
+        /// A tax calculation that computes nothing (no customer) or fails (the order's items cannot
+        /// be read) leaves the shared context detecting changes, so a later edit is saved.
+        /// </summary>
+        [Fact]
+        public void CalculoDeImpostosSemClienteOuComFalhaDeixaOContextoDetectandoMudancas()
+        {
+            using (var db = ContextoSemServidor.Abrir())
+            {
+                new CalculoImpostosPreVenda(db, 1, 0, 0, 1, 0m, 0m).CalcularImpostos(5);
+                var item = new TAB_PreVendaItens { Cod = 9, Quantidade = 1m };
+                db.Set<TAB_PreVendaItens>().Attach(item);
+                item.Quantidade = 2m;
+                Assert.True(db.ChangeTracker.HasChanges());
+            }
+
+            using (var db = ContextoSemServidor.Abrir())
+            {
+                Assert.ThrowsAny<System.Exception>(() => new CalculoImpostosPedido(db, 1, 1, 0, 1, 0m, 0m, 0m).CalcularImpostos(5));
+                var item = new TAB_PedidosItens { Cod = 9, Quantidade = 1m };
+                db.Set<TAB_PedidosItens>().Attach(item);
+                item.Quantidade = 2m;
+                Assert.True(db.ChangeTracker.HasChanges());
+            }
+        }
     }
 }
