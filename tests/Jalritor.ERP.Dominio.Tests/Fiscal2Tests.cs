@@ -1,10 +1,15 @@
 using System;
+using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI.Registro1601.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.ClassificacaoTributaria;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFiscalSaidasMS;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
@@ -180,6 +185,42 @@ namespace Jalritor.ERP.Dominio.Tests
                     MesAno = "032024", CodEmpresasMatriz = 7, NaturezaPessoaJuridica = "00", GerarApuracao = true, RegimeApuracaoContribuicao = Jalritor.Util.RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo
                 });
             return apuracao;
+        }
+
+        /// <summary>
+        /// With the portal out of reach (nothing answers at its address), the tax classification
+        /// and NCM updates record no check date, so the next call tries again.
+        /// </summary>
+        [Fact]
+        public void ClassificacaoTributariaENCMSemPortalNaoGravamADataDaVerificacao()
+        {
+            using (var db = Abrir())
+            {
+                string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
+                foreach (string tabela in new[] { "TAB_ConfiguradorGeral", "TAB_NCM" })
+                {
+                    var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
+                    db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
+                }
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Empresas') IS NULL CREATE TABLE TAB_Empresas (Cod int PRIMARY KEY, CodCidades int NULL)");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Cidades (Cod, Estado) VALUES (43, 'RS')");
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_Empresas (Cod, CodCidades) VALUES (1, 43)");
+                db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral());
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1, CodigoCliente = 7 };
+                new IntegrarClassificacaoTributaria(db).VerificaAlteracaoClassificacaoTributaria();
+                new IntegrarNCM(db).VerificaAlteracaoNCM();
+            }
+
+            using (var db = Abrir())
+            {
+                Assert.Null(db.ConfGeral.DataUltimaVerificacaoClassificacaoTributaria);
+                Assert.Null(db.ConfGeral.DataUltimaVerificacaoNCM);
+            }
         }
     }
 }
