@@ -60,16 +60,16 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                 }
 
                 //adiciona ajuste model
-                var ajustesAcrescimoReducao = ajustes.Where(a => primeiraAliquota && a.CodigoCredito == valor.CodigoCredito && a.IndicadorAjuste == IndicadorAjusteEFDContribuicoes.Reducao).ToList();
-                GeraRegistroM510(ref registroM510, ajustesAcrescimoReducao);
+                var ajustesAcrescimoReducao = ajustes.Where(a => a.CodigoCredito == valor.CodigoCredito && a.IndicadorAjuste == IndicadorAjusteEFDContribuicoes.Reducao).ToList();
+                if (primeiraAliquota) GeraRegistroM510(ref registroM510, ajustesAcrescimoReducao);
 
-                var ajustesAcrescimo = ajustes.Where(a => primeiraAliquota && a.CodigoCredito == valor.CodigoCredito && a.IndicadorAjuste == IndicadorAjusteEFDContribuicoes.Acrescimo).ToList();
-                GeraRegistroM510(ref registroM510, ajustesAcrescimo);
+                var ajustesAcrescimo = ajustes.Where(a => a.CodigoCredito == valor.CodigoCredito && a.IndicadorAjuste == IndicadorAjusteEFDContribuicoes.Acrescimo).ToList();
+                if (primeiraAliquota) GeraRegistroM510(ref registroM510, ajustesAcrescimo);
 
                 // The adjustments of a code go to the line of its first rate only; the totals are
                 // read back from registroM510, where each of them stands once.
-                var totalReducao = registroM510.Where(a => primeiraAliquota && a.CodigoCredito == valor.CodigoCredito && a.IND_AJ == IndicadorAjusteEFDContribuicoes.Reducao).Sum(x => x.VL_AJ);
-                var totalAcrescimo = registroM510.Where(a => primeiraAliquota && a.CodigoCredito == valor.CodigoCredito && a.IND_AJ == IndicadorAjusteEFDContribuicoes.Acrescimo).Sum(x => x.VL_AJ);
+                var totalReducao = !primeiraAliquota ? 0 : registroM510.Where(a => a.CodigoCredito == valor.CodigoCredito && a.IND_AJ == IndicadorAjusteEFDContribuicoes.Reducao).Sum(x => x.VL_AJ);
+                var totalAcrescimo = !primeiraAliquota ? 0 : registroM510.Where(a => a.CodigoCredito == valor.CodigoCredito && a.IND_AJ == IndicadorAjusteEFDContribuicoes.Acrescimo).Sum(x => x.VL_AJ);
 
                 // For example, credit 76.00 plus increase 10.00 minus reduction 4.00 gives 82.00.
                 // The whole net value is taken in the same period, so available equals discounted
