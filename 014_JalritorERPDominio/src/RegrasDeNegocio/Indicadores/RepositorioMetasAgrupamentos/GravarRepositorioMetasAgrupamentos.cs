@@ -30,7 +30,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.RepositorioMetasAgrup
                 TAB_IndicadoresNewRepositorioMetasAgrupamentos repositorioMetasAgrupamentos = new TAB_IndicadoresNewRepositorioMetasAgrupamentos();
                 repositorioMetasAgrupamentos.TipoAgrupamento = novoRepositorioMetasAgrupamentos.TipoAgrupamento;
                 repositorioMetasAgrupamentos.CodIndicadoresNewRepositorioMetas = novoRepositorioMetasAgrupamentos.CodIndicadoresNewRepositorioMetas.GetValueOrDefault();
-                repositorioMetasAgrupamentos.FonteDados = novoRepositorioMetasAgrupamentos.FonteDados;
+                repositorioMetasAgrupamentos.FonteDados = fonteDados;
                 repositorioMetasAgrupamentos.Validar(TipoDeValidacao.Inclusao, db);
                 db.TAB_IndicadoresNewRepositorioMetasAgrupamentos.Add(repositorioMetasAgrupamentos);
                 db.SaveChanges();
