@@ -16,7 +16,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal.Entid
             {
                 // Getter never returns the stored text alone; writing its result back into the
                 // setter nests another span. Null parts concatenate as empty.
-                return "<span class=\"" + CssPrincipioAtivo + "\">" + _principioAtivo + "</span>";
+                return "<span class=\"" + CssPrincipioAtivo + "\">" + System.Net.WebUtility.HtmlEncode(_principioAtivo) + "</span>";
             }
             set
             {
