@@ -15,6 +15,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal
     public class Receitas
     {
         private DataBaseEntities _db;
+        private bool _fichaEmergenciaGravada;
 
         /// <summary>
         /// Pass a context to join the caller's unit of work. Without one, the class opens its own
@@ -31,6 +32,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal
         public void Importar(int codProduto, int codProdutoImportar, List<int> codReceitasImportar)
         {
             Util.AppPortal.Agrotoxico.Entidades.Produto produtoPortal = null;
+            _fichaEmergenciaGravada = false;
 
             try
             {
@@ -62,9 +64,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal
             }
             catch (RegraDeNegocioException ex)
             {
-                // Removes the portal's emergency sheet, by its file name, whenever the portal sent
-                // one with content. The rethrow keeps the original message.
-                if (produtoPortal != null && produtoPortal.FichaEmergencia != null && produtoPortal.FichaEmergencia.Arquivo.Length > 0)
+                // Removes the portal's emergency sheet, by its file name, once this import has
+                // started writing it. The rethrow keeps the original message.
+                if (_fichaEmergenciaGravada && produtoPortal != null && produtoPortal.FichaEmergencia != null && produtoPortal.FichaEmergencia.Arquivo.Length > 0)
                 {
                     RegrasDeNegocio.Produto.Agrotoxicos.ExcluirProdutoAgrotoxico excluirProdutoAgrotoxico = new RegrasDeNegocio.Produto.Agrotoxicos.ExcluirProdutoAgrotoxico(_db);
                     excluirProdutoAgrotoxico.ExcluirArquivoFichaEmergencia(codProduto, produtoPortal.FichaEmergencia.NomeArquivo);
@@ -172,7 +174,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal
 
             // When the portal gives no file date, the import time is used.
             if (produtoPortal.FichaEmergencia != null && produtoPortal.FichaEmergencia.Arquivo.Length > 0)
+            {
+                _fichaEmergenciaGravada = true;
                 gravarProdutoAgrotoxico.GravarFichaEmergencia(codProduto, produtoPortal.FichaEmergencia.Arquivo, produtoPortal.FichaEmergencia.NomeArquivo, produtoPortal.FichaEmergencia.DataArquivo.HasValue ? produtoPortal.FichaEmergencia.DataArquivo.GetValueOrDefault() : DateTime.Now, false);
+            }
         }
 
         private void AtualizaReceita(int codProduto, ref Util.AppPortal.Agrotoxico.Entidades.Produto produtoPortal)
