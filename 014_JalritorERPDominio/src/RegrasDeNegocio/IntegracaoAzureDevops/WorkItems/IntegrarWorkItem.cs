@@ -170,7 +170,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAzureDevops.WorkItems
             // DataPrevisao leaves Prevision null.
             workItemAzureDevops.Prevision = retorno.DataPrevisao?.ToString("yyyy-MM-ddT03:00:00Z");
             workItemAzureDevops.Priority = AjustaPriority(retorno.CodAtividadesPrioridades ?? 0);
-            workItemAzureDevops.Team = AjustaTeam(retorno.CodAtividadesPrioridades ?? 0);
+            workItemAzureDevops.Team = AjustaTeam(retorno.CodAtividadesTipos ?? 0);
             workItemAzureDevops.IdFeature = idFeature.ToString();
             workItemAzureDevops.Anexos = CarregaAnexos(codAtividades);
             return workItemAzureDevops;
