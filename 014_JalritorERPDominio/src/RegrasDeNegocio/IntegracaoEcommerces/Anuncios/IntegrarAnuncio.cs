@@ -87,6 +87,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Anuncios
                         prdInt.TipoAnuncioIntegracao = anuncio.TipoAnuncioIntegracao;
 
                         produtoIntegrar = new IntegrarProduto(eCommerceConfiguracao).PopulaProdutoIntegrar(prdInt, _varianteProdutosDestino, new List<MV_ProdutosCatalogosIntegrar>(), excluir, true);
+                        var prodEcommerceAnuncio = _db.TAB_ProdutosECommerce.Find(anuncio.CodProdutosEcommerce);
+                        if (prodEcommerceAnuncio != null && prodEcommerceAnuncio.CodProdutos != produtoIntegrar.Cod)
+                            continue;
                         produtoIntegrar.Nome = anuncio.Descricao;
                         if (camposEspecificos != null)
                         {
@@ -99,7 +102,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces.Anuncios
 
                         produtoIntegrar = _eCommerce.IntegrarProduto(produtoIntegrar);
 
-                        retorno = GravaRetornosAnuncioIntegrado(produtoIntegrar, anuncio, excluir);
+                        string retornoAnuncio = GravaRetornosAnuncioIntegrado(produtoIntegrar, anuncio, excluir);
+                        retorno += (!string.IsNullOrEmpty(retorno) && !string.IsNullOrEmpty(retornoAnuncio) ? Environment.NewLine : "") + retornoAnuncio;
                     }
                 }
             }
