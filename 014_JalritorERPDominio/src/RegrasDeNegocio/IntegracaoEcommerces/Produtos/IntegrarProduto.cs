@@ -702,6 +702,7 @@ private DataBaseEntities _db;
                 catch (RegraDeNegocioException ex)
                 {
                     excecaoLancada = false;
+                    ProdutosECommerceIntegrado = null;
                     errosIntegracao += $"{(string.IsNullOrEmpty(errosIntegracao) ? "" : quebra)}Ocorreu um erro na integração do produto com o e-commerce. Produto [{produto.Cod.ToString()}] não vinculado com sua loja {LojaIntegrar}. Motivo: " + ex.Message;
                 }
 
