@@ -26,7 +26,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.MDFe.SeguroCarga
             // Removal comes before validation, so Validar sees the entry already marked deleted in
             // this context.
             _db.TAB_MDFeSeguroCarga.Remove(seguro);
-            seguro.Validar(TipoDeValidacao.Excluir, _db);
+            try
+            {
+                seguro.Validar(TipoDeValidacao.Excluir, _db);
+            }
+            catch
+            {
+                _db.TAB_MDFeSeguroCarga.Attach(seguro);
+                throw;
+            }
 
             // Passing false leaves the delete pending for the caller's own SaveChanges.
             if (persisteEntidade)
