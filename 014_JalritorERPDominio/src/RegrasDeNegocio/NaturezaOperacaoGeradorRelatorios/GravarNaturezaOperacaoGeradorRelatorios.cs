@@ -32,10 +32,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.NaturezaOperacaoGeradorRelatorios
 
 				//	Apaga os codigos resultantes da consulta caso existam
 				if (consulta.Count != 0)
-					new ExcluirNaturezaOperacaoGeradorRelatorios(db).Excluir(consulta.Select(x => x.Cod).ToList(), true);
+					new ExcluirNaturezaOperacaoGeradorRelatorios(db).Excluir(consulta.Select(x => x.Cod).ToList(), false);
 
-				// Each new link is validated before it is added; with persisteEntidade true, each
-				// one is saved as it is added.
+				// Each new link is validated before it is added; with persisteEntidade true, all
+				// changes are saved together once every link has been added.
 				foreach (var codigo in mvNaturezaOperacaoGeradorRelatorios.CodGeradorRelatorios)
 				{
 					NaturezaOperacaoGeradorRelatorios = new TAB_NaturezaOperacaoGeradorRelatorios();
@@ -44,10 +44,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.NaturezaOperacaoGeradorRelatorios
 					NaturezaOperacaoGeradorRelatorios.Validar(TipoValidacao, db);
 
 					db.TAB_NaturezaOperacaoGeradorRelatorios.Add(NaturezaOperacaoGeradorRelatorios);
-
-					if (persisteEntidade)
-						db.SaveChanges();
 				}
+
+				if (persisteEntidade)
+					db.SaveChanges();
 
 				return null;
 			}
