@@ -345,7 +345,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Nota
                         destinatariosNota.Add(new DestinatarioEmail(email.ConfiguracaoEmail.EmailCopia, TipoDestinatario.CopiaPara));
 
                     email.EnviarEmail(assuntoEmail, destinatariosNota, string.Empty, textoEmail, confirmarLeituraEmail, anexosRar);
-                    if (!string.IsNullOrEmpty(nota.EmailCliente))
+                    if (!string.IsNullOrEmpty(nota.EmailCliente) && enviarEmail)
                     {
                         tabnota.EmailEnviado = 1;
                         // Titles are marked only when boletos actually went out as links or files.
