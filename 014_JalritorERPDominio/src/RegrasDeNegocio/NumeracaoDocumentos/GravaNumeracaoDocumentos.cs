@@ -93,6 +93,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.NumeracaoDocumentos
         TAB_NumeracaoDocumentos tabNumeracaoDocumentos = db.TAB_NumeracaoDocumentos.Where(nd => nd.Ano.Equals(mvFiltros.Ano) && 
                                                                                            nd.CodEmpresas.Equals(mvFiltros.CodEmpresas) && 
                                                                                            nd.TipoDocumento.Equals(mvFiltros.TipoDocumento)).FirstOrDefault();
+        if (tabNumeracaoDocumentos == null)
+          throw new RegraDeNegocioException("Numeração Documento não foi encontrado, não foi possível realizar a atualização. Realize a pesquisa novamente.");
         MV_NumeracaoDocumentos mvNumeracaoDocumentos = new MV_NumeracaoDocumentos
         {
           Cod = tabNumeracaoDocumentos.Cod,
