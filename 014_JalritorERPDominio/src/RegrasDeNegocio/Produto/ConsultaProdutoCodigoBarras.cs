@@ -156,7 +156,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto
             var result = MontaQueryCodigoExterno(codigoExterno, apenasProdutoAtivo);
             ProdutoCodigoBarras produtoCodigoBarras = result.FirstOrDefault();
             if (testaProdutoAtivo_e_Existente)
-                TestaProduto(new List<ProdutoCodigoBarras>() { produtoCodigoBarras }, integrarDocumentosComProdutosInativos);
+                TestaProduto(produtoCodigoBarras == null ? new List<ProdutoCodigoBarras>() : new List<ProdutoCodigoBarras>() { produtoCodigoBarras }, integrarDocumentosComProdutosInativos);
 
             return produtoCodigoBarras;
         }
