@@ -114,6 +114,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
             decimal CustoMedioAnterior = 0;
             TAB_ProdutosEstoque ret = RetornaEstoqueProduto(AcertoEstoque.CodProdutos, AcertoEstoque.CodEmpresas, AcertoEstoque.TipoEstoque, AcertoEstoque.CodClientes, AcertoEstoque.Lote);
             if (ret == null)
+                ret = RetornaEstoqueProduto(AcertoEstoque.CodProdutos, AcertoEstoque.CodEmpresas, AcertoEstoque.TipoEstoque, AcertoEstoque.CodClientes, AcertoEstoque.Lote, true);
+            if (ret == null)
             {
                 ret = new TAB_ProdutosEstoque();
                 existeEstoque = false;
@@ -217,7 +219,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
                 _estoquesImportador.Add(ret);
             else if (!existeEstoque)
                 db.TAB_ProdutosEstoque.Add(ret);
-            else
+            else if (db.Entry(ret).State != System.Data.Entity.EntityState.Added)
                 db.Entry(ret).State = System.Data.Entity.EntityState.Modified;
             // Only for groups with CalculoCusto 0 and a given Lote: the new costs of this row are
             // copied to every batch of the product for the same company, stock type and client.
