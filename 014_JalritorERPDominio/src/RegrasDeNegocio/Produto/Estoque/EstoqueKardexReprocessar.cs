@@ -72,6 +72,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
                 List<MV_EstoqueKardex> kardex = Processsar();
                 using (var transaction = db.Database.BeginTransaction())
                 {
+                    bool transacaoConfirmada = false;
                     try
                     {
                         AtualizaValoresNotas(ref kardex);
@@ -88,6 +89,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
                         RemoveRegistrosKardex();
 
                         transaction.Commit();
+                        transacaoConfirmada = true;
 
                         //Atualiza preco de venda dos produtos
                         AtualizaProdutosPreco atualizaProdutosPreco = new AtualizaProdutosPreco(null);
@@ -109,7 +111,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
                     }
                     catch (Exception e)
                     {
-                        transaction.Rollback();
+                        if (!transacaoConfirmada)
+                            transaction.Rollback();
                         // The original exception is kept as the inner exception.
                         throw new Util.UI.Mensagens.Exception.RegraDeNegocioException(e.Message, e);
                     }
@@ -1044,6 +1047,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
                                 )
                                 .OrderByDescending(x => x.Cod)
                                 .FirstOrDefault();
+
+                            if (item == null)
+                                continue;
 
                             List<TAB_ProdutosEstoque> listaEstoques = db.TAB_ProdutosEstoque
                                                     .Where(est => est.CodEmpresas == item.CodEmpresas
