@@ -130,7 +130,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
             {
                 // Example: "+VlrUnitario|+VlrFrete|-VlrDesconto" with ValorUnitario 100,
                 // ValorFrete 10 and ValorDesconto 5 gives 100 + 10 - 5 = 105.
-                string[] listaFormulaCusto = formulaCusto.Split('|');
+                string[] listaFormulaCusto = formulaCusto.Split(new[] { '|' }, StringSplitOptions.RemoveEmptyEntries);
 
                 foreach (var itemFormulaCusto in listaFormulaCusto)
                 {
