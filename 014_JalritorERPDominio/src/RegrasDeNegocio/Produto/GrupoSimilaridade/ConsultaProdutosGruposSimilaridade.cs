@@ -25,12 +25,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.GrupoSimilaridade
 
         /// <summary>
         /// Runs as one query. The result includes the requested product itself, since it shares its
-        /// own group.
+        /// own group; a product without a group gets an empty list.
         /// </summary>
         public List<Entidades.Produto> CarregaDados(int codProduto) {
             return (
                     from prod in _db.TAB_Produtos
-                    where prod.GrupoSimilaridade == 
+                    where prod.GrupoSimilaridade != null && prod.GrupoSimilaridade == 
                     _db.TAB_Produtos
                     .Where(prod2 => prod2.Cod == codProduto)
                     .Select(prod2 => prod2.GrupoSimilaridade).FirstOrDefault()
