@@ -41,6 +41,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Imagens
 
                 // Read before removal so the default-promotion step still knows it.
                 var imagemPadrao = tabProdutoImagens.Padrao;
+                if (codProdutos == 0)
+                    codProdutos = Convert.ToInt32(tabProdutoImagens.CodProdutos);
                 // For product 7 and "foto.jpg" the files are foto.jpg, foto_original.jpg and
                 // foto_prev.jpg in ../Imagens/Produtos/7/.
                 String nameImagem = Path.GetFileNameWithoutExtension(tabProdutoImagens.NomeArquivo);
@@ -58,6 +60,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Imagens
 
                 var arrayImagens = new[] { pathFile, pathFileOrinal, pathFilePrev };
 
+                tabProdutoImagens.Validar(TipoDeValidacao.Exclusao, db);
+
                 for (int i = 0; i < arrayImagens.Length; i++)
                 {
                     // Missing files are skipped, so an image whose files are already gone can
@@ -67,8 +71,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Imagens
                 }
 
                 // Remove da memoria
-                tabProdutoImagens.Validar(TipoDeValidacao.Exclusao, db);
-
                 this.db.TAB_ProdutosImagens.Remove(tabProdutoImagens);
 
 
