@@ -330,9 +330,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegr
 
             parametros.AtualizarPrecoComBaseComponentesProduto = false;
             parametros.Produtos = produtos;
-            // Clearing Regras makes Atualizar reload only the rules whose component flag matches
-            // the current pass.
-            parametros.Regras = null;
+            // Restoring the caller's Regras keeps them for this pass. When none were given, Atualizar
+            // reloads only the rules whose component flag matches the current pass.
+            parametros.Regras = regras;
             Atualizar(parametros);
             // This always returns an empty string.
             return string.Empty;
@@ -464,6 +464,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegr
                         // ends the whole call. No further products are processed.
                         if (tabelaManual > 0 && regra3.CodProdutosPrecosTiposOrigem.Int() != tabelaManual && regra3.CodProdutosPrecosTiposAtualizar.Int() == tabelaManual)
                         {
+                            _db.SaveChanges();
+                            _db.Configuration.AutoDetectChangesEnabled = true;
                             return null;
                         }
                         // In RetornarRegra mode, the first rule selected for the first product is
@@ -471,6 +473,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegr
                         if (parametros.RetornarRegra)
                         {
                             parametros.Regra = regra3;
+                            _db.Configuration.AutoDetectChangesEnabled = true;
                             return regra3;
                         }
                         parametros.Regra = regra3;
