@@ -84,11 +84,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ProdutosPrecos.ProdutosPrecosRegr
                     _db.TAB_ProdutosPrecosRegras.Add(produtosPrecosRegrasEntidade);
 
                 // Old associations are removed first, so the new lists replace them instead of
-                // adding to them. With persisteEntidade true, ExcluirAssociacoes saves at once.
-                // The removals and the rule's fields are then committed in one SaveChanges, and
-                // the new associations in a later one.
+                // adding to them. ExcluirAssociacoes does not save here, so the removals, the
+                // rule's fields and the new associations are committed in one SaveChanges.
                 if (produtosPrecosRegras.Cod > 0)
-                    ExcluirAssociacoes(produtosPrecosRegras.Cod, persisteEntidade);
+                    ExcluirAssociacoes(produtosPrecosRegras.Cod, false);
 
                 // Each child points at the rule entity rather than at a code, so on insert the key
                 // generated at save reaches the child rows. Child writers get the same context and
