@@ -88,10 +88,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasAtribuicaoTabelas.Regra
             sql.AppendLine(@" INNER JOIN TAB_ProdutosPrecosTipos ppt ON ppt.Cod = rPrecos.CodProdutosPrecosTipos");
             sql.AppendLine(@" LEFT JOIN TAB_ProdutosPrecosTiposEmpresas ppte on ppte.CodProdutosPrecosTipos  = ppt.Cod ");
 
-            // A rule that lists this customer matches on that alone. Every other condition,
-            // including the user exclusion and the company and table filters, sits inside the
-            // second parenthesized group.
-            sql.AppendLine(string.Format(@" WHERE (rclientes.CodClientes = {0}) OR ", cliente.Cod));
+            // A rule that lists this customer matches on that alone. The other customer criteria
+            // sit inside the second parenthesized group, while the user exclusion and the company
+            // and table filters apply to both.
+            sql.AppendLine(string.Format(@" WHERE ((rclientes.CodClientes = {0}) OR ", cliente.Cod));
 
             sql.AppendLine(@" ( ");
             sql.AppendLine(@"   (rUF.Estado IS NULL OR rUF.Estado = '" + cliente.TAB_Cidades.Estado?.Replace("'", "''") + "') AND ");
@@ -99,8 +99,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasAtribuicaoTabelas.Regra
             sql.AppendLine(string.Format(@"   (regras.TipoPessoa = -1 OR regras.TipoPessoa = {0} OR regras.TipoPessoa = 2) AND ", cliente.TipoPessoa.Int()));
             sql.AppendLine(string.Format(@"   (rCat.CodClientesCategoria IS NULL OR rCat.CodClientesCategoria = {0}) AND ", cliente.CodClientesCategoria.Int()));
             sql.AppendLine(string.Format(@"   (rAtv.CodClientesAtividadeFiscal IS NULL OR rAtv.CodClientesAtividadeFiscal = {0}) AND", cliente.CodClientesAtividadeFiscal.Int()));
-            sql.AppendLine(string.Format(@"   (rSit.CodClientesSituacao IS NULL OR rSit.CodClientesSituacao = {0}) ", cliente.CodClientesSituacao.Int()));
-            sql.AppendLine(@" AND ppt.Cod not in (Select up.CodProdutosPrecosTipos ");
+            sql.AppendLine(string.Format(@"   (rSit.CodClientesSituacao IS NULL OR rSit.CodClientesSituacao = {0}))) ", cliente.CodClientesSituacao.Int()));
+            sql.AppendLine(@" AND (ppt.Cod not in (Select up.CodProdutosPrecosTipos ");
             sql.AppendLine(@"                     From TAB_UsuariosProdutosPrecosTipos up ");
             sql.AppendLine(@"                     Left Outer Join TAB_UsuariosGruposUsuarios ug on ug.CodUsuariosGrupos = up.CodUsuariosGrupos ");
             sql.AppendLine(string.Format(@"                     Where (up.CodUsuarios =  {0}  Or ", _db.UsuarioAtivo.Cod));
