@@ -41,10 +41,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos
 
                     _tipoDeValidacao = TipoDeValidacao.ValidacaoAlteracao;
 
-                    // On edit, the old links are removed and saved at once, even when
-                    // persisteEntidade is false and before validation runs. The links rebuilt
+                    // On edit, the old links are marked for removal and saved together with
+                    // the rule. The links rebuilt
                     // below then replace them instead of adding to them.
-                    ExcluirAssociacoes(regrasEnvioDocumentos.Cod, true);
+                    ExcluirAssociacoes(regrasEnvioDocumentos.Cod, false);
                 }
                 else
                 {
