@@ -25,7 +25,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos.NaturezasOp
         {
             // The inner join leaves out links whose operation type has no matching row.
             return from rnat in _db.TAB_RegrasEnvioDocumentosNaturezas
-                   join nat in _db.TAB_NaturezaOperacao on rnat.CodNaturezaOperacao equals nat.Cod
+                   join nat in _db.TAB_NaturezaOperacao on rnat.CodNaturezaOperacao equals (int?)nat.Cod
                    where rnat.CodRegrasEnvioDocumentos == codRegrasEnvioDocumentos
                    orderby rnat.Cod
                    select new MV_NaturezasOperacaoRegrasEnvioDocumentos()
