@@ -327,7 +327,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasICMS
                 {
                     // Line breaks and tabs inside a value are removed so each rule stays on one
                     // CSV line.
-                    sb.Append(Regex.Replace(row[column].ToString(), @"\n|\t|\r", "") + ";");
+                    var valor = Regex.Replace(row[column].ToString(), @"\n|\t|\r", "");
+                    if (valor.Contains(";") || valor.Contains("\""))
+                        valor = "\"" + valor.Replace("\"", "\"\"") + "\"";
+                    sb.Append(valor + ";");
                 }
 
                 sb.AppendLine();
