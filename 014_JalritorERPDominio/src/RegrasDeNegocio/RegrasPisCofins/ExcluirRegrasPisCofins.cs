@@ -64,7 +64,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPisCofins
 
             // The rule itself is removed last, after all its links.
             _db.TAB_RegrasPisCofins.Remove(entidade);
-            _db.SaveChanges();
+            if (persisteEntidade)
+                _db.SaveChanges();
         }
     }
 }
