@@ -156,6 +156,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
                         var itemRegra = new RegrasRetorno();
                         itemRegra.ChaveRegistro = item.ChaveRegistro;
                         itemRegra.CodRegrasPromocoesItemSemSaldo = item.CodRegrasPromocoesItemSemSaldo;
+                        itemRegra.Quantidade = item.Quantidade;
+                        itemRegra.ValorUnitario = item.ValorUnitario;
+                        itemRegra.PercentualDesconto = item.PercentualDesconto;
+                        itemRegra.ValorDescontoUnitario = item.ValorDescontoUnitario;
 
                         GravaRegraItem(itemRegra);
                     }
