@@ -170,7 +170,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
                         RegrasRetorno itemRegra = new RegrasRetorno();
 
                         itemRegra.ChaveRegistro = itemSemSaldo.ChaveRegistro;
-                        itemRegra.CodRegrasPromocoesItemSemSaldo = itemSemSaldo.CodRegrasPromocoesItemSemSaldo;
+                        itemRegra.Quantidade = itemSemSaldo.Quantidade;
+                        itemRegra.ValorUnitario = itemSemSaldo.ValorUnitario;
+                        itemRegra.PercentualDesconto = itemSemSaldo.PercentualDesconto;
+                        itemRegra.ValorDescontoUnitario = itemSemSaldo.ValorDescontoUnitario;
+                        itemRegra.CodRegrasPromocoesItemSemSaldo = 0;
 
                         GravaRegraItem(itemRegra);
                     }
