@@ -157,8 +157,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
             if (validarQuantidadeItens == Evvavex.RegrasPromocoes.Util.Enumerados.ValidarQuantidadeItens.NaoValidarQuantidadeItensPromocao && regrasRetorno.Count == 0)
             {
                 // In this case only items holding a no-stock rule code are written. The new object
-                // copies just the key and that code, and the other flagged columns take the
-                // object's default values.
+                // copies the key, that code and the item's quantity, price, discounts and
+                // surcharge, and the other flagged columns take the object's default values.
                 List<Itens> itensSemSaldo = itensVenda.Where(x => x.CodRegrasPromocoesItemSemSaldo > 0).ToList();
                 if (itensSemSaldo.Count > 0)
                 {
@@ -167,6 +167,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
                         var regraRetorno = new Evvavex.RegrasPromocoes.Entidades.RegrasRetorno();
                         regraRetorno.ChaveRegistro = itemSaldo.ChaveRegistro;
                         regraRetorno.CodRegrasPromocoesItemSemSaldo = itemSaldo.CodRegrasPromocoesItemSemSaldo;
+                        regraRetorno.Quantidade = itemSaldo.Quantidade;
+                        regraRetorno.ValorUnitario = itemSaldo.ValorUnitario;
+                        regraRetorno.PercentualDesconto = itemSaldo.PercentualDesconto;
+                        regraRetorno.ValorDescontoUnitario = itemSaldo.ValorDescontoUnitario;
+                        regraRetorno.ValorAcrescimoUnitario = itemSaldo.ValorAcrescimoUnitario;
                         
                         GravaRegraItem(regraRetorno);
                     }
@@ -281,7 +286,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
 
                 itemGrava.DescontoPercentual = 0;
                 itemGrava.DescontoValor = 0;
-                itemGrava.Total = new RegrasPromocoesHelpers(_db).CalculaValorTotal(itemRegra.Quantidade, itemRegra.ValorUnitario, null, null, ((itemRegra.ValorUnitario ?? 0) * (itemRegra.PercentualDescontoRegraPromocao ?? 0) / 100) + itemRegra.ValorDescontoUnitarioRegraPromocao, itemRegra.ValorAcrescimoUnitario);
+                itemGrava.Total = new RegrasPromocoesHelpers(_db).CalculaValorTotal(itemRegra.Quantidade, itemRegra.ValorUnitario, null, null, (itemRegra.PercentualDescontoRegraPromocao > 0 ? ((itemRegra.ValorUnitario ?? 0) * (itemRegra.PercentualDescontoRegraPromocao ?? 0) / 100) : (itemRegra.ValorDescontoUnitarioRegraPromocao ?? 0)), itemRegra.ValorAcrescimoUnitario);
             }
         }
         public void RemoveRegrasPromocoes(int codPreVendaItens,int codEmpresas, int codPreVenda, int codStatus, DateTime dataVencimentoMaximo)
