@@ -25,7 +25,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Sementes.TermoAditivo.Componentes
         private Jalritor.Util.UI.Controls.GridView _gvwTermoAditivo;
         private readonly DataBaseEntities _db;
 
-        public GridTermoAditivo(Jalritor.Util.UI.Controls.GridView gvwTermoAditivo, ref Page page, DataBaseEntities db = null) : base(ref page, db.SessionUser.Cod)
+        public GridTermoAditivo(Jalritor.Util.UI.Controls.GridView gvwTermoAditivo, ref Page page, DataBaseEntities db = null) : base(ref page, (db ?? new DataBaseEntities()).SessionUser.Cod)
         {
             _db = db ?? new DataBaseEntities();
             _gvwTermoAditivo = gvwTermoAditivo;
@@ -54,7 +54,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Sementes.TermoAditivo.Componentes
             }
 
             // An empty or absent session result falls through to the database query below.
-            List<MV_Lotes> dadosSessao = PegaDadosSessao(filtrosLotes.MontaPredicate());
+            List<MV_Lotes> dadosSessao = filtrosLotes == null ? PegaDadosSessao() : PegaDadosSessao(filtrosLotes.MontaPredicate());
             if ((dadosSessao?.Count ?? 0) > 0)
             {
                 dados = dadosSessao;
