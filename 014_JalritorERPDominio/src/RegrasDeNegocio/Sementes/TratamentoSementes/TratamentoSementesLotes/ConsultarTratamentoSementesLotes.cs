@@ -41,20 +41,20 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Sementes.TratamentoSementes.Trata
                                 Safra = lot.Safra,
                                 LoteSelecionado = false,
                                 DescricaoLote = lot.Lote,
-                                Saldo = _db.VIEW_ProdutosEstoqueLote.Where(est => est.Lote.Contains(lot.Lote)
+                                Saldo = _db.VIEW_ProdutosEstoqueLote.Where(est => est.Lote == lot.Lote
                                                                                 && est.CodEmpresas == lot.CodEmpresas 
                                                                                 && est.CodProdutos == lot.CodProdutos).GroupBy(g => new {
                                                                                     g.CodProdutos,
                                                                                     g.Lote,
                                                                                     g.CodEmpresas
-                                                                                }).Select(g => g.Sum(e => e.EstoqueAtual)).FirstOrDefault(),
+                                                                                }).Select(g => (decimal?)g.Sum(e => e.EstoqueAtual)).FirstOrDefault() ?? 0,
 
                                 QuantidadeTratada = _db.TAB_TratamentosSementes.Join(_db.TAB_TratamentosSementesLotes,
-                                        trs => trs.Cod, trsl => trsl.CodTratamentosSementes, (trs, trsl) => new { trs, trsl }).Where(h => h.trsl.Lote.Contains(lot.Lote) && h.trs.CodEmpresas == lot.CodEmpresas && h.trs.CodProdutos == lot.CodProdutos).GroupBy(g => new {
+                                        trs => trs.Cod, trsl => trsl.CodTratamentosSementes, (trs, trsl) => new { trs, trsl }).Where(h => h.trsl.Lote == lot.Lote && h.trs.CodEmpresas == lot.CodEmpresas && h.trs.CodProdutos == lot.CodProdutos).GroupBy(g => new {
                                             g.trs.CodProdutos,
                                             g.trsl.Lote,
                                             g.trs.CodEmpresas
-                                        }, g => g.trsl).Select(g => g.Sum(e => e.QuantidadeTratada)).FirstOrDefault()
+                                        }, g => g.trsl).Select(g => (decimal?)g.Sum(e => e.QuantidadeTratada)).FirstOrDefault() ?? 0
                             });
 
 
@@ -72,7 +72,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Sementes.TratamentoSementes.Trata
         {
             
 
-            // Lote is compared by equality here, unlike the Contains matching in
+            // Lote is compared by equality here, as in
             // CarregaDadosLotesDetalhes. All three keys are fixed by the filter, so there is at
             // most one group. With no matching treatment, FirstOrDefault gives 0.
             decimal retorno =  _db.TAB_TratamentosSementes.Join(_db.TAB_TratamentosSementesLotes,
