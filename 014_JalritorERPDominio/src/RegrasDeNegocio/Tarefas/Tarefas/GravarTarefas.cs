@@ -113,7 +113,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas
                     //Se código maior que 0 realiza busca para realizar para alteração
                     if(tarefa.Cod > 0)
                     {
-                        tarefasAzureDevops = _db.TAB_TarefasAzureDevops.Find(tarefa.Cod);
+                        tarefasAzureDevops = _db.TAB_TarefasAzureDevops.Find(tarefa.Cod) ?? tarefasAzureDevops;
                     }
                     tarefasAzureDevops.IdAzureDevops = tarefa.TarefaAzureDevops.IdAzureDevops;
                     // Azure values are multiplied by 60 before storing, so 1.5 becomes 90.
@@ -124,7 +124,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas
                     // Null tags are stored as an empty string.
                     tarefasAzureDevops.Tags = tarefa.TarefaAzureDevops.Tags == null ? "" : tarefa.TarefaAzureDevops.Tags;
                     
-                    if (tarefa.Cod > 0)
+                    if (tarefa.Cod > 0 && _db.Entry(tarefasAzureDevops).State != System.Data.Entity.EntityState.Detached)
                     {
                         _db.Entry(tarefasAzureDevops).State = System.Data.Entity.EntityState.Modified;
                     }
