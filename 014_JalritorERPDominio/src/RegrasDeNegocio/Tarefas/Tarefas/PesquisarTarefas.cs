@@ -54,7 +54,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas
 
             // True only when the task's type allows confirmation and the task is not already
             // confirmed.
-            return (anonymousType.CodStatusTarefa != Repositorio.ModelERP.TAB_Tarefas.StatusTarefa.Confirmada
+            return (anonymousType != null
+                && anonymousType.CodStatusTarefa != Repositorio.ModelERP.TAB_Tarefas.StatusTarefa.Confirmada
                 && anonymousType.PermiteConfirmarTarefa);
         }
     }
