@@ -49,8 +49,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario.UsuariosPermissoesCamposE
                 {
                     var alterar = false;
                     tipoValidacao = TipoDeValidacao.Inserir;
-                    // Cod 0 means a new row. Any other value updates the stored row with that key.
-                    if (campoEspecifico.Cod == 0)
+                    // Cod null or 0 means a new row. Any other value updates the stored row with that key.
+                    if (campoEspecifico.Cod == null || campoEspecifico.Cod == 0)
                     {
                         alterar = false;
                         tipoValidacao = TipoDeValidacao.Inserir;
