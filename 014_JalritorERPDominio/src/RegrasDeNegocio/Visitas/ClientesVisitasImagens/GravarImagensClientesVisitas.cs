@@ -147,16 +147,20 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Visitas.ClientesVisitasImagens
                 SalvarImagem(entidadeImagem, persisteEntidade);
 
                 // The row is saved first so that entidadeImagem.Cod is known. The real file name
-                // then needs a second SaveChanges.
+                // then needs a second SaveChanges. When the save is deferred, a unique name is
+                // used and the caller's SaveChanges stores it.
                 if (imagem.Cod == 0)
                 {
                     caminho = RetornaCaminhoImagem(entidadeImagem.CodClientesVisitas);
 
-                    nomeArquivo = Jalritor.Util.UI.ArquivosHelper.SalvarArquivo(imagem.ArquivoBase64, caminho, imagem.NomeArquivo, entidadeImagem.Cod.ToString());
+                    nomeArquivo = Jalritor.Util.UI.ArquivosHelper.SalvarArquivo(imagem.ArquivoBase64, caminho, imagem.NomeArquivo, persisteEntidade ? entidadeImagem.Cod.ToString() : Guid.NewGuid().ToString("N"));
 
                     entidadeImagem.NomeArquivo = nomeArquivo;
-                    db.Entry(entidadeImagem).State = EntityState.Modified;
-                    db.SaveChanges();
+                    if (persisteEntidade)
+                    {
+                        db.Entry(entidadeImagem).State = EntityState.Modified;
+                        db.SaveChanges();
+                    }
                 }
 
                 return entidadeImagem;
