@@ -220,10 +220,11 @@ namespace Jalritor.ERP.Dominio.Relatorios.Especifico.DemonstrativoCreditosSTDecr
             query.AppendLine(" Set dateformat dmy; ");
             // This holds each stocked product's quantity so the final select can compare running
             // totals against it.
-            query.AppendLine("Create Table ##tmpComprasProdutos (CodEmpresas int, CodProdutos int, Quantidade decimal (20,4));");
+            query.AppendLine("If Object_Id('tempdb..#tmpComprasProdutos') Is Not Null Drop Table #tmpComprasProdutos;");
+            query.AppendLine("Create Table #tmpComprasProdutos (CodEmpresas int, CodProdutos int, Quantidade decimal (20,4));");
             foreach (var item in produtosEstoque.Select(x => new { x.Cod, Quantidade = x.EstoqueAtual }))
             {
-                query.AppendLine("Insert into ##tmpComprasProdutos (CodEmpresas, CodProdutos, Quantidade) values ");
+                query.AppendLine("Insert into #tmpComprasProdutos (CodEmpresas, CodProdutos, Quantidade) values ");
                 // Decimal text is written with a period so SQL Server reads it as a numeric
                 // literal under a culture that uses a comma. For example, 12,5 becomes 12.5.
                 query.AppendLine(" (" + codEmpresas.ToString() + ", " + item.Cod.ToString() + "," + item.Quantidade.ToString().Replace(",", ".") + ");");
@@ -369,11 +370,11 @@ namespace Jalritor.ERP.Dominio.Relatorios.Especifico.DemonstrativoCreditosSTDecr
             query.AppendLine(", DataEmissao ");
             query.AppendLine(", ChaveID ");
             query.AppendLine(", Quantidade ");
-            // This caps the quantity used at the stock quantity from ##tmpComprasProdutos. For
+            // This caps the quantity used at the stock quantity from #tmpComprasProdutos. For
             // example, with stock 10 and items of 6, 5 and 3 (newest code first), the used
             // quantities are 6, then 10 - 6 = 4, and the third item is dropped by the Where below.
-            query.AppendLine(", Case When isnull(SomaQuantidade,0) > (Select Quantidade From ##tmpComprasProdutos tmp Where tmp.CodProdutos = mov.CodProdutos and tmp.CodEmpresas = mov.CodEmpresas) Then ");
-            query.AppendLine("        (Select Quantidade From ##tmpComprasProdutos tmp Where tmp.CodProdutos = mov.CodProdutos and tmp.CodEmpresas = mov.CodEmpresas) - SomaAnteriorQuantidade ");
+            query.AppendLine(", Case When isnull(SomaQuantidade,0) > (Select Quantidade From #tmpComprasProdutos tmp Where tmp.CodProdutos = mov.CodProdutos and tmp.CodEmpresas = mov.CodEmpresas) Then ");
+            query.AppendLine("        (Select Quantidade From #tmpComprasProdutos tmp Where tmp.CodProdutos = mov.CodProdutos and tmp.CodEmpresas = mov.CodEmpresas) - SomaAnteriorQuantidade ");
             query.AppendLine("  Else");
             query.AppendLine("        isnull(SomaQuantidade, 0) - SomaAnteriorQuantidade ");
             query.AppendLine("  End as QuantidadeUtilizada ");
@@ -386,7 +387,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Especifico.DemonstrativoCreditosSTDecr
             query.AppendLine(" From MovimentoGeral mov ");
             // This keeps only items needed to cover the stock: rows whose earlier total already
             // reaches the stock quantity are excluded.
-            query.AppendLine(" Where SomaAnteriorQuantidade < (Select Quantidade From ##tmpComprasProdutos tmp Where tmp.CodProdutos = mov.CodProdutos and tmp.CodEmpresas = mov.CodEmpresas)");
+            query.AppendLine(" Where SomaAnteriorQuantidade < (Select Quantidade From #tmpComprasProdutos tmp Where tmp.CodProdutos = mov.CodProdutos and tmp.CodEmpresas = mov.CodEmpresas)");
             query.AppendLine(" Order by CodProdutos, CodNotasItens Desc ");
 
             List<MV_DemonstrativoCreditosNotas> listSt = _db.Database.SqlQuery<MV_DemonstrativoCreditosNotas>(query.ToString()).ToList();
