@@ -56,11 +56,11 @@ namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes
                 }).ToList();
             }
 
-            // This is an inner join, so products without any weight row drop out of the summary.
+            // This is a left join, so products without any weight row stay in the summary with zero weights.
             // Within each product the weights are summed and the other fields come from its first
             // row.
             var query = from prod in listaResumoProdutos
-                        from itPeso in listaPeso.Where(p => p.CodProdutos == prod.CodProdutos)
+                        from itPeso in listaPeso.Where(p => p.CodProdutos == prod.CodProdutos).DefaultIfEmpty(new MV_ResumoProdutos())
                         group new { prod, itPeso } by prod.CodProdutos into g
                         select new MV_ResumoProdutos
                         {
