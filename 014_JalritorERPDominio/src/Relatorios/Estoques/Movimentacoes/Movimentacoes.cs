@@ -100,6 +100,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes {
         }
 
         public byte[] GerarBytes(FiltrosMovimentacoes filtros) {
+            this.filtros = filtros;
             byte[] retorno;
             try {
                 retorno = GerarRelatorio(filtros).GerarBytes();
