@@ -353,9 +353,9 @@ namespace Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria
                                                 {
                                                     if (_auxiliarConciliacaoBancaria.Where(x => x.CodLancamentoBanco == item.Cod).Count() == 0)
                                                     {
-                                                        // Only the group's first entry shares the statement
+                                                        // Only the first attached entry shares the statement
                                                         // row. Later entries get fresh bank-only rows.
-                                                        if (_cobrancasSimplesViaBancoAgrupadas.First().Cod != item.Cod)
+                                                        if (countCobrancasSimples > 0)
                                                             _consultaConciliacaoBancaria = new MV_ConsultaConciliacaoBancaria();
                                                         _consultaConciliacaoBancaria.CodLancamentoBanco = item.Cod;
                                                         _consultaConciliacaoBancaria.DataLancamentoBanco = item.Data;
@@ -399,10 +399,10 @@ namespace Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria
                 _lancamentosBancosCaixaExtratosCombinar = _lancamentosBancosCaixa.Where(x => x.Data == dataFiltro && x.CodFinanceiroBancosCaixaExtratos == 0 && x.Recomendado == 0).ToList();
                 for (int i = 0; i < _lancamentosBancosCaixaExtratosCombinar.Count; i++)
                 {
-                    // Under PulsarPay, an entry whose transaction ID and value match any loaded
+                    // Under PulsarPay, an entry whose nonzero transaction ID and value match any loaded
                     // statement line is left out, since that pairing is made by ID on the
                     // statement side.
-                    if (tipoIntermediador == TipoDeIntermediadorPagamento.PulsarPay && _lancamentosExtratos.Where(x => x.IntermediadorPagamentoIDTransacao == _lancamentosBancosCaixaExtratosCombinar[i].IntermediadorPagamentoIDTransacao && x.Valor == _lancamentosBancosCaixaExtratosCombinar[i].Valor).Count() > 0) { }
+                    if (tipoIntermediador == TipoDeIntermediadorPagamento.PulsarPay && _lancamentosBancosCaixaExtratosCombinar[i].IntermediadorPagamentoIDTransacao > 0 && _lancamentosExtratos.Where(x => x.IntermediadorPagamentoIDTransacao == _lancamentosBancosCaixaExtratosCombinar[i].IntermediadorPagamentoIDTransacao && x.Valor == _lancamentosBancosCaixaExtratosCombinar[i].Valor).Count() > 0) { }
                     else if (((_lancamentosBancosCaixaExtratosCombinar[i].Cobranca == 0 || !existeCobraca) || existeCobracaBanco) && _auxiliarConciliacaoBancaria.Where(x => x.CodLancamentoBanco == _lancamentosBancosCaixaExtratosCombinar[i].Cod).Count() <= 0)
                     {
                         _consultaConciliacaoBancaria = new MV_ConsultaConciliacaoBancaria();
