@@ -193,7 +193,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.Apuracao.ImpressaoApuracao
             // changes the balances above.
             valoresApuracao.ValorRecolhidoRecolherExtraApuracao = valorDebitoFCPICMS + valoresApuracao.ValorDebitoDifal;
 
-            valoresApuracao.Ajustes = apuracao.Ajustes;
+            valoresApuracao.Ajustes = apuracao.Ajustes ?? new List<MV_Ajustes>();
 
             return listaValoresApuracao;
         }
