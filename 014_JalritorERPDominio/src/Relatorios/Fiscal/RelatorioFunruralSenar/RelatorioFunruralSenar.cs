@@ -380,8 +380,8 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFunruralSenar
 
             // An 11-character document is looked up as a CPF and a 14-character one as a CNPJ.
             // Documents of any other length are never looked up in TAB_Clientes.
-            var listaCPF = notasCompras.Where(x => x.CNPJCPF.Length == 11).GroupBy(x => x.CNPJCPF).Where(x => x.Key.Length == 11).Select(x => x.Key).ToList();
-            var listaCNPJ = notasCompras.Where(x => x.CNPJCPF.Length == 14).GroupBy(x => x.CNPJCPF).Where(x => x.Key.Length == 14).Select(x => x.Key).ToList();
+            var listaCPF = notasCompras.Where(x => x.CNPJCPF?.Length == 11).GroupBy(x => x.CNPJCPF).Where(x => x.Key.Length == 11).Select(x => x.Key).ToList();
+            var listaCNPJ = notasCompras.Where(x => x.CNPJCPF?.Length == 14).GroupBy(x => x.CNPJCPF).Where(x => x.Key.Length == 14).Select(x => x.Key).ToList();
 
             // One entry per CPF/CNPJ pair. TipoPessoa false selects the CPF. A null tax type
             // counts as ReceitaBruta. The dictionary below throws if two groups yield the same
@@ -416,10 +416,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFunruralSenar
                 ValorFunrural = g.Sum(x => x.ValorFunruralIntegral),
                 ValorSenar = g.Sum(x => x.ValorSenarIntegral + x.ValorSomenteSenar),
                 ValorLiquido = g.Sum(x => x.BaseFunruralSenar - x.ValorFunruralIntegral - x.ValorSenarIntegral - x.ValorSomenteSenar),
-                TipoContribuicaoPrevidenciaria = documentosCliente
-                        .Where(x => x.Key.Contains(g.Key.CNPJCPF))
-                        .Select(x => x.Value)
-                        .FirstOrDefault(),
+                TipoContribuicaoPrevidenciaria = RetornaTipoContribuicaoDocumento(documentosCliente, g.Key.CNPJCPF),
                 IndicativoAquisicaoProdutorRural = g.Key.IndicativoAquisicaoProdutorRural,
                 ValorContabil = g.Sum(x => x.ValorContabil)
             }).ToList();
@@ -440,6 +437,14 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioFunruralSenar
 
             return compras;
 
+        }
+
+        private static TipoTributacaoContribuicaoPrevidenciaria RetornaTipoContribuicaoDocumento(IDictionary<string, TipoTributacaoContribuicaoPrevidenciaria> documentos, string documento)
+        {
+            TipoTributacaoContribuicaoPrevidenciaria tipo;
+            if (documento != null && documentos.TryGetValue(documento, out tipo))
+                return tipo;
+            return default(TipoTributacaoContribuicaoPrevidenciaria);
         }
 
         /// <summary>
