@@ -76,9 +76,9 @@ namespace Jalritor.ERP.Dominio.Relatorios.Fiscal.RelatorioLCDPR
                                                   .Select(x => new { Nome = x.Descricao, x.CPF, x.CNPJ, x.TipoPessoa })
                                                   .FirstOrDefault();
 
-            rv.ReportParameter.Add("Contribuinte", Cliente.Nome);
+            rv.ReportParameter.Add("Contribuinte", Cliente?.Nome ?? string.Empty);
             // A null TipoPessoa counts as false and selects the CPF; true selects the CNPJ.
-            rv.ReportParameter.Add("DocumentoContribuinte", CPF_CNPJ(Cliente.TipoPessoa.GetValueOrDefault() ?
+            rv.ReportParameter.Add("DocumentoContribuinte", Cliente == null ? string.Empty : CPF_CNPJ(Cliente.TipoPessoa.GetValueOrDefault() ?
                                                                                     Cliente.CNPJ : Cliente.CPF));
             // Each name here must match a ReportPath branch in LocalReport_SubreportProcessing, or
             // that subreport gets no data.
