@@ -51,6 +51,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.Movimentacao
 
             // Product codes get a 'P' prefix so they never match the plain numeric codes of the
             // total rows. The in-memory Select("Cod='...'") lookups depend on this.
+            _sqlGeral.Clear();
             _sqlGeral.AppendLine(" Select 'P' + convert(varchar, prod.Cod) as Cod, ");
 
             switch (_filtros.Analise)
