@@ -521,7 +521,10 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.Posicao
             if (!string.IsNullOrWhiteSpace(_filtros.CodMarcas))
                 sqlClausula.AppendLine(" And g.Cod In (" + SanitizaCodigos(_filtros.CodMarcas) + ") ");
             if (!string.IsNullOrWhiteSpace(_filtros.FiltroPesquisa))
-                sqlClausula.AppendLine(" And g.Cod In (" + RecuperaMarcasProdutosPesquisaQualquer() + ") ");
+            {
+                string marcasPesquisa = RecuperaMarcasProdutosPesquisaQualquer();
+                sqlClausula.AppendLine(" And g.Cod In (" + (string.IsNullOrEmpty(marcasPesquisa) ? "NULL" : marcasPesquisa) + ") ");
+            }
             sqlClausula.AppendLine(" Group By g.Cod, g.Descricao ");
             sqlClausula.AppendLine(" ) ");
 
@@ -592,7 +595,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.Posicao
             sqlClausula.AppendLine(" g.Cod as CodProdutos, ");
             sqlClausula.AppendLine(" g.Descricao, ");
             sqlClausula.AppendLine(" convert(bigint, 0) as CodGrupoPai, ");
-            sqlClausula.AppendLine(" sum(p.TotalEstoque) as TotalEstoque, ");
+            sqlClausula.AppendLine(" sum(p.Total * p.Custo) as TotalEstoque, ");
             sqlClausula.AppendLine(" sum(p.Total) as Total ");
             sqlClausula.AppendLine(MontaSQL_PainelEstoques(2, "", "CodCategorias"));
             sqlClausula.AppendLine(" From ProdutosCategorias g ");
@@ -610,7 +613,10 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.Posicao
             if (!string.IsNullOrWhiteSpace(_filtros.CodMarcas))
                 sqlClausula.AppendLine(" And g.Cod in (Select Distinct isnull(nullif(CodCategorias, 0), -1) From TAB_Produtos Where CodProdutosMarcas In (" + SanitizaCodigos(_filtros.CodMarcas) + ")) ");
             if (!string.IsNullOrWhiteSpace(_filtros.FiltroPesquisa))
-                sqlClausula.AppendLine(" And g.Cod In (" + RecuperaCategoriasProdutosPesquisaQualquer() + ") ");
+            {
+                string categoriasPesquisa = RecuperaCategoriasProdutosPesquisaQualquer();
+                sqlClausula.AppendLine(" And g.Cod In (" + (string.IsNullOrEmpty(categoriasPesquisa) ? "NULL" : categoriasPesquisa) + ") ");
+            }
             sqlClausula.AppendLine(" Group By g.Cod, g.Descricao ");
             sqlClausula.AppendLine(" ) ");
 
