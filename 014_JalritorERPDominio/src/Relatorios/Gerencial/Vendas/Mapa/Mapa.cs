@@ -127,7 +127,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Mapa
 
                 // Example: a city with 2,500 out of 10,000 overall gives 25, shown below as
                 // 25.000%.
-                percentual = total / faturamentototal * 100;
+                percentual = faturamentototal != 0 ? total / faturamentototal * 100 : 0;
 
                 #region Geolocalizar Cidade
 
