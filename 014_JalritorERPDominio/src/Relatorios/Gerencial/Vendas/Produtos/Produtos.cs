@@ -203,7 +203,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Produtos {
 
                 // Example: gross 1000, returns 100, discount 0, cost 500, returned cost 50, taxes
                 // 90. That gives 100 - (540 / 900 * 100) = 40.
-                if (vTotalNota - vTotalDevolucao > 0)
+                if (vTotalNota - vTotalDevolucao - vDevolucao > 0)
                     item.Margem = (100 - ((custoMerc - custMercDev + vTotalImpostos) / (vTotalNota - vTotalDevolucao - vDevolucao) * 100)).Round(2);
                 else
                     item.Margem = 0;
