@@ -400,7 +400,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas
         {
             string retorno = string.Empty;
 
-            if (!camposImpostosRelatorios.Where(x => x.Equals("ValorICMS")).Any())
+            if (!camposImpostosRelatorios.Where(x => x.Equals("ValorICM")).Any())
                 retorno += " 0.0 as ValorICM, ";
 
             if (!camposImpostosRelatorios.Where(x => x.Equals("ValorICMSSN")).Any())
@@ -428,7 +428,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas
                 retorno += " 0.0 as ValorDiferencialAliquota, ";
 
             if (!camposImpostosRelatorios.Where(x => x.Equals("ValorFCP")).Any())
-                retorno += " 0.0 as ValorICMValorFCP, ";
+                retorno += " 0.0 as ValorFCP, ";
 
             if (!camposImpostosRelatorios.Where(x => x.Equals("ValorFCPICMS")).Any())
                 retorno += " 0.0 as ValorFCPICMS, ";
@@ -443,8 +443,9 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas
             retorno += " From V_Notas nt " + Environment.NewLine;
 
             //Obter Campos para calculo peso atraves do Lote
-            if (_db.ConfGeral.CalcularPesoPorLote.GetValueOrDefault() && _filtrosConsultas.PainelTela != PainelTela.Grafico
-                                                                      && _filtrosConsultas.PainelTela != PainelTela.Mapa)
+            if (_db.ConfGeral.CalcularPesoPorLote.GetValueOrDefault() && ((_filtrosConsultas.AnaliseProdutos != AnaliseProdutos.Valor && _filtrosConsultas.AnaliseProdutos != AnaliseProdutos.Quantidade)
+                                                                      || (_filtrosConsultas.PainelTela != PainelTela.Grafico
+                                                                      && _filtrosConsultas.PainelTela != PainelTela.Mapa)))
             {
                 retorno += " Inner Join VIEW_NotasItensPesos itPeso on itPeso.CodNotasItens = nt.CodNotasItens " + Environment.NewLine;
 
