@@ -155,7 +155,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Graos.ContratosComissaoCorretora.Model
                 else
                 {
                     // Example: 60,000 delivered, PesoSaco 60, rate 1.5 gives 1,000 × 1.5 = 1,500.
-                    valorComissao = ((decimal)QuantidadeEntregue / PesoSaco * ComissaoContrato).Round();
+                    valorComissao = ((decimal)(QuantidadeEntregue + QuantidadeDevolvida) / PesoSaco * ComissaoContrato).Round();
                 }
 
                 // Returns come out negative so they subtract from the totals.
