@@ -143,6 +143,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Graos.ExtratoQuebraTecnicaQuinzenal
                         CodCulturas = gra.CodCulturas ?? 0,
                         PesoSaco = (prod.PesoSaco ?? 0) == 0 ? 1 : prod.PesoSaco ?? 0,
                     }).FirstOrDefault();
+            if (PrdAux == null) throw new RegraDeNegocioException("Produto sem configuração de grãos.", new AttributeValidation(ReflectionHelper.RecuperaNomeDaPropriedade<FiltrosExtratoQuebraTecnicaQuinzenal>(x => x.CodProdutos)));
             Produto = PrdAux;
         }
 
