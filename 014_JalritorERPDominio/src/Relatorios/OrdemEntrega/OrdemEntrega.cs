@@ -337,6 +337,9 @@ namespace Jalritor.ERP.Dominio.Relatorios.OrdemEntrega
 
             var lista = _db.Database.SqlQuery<MV_OrdemEntregaItem>(SQL).ToList();
 
+            ValorTotalServicos = 0;
+            ValorTotalProdutos = 0;
+
             foreach (var item in lista)
             {
                 // An asterisk marks items whose net unit price fell below the price table, e.g.
