@@ -21,7 +21,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
             this.HasKey(s => s.Cod);
             
             // Foreign Keys
-            this.HasMany(e => e.agrotoxico_TAB_TiposAplicacaoAgrotoxicosEquipamentos).WithRequired(e => e.agrotoxico_TAB_Equipamentos).HasForeignKey(e => e.CodTiposAplicacaoAgrotoxicos).WillCascadeOnDelete(false); // TAB_TiposAplicacaoAgrotoxicosEquipamentos(TAB_Equipamentos)
+            this.HasMany(e => e.agrotoxico_TAB_TiposAplicacaoAgrotoxicosEquipamentos).WithRequired(e => e.agrotoxico_TAB_Equipamentos).HasForeignKey(e => e.CodEquipamentos).WillCascadeOnDelete(false); // TAB_TiposAplicacaoAgrotoxicosEquipamentos(TAB_Equipamentos)
             // CodEquipamentos is optional here, so a recommendation may have no equipment and keep
             // a null key.
             this.HasMany(e => e.agrotoxico_TAB_ReceitaAgronomicaRecomendacoes).WithOptional(e => e.agrotoxico_TAB_Equipamentos).HasForeignKey(e => e.CodEquipamentos).WillCascadeOnDelete(false); // TAB_ReceitaAgronomicaRecomendacoes(TAB_Equipamentos)
