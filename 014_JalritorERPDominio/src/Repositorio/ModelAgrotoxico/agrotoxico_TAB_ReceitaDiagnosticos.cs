@@ -78,7 +78,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelAgrotoxico
             {
                 /* Gravar Auditoria */
                 new Auditoria(_db).Gravar(auditoriaAcao,
-                    string.Format("{0} diagnóstido da receita. [{1}, {2}]", (auditoriaAcao == Auditoria.Acao.Excluiu ? "Excluiu" : "Gravou"), Cod.ToString(), agrotoxico_TAB_Receita.CodProdutos),
+                    string.Format("{0} diagnóstido da receita. [{1}, {2}]", (auditoriaAcao == Auditoria.Acao.Excluiu ? "Excluiu" : "Gravou"), Cod.ToString(), (agrotoxico_TAB_Receita != null ? (object)agrotoxico_TAB_Receita.CodProdutos : string.Empty)),
                     " Receita",
                     Cod.ToString(),
                     string.Empty);
