@@ -26,14 +26,14 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
             Validar();
 
             Auditoria auditoria = new Auditoria(_db);
-            // Reads crm_TAB_Projetos.Descricao, so the project navigation must be loaded or
-            // attached before this method is called.
+            // Reads crm_TAB_Projetos.Descricao when the project navigation is loaded or attached;
+            // without it the project's name is left empty.
             string complemento = string.Format("{0} Agenda [Data Hora Início: {1}{2}] do Projeto [{3} - {4}]"
                                                , auditoriaAcao == Auditoria.Acao.Excluiu ? "Excluiu" : "Gravou"
                                                , Evvavex.Util.FormatHelper.DataHora(this.DataHoraInicio)
                                                , this.DataHoraFim == DateTime.MinValue ? string.Empty : " - Data Hora Fim: " + Evvavex.Util.FormatHelper.DataHora(this.DataHoraFim)
                                                , this.CodProjetos.ToString()
-                                               , this.crm_TAB_Projetos.Descricao);
+                                               , this.crm_TAB_Projetos == null ? string.Empty : this.crm_TAB_Projetos.Descricao);
             auditoria.Gravar(auditoriaAcao, complemento, "Agenda Contrato", this.Cod.ToString());
         }
 
@@ -111,7 +111,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
                                      string.Format("Agenda [Data Hora Início: {0}{1}], já criada para esse responsável [{2}].",
                                                    Evvavex.Util.FormatHelper.DataHora(this.DataHoraInicio),
                                                    this.DataHoraFim == DateTime.MinValue ? string.Empty : " - Data Hora Fim: " + Evvavex.Util.FormatHelper.DataHora(this.DataHoraFim),
-                                                   this.TAB_Contatos.Descricao),
+                                                   this.TAB_Contatos == null ? this.CodUsuariosResponsavel.ToString() : this.TAB_Contatos.Descricao),
                                                    Evvavex.Util.ReflectionHelper.RecuperaNomeDaPropriedade<crm_TAB_ProjetosAgenda>(x => x.CodUsuariosResponsavel),
                                                    8));
 
