@@ -17,7 +17,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
             _db = db;
 
             // Runs the include, update or delete checks before the audit entry is written. The
-            // audit text reads crm_TAB_Projetos.Descricao, so that navigation must be present.
+            // audit text reads crm_TAB_Projetos.Descricao when that navigation is present.
             Validar();
 
             Auditoria auditoria = new Auditoria(_db);
@@ -25,7 +25,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
                                                , auditoriaAcao == Auditoria.Acao.Excluiu ? "Excluiu" : "Gravou"
                                                , this.Descricao
                                                , this.CodProjetos.ToString()
-                                               , this.crm_TAB_Projetos.Descricao);
+                                               , this.crm_TAB_Projetos != null ? this.crm_TAB_Projetos.Descricao : string.Empty);
             auditoria.Gravar(auditoriaAcao, complemento, "Arquivos Projetos", this.Cod.ToString());
         }
 
