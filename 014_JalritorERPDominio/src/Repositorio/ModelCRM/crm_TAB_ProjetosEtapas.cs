@@ -26,7 +26,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
                                                , auditoriaAcao == Auditoria.Acao.Excluiu ? "Excluiu" : "Gravou"
                                                , this.Descricao
                                                , this.CodProjetos.ToString()
-                                               , this.crm_TAB_Projetos.Descricao);
+                                               , this.crm_TAB_Projetos != null ? this.crm_TAB_Projetos.Descricao : "");
             auditoria.Gravar(auditoriaAcao, complemento, "Etapa Contrato", this.Cod.ToString());
         }
 
@@ -96,7 +96,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
                 // The limit is the project's planned hours in minutes. Example: 10 h gives 600.
                 // Others 450 + this 200 = 650 is rejected; 450 + 150 = 600 is allowed, since equal
                 // is fine.
-                if (minutosEtapas > Evvavex.Util.ConversorHelper.Int(this.crm_TAB_Projetos.HorasPrevista) * 60)
+                if (minutosEtapas > Evvavex.Util.ConversorHelper.Int((this.crm_TAB_Projetos ?? _db.Set<crm_TAB_Projetos>().Find(this.CodProjetos)).HorasPrevista) * 60)
                     _inconformidades.Add(new RegraInvalida("As horas previstas das etapas não podem ser maior que as horas previstas do projeto.", 
                                                            Evvavex.Util.ReflectionHelper.RecuperaNomeDaPropriedade<crm_TAB_ProjetosEtapas>(x => x.MinutosPrevistos),
                                                            2));
