@@ -22,13 +22,14 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
             Validar();
 
             Auditoria auditoria = new Auditoria(_db);
-            // The audit text reads both TAB_Contatos.Descricao and crm_TAB_Projetos.Descricao, so
-            // both navigations must be loaded.
+            // The audit text reads TAB_Contatos.Descricao and crm_TAB_Projetos.Descricao when those
+            // navigations are loaded; without the contact it names its key, without the project
+            // it leaves the project's name empty.
             string complemento = string.Format("{0} Membro [{1}] do Projeto [{2} - {3}]"
                                                , auditoriaAcao == Auditoria.Acao.Excluiu ? "Excluiu" : "Gravou"
-                                               , this.TAB_Contatos.Descricao
+                                               , this.TAB_Contatos != null ? this.TAB_Contatos.Descricao : this.CodUsuariosResponsavel.ToString()
                                                , this.CodProjetos.ToString()
-                                               , this.crm_TAB_Projetos.Descricao);
+                                               , this.crm_TAB_Projetos != null ? this.crm_TAB_Projetos.Descricao : string.Empty);
             auditoria.Gravar(auditoriaAcao, complemento, "Membro Contrato", this.Cod.ToString());
         }
 
@@ -89,7 +90,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
                         && mem.CodUsuariosResponsavel == this.CodUsuariosResponsavel
                         select mem;
             if (itens.Count() > 0)
-                _inconformidades.Add(new RegraInvalida(string.Format("Membro [{0}] já cadastrado.", this.TAB_Contatos.Descricao),
+                _inconformidades.Add(new RegraInvalida(string.Format("Membro [{0}] já cadastrado.", this.TAB_Contatos != null ? this.TAB_Contatos.Descricao : this.CodUsuariosResponsavel.ToString()),
                                                        Evvavex.Util.ReflectionHelper.RecuperaNomeDaPropriedade<crm_TAB_ProjetosMembros>(x => x.CodUsuariosResponsavel),
                                                        3));
         }
