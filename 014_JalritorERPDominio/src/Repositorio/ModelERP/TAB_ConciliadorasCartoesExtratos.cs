@@ -134,7 +134,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             // Getnet entries are exempt from the sale date check.
             if (ConciliadoraCartao != Integracoes.ConciliadorasCartoes.Entidades.Enumerados.ConciliadoraCartao.Getnet)
             {
-                if (DataVenda == DateTime.MinValue)
+                if (DataVenda == DateTime.MinValue || DataVenda == null)
                     _inconformidades.Add(new RegraInvalida("Data da venda não informada.", Evvavex.Util.ReflectionHelper.RecuperaNomeDaPropriedade<TAB_ConciliadorasCartoesExtratos>(x => x.DataVenda)));
             }
         }
