@@ -112,7 +112,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             // The entry is rejected only when both amounts are zero. One non-zero amount is
             // enough.
-            if (ValorExclusaoGeral == 0 && ValorExclusaoEspecifico == 0)
+            if ((ValorExclusaoGeral ?? 0) == 0 && (ValorExclusaoEspecifico ?? 0) == 0)
                 _inconformidades.Add(new RegraInvalida("Nemhum valor foi informado para exclusão da base de cálculo.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_EFDContribuicoesExclusaoBaseCooperativa>(x => x.ValorExclusaoGeral)));
 
         }
