@@ -119,7 +119,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             if (CodigoAjuste == null || CodigoAjuste.ToString().Length != 2)
                 _inconformidades.Add(new RegraInvalida("Código do Ajuste inválido.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_EFDContribuicoesM110M510>(x => x.CodigoAjuste)));
 
-            if (Valor == 0)
+            if (Valor.GetValueOrDefault() == 0)
                 _inconformidades.Add(new RegraInvalida("Valor do Ajuste não informado.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_EFDContribuicoesM110M510>(x => x.Valor)));
 
             // DateTime.MinValue counts as not informed, the same as null.
