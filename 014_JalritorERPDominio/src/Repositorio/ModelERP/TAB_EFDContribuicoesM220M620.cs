@@ -118,7 +118,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             if (CodigoAjuste == null || CodigoAjuste.ToString().Length != 2)
                 _inconformidades.Add(new RegraInvalida("Código do Ajuste inválido.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_EFDContribuicoesM220M620>(x => x.CodigoAjuste)));
 
-            if (Valor == 0)
+            if (Valor == null || Valor == 0)
                 _inconformidades.Add(new RegraInvalida("Valor do Ajuste não informado.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_EFDContribuicoesM220M620>(x => x.Valor)));
 
             // DateTime.MinValue counts as not informed, the same as null.
