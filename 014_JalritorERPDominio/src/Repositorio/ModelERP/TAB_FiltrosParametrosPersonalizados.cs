@@ -74,7 +74,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             // Spaces are stripped before the pattern checks. For example, "$Filtro Empresa()"
             // becomes "$FiltroEmpresa()".
-            Nome = Nome.Replace(" ", "");
+            Nome = (Nome ?? string.Empty).Replace(" ", "");
 
             // A period always uses the greater-or-equal/less-or-equal pair, whatever operation was
             // chosen.
