@@ -62,7 +62,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
         private void ValidarCampos()
         {
-            if (Valor.Length > 200)
+            if (Valor != null && Valor.Length > 200)
                 _inconformidades.Add(new RegraInvalida("Valor não deve conter mais que 200 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_FiltrosParametrosPersonalizadosItens>(x => x.Valor)));
 
             // IsNullOrWhiteSpace also covers the empty case.
