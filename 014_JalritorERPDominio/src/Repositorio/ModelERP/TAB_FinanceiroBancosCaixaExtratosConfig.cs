@@ -106,7 +106,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 _inconformidades.Add(new RegraInvalida("Plano de Contas não informado.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_FinanceiroBancosCaixaExtratosConfig>(x => x.CodPlanoContas), 2));
 
             // Historico is limited to 50 characters, a different limit from HistoricoExtrato's 70.
-            if (Historico.Length > 50)
+            if (Historico != null && Historico.Length > 50)
                 _inconformidades.Add(new RegraInvalida("Histórico deve ter no máximo 50 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_FinanceiroBancosCaixaExtratosConfig>(x => x.Historico), 2));
           
         }
