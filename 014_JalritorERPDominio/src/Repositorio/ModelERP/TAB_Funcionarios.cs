@@ -12,10 +12,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         /// <summary>
         /// Starting each collection as an empty HashSet lets callers add related rows to a new
         /// instance without a null check. A HashSet ignores adding the same object twice.
-        /// TAB_AgendamentoFeriasFuncionarios is not set here.
         /// </summary>
         public TAB_Funcionarios()
         {
+            this.TAB_AgendamentoFeriasFuncionarios = new HashSet<TAB_AgendamentoFeriasFuncionarios>();
             this.TAB_ClientesVisitas = new HashSet<TAB_ClientesVisitas>();
             this.TAB_ClientesFuncionarios = new HashSet<TAB_ClientesFuncionarios>();
             this.TAB_Contratos = new HashSet<TAB_Contratos>();
