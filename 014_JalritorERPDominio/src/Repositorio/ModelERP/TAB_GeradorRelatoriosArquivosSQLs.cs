@@ -72,7 +72,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         /// </summary>
         private void ValidarStatusVersao()
         {
-            StatusVersaoGeradorRelatorios status = _db.TAB_GeradorRelatoriosArquivos.FirstOrDefault(x => x.Cod == CodGeradorRelatoriosArquivos).TAB_GeradorRelatoriosVersoes.Status;
+            var arquivo = _db.TAB_GeradorRelatoriosArquivos.FirstOrDefault(x => x.Cod == CodGeradorRelatoriosArquivos);
+            if (arquivo == null) return;
+            StatusVersaoGeradorRelatorios status = arquivo.TAB_GeradorRelatoriosVersoes.Status;
             if (status == StatusVersaoGeradorRelatorios.Inativo || status == StatusVersaoGeradorRelatorios.Producao) 
             {
                 string comboStatus = status.RetornaDescricaoDoEnumerado(true);
