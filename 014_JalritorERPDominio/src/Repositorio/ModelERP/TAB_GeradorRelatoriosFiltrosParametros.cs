@@ -73,7 +73,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             // Spaces are stripped, so a name typed as "$Filtro Empresa()" is stored as
             // "$FiltroEmpresa()".
-            Nome = Nome.Replace(" ", "");
+            Nome = (Nome ?? string.Empty).Replace(" ", "");
 
             // A period always uses the greater-or-equal and less-or-equal operation, whatever was
             // chosen.
@@ -127,7 +127,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             if (string.IsNullOrEmpty(Descricao) || string.IsNullOrWhiteSpace(Descricao))
                 _inconformidades.Add(new RegraInvalida("Descrição não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_GeradorRelatoriosFiltrosParametros>(x => x.Descricao)));
 
-            if (Descricao.Length > 100)
+            if (Descricao != null && Descricao.Length > 100)
                 _inconformidades.Add(new RegraInvalida("Descrição não deve conter mais que 100 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_GeradorRelatoriosFiltrosParametros>(x => x.Descricao)));
 
             // Only zero is rejected here; a negative Ordem passes.
