@@ -52,7 +52,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         /// </summary>
         private void AjustaCampos()
         {
-            Nome = Nome.RemoveAcentos();
+            Nome = Nome?.RemoveAcentos();
         }
 
         /// <summary>
@@ -63,8 +63,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         {
             if (CodGeradorRelatoriosVersoes == 0) _inconformidades.Add(new RegraInvalida("Versão não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_GeradorRelatoriosSQLs>(x => x.CodGeradorRelatoriosVersoes)));
             if (string.IsNullOrEmpty(Nome) || string.IsNullOrWhiteSpace(Nome)) _inconformidades.Add(new RegraInvalida("Nome não informado.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_GeradorRelatoriosSQLs>(x => x.Nome)));
-            if (Nome.Length > 150) _inconformidades.Add(new RegraInvalida("Nome não deve conter mais que 150 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_GeradorRelatoriosSQLs>(x => x.Nome)));
-            if (Nome.Trim().Contains(" ")) _inconformidades.Add(new RegraInvalida("Nome não deve conter espaços em branco entre as palavras.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_GeradorRelatoriosSQLs>(x => x.Nome)));
+            if (Nome?.Length > 150) _inconformidades.Add(new RegraInvalida("Nome não deve conter mais que 150 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_GeradorRelatoriosSQLs>(x => x.Nome)));
+            if (Nome?.Trim().Contains(" ") == true) _inconformidades.Add(new RegraInvalida("Nome não deve conter espaços em branco entre as palavras.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_GeradorRelatoriosSQLs>(x => x.Nome)));
             if (string.IsNullOrEmpty(SQLConsulta) || string.IsNullOrWhiteSpace(SQLConsulta)) _inconformidades.Add(new RegraInvalida("Consulta SQL não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_GeradorRelatoriosSQLs>(x => x.SQLConsulta)));
             // Users of the Suporte type skip the data-changing keyword check. For everyone else
             // the rule is added when ValidaOperacoesSQL(true) returns true.
