@@ -113,6 +113,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             this.TAB_NotasItensEntregas = new HashSet<TAB_NotasItensEntregas>();
             this.TAB_NotasItensLote = new HashSet<TAB_NotasItensLote>();
             this.TAB_NotasItensRateioFreteCTe = new HashSet<TAB_NotasItensRateioFreteCTe>();
+            this.TAB_NotasItensRessarcimentoICMSST = new HashSet<TAB_NotasItensRessarcimentoICMSST>();
+            this.TAB_NotasItensRessarcimentoICMSST1 = new HashSet<TAB_NotasItensRessarcimentoICMSST>();
             this.TAB_ProdutosVendaCompraFutura = new HashSet<TAB_ProdutosVendaCompraFutura>();
             this.TAB_ProdutosICMSSTRetidoAnteriormente = new HashSet<TAB_ProdutosICMSSTRetidoAnteriormente>();
         }
