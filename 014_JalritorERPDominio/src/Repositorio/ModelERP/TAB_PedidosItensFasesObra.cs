@@ -126,7 +126,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             // If the order item is not found, the limit becomes 0 and any positive quantity fails
             // the sum check below.
-            decimal quantidadeTotalDoProduto = _db.TAB_PedidosItens.Where(it => it.Cod == CodPedidosItens && it.CodProdutos == CodProdutos).Select(it => it.Quantidade).FirstOrDefault() ?? 0.0M;
+            decimal quantidadeTotalDoProduto = CodPedidosItens == 0 && TAB_PedidosItens != null
+                ? TAB_PedidosItens.Quantidade ?? 0.0M
+                : _db.TAB_PedidosItens.Where(it => it.Cod == CodPedidosItens && it.CodProdutos == CodProdutos).Select(it => it.Quantidade).FirstOrDefault() ?? 0.0M;
 
             // This row is excluded by Cod so an update does not count its old quantity alongside
             // the new one. Example: item 100, other phases 60 + 30, this one 20, total 110,
