@@ -80,14 +80,14 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
         private void ValidarCampos()
         {
-            if (this.CodProdutos == 0)
+            if ((this.CodProdutos ?? 0) == 0)
                 this._inconformidades.Add(new RegraInvalida("Produto da associação não informado.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_ProdutosFornecedoresAssociar>(x => x.CodProdutos)));
 
-            if (this.CodClientes == 0)
+            if ((this.CodClientes ?? 0) == 0)
                 this._inconformidades.Add(new RegraInvalida("Fornecedor a ser associado não informado.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_ProdutosFornecedoresAssociar>(x => x.CodClientes)));
 
             // Company is required only when HabilitaAssociacaoProdutosPorEmpresa is switched on.
-            if (this.CodEmpresas == 0 && this._db.ConfGeral.HabilitaAssociacaoProdutosPorEmpresa)
+            if ((this.CodEmpresas ?? 0) == 0 && this._db.ConfGeral.HabilitaAssociacaoProdutosPorEmpresa)
                 this._inconformidades.Add(new RegraInvalida("Empresa a ser associada não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_ProdutosFornecedoresAssociar>(x => x.CodEmpresas)));
 
             TAB_Clientes cliente = this._db.TAB_Clientes.Find(this.CodClientes);
