@@ -27,7 +27,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         {
             AjustarCampos();
             ValidarCampos();
-            // Insert passes true and writes a text entry. Update and delete pass false, which
+            // Insert and delete pass true and write a text entry. Update passes false, which
             // compares this instance with the row as stored.
             GravaAuditoria(true);
         }
@@ -48,7 +48,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             // Child rows are marked for removal in the same context as the parent, so they go in
             // the same save.
             RemoveRegistrosEstrangeiros();
-            GravaAuditoria(false);
+            GravaAuditoria(true);
         }
 
         private void AjustarCampos()
@@ -102,7 +102,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             if (incluirExcluir)
             {
-                // Only the insert path reaches this text entry, which records Cod and Descricao.
+                // Only the insert and delete paths reach this text entry, which records Cod and Descricao.
                 new Auditoria(_db).Gravar(auditoriaAcao, $"{(auditoriaAcao == Auditoria.Acao.Excluiu ? "Excluiu" : "Gravou")} Regra de Envio de Documentos [{Cod.ToString()} - {Descricao}]", "RegrasEnvioDocumentos", Cod.ToString(), "", false);
             }
             else
