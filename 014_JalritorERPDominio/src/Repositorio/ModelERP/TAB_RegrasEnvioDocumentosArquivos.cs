@@ -64,7 +64,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             if (this.CodRegrasEnvioDocumentos.Int() == 0 && this.TAB_RegrasEnvioDocumentos == null)
                 _inconformidades.Add(new RegraInvalida("Regras de Envio de Documentos não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RegrasEnvioDocumentosArquivos>(x => x.CodRegrasEnvioDocumentos)));
 
-            if ((_db.TAB_RegrasEnvioDocumentosArquivos == null))
+            if ((this.ArquivoBytes == null))
                 _inconformidades.Add(new RegraInvalida("Arquivo não informado.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RegrasEnvioDocumentosArquivos>(x => x.Cod)));
         }
 
