@@ -63,7 +63,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             if (this.CodRegrasEnvioDocumentos.Int() == 0 && this.TAB_RegrasEnvioDocumentos == null)
                 _inconformidades.Add(new RegraInvalida("Regras de Envio de Documentos não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RegrasEnvioDocumentosClientes>(x => x.CodRegrasEnvioDocumentos)));
 
-            if ((_db.TAB_RegrasEnvioDocumentosNaturezas == null))
+            if (this.CodClientes.Int() == 0 && this.TAB_Clientes == null)
                 _inconformidades.Add(new RegraInvalida("Cliente não informado.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RegrasEnvioDocumentosClientes>(x => x.CodClientes)));
         }
 
