@@ -79,7 +79,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             if (this.CodRegrasEnvioDocumentos.Int() == 0 && this.TAB_RegrasEnvioDocumentos == null)
                 _inconformidades.Add(new RegraInvalida("Regras de Envio de Documentos não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RegrasEnvioDocumentosEmpresas>(x => x.CodRegrasEnvioDocumentos)));
 
-            if ((_db.TAB_RegrasEnvioDocumentosEmpresas == null))
+            if (this.CodEmpresas.Int() == 0 && this.TAB_Empresas == null)
                 _inconformidades.Add(new RegraInvalida("Empresa não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RegrasEnvioDocumentosEmpresas>(x => x.CodEmpresas)));
         }
 
