@@ -61,7 +61,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             // This check runs after the slash is added. A 200-character URL without a trailing
             // slash becomes 201 characters and is rejected.
-            if (this.UrlComunicacao.Length > 200)
+            if (this.UrlComunicacao?.Length > 200)
                 _inconformidades.Add(new RegraInvalida("Url de comunicação informada não pode conter mais de 200 carecteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticas>(x => x.UrlComunicacao)));
 
             // A token code of 0 counts as not informed.
