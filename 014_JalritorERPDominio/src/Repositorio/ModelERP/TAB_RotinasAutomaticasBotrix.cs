@@ -93,10 +93,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             // 200 characters.
             if (this.EnviarEmailFalha)
             {
-                if (string.IsNullOrEmpty(this.EmailFalha.Trim()))
+                if (string.IsNullOrWhiteSpace(this.EmailFalha))
                     _inconformidades.Add(new RegraInvalida("E-mail(s) de falha não informado(s).", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasCancelamentoDocumentos>(x => x.EmailFalha)));
 
-                if (this.EmailFalha.Length > 200)
+                if (this.EmailFalha?.Length > 200)
                     _inconformidades.Add(new RegraInvalida("E-mail de falha informado não pode conter mais de 200 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasCancelamentoDocumentos>(x => x.EmailFalha)));
             }
 
