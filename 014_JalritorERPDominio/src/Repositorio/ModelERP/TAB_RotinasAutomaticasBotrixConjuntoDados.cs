@@ -64,27 +64,27 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         private void ValidarCampos()
         {
             // Emptiness is tested on the trimmed text, so a blank description is rejected.
-            if (string.IsNullOrEmpty(this.Descricao.Trim()))
+            if (string.IsNullOrEmpty(this.Descricao?.Trim()))
                 _inconformidades.Add(new RegraInvalida("Descrição não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasBotrixConjuntoDados>(x => x.Descricao)));
 
             // Length is measured on the untrimmed text, so surrounding spaces count toward the
             // 100-character limit.
-            if (this.Descricao.Length > 100)
+            if (this.Descricao?.Length > 100)
                 _inconformidades.Add(new RegraInvalida("Descrição não pode conter mais de 100 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasBotrixConjuntoDados>(x => x.Descricao)));
 
-            if (string.IsNullOrEmpty(this.ChaveConjuntoDados.Trim()))
+            if (string.IsNullOrEmpty(this.ChaveConjuntoDados?.Trim()))
                 _inconformidades.Add(new RegraInvalida("Chave do conjunto de dados não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasBotrixConjuntoDados>(x => x.ChaveConjuntoDados)));
 
             // The data set key is limited to 50 characters. Surrounding spaces count here too.
-            if (this.ChaveConjuntoDados.Length > 50)
+            if (this.ChaveConjuntoDados?.Length > 50)
                 _inconformidades.Add(new RegraInvalida("Chave do conjunto de dados não pode conter mais de 50 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasBotrixConjuntoDados>(x => x.ChaveConjuntoDados)));
 
-            if (string.IsNullOrEmpty(this.SQLConsulta.Trim()))
+            if (string.IsNullOrEmpty(this.SQLConsulta?.Trim()))
                 _inconformidades.Add(new RegraInvalida("SQL para consulta do conjunto de dados não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasBotrixConjuntoDados>(x => x.SQLConsulta)));
 
             // A true result means the query contains one of the forbidden write or schema keywords
             // listed in the message, so the query is rejected.
-            if (ValidacoesHelper.ValidaOperacoesSQL(this.SQLConsulta, true))
+            if (ValidacoesHelper.ValidaOperacoesSQL(this.SQLConsulta ?? string.Empty, true))
             { _inconformidades.Add(new RegraInvalida("Não é permitido utilizar as palavras Alter, Delete, Drop, Insert, Update e Truncate na consulta SQL.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasBotrixConjuntoDados>(x => x.SQLConsulta))); }
         }
     }
