@@ -50,13 +50,13 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 _inconformidades.Add(new RegraInvalida("Conjundo de dados não informado.", nameof(CodRotinasAutomaticasBotrixConjuntoDados)));
 
             // A value that holds only whitespace is treated as missing.
-            if (string.IsNullOrEmpty(ExpressaoCrontab.Trim()))
+            if (string.IsNullOrWhiteSpace(ExpressaoCrontab))
                 _inconformidades.Add(new RegraInvalida("Cron Expression não informado.", nameof(ExpressaoCrontab)));
-            if (ExpressaoCrontab.Length > 100)
+            if (ExpressaoCrontab?.Length > 100)
                 _inconformidades.Add(new RegraInvalida("Cron Expression informado não pode conter mais de 100 carecteres.", nameof(ExpressaoCrontab)));
             // ExpressaoExcluir may hold up to 200 characters; FiltroSQLConsulta is not checked
             // here.
-            if (ExpressaoExcluir.Length > 200)
+            if (ExpressaoExcluir?.Length > 200)
                 _inconformidades.Add(new RegraInvalida("Expressão de excluir não pode conter mais de 200 caracteres.", nameof(ExpressaoExcluir)));
         }
 
