@@ -125,10 +125,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             if (EnviarEmailFalha)
             {
-                if (string.IsNullOrEmpty(EmailFalha.Trim()))
+                if (string.IsNullOrWhiteSpace(EmailFalha))
                     _inconformidades.Add(new RegraInvalida("E-mail(s) de falha não informado(s).", nameof(EmailFalha)));
 
-                if (EmailFalha.Length > 200)
+                if (EmailFalha?.Length > 200)
                     _inconformidades.Add(new RegraInvalida("E-mail de falha informado não pode conter mais de 200 caracteres.", nameof(EmailFalha)));
             }
 
