@@ -57,9 +57,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
         private void ValidarRegistroDuplicado()
         {
-            // Rows with the same company count as duplicates; the row's own Cod is excluded so
+            // Rows with the same company and configuration count as duplicates; the row's own Cod is excluded so
             // that an update does not match itself.
-            var empresa = _db.TAB_RotinasAutomaticasCancelamentoDocumentosEmpresas.Where(emp => emp.Cod != Cod && emp.CodEmpresas == CodEmpresas && emp.CodRotinasAutomaticasCancelamentoDocumentos == emp.CodRotinasAutomaticasCancelamentoDocumentos);
+            var empresa = _db.TAB_RotinasAutomaticasCancelamentoDocumentosEmpresas.Where(emp => emp.Cod != Cod && emp.CodEmpresas == CodEmpresas && emp.CodRotinasAutomaticasCancelamentoDocumentos == CodRotinasAutomaticasCancelamentoDocumentos);
             // Count() runs as a database query through the context passed to Validar.
             if (empresa.Count() > 0)
             {
