@@ -57,9 +57,9 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
         private void ValidarRegistroDuplicado()
         {
-            // Rows with the same status count as duplicates; the row's own Cod is excluded so that
+            // Rows with the same status and configuration count as duplicates; the row's own Cod is excluded so that
             // an update does not match itself.
-            var status = _db.TAB_RotinasAutomaticasCancelamentoDocumentosPreVendaStatus.Where(stat => stat.Cod != Cod && stat.CodPreVendaStatus == CodPreVendaStatus && stat.CodRotinasAutomaticasCancelamentoDocumentos == stat.CodRotinasAutomaticasCancelamentoDocumentos);
+            var status = _db.TAB_RotinasAutomaticasCancelamentoDocumentosPreVendaStatus.Where(stat => stat.Cod != Cod && stat.CodPreVendaStatus == CodPreVendaStatus && stat.CodRotinasAutomaticasCancelamentoDocumentos == CodRotinasAutomaticasCancelamentoDocumentos);
             // Count() runs as a database query through the context passed to Validar.
             if (status.Count() > 0)
             {
