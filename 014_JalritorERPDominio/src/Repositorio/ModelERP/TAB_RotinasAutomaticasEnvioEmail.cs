@@ -51,7 +51,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         private void ValidarCampos()
         {
             // JSON that holds only whitespace counts as missing.
-            if (string.IsNullOrEmpty(JsonEmail.Trim()))
+            if (string.IsNullOrWhiteSpace(JsonEmail))
                 _inconformidades.Add(new RegraInvalida("Json contendo os dados para envio de e-mails não informado.", nameof(JsonEmail)));
         }   
         
