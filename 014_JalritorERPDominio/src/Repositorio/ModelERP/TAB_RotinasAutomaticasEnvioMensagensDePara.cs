@@ -68,13 +68,13 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         }
 
         /// <summary>
-        /// A row with the same Cod that matches either NomeComponente or ValorTag counts as a
+        /// A row for the same routine that matches either NomeComponente or ValorTag counts as a
         /// duplicate. Both fields do not have to match.
         /// </summary>
         private void ValidarRegistroDuplicado()
         {
             var tabRotinasEnvioMensagensDePara = _db.TAB_RotinasAutomaticasEnvioMensagensDePara
-                .Where(x => x.Cod == Cod)
+                .Where(x => x.CodRotinasAutomaticasEnvioMensagens == CodRotinasAutomaticasEnvioMensagens)
                 .AsQueryable();
 
             tabRotinasEnvioMensagensDePara = tabRotinasEnvioMensagensDePara
