@@ -67,11 +67,12 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         
         private void ValidarRegistroDuplicado()
         {
-            // The pair (CodRotinasAutomaticasGiver, CodNaturezasOperacoes) must be unique. The
-            // routine code may be null at this point after AjustarCampos. Excluding its own Cod
-            // keeps an update from matching itself.
+            // The pair (CodRotinasAutomaticasGiver, CodNaturezasOperacoes) must be unique, per user
+            // when the routine is null. The routine code may be null at this point after
+            // AjustarCampos. Excluding its own Cod keeps an update from matching itself.
             var dupla = _db.TAB_RotinasAutomaticasGiverNaturezasOperacoes.Where(c =>
-                    c.Cod != Cod && c.CodRotinasAutomaticasGiver == CodRotinasAutomaticasGiver && c.CodNaturezasOperacoes == CodNaturezasOperacoes)
+                    c.Cod != Cod && c.CodRotinasAutomaticasGiver == CodRotinasAutomaticasGiver && c.CodNaturezasOperacoes == CodNaturezasOperacoes
+                    && (CodRotinasAutomaticasGiver != null || c.CodUsuarios == CodUsuarios))
                 .Select(c => c.Cod);
             
             if (dupla.Count() > 0)
