@@ -76,13 +76,13 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 // checks from the technician onwards.
                 if (TipoTermoAditivo == TipoTermoAditivo.AoTermoConformidade)
                 {
-                    if (NumeroTermo == 0) { _inconformidades.Add(new RegraInvalida("Número Termo não informado. Insira um Número Termo para continuar.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_SementesTermoAditivo>(x => x.NumeroTermo))); return; }
+                    if (NumeroTermo.GetValueOrDefault() == 0) { _inconformidades.Add(new RegraInvalida("Número Termo não informado. Insira um Número Termo para continuar.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_SementesTermoAditivo>(x => x.NumeroTermo))); return; }
                     if (AnoTermo == 0) { _inconformidades.Add(new RegraInvalida("Ano Termo não informado. Insira um Ano Termo para continuar.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_SementesTermoAditivo>(x => x.AnoTermo))); return; }
                     // The year's text must be exactly four characters: 2010 passes, 999 and 10000
                     // fail.
                     if (ConversorHelper.String(AnoTermo).Length < 4 || ConversorHelper.String(AnoTermo).Length > 4) { _inconformidades.Add(new RegraInvalida("Formato do Ano Termo inválido. Insira o Ano no formato AAAA (ex: 2010).", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_SementesTermoAditivo>(x => x.AnoTermo))); return; }
-                    // A date still holding the default 01/01/0001 counts as not filled in.
-                    if (DataTermo == DateTime.Parse("01/01/0001")) { _inconformidades.Add(new RegraInvalida("Data Termo inválido. Insira uma Data Termo para continuar.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_SementesTermoAditivo>(x => x.DataTermo))); return; }
+                    // A date left empty or still holding the default 01/01/0001 counts as not filled in.
+                    if (DataTermo.GetValueOrDefault() == DateTime.Parse("01/01/0001")) { _inconformidades.Add(new RegraInvalida("Data Termo inválido. Insira uma Data Termo para continuar.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_SementesTermoAditivo>(x => x.DataTermo))); return; }
                 }
                 else
                 {
@@ -95,7 +95,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                         _inconformidades.Add(new RegraInvalida("Certificado inválido, o campo excede 30 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_SementesTermoAditivo>(x => x.Certificado)));
                         return;
                     }
-                    if (DataCertificado == DateTime.Parse("01/01/0001")) { _inconformidades.Add(new RegraInvalida("Data Certificado inválido. Insira uma Data Certificado para continuar.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_SementesTermoAditivo>(x => x.DataCertificado))); return; }
+                    if (DataCertificado.GetValueOrDefault() == DateTime.Parse("01/01/0001")) { _inconformidades.Add(new RegraInvalida("Data Certificado inválido. Insira uma Data Certificado para continuar.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_SementesTermoAditivo>(x => x.DataCertificado))); return; }
                 }
                 if (CodTecnicoResponsavel == 0) { _inconformidades.Add(new RegraInvalida("Técnico Responsável inválido.\u00A0Selecione um Técnico Responsável para continuar.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_SementesTermoAditivo>(x => x.CodTecnicoResponsavel))); return; }
                 // The highest number accepted is 999999.
