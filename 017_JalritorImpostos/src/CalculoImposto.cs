@@ -256,6 +256,10 @@ namespace Jalritor.Impostos
 
 				naoIncluirValorFreteBaseCalculoICMS = empresa.NaoIncluirValorFreteBaseICMS;
 
+				naoIncluirValorFreteBaseIPI = false;
+
+				desabilitaNormativaIN97_2021 = false;
+
 				valorICMSModificado = 0;
 
 				formatoCalculoBaseICMSIPI = FormatoCalculoBaseICMSIPI.Padrao;
@@ -478,8 +482,8 @@ namespace Jalritor.Impostos
 						formatoCalculoBaseICMSIPI = regraICMS.FormatoCalculoBaseICMSIPI;
 					}
 
-					// This flag is not reset per item. A value taken from one item's rule carries
-					// into later items that have no rule.
+					// This flag is reset per item, so a value taken from one item's rule does not
+					// carry into later items that have no rule.
 					desabilitaNormativaIN97_2021 = regraICMS.NaoAplicarCalculoSTNormativa39;
 
 					codigoIPIBC = regraICMS.CodigoEnquadramentoIPI > 0 ? regraICMS.CodigoEnquadramentoIPI : codigoIPIBC;
@@ -1212,7 +1216,7 @@ namespace Jalritor.Impostos
 									DIFAL_percentualAliquotaInternacional = 12;
 							}
 
-							if (cbxCalcularFCP == true)
+							if (cbxCalcularFCP == true && Venda.ConfiguracaoFCP != null)
 							{
 								for (int iNCM = 0; iNCM <= 6; iNCM++)
 								{
@@ -1964,10 +1968,11 @@ namespace Jalritor.Impostos
 
 						if (temPercentualDeducaoProdutoNatureza)
 						{
-							// On each non-last item the accumulated total is reset and replaced by
-							// this item's percentage amount. The cap check below therefore
-							// compares against that value, not against a running sale total.
-							Venda.ValorOutrasDeducoesNFSE = 0;
+							// The accumulated total is reset on the first deduction only, and
+							// each item's percentage amount is added to it. The cap check below
+							// therefore compares against a running sale total.
+							if (ValorTotalOutrasDecucoesNFSE == 0)
+								Venda.ValorOutrasDeducoesNFSE = 0;
 
 							outrasDeducoes = Evvavex.Util.ConversorHelper.Round((valorTotal * (percentualDeducaoProdutoNatureza / 100)), 2);
 
