@@ -152,8 +152,8 @@ namespace Jalritor.Integracoes.Agrotoxicos.Entidades
                 string registroOriginal = value;
                 string resultado = string.Empty;
                 // Two word characters, an optional space or dash, a code, an optional space or
-                // slash, then four digits. For example "go 1234 2020" becomes "GO-1234/2020".
-                Regex regex = new Regex(@"(\w{2})[\s-]?(\w+)[\s/]?(\d{4})");
+                // slash, then four or more digits. For example "go 1234 2020" becomes "GO-1234/2020".
+                Regex regex = new Regex(@"(\w{2})[\s-]?(\w+)[\s/]?(\d{4,})");
                 Match match = regex.Match(registroOriginal);
                 if (match.Success)
                 {
@@ -227,20 +227,21 @@ namespace Jalritor.Integracoes.Agrotoxicos.Entidades
         private int _quantidade;
         /// <summary>
         /// Unless NaoConverterQuantidadeEmbalagem is set, the first read converts the stored value.
-        /// For example 10 * 5 / 2 gives 25. Later reads return the raw stored value.
+        /// For example 10 * 5 / 2 gives 25. Later reads return the same converted value.
         /// </summary>
         public int Quantidade
         {
             get
             {
-                // Reading has a side effect: the next read returns a different number, so the
-                // order of reads matters.
+                // The first read stores the converted value, so later reads return the same
+                // number.
                 if (!QuantidadeJaCalculada && NaoConverterQuantidadeEmbalagem == 0)
                 {
-                    QuantidadeJaCalculada = true;
                     // This divides by VolumeEmbalagem, so a zero volume throws. The cast drops the
                     // fraction, so 7.9 becomes 7.
-                    return (int)(_quantidade * ConversorUnidadeVolumeEmbalagem / VolumeEmbalagem);
+                    _quantidade = (int)(_quantidade * ConversorUnidadeVolumeEmbalagem / VolumeEmbalagem);
+                    QuantidadeJaCalculada = true;
+                    return _quantidade;
                 }
                 else
                 {
