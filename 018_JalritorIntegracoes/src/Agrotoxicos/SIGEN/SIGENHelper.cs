@@ -116,9 +116,9 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN
                 }
             }
 
-            // The body is always parsed with geraException true, so this overload ends by
-            // throwing.
-            return TrataErro(exception, origem, true);
+            // The body is parsed with the caller's geraException, so this overload throws or
+            // returns the message accordingly.
+            return TrataErro(exception, origem, geraException);
         }
 
 
