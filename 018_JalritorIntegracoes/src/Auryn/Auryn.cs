@@ -13,13 +13,16 @@ using System.Text;
 namespace Jalritor.Integracoes.Auryn
 {
     /// <summary>
-    /// Client for the ordering platform's REST API. Every read sends the same token string as a
-    /// Basic credential, so the instance must be built with the login and password it authenticates
-    /// with.
+    /// Client for the ordering platform's REST API. Every read sends the Base64 login and password
+    /// as a Basic credential, so the instance must be built with the login and password it
+    /// authenticates with.
     /// </summary>
     public class Auryn
     {
         private string baseUrl;
+        private string login;
+        private string senha;
+        private string credencialBasic;
         public string token { get; private set; }
 
         /// <summary>
@@ -28,7 +31,10 @@ namespace Jalritor.Integracoes.Auryn
         /// </summary>
         public Auryn(string login, string senha)
         {
+            this.login = login;
+            this.senha = senha;
             token = Convert.ToBase64String(Encoding.UTF8.GetBytes(login + ":" + senha));
+            credencialBasic = token;
             baseUrl = "https://pedidos.example/v1";
         }
 
@@ -40,9 +46,11 @@ namespace Jalritor.Integracoes.Auryn
         {
             try
             {
-                // The Login object is serialized as built here, with user_name and password left
-                // unassigned.
+                // The Login object is serialized as built here, with user_name and password taken
+                // from the constructor's arguments.
                 Login login = new Login();
+                login.user_name = this.login;
+                login.password = senha;
                 string loginParams = JsonHelper.SerializeObject(login);
 
                 Comunicacao comunicacao = new Comunicacao(baseUrl, "/api/v1/users/login", "");
@@ -53,8 +61,8 @@ namespace Jalritor.Integracoes.Auryn
 
                 LoginResponse loginResponse = JsonHelper.DeserializeObject<LoginResponse>(response);
 
-                // Overwrites the Base64 credential set in the constructor. Later reads that send
-                // the token as Basic would then send this value instead.
+                // Overwrites the Base64 credential set in the constructor. Later reads keep
+                // sending the Base64 credential as Basic.
                 token = loginResponse.token;
 
             }
@@ -164,11 +172,11 @@ namespace Jalritor.Integracoes.Auryn
                 // endpoint.
                 if (idOrdem == 0)
                 {
-                    response = new Comunicacao(baseUrl, "/ordens", "").asAuthenticationHeaderValue("Basic", token).GetAsync();
+                    response = new Comunicacao(baseUrl, "/ordens", "").asAuthenticationHeaderValue("Basic", credencialBasic).GetAsync();
                 }
                 else
                 {
-                    response = new Comunicacao(baseUrl, "/ordem/" + idOrdem, "").asAuthenticationHeaderValue("Basic", token).GetAsync();
+                    response = new Comunicacao(baseUrl, "/ordem/" + idOrdem, "").asAuthenticationHeaderValue("Basic", credencialBasic).GetAsync();
                 }
 
                 if (idOrdem == 0)
@@ -257,7 +265,7 @@ namespace Jalritor.Integracoes.Auryn
             try
             {
                 Model.Cliente clientemodel;
-                string response = new Comunicacao(baseUrl, "/usuarios/" + codCliente, "").asAuthenticationHeaderValue("Basic", token).GetAsync();
+                string response = new Comunicacao(baseUrl, "/usuarios/" + codCliente, "").asAuthenticationHeaderValue("Basic", credencialBasic).GetAsync();
 
                 clientemodel = JsonHelper.DeserializeObject<Model.Cliente>(response);
 
@@ -314,7 +322,7 @@ namespace Jalritor.Integracoes.Auryn
                 Model.Produto produtomodel;
                 // Products, books and prints all read the same item endpoint; only the model used
                 // to parse it differs.
-                string response = new Comunicacao(baseUrl, "/ordens/item/" + codProduto, "").asAuthenticationHeaderValue("Basic", token).GetAsync();
+                string response = new Comunicacao(baseUrl, "/ordens/item/" + codProduto, "").asAuthenticationHeaderValue("Basic", credencialBasic).GetAsync();
 
                 produtomodel = JsonHelper.DeserializeObject<Model.Produto>(response);
                 produto.idProjeto = produtomodel.idProjeto;
@@ -388,7 +396,7 @@ namespace Jalritor.Integracoes.Auryn
 
             try
             {
-                string response = new Comunicacao(baseUrl, "/ordens/item/" + codProduto, "").asAuthenticationHeaderValue("Basic", token).GetAsync();
+                string response = new Comunicacao(baseUrl, "/ordens/item/" + codProduto, "").asAuthenticationHeaderValue("Basic", credencialBasic).GetAsync();
                 // The raw response is kept on the entity before parsing, so it is stored even when
                 // later mapping fails.
                 produtolivro.objetoProdutoLivro = response; 
@@ -447,15 +455,13 @@ namespace Jalritor.Integracoes.Auryn
 
                         }
 
-                        // Advanced options and engraving sessions are added to the local
-                        // capaEntidade, which is never attached to produtolivro, so the returned
-                        // book does not carry them. The same applies to the pages and case
-                        // sections below.
+                        // Advanced options and engraving sessions are added to the returned
+                        // book's cover. The same applies to the pages and case sections below.
                         if (capaModel.opcionaisAvancado.Count > 0)
                         {
                             foreach (var extra in capaModel.opcionaisAvancado)
                             {
-                                capaEntidade.opcionaisAvancado.Add(new Entidades.OpcionaisavancadoCapa()
+                                produtolivro.capa.opcionaisAvancado.Add(new Entidades.OpcionaisavancadoCapa()
                                 {
                                     id = extra.id,
                                     nome = extra.nome,
@@ -468,7 +474,7 @@ namespace Jalritor.Integracoes.Auryn
                         {
                             foreach (var sessao in capaModel.sessoesDeGravacao)
                             {
-                                capaEntidade.sessoesDeGravacao.Add(new Entidades.SessoesdegravacaoCapa()
+                                produtolivro.capa.sessoesDeGravacao.Add(new Entidades.SessoesdegravacaoCapa()
                                 {
                                     nome = sessao.nome,
                                     texto = sessao.texto
@@ -510,7 +516,7 @@ namespace Jalritor.Integracoes.Auryn
                         {
                             foreach (var extra in mioloModel.opcionaisAvancado)
                             {
-                                mioloEntidade.opcionaisAvancado.Add(new Entidades.OpcionaisavancadoMiolo()
+                                produtolivro.miolo.opcionaisAvancado.Add(new Entidades.OpcionaisavancadoMiolo()
                                 {
                                     id = extra.id,
                                     nome = extra.nome,
@@ -524,7 +530,7 @@ namespace Jalritor.Integracoes.Auryn
                         {
                             foreach (var sessao in mioloModel.sessoesDeGravacao)
                             {
-                                mioloEntidade.sessoesDeGravacao.Add(new Entidades.SessoesdegravacaoMiolo()
+                                produtolivro.miolo.sessoesDeGravacao.Add(new Entidades.SessoesdegravacaoMiolo()
                                 {
                                     nome = sessao.nome,
                                     texto = sessao.texto
@@ -573,7 +579,7 @@ namespace Jalritor.Integracoes.Auryn
                         {
                             foreach (var extra in estojoModel.opcionaisAvancado)
                             {
-                                estojoEntidade.opcionaisAvancado.Add(new Entidades.OpcionaisavancadoEstojo()
+                                produtolivro.estojo.opcionaisAvancado.Add(new Entidades.OpcionaisavancadoEstojo()
                                 {
                                     id = extra.id,
                                     nome = extra.nome,
@@ -587,7 +593,7 @@ namespace Jalritor.Integracoes.Auryn
                         {
                             foreach (var sessao in estojoModel.sessoesDeGravacao)
                             {
-                                estojoEntidade.sessoesDeGravacao.Add(new Entidades.SessoesdegravacaoEstojo()
+                                produtolivro.estojo.sessoesDeGravacao.Add(new Entidades.SessoesdegravacaoEstojo()
                                 {
                                     nome = sessao.nome,
                                     texto = sessao.texto
@@ -638,7 +644,7 @@ namespace Jalritor.Integracoes.Auryn
             try
             {
                 Model.ProdutoImpressao produtomodel;
-                string response = new Comunicacao(baseUrl, "/ordens/item/" + codProduto, "").asAuthenticationHeaderValue("Basic", token).GetAsync();
+                string response = new Comunicacao(baseUrl, "/ordens/item/" + codProduto, "").asAuthenticationHeaderValue("Basic", credencialBasic).GetAsync();
 
                 produtomodel = JsonHelper.DeserializeObject<Model.ProdutoImpressao>(response);
                 produtoImpressao.idProjeto = produtomodel.idProjeto;
