@@ -266,7 +266,7 @@ namespace Jalritor.Integracoes.AzureDevops.WorkItem
 
                         operacoes.Add(new Model.WorkItem()
                         {
-                            op = atualizar ? "replace" : "add",
+                            op = "add",
                             path = path,
                             value = new Value()
                             {
@@ -292,7 +292,7 @@ namespace Jalritor.Integracoes.AzureDevops.WorkItem
 
                             operacoes.Add(new Model.WorkItem()
                             {
-                                op = atualizar ? "replace" : "add",
+                                op = "add",
                                 path = path,
                                 value = new Value()
                                 {
@@ -316,7 +316,7 @@ namespace Jalritor.Integracoes.AzureDevops.WorkItem
 
                         operacoes.Add(new Model.WorkItem()
                         {
-                            op = atualizar ? "replace" : "add",
+                            op = "add",
                             path = path,
                             value = new Value()
                             {
@@ -341,7 +341,7 @@ namespace Jalritor.Integracoes.AzureDevops.WorkItem
                             {
                                 operacoes.Add(new Model.WorkItem()
                                 {
-                                    op = atualizar ? "replace" : "add",
+                                    op = "add",
                                     path = path,
                                     value = new Value()
                                     {
@@ -391,7 +391,7 @@ namespace Jalritor.Integracoes.AzureDevops.WorkItem
             {
                 // The file extension is the text before the first ';', for example "png" from
                 // "png;base64".
-                if (arrayTexto[i].Contains("base64"))
+                if (arrayTexto[i].Contains(";base64,"))
                 {
                     string[] arrayBase64 = arrayTexto[i].Split(',');
                     string nomeArquivo = $"{Guid.NewGuid().ToString("N")}.{Evvavex.Util.TextoHelper.Substring(arrayBase64[0], 0, arrayBase64[0].IndexOf(';'))}";
@@ -400,7 +400,7 @@ namespace Jalritor.Integracoes.AzureDevops.WorkItem
                     var PostAnexos = this.PostAnexos(utfBytes, nomeArquivo);
                     texto += $"<img src=\"{PostAnexos.url}\">";
                 }
-                else if ((i + 1) < arrayTexto.Length && arrayTexto[i + 1].Contains("base64"))
+                else if ((i + 1) < arrayTexto.Length && arrayTexto[i + 1].Contains(";base64,"))
                     texto += Evvavex.Util.TextoHelper.Substring(arrayTexto[i], 0, arrayTexto[i].LastIndexOf('<'));
                 else
                     texto += arrayTexto[i];
@@ -448,7 +448,7 @@ namespace Jalritor.Integracoes.AzureDevops.WorkItem
 
         private AttachmentResponse PostAnexos(byte[] arquivo, string nomeArquivoComExtensao)
         {
-            string metodo = $"{this._configuracoesAzureDevops.Organizacao}/_apis/wit/attachments?fileName={nomeArquivoComExtensao}&api-version=6.0";
+            string metodo = $"{this._configuracoesAzureDevops.Organizacao}/_apis/wit/attachments?fileName={Uri.EscapeDataString(nomeArquivoComExtensao)}&api-version=6.0";
             Comunicacao Comunicacao = new Comunicacao(this._configuracoesAzureDevops.UrlBase, metodo, "");
             // The raw bytes are posted as an octet-stream. The response url is what relations and
             // <img> tags point to.
