@@ -49,9 +49,11 @@ namespace Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Metodos
                         {
                             _baixaCreditosRoyaltiesRalsarexHelper.asAtualizarToken(_configuracao).TrataErro(e.Message);
                             _parameterHeader.Value = "Bearer " + _configuracao.AccessTokenAtualizado;
-                            // Only token failures count. The counter reaches 2 after two
-                            // refreshes, so at most three posts are made.
+                            // Only token failures count. The second one ends the call with
+                            // its message, so at most two posts are made.
                             quantidadeTentativas++;
+                            if (quantidadeTentativas > 1)
+                                throw new Exception(e.Message);
                         }
                         else
                             _baixaCreditosRoyaltiesRalsarexHelper.TrataErro(e.Message);
