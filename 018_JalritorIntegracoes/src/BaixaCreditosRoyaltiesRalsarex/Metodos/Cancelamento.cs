@@ -48,6 +48,8 @@ namespace Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Metodos
                             _baixaCreditosRoyaltiesRalsarexHelper.asAtualizarToken(_configuracao).TrataErro(e.Message);
                             _parameterHeader.Value = "Bearer " + _configuracao.AccessTokenAtualizado;
                             quantidadeTentativas++;
+                            if (quantidadeTentativas > 5)
+                                throw;
                         }
                         else
                             _baixaCreditosRoyaltiesRalsarexHelper.TrataErro(e.Message);
