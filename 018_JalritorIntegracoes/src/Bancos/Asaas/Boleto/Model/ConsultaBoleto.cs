@@ -31,10 +31,10 @@ namespace Jalritor.Integracoes.Bancos.Asaas.Boleto.Model
         [JsonProperty] internal DateTime originalDueDate { get; set; }
         /// <summary>
         /// The DateTime fields are not nullable. A missing field leaves DateTime.MinValue, and a
-        /// JSON null fails deserialization.
+        /// JSON null payment date is ignored and leaves DateTime.MinValue.
         /// </summary>
-        [JsonProperty] internal DateTime clientPaymentDate { get; set; }
-        [JsonProperty] internal DateTime paymentDate { get; set; }
+        [JsonProperty(NullValueHandling = NullValueHandling.Ignore)] internal DateTime clientPaymentDate { get; set; }
+        [JsonProperty(NullValueHandling = NullValueHandling.Ignore)] internal DateTime paymentDate { get; set; }
         [JsonProperty] internal string description { get; set; }
         /// <summary>
         /// A count of days, so it defaults to 0 when absent.
