@@ -181,9 +181,9 @@ namespace Jalritor.Integracoes.Bancos.BB
                 comunicacaoAPI.asParameterHeader(headers);
 
                 boleto.DadosRequisicaoAPI = "Request: " + serializedBoleto + Environment.NewLine;
-                // The whole configuration is serialized into this log text, so everything it holds
-                // ends up wherever DadosRequisicaoAPI is stored.
-                boleto.DadosRequisicaoAPI = boleto.DadosRequisicaoAPI + "Configuração: " + JsonHelper.SerializeObject(configuracao) + Environment.NewLine;
+                // Only the environment, API URL and convenio of the configuration are written into
+                // this log text; keys and credentials are left out.
+                boleto.DadosRequisicaoAPI = boleto.DadosRequisicaoAPI + "Configuração: " + JsonHelper.SerializeObject(new { configuracao.Ambiente, configuracao.URLAPIBoletos, configuracao.Convenio }) + Environment.NewLine;
                 string strRetorno = comunicacaoAPI.PostJsonAsync(serializedBoleto);
                 boleto.DadosRequisicaoAPI = boleto.DadosRequisicaoAPI + "Response: " + strRetorno + Environment.NewLine;
 
@@ -351,7 +351,7 @@ namespace Jalritor.Integracoes.Bancos.BB
 
                 // The detail calls run concurrently, so the output order is not stable and the
                 // shared list is guarded by the lock. A slip whose detail call or conversion fails
-                // is left out without any error.
+                // makes the whole listing fail with an error.
                 Parallel.ForEach(serializedConsulta.boletos, boleto =>
                 {
                     Jalritor.Integracoes.Bancos.BB.Model.ConsultarBoletoDetalhadoResponse serializedConsultaDetalhada;
@@ -381,13 +381,15 @@ namespace Jalritor.Integracoes.Bancos.BB
                             listRetorno.Add(itemRetorno);
                         }
                     }
-                    catch (Exception)
+                    catch (Exception ex)
                     {
+                        throw new Exception(ex.Message, ex);
                     }
                 });
             }
-            catch (System.Net.WebException)
+            catch (System.Net.WebException ex)
             {
+                throw new Exception(ex.Message, ex);
             }
             catch (RequestException ex)
             {
