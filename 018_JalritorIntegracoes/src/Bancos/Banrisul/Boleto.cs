@@ -79,7 +79,7 @@ namespace Jalritor.Integracoes.Bancos.Banrisul
                     boletoJson.titulo.sacador.nome = BancoHelper.RemoveCaracteresInvalidos(boleto.NomeAvalista, 40);
                     boletoJson.titulo.sacador.cpf_cnpj = TextoHelper.SomenteNumeros(boleto.CNPJCPFAvalista);
                     boletoJson.titulo.sacador.endereco = BancoHelper.RemoveCaracteresInvalidos(boleto.EnderecoAvalista, 40);
-                    boletoJson.titulo.sacador.cep = boleto.CepAvalista;
+                    boletoJson.titulo.sacador.cep = TextoHelper.SomenteNumeros(boleto.CepAvalista);
 
                     if (boleto.TipoPessoaAvalista == TipoDePessoa.Fisica)
                     {
