@@ -251,9 +251,9 @@ namespace Jalritor.Integracoes.Bancos.Bradesco
                     cpfCnpj.cpfCnpj = TextoHelper.Substring(boletoCancelamento.CNPJBeneficiario.SomenteNumeros(), 0, 8).Int();
                     cpfCnpj.filial = TextoHelper.Substring(boletoCancelamento.CNPJBeneficiario.SomenteNumeros(), 8, 4).Int();
                     cpfCnpj.controle = TextoHelper.Substring(boletoCancelamento.CNPJBeneficiario.SomenteNumeros(), 12).Int();
-                    // The negotiation here is agency (4) plus account (7) with no zero filler,
-                    // unlike Gerar.
-                    boletoRequest.negociacao = (configuracao.Agencia.PadLeft(4, '0') + boletoCancelamento.NumeroContaCorrente.PadLeft(7, '0')).Long();
+                    // The negotiation here is agency (4), seven zeros and account (7), as in
+                    // Gerar.
+                    boletoRequest.negociacao = (configuracao.Agencia.PadLeft(4, '0') + "0000000" + boletoCancelamento.NumeroContaCorrente.PadLeft(7, '0')).Long();
                 }
 
                 boletoRequest.cpfCnpj = cpfCnpj;
