@@ -99,8 +99,8 @@ namespace Jalritor.Integracoes.Bancos.Bradesco
             Payload.ver = "1.1";
 
             configuracao.Autenticacao.Jti = Payload.jti;
-            // The clock time is UTC but is labelled with a -03:00 offset.
-            configuracao.Autenticacao.Timestamp = dtOffset.ToString("yyyy-MM-ddTHH:mm:ss") + "-03:00";
+            // The clock time is converted to -03:00 and labelled with that offset.
+            configuracao.Autenticacao.Timestamp = dtOffset.ToOffset(TimeSpan.FromHours(-3)).ToString("yyyy-MM-ddTHH:mm:ss") + "-03:00";
 
             var json = JsonHelper.SerializeObject(Payload);
 
