@@ -400,19 +400,26 @@ namespace Jalritor.Integracoes.Bancos.Caixa.Boleto
         /// </summary>
         private static String RetornaMensagemErro(String json, HttpStatusCode? status)
         {
-            switch (status)
+            try
             {
-                case HttpStatusCode.PaymentRequired:
-                    return new BoletoResponseErrorIndefinido(json).GeraMensagemErro();
-                case HttpStatusCode.BadRequest:
-                    return DeserializeObject<BoletoResponseListaErrorNegocial>(json).GeraMensagemErro();
-                case HttpStatusCode.Unauthorized:
-                case HttpStatusCode.Forbidden:
-                case HttpStatusCode.NotFound:
-                case HttpStatusCode.InternalServerError:
-                    return DeserializeObject<BoletoResponseError>(json).GeraMensagemErro();
-                default:
-                    return new BoletoResponseErrorIndefinido(json).GeraMensagemErro();
+                switch (status)
+                {
+                    case HttpStatusCode.PaymentRequired:
+                        return new BoletoResponseErrorIndefinido(json).GeraMensagemErro();
+                    case HttpStatusCode.BadRequest:
+                        return DeserializeObject<BoletoResponseListaErrorNegocial>(json).GeraMensagemErro();
+                    case HttpStatusCode.Unauthorized:
+                    case HttpStatusCode.Forbidden:
+                    case HttpStatusCode.NotFound:
+                    case HttpStatusCode.InternalServerError:
+                        return DeserializeObject<BoletoResponseError>(json).GeraMensagemErro();
+                    default:
+                        return new BoletoResponseErrorIndefinido(json).GeraMensagemErro();
+                }
+            }
+            catch (Exception)
+            {
+                return new BoletoResponseErrorIndefinido(json).GeraMensagemErro();
             }
         }
     }
@@ -432,7 +439,7 @@ namespace Jalritor.Integracoes.Bancos.Caixa.Boleto
         [JsonProperty]
         internal string url { get; set; }
         [JsonProperty]
-        internal int nosso_numero { get; set; }
+        internal long nosso_numero { get; set; }
         [JsonProperty]
         internal string qrcode { get; set; }
         [JsonProperty]
