@@ -78,8 +78,8 @@ namespace Jalritor.Integracoes.Bancos.Entidades
                         case BancoHelper.NumeroBanco.BCODOESTADODORS:
                             // For Banrisul the stored value still matters outside production: an
                             // address containing "apidev" selects the development host, anything
-                            // else the production host. A null stored value throws here.
-                            if (_URLAPIOAuth.Contains("apidev"))
+                            // else the production host. A null stored value selects the production host.
+                            if (_URLAPIOAuth != null && _URLAPIOAuth.Contains("apidev"))
                             {
                                 return "https://apidev.banrisul.com.br/auth/oauth/v2";
                             }
@@ -170,7 +170,7 @@ namespace Jalritor.Integracoes.Bancos.Entidades
                         case BancoHelper.NumeroBanco.BCODOESTADODORS:
                             // Banrisul's boleto host is chosen from the OAuth address, not from
                             // _URLAPIBoletos, so both URLs follow the same environment.
-                            if (_URLAPIOAuth.Contains("apidev"))
+                            if (_URLAPIOAuth != null && _URLAPIOAuth.Contains("apidev"))
                             {
                                 return "https://apidev.banrisul.com.br/cobranca/v1";
                             }
