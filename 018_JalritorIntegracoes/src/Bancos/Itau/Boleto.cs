@@ -62,7 +62,7 @@ namespace Jalritor.Integracoes.Bancos.Itau
                 comunicacao.asParameterHeader(MontarParameterHeader());
                 comunicacao.asCertificado(configuracao.Certificado);
                 boleto.DadosRequisicaoAPI = "Request: " + request + Environment.NewLine;
-                boleto.DadosRequisicaoAPI = boleto.DadosRequisicaoAPI + "Configuração: " + JsonHelper.SerializeObject(configuracao) + Environment.NewLine;
+                boleto.DadosRequisicaoAPI = boleto.DadosRequisicaoAPI + "Configuração: " + configuracao.Ambiente.ToString() + " " + configuracao.URLAPIBoletos + Environment.NewLine;
                 // Efetua o post em requisição assincrona
                 string response = comunicacao.PostJsonAsync(request);
                 boleto.DadosRequisicaoAPI = boleto.DadosRequisicaoAPI + "Response: " + response + Environment.NewLine;
