@@ -64,10 +64,17 @@ namespace Jalritor.Integracoes.Bancos.Safra.Boleto
             }
             catch (RequestException ex)
             {
-                // The status code selects which error shape the body is read as. A 400 or 422 body
-                // that does not match that shape can throw here, and the catch below does not
-                // handle it.
-                string erro = RetornaMensagemErro(ex.Message, ex.StatusCode);
+                // The status code selects which error shape the body is read as. A body that does
+                // not match that shape falls back to the generic message for the raw body.
+                string erro;
+                try
+                {
+                    erro = RetornaMensagemErro(ex.Message, ex.StatusCode);
+                }
+                catch (Exception)
+                {
+                    erro = new BoletoResponseErrorIndefinido(ex.Message).GeraMensagemErro();
+                }
                 boleto.DadosRequisicaoAPI += "Mensagem Erro: " + erro + Environment.NewLine;
                 boleto.DadosRequisicaoAPI += "RequestException: " + ex.Message;
 
