@@ -26,8 +26,8 @@ namespace Jalritor.Integracoes.Bancos.Safra
                 // TLS 1.2 is forced before the call.
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
                 Comunicacao comunicacao = new Comunicacao(this.configuracao.URLAPIOAuth, "/token", "");
-                // Credentials are joined without URL encoding.
-                string data = "username=" + this.configuracao.Login + "&client_id=" + this.configuracao.DeveloperApplicationKey + "&password=" + this.configuracao.Senha + "&grant_type=password";
+                // Login and password are URL encoded before being joined.
+                string data = "username=" + Uri.EscapeDataString(this.configuracao.Login) + "&client_id=" + this.configuracao.DeveloperApplicationKey + "&password=" + Uri.EscapeDataString(this.configuracao.Senha) + "&grant_type=password";
 
                 string content = comunicacao.asMediaType("application/x-www-form-urlencoded").PostJsonAsync(data);
                 Model.LoginResponse response = JsonHelper.DeserializeObject<Model.LoginResponse>(content);
