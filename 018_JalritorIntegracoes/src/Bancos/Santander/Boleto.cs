@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using Jalritor.Util.API;
 using Evvavex.Serialization.Json;
 using Jalritor.Integracoes.Bancos.Santander.Model;
@@ -53,9 +54,9 @@ namespace Jalritor.Integracoes.Bancos.Santander
                 bankslip.clientNumber = TextoHelperBancos.RemoveCaracteresEspeciaisSubstring(boleto.NumeroFinanceiroTitulos, 0, 15).Replace(" ", "");
                 bankslip.dueDate = boleto.DataVencimento.ToString(formatoData);
                 bankslip.issueDate = boleto.DataEmissao.ToString(formatoData);
-                // Depends on the current culture: "1234.50" becomes "123450", while "1234,50"
-                // becomes "1234.50". Only a comma-decimal culture yields a dotted amount.
-                bankslip.nominalValue = boleto.Valor.ToString("0.00").Replace(".", "").Replace(",", ".");
+                // Formatted with the invariant culture, so the amount is always dotted, e.g.
+                // "1234.50".
+                bankslip.nominalValue = boleto.Valor.ToString("0.00", CultureInfo.InvariantCulture);
                 bankslip.documentKind = "DUPLICATA_MERCANTIL";
                 bankslip.paymentType = "REGISTRO";
                 bankslip.payer = new Model.Payer()
@@ -106,16 +107,16 @@ namespace Jalritor.Integracoes.Bancos.Santander
 
                 if (boleto.PorcentagemMulta > 0)
                 {
-                    bankslip.finePercentage = boleto.PorcentagemMulta.ToString("0.00").Replace(".", "").Replace(",", ".");
+                    bankslip.finePercentage = boleto.PorcentagemMulta.ToString("0.00", CultureInfo.InvariantCulture);
                     // Zero days means the fine applies from the day after due date.
                     bankslip.fineQuantityDays = "0";
                 }
 
                 if (boleto.PorcentagemJurosMora > 0)
-                    bankslip.interestPercentage = boleto.PorcentagemJurosMora.ToString("0.00").Replace(".", "").Replace(",", ".");
+                    bankslip.interestPercentage = boleto.PorcentagemJurosMora.ToString("0.00", CultureInfo.InvariantCulture);
 
                 if (boleto.ValorAbatimento > 0)
-                    bankslip.deductionValue = boleto.ValorAbatimento.ToString("0.00").Replace(".", "").Replace(",", ".");
+                    bankslip.deductionValue = boleto.ValorAbatimento.ToString("0.00", CultureInfo.InvariantCulture);
 
                 // 1 is calendar days, 2 business days; any other code sends no protest and no day
                 // count.
