@@ -257,7 +257,7 @@ namespace Jalritor.Integracoes.Bancos.Sicoob
 					{
 						// Polls at most 10 times, one second apart, for about 10 seconds per type.
 						// When the file is still not ready, the loop ends with an empty response
-						// and resultado is null at the download step.
+						// and the type is skipped.
 						for (int i = 0; i < 10; i++)
 						{
 							bool resposta = ConsultaSolicitacaoMovimentacao(filtros, ref situacaoSolicitacaoMovimentacaoResponse, solicitacaoMovimentacaoResponse);
@@ -266,6 +266,7 @@ namespace Jalritor.Integracoes.Bancos.Sicoob
 						}
 					}
 					catch (Exception) { continue; }
+					if (situacaoSolicitacaoMovimentacaoResponse.resultado == null) { continue; }
 					#endregion
 
 					#region DOWNLOAD
