@@ -193,9 +193,9 @@ namespace Jalritor.Integracoes.Bancos.Sicredi.APICobranca
             objPagador.telefone = boleto.Cliente.Telefone;
             // Only the first of several semicolon-separated addresses is sent. Split always
             // returns at least one element, so the length check always passes, and a null Email
-            // throws here.
-            var arrEmails = boleto.Cliente.Email.Split(';');
-            if (arrEmails.Length > 0)
+            // leaves the email out.
+            var arrEmails = boleto.Cliente.Email?.Split(';');
+            if (arrEmails != null && arrEmails.Length > 0)
                 objPagador.email = arrEmails[0];
 
             return objPagador;
