@@ -186,8 +186,9 @@ namespace Jalritor.Integracoes.Bancos.Sicredi.APIEcomm
                 var resultado = JsonHelper.DeserializeObject<Model.ComandoInstrucaoResponse>(result);
 
             }
-            catch (System.Net.WebException)
+            catch (System.Net.WebException ex)
             {
+                throw new Exception(ex.Message, ex);
             }
             catch (RequestException ex)
             {
@@ -251,8 +252,9 @@ namespace Jalritor.Integracoes.Bancos.Sicredi.APIEcomm
                     });
                 }
             }
-            catch (System.Net.WebException)
+            catch (System.Net.WebException ex)
             {
+                throw new Exception(ex.Message, ex);
             }
             catch (RequestException ex)
             {
