@@ -177,8 +177,9 @@ namespace Jalritor.Integracoes.Bancos.Sicredi
                 // The response is parsed but its content is not used.
                 var retorno = SerializacaoHelper.JsonDeserialize<ComandoInstrucaoResponse>(telefoneretornoJson);
             }
-            catch (WebException)
+            catch (WebException ex)
             {
+                throw new Exception(ex.Message, ex);
             }
             catch (RequestException ex)
             {
