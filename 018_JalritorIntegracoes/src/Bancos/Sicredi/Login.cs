@@ -80,9 +80,8 @@ namespace Jalritor.Integracoes.Bancos.Sicredi
             try
             {
                 string postData = string.Empty;
-                // Form-encoded body; the login and password are inserted without URL escaping, so
-                // any & or = in them changes the fields.
-                postData = "grant_type=password&username=" + configuracao.Login + "&password=" + configuracao.Senha + "&scope=cobranca";
+                // Form-encoded body; the login and password are URL-escaped before insertion.
+                postData = "grant_type=password&username=" + WebUtility.UrlEncode(configuracao.Login) + "&password=" + WebUtility.UrlEncode(configuracao.Senha) + "&scope=cobranca";
 
                 Comunicacao comunicacao = new Comunicacao(configuracao.URLAPIOAuth, "/token")
                     .asMediaType("application/x-www-form-urlencoded");
