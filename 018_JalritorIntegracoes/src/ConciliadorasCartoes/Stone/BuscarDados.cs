@@ -85,9 +85,11 @@ namespace Jalritor.Integracoes.ConciliadorasCartoes.Stone
                     foreach (var parcelaPaga in Transactions.Installments)
                     {
                         // The payout is matched to its payment by PaymentId to get the bank
-                        // account. When no payment matches, dadosBancarios is null and reading
-                        // BankCode throws.
+                        // account. When no payment matches, dadosBancarios is null and the payout
+                        // is skipped.
                         Conciliation.FavoredBankAccount1 dadosBancarios = conciliationsFile.Payments.FirstOrDefault(x => x.Id == parcelaPaga.PaymentId)?.FavoredBankAccount;
+                        if (dadosBancarios == null)
+                            continue;
                         conciliacaoExtrato.PagamentosStone.Add(new PagamentoStone()
                         {
                             NSUPagamento = Transactions.AcquirerTransactionKey,
