@@ -88,6 +88,10 @@ namespace Jalritor.Integracoes.ECommerces.DoocaCommerce.Metodos
                 }
                 DoocaCommerceHelper.TrataErro(responseError);
             }
+            catch (Jalritor.Integracoes.ECommerces.Excecao.TokenException)
+            {
+                throw;
+            }
             catch (Exception ex)
             {
                 DoocaCommerceHelper.TrataErro(ex);
@@ -121,6 +125,10 @@ namespace Jalritor.Integracoes.ECommerces.DoocaCommerce.Metodos
                     }
                 }
                 DoocaCommerceHelper.TrataErro(responseError);
+            }
+            catch (Jalritor.Integracoes.ECommerces.Excecao.TokenException)
+            {
+                throw;
             }
             catch (Exception ex)
             {
