@@ -107,6 +107,10 @@ namespace Jalritor.Integracoes.ECommerces.DoocaCommerce.Metodos
                 }
                 DoocaCommerceHelper.TrataErro(responseError);
             }
+            catch (Jalritor.Integracoes.ECommerces.Excecao.TokenException)
+            {
+                throw;
+            }
             catch (Exception ex)
             {
                 DoocaCommerceHelper.TrataErro(ex);
@@ -142,6 +146,10 @@ namespace Jalritor.Integracoes.ECommerces.DoocaCommerce.Metodos
                     }
                 }
                 DoocaCommerceHelper.TrataErro(responseError);
+            }
+            catch (Jalritor.Integracoes.ECommerces.Excecao.TokenException)
+            {
+                throw;
             }
             catch (Exception ex)
             {
