@@ -28,7 +28,7 @@ namespace Jalritor.Integracoes.ECommerces.DoocaCommerce.Metodos
             this.codProdutoIntegracao = codProdutoIntegracao;
         }
         /// <summary>
-        /// The call for each image depends on its remote id. An id of 0 creates it. A positive id
+        /// The call for each image depends on its remote id. An id of 0 creates it unless Excluir is set. A positive id
         /// updates it, or deletes it when Excluir is set. Any other id is left untouched. The same
         /// product is returned, with ids, URLs and messages written into its images.
         /// </summary>
@@ -38,7 +38,7 @@ namespace Jalritor.Integracoes.ECommerces.DoocaCommerce.Metodos
             {
                 try
                 {
-                    if (imagem.CodigoEcommerceIntegracao == 0)
+                    if (imagem.CodigoEcommerceIntegracao == 0 && !imagem.Excluir)
                         Post(imagem);
                     else if (imagem.CodigoEcommerceIntegracao > 0 && !imagem.Excluir)
                         Put(imagem);
