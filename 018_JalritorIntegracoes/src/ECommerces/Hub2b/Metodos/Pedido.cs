@@ -229,9 +229,9 @@ namespace Jalritor.Integracoes.ECommerces.Hub2b.Metodos
             
             // With 250 orders, page 0 returns 100 and the next call expects 150; page 1 returns
             // 100 and the next expects 50; page 2 returns 50 and recursion stops. A page that
-            // comes back short of the expected count triggers yet another request.
-            if (listaPedidos.response.Count < totalRegistros)
-                listaPedidos.response.AddRange(RetornaTodosPedidos(pedidoFiltros, pedidoFiltros.PaginaCorrente + 1, listaPedidos.totalObjects - listaPedidos.response.Count).response);
+            // comes back short of the expected count triggers yet another request, unless it is empty.
+            if (listaPedidos.response.Count > 0 && listaPedidos.response.Count < totalRegistros)
+                listaPedidos.response.AddRange(RetornaTodosPedidos(pedidoFiltros, pedidoFiltros.PaginaCorrente + 1, totalRegistros - listaPedidos.response.Count).response);
             else
                 return listaPedidos;
 
