@@ -5,6 +5,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Net;
+using System.Globalization;
 using Jalritor.Integracoes.ECommerces.Hub2b.Model;
 using Jalritor.Util.API;
 using System.IO;
@@ -151,12 +152,12 @@ namespace  Jalritor.Integracoes.ECommerces.Hub2b.Metodos
             product.priceSale = FormatHelper.ValorDecimalToString((produto.PrecoPromocao == 0 ? produto.Preco : produto.PrecoPromocao), 2, '.');
             product.priceBase = FormatHelper.ValorDecimalToString(produto.Preco, 2, '.');
             product.weightKg = FormatHelper.ValorDecimalToString(produto.Peso, 2, '.');
-            // Dimensions are divided by 100, taken as centimetres to metres: 25 becomes 0.25. The
-            // two Replace calls drop group dots and change a decimal comma to a dot, so the result
-            // does not depend on the culture.
-            product.height_m = ConversorHelper.Decimal(produto.Altura / 100).ToString().Replace(".", "").Replace(",", ".");
-            product.width_m = ConversorHelper.Decimal(produto.Largura / 100).ToString().Replace(".", "").Replace(",", ".");
-            product.length_m = ConversorHelper.Decimal(produto.Comprimento / 100).ToString().Replace(".", "").Replace(",", ".");
+            // Dimensions are divided by 100, taken as centimetres to metres: 25 becomes 0.25. They
+            // are written with the invariant culture, so the decimal separator is always a dot and
+            // the result does not depend on the culture.
+            product.height_m = ConversorHelper.Decimal(produto.Altura / 100).ToString(CultureInfo.InvariantCulture);
+            product.width_m = ConversorHelper.Decimal(produto.Largura / 100).ToString(CultureInfo.InvariantCulture);
+            product.length_m = ConversorHelper.Decimal(produto.Comprimento / 100).ToString(CultureInfo.InvariantCulture);
             product.ncm = produto.NCM;
 
             if (garantia > 0)
