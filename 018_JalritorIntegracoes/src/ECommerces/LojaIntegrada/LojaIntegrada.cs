@@ -75,11 +75,11 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada
                 Thread.Sleep(1000);
                 grade = JsonHelper.DeserializeObject<GetGradeResponse>(resultado);
                 gradeRetorno.TotalGrades = grade.meta.total_count;
-                // Pagina is the offset divided by the total record count, not by the page size.
-                // With offset 40, limit 20 and total_count 100 it comes out as 0, not 2. The
-                // ternary only keeps the division from failing when the store reports zero
-                // records.
-                gradeRetorno.Pagina = grade.meta.offset / (grade.meta.total_count == 0 ? 1 : grade.meta.total_count);
+                // Pagina is the offset divided by the page size.
+                // With offset 40, limit 20 and total_count 100 it comes out as 2. The
+                // ternary only keeps the division from failing when the store reports a zero
+                // limit.
+                gradeRetorno.Pagina = grade.meta.offset / (grade.meta.limit == 0 ? 1 : grade.meta.limit);
                 gradeRetorno.RegistrosPorPagina = grade.meta.limit;
                 gradeRetorno.ListaGrades = grade.objects.Select(item => new GradeIntegrada()
                     {
@@ -209,7 +209,7 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada
                 Thread.Sleep(1000);
                 produtos = JsonHelper.DeserializeObject<GetProdutoResponse>(resultado);
                 produtoIntegradoRetorno.TotalProdutos = produtos.meta.total_count;
-                produtoIntegradoRetorno.Pagina = produtos.meta.offset / (produtos.meta.total_count == 0 ? 1 : produtos.meta.total_count);
+                produtoIntegradoRetorno.Pagina = produtos.meta.offset / (produtos.meta.limit == 0 ? 1 : produtos.meta.limit);
                 produtoIntegradoRetorno.RegistrosPorPagina = produtos.meta.limit;
                 produtoIntegradoRetorno.ListaProdutosIntegrados = produtos.objects.Select(prod => new ProdutoIntegrado()
                     {
@@ -258,7 +258,7 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada
                 resultado = new Comunicacao(urlComunicacao, "/pedido/search", "").GetAsync(parameters);
                 pedidos = JsonHelper.DeserializeObject<GetPedidoResponse>(resultado);
                 pedidoRetorno.TotalPedidos = pedidos.meta.total_count;
-                pedidoRetorno.Pagina = pedidos.meta.offset / (pedidos.meta.total_count == 0 ? 1 : pedidos.meta.total_count);
+                pedidoRetorno.Pagina = pedidos.meta.offset / (pedidos.meta.limit == 0 ? 1 : pedidos.meta.limit);
                 pedidoRetorno.RegistrosPorPagina = pedidos.meta.limit;
                 // Orders are identified by their number, which fills both Id and Numero. The list
                 // view has no buyer phone, so that field is left empty.
