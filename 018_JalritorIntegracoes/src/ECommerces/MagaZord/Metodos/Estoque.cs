@@ -62,8 +62,7 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
         }
         
         /// <summary>
-        /// Store quantity in depot 1, the last matching entry; null when there is no entry or the
-        /// lookup failed with a WebException.
+        /// Store quantity in depot 1, the last matching entry; null when there is no entry.
         /// </summary>
         public int? ConsultaEstoqueVarianteProduto(string variante)
         {
@@ -103,6 +102,7 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
                         exceptionText = stream.ReadToEnd(); //Response from server
                     }
                 }
+                MagaZordHelper.TrataErro(exceptionText);
             }
             catch (Exception ex)
             {
