@@ -110,14 +110,16 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
                 }
 
                 #region Relacionar a midia com o produto
-                // A linking failure is swallowed, so the image keeps its store code even if it was
-                // never attached to the product.
+                // A linking failure clears the store code so a later sync links the image again,
+                // and the error is passed on.
                 try
                 {
                     CadastrarRelacaoMidia(imagem.CodigoEcommerceIntegracao);
                 }
                 catch (Exception)
                 {
+                    imagem.CodigoEcommerceIntegracao = 0;
+                    throw;
                 }
                 #endregion
             }
