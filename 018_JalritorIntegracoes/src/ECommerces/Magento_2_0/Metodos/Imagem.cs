@@ -97,14 +97,16 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
 
             imageDeleteRequest.sessionId = sessionID;
             imageDeleteRequest.product = produtoID;
-            // The store path is built from the first two characters of the file name, for example
-            // "abc.jpg" becomes "/a/b/abc.jpg". A name shorter than two characters throws here,
-            // outside the try.
-            imageDeleteRequest.file = "/" + produtoImagem.NomeDoArquivo.Substring(0, 1)
+            // The store path is built from the name as uploaded (letters only) and the extension the
+            // store adds for its type, for example "ab1.jpg" becomes "/a/b/abjpg.jpg". A name with
+            // fewer than two letters throws here, outside the try.
+            string nomeEnviado = TextoHelper.SomenteLetras(produtoImagem.NomeDoArquivo, "");
+            imageDeleteRequest.file = "/" + nomeEnviado.Substring(0, 1)
                                     + "/"
-                                    + produtoImagem.NomeDoArquivo.Substring(1, 1)
+                                    + nomeEnviado.Substring(1, 1)
                                     + "/"
-                                    + produtoImagem.NomeDoArquivo;
+                                    + nomeEnviado
+                                    + System.IO.Path.GetExtension(produtoImagem.NomeDoArquivo).ToLower().Replace(".jpeg", ".jpg");
         
             try
             {
