@@ -138,12 +138,12 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
             xmlString = xmlString.Replace(" xsi:type=\"ns1:salesOrderListEntity\"", "");
             xmlString = xmlString.Replace(" xsi:type=\"xsd:string\"", "");
 
-            // Only counts 0 to 998 are covered. A list of 999 or more orders keeps its arrayType
-            // attribute.
+            // Counts 0 to 998 are removed here; any larger count is removed by the call below.
             for (int i = 0; i < 999; i++)
             {
                 xmlString = xmlString.Replace(" SOAP-ENC:arrayType=\"ns1:salesOrderListEntity[" + i.ToString() + "]\"", "");
             }
+            xmlString = RemoverTagsDinamicas(xmlString, " SOAP-ENC:arrayType=\"ns1:salesOrderListEntity[");
 
             // Tenho que remover por último pois tem tags que não tem como prever a quantidade no SOAP-ENC:arrayType=\"ns1:ArrayOfString[0]\"
             xmlString = xmlString.Replace("ns1:", "");
