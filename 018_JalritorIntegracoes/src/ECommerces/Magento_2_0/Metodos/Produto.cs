@@ -146,14 +146,14 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
             // Visibility "4" is sent for the parent product. Variant creation sends "1" instead.
             productCreateRequest.productData.visibility = "4";
 
-            // Only variants with a non-empty shop id count. A null id still passes this test,
-            // because only string.Empty is excluded. If any variant is counted, the product
+            // Only variants with a non-empty shop id count. A null id is excluded as well.
+            // If any variant is counted, the product
             // becomes "configurable" and is linked to them by their store codes as skus. Variants
             // therefore have to be created in the shop before this call.
-            if (produto.Variantes.Where(x => x.CodigoVarianteIntegracao != string.Empty).Count() > 0)
+            if (produto.Variantes.Where(x => !string.IsNullOrEmpty(x.CodigoVarianteIntegracao)).Count() > 0)
             {
                 productCreateRequest.type = "configurable";
-                productCreateRequest.productData.associated_skus = produto.Variantes.Where(x => x.CodigoVarianteIntegracao != string.Empty).Select(x => x.Cod.ToString()).ToArray();
+                productCreateRequest.productData.associated_skus = produto.Variantes.Where(x => !string.IsNullOrEmpty(x.CodigoVarianteIntegracao)).Select(x => x.Cod.ToString()).ToArray();
             }
             else
             {
@@ -241,9 +241,9 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
                 }
             }
 
-            if (produto.Variantes.Where(x => x.CodigoVarianteIntegracao != string.Empty).Count() > 0)
+            if (produto.Variantes.Where(x => !string.IsNullOrEmpty(x.CodigoVarianteIntegracao)).Count() > 0)
             {
-                productUpdateRequest.productData.associated_skus = produto.Variantes.Where(x => x.CodigoVarianteIntegracao != string.Empty).Select(x => x.Cod.ToString()).ToArray();
+                productUpdateRequest.productData.associated_skus = produto.Variantes.Where(x => !string.IsNullOrEmpty(x.CodigoVarianteIntegracao)).Select(x => x.Cod.ToString()).ToArray();
             }
             else
             {
