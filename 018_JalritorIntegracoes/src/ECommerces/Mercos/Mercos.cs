@@ -189,7 +189,7 @@ namespace Jalritor.Integracoes.ECommerces.Mercos
                     TipoPessoa = tipoPessoa,
                     CPF = cnpj,
                     CNPJ = cpf,
-                    Email = string.Join(";", pedidoLocalizado.cliente_email)
+                    Email = pedidoLocalizado.cliente_email != null ? string.Join(";", pedidoLocalizado.cliente_email) : string.Empty
                 };
 
                 // The delivery address is copied only when it has a positive id. Otherwise the
@@ -207,7 +207,7 @@ namespace Jalritor.Integracoes.ECommerces.Mercos
                         Cidade = pedidoLocalizado.endereco_entrega?.cidade,
                         Estado = pedidoLocalizado.endereco_entrega?.estado,
                         CEP = pedidoLocalizado.endereco_entrega?.cep.SomenteNumeros(),
-                        Telefone = string.Join(";", pedidoLocalizado.cliente_telefone),
+                        Telefone = pedidoLocalizado.cliente_telefone != null ? string.Join(";", pedidoLocalizado.cliente_telefone) : string.Empty,
                         PontoReferencia = string.Empty
                     };
 
@@ -282,7 +282,7 @@ namespace Jalritor.Integracoes.ECommerces.Mercos
                     Numero = pedidoLocalizado.numero.ToString(),
                     DataCriacao = ConversorHelper.Date(pedidoLocalizado.data_criacao),
                     CompradorNome = pedidoLocalizado.cliente_razao_social,
-                    CompradorTelefone = pedidoLocalizado.cliente_telefone.FirstOrDefault() ?? string.Empty,
+                    CompradorTelefone = pedidoLocalizado.cliente_telefone?.FirstOrDefault() ?? string.Empty,
                     ValorFrete = pedidoLocalizado.valor_frete ?? 0,
                     TipoFrete = (pedidoLocalizado.valor_frete ?? 0) > 0 ? TipoFrete.CIF : TipoFrete.FOB,
                     ValorDescontos = 0,
