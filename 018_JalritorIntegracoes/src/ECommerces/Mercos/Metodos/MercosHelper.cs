@@ -96,9 +96,8 @@ namespace Jalritor.Integracoes.ECommerces.Mercos.Metodos
                 var retorno = JsonHelper.DeserializeObjectList<T>(response.Json);
 
                 // The next page starts from the ultima_alteracao of the last record received.
-                // Without alterado_apos in the filters, the first page is read again each time the
-                // loop repeats.
-                if (limitouRegistros && parametros.ContainsKey("alterado_apos"))
+                // When the filters have no alterado_apos, it is added so the next page can be read.
+                if (limitouRegistros)
                 {
                     parametros["alterado_apos"] = retorno.Last()?.GetType()?.GetProperty("ultima_alteracao")?.GetValue(retorno.Last()) ?? "";
                 }
