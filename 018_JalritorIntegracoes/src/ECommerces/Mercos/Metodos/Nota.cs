@@ -29,7 +29,7 @@ namespace Jalritor.Integracoes.ECommerces.Mercos.Metodos
             {
                 // With no ids stored, the invoice is created; when marked for removal, each stored
                 // id is cancelled.
-                if (ConversorHelper.Int(nota.CodNotasIntegracao) == 0 && !nota.Excluir)
+                if (ConversorHelper.Int(nota.CodNotasIntegracao?.Split(',')[0]) == 0 && !nota.Excluir)
                     Cadastrar(nota);
                 else if (nota.Excluir)
                     Deletar(nota);
@@ -52,6 +52,7 @@ namespace Jalritor.Integracoes.ECommerces.Mercos.Metodos
                     var json = MontaJsonNota(nota, notaPedido.CodPedidosEcommerce, notaPedido.Valor);
                     var result = Post(json);
                     listaCodNotaIntegracao.Add(result);
+                    nota.CodNotasIntegracao = string.Join(",", listaCodNotaIntegracao);
                 }
 
                 // The ids are kept comma-separated, in order; Deletar splits them the same way.
