@@ -131,6 +131,9 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop
             // name is taken in Portuguese only.
             Parametros.Add("fields", "id,name,variants");
             if (!string.IsNullOrEmpty(produtoIntegradoFiltros.Nome)) Parametros.Add("q", produtoIntegradoFiltros.Nome);
+            // PaginaCorrente is zero-based and the API page is one-based, so 1 is added.
+            Parametros.Add("page", produtoIntegradoFiltros.PaginaCorrente + 1);
+            if (produtoIntegradoFiltros.RegistrosPorPagina > 0) Parametros.Add("per_page", produtoIntegradoFiltros.RegistrosPorPagina);
 
             try
             {
@@ -154,8 +157,8 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop
                 }).ToList();
 
                 // The SKU filter runs locally after the download, and the product SKU is set to
-                // its id. So it only matches when the filter holds a product id.
-                if (!string.IsNullOrEmpty(produtoIntegradoFiltros.SKU)) produtoIntegradoRetorno.ListaProdutosIntegrados = produtoIntegradoRetorno.ListaProdutosIntegrados.Where(x => x.SKU == produtoIntegradoFiltros.SKU).ToList();
+                // its id. So it matches a product id or the SKU of one of its variants.
+                if (!string.IsNullOrEmpty(produtoIntegradoFiltros.SKU)) produtoIntegradoRetorno.ListaProdutosIntegrados = produtoIntegradoRetorno.ListaProdutosIntegrados.Where(x => x.SKU == produtoIntegradoFiltros.SKU || x.ListaVariantes.Any(v => v.SKU == produtoIntegradoFiltros.SKU)).ToList();
 
                 // The total is the count after filtering, not the number of products the store
                 // holds.
@@ -228,8 +231,9 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop
                 while (((pedidoFiltros.DataFinal >= pedidoFiltros.DataInicial)))
                 {
                     // Takes the oldest order of the last page fetched. An empty page makes
-                    // orderLimit null, and the next line then throws.
+                    // orderLimit null, which ends the loop.
                     orderLimit = listOrder.OrderBy(x => x.created_at).Select(x => x).FirstOrDefault();
+                    if (orderLimit == null) break;
 
                     // If the oldest order still falls on the same day as the current upper bound,
                     // that day has more orders, so the page counter moves on. Otherwise a new day
@@ -243,6 +247,7 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop
                     // the 10th, the next created_at_max is the 9th.
                     if (ultimaPag)
                     {
+                        ultimaPag = false;
                         count = 0;
                         Parametros["page"] = count;
                         pedidoFiltros.DataFinal = pedidoFiltros.DataFinal.Value.AddDays(-1);
