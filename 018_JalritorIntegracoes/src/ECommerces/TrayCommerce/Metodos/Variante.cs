@@ -208,23 +208,37 @@ namespace Jalritor.Integracoes.ECommerces.TrayCommerce.Metodos
                 }
             }
 
-            // Unlike Post, price, stock, weight and dimensions are always sent here, whatever the
-            // Enviar* settings are.
-            post.price = variante.Preco;
-            if (variante.PrecoPromocao > 0)
+            // As in Post, price, stock, weight and dimensions are sent according to the
+            // Enviar* settings.
+            if (this.eCommerceConfiguracao.EnviarPrecoProduto)
             {
-                post.promotional_price = variante.PrecoPromocao;
-                post.start_promotion = this.eCommerceConfiguracao.DataInicioPromocaoTrayCommerce.ToString("yyyy-MM-dd");
-                post.end_promotion = this.eCommerceConfiguracao.DataFimPromocaoTrayCommerce.ToString("yyyy-MM-dd");
+                post.price = variante.Preco;
+                if (variante.PrecoPromocao > 0)
+                {
+                    post.promotional_price = variante.PrecoPromocao;
+                    post.start_promotion = this.eCommerceConfiguracao.DataInicioPromocaoTrayCommerce.ToString("yyyy-MM-dd");
+                    post.end_promotion = this.eCommerceConfiguracao.DataFimPromocaoTrayCommerce.ToString("yyyy-MM-dd");
+                }
             }
-            post.stock = Evvavex.Util.ConversorHelper.Int(variante.QuantidadeEstoque).ToString();
-            post.weight = Evvavex.Util.ConversorHelper.Int(variante.Peso * 1000).ToString();
-            post.length = variante.Comprimento.ToString();
-            post.width = variante.Largura.ToString();
-            post.height = variante.Altura.ToString();
+            if (this.eCommerceConfiguracao.EnviarEstoqueProduto)
+                post.stock = Evvavex.Util.ConversorHelper.Int(variante.QuantidadeEstoque).ToString();
+            if (this.eCommerceConfiguracao.EnviarPesoProduto)
+                post.weight = Evvavex.Util.ConversorHelper.Int(variante.Peso * 1000).ToString();
+            if (this.eCommerceConfiguracao.EnviarDimensoesProduto)
+            {
+                post.length = variante.Comprimento.ToString();
+                post.width = variante.Largura.ToString();
+                post.height = variante.Altura.ToString();
+            }
             try
             {
-                var json = Evvavex.Serialization.Json.JsonHelper.SerializeObject(post);
+                // price and promotional_price are always written, and stock, weight and sizes left
+                // unset go as null, so what the Enviar* settings leave out is taken off the update.
+                var variantJson = Newtonsoft.Json.Linq.JObject.FromObject(post);
+                if (!this.eCommerceConfiguracao.EnviarPrecoProduto) { variantJson.Remove("price"); variantJson.Remove("promotional_price"); }
+                foreach (var campo in new[] { "stock", "weight", "length", "width", "height" })
+                    if (variantJson[campo].Type == Newtonsoft.Json.Linq.JTokenType.Null) variantJson.Remove(campo);
+                var json = variantJson.ToString(Newtonsoft.Json.Formatting.None);
                 Comunicacao comunicacao = new Comunicacao(this.urlComunicacao, "/variants/" + variante.CodigoVarianteIntegracao.ToString(), "");
                 var result = comunicacao.PutJsonAsync(json, this.dictionary);
                 response = Evvavex.Serialization.Json.JsonHelper.DeserializeObject<Model.Response>(result);
