@@ -146,7 +146,7 @@ namespace Jalritor.Integracoes.ECommerces.Vnda
 
                 }).ToList();
 
-                pedidoRetorno.TotalPedidos = getOrders.Pagination != null ? getOrders.Pagination.total_count : pedidoRetorno.ListaPedidos.Count();
+                pedidoRetorno.TotalPedidos = getOrders.Pagination != null && !filtroStatus ? getOrders.Pagination.total_count : pedidoRetorno.ListaPedidos.Count();
                 pedidoRetorno.Pagina = pedidoFiltros.PaginaCorrente;
                 pedidoRetorno.RegistrosPorPagina = pedidoFiltros.RegistrosPorPagina;
 
