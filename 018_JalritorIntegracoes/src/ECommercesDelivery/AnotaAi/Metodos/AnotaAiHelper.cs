@@ -21,7 +21,17 @@ namespace Jalritor.Integracoes.ECommercesDelivery.AnotaAi.Metodos
         public static void TrataErro(RequestException exception)
         {
             Model.ErroResponse response = new Model.ErroResponse();
-            response = JsonHelper.DeserializeObject<Model.ErroResponse>(exception.Message);
+            try
+            {
+                response = JsonHelper.DeserializeObject<Model.ErroResponse>(exception.Message);
+            }
+            catch
+            {
+                TrataErro(exception.Message);
+            }
+
+            if (response == null || response.message == null)
+                throw new RegraDeNegocioException(exception.Message);
 
             TrataErro(response.message);
         }
