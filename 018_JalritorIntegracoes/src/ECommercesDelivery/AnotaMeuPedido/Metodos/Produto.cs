@@ -35,11 +35,13 @@ namespace Jalritor.Integracoes.ECommercesDelivery.AnotaMeuPedido.Metodos
                 if (!response.sucesso)
                     throw new RegraDeNegocioException(string.Join(",", response.erros));
 
-                // The returned entry is found by matching cod_sinc to CodProduto. For _1Clic the
-                // service id is stored, otherwise cod_sinc itself. If no entry matches, Find
-                // returns null and reading id or cod_sinc throws.
+                // The returned entry is found by matching cod_sinc to the code that was sent. For
+                // _1Clic the service id is stored, otherwise cod_sinc itself. If no entry matches,
+                // Find returns null and reading id or cod_sinc throws.
                 if (_configuracao.SistemaIntegracao == ECommercesConversorEntidades.Enumerados.SistemaIntegracao._1Clic)
                     produto.CodigoProdutoIntegracao = response.dados.Find(x => x.cod_sinc.Int() == produto.CodProduto).id.ToString();
+                else if (_configuracao.SistemaIntegracao == ECommercesConversorEntidades.Enumerados.SistemaIntegracao._ERP360 && !string.IsNullOrWhiteSpace(produto.CodigoProdutoIntegracao))
+                    produto.CodigoProdutoIntegracao = response.dados.Find(x => x.cod_sinc == produto.CodigoProdutoIntegracao.ToString()).cod_sinc;
                 else
                     produto.CodigoProdutoIntegracao = response.dados.Find(x => x.cod_sinc.Int() == produto.CodProduto).cod_sinc;
             }
