@@ -50,12 +50,12 @@ namespace Jalritor.Integracoes.ECommercesDelivery.DeliveryMuch.Metodos
             {
                 PedidoResponse response = new PedidoResponse();
 
-                // Declared outside the loop, so an order with no delivery address keeps the
-                // address of the previous order in the list.
+                // Declared outside the loop and reset for each order, so an order with no
+                // delivery address gets an empty address.
                 PedidoClienteEndereco enderecoEntrega = new PedidoClienteEndereco();
 
-                // Declared outside the loop, so a cash order sets it and later non-cash orders
-                // keep that change amount unless it is set again.
+                // Declared outside the loop and reset for each order, so only a cash order
+                // carries a change amount.
                 decimal valorTroco = 0;
 
                 string url = "/orders";
@@ -116,12 +116,14 @@ namespace Jalritor.Integracoes.ECommercesDelivery.DeliveryMuch.Metodos
                     });
 
                     // The change amount is read only for cash payments.
+                    valorTroco = 0;
                     if (pagamento == TipoPagamento.Dinheiro)
                         valorTroco = pedido.payment.payment_form.change.Decimal();
                     #endregion
 
                     #region Endereco Entrega
                     // Pickup orders may have no address.
+                    enderecoEntrega = new PedidoClienteEndereco();
                     if (pedido.delivery_form.address != null)
                     {
                         enderecoEntrega = new PedidoClienteEndereco()
