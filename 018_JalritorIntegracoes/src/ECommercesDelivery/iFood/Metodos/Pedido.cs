@@ -237,10 +237,11 @@ namespace Jalritor.Integracoes.ECommercesDelivery.iFood.Metodos
                     DescontoUnitario = pedidoResponse.benefits != null
                 ? ConversorHelper.Decimal(
                           pedidoResponse.benefits
-                              .Where(x => x.targetId.Equals(itemPed.index.ToString(), StringComparison.OrdinalIgnoreCase))
+                              .Where(x => string.Equals(x.targetId, itemPed.index.ToString(), StringComparison.OrdinalIgnoreCase))
+                              .Select(x => x.value)
                               .FirstOrDefault()) / (decimal)itemPed.quantity
                                       : 0,
-                    ValorTotalDesconto = pedidoResponse.benefits != null ? ConversorHelper.Decimal(pedidoResponse.benefits.Where(x => x.targetId.Equals(itemPed.index.ToString(), StringComparison.OrdinalIgnoreCase)).FirstOrDefault()) : 0m,
+                    ValorTotalDesconto = pedidoResponse.benefits != null ? ConversorHelper.Decimal(pedidoResponse.benefits.Where(x => string.Equals(x.targetId, itemPed.index.ToString(), StringComparison.OrdinalIgnoreCase)).Select(x => x.value).FirstOrDefault()) : 0m,
                     ValorTotalItem = ConversorHelper.Decimal(itemPed.unitPrice) * ConversorHelper.Decimal(itemPed.quantity),
                     ValorTotalAdicionais = ConversorHelper.Decimal(itemPed.optionsPrice),
 
