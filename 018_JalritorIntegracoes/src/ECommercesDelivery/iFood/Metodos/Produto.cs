@@ -35,7 +35,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.iFood.Metodos
                     Cadastrar(produto);
                 else if ((!string.IsNullOrWhiteSpace(produto.CodigoProdutoIntegracao)) && !produto.Excluir)
                     Atualizar(produto);
-                else if (produto.Excluir)
+                else if (produto.Excluir && !string.IsNullOrWhiteSpace(produto.CodigoProdutoIntegracao))
                     Deletar(produto);
             }
             catch (TokenException x)
@@ -144,9 +144,9 @@ namespace Jalritor.Integracoes.ECommercesDelivery.iFood.Metodos
                 
                 var json = MontaJsonCadastrarAtualizarItem(produto);
 
-                // An empty link code means the product was never placed in a category, so it is
-                // created with POST; otherwise it is updated with PATCH.
-                if (string.IsNullOrWhiteSpace(produto.CodigoProdutoGrupoVinculo))
+                // An empty link code, or one for another category, means the product was never placed
+                // in this category, so it is created with POST; otherwise it is updated with PATCH.
+                if (string.IsNullOrWhiteSpace(produto.CodigoProdutoGrupoVinculo) || produto.CodigoProdutoGrupoVinculo != produto.CodigoProdutoGrupoIntegracao)
                     PostItem(produto.CodigoProdutoGrupoIntegracao, produto.CodigoProdutoIntegracao, json);
                 else
                     PatchItem(produto.CodigoProdutoGrupoIntegracao, produto.CodigoProdutoIntegracao, json);
