@@ -212,13 +212,14 @@ namespace Jalritor.Integracoes.ECommercesDelivery.iFood.Metodos
             {
                 List<ConsultarProdutoGrupoResponse> listaProdutoGrupo = new List<ConsultarProdutoGrupoResponse>();
 
-                // Unlike the other calls, this request adds no authorization header.
-                var request = new Comunicacao(urlComunicacao, "/v1.0/merchants/" + merchantID + "/menus/categories");
+                // Like the other calls, this request sends the authorization header.
+                var request = new Comunicacao(urlComunicacao, "/v1.0/merchants/" + merchantID + "/menus/categories")
+                                                  .asParameterHeader(listaParameterHeader);
 
                 String response = request.GetAsync();
 
-                // The response is read as a single category and put into a one-item list.
-                listaProdutoGrupo.Add(SerializacaoHelper.JsonDeserialize<ConsultarProdutoGrupoResponse>(response));
+                // The response is read as a list of categories.
+                listaProdutoGrupo = SerializacaoHelper.JsonDeserialize<List<ConsultarProdutoGrupoResponse>>(response);
 
                 // Only AVAILABLE categories are returned, so Ativo is always true. If an
                 // externalCode is not numeric, Cod comes from ConversorHelper.Int.
