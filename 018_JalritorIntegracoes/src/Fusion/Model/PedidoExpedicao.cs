@@ -6,7 +6,7 @@ namespace Jalritor.Integracoes.Fusion.Model
     /// The envelope holding both deliveries and loads. The constructor gives both lists non-null
     /// empty values.
     /// </summary>
-    class PedidoExpedicao
+    partial class PedidoExpedicao
     {
         public PedidoExpedicao()
         {
