@@ -1,6 +1,7 @@
 using System;
 using System.Xml;
 using System.Xml.Serialization;
+using System.Globalization;
 using Jalritor.Integracoes.GuiaRecolhimento.GNRE.Schemas.lote_gnre_v2_00;
 using Evvavex.Util;
 using Evvavex.Serialization.Xml;
@@ -220,7 +221,7 @@ namespace Jalritor.Integracoes.GuiaRecolhimento.GNRE
             // Turns the formatted text into a plain decimal point, for example "1.234,56" becomes
             // "1234.56". This relies on the formatted text using "." for thousands and "," for
             // decimals.
-            valorPrincipal.Value = ConversorHelper.DecimalABNT(guiaRecolhimento.ValorTotal).ToString().Replace(".", "").Replace(",", ".");
+            valorPrincipal.Value = ConversorHelper.DecimalABNT(guiaRecolhimento.ValorTotal).ToString(CultureInfo.GetCultureInfo("pt-BR")).Replace(".", "").Replace(",", ".");
             //------------------------ FIM DO VALOR PRINCIPAL ----------------------------
 
             //------------------------ INÍCIO DOS CAMPOS EXTRAS ----------------------------
@@ -257,7 +258,7 @@ namespace Jalritor.Integracoes.GuiaRecolhimento.GNRE
             }
             //------------------------ FIM ------------------------
 
-            AdicionarElemento(ref guia, ConversorHelper.DecimalABNT(guiaRecolhimento.ValorTotal).ToString().Replace(".", "").Replace(",", "."), ItemsChoiceType.valorGNRE, ref itemIndex);//Valor Total da Guia
+            AdicionarElemento(ref guia, ConversorHelper.DecimalABNT(guiaRecolhimento.ValorTotal).ToString(CultureInfo.GetCultureInfo("pt-BR")).Replace(".", "").Replace(",", "."), ItemsChoiceType.valorGNRE, ref itemIndex);//Valor Total da Guia
 
             AdicionarElemento(ref guia, guiaRecolhimento.DataPagamento.ToString("yyyy-MM-dd"), ItemsChoiceType.dataPagamento, ref itemIndex);
 
