@@ -93,7 +93,7 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                             {
                                 throw new Exception(ex.Message);
                             }
-                            if (erro.error.ToLower().Contains("token expirado") || erro.error.ToLower().Contains("token não fornecido") || erro.error.ToLower().Contains("token_not_provided") || erro.error.ToLower().Contains("token_expired"))
+                            if (count <= 1 && (erro.error.ToLower().Contains("token expirado") || erro.error.ToLower().Contains("token não fornecido") || erro.error.ToLower().Contains("token_not_provided") || erro.error.ToLower().Contains("token_expired")))
                             {
                                 // After the renewal, success stays false, so the loop posts again
                                 // with the new token.
