@@ -167,6 +167,9 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                     ph.Value = "Bearer " + this.configuracao.TokenAPI;
                     comunicacao = comunicacao.asParameterHeader(ph);
 
+                    // Each pass starts from an empty list so a repeated pass does not add the same
+                    // slips twice.
+                    lstConsultaBoletoResponse.Clear();
                     string retorno = string.Empty;
                     Model.ConsultarBoletoResponse consultaBoletoResponse = new Model.ConsultarBoletoResponse();
 
@@ -184,10 +187,6 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                         }
                         filtros.Add("filtrar_boleto_status_id", statusID);
                         retorno = comunicacao.GetAsync(filtros);
-                        // loginSucesso is set after the first request that returns. If a later
-                        // status then fails on the token, the token is renewed but the loop ends
-                        // without a retry.
-                        loginSucesso = true;
                         consultaBoletoResponse = JsonHelper.DeserializeObject<Model.ConsultarBoletoResponse>(retorno);
                         
                         if (consultaBoletoResponse.data.Count > 0)
@@ -227,6 +226,9 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                         }
                     }
 
+                    // loginSucesso is set only after every status has returned, so a token failure
+                    // on any status renews the token and repeats all of them.
+                    loginSucesso = true;
                     // Returns even when every status came back empty, unlike the overload without
                     // statuses.
                     return lstConsultaBoletoResponse;
