@@ -73,11 +73,11 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                         }
 
                         // A recognized token error renews the token through Login and repeats the
-                        // request once; any other error is rethrown.
-                        if (error.error.ToLower().Contains("token expirado") ||
+                        // request once; any other error, or a token error on the repeat, is rethrown.
+                        if (count <= 1 && (error.error.ToLower().Contains("token expirado") ||
                             error.error.ToLower().Contains("token não fornecido") ||
                             error.error.ToLower().Contains("token_not_provided") ||
-                            error.error.ToLower().Contains("token_expired"))
+                            error.error.ToLower().Contains("token_expired")))
                             new Login(configuracao).SolicitarTokenAcesso();
                         else
                             throw new Exception(error.error);
