@@ -78,12 +78,12 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                             throw new Exception(ex.Message);
                         }
 
-                        // Token errors renew the token once and retry; any other error ends the
-                        // query with an exception.
-                        if (error.error.ToLower().Contains("token expirado") ||
+                        // Token errors renew the token once and retry; a repeated token error or
+                        // any other error ends the query with an exception.
+                        if (count <= 1 && (error.error.ToLower().Contains("token expirado") ||
                             error.error.ToLower().Contains("token não fornecido") ||
                             error.error.ToLower().Contains("token_not_provided") ||
-                            error.error.ToLower().Contains("token_expired"))
+                            error.error.ToLower().Contains("token_expired")))
                             new Login(configuracao).SolicitarTokenAcesso();
                         else
                             throw new Exception(error.error);
