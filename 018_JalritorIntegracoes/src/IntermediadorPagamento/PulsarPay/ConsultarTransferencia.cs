@@ -108,10 +108,10 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
 
                         // Only the four listed token messages cause a renewal and a second
                         // attempt; everything else is rethrown with its message only.
-                        if (error.error.ToLower().Contains("token expirado") ||
+                        if (count <= 1 && (error.error.ToLower().Contains("token expirado") ||
                             error.error.ToLower().Contains("token não fornecido") ||
                             error.error.ToLower().Contains("token_not_provided") ||
-                            error.error.ToLower().Contains("token_expired"))
+                            error.error.ToLower().Contains("token_expired")))
                             new Login(configuracao).SolicitarTokenAcesso();
                         else
                             throw new Exception(error.error);
@@ -123,7 +123,7 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                 }
             } while (!loginSucesso && count <= 1);
 
-            // Reached when the response has no data, or when both attempts failed on the token.
+            // Reached when the response has no data.
             return lista;
         }
     }
