@@ -128,6 +128,22 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void DuasEntradasNoMesmoContextoSomamNaMesmaLinhaDeEstoque()
+        {
+            int codProduto;
+            using (var db = Abrir())
+            {
+                codProduto = NovoProduto(db, true, 10m);
+                new Estoque(db).AcertoEstoque(new AcertoEstoque { CodProdutos = codProduto, CodEmpresas = 2, Tipo = TipoAcertoEstoque.Entrada, Quantidade = 5m, MotivoAcerto = "Compra", AtualizaCustos = false });
+                new Estoque(db).AcertoEstoque(new AcertoEstoque { CodProdutos = codProduto, CodEmpresas = 2, Tipo = TipoAcertoEstoque.Entrada, Quantidade = 3m, MotivoAcerto = "Compra", AtualizaCustos = false });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+                Assert.Equal(8m, db.Set<TAB_ProdutosEstoque>().Single(e => e.CodProdutos == codProduto && e.CodEmpresas == 2).EstoqueAtual);
+        }
+
+        [Fact]
         public void ProdutoInativoNaoMovimentaEstoque()
         {
             using (var db = Abrir())
