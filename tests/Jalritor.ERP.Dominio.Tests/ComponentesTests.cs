@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data.Entity.Core.Metadata.Edm;
 using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
@@ -18,6 +19,8 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios.Configuracoes.Verso
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.RepositorioMetasAgrupamentos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores.RepositorioMetasAgrupamentos.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.NaturezaOperacaoGeradorRelatorios;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.NaturezaOperacaoGeradorRelatorios.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
@@ -352,6 +355,23 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal("Ajuste", copia.Texto);
                 Assert.Contains(new PesquisarVersao(db).PesquisarVersoesPendentesUsuario(2), v => v.Cod == copia.Cod);
             }
+        }
+
+        [Fact]
+        public void RelatoriosDaNaturezaSoSaoTrocadosQuandoOChamadorGrava()
+        {
+            int codNatureza = new Random().Next(1000, 1000000);
+            using (var db = Abrir())
+            {
+                db.TAB_NaturezaOperacaoGeradorRelatorios.Add(new TAB_NaturezaOperacaoGeradorRelatorios { CodNaturezaOperacao = codNatureza, CodGeradorRelatorio = 1 });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+                new GravarNaturezaOperacaoGeradorRelatorios(db).Gravar(new MV_NaturezaOperacaoGeradorRelatorios { CodNaturezaOperacao = codNatureza, CodGeradorRelatorios = new List<int> { 2 } }, false);
+
+            using (var db = Abrir())
+                Assert.Equal(new[] { 1 }, db.TAB_NaturezaOperacaoGeradorRelatorios.Where(x => x.CodNaturezaOperacao == codNatureza).Select(x => x.CodGeradorRelatorio).ToArray());
         }
 
         [Fact]
