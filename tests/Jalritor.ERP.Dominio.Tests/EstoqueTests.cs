@@ -16,6 +16,7 @@ using Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.ModelView;
 using Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.Posicao;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Util.UI.Mensagens.Exception;
 using SqlServer.Tests;
 using Xunit;
 
@@ -154,6 +155,16 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Equal(10m, produto.PrecoCodigoBarraVenda);
                 Assert.Equal(20m, produto.PrecoUnitarioVenda);
                 Assert.Equal(0.5m, produto.QuantidadeVenda);
+            }
+        }
+
+        [Fact]
+        public void CodigoExternoSemProdutoAvisaQueNaoEstaCadastrado()
+        {
+            using (var db = Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new ConsultaProdutoCodigoBarras(db).GetProdutoPorCodigoExterno(987654321));
+                Assert.Equal("Produto pesquisado não está cadastrado.", erro.Message);
             }
         }
 
