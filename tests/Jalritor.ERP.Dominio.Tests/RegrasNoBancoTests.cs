@@ -4,6 +4,10 @@ using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Projetos.Previsao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Nota;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos.Empresas.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos.NaturezasOperacao.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.Util.UI.Mensagens.Exception;
@@ -13,8 +17,9 @@ using Xunit;
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
-    /// Rules of the note and CRM areas on the context over the SQL Server stand-in: the next note
-    /// number of a series, and a project's delivery forecast moved with the change recorded.
+    /// Rules of the note, CRM and document-sending areas on the context over the SQL Server
+    /// stand-in: the next note number of a series, a project's delivery forecast moved with the
+    /// change recorded, and a document-sending rule whose refused edit keeps its links.
     /// </summary>
     public class RegrasNoBancoTests : IClassFixture<SqlServerStub>
     {
@@ -36,6 +41,12 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('crm.TAB_Projetos') IS NULL CREATE TABLE crm.TAB_Projetos (Cod int IDENTITY(1,1) PRIMARY KEY, CodClientes int NOT NULL, CodAtividadesGrupos int NOT NULL, CodProjetosTipos int NOT NULL, CodProjetosStatus int NOT NULL, HorasPrevista int NULL, Descricao varchar(100) NULL, CodUsuariosResponsavel int NOT NULL, CodContatosPatrocinador int NULL, CodContatosResponsavelTecnico int NULL, DataCriacao datetime NOT NULL, DataFinalizacao datetime NULL, DataPrevisaoEntrega datetime NULL, Texto varchar(max) NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('crm.TAB_ProjetosAlteracoesPrevisao') IS NULL CREATE TABLE crm.TAB_ProjetosAlteracoesPrevisao (Cod int IDENTITY(1,1) PRIMARY KEY, CodProjetos int NOT NULL, CodUsuarios int NOT NULL, DataAlteracao datetime NOT NULL, NovaDataPrevisao datetime NOT NULL, AntigaDataPrevisao datetime NULL, Motivo varchar(500) NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RegrasEnvioDocumentos') IS NULL CREATE TABLE TAB_RegrasEnvioDocumentos (Cod int IDENTITY(1,1) PRIMARY KEY, Descricao nvarchar(max) NULL, Ativo bit NULL, EnviarEmail bit NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RegrasEnvioDocumentosEmpresas') IS NULL CREATE TABLE TAB_RegrasEnvioDocumentosEmpresas (Cod int IDENTITY(1,1) PRIMARY KEY, CodEmpresas int NULL, CodRegrasEnvioDocumentos int NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RegrasEnvioDocumentosNaturezas') IS NULL CREATE TABLE TAB_RegrasEnvioDocumentosNaturezas (Cod int IDENTITY(1,1) PRIMARY KEY, CodNaturezaOperacao int NULL, CodRegrasEnvioDocumentos int NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RegrasEnvioDocumentosClientes') IS NULL CREATE TABLE TAB_RegrasEnvioDocumentosClientes (Cod int IDENTITY(1,1) PRIMARY KEY, CodClientes int NULL, CodRegrasEnvioDocumentos int NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RegrasEnvioDocumentosProdutos') IS NULL CREATE TABLE TAB_RegrasEnvioDocumentosProdutos (Cod int IDENTITY(1,1) PRIMARY KEY, CodProdutos int NULL, CodRegrasEnvioDocumentos int NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RegrasEnvioDocumentosProdutosGrupos') IS NULL CREATE TABLE TAB_RegrasEnvioDocumentosProdutosGrupos (Cod int IDENTITY(1,1) PRIMARY KEY, CodProdutosGrupos int NULL, CodRegrasEnvioDocumentos int NULL)");
             }
         }
 
@@ -100,6 +111,33 @@ namespace Jalritor.ERP.Dominio.Tests
                 var registro = db.crm_TAB_ProjetosAlteracoesPrevisao.Single(a => a.CodProjetos == codProjeto);
                 Assert.Equal("Cliente pediu mais uma etapa", registro.Motivo);
                 Assert.Equal(new DateTime(2024, 6, 30), registro.AntigaDataPrevisao);
+            }
+        }
+
+        [Fact]
+        public void EdicaoRecusadaDaRegraDeEnvioDeDocumentosMantemSeusVinculos()
+        {
+            int codRegra;
+            using (var db = Abrir())
+            {
+                var regra = new MV_RegrasEnvioDocumentos { Descricao = "Notas de venda", Ativo = true };
+                regra.EmpresasRegrasEnvioDocumentos.Add(new MV_EmpresasRegrasEnvioDocumentos { CodEmpresas = 7 });
+                regra.NaturezasRegrasEnvioDocumentos.Add(new MV_NaturezasOperacaoRegrasEnvioDocumentos { CodNaturezaOperacao = 10 });
+                codRegra = new GravarRegrasEnvioDocumentos(db).Gravar(regra, true).Cod;
+            }
+
+            // Without a product, group or operation nature the edit is refused.
+            using (var db = Abrir())
+            {
+                var semCriterio = new MV_RegrasEnvioDocumentos { Cod = codRegra, Edit = true, Descricao = "Notas de venda", Ativo = true };
+                semCriterio.EmpresasRegrasEnvioDocumentos.Add(new MV_EmpresasRegrasEnvioDocumentos { CodEmpresas = 7 });
+                Assert.Throws<RegraDeNegocioException>(() => new GravarRegrasEnvioDocumentos(db).Gravar(semCriterio, true));
+            }
+
+            using (var db = Abrir())
+            {
+                Assert.Equal(7, db.TAB_RegrasEnvioDocumentosEmpresas.Single(e => e.CodRegrasEnvioDocumentos == codRegra).CodEmpresas);
+                Assert.Equal(10, db.TAB_RegrasEnvioDocumentosNaturezas.Single(n => n.CodRegrasEnvioDocumentos == codRegra).CodNaturezaOperacao);
             }
         }
     }
