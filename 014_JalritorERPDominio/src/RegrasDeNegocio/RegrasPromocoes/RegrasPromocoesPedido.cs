@@ -319,7 +319,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
                         itemRegra.ValorUnitario,
                         null,
                         null,
-                        (itemRegra.ValorUnitario ?? 0) * (itemRegra.PercentualDescontoRegraPromocao ?? 0) / 100 + itemRegra.ValorDescontoUnitarioRegraPromocao,
+                        itemRegra.PercentualDescontoRegraPromocao > 0 ? (itemRegra.ValorUnitario ?? 0) * (itemRegra.PercentualDescontoRegraPromocao ?? 0) / 100 : (itemRegra.ValorDescontoUnitarioRegraPromocao ?? 0),
                         itemRegra.ValorAcrescimoUnitario
                 );
             }
