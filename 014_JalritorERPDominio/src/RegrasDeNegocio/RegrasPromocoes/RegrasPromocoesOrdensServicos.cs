@@ -267,7 +267,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasPromocoes
             {
                 _db.Entry(ordensServicosItens).Property(x => x.PercentualDesconto).IsModified = true;
                 ordensServicosItens.PercentualDesconto = 0;
-                ordensServicosItens.ValorTotal = new RegrasPromocoesHelpers(_db).CalculaValorTotal(itemRegra.Quantidade, itemRegra.ValorUnitario, null, null, ((itemRegra.ValorUnitario ?? 0) * (itemRegra.PercentualDescontoRegraPromocao ?? 0) / 100) + itemRegra.ValorDescontoUnitarioRegraPromocao,
+                ordensServicosItens.ValorTotal = new RegrasPromocoesHelpers(_db).CalculaValorTotal(itemRegra.Quantidade, itemRegra.ValorUnitario, null, null, (itemRegra.PercentualDescontoRegraPromocao > 0 ? ((itemRegra.ValorUnitario ?? 0) * (itemRegra.PercentualDescontoRegraPromocao ?? 0) / 100) : (itemRegra.ValorDescontoUnitarioRegraPromocao ?? 0)),
                     itemRegra.ValorAcrescimoUnitario);
             }
         }
