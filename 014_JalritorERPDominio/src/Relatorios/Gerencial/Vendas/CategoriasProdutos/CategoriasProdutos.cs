@@ -118,7 +118,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.CategoriasProdutos
                 item.Total = totalPeriodo;
                 // Example: sales 1000, returns 100, discount 50, cost 500, returned cost 50, taxes
                 // 100. Then 550 / 850 * 100 = 64.71, giving a margin of 35.29.
-                if ((valor - valorDevolucao) > 0)
+                if ((valor - valorDescontoFinanceiro - valorDevolucao) > 0)
                     item.Margem = (100 - ((totalCustoMedio - totalCustoMedioDevolucao + totalImpostos) / (valor - valorDescontoFinanceiro - valorDevolucao) * 100)).Round(2);
                 else item.Margem = 0;
             }
