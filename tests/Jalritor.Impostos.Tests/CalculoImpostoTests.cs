@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.Linq;
 using Jalritor.Impostos;
 using Jalritor.Impostos.Cadastros;
 using Jalritor.Impostos.Impostos;
@@ -96,6 +97,21 @@ namespace Jalritor.Impostos.Tests
             venda.RegrasICMS[0].NaoCalcularDIFAL = true;
 
             Assert.Equal(0m, new CalculoImposto(venda).Calcular()[0].ValorDifal);
+        }
+
+        [Fact]
+        public void DeducaoPercentualDeServicosEmCadaItem()
+        {
+            // 10% of the operation type on three services of 1000, 500 and 200.
+            var venda = NovaVenda("SP", new RegraICMS { CST = "00", AliquotaICMS = 18, PercentualBaseCalculoICMS = 100 });
+            venda.NaturezaOperacao.PercentualDeducao = 10;
+            venda.NaturezaOperacao.CFOPDentroUFServico = "5933";
+            venda.ItensVenda.Clear();
+            foreach (var valor in new[] { 1000m, 500m, 200m })
+                venda.ItensVenda.Add(new ItemVenda { CodEmpresa = 1, CodProduto = 10, QuantidadeLiquida = 1, ValorUnitario = valor, CodRegraICMSInformada = 7, Servico = true });
+            var r = new CalculoImposto(venda).Calcular();
+
+            Assert.Equal(new[] { 100m, 50m, 20m }, r.Select(x => x.ValorOutrasDeducoesNFSe));
         }
 
         private static Venda VendaTributada()
