@@ -141,6 +141,20 @@ namespace Jalritor.Impostos.Tests
         }
 
         [Fact]
+        public void FreteForaDaBaseDoIpiSoNoItemDaRegraQueOPede()
+        {
+            // The first item's rule leaves its freight of 50 out of the IPI base; the second item has no rule.
+            var venda = VendaTributada();
+            venda.RegrasICMS[0].NaoIncluirValorFreteBaseIPI = true;
+            venda.ItensVenda[0].ValorFrete = 50;
+            venda.ItensVenda.Add(new ItemVenda { CodEmpresa = 1, CodProduto = 10, QuantidadeLiquida = 10, ValorUnitario = 100, ValorFrete = 50, CodRegraICMSInformada = 99 });
+            var r = new CalculoImposto(venda).Calcular();
+
+            Assert.Equal(1000m, r[0].BaseCalculoIPI);
+            Assert.Equal(1050m, r[1].BaseCalculoIPI);
+        }
+
+        [Fact]
         public void PisCofinsSemOIcmsNaBaseQuandoAEmpresaPede()
         {
             // 1000 - ICMS 180 = 820.
