@@ -224,6 +224,37 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void ConciliacaoBancariaDoIntermediadorMostraOLancamentoSemTransacaoQueSobra()
+        {
+            // Two bank entries of 100 without a transaction ID against one statement line of 100.
+            var dia = new DateTime(2024, 5, 7);
+            int codBancos, codSugerido, codSobra;
+            using (var db = Abrir())
+            {
+                var banco = new TAB_Bancos { Descricao = "Conta intermediador", NumeroBanco = 1, IntermediadorPagamento = TipoDeIntermediadorPagamento.PulsarPay };
+                db.TAB_Bancos.Add(banco);
+                db.SaveChanges();
+                codBancos = banco.Cod;
+
+                db.TAB_FinanceiroBancosCaixaExtratos.Add(new TAB_FinanceiroBancosCaixaExtratos { CodBancos = codBancos, Data = dia, Historico = "TED RECEBIDA", Documento = "993", Valor = 100m });
+                var sugerido = new TAB_FinanceiroBancosCaixa { CodBancos = codBancos, Data = dia, Tipo = true, Numero = "REC 6", Historico = "Recebimento cliente", Valor = 100m };
+                var sobra = new TAB_FinanceiroBancosCaixa { CodBancos = codBancos, Data = dia, Tipo = true, Numero = "REC 7", Historico = "Recebimento outro cliente", Valor = 100m };
+                db.TAB_FinanceiroBancosCaixa.Add(sugerido);
+                db.TAB_FinanceiroBancosCaixa.Add(sobra);
+                db.SaveChanges();
+                codSugerido = sugerido.Cod; codSobra = sobra.Cod;
+            }
+
+            List<Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.MV_ConsultaConciliacaoBancaria> linhas;
+            using (var db = Abrir())
+                linhas = new Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.ConciliacaoBancaria(null, db)
+                    .RetornaDadosTela(new Jalritor.ERP.Dominio.Relatorios.Financeiro.ConciliacaoBancaria.FiltrosConciliacaoBancaria { CodBancos = codBancos, DataInicial = dia, DataFinal = dia });
+
+            Assert.Single(linhas, l => l.CodLancamentoBanco == codSugerido);
+            Assert.Single(linhas, l => l.CodLancamentoBanco == codSobra);
+        }
+
+        [Fact]
         public void PagamentoTEFExcluidoDaVendaAbertaLevaTodasAsParcelasDoMesmoNSU()
         {
             int parcela1, parcela2, outroCartao;
