@@ -23,7 +23,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             // The audit text is 'Excluiu' for deletes and 'Gravou' otherwise. It is written after
             // validation, with Cod as the record key.
-            new Auditoria(_db).Gravar(auditoriaAcao, $"{(auditoriaAcao == Auditoria.Acao.Excluiu ? "Excluiu" : "Gravou")} Rotina Alerta Financeiro [{Cod} - {NomeComponente}]", "RotinasConciliacoesCartoes", Cod.ToString(), string.Empty, false);
+            new Auditoria(_db).Gravar(auditoriaAcao, $"{(auditoriaAcao == Auditoria.Acao.Excluiu ? "Excluiu" : "Gravou")} Rotina Alerta Financeiro [{Cod} - {NomeComponente}]", "ConfiguracaoAlertaFinanceiroDePara", Cod.ToString(), string.Empty, false);
         }
 
         #region Métodos Overrides
