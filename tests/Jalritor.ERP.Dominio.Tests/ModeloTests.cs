@@ -79,6 +79,18 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void LigacoesDoEquipamentoAosTiposDeAplicacaoUsamACodEquipamentos()
+        {
+            var colunas = ModeloDoBanco().Descendants().Where(e => e.Name.LocalName == "ReferentialConstraint")
+                .Where(r => (string)r.Elements().Single(e => e.Name.LocalName == "Principal").Attribute("Role") == "agrotoxico_TAB_Equipamentos")
+                .Select(r => r.Elements().Single(e => e.Name.LocalName == "Dependent"))
+                .Where(d => (string)d.Attribute("Role") == "agrotoxico_TAB_TiposAplicacaoAgrotoxicosEquipamentos")
+                .Select(d => (string)d.Elements().Single().Attribute("Name"));
+
+            Assert.Equal(new[] { "CodEquipamentos" }, colunas);
+        }
+
+        [Fact]
         public void FuncoesDoBancoViramChamadasNoSql()
         {
             using (var db = ContextoSemServidor.Abrir())
