@@ -1,5 +1,9 @@
+using System;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.SaldosCreditos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.Entidades;
+using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Util;
+using Jalritor.Util.UI.Mensagens.Exception;
 using Xunit;
 
 namespace Jalritor.ERP.Dominio.Tests
@@ -20,6 +24,18 @@ namespace Jalritor.ERP.Dominio.Tests
 
             saldo.ValorSaldoCredito = 200m;
             Assert.Equal(200m, saldo.ValorSaldoCredito);
+        }
+
+        [Fact]
+        public void AjusteDeCreditoSemValorNaoEhAceito()
+        {
+            var ajuste = new TAB_EFDContribuicoesM110M510 { Cod = 3, CodEmpresasMatriz = 1, AnoMes = 202403, CodigoCredito = 101, CodigoAjuste = "01", DataReferencia = new DateTime(2024, 3, 31) };
+
+            using (var db = ContextoSemServidor.Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() => ajuste.Validar(TipoDeValidacao.AoAtualizar, db));
+                Assert.Equal("Valor do Ajuste não informado.", erro.Message);
+            }
         }
 
         [Fact]
