@@ -4,6 +4,8 @@ using System.Data.SqlClient;
 using System.Linq;
 using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Compras.RequisicoesCompras;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Associacoes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Associacoes.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Kits.Produtos;
@@ -45,7 +47,8 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_PeriodoLancamentosDatas", "TAB_PedidosItens", "TAB_PreVendaItens", "TAB_OrdensServicosNewProdutos", "TAB_RegrasPromocoes", "TAB_RegrasPromocoesEmpresas",
                     "TAB_ProdutosPrecosTipos", "TAB_ProdutosPrecosMovimentacoes", "TAB_ProdutosPrecosRegras", "TAB_ProdutosPrecosRegrasProdutos", "TAB_ProdutosPrecosRegrasEmpresas",
                     "TAB_ProdutosPrecosRegrasCategorias", "TAB_ProdutosPrecosRegrasGrupoSimilaridade", "TAB_ProdutosPrecosRegrasProdutosGrupos", "TAB_ProdutosPrecosRegrasProdutosMarcas",
-                    "TAB_ProdutosPrecosRegrasProdutosPrecosTipos", "TAB_Categorias", "TAB_Empresas", "TAB_ProdutosMarcas", "TAB_ProdutosKit", "TAB_ProdutosKitPrecos", "TAB_RequisicoesCompras", "TAB_Auditoria");
+                    "TAB_ProdutosPrecosRegrasProdutosPrecosTipos", "TAB_Categorias", "TAB_Empresas", "TAB_ProdutosMarcas", "TAB_ProdutosKit", "TAB_ProdutosKitPrecos", "TAB_RequisicoesCompras", "TAB_Auditoria",
+                    "TAB_Clientes", "TAB_ProdutosFornecedoresAssociar");
                 if (!db.Set<TAB_ConfiguradorGeral>().Any())
                 {
                     db.Set<TAB_ConfiguradorGeral>().Add(new TAB_ConfiguradorGeral());
@@ -154,6 +157,28 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Contains("não esta ativo", erro.Message);
                 Assert.Empty(db.Set<TAB_Kardex>().Local);
             }
+        }
+
+        [Fact]
+        public void AssociacaoDoFornecedorSemProdutoNaoEGravada()
+        {
+            int codFornecedor;
+            using (var db = Abrir())
+            {
+                var fornecedor = db.Set<TAB_Clientes>().Add(new TAB_Clientes { Descricao = "FORNECEDOR DE ADUBO" });
+                db.SaveChanges();
+                codFornecedor = fornecedor.Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                var erro = Assert.Throws<RegraDeNegocioException>(() =>
+                    new GravarAssociacoes(db).Gravar(new MV_Associacoes { CodClientes = codFornecedor, CodProdutosAssociar = "AD-20" }, true));
+                Assert.Contains("Produto da associação não informado", erro.Message);
+            }
+
+            using (var db = Abrir())
+                Assert.False(db.Set<TAB_ProdutosFornecedoresAssociar>().Any(a => a.CodClientes == codFornecedor));
         }
 
         /// <summary>
