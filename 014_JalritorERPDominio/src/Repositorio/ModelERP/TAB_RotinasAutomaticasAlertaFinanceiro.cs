@@ -97,9 +97,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             // on its own, and every bad piece adds its own message.
             List<string> horariosEnvio = HorarioEnvio.Split('|').ToList();
 
-            // Trim is called before the null check, so Descricao must not be null here. The same
-            // holds for AssuntoEmail and EmailFalha below.
-            if (string.IsNullOrWhiteSpace(Descricao.Trim()))
+            // A missing or blank Descricao, AssuntoEmail or EmailFalha is reported as not informed.
+            if (string.IsNullOrWhiteSpace(Descricao))
                 _inconformidades.Add(new RegraInvalida("Descrição não informada.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasAlertaFinanceiro>(x => x.Descricao)));
             else if (Descricao.Length > 100)
                 _inconformidades.Add(new RegraInvalida("Descrição não pode conter mais de 100 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasAlertaFinanceiro>(x => x.Descricao)));
@@ -118,7 +117,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             switch (this.FormaEnvio)
             {
                 case FormaEnvioAlertaFinanceiro.Email:
-                    if (string.IsNullOrWhiteSpace(AssuntoEmail.Trim()))
+                    if (string.IsNullOrWhiteSpace(AssuntoEmail))
                         _inconformidades.Add(new RegraInvalida("Assunto do e-mail não informado.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasAlertaFinanceiro>(x => x.AssuntoEmail)));
                     else if (AssuntoEmail.Length > 100)
                         _inconformidades.Add(new RegraInvalida("Assunto do e-mail não pode conter mais de 100 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasAlertaFinanceiro>(x => x.AssuntoEmail)));
@@ -153,7 +152,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
             if (this.EnviarEmailFalha)
             {
-                if (string.IsNullOrWhiteSpace(EmailFalha.Trim()))
+                if (string.IsNullOrWhiteSpace(EmailFalha))
                     _inconformidades.Add(new RegraInvalida("E-mail(s) de falha não informado(s).", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasAlertaFinanceiro>(x => x.EmailFalha)));
                 else if (EmailFalha.Length > 200)
                     _inconformidades.Add(new RegraInvalida("E-mail de falha informado não pode conter mais de 200 caracteres.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_RotinasAutomaticasAlertaFinanceiro>(x => x.EmailFalha)));
