@@ -7,9 +7,13 @@ using System.Text.RegularExpressions;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.Titulos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Nota;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Giver.NaturezasOperacoes;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Giver.NaturezasOperacoes.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario;
 using static Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.IntegracoesBancarias.Enumerados;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
+using Jalritor.Util.UI.Mensagens.Exception;
 using SqlServer.Tests;
 using Xunit;
 
@@ -37,7 +41,7 @@ namespace Jalritor.ERP.Dominio.Tests
             using (var db = Abrir())
             {
                 string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
-                foreach (string tabela in new[] { "TAB_Bancos", "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosCobrancasRetornos", "TAB_Notas" })
+                foreach (string tabela in new[] { "TAB_Bancos", "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosCobrancasRetornos", "TAB_Notas", "TAB_RotinasAutomaticasGiverNaturezasOperacoes" })
                 {
                     var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                     db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
@@ -145,6 +149,25 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 Assert.True(db.TAB_Notas.Single(n => n.Cod == recebida).IntegradaGiver);
                 Assert.NotEqual(true, db.TAB_Notas.Single(n => n.Cod == outra).IntegradaGiver);
+            }
+        }
+
+        [Fact]
+        public void NaturezaPendenteDoGiverDeCadaUsuarioSoRecusaARepetidaDoMesmo()
+        {
+            foreach (int usuario in new[] { 21, 22 })
+                using (var db = Abrir())
+                {
+                    db.SessionUser = new SessionUser { Cod = usuario };
+                    new GravarRotinasAutomaticasGiverNaturezasOperacoes(db).Gravar(new MV_RotinasAutomaticasGiverNaturezasOperacoes { CodNaturezasOperacoes = 77 }, true);
+                }
+
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 22 };
+                Assert.Throws<RegraDeNegocioException>(() =>
+                    new GravarRotinasAutomaticasGiverNaturezasOperacoes(db).Gravar(new MV_RotinasAutomaticasGiverNaturezasOperacoes { CodNaturezasOperacoes = 77 }, true));
+                Assert.Equal(new int?[] { 21, 22 }, db.TAB_RotinasAutomaticasGiverNaturezasOperacoes.Where(n => n.CodNaturezasOperacoes == 77).Select(n => n.CodUsuarios).OrderBy(c => c).ToArray());
             }
         }
     }
