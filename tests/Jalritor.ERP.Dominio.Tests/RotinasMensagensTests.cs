@@ -12,6 +12,8 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.MensagensDocumentos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.MensagensDocumentos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.EnvioMensagens.DeParaEnvioMensagem;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.EnvioMensagens.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Logs;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.RotinasSQL;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.RotinasSQL.Entidades;
@@ -49,6 +51,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RotinasAutomaticasLog') IS NULL CREATE TABLE TAB_RotinasAutomaticasLog (Cod int IDENTITY(1,1) PRIMARY KEY, Rotina int NOT NULL, Data datetime NOT NULL, Descricao varchar(max) NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_MensagensDocumentos') IS NULL CREATE TABLE TAB_MensagensDocumentos (Cod int IDENTITY(1,1) PRIMARY KEY, Finalidade int NOT NULL, Descricao varchar(500) NULL, CodigoGiaVA varchar(10) NULL, CodigoGiaVB varchar(10) NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RotinasAutomaticasEnvioMensagensDePara') IS NULL CREATE TABLE TAB_RotinasAutomaticasEnvioMensagensDePara (Cod int IDENTITY(1,1) PRIMARY KEY, ValorTag varchar(100) NULL, NomeComponente varchar(100) NULL, CodRotinasAutomaticasEnvioMensagens int NOT NULL, CodTemplatesMensagensComponentes int NOT NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_ConfiguradorGeralNCMFundoReformaRS') IS NULL CREATE TABLE TAB_ConfiguradorGeralNCMFundoReformaRS (Cod int IDENTITY(1,1) PRIMARY KEY, NCM varchar(10) NULL, CST varchar(3) NULL)");
             }
         }
@@ -127,6 +130,19 @@ namespace Jalritor.ERP.Dominio.Tests
                 var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarMensagensDocumentos(db).Gravar(new MV_MensagensDocumentos { Descricao = "Produto isento conforme regulamento", Finalidade = MensagensDocumentosFinalidade.EmissaoNotaFiscal }, true));
                 Assert.Contains("já cadastrada", erro.Message);
                 Assert.Equal(1, db.TAB_MensagensDocumentos.Count(m => m.Descricao == "Produto isento conforme regulamento"));
+            }
+        }
+
+        [Fact]
+        public void DeParaRepetidoNaMesmaRotinaDeMensagensERecusado()
+        {
+            using (var db = Abrir())
+                new GravarDePara(db).Gravar(new MV_RotinasAutomaticasEnvioMensagensDePara { CodRotinasAutomaticasEnvioMensagens = 5, ValorTag = "{NomeCliente}", NomeComponenteTemplate = "cliente", CodTemplatesComponentes = 1 });
+
+            using (var db = Abrir())
+            {
+                Assert.Throws<RegraDeNegocioException>(() => new GravarDePara(db).Gravar(new MV_RotinasAutomaticasEnvioMensagensDePara { CodRotinasAutomaticasEnvioMensagens = 5, ValorTag = "{NomeCliente}", NomeComponenteTemplate = "nome", CodTemplatesComponentes = 2 }));
+                Assert.Equal(1, db.TAB_RotinasAutomaticasEnvioMensagensDePara.Count(d => d.CodRotinasAutomaticasEnvioMensagens == 5));
             }
         }
 
