@@ -94,15 +94,15 @@ namespace Jalritor.Integracoes.Agrotoxicos.SIGEN.Notas
                     }
                     catch (RegraDeNegocioException ex)
                     {
-                        motivo = SIGENHelper.TrataErro(ex.Message, Origem.IntegrarNota);
+                        motivo = SIGENHelper.TrataErro(ex.Message, Origem.IntegrarNota, false);
                     }
                     catch (WebException exw)
                     {
-                        motivo = SIGENHelper.TrataErro(exw, Origem.IntegrarNota);
+                        motivo = SIGENHelper.TrataErro(exw, Origem.IntegrarNota, false);
                     }
                     catch (Exception ex)
                     {
-                        motivo = SIGENHelper.TrataErro(ex.Message, Origem.IntegrarNota);
+                        motivo = SIGENHelper.TrataErro(ex.Message, Origem.IntegrarNota, false);
                     }
                     finally
                     {
