@@ -1,3 +1,4 @@
+using System;
 using Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex;
 using Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
@@ -37,6 +38,21 @@ namespace Jalritor.Integracoes.Tests
 
                 Assert.Throws<RegraDeNegocioException>(() => new BaixaCreditosRoyealtiesRalsarex().asAutenticacao(configuracao).SolicitarTokenAcesso());
                 Assert.Null(configuracao.AccessTokenAtualizado);
+            }
+        }
+
+        [Fact]
+        public void BaixarCreditosRoyalties_TokenRefusedAfterRenewal_Throws()
+        {
+            using (var servidor = new ServidorLocal((metodo, caminho) =>
+                caminho == "/token"
+                    ? Tuple.Create(200, "{\"access_token\":\"novo\"}")
+                    : Tuple.Create(401, "{\"message\":\"unauthorized\"}")))
+            {
+                var baixaCredito = new BaixaCredito { CNPJEmpresa = "11111111000111", DocumentoCliente = "12345678909", Quantidade = 10 };
+
+                Assert.ThrowsAny<Exception>(() => new BaixaCreditosRoyealtiesRalsarex().asBaixaCredito(Configuracao(servidor.Url)).BaixarCreditosRoyalties(baixaCredito, new StatusBaixa()));
+                Assert.Null(baixaCredito.IDBaixaCredito);
             }
         }
 
