@@ -111,5 +111,30 @@ namespace Jalritor.Integracoes.Tests
                 Assert.Contains("Mensagem Erro: Codigo: 4874915", boleto.DadosRequisicaoAPI);
             }
         }
+
+        [Fact]
+        public void GerarBoleto_DaCaixaLeONossoNumeroDeDezesseteDigitosDaResposta()
+        {
+            using (var servidor = new ServidorLocal(200, "{\"dados_complementares\":{\"codigo_barras\":\"10491000000000150757123456000200040000000012\",\"linha_digitavel\":\"10497123455600020004400000000123100000000015075\",\"nosso_numero\":14000000000000012}}"))
+            {
+                var configuracao = new Configuracao
+                {
+                    Banco = BancoHelper.NumeroBanco.CAIXAECONOMICAFEDERAL, Ambiente = Ambiente.Producao, URLAPIBoletos = servidor.Url, Cedente = "123456",
+                    DeveloperApplicationKey = "chave-app", Autenticacao = new Autenticacao { ChaveTransacao = "tk" }
+                };
+                var boleto = new Boleto
+                {
+                    CNPJBeneficiario = "11222333000181", NossoNumero = "14000000000000012", NumeroFinanceiroTitulos = "123", Valor = 150.75m,
+                    DataEmissao = new DateTime(2025, 6, 14), DataVencimento = new DateTime(2025, 7, 14),
+                    Cliente = new Cliente { CPF = "12345678909", Nome = "Cliente", CEP = "90000000", UF = "RS" }
+                };
+
+                boleto = new Bancos.Bancos(configuracao).GerarBoleto(boleto);
+
+                Assert.Equal("10497123455600020004400000000123100000000015075", boleto.LinhaDigitavel);
+                Assert.Equal("10491000000000150757123456000200040000000012", boleto.CodigoBarras);
+            }
+        }
+
     }
 }
