@@ -136,5 +136,20 @@ namespace Jalritor.Integracoes.Tests
             }
         }
 
+        [Fact]
+        public void ConsultarBoleto_DoAsaasListaOBoletoAindaNaoPago()
+        {
+            using (var servidor = new ServidorLocal(200, "{\"hasMore\":false,\"data\":[{\"nossoNumero\":\"555\",\"customer\":\"cus_1\",\"status\":\"PENDING\",\"value\":80.0,\"netValue\":78.01,\"originalDueDate\":\"2025-07-14\",\"paymentDate\":null,\"clientPaymentDate\":null}]}"))
+            {
+                var configuracao = new Configuracao { Banco = BancoHelper.NumeroBanco.ASAAS, Ambiente = Ambiente.Producao, URLAPIBoletos = servidor.Url, TokenBasic = "chave" };
+
+                var boletos = new Bancos.Bancos(configuracao).ConsultarBoleto(new System.Collections.Generic.Dictionary<string, object>());
+
+                var boleto = Assert.Single(boletos);
+                Assert.Equal("555", boleto.NossoNumero);
+                Assert.False(boleto.Liquidacao);
+                Assert.Equal(new DateTime(2025, 7, 14), boleto.DataVencimento);
+            }
+        }
     }
 }
