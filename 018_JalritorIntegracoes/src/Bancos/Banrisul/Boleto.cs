@@ -380,13 +380,22 @@ namespace Jalritor.Integracoes.Bancos.Banrisul
 
         /// <summary>
         /// Joins every occurrence in the bank's error body into one message, with no separator
-        /// between them; if the body has no occurrences the raw exception message is returned.
+        /// between them; if the body is not JSON or has no occurrences the raw exception message is
+        /// returned.
         /// </summary>
         internal String TratarErro(RequestException reqEx)
         {
             string mensagem = reqEx.Message;
 
-            Model.ErrorResponse errorResponse = JsonHelper.DeserializeObject<Model.ErrorResponse>(mensagem);
+            Model.ErrorResponse errorResponse;
+            try
+            {
+                errorResponse = JsonHelper.DeserializeObject<Model.ErrorResponse>(mensagem);
+            }
+            catch (System.Exception)
+            {
+                return mensagem;
+            }
 
             if (errorResponse?.ocorrencias != null)
             {
