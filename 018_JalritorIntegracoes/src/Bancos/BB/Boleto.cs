@@ -203,11 +203,19 @@ namespace Jalritor.Integracoes.Bancos.BB
             catch (RequestException ex)
             {
                 string errorResponse = ((Exception)ex).Message;
-                Jalritor.Integracoes.Bancos.BB.Model.Error errorResult = JsonHelper.DeserializeObject<Jalritor.Integracoes.Bancos.BB.Model.Error>(errorResponse);
                 string out_strMensagemErro = "";
-                foreach (Jalritor.Integracoes.Bancos.BB.Model.Erro erroAPI in errorResult.erros)
+                try
                 {
-                    out_strMensagemErro = out_strMensagemErro + "Codigo: " + erroAPI.codigo + " Mensagem: " + erroAPI.mensagem;
+                    Jalritor.Integracoes.Bancos.BB.Model.Error errorResult = JsonHelper.DeserializeObject<Jalritor.Integracoes.Bancos.BB.Model.Error>(errorResponse);
+                    foreach (Jalritor.Integracoes.Bancos.BB.Model.Erro erroAPI in errorResult.erros)
+                    {
+                        out_strMensagemErro = out_strMensagemErro + "Codigo: " + erroAPI.codigo + " Mensagem: " + erroAPI.mensagem;
+                    }
+                }
+                catch (Exception)
+                {
+                    // A body that is not the bank's error list is shown as it came.
+                    out_strMensagemErro = errorResponse;
                 }
                 boleto.DadosRequisicaoAPI = boleto.DadosRequisicaoAPI + "Mensagem Erro: " + out_strMensagemErro + Environment.NewLine;
                 boleto.DadosRequisicaoAPI = boleto.DadosRequisicaoAPI + "RequestException: " + ((Exception)ex).Message;
@@ -320,11 +328,18 @@ namespace Jalritor.Integracoes.Bancos.BB
             catch (RequestException ex)
             {
                 string errorResponse = ((Exception)ex).Message;
-                Jalritor.Integracoes.Bancos.BB.Model.ErrorCancelamento errorResult = JsonHelper.DeserializeObject<ErrorCancelamento>(errorResponse);
                 string out_strMensagemErro = "";
-                foreach (ErroCancelamento erroAPI in errorResult.errors)
+                try
                 {
-                    out_strMensagemErro = out_strMensagemErro + "Codigo: " + erroAPI.code + " Mensagem: " + erroAPI.message;
+                    Jalritor.Integracoes.Bancos.BB.Model.ErrorCancelamento errorResult = JsonHelper.DeserializeObject<ErrorCancelamento>(errorResponse);
+                    foreach (ErroCancelamento erroAPI in errorResult.errors)
+                    {
+                        out_strMensagemErro = out_strMensagemErro + "Codigo: " + erroAPI.code + " Mensagem: " + erroAPI.message;
+                    }
+                }
+                catch (Exception)
+                {
+                    out_strMensagemErro = errorResponse;
                 }
                 throw new Exception(out_strMensagemErro, ex);
             }
