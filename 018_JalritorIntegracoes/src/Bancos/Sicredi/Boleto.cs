@@ -215,7 +215,6 @@ namespace Jalritor.Integracoes.Bancos.Sicredi
                 comunicacao.asParameterHeader(parameterHeaders);
                 var telefoneretornoJson = comunicacao.GetAsync(filtros);
 
-                // A WebException leaves the list empty instead of throwing.
                 var boleto = SerializacaoHelper.JsonDeserialize<List<Model.ConsultaResponse>>(telefoneretornoJson);
 
                 foreach (var item in boleto)
@@ -241,8 +240,9 @@ namespace Jalritor.Integracoes.Bancos.Sicredi
                     });
                 }
             }
-            catch (WebException)
+            catch (WebException ex)
             {
+                throw new Exception(ex.Message, ex);
             }
             catch (RequestException ex)
             {
