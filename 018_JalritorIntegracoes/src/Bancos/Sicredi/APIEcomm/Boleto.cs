@@ -61,9 +61,9 @@ namespace Jalritor.Integracoes.Bancos.Sicredi.APIEcomm
                 boletoAPI.cep = TextoHelper.SomenteNumeros(boleto.Cliente.CEP);
                 boletoAPI.telefone = boleto.Cliente.Telefone;
                 // Several emails may be separated by semicolons; only the first is sent. A null
-                // Email throws here.
-                var arrayEmail = boleto.Cliente.Email.Split(';');
-                boletoAPI.email = arrayEmail[0];
+                // Email sends none.
+                var arrayEmail = boleto.Cliente.Email?.Split(';');
+                boletoAPI.email = arrayEmail?[0];
                 boletoAPI.especieDocumento = "A"; //Cliente não requisitou como parametro tipo de documento duplicata mercantil
                 boletoAPI.numDiasNegativacaoAuto = boleto.NumeroDiasNegativacao;
                 boletoAPI.seuNumero = boleto.NumeroFinanceiroTitulos;
