@@ -129,8 +129,8 @@ namespace Jalritor.Integracoes.Bancos.Unicred
                 boletoRequest.pagador.nomeFantasia = boleto.Cliente.NomeFantasia;
 
                 // Only the first of comma-separated addresses is sent, and only if it is not
-                // empty; a null Email throws here.
-                if (boleto.Cliente.Email.Split(',').ToList().First().Length > 0)
+                // empty; a null Email sends none.
+                if (!string.IsNullOrEmpty(boleto.Cliente.Email) && boleto.Cliente.Email.Split(',').ToList().First().Length > 0)
                 {
                     boletoRequest.pagador.email = boleto.Cliente.Email.Split(',').ToList().First();
                 }
