@@ -165,9 +165,10 @@ namespace Jalritor.Integracoes.Bancos.Bradesco
                 }
 
                 // ENVIAR SOMENTE UM EMAIL
-                var emails = boleto.Cliente.Email.Split(';');
-                // Only the first address of a semicolon-separated list is sent.
-                boletoRequest.endEletronicoPagador = emails[0];
+                var emails = boleto.Cliente.Email?.Split(';');
+                // Only the first address of a semicolon-separated list is sent; a null Email sends
+                // none.
+                boletoRequest.endEletronicoPagador = emails?[0];
 
                 // AVALISTA
                 if (!String.IsNullOrEmpty(boleto.NomeAvalista))
