@@ -54,10 +54,10 @@ namespace Jalritor.Integracoes.ECommerces.NuvemShop.Metodos
         {
             try
             {
-                // A code of 0 means not yet in the shop, so the image is uploaded. A positive code
-                // is updated, or deleted when Excluir is set. A negative code matches no branch
-                // and is left untouched.
-                if (imagem.CodigoEcommerceIntegracao == 0)
+                // A code of 0 means not yet in the shop, so the image is uploaded unless Excluir is
+                // set. A positive code is updated, or deleted when Excluir is set. A negative code
+                // matches no branch and is left untouched.
+                if (imagem.CodigoEcommerceIntegracao == 0 && imagem.Excluir == false)
                     this.Post(imagem);
                 else if (imagem.CodigoEcommerceIntegracao > 0 && imagem.Excluir == false)
                     this.Put(imagem);
