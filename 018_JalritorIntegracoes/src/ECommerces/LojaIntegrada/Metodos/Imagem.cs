@@ -39,7 +39,7 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
             {
                 try
                 {
-                    if (imagem.CodigoEcommerceIntegracao == 0)
+                    if (imagem.CodigoEcommerceIntegracao == 0 && !imagem.Excluir)
                         Post(ConversorHelper.Int(produto.CodigoProdutoIntegracao), imagem);
                 }
                 catch (TokenException ex)
