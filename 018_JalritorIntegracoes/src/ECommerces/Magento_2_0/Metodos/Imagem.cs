@@ -33,9 +33,10 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
             {
                 try
                 {
-                    // A value of 0 means the image is not yet on the store and gets uploaded. A
-                    // positive value marked Excluir gets removed. Anything else is left untouched.
-                    if (produtoImagem.CodigoEcommerceIntegracao == 0)
+                    // A value of 0 means the image is not yet on the store and gets uploaded unless
+                    // it is marked Excluir. A positive value marked Excluir gets removed. Anything
+                    // else is left untouched.
+                    if (produtoImagem.CodigoEcommerceIntegracao == 0 && !produtoImagem.Excluir)
                         Create(produtoImagem);
                     else if(produtoImagem.CodigoEcommerceIntegracao > 0 && produtoImagem.Excluir)
                         Delete(produtoImagem);
