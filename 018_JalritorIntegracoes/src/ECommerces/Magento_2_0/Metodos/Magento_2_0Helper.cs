@@ -169,7 +169,8 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
             xmlString = xmlString.Replace(" xsi:type=\"ns1:salesOrderItemEntityArray\"", "");
             xmlString = xmlString.Replace(" xsi:type=\"ns1:salesOrderStatusHistoryEntityArray\"", "");
 
-            // Item and status-history arrays are cleared only for counts below 99.
+            // Item and status-history arrays are cleared here for counts below 99; any larger
+            // count is removed by the calls below.
             for (int i = 0; i < 99; i++)
             {
                 xmlString = xmlString.Replace(" SOAP-ENC:arrayType=\"ns1:salesOrderItemEntity[" + i.ToString() + "]\"", "");
@@ -179,6 +180,8 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Metodos
             {
                 xmlString = xmlString.Replace(" SOAP-ENC:arrayType=\"ns1:salesOrderStatusHistoryEntity[" + i.ToString() + "]\"", "");
             }
+            xmlString = RemoverTagsDinamicas(xmlString, " SOAP-ENC:arrayType=\"ns1:salesOrderItemEntity[");
+            xmlString = RemoverTagsDinamicas(xmlString, " SOAP-ENC:arrayType=\"ns1:salesOrderStatusHistoryEntity[");
 
             xmlString = xmlString.Replace("ns1:", "");
             xmlString = xmlString.Replace("SOAP-ENV:", "");
