@@ -1,5 +1,6 @@
 using System;
 using System.Net;
+using System.Globalization;
 using Jalritor.Integracoes.Bancos.Pix.Model;
 using Jalritor.Integracoes.Bancos.Entidades;
 using Jalritor.Util.API;
@@ -50,10 +51,9 @@ namespace Jalritor.Integracoes.Bancos.Pix
             // gives an expiracao of 300.
             cobranca.calendario.expiracao = ConversorHelper.Int(configuracao.TempoDuracaoQRCodePix * 60);
             cobranca.status = EnumHelper.RetornaDescricaoDoEnumerado(StatusPix.ATIVA, true);
-            // The value is formatted to two decimals, then dots are stripped and commas turned
-            // into dots. With a comma decimal culture 1234.5 gives "1234,50" and then "1234.50";
-            // with a dot decimal culture it gives "123450", with no separator left.
-            cobranca.valor.original = cobrancaPix.Valor.ToString("0.00").Replace(".", "").Replace(",", ".");
+            // The value is formatted to two decimals with the invariant culture, so 1234.5 always
+            // gives "1234.50".
+            cobranca.valor.original = cobrancaPix.Valor.ToString("0.00", CultureInfo.InvariantCulture);
             cobranca.valor.modalidadeAlteracao = 0;
             cobranca.solicitacaopagador = string.Empty;
             // This sets the protocol for the whole process, not only for this request.
@@ -302,9 +302,8 @@ namespace Jalritor.Integracoes.Bancos.Pix
             Devolucao devolucao = new Devolucao();
             DevolucaoResponse devolucaoResponse = new DevolucaoResponse();
 
-            // This uses the same string conversion as the charge value, so it has the same
-            // dependence on the current culture.
-            devolucao.valor = valor.ToString("0.00").Replace(".", "").Replace(",", ".");
+            // This uses the same string conversion as the charge value.
+            devolucao.valor = valor.ToString("0.00", CultureInfo.InvariantCulture);
             string host = configuracao.BaseURLPix;
             string api = "";
 
