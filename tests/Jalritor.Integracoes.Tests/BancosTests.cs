@@ -151,5 +151,30 @@ namespace Jalritor.Integracoes.Tests
                 Assert.Equal(new DateTime(2025, 7, 14), boleto.DataVencimento);
             }
         }
+
+        [Fact]
+        public void GerarBoleto_DoSicrediSemEmailDoPagadorRegistraOTitulo()
+        {
+            using (var servidor = new ServidorLocal(201, "{\"linhaDigitavel\":\"74891125110061420512803153351030188640000009990\",\"codigoBarras\":\"74898864000000099901125100614205120315335103\",\"nossoNumero\":\"251006142\"}"))
+            {
+                var configuracao = new Configuracao
+                {
+                    Banco = BancoHelper.NumeroBanco.BCOCOOPERATIVOSICREDI, Ambiente = Ambiente.Producao, VersaoAPISicredi = VersaoAPISicredi.VersaoAPI1,
+                    URLAPIBoletos = servidor.Url + "cobranca/boleto/v1", TokenBasic = "chave", Autenticacao = new Autenticacao { ChaveTransacao = "tk" },
+                    Agencia = "0100", Posto = "02", Cedente = "12345"
+                };
+                var boleto = new Boleto
+                {
+                    Valor = 99.90m, DataEmissao = new DateTime(2025, 6, 14), DataVencimento = new DateTime(2025, 7, 14), NumeroFinanceiroTitulos = "123",
+                    Cliente = new Cliente { CPF = "12345678909", Nome = "Cliente", CEP = "90000000", UF = "RS", Email = null }
+                };
+
+                boleto = new Bancos.Bancos(configuracao).GerarBoleto(boleto);
+
+                Assert.Equal("251006142", boleto.NossoNumero);
+                Assert.Equal("/cobranca/boleto/v1/boletos", Assert.Single(servidor.Requisicoes).Caminho);
+                Assert.Null(JObject.Parse(servidor.Requisicoes[0].Corpo)["pagador"]["email"]);
+            }
+        }
     }
 }
