@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using Jalritor.Integracoes.ECommerces.Entidades;
 using TipoECommerce = Jalritor.Integracoes.ECommercesDelivery.Entidades.TipoECommerce;
 using Xunit;
@@ -48,6 +49,25 @@ namespace Jalritor.Integracoes.Tests
                 var ex = Assert.Throws<Exception>(() => loja.RetornaProdutos(new ProdutoIntegradoFiltros()));
 
                 Assert.Equal("Erro [2] - Access denied.", ex.Message);
+            }
+        }
+
+        [Fact]
+        public void RetornaPedidos_AListOfAThousandOrdersIsRead()
+        {
+            var pedido = "<item xsi:type=\"ns1:salesOrderListEntity\"><increment_id xsi:type=\"xsd:string\">100000001</increment_id><created_at xsi:type=\"xsd:string\">2025-06-14 10:00:00</created_at>" +
+                "<grand_total xsi:type=\"xsd:string\">10.00</grand_total><billing_name xsi:type=\"xsd:string\">Maria</billing_name></item>";
+            var lista = "<ns1:salesOrderListResponse><result SOAP-ENC:arrayType=\"ns1:salesOrderListEntity[1000]\" xsi:type=\"ns1:salesOrderListEntityArray\">" +
+                string.Concat(Enumerable.Repeat(pedido, 1000)) + "</result></ns1:salesOrderListResponse>";
+            int chamadas = 0;
+            using (var servidor = new ServidorLocal((metodo, caminho) => Tuple.Create(200, string.Format(Envelope, chamadas++ == 0 ? Login : lista))))
+            {
+                var loja = new ECommerces.ECommerces(new ECommerceConfiguracao { Tipo = TipoECommerce.Magento_2_0, WebService = servidor.Url, LoginMagento = "api", SenhaMagento = "chave" });
+
+                var retorno = loja.RetornaPedidos(new PedidoFiltros());
+
+                Assert.Equal(1000, retorno.ListaPedidos.Count);
+                Assert.Equal("Maria", retorno.ListaPedidos[999].CompradorNome);
             }
         }
     }
