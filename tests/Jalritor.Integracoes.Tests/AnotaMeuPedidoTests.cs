@@ -63,6 +63,27 @@ namespace Jalritor.Integracoes.Tests
         }
 
         [Fact]
+        public void IntegrarProduto_ERP360_KeepsTheCodeItWasSavedUnder()
+        {
+            using (var servidor = new ServidorLocal(200, "{\"sucesso\":true,\"erros\":[],\"dados\":[{\"id\":3,\"cod_sinc\":\"1009\"}]}"))
+            {
+                var loja = new ECommercesDelivery.ECommercesDelivery(new ECommerceDeliveryConfiguracao
+                {
+                    Tipo = TipoECommerce.AnotaMeuPedido,
+                    WebService = servidor.Url,
+                    ChaveAPIAnotaMeuPedido = "chave-1",
+                    SistemaIntegracao = ECommercesConversorEntidades.Enumerados.SistemaIntegracao._ERP360
+                });
+
+                var produto = loja.IntegrarProduto(new Produto { CodProduto = 9, Descricao = "Pizza", CodigoProdutoIntegracao = "1009" });
+
+                Assert.Equal("/salvarProduto", servidor.Requisicoes[0].Caminho);
+                Assert.Contains("\"cod_sinc\":\"1009\"", servidor.Requisicoes[0].Corpo);
+                Assert.Equal("1009", produto.CodigoProdutoIntegracao);
+            }
+        }
+
+        [Fact]
         public void RetornaPedidos_WrongKey_IsExplained()
         {
             using (var servidor = new ServidorLocal(200, "{\"sucesso\":false,\"erros\":[\"Erro ao executa a consulta de pedidos\"]}"))
