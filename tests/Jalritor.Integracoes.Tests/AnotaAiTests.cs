@@ -49,5 +49,16 @@ namespace Jalritor.Integracoes.Tests
                 Assert.Equal("Evento inexistente", ex.Message);
             }
         }
+
+        [Fact]
+        public void AlterarStatusPedido_ErrorStatusWithPlainText_ThrowsTheText()
+        {
+            using (var servidor = new ServidorLocal(400, "Requisicao invalida"))
+            {
+                var ex = Assert.Throws<RegraDeNegocioException>(() => new AnotaAi(servidor.Url, "tk-loja").AlterarStatusPedido(Cancelamento()));
+
+                Assert.Equal("Requisicao invalida", ex.Message);
+            }
+        }
     }
 }
