@@ -116,12 +116,11 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
 
                         // Only these four token messages (Portuguese and English, compared in
                         // lower case) trigger a renewal; after it the loop repeats. If the second
-                        // attempt also fails on the token, count is 2 and the loop exits,
-                        // returning whatever was collected.
-                        if (error.error.ToLower().Contains("token expirado") ||
+                        // attempt also fails on the token, the error is rethrown.
+                        if (count <= 1 && (error.error.ToLower().Contains("token expirado") ||
                             error.error.ToLower().Contains("token não fornecido") ||
                             error.error.ToLower().Contains("token_not_provided") ||
-                            error.error.ToLower().Contains("token_expired"))
+                            error.error.ToLower().Contains("token_expired")))
                             new Login(configuracao).SolicitarTokenAcesso();
                         else
                             throw new Exception(error.error);
@@ -247,10 +246,10 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                             throw new Exception(ex.Message);
                         }
 
-                        if (error.error.ToLower().Contains("token expirado") ||
+                        if (count <= 1 && (error.error.ToLower().Contains("token expirado") ||
                             error.error.ToLower().Contains("token não fornecido") ||
                             error.error.ToLower().Contains("token_not_provided") ||
-                            error.error.ToLower().Contains("token_expired"))
+                            error.error.ToLower().Contains("token_expired")))
                             new Login(configuracao).SolicitarTokenAcesso();
                         else
                             throw new Exception(error.error);
