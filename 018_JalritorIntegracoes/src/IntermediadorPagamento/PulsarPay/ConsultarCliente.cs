@@ -40,8 +40,6 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                     comunicacao = comunicacao.asParameterHeader(ph);
                     string retorno = comunicacao.GetAsync(filtros);
                     loginSucesso = true;
-                    // The result is kept in a variable declared outside the loop, so after a token
-                    // failure on both attempts the empty response created earlier is returned.
                     consultaBoletoResponse = JsonHelper.DeserializeObject<Model.ClienteConsultaResponse>(retorno);
                     
                 }
@@ -59,12 +57,12 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                             throw new Exception(ex.Message);
                         }
 
-                        // Only messages that mention an expired or missing token are retried; any
-                        // other error is rethrown with its message only.
-                        if (error.error.ToLower().Contains("token expirado") ||
+                        // Only messages that mention an expired or missing token are retried, once;
+                        // any other error is rethrown with its message only.
+                        if (count <= 1 && (error.error.ToLower().Contains("token expirado") ||
                             error.error.ToLower().Contains("token não fornecido") ||
                             error.error.ToLower().Contains("token_not_provided") ||
-                            error.error.ToLower().Contains("token_expired"))
+                            error.error.ToLower().Contains("token_expired")))
                             new Login(configuracao).SolicitarTokenAcesso();
                         else
                             throw new Exception(error.error);
