@@ -135,7 +135,7 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
 
                             if (json.error != null)
                             {
-                                if (json.error.ToLower().Contains("token expirado") || json.error.ToLower().Contains("token não fornecido") || json.error.ToLower().Contains("token_not_provided") || json.error.ToLower().Contains("token_expired"))
+                                if (tentativas <= 1 && (json.error.ToLower().Contains("token expirado") || json.error.ToLower().Contains("token não fornecido") || json.error.ToLower().Contains("token_not_provided") || json.error.ToLower().Contains("token_expired")))
                                     new Login(configuracao).SolicitarTokenAcesso();
                                 else
                                     throw new Exception(json.error);
