@@ -135,7 +135,7 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
 
                             // After a token renewal, nothing is thrown, so the loop runs its
                             // second and last attempt.
-                            if (renovarToken)
+                            if (renovarToken && tentativas <= 1)
                                 new Login(configuracao).SolicitarTokenAcesso();
                             else
                                 throw new Exception(error.error);
@@ -224,7 +224,7 @@ namespace Jalritor.Integracoes.IntermediadorPagamento.PulsarPay
                             if (error.error.ToLower().Contains("token_expired"))
                                 renovarToken = true;
 
-                            if (renovarToken)
+                            if (renovarToken && tentativas <= 1)
                                 new Login(configuracao).SolicitarTokenAcesso();
                             else
                                 throw new Exception(error.error);
