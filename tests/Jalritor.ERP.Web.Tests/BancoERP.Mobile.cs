@@ -66,6 +66,8 @@ namespace Jalritor.ERP.Web.Tests
             CodClienteComRegra = cooperativa.Cod;
             db.TAB_RegrasAtribuicaoTabelasPrecoClientes.Add(new TAB_RegrasAtribuicaoTabelasPrecoClientes { CodRegrasAtribuicaoTabelasPreco = regra.Cod, CodClientes = cooperativa.Cod });
             db.TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos.Add(new TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos { CodRegrasAtribuicaoTabelasPreco = regra.Cod, CodProdutosPrecosTipos = varejo.Cod });
+            // The rule also names the old table, which the API user is barred from (price type 3)
+            db.TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos.Add(new TAB_RegrasAtribuicaoTabelasPrecoProdutosPrecosTipos { CodRegrasAtribuicaoTabelasPreco = regra.Cod, CodProdutosPrecosTipos = inativa.Cod });
             db.SaveChanges();
         }
     }
