@@ -12,13 +12,7 @@ namespace Evvavex.Util
             // it gets white text.
             double luminance = (0.299 * backgroundColor.R + 0.587 * backgroundColor.G + 0.114 * backgroundColor.B) / 255;
 
-            int max = Math.Max(Math.Max(backgroundColor.R, backgroundColor.G), backgroundColor.B);
-            int min = Math.Min(Math.Min(backgroundColor.R, backgroundColor.G), backgroundColor.B);
-            // This is the channel spread scaled to 0..1.
-            double saturation = (max - min) / 255.0;
-
-            if (saturation < 0.35 && luminance > 0.5) return Color.Black;
-            else return luminance > 0.5 ? Color.Black : Color.White; // Escolha mais clara ou escura
+            return luminance > 0.5 ? Color.Black : Color.White; // Escolha mais clara ou escura
         }
     }
 

@@ -259,8 +259,7 @@ namespace SqlServerStandIn
                 if (ids == null || ids.Count != 2 || !ids[0].Value.Equals(alias, StringComparison.OrdinalIgnoreCase)) return null;
                 var copy = (ScalarSubquery)new TSql160Parser(true).ParseExpression(new StringReader(text), out IList<ParseError> errs);
                 var q = (QuerySpecification)copy.QueryExpression;
-                var item = q.SelectElements.OfType<SelectScalarExpression>().FirstOrDefault(x => ids[1].Value.Equals(
-                    x.ColumnName?.Value ?? (x.Expression as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers.Last().Value, StringComparison.OrdinalIgnoreCase));
+                var item = q.SelectElements.OfType<SelectScalarExpression>().FirstOrDefault(x => ids[1].Value.Equals(ItemName(x), StringComparison.OrdinalIgnoreCase));
                 if (item == null) throw new TsqlException(207, "Invalid column name '" + ids[1].Value + "'.", 16, true);
                 q.SelectElements.Clear();
                 q.SelectElements.Add(new SelectScalarExpression { Expression = item.Expression });
@@ -387,8 +386,7 @@ namespace SqlServerStandIn
             var original = q;
             var ramos = Ramos(q);
             var elementos = ramos.FirstOrDefault()?.SelectElements;
-            var item = elementos?.OfType<SelectScalarExpression>().FirstOrDefault(e => string.Equals(col,
-                e.ColumnName?.Value ?? (e.Expression as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers.Last().Value, StringComparison.OrdinalIgnoreCase));
+            var item = elementos?.OfType<SelectScalarExpression>().FirstOrDefault(e => string.Equals(col, ItemName(e), StringComparison.OrdinalIgnoreCase));
             derived.Remove(alias);   // inside, the alias names no more this table (nor loops back to it)
             try { return item == null ? StarColumnType(ramos.FirstOrDefault(), col) : ramos.Count == 1 ? Infer(item.Expression) : Highest(Coluna(ramos, elementos.IndexOf(item))); }
             finally { derived[alias] = original; }
@@ -413,8 +411,13 @@ namespace SqlServerStandIn
         /// <summary>The names of the columns a query gives: its select items', and those its * reads.</summary>
         IEnumerable<string> Names(QuerySpecification q)
         {
-            return q == null ? Enumerable.Empty<string>() : q.SelectElements.OfType<SelectScalarExpression>()
-                .Select(e => e.ColumnName?.Value ?? (e.Expression as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers.Last().Value).Concat(StarColumns(q).Select(c => c.Value));
+            return q == null ? Enumerable.Empty<string>() : q.SelectElements.OfType<SelectScalarExpression>().Select(ItemName).Concat(StarColumns(q).Select(c => c.Value));
+        }
+
+        /// <summary>The name a select item gives its column: its alias, or that of the column it reads.</summary>
+        static string ItemName(SelectScalarExpression e)
+        {
+            return e.ColumnName?.Value ?? (e.Expression as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers.Last().Value;
         }
 
         /// <summary>The type of a column a query's * reads: that of the first table, view or derived table that has it.</summary>

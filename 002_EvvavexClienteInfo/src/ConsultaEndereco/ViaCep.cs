@@ -32,13 +32,13 @@ namespace Evvavex.ClienteInfo.ConsultaEndereco
                     var content = response.Content.ReadAsStringAsync().Result;
                     // ViaCEP can answer an unknown CEP with a successful status and an "erro"
                     // flag. The flag is read from the parsed JSON, as a boolean or a quoted value.
-                    var erro = JObject.Parse(content)["erro"];
+                    var json = JObject.Parse(content);
+                    var erro = json["erro"];
                     if (erro != null && string.Equals(erro.ToString(), "true", StringComparison.OrdinalIgnoreCase))
                     {
                         throw new Exception("CEP não encontrado");
                     }
-                    var jsonResult = JsonHelper.DeserializeObject<Endereco>(content);
-                    return jsonResult;
+                    return JsonHelper.DeserializeObject<Endereco>(json);
                 }
                 catch (Exception error)
                 {

@@ -195,7 +195,7 @@ namespace Jalritor.EFDReinf.UtilReinf
                     // wrapped with its message.
                     docReturn.LoadXml(err.Message.ToString());
                 }
-                catch (Exception errInternoNovo)
+                catch (Exception)
                 {
                     throw new Exception(err.Message, err);
                 }

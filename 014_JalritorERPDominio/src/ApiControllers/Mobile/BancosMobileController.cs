@@ -74,13 +74,13 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 										from ug in db.TAB_UsuariosGruposUsuarios.Where(ug => ug.CodUsuariosGrupos == ub.CodUsuariosGrupos).DefaultIfEmpty()
 										where ub.CodUsuarios == codUsuario
 										|| ug.CodUsuarios == codUsuario
-										select ub.CodBancos;
+										select ub;
 
 				#endregion
 
 				// A bank reached through several groups or links appears once per path, so
 				// duplicates are removed.
-				var bancoPossuiAcesso = queryGlobalEmissaoBoleto.Distinct();
+				var bancoPossuiAcesso = queryGlobalEmissaoBoleto.Select(ub => ub.CodBancos).Distinct();
 
 				var query = from banco in db.TAB_Bancos
 					select new Banco
@@ -88,8 +88,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 						Cod = banco.Cod,
 						Descricao = banco.Descricao,
 						PossuiAcesso = bancoPossuiAcesso.Contains(banco.Cod),
-						EmiteBoleto = (banco.EmiteBoleto ?? false) && db.TAB_UsuariosBancos.Any(ub => ub.CodBancos == banco.Cod && ub.EmissaoBoletos
-											&& (ub.CodUsuarios == codUsuario || db.TAB_UsuariosGruposUsuarios.Any(ug => ug.CodUsuariosGrupos == ub.CodUsuariosGrupos && ug.CodUsuarios == codUsuario))),
+						EmiteBoleto = (banco.EmiteBoleto ?? false) && queryGlobalEmissaoBoleto.Any(ub => ub.CodBancos == banco.Cod && ub.EmissaoBoletos),
 						CodEmpresa = banco.CodEmpresas ?? 0
 					};
 

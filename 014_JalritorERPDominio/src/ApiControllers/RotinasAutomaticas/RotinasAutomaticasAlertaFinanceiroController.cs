@@ -310,7 +310,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
                     // History is written for every receivable of the group once all sends are
                     // done, whether or not the individual sends succeeded.
                     if (Evvavex.Util.ConversorHelper.Bool(configuracao.GravarHistoricoCobrancaTitulo))
-                        GravarHistoricoCobrancaTitulos(null, titulosClientes, configuracao.Descricao);
+                        GravarHistoricoCobrancaTitulos(titulosClientes, configuracao.Descricao);
 
                     // Clearing here keeps one group's files out of the next group's PDF.
                     arquivosDownload.Clear();
@@ -691,10 +691,9 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
                     TelefoneDestinatario = mvEnvioSms.Telefone,
                 });
 
-                // History is written only after a send that did not throw. It uses
-                // the financeiroTitulos argument.
+                // History is written only after a send that did not throw.
                 if (mvEnvioSms.TAB_RotinasAutomaticasAlertaFinanceiro.GravarHistoricoCobrancaTitulo == true)
-                    GravarHistoricoCobrancaTitulos(null, financeiroTitulos, mvEnvioSms.TAB_RotinasAutomaticasAlertaFinanceiro.Descricao);
+                    GravarHistoricoCobrancaTitulos(financeiroTitulos, mvEnvioSms.TAB_RotinasAutomaticasAlertaFinanceiro.Descricao);
             }
             catch (Util.UI.Mensagens.Exception.RegraDeNegocioException erro)
             {
@@ -835,21 +834,13 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
         }
 
         /// <summary>
-        /// Uses the SMS record's receivables and routine description, or the given list with
-        /// descricaoRotina. A routine "Aviso 3 dias" yields "Rotinas Automáticas - Envio de Alerta
-        /// Financeiro Efetuado pela Rotina Aviso 3 dias."
+        /// Writes the history of each of the given receivables, naming the routine descricaoRotina.
+        /// A routine "Aviso 3 dias" yields "Rotinas Automáticas - Envio de Alerta Financeiro
+        /// Efetuado pela Rotina Aviso 3 dias."
         /// </summary>
-        private void GravarHistoricoCobrancaTitulos(MV_EnvioSms mvEnvioSms, List<MV_FinanceiroTitulos> mvFinanceiroTitulos, string descricaoRotina = "")
+        private void GravarHistoricoCobrancaTitulos(List<MV_FinanceiroTitulos> mvFinanceiroTitulos, string descricaoRotina)
         {
-            var codFinanceiros = new List<int>();
-
-            if (mvEnvioSms != null)
-            {
-                codFinanceiros = mvEnvioSms.FinanceiroTitulos.Select(x => x.Cod).ToList();
-                descricaoRotina = mvEnvioSms.TAB_RotinasAutomaticasAlertaFinanceiro.Descricao;
-            }
-            else
-                codFinanceiros = mvFinanceiroTitulos.Select(x => x.Cod).ToList();
+            var codFinanceiros = mvFinanceiroTitulos.Select(x => x.Cod).ToList();
 
             var texto = $"Rotinas Automáticas - Envio de Alerta Financeiro Efetuado pela Rotina {descricaoRotina}.";
 

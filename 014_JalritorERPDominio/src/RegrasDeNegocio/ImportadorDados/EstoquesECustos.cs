@@ -177,8 +177,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                         _db.SaveChanges();
                     }
 
-                    var atualizarPrece = new AtualizaProdutosPreco(this._db);
-
                     foreach (var l in linhas)
                     {
                         var l_ = l.Split(';');
@@ -203,7 +201,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
 
                             // Created per row so it uses the current context after a reload.
                             var estoque = new Estoque(_db);
-                            atualizarPrece = new AtualizaProdutosPreco(this._db);
+                            var atualizarPrece = new AtualizaProdutosPreco(this._db);
                             TAB_Produtos produto = null;
                             decimal? nova_quantidade = null;
                             decimal? nova_proe_estoMinimo = null;

@@ -66,7 +66,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal
             {
                 // Removes the portal's emergency sheet, by its file name, once this import has
                 // started writing it. The rethrow keeps the original message.
-                if (_fichaEmergenciaGravada && produtoPortal != null && produtoPortal.FichaEmergencia != null && produtoPortal.FichaEmergencia.Arquivo.Length > 0)
+                if (_fichaEmergenciaGravada)
                 {
                     RegrasDeNegocio.Produto.Agrotoxicos.ExcluirProdutoAgrotoxico excluirProdutoAgrotoxico = new RegrasDeNegocio.Produto.Agrotoxicos.ExcluirProdutoAgrotoxico(_db);
                     excluirProdutoAgrotoxico.ExcluirArquivoFichaEmergencia(codProduto, produtoPortal.FichaEmergencia.NomeArquivo);

@@ -263,10 +263,12 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
         {
             // The unique key is company, period, Tipo and IndicadorNaturezaRetencao. It is checked
             // on insert only, and only once a period is given.
-            List<int> codigosExcluir = _db.ChangeTracker.Entries().Where(entry => entry.State == EntityState.Deleted && entry.Entity.GetType() == typeof(TAB_EFDContribuicoesSaldosValoresRetidosFonte)).Select(entry => ((TAB_EFDContribuicoesSaldosValoresRetidosFonte)entry.Entity).Cod).ToList();
             if (AnoMes > 0)
+            {
+                List<int> codigosExcluir = _db.ChangeTracker.Entries().Where(entry => entry.State == EntityState.Deleted && entry.Entity.GetType() == typeof(TAB_EFDContribuicoesSaldosValoresRetidosFonte)).Select(entry => ((TAB_EFDContribuicoesSaldosValoresRetidosFonte)entry.Entity).Cod).ToList();
                 if (_db.TAB_EFDContribuicoesSaldosValoresRetidosFonte.Where(x => x.CodEmpresasMatriz == CodEmpresasMatriz && x.AnoMes == AnoMes && x.Tipo == Tipo &&  x.IndicadorNaturezaRetencao.Equals(IndicadorNaturezaRetencao) && !codigosExcluir.Contains(x.Cod)).Count() > 0)
                     _inconformidades.Add(new RegraInvalida("Já existe um lançamento para a Empresa, período(Ano Mês) e Indicador de Natureza informado!.", ReflectionHelper.RecuperaNomeDaPropriedade<TAB_EFDContribuicoesSaldosValoresRetidosFonte>(x => x.AnoMes)));
+            }
         }
 
         #endregion     

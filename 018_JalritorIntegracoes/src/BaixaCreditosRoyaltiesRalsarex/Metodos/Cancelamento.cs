@@ -41,8 +41,8 @@ namespace Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Metodos
                     }
                     catch (Exception e)
                     {
-                        // Same token refresh as the debit. Here up to six refreshes are allowed,
-                        // since the loop runs while the counter is at most 5.
+                        // Same token refresh as the debit. Here the sixth refused token ends the call
+                        // with its error.
                         if (e.Message.ToLower().Contains("unauthorized"))
                         {
                             _baixaCreditosRoyaltiesRalsarexHelper.asAtualizarToken(_configuracao).TrataErro(e.Message);

@@ -218,10 +218,8 @@ namespace Jalritor.Integracoes.GuiaRecolhimento.GNRE
             Item1.valor = new TLote_GNRETDadosGNREItensGNREItemValor[1];
             Item1.valor[0] = valorPrincipal;
             valorPrincipal.tipo = TLote_GNRETDadosGNREItensGNREItemValorTipo.Item11;//Valor Principal
-            // Turns the formatted text into a plain decimal point, for example "1.234,56" becomes
-            // "1234.56". This relies on the formatted text using "." for thousands and "," for
-            // decimals.
-            valorPrincipal.Value = ConversorHelper.DecimalABNT(guiaRecolhimento.ValorTotal).ToString(CultureInfo.GetCultureInfo("pt-BR")).Replace(".", "").Replace(",", ".");
+            // Written with the invariant culture, for example "1234.56".
+            valorPrincipal.Value = ConversorHelper.DecimalABNT(guiaRecolhimento.ValorTotal).ToString(CultureInfo.InvariantCulture);
             //------------------------ FIM DO VALOR PRINCIPAL ----------------------------
 
             //------------------------ INÍCIO DOS CAMPOS EXTRAS ----------------------------
@@ -258,7 +256,7 @@ namespace Jalritor.Integracoes.GuiaRecolhimento.GNRE
             }
             //------------------------ FIM ------------------------
 
-            AdicionarElemento(ref guia, ConversorHelper.DecimalABNT(guiaRecolhimento.ValorTotal).ToString(CultureInfo.GetCultureInfo("pt-BR")).Replace(".", "").Replace(",", "."), ItemsChoiceType.valorGNRE, ref itemIndex);//Valor Total da Guia
+            AdicionarElemento(ref guia, ConversorHelper.DecimalABNT(guiaRecolhimento.ValorTotal).ToString(CultureInfo.InvariantCulture), ItemsChoiceType.valorGNRE, ref itemIndex);//Valor Total da Guia
 
             AdicionarElemento(ref guia, guiaRecolhimento.DataPagamento.ToString("yyyy-MM-dd"), ItemsChoiceType.dataPagamento, ref itemIndex);
 

@@ -19,7 +19,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.ClassificacaoTributaria
     public class IntegrarClassificacaoTributaria
     {
         private DataBaseEntities _db;
-        private bool _falhaIntegracao;
 
         /// <summary>
         /// A context passed in is shared, so SaveChanges calls here also write any changes the
@@ -44,10 +43,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.ClassificacaoTributaria
             // current month.
             if (!dataUltimaVerificacaoClassificacaoTributaria.HasValue || Date(dataUltimaVerificacaoClassificacaoTributaria).Month != DateTime.Now.Month)
             {
-                // RealizaIntegracao swallows its exceptions, so the date is written only after a
-                // successful run, and a failed one is retried on the next call.
-                RealizaIntegracao(dataUltimaVerificacaoClassificacaoTributaria);
-                if (!_falhaIntegracao)
+                // RealizaIntegracao swallows its exceptions and answers false, so the date is written
+                // only after a successful run, and a failed one is retried on the next call.
+                if (RealizaIntegracao(dataUltimaVerificacaoClassificacaoTributaria))
                     AtualizaDataUtilmaSoncronizacao();
             }
                
@@ -59,14 +57,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.ClassificacaoTributaria
         public void ForcaAtualizacoClassificao()
         {
             var dataUltimaVerificacaoClassificacaoTributaria = _db.ConfGeral.DataUltimaVerificacaoClassificacaoTributaria;
-            RealizaIntegracao(dataUltimaVerificacaoClassificacaoTributaria);
-            if (!_falhaIntegracao)
+            if (RealizaIntegracao(dataUltimaVerificacaoClassificacaoTributaria))
                 AtualizaDataUtilmaSoncronizacao();
         }
    
-        private void RealizaIntegracao(DateTime? dataUltimaVerificacaoClassificacaoTributaria)
+        private bool RealizaIntegracao(DateTime? dataUltimaVerificacaoClassificacaoTributaria)
         {
-            _falhaIntegracao = false;
             try
             {
                 // Change detection is off during the bulk Add. The finally restores it even on
@@ -110,9 +106,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.ClassificacaoTributaria
 
                    
                 }
+                return true;
             }
-            catch (RegraDeNegocioException) { _falhaIntegracao = true; }
-            catch (Exception) { _falhaIntegracao = true; }
+            catch (RegraDeNegocioException) { return false; }
+            catch (Exception) { return false; }
 
             finally
             {

@@ -20,7 +20,6 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
         /// it tracks.
         /// </summary>
         private DataBaseEntities db = null;
-        private bool _falhaIntegracao;
 
         public IntegrarNCM(DataBaseEntities db)
         {
@@ -40,10 +39,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
             // not the year.
             if (db.ConfGeral.DataUltimaVerificacaoNCM == null || this.db.ConfGeral.DataUltimaVerificacaoNCM.Value.Month != DateTime.Now.Month)
             {
-                this.RealizaIntegracao();
-                // RealizaIntegracao returns normally on any exception, so the date is stamped
-                // only when no error occurred, and a failed run is retried on the next call.
-                if (!_falhaIntegracao)
+                // RealizaIntegracao answers false on any exception, so the date is stamped only
+                // when no error occurred, and a failed run is retried on the next call.
+                if (this.RealizaIntegracao())
                     AtualizaDataUtilmaSoncronizacao();
             }
         }
@@ -67,18 +65,17 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
         /// </summary>
         public void FornaAtualizacoNCM()
         {
-            this.RealizaIntegracao();
-            if (!_falhaIntegracao)
+            if (this.RealizaIntegracao())
                 AtualizaDataUtilmaSoncronizacao();
         }
 
 
         /// <summary>
-        /// Empty UF means every state found for the companies; otherwise only that state.
+        /// Empty UF means every state found for the companies; otherwise only that state. False
+        /// when an error stopped it.
         /// </summary>
-        private void RealizaIntegracao(string UF = "")
+        private bool RealizaIntegracao(string UF = "")
         {
-            _falhaIntegracao = false;
             try
             {
                 // Off during the Add loop and restored in finally, so an early return or an
@@ -101,7 +98,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
                 var estados = consulta.ToList();
 
                 if (estados == null || estados.Count == 0)
-                    return;
+                    return true;
 
                 // A null or empty result leaves the state's rows untouched. A non-empty one
                 // deletes and replaces them all.
@@ -157,14 +154,15 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
                         }
                     }
                 }
+                return true;
             }
             catch (Util.UI.Mensagens.Exception.RegraDeNegocioException)
             {
-                _falhaIntegracao = true;
+                return false;
             }
             catch (Exception)
             {
-                _falhaIntegracao = true;
+                return false;
             }
             finally
             {

@@ -92,28 +92,7 @@ namespace Jalritor.Integracoes.ECommerces.TrayCommerce.Metodos
                 post.type_1 = variante.DescricaoGrade;
                 post.value_1 = variante.Linha + (string.IsNullOrEmpty(variante.Coluna) ? "" : "-" + variante.Coluna);
             }
-            if (this.eCommerceConfiguracao.EnviarPrecoProduto)
-            {
-                post.price = variante.Preco;
-                if (variante.PrecoPromocao > 0)
-                {
-                    post.promotional_price = variante.PrecoPromocao;
-                    // The promotion dates come from the configuration, not the variant, so every
-                    // promoted variant shares the same window.
-                    post.start_promotion = this.eCommerceConfiguracao.DataInicioPromocaoTrayCommerce.ToString("yyyy-MM-dd");
-                    post.end_promotion = this.eCommerceConfiguracao.DataFimPromocaoTrayCommerce.ToString("yyyy-MM-dd");
-                }
-            }
-            if (this.eCommerceConfiguracao.EnviarEstoqueProduto)
-                post.stock = Evvavex.Util.ConversorHelper.Int(variante.QuantidadeEstoque).ToString();
-            if (this.eCommerceConfiguracao.EnviarPesoProduto)
-                post.weight = Evvavex.Util.ConversorHelper.Int(variante.Peso * 1000).ToString();
-            if (this.eCommerceConfiguracao.EnviarDimensoesProduto)
-            {
-                post.length = variante.Comprimento.ToString();
-                post.width = variante.Largura.ToString();
-                post.height = variante.Altura.ToString();
-            }
+            PreencheValores(post, variante);
             try
             {
                 var json = Evvavex.Serialization.Json.JsonHelper.SerializeObject(post);
@@ -150,6 +129,36 @@ namespace Jalritor.Integracoes.ECommerces.TrayCommerce.Metodos
                 TrayCommerceHelper.TrataErro(ex);
             }
         }
+
+        /// <summary>
+        /// Price, stock, weight and dimensions, each sent only when its Enviar* setting is on.
+        /// </summary>
+        private void PreencheValores(Model.Variant post, Entidades.ProdutoVariante variante)
+        {
+            if (this.eCommerceConfiguracao.EnviarPrecoProduto)
+            {
+                post.price = variante.Preco;
+                if (variante.PrecoPromocao > 0)
+                {
+                    post.promotional_price = variante.PrecoPromocao;
+                    // The promotion dates come from the configuration, not the variant, so every
+                    // promoted variant shares the same window.
+                    post.start_promotion = this.eCommerceConfiguracao.DataInicioPromocaoTrayCommerce.ToString("yyyy-MM-dd");
+                    post.end_promotion = this.eCommerceConfiguracao.DataFimPromocaoTrayCommerce.ToString("yyyy-MM-dd");
+                }
+            }
+            if (this.eCommerceConfiguracao.EnviarEstoqueProduto)
+                post.stock = Evvavex.Util.ConversorHelper.Int(variante.QuantidadeEstoque).ToString();
+            if (this.eCommerceConfiguracao.EnviarPesoProduto)
+                post.weight = Evvavex.Util.ConversorHelper.Int(variante.Peso * 1000).ToString();
+            if (this.eCommerceConfiguracao.EnviarDimensoesProduto)
+            {
+                post.length = variante.Comprimento.ToString();
+                post.width = variante.Largura.ToString();
+                post.height = variante.Altura.ToString();
+            }
+        }
+
         private void Put(Entidades.ProdutoVariante variante)
         {
             Model.Variant post = new Model.Variant();
@@ -208,28 +217,7 @@ namespace Jalritor.Integracoes.ECommerces.TrayCommerce.Metodos
                 }
             }
 
-            // As in Post, price, stock, weight and dimensions are sent according to the
-            // Enviar* settings.
-            if (this.eCommerceConfiguracao.EnviarPrecoProduto)
-            {
-                post.price = variante.Preco;
-                if (variante.PrecoPromocao > 0)
-                {
-                    post.promotional_price = variante.PrecoPromocao;
-                    post.start_promotion = this.eCommerceConfiguracao.DataInicioPromocaoTrayCommerce.ToString("yyyy-MM-dd");
-                    post.end_promotion = this.eCommerceConfiguracao.DataFimPromocaoTrayCommerce.ToString("yyyy-MM-dd");
-                }
-            }
-            if (this.eCommerceConfiguracao.EnviarEstoqueProduto)
-                post.stock = Evvavex.Util.ConversorHelper.Int(variante.QuantidadeEstoque).ToString();
-            if (this.eCommerceConfiguracao.EnviarPesoProduto)
-                post.weight = Evvavex.Util.ConversorHelper.Int(variante.Peso * 1000).ToString();
-            if (this.eCommerceConfiguracao.EnviarDimensoesProduto)
-            {
-                post.length = variante.Comprimento.ToString();
-                post.width = variante.Largura.ToString();
-                post.height = variante.Altura.ToString();
-            }
+            PreencheValores(post, variante);
             try
             {
                 // price and promotional_price are always written, and stock, weight and sizes left

@@ -226,13 +226,7 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Cresol.Layouts
             if (boleto.CodigoDesconto > 0)
             {
                 remessa.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento); //DATA DE DESCONTO 1
-                switch (boleto.CodigoDesconto)
-                {
-                    case 1:
-                    default:
-                        remessa.AppendFormat("{0:000000000000000}", (boleto.DescontoPontualidadeValor * 100)); //VALOR/PERCENTUAL A SER CONCEDIDO
-                        break;
-                }
+                remessa.AppendFormat("{0:000000000000000}", (boleto.DescontoPontualidadeValor * 100)); //VALOR/PERCENTUAL A SER CONCEDIDO
 
             }
             else
