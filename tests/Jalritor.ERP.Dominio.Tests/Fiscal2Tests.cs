@@ -1,8 +1,6 @@
 using System;
-using System.Data.Entity.Infrastructure;
 using System.Data.SqlClient;
 using System.Text;
-using System.Text.RegularExpressions;
 using System.Linq;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito.Entidades;
@@ -196,12 +194,8 @@ namespace Jalritor.ERP.Dominio.Tests
         {
             using (var db = Abrir())
             {
-                string script = ((IObjectContextAdapter)db).ObjectContext.CreateDatabaseScript();
-                foreach (string tabela in new[] { "TAB_ConfiguradorGeral", "TAB_NCM" })
-                {
-                    var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
-                    db.Database.ExecuteSqlCommand("IF OBJECT_ID('" + tabela + "') IS NULL " + criar.Value.TrimEnd(';'));
-                }
+                TabelasDoModelo.Criar(db, typeof(TAB_ConfiguradorGeral));
+                TabelasDoModelo.Criar(db, typeof(TAB_NCM));
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Empresas') IS NULL CREATE TABLE TAB_Empresas (Cod int PRIMARY KEY, CodCidades int NULL)");
                 db.Database.ExecuteSqlCommand("INSERT INTO TAB_Cidades (Cod, Estado) VALUES (43, 'RS')");
                 db.Database.ExecuteSqlCommand("INSERT INTO TAB_Empresas (Cod, CodCidades) VALUES (1, 43)");

@@ -7,7 +7,6 @@ using System.Diagnostics;
 using System.IO;
 using System.Net;
 using System.Net.Http;
-using System.Net.Sockets;
 using System.Threading;
 
 namespace Jalritor.ERP.Web.Tests
@@ -21,7 +20,7 @@ namespace Jalritor.ERP.Web.Tests
         public WebHost(string dataSource, Jalritor.Util.Conn.Connection conexao = null)
         {
             string script = FindScript();
-            int port = FreePort(), fcgi = FreePort();
+            int port = SqlServer.Tests.SqlServerStub.FreePort(), fcgi = SqlServer.Tests.SqlServerStub.FreePort();
             var psi = new ProcessStartInfo("bash", "\"" + script + "\" " + port + " " + fcgi)
             {
                 UseShellExecute = false,
@@ -63,15 +62,6 @@ namespace Jalritor.ERP.Web.Tests
                 }
                 Thread.Sleep(500);
             }
-        }
-
-        static int FreePort()
-        {
-            var l = new TcpListener(IPAddress.Loopback, 0);
-            l.Start();
-            int port = ((IPEndPoint)l.LocalEndpoint).Port;
-            l.Stop();
-            return port;
         }
 
         static string FindScript()
