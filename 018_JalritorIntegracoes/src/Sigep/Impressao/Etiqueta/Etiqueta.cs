@@ -179,10 +179,10 @@ namespace Jalritor.Integracoes.Sigep.Impressao.Etiqueta
             CodigoDataMatrix += Evvavex.Util.TextoHelper.Substring(etiqueta.CodigoServico, 0, 5);
             CodigoDataMatrix += "00"; // Códigos alocados para controle de sortner, ainda não estão sendo utilizados
 
-            // PadRight only pads. A value longer than the width is kept whole and moves the fields
-            // after it.
-            CodigoDataMatrix += etiqueta.NumeroEnderecoCliente.ToString().PadRight(5, ' ');
-            CodigoDataMatrix += etiqueta.ComplementoEnderecoCliente.PadRight(20, ' ');
+            // Each value is cut to its width, then padded with spaces, so the fields after it keep
+            // their positions.
+            CodigoDataMatrix += Evvavex.Util.TextoHelper.Substring(etiqueta.NumeroEnderecoCliente.ToString(), 0, 5).PadRight(5, ' ');
+            CodigoDataMatrix += Evvavex.Util.TextoHelper.Substring(etiqueta.ComplementoEnderecoCliente, 0, 20).PadRight(20, ' ');
 
             // Declared value as an integer, left-padded with zeros to 5 digits. For example, 150
             // becomes "00150".
