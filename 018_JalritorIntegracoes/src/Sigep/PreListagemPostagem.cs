@@ -225,28 +225,28 @@ namespace Jalritor.Integracoes.Sigep
             foreach (XmlNode xn in xml.GetElementsByTagName("remetente"))
             {
                 if(xn["nome_remetente"] != null)
-                    xn["nome_remetente"].InnerXml = "<![CDATA[" + xn["nome_remetente"].InnerXml + "]]>"; 
+                    xn["nome_remetente"].InnerXml = "<![CDATA[" + xn["nome_remetente"].InnerText + "]]>"; 
 
                 if(xn["logradouro_remetente"] != null)
-                    xn["logradouro_remetente"].InnerXml = "<![CDATA[" + xn["logradouro_remetente"].InnerXml + "]]>";
+                    xn["logradouro_remetente"].InnerXml = "<![CDATA[" + xn["logradouro_remetente"].InnerText + "]]>";
 
                 if(xn["numero_remetente"] != null)
-                    xn["numero_remetente"].InnerXml = "<![CDATA[" + xn["numero_remetente"].InnerXml + "]]>";
+                    xn["numero_remetente"].InnerXml = "<![CDATA[" + xn["numero_remetente"].InnerText + "]]>";
 
                 if(xn["complemento_remetente"] != null)
-                    xn["complemento_remetente"].InnerXml = "<![CDATA[" + xn["complemento_remetente"].InnerXml + "]]>";
+                    xn["complemento_remetente"].InnerXml = "<![CDATA[" + xn["complemento_remetente"].InnerText + "]]>";
 
                 if(xn["bairro_remetente"] != null)
-                    xn["bairro_remetente"].InnerXml = "<![CDATA[" + xn["bairro_remetente"].InnerXml + "]]>";
+                    xn["bairro_remetente"].InnerXml = "<![CDATA[" + xn["bairro_remetente"].InnerText + "]]>";
 
                 if(xn["cep_remetente"] != null)
-                    xn["cep_remetente"].InnerXml = "<![CDATA[" + xn["cep_remetente"].InnerXml + "]]>";
+                    xn["cep_remetente"].InnerXml = "<![CDATA[" + xn["cep_remetente"].InnerText + "]]>";
 
                 if(xn["cidade_remetente"] != null)
-                    xn["cidade_remetente"].InnerXml = "<![CDATA[" + xn["cidade_remetente"].InnerXml + "]]>";
+                    xn["cidade_remetente"].InnerXml = "<![CDATA[" + xn["cidade_remetente"].InnerText + "]]>";
 
                 if(xn["email_remetente"] != null)
-                    xn["email_remetente"].InnerXml = "<![CDATA[" + xn["email_remetente"].InnerXml + "]]>";
+                    xn["email_remetente"].InnerXml = "<![CDATA[" + xn["email_remetente"].InnerText + "]]>";
             }
 
             #endregion
@@ -256,16 +256,16 @@ namespace Jalritor.Integracoes.Sigep
             foreach (XmlNode destinatario in xml.GetElementsByTagName("destinatario"))
             {
                 if(destinatario["nome_destinatario"] != null)
-                    destinatario["nome_destinatario"].InnerXml = "<![CDATA[" + destinatario["nome_destinatario"].InnerXml + "]]>"; 
+                    destinatario["nome_destinatario"].InnerXml = "<![CDATA[" + destinatario["nome_destinatario"].InnerText + "]]>"; 
 
                 if(destinatario["logradouro_destinatario"] != null)
-                    destinatario["logradouro_destinatario"].InnerXml = "<![CDATA[" + destinatario["logradouro_destinatario"].InnerXml + "]]>";
+                    destinatario["logradouro_destinatario"].InnerXml = "<![CDATA[" + destinatario["logradouro_destinatario"].InnerText + "]]>";
 
                 if(destinatario["complemento_destinatario"] != null)
-                    destinatario["complemento_destinatario"].InnerXml = "<![CDATA[" + destinatario["complemento_destinatario"].InnerXml + "]]>";
+                    destinatario["complemento_destinatario"].InnerXml = "<![CDATA[" + destinatario["complemento_destinatario"].InnerText + "]]>";
 
                 if(destinatario["numero_end_destinatario"] != null)
-                    destinatario["numero_end_destinatario"].InnerXml = "<![CDATA[" + destinatario["numero_end_destinatario"].InnerXml + "]]>";
+                    destinatario["numero_end_destinatario"].InnerXml = "<![CDATA[" + destinatario["numero_end_destinatario"].InnerText + "]]>";
             }
 
             #endregion
@@ -275,13 +275,13 @@ namespace Jalritor.Integracoes.Sigep
             foreach (XmlNode nacional in xml.GetElementsByTagName("nacional"))
             {
                 if(nacional["bairro_destinatario"] != null)
-                    nacional["bairro_destinatario"].InnerXml = "<![CDATA[" + nacional["bairro_destinatario"].InnerXml + "]]>";
+                    nacional["bairro_destinatario"].InnerXml = "<![CDATA[" + nacional["bairro_destinatario"].InnerText + "]]>";
 
                 if(nacional["cidade_destinatario"] != null)
-                    nacional["cidade_destinatario"].InnerXml = "<![CDATA[" + nacional["cidade_destinatario"].InnerXml + "]]>";
+                    nacional["cidade_destinatario"].InnerXml = "<![CDATA[" + nacional["cidade_destinatario"].InnerText + "]]>";
 
                 if(nacional["cep_destinatario"] != null)
-                    nacional["cep_destinatario"].InnerXml = "<![CDATA[" + nacional["cep_destinatario"].InnerXml + "]]>";
+                    nacional["cep_destinatario"].InnerXml = "<![CDATA[" + nacional["cep_destinatario"].InnerText + "]]>";
             }
 
             #endregion
