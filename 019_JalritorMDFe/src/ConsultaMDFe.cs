@@ -103,7 +103,7 @@ namespace Jalritor.MDF_e
                 if (xmlProtCanc.GetElementsByTagName("dtEnc").Count > 0)
                     dataEncerramento = xmlProtCanc.GetElementsByTagName("dtEnc")[0].InnerText;
             }
-            else if (xmlRetorno.GetElementsByTagName("infEvento").Count > 0)
+            else if (xmlRetorno.GetElementsByTagName("evCancMDFe").Count > 0)
             {
                 XmlNode xmlProtEvento = xmlRetorno.GetElementsByTagName("evCancMDFe")[0];
 
