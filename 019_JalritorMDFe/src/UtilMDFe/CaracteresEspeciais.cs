@@ -1,4 +1,5 @@
 using System;
+using System.Net;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Xml;
@@ -222,7 +223,7 @@ namespace Jalritor.MDF_e.UtilMDFe
                     // otherwise be rewritten.
                     if (item.ParentNode.Name != "qrCodMDFe")
                     {
-                        item.InnerText = RemoverCaracteresEspeciais(item.InnerText);
+                        item.InnerText = WebUtility.HtmlDecode(RemoverCaracteresEspeciais(item.InnerText));
                     }
                 }
             }
