@@ -41,6 +41,8 @@ namespace Jalritor.MDF_e.UtilMDFe
 
             pathQrcodeMdfe = string.Format("{0}\\QrCode_{1}.bmp", caminhoExecultavel, entMdfe.Ide_ChaveAcessoMDFe);
 
+            ms.Position = 0;
+
             image = Image.FromStream(ms);
 
             image.Save(pathQrcodeMdfe, ImageFormat.Bmp);
