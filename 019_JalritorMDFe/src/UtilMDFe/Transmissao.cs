@@ -38,7 +38,7 @@ namespace Jalritor.MDF_e.UtilMDFe
             //ContentType
             requestHTTPWebservice.ContentType = "application/soap+xml; charset=utf-8";
             //Converte o XML para bytes
-            var bytesTransmissao = Encoding.ASCII.GetBytes(xmlSOAPEnvelope.InnerXml);
+            var bytesTransmissao = Encoding.UTF8.GetBytes(xmlSOAPEnvelope.InnerXml);
             //Tamanho dos Bytes do XML
             requestHTTPWebservice.ContentLength = bytesTransmissao.Length;
             //Certificado para transmissão
@@ -58,13 +58,16 @@ namespace Jalritor.MDF_e.UtilMDFe
             //Fecha a requisição
             requestStream.Close();
             //Efetua requisição e pega a resposta
-            WebResponse webResponse = requestHTTPWebservice.GetResponse();
-            //Stream da resposta
-            Stream responseStream = webResponse.GetResponseStream();
-            //Lê o Stream da resposta
-            StreamReader streamReader = new StreamReader(responseStream);
-            //Variável que contem a resposta
-            string responseWebService = streamReader.ReadToEnd();
+            string responseWebService;
+            using (WebResponse webResponse = requestHTTPWebservice.GetResponse())
+            {
+                //Stream da resposta
+                Stream responseStream = webResponse.GetResponseStream();
+                //Lê o Stream da resposta
+                StreamReader streamReader = new StreamReader(responseStream);
+                //Variável que contem a resposta
+                responseWebService = streamReader.ReadToEnd();
+            }
             //Instância a classe XmlDocument
             XmlDocument xmlDocumentResult = new XmlDocument();
             //Carrega o XML
