@@ -233,9 +233,14 @@ namespace Jalritor.MDF_e.UtilMDFe
                 var chave = item.Name.LocalName;
             }
 
+            List<string> nsPadrao = xAttributes.Select(a => a.Value).ToList();
+
             // Remove snapshots the matches before detaching them, so removing while the lazy query
             // is live is allowed.
             xAttributes.Remove();
+
+            foreach (XElement elemento in doc.Descendants().Where(e => nsPadrao.Contains(e.Name.NamespaceName) && e.GetPrefixOfNamespace(e.Name.Namespace) == null))
+                elemento.Name = elemento.Name.LocalName;
 
             // XDocument.ToString omits the XML declaration and indents the output.
             string xmlRetorno = doc.ToString();
