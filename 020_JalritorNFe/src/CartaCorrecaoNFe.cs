@@ -66,8 +66,9 @@ namespace Jalritor.NF_e
             catch (Exception ex)
             {
                 // Any failure, whether in validation, signing, transmission or parsing, is
-                // reported only through Motivo. cStat and Situacao keep whatever value they held
-                // before the call.
+                // reported through Motivo, with cStat cleared and Situacao set to rejected.
+                nfe.cStat = string.Empty;
+                nfe.Situacao = (int)Situacao.DenegadoOuRejeitado;
                 nfe.Motivo = ex.Message;
             }
 
