@@ -43,7 +43,8 @@ namespace Jalritor.NF_e
 				}
 				
 				// Validar o Arquivo XML com o Schema XSD
-				ValidarXml.ValidarXMLConsultaSituacao_4_00(envelopeXML);
+				if (nfe.TransmitirNFe4_00)
+					ValidarXml.ValidarXMLConsultaSituacao_4_00(envelopeXML);
 
 				Transmissao transmissao = new Transmissao();
 				XmlDocument xmlRetorno = transmissao.TransmitirNFE(envelopeXML, certificado, url, null, nfe.TransmitirNFe4_00);
