@@ -51,7 +51,8 @@ namespace Jalritor.NF_e
                 }
 
                 //Validar o xml com o  nRec, antes de enviar para o webservice
-                ValidarXml.ValidarXMLConsultaRecibo_4_00(envelope);
+                if (nfe.TransmitirNFe4_00)
+                    ValidarXml.ValidarXMLConsultaRecibo_4_00(envelope);
 
                 // Counts attempts. Status 105 means the batch is still processing, so the query
                 // repeats with a 3 second pause, stopping after the fifth attempt: at most five
