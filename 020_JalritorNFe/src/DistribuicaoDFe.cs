@@ -88,7 +88,7 @@ namespace Jalritor.NF_e
             }
 
             //--------------------------------------------
-            if (string.IsNullOrWhiteSpace(DocFiscais.NSU)) DocFiscais.NSU = "1";
+            string nsu = string.IsNullOrWhiteSpace(DocFiscais.NSU) ? "1" : DocFiscais.NSU;
 
             // An access key takes priority, then a single NSU, and otherwise the batch after the
             // last NSU. NSU values are left-padded to 15 digits, so "1" becomes "000000000000001".
@@ -101,13 +101,13 @@ namespace Jalritor.NF_e
             else if (DocFiscais.NSUUnico)
             {
                 leiauteDistDFe_1_01.distDFeIntConsNSU consNsu = new leiauteDistDFe_1_01.distDFeIntConsNSU();
-                consNsu.NSU = DocFiscais.NSU.PadLeft(15, '0');
+                consNsu.NSU = nsu.PadLeft(15, '0');
                 xmlDistDFeInt.Item1 = consNsu;
             }
             else
             {
                 leiauteDistDFe_1_01.distDFeIntDistNSU distNsu = new leiauteDistDFe_1_01.distDFeIntDistNSU();
-                distNsu.ultNSU = DocFiscais.NSU.PadLeft(15, '0');
+                distNsu.ultNSU = nsu.PadLeft(15, '0');
                 xmlDistDFeInt.Item1 = distNsu;
             }
 
@@ -182,7 +182,7 @@ namespace Jalritor.NF_e
                     // Restarts fifty NSUs below the maximum and repeats the whole query. For
                     // example, maxNSU 1200 gives NSU "1150". The repeated call handles the reply
                     // itself, so this method returns right after it.
-                    DocFiscais.NSU = (int.Parse(dist.maxNSU.ToString()) - 50).ToString();
+                    DocFiscais.NSU = Math.Max(0, int.Parse(dist.maxNSU.ToString()) - 50).ToString();
                     BuscarDocumentos(DocFiscais, certificado);
                     return;
                 }
