@@ -167,7 +167,7 @@ namespace Jalritor.NF_e
                     // newest sequence, the query restarts 50 below maxNSU so only the latest
                     // documents come back. Example: maxNSU 1200 gives NSU "1150". The recursive
                     // call sends a new request, and its result replaces this one.
-                    DocFiscais.NSU = (int.Parse(obj.maxNSU.ToString()) - 50).ToString();
+                    DocFiscais.NSU = Math.Max(0, int.Parse(obj.maxNSU.ToString()) - 50).ToString();
                     BuscarDocumentos(DocFiscais, certificado);
                     return;
                 }
@@ -218,9 +218,9 @@ namespace Jalritor.NF_e
                         resumo_NFe.tpNF = (Schemas.leiauteResumoNFe_1_01.resNFeTpNF)nfeProc.NFe.infNFe.ide.tpNF;
                         resumo_NFe.vNF = nfeProc.NFe.infNFe.total.ICMSTot.vNF;
                         // A full invoice file carries no summary status of its own, so this code
-                        // fixes it to Item2. The switch below then always lists such invoices as
-                        // Uso_Cancelado.
-                        resumo_NFe.cSitNFe = Schemas.leiauteResumoNFe_1_01.resNFeCSitNFe.Item2;
+                        // fixes it to Item1. The switch below then always lists such invoices as
+                        // Uso_Autorizado.
+                        resumo_NFe.cSitNFe = Schemas.leiauteResumoNFe_1_01.resNFeCSitNFe.Item1;
 
                         // Se foi solicitado download de uma unica nota específica, salva o XML no diretório padrão.
                         if (!string.IsNullOrEmpty(DocFiscais.chaveNFDownload))
