@@ -92,6 +92,10 @@ namespace Jalritor.NF_e {
                     modBCST = $"Item{nfeItem.Prod_IcmsModBCST}";
                     ICMS10.modBCST = (TNFeInfNFeDetImpostoICMSICMS10ModBCST)Enum.Parse(typeof(TNFeInfNFeDetImpostoICMSICMS10ModBCST), modBCST);
 
+                    if (nfeItem.Prod_IcmsPercMargValAdST > 0) {
+                        ICMS10.pMVAST = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercMargValAdST, _decimal2casas);
+                    }
+
                     ICMS10.vBCST = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorBCST, _decimal2casas);
                     ICMS10.pICMSST = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercAliquotaST, _decimal2casas);
                     ICMS10.vICMSST = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorST, _decimal2casas);
