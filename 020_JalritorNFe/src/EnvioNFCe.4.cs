@@ -111,29 +111,18 @@ namespace Jalritor.NF_e
         }
 
         /// <summary>
-        /// Fills the COFINSOutr type with a vBC/vAliqProd pair. Items and ItemsElementName must
-        /// keep the same length and order.
+        /// Builds the COFINSQtde group, where COFINS is a quantity times a value per unit.
         /// </summary>
         private object CriarTag_COFINSQtde_4_00(NFeItem nfeItem)
         {
-            TNFeInfNFeDetImpostoCOFINSCOFINSOutr CONFIN = new TNFeInfNFeDetImpostoCOFINSCOFINSOutr();
+            TNFeInfNFeDetImpostoCOFINSCOFINSQtde CONFIN = new TNFeInfNFeDetImpostoCOFINSCOFINSQtde();
 
             string itemCofins = string.Format("Item{0}", nfeItem.Prod_CofinsCst.ToString().PadLeft(2, '0'));
-            CONFIN.CST = (TNFeInfNFeDetImpostoCOFINSCOFINSOutrCST)System.Enum.Parse(typeof(TNFeInfNFeDetImpostoCOFINSCOFINSOutrCST), itemCofins);
+            CONFIN.CST = (TNFeInfNFeDetImpostoCOFINSCOFINSQtdeCST)System.Enum.Parse(typeof(TNFeInfNFeDetImpostoCOFINSCOFINSQtdeCST), itemCofins);
 
-            IList<string> lstString = new List<string>();
-            IList<ItemsChoiceType3> lstEnums = new List<ItemsChoiceType3>();
-
-            lstString.Add(ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_PisOut_ValorBC, _decimal2casas, '.'));
-            lstEnums.Add(ItemsChoiceType3.vBC);
-
-            lstString.Add(ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_ValorAliProd, _decimal2casas, '.'));
-            lstEnums.Add(ItemsChoiceType3.vAliqProd);
-
+            CONFIN.qBCProd = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_QuantBCProd, _decimal2casas, '.');
+            CONFIN.vAliqProd = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_ValorAliProd, _decimal2casas, '.');
             CONFIN.vCOFINS = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_Cofins_Valor, _decimal2casas, '.');
-
-            CONFIN.Items = lstString.ToArray();
-            CONFIN.ItemsElementName = lstEnums.ToArray();
 
             return CONFIN;
         }
@@ -224,7 +213,7 @@ namespace Jalritor.NF_e
 
                 //O preenchimento do campo cProdANVISA ou xMotivoIsencao é obrigatório.
                 if (string.IsNullOrEmpty(item.Med_ProdutoAnvisa) && string.IsNullOrEmpty(item.Med_MotivoIsencaoAnvisa))
-                    return;
+                    continue;
 
                 string prodAnvisa = item.Med_ProdutoAnvisa;
                 // A non-empty exemption reason replaces any registration number with "ISENTO", so
