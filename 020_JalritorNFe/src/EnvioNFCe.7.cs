@@ -49,7 +49,7 @@ namespace Jalritor.NF_e
         private object CriarTag_IPIINT(NFeItem nfeItem)
         {
             TIpiIPINT Ipint = new TIpiIPINT();
-            string strTituloElemento = string.Format("Item{0}", nfeItem.Prod_IpiCST.ToString().PadRight(2, '0'));
+            string strTituloElemento = string.Format("Item{0}", nfeItem.Prod_IpiCST.ToString().PadLeft(2, '0'));
             Ipint.CST = ((TIpiIPINTCST)Enum.Parse(typeof(TIpiIPINTCST), strTituloElemento));
             return Ipint;
         }
@@ -174,31 +174,20 @@ namespace Jalritor.NF_e
         }
 
         /// <summary>
-        /// Builds a COFINS group charged per quantity, using the same group type that the other-CST
-        /// builder uses.
+        /// Builds the COFINS group charged per quantity. It carries a quantity base and an amount
+        /// per unit instead of a percentage.
         /// </summary>
         private object CriarTag_COFINSQtde(NFeItem nfeItem)
         {
-            TNFeInfNFeDetImpostoCOFINSCOFINSOutr CofinsQtde = new TNFeInfNFeDetImpostoCOFINSCOFINSOutr();
+            TNFeInfNFeDetImpostoCOFINSCOFINSQtde CofinsQtde = new TNFeInfNFeDetImpostoCOFINSCOFINSQtde();
             string strTituloElemento = string.Format("Item{0}", nfeItem.Prod_CofinsCst.ToString().PadLeft(2, '0'));
-            CofinsQtde.CST = ((TNFeInfNFeDetImpostoCOFINSCOFINSOutrCST)Enum.Parse(typeof(TNFeInfNFeDetImpostoCOFINSCOFINSOutrCST), strTituloElemento));
-            IList<string> strItems = new List<string>();
-            IList<ItemsChoiceType3> strItemsName = new List<ItemsChoiceType3>();
-
-            // - Base Calculo
-            strItems.Add(ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_PisOut_ValorBC, _decimal2casas, '.'));
+            CofinsQtde.CST = ((TNFeInfNFeDetImpostoCOFINSCOFINSQtdeCST)Enum.Parse(typeof(TNFeInfNFeDetImpostoCOFINSCOFINSQtdeCST), strTituloElemento));
+            // - Base Calculo COFINS Quant
+            CofinsQtde.qBCProd = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_QuantBCProd, _decimal2casas, '.');
             // - Aliquota COFINS em $$ por produto
-            strItems.Add(ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_ValorAliProd, _decimal2casas, '.'));
-            // The names are added after both values, in the same order as the values: index 0 is
-            // vBC and index 1 is vAliqProd.
-            strItemsName.Add(ItemsChoiceType3.vBC);
-            strItemsName.Add(ItemsChoiceType3.vAliqProd);
-
+            CofinsQtde.vAliqProd = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_ValorAliProd, _decimal2casas, '.');
             // - Valor do COFINS
             CofinsQtde.vCOFINS = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_Cofins_Valor, _decimal2casas, '.');
-
-            CofinsQtde.Items = strItems.ToArray();
-            CofinsQtde.ItemsElementName = strItemsName.ToArray();
 
             return CofinsQtde;
         }
