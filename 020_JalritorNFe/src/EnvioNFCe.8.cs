@@ -88,9 +88,9 @@ namespace Jalritor.NF_e
                     {
                         reboque = new Schemas.leiauteNFe_v3_10.TVeiculo();
                         reboque.placa = item.Placa.ToUpper();
-                        // The trailer UF is parsed as given, without ToUpper, so it must already
-                        // match the enum's case.
-                        Schemas.leiauteNFe_v3_10.TUf uf = (Schemas.leiauteNFe_v3_10.TUf)Enum.Parse(typeof(Schemas.leiauteNFe_v3_10.TUf), item.UF);
+                        // The trailer UF is upper-cased before parsing, like the carrier and
+                        // vehicle fields.
+                        Schemas.leiauteNFe_v3_10.TUf uf = (Schemas.leiauteNFe_v3_10.TUf)Enum.Parse(typeof(Schemas.leiauteNFe_v3_10.TUf), item.UF.ToUpper());
                         reboque.UF = uf;
                         if (!string.IsNullOrEmpty(item.RNTC)) reboque.RNTC = item.RNTC;
                         itensTransporte.Add(reboque);
