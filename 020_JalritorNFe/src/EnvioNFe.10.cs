@@ -148,26 +148,17 @@ namespace Jalritor.NF_e
       return cofinsPisAliq;
     }
     /// <summary>
-    /// The values here are added to Items as a vBC and vAliqProd pair, tagged with
-    /// ItemsChoiceType3.
+    /// COFINS charged per unit: quantity base and per-unit rate in place of a value base and
+    /// percentage.
     /// </summary>
     private object CriarTag_COFINSQtde(NFeItem nfeItem)
     {
-      TNFeInfNFeDetImpostoCOFINSCOFINSOutr cofinsPisQtde = new TNFeInfNFeDetImpostoCOFINSCOFINSOutr();
+      TNFeInfNFeDetImpostoCOFINSCOFINSQtde cofinsPisQtde = new TNFeInfNFeDetImpostoCOFINSCOFINSQtde();
       string CSTString = string.Format("Item{0}", nfeItem.Prod_CofinsCst.ToString().PadLeft(2, '0'));
-      cofinsPisQtde.CST = (TNFeInfNFeDetImpostoCOFINSCOFINSOutrCST)System.Enum.Parse(typeof(TNFeInfNFeDetImpostoCOFINSCOFINSOutrCST), CSTString);
-
-      // Items and ItemsElementName must grow together; the serializer pairs them by index.
-      IList<string> Items = new List<string>();
-      IList<ItemsChoiceType3> ItemsElementName = new List<ItemsChoiceType3>();
-      Items.Add(ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_PisOut_ValorBC, _decimal2casas, '.'));
-      ItemsElementName.Add(ItemsChoiceType3.vBC);
-      Items.Add(ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_ValorAliProd, _decimal2casas, '.'));
-      ItemsElementName.Add(ItemsChoiceType3.vAliqProd);
-
+      cofinsPisQtde.CST = (TNFeInfNFeDetImpostoCOFINSCOFINSQtdeCST)System.Enum.Parse(typeof(TNFeInfNFeDetImpostoCOFINSCOFINSQtdeCST), CSTString);
+      cofinsPisQtde.qBCProd = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_QuantBCProd, _decimal2casas, '.');
+      cofinsPisQtde.vAliqProd = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_ValorAliProd, _decimal2casas, '.');
       cofinsPisQtde.vCOFINS = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_Cofins_Valor, _decimal2casas, '.');
-      cofinsPisQtde.Items = Items.ToArray();
-      cofinsPisQtde.ItemsElementName = ItemsElementName.ToArray();
       return cofinsPisQtde;
     }
     /// <summary>
