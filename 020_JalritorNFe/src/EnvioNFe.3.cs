@@ -49,7 +49,7 @@ namespace Jalritor.NF_e
 				ipi.cEnq = string.IsNullOrEmpty(nfeItem.Prod_IpiCodEnquadra) ? "999" : nfeItem.Prod_IpiCodEnquadra;
 
 				object itemipi;
-				// CSTs 0, 49, 50 and 99 build the taxed IPI form, and 1 to 4 and 51 to 55 build
+				// CSTs 0, 49, 50 and 99 build the taxed IPI form, and 1 to 5 and 51 to 55 build
 				// the non-taxed form. Any other value leaves Item unset while the IPI group is
 				// still added.
 				switch (nfeItem.Prod_IpiCST)
@@ -83,6 +83,7 @@ namespace Jalritor.NF_e
 						ipi.Item = itemipi;
 						break;
 					case 4:
+					case 5:
 						itemipi = CriarTag_IPIINT_4_00(nfeItem);
 						ipi.Item = itemipi;
 						break;
