@@ -17,7 +17,7 @@ namespace Jalritor.NF_e
         private object CriarTag_IPITrib_4_00(NFeItem nfeItem)
         {
             TIpiIPITrib iPITrib = new TIpiIPITrib();
-            string preCST = $"Item{nfeItem.Prod_IpiCST.ToString().PadRight(2, '0')}";
+            string preCST = $"Item{nfeItem.Prod_IpiCST.ToString().PadLeft(2, '0')}";
             // The check rejects any code the IPItrib enum does not list, before anything is
             // assigned.
             if (!Enum.IsDefined(typeof(TIpiIPITribCST), preCST)) throw new Exception("CST do IPI inválido!");
@@ -184,31 +184,21 @@ namespace Jalritor.NF_e
             return COFINSAliq;
         }
         /// <summary>
-        /// Returns a COFINSOutr object whose choice is vBC plus vAliqProd. The CST is validated
-        /// against the COFINSOutr enum.
+        /// Builds COFINSQtde, where COFINS is a value per quantity sold. Throws if the CST is not
+        /// this group's code.
         /// </summary>
         private object CriarTag_COFINSQtde_4_00(NFeItem nfeItem)
         {
-            TNFeInfNFeDetImpostoCOFINSCOFINSOutr COFINSOutr = new TNFeInfNFeDetImpostoCOFINSCOFINSOutr();
+            TNFeInfNFeDetImpostoCOFINSCOFINSQtde COFINSQtde = new TNFeInfNFeDetImpostoCOFINSCOFINSQtde();
             string preCST = $"Item{nfeItem.Prod_CofinsCst.ToString().PadLeft(2, '0')}";
-            if (!Enum.IsDefined(typeof(TNFeInfNFeDetImpostoCOFINSCOFINSOutrCST), preCST)) throw new Exception("CST COFINS inválido!");
-            COFINSOutr.CST = (TNFeInfNFeDetImpostoCOFINSCOFINSOutrCST)Enum.Parse(typeof(TNFeInfNFeDetImpostoCOFINSCOFINSOutrCST), preCST);
-            
-            // ItemsChoiceType3 belongs to COFINSOutr. Its names decide which child elements are
-            // written for each value.
-            IList<string> items = new List<string>();
-            IList<ItemsChoiceType3> itemsName = new List<ItemsChoiceType3>();
-            
-            items.Add(ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_PisOut_ValorBC, _decimal2casas, '.'));
-            itemsName.Add(ItemsChoiceType3.vBC);
-            items.Add(ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_ValorAliProd, _decimal2casas, '.'));
-            itemsName.Add(ItemsChoiceType3.vAliqProd);
-            COFINSOutr.vCOFINS = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_Cofins_Valor, _decimal2casas, '.');
+            if (!Enum.IsDefined(typeof(TNFeInfNFeDetImpostoCOFINSCOFINSQtdeCST), preCST)) throw new Exception("CST COFINS inválido!");
+            COFINSQtde.CST = (TNFeInfNFeDetImpostoCOFINSCOFINSQtdeCST)Enum.Parse(typeof(TNFeInfNFeDetImpostoCOFINSCOFINSQtdeCST), preCST);
 
-            COFINSOutr.Items = items.ToArray();
-            COFINSOutr.ItemsElementName = itemsName.ToArray();
+            COFINSQtde.qBCProd = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_QuantBCProd, _decimal2casas, '.');
+            COFINSQtde.vAliqProd = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_CofinsQ_ValorAliProd, _decimal2casas, '.');
+            COFINSQtde.vCOFINS = ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_Cofins_Valor, _decimal2casas, '.');
 
-            return COFINSOutr;
+            return COFINSQtde;
         }
         /// <summary>
         /// COFINSNT carries only the CST, with no amounts.
