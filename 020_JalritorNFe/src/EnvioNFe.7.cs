@@ -534,9 +534,8 @@ namespace Jalritor.NF_e
             TNFeInfNFeIde.indPres = (Jalritor.NF_e.Schemas.leiauteNFe_v3_10.TNFeInfNFeIdeIndPres)Enum.Parse(typeof(Jalritor.NF_e.Schemas.leiauteNFe_v3_10.TNFeInfNFeIdeIndPres), tNFeInfNFeIdeIndPres);
 
             // Both 01/01/1900 and DateTime.MinValue mean no exit/entry date, and dhSaiEnt is then
-            // omitted. The round trip through a "dd/MM/yyyy" string relies on the current culture
-            // to parse it back.
-            if (Convert.ToDateTime(entNfe.Ide_DataHoraSaidaEntrada.ToString("dd/MM/yyyy")) != Convert.ToDateTime("01/01/1900") && entNfe.Ide_DataHoraSaidaEntrada != DateTime.MinValue)
+            // omitted. Only the date part is compared, so the time of day is ignored.
+            if (entNfe.Ide_DataHoraSaidaEntrada.Date != new DateTime(1900, 1, 1) && entNfe.Ide_DataHoraSaidaEntrada != DateTime.MinValue)
             {
                 DateTime dataAux2 = entNfe.Ide_DataHoraSaidaEntrada;
                 if (entNfe.FusoHorarioHorasVariacao != 0)
