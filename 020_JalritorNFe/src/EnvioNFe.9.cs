@@ -201,7 +201,7 @@ namespace Jalritor.NF_e
 
                 #region Tag IPI
 
-                // CSTs 0, 49, 50 and 99 get the taxed group. CSTs 1 to 4 and 51 to 55 get the
+                // CSTs 0, 49, 50 and 99 get the taxed group. CSTs 1 to 5 and 51 to 55 get the
                 // non-taxed group. Any other value leaves Item null inside an IPI element that is
                 // still added.
                 switch (nfeItem.Prod_IpiCST)
@@ -238,6 +238,7 @@ namespace Jalritor.NF_e
                         var tagIPIINT54 = CriarTag_IPIINT(nfeItem);
                         tagIPI.Item = (object)tagIPIINT54;
                         break;
+                    case 5:
                     case 51:
                         var tagIPIINT55 = CriarTag_IPIINT(nfeItem);
                         tagIPI.Item = (object)tagIPIINT55;
