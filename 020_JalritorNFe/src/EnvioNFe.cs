@@ -75,7 +75,8 @@ namespace Jalritor.NF_e
                 }
 
                 //validar NFE de acordo com o schema da sefaz
-                ValidarXml.ValidarXMLEnvio_4_00(nfeDadosMsg);
+                if ((nfe.TransmitirNFe4_00))
+                    ValidarXml.ValidarXMLEnvio_4_00(nfeDadosMsg);
                 
                 //Salvar XML de envio
                 var helper = new XmlHelper();
@@ -470,7 +471,7 @@ namespace Jalritor.NF_e
             string strDate;
             // Departure/entry time is written only when its date is neither 01/01/1900 nor
             // DateTime.MinValue; either value means "not given".
-            if (Convert.ToDateTime(entNfe.Ide_DataHoraSaidaEntrada.ToString("dd/MM/yyyy")) != Convert.ToDateTime("01/01/1900") && entNfe.Ide_DataHoraSaidaEntrada != DateTime.MinValue)
+            if (entNfe.Ide_DataHoraSaidaEntrada.Date != new DateTime(1900, 1, 1) && entNfe.Ide_DataHoraSaidaEntrada != DateTime.MinValue)
             {
                 var dataHoraEntradaSaida = entNfe.Ide_DataHoraSaidaEntrada;
                 if (entNfe.FusoHorarioHorasVariacao != 0) dataHoraEntradaSaida = dataHoraEntradaSaida.AddHours(entNfe.FusoHorarioHorasVariacao);
