@@ -211,12 +211,11 @@ namespace Jalritor.NF_e
             {
                 leiauteNFe_v4_00.TNFeInfNFeDetProdMed medicamento = new leiauteNFe_v4_00.TNFeInfNFeDetProdMed();
 
-                // An entry with neither an Anvisa registration nor an exemption reason ends the
-                // whole method at once. Nothing is appended to prod.Items, including entries
-                // already built in earlier passes.
+                // An entry with neither an Anvisa registration nor an exemption reason is skipped;
+                // the other entries are still added.
                 if (string.IsNullOrEmpty(item.Med_ProdutoAnvisa) && string.IsNullOrEmpty(item.Med_MotivoIsencaoAnvisa))
                 {
-                    return;
+                    continue;
                 }
                 string regAnvisa = item.Med_ProdutoAnvisa;
 
