@@ -44,9 +44,10 @@ namespace Jalritor.NF_e
                     cabec = CriarEnvelopeInutNum_4_00(xmlInu, inutilNumNfe.CodUf);
                 }
 
-                // Validation runs before anything is stored or sent, so a rejected envelope is
-                // never written to disk.
-                ValidarXml.ValidaXMLInutilizacaoNumeracao_4_00(cabec);
+                // The 4.00 envelope is validated before anything is stored or sent, so a rejected
+                // envelope is never written to disk.
+                if (inutilNumNfe.TransmitirNFe4_00)
+                    ValidarXml.ValidaXMLInutilizacaoNumeracao_4_00(cabec);
 
                 // Model "65" goes to the NFC-e folders; every other model goes to the NF-e
                 // folders.
