@@ -24,7 +24,7 @@ namespace Jalritor.NF_e.UtilNFe
                 webRequest.Timeout = -1;
                 webRequest.ContentType = "application/soap+xml; charset=utf-8";
 
-                var buffer = System.Text.Encoding.ASCII.GetBytes(xmlSOAPEnvelope.InnerXml);
+                var buffer = System.Text.Encoding.UTF8.GetBytes(xmlSOAPEnvelope.InnerXml);
 
                 // ContentLength must match the bytes written and must be set before the request
                 // stream is opened.
