@@ -922,7 +922,7 @@ namespace Jalritor.NF_e
                             if (!nfe.TransmitirNFe4_00)
                                 URL = (nfe.Ide_Ambiente == 1 ? "https://nfe.fazenda.mg.gov.br/nfe2/services/NfeConsulta2" : "https://hnfe.fazenda.mg.gov.br/nfe2/services/NfeConsulta2"); // Ambiente de Produção 
                             else
-                                URL = (nfe.Ide_Ambiente == 1 ? "https://nfe.fazenda.mg.gov.br/nfe2/services/NFeConsultaProtocolo4" : "https://hnfe.fazenda.mg.gov.br/nfe2/services/NFeConsulta4"); // Ambiente de Produção 
+                                URL = (nfe.Ide_Ambiente == 1 ? "https://nfe.fazenda.mg.gov.br/nfe2/services/NFeConsultaProtocolo4" : "https://hnfe.fazenda.mg.gov.br/nfe2/services/NFeConsultaProtocolo4"); // Ambiente de Produção 
                         }
                         else
                         {
