@@ -99,21 +99,21 @@ namespace Jalritor.NFS_e.Abaco_1_0
                 {
                     string codigo = nfseRetorno.GetElementsByTagName("Codigo")[i].InnerText.Trim();
                     // Reads Mensagem, and Correcao below, at the same index as Codigo, so it
-                    // assumes the reply lists these in matching order. If Correcao is present but
-                    // has fewer entries than Codigo, the index read throws.
+                    // assumes the reply lists these in matching order. Correcao is read only when
+                    // it has an entry at that index.
                     string mensagem = nfseRetorno.GetElementsByTagName("Mensagem")[i].InnerText;
                     string correcao = "";
-                    if (nfseRetorno.GetElementsByTagName("Correcao").Count > 0)
+                    if (nfseRetorno.GetElementsByTagName("Correcao").Count > i)
                         correcao = nfseRetorno.GetElementsByTagName("Correcao")[i].InnerText;
-                    // E79 still marks the invoice as cancelled, but only when the date step above
-                    // has not already done so. Without that check it would overwrite the parsed
-                    // cancellation date with the current time.
+                    // E79 still marks the invoice as cancelled; the date is set to now only when
+                    // the reply holds no cancellation date.
                     if (codigo.Equals("E79"))
                     {
                         if (nfse.Situacao != TipoSituacaoNFSe.Cancelado)
                         {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (dataCancelamento == string.Empty)
+                                nfse.DataCancelamento = DateTime.Now;
                         }
                     }
 
