@@ -102,14 +102,15 @@ namespace Jalritor.NFS_e.Abase_2_01
                     for (int i = 0; i < Count; i++)
                     {
                         string codigo = doc.GetElementsByTagName("Codigo")[i].InnerText.Trim();
-                        // Mensagem and Correcao are read at the same index as Codigo, so the reply
-                        // must hold one of each per error; fewer Mensagem nodes throws, and a
-                        // partial Correcao list either throws or pairs text with the wrong code.
+                        // Mensagem is read at the same index as Codigo, so the reply must hold one
+                        // per error; fewer Mensagem nodes throws. Correcao is read from the same
+                        // parent element as Codigo and stays empty when that error has none.
                         string msg = doc.GetElementsByTagName("Mensagem")[i].InnerText;
                         string correcao = "";
 
-                        if (doc.GetElementsByTagName("Correcao").Count > 0)
-                            correcao = doc.GetElementsByTagName("Correcao")[i].InnerText;
+                        System.Xml.XmlNode noCorrecao = doc.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                        if (noCorrecao != null)
+                            correcao = noCorrecao.InnerText;
 
                         // Code E79 marks the invoice as cancelled even inside an error reply; the
                         // date is set only on the first E79, so repeats keep the first timestamp.
