@@ -112,16 +112,17 @@ namespace Jalritor.NFS_e.Asten_2_02
                 int total = doc.GetElementsByTagName("Codigo").Count;
 
                 // Each Mensagem is read at the same index as its Codigo, so the reply must carry
-                // one Mensagem per Codigo. Correcao is also indexed this way once any Correcao
-                // exists.
+                // one Mensagem per Codigo. Correcao is optional and is read from the element that
+                // holds the same Codigo.
                 for (int indice = 0; indice < total; indice++)
                 {
                     codigoErro = doc.GetElementsByTagName("Codigo")[indice].InnerText;
                     mensagemErro = doc.GetElementsByTagName("Mensagem")[indice].InnerText;
                     correcaoErro = string.Empty;
 
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
-                        correcaoErro = doc.GetElementsByTagName("Correcao")[indice].InnerText;
+                    XmlElement mensagemRetorno = doc.GetElementsByTagName("Codigo")[indice].ParentNode as XmlElement;
+                    if (mensagemRetorno != null && mensagemRetorno.GetElementsByTagName("Correcao").Count > 0)
+                        correcaoErro = mensagemRetorno.GetElementsByTagName("Correcao")[0].InnerText;
                     if (indice > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
                     nfse.SituacaoInfo += string.Format("Erro:{0} | Mensagem:{1} | Correção:{2}", codigoErro, mensagemErro, correcaoErro);
