@@ -113,13 +113,14 @@ namespace Jalritor.NFS_e.BHISS_1_0
                         Correcao = xmlRetornoServico.GetElementsByTagName("Correcao")[i].InnerText;
 
                     // E79 marks the invoice cancelled even though the reply is an error list. The
-                    // date is set to now only if no earlier step has set Cancelado.
+                    // date is set to now only when the reply holds no cancellation date.
                     if (Codigo.Equals("E79"))
                     {
                         if (nfse.Situacao != TipoSituacaoNFSe.Cancelado)
                         {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (stgDataHoraCancelamento == String.Empty)
+                                nfse.DataCancelamento = DateTime.Now;
                         }
                     }
 
