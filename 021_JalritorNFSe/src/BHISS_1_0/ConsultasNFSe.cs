@@ -157,7 +157,7 @@ namespace Jalritor.NFS_e.BHISS_1_0
 
                     // When any Correcao exists, one is expected per Codigo at the same index. When
                     // none exist, the text stays empty.
-                    if (retornoXmlDoc.GetElementsByTagName("Correcao").Count > 0)
+                    if (retornoXmlDoc.GetElementsByTagName("Correcao").Count > i)
                         Correcao = retornoXmlDoc.GetElementsByTagName("Correcao")[i].InnerText;
 
                     if (i > 0)
@@ -189,10 +189,14 @@ namespace Jalritor.NFS_e.BHISS_1_0
             }
             else
             {
-                // If the reply has no error code and the status left by an earlier step is error,
-                // the batch itself is queried. That query's reply comes back to this method, so
-                // each round trip goes through here again.
-                if (nfse.Situacao == TipoSituacaoNFSe.Processado_Com_Erro)
+                // If the reply has no error code, no invoice and the status left by an earlier step
+                // is error, the batch itself is queried. That query's reply comes back to this
+                // method, so each round trip goes through here again.
+                if (nfse.Situacao == TipoSituacaoNFSe.Processado_Com_Erro && retornoXmlDoc.GetElementsByTagName("InfNfse").Count > 0)
+                {
+                    ProcessaRetorno_NFSePorRPS(xmlRetorno, nfse, path_Arquivos);
+                }
+                else if (nfse.Situacao == TipoSituacaoNFSe.Processado_Com_Erro)
                 {
                     //Efetua a consulta do lote RPS
                     ConsultaNFSe consulta = new ConsultaNFSe();
