@@ -143,7 +143,7 @@ namespace Jalritor.NFS_e.BHISS_1_0
                     //
                     // Se houver correção, macnaro do XML
                     //
-                    if (xmldoc.GetElementsByTagName("Correcao").Count > 0)
+                    if (xmldoc.GetElementsByTagName("Correcao").Count > i)
                         correcao = xmldoc.GetElementsByTagName("Correcao")[i].InnerText;
 
                     //
