@@ -94,16 +94,16 @@ namespace Jalritor.NFS_e.Betha_2_02
                     // must list them in matching order.
                     string mensagem = XMLRetorno.GetElementsByTagName("Mensagem")[ii].InnerText;
                     string correcao = "";
-                    if (XMLRetorno.GetElementsByTagName("Correcao").Count > 0) correcao = XMLRetorno.GetElementsByTagName("Correcao")[ii].InnerText;
+                    if (XMLRetorno.GetElementsByTagName("Correcao").Count > ii) correcao = XMLRetorno.GetElementsByTagName("Correcao")[ii].InnerText;
 
                     if (cod.Equals("E79"))
                     {
                         // E79 is treated as meaning the invoice is cancelled; the date is set to
-                        // now only when the status was not already Cancelado.
+                        // now only when the reply holds no cancellation date.
                         if (nfse.Situacao != TipoSituacaoNFSe.Cancelado)
                         {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (data == string.Empty) nfse.DataCancelamento = DateTime.Now;
                         }
                     }
 
