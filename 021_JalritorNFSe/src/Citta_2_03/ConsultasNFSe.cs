@@ -164,10 +164,10 @@ namespace Jalritor.NFS_e.Citta_2_03
                     // carry both.
                     mensagem = documentoXML.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
-                    // Correcao is read by index whenever at least one exists, so the errors are
-                    // expected to carry it together or not at all.
-                    if (documentoXML.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = documentoXML.GetElementsByTagName("Correcao")[i].InnerText;
+                    // Correcao is optional and is read from the same error element as Codigo.
+                    XmlElement erro = documentoXML.GetElementsByTagName("Codigo")[i].ParentNode as XmlElement;
+                    if (erro != null && erro.GetElementsByTagName("Correcao").Count > 0)
+                        correcao = erro.GetElementsByTagName("Correcao")[0].InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
