@@ -67,7 +67,7 @@ namespace Jalritor.NFS_e.Citta_2_03
 
                 // ContentLength is set from the same byte array that is written, so the two always
                 // agree.
-                byte[] byteArray = Encoding.ASCII.GetBytes(xmlDoc.InnerXml);
+                byte[] byteArray = new UTF8Encoding(false).GetBytes(xmlDoc.InnerXml);
                 request.ContentLength = byteArray.Length;
 
                 request.Headers.Add("SOAPAction", SOAPAction);
