@@ -109,9 +109,9 @@ namespace Jalritor.NFS_e.Citta_2_03
                     // so the reply is expected to list them in matching order and count.
                     mensagem = xmlRetornoDoc.GetElementsByTagName("Mensagem")[loop].InnerText;
                     correcao = string.Empty;
-                    // Correcao is read only when the reply contains at least one such element;
-                    // otherwise each line carries an empty correction.
-                    if (xmlRetornoDoc.GetElementsByTagName("Correcao").Count > 0)
+                    // Correcao is read only when the reply contains one at this position;
+                    // otherwise the line carries an empty correction.
+                    if (xmlRetornoDoc.GetElementsByTagName("Correcao").Count > loop)
                         correcao = xmlRetornoDoc.GetElementsByTagName("Correcao")[loop].InnerText;
 
                     if (loop > 0)
