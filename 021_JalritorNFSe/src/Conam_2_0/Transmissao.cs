@@ -98,7 +98,7 @@ namespace Jalritor.NFS_e.Conam_2_0
                 requestNFSe.ContentType = "text/xml;charset=utf-8";
                 // ContentLength must equal the byte count written to the stream, so both come from
                 // the same array.
-                byte[] b = Encoding.ASCII.GetBytes(xmlDoc.InnerXml);
+                byte[] b = Encoding.UTF8.GetBytes(xmlDoc.InnerXml);
                 requestNFSe.ContentLength = b.Length;
                 // e.g. the method PROCESSARPS gives the SOAPAction
                 // "NFeaction/AWS_NFE.PROCESSARPS".
