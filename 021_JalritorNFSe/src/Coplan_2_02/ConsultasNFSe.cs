@@ -156,10 +156,10 @@ namespace Jalritor.NFS_e.Coplan_2_02
                     cod = xmlEleitura.GetElementsByTagName("Codigo")[i].InnerText;
                     msg = xmlEleitura.GetElementsByTagName("Mensagem")[i].InnerText;
                     cor = string.Empty;
-                    // Correcao is read at index i whenever any Correcao exists, so a reply where
-                    // only some entries carry one can throw out of range.
-                    if (xmlEleitura.GetElementsByTagName("Correcao").Count > 0)
-                        cor = xmlEleitura.GetElementsByTagName("Correcao")[i].InnerText;
+                    // Correcao is read from the same parent as Codigo, so an entry without one
+                    // leaves it empty.
+                    if (xmlEleitura.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"] != null)
+                        cor = xmlEleitura.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"].InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
@@ -431,14 +431,14 @@ namespace Jalritor.NFS_e.Coplan_2_02
                 int qtd = xmlEleitura.GetElementsByTagName("Codigo").Count;
 
                 // Same index-matched error loop as the batch reply, with the same need for
-                // Mensagem and Correcao to line up with Codigo.
+                // Mensagem to line up with Codigo.
                 for (int i = 0; i < qtd; i++)
                 {
                     cod = xmlEleitura.GetElementsByTagName("Codigo")[i].InnerText;
                     msg = xmlEleitura.GetElementsByTagName("Mensagem")[i].InnerText;
                     cor = string.Empty;
-                    if (xmlEleitura.GetElementsByTagName("Correcao").Count > 0)
-                        cor = xmlEleitura.GetElementsByTagName("Correcao")[i].InnerText;
+                    if (xmlEleitura.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"] != null)
+                        cor = xmlEleitura.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"].InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
