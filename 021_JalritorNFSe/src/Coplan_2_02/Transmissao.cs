@@ -222,9 +222,9 @@ namespace Jalritor.NFS_e.Coplan_2_02
                 // indefinitely.
                 requisicao.Timeout = -1;
                 requisicao.ContentType = "text/xml; charset=utf-8";
-                // ASCII encoding turns every non-ASCII character into '?' even though the header
-                // declares utf-8. ContentLength must equal the byte count sent.
-                Byte[] bytes = System.Text.Encoding.ASCII.GetBytes(xmlDoc.InnerXml);
+                // The body is encoded as UTF-8 to match the charset the header
+                // declares. ContentLength must equal the byte count sent.
+                Byte[] bytes = System.Text.Encoding.UTF8.GetBytes(xmlDoc.InnerXml);
                 requisicao.ContentLength = bytes.Length;
 
                 //Certificado.
