@@ -80,7 +80,8 @@ namespace Jalritor.NFS_e.DBSeller_1_0
 
 
             //Elimina caracteres que possam atrapalhar o parse do XML
-            returnDocument.InnerXml = returnDocument.InnerXml.Replace("ii:", "");
+            if (returnDocument.DocumentElement != null)
+                returnDocument.InnerXml = returnDocument.InnerXml.Replace("ii:", "");
 
             return returnDocument;
         }
@@ -101,7 +102,7 @@ namespace Jalritor.NFS_e.DBSeller_1_0
                 // -1 is Timeout.Infinite, so the call waits with no time limit.
                 httpWebRequest.Timeout = -1;
                 httpWebRequest.ContentType = "text/xml; charset=utf-8";
-                byte[] data = Encoding.ASCII.GetBytes(xmlDoc.InnerXml);
+                byte[] data = Encoding.UTF8.GetBytes(xmlDoc.InnerXml);
                 // ContentLength must equal the number of bytes written, so both come from the same
                 // array.
                 httpWebRequest.ContentLength = data.Length;
