@@ -124,16 +124,17 @@ namespace Jalritor.NFS_e.DBSeller_2_04 {
                     // expected to contain one Mensagem for each Codigo.
                     string mensagem = docXML.GetElementsByTagName("ii:Mensagem")[i].InnerText;
                     string correcao = "";
-                    // When any Correcao is present, it is also read by index i.
-                    if (docXML.GetElementsByTagName("ii:Correcao").Count > 0)
+                    // When a Correcao exists at index i, it is also read by that index.
+                    if (docXML.GetElementsByTagName("ii:Correcao").Count > i)
                         correcao = docXML.GetElementsByTagName("ii:Correcao")[i].InnerText;
 
                     // Code E79 is treated as the note already being cancelled. The status becomes
-                    // Cancelado with the current time, and the time is set only once per response.
+                    // Cancelado, with the current time when the response holds no date.
                     if (codigo.Equals("E79")) {
                         if (nfse.Situacao != TipoSituacaoNFSe.Cancelado) {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (dataHoraCanc == string.Empty)
+                                nfse.DataCancelamento = DateTime.Now;
                         }
                     }
 
