@@ -143,16 +143,15 @@ namespace Jalritor.NFS_e.DBSeller_2_04
                 string corr = string.Empty;
 
                 // Codigo, Mensagem and Correcao are paired by position across the whole document.
-                // A reply with fewer Mensagem or Correcao nodes than Codigo nodes throws here.
+                // A reply with fewer Mensagem nodes than Codigo nodes throws here.
                 for (int i = xmlDoc.GetElementsByTagName("ii:Codigo").Count, ix = 0; ix < i; ix++)
                 {
                     cod = xmlDoc.GetElementsByTagName("ii:Codigo")[ix].InnerText;
                     msg = xmlDoc.GetElementsByTagName("ii:Mensagem")[ix].InnerText;
                     corr = string.Empty;
 
-                    // Only checks that some Correcao node exists, not that one exists at this
-                    // index.
-                    if (xmlDoc.GetElementsByTagName("ii:Correcao").Count > 0)
+                    // Reads a Correcao only when one exists at this index.
+                    if (xmlDoc.GetElementsByTagName("ii:Correcao").Count > ix)
                         corr =  xmlDoc.GetElementsByTagName("ii:Correcao")[ix].InnerText;                    
 
                     if (ix > 0)
@@ -396,7 +395,7 @@ namespace Jalritor.NFS_e.DBSeller_2_04
 
                     corr = string.Empty;
 
-                    if (xmlDoc.GetElementsByTagName("ii:Correcao").Count > 0)
+                    if (xmlDoc.GetElementsByTagName("ii:Correcao").Count > ix)
                         corr = xmlDoc.GetElementsByTagName("ii:Correcao")[ix].InnerText;
 
                     if (ix > 0)
