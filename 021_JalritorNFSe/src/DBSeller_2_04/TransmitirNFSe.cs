@@ -123,12 +123,12 @@ namespace Jalritor.NFS_e.DBSeller_2_04
                 {
                     // Codigo, Mensagem and Correcao are matched by position i. This assumes each
                     // error carries all three in the same order. When fewer Correcao elements
-                    // exist than Codigo elements, indexing past the end yields null.
+                    // exist than Codigo elements, the missing ones are left empty.
                     cod = docXML.GetElementsByTagName("ii:Codigo")[i].InnerText;
                     msg = docXML.GetElementsByTagName("ii:Mensagem")[i].InnerText;
                     corr = string.Empty;
 
-                    if (docXML.GetElementsByTagName("ii:Correcao").Count > 0)
+                    if (docXML.GetElementsByTagName("ii:Correcao").Count > i)
                         corr = docXML.GetElementsByTagName("ii:Correcao")[i].InnerText;
 
                     if (i > 0) nfse.SituacaoInfo += Environment.NewLine;
@@ -449,7 +449,7 @@ namespace Jalritor.NFS_e.DBSeller_2_04
             tcIdentificacaoPessoaEmpresa prestador = infDps.Prestador = new tcIdentificacaoPessoaEmpresa();
 
             tcCpfCnpj cnpj = new tcCpfCnpj();
-            cnpj.Item = nfse.Emi_CPF_CNPJ;
+            cnpj.Item = nfse.Emi_CPF_CNPJ.ToString().PadLeft(14, '0');
             cnpj.ItemElementName = ItemChoiceType.Cnpj;
 
             prestador.CpfCnpj = cnpj;
