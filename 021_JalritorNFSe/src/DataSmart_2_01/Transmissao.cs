@@ -106,11 +106,10 @@ namespace Jalritor.NFS_e.DataSmart_2_01
                 httpRequest.Timeout = -1;
                 httpRequest.ContentType = "text/xml;charset=UTF-8";
 
-                // ASCII encoding turns every non-ASCII character into '?', even though the header
-                // declares UTF-8; accented text must already be replaced upstream.
-                byte[] bytes = Encoding.ASCII.GetBytes(xmlSOAPEnvelope.InnerXml);
-                // The length is in bytes after encoding, which matches the string length only
-                // because ASCII is one byte per char.
+                // UTF-8 encoding matches the charset the header declares, so accented text is sent intact.
+                byte[] bytes = Encoding.UTF8.GetBytes(xmlSOAPEnvelope.InnerXml);
+                // The length is in bytes after encoding, which can exceed the string length
+                // because UTF-8 uses several bytes for non-ASCII chars.
                 httpRequest.ContentLength = bytes.Length;
                 httpRequest.ClientCertificates.Add(certificado);
                 httpRequest.Headers.Add("SOAPAction", SOAPAction);
