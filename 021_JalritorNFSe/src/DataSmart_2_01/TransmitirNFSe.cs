@@ -103,9 +103,9 @@ namespace Jalritor.NFS_e.DataSmart_2_01
                     // indexing past the end returns null and reading InnerText throws.
                     mensagem = xmlRetornoTratado.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
-                    // The check is only that some Correcao element exists, yet it is indexed by i.
-                    // That only works when every error has one.
-                    if (xmlRetornoTratado.GetElementsByTagName("Correcao").Count > 0)
+                    // The i-th Correcao is read only when one exists at that position; otherwise
+                    // the correction is left empty.
+                    if (xmlRetornoTratado.GetElementsByTagName("Correcao").Count > i)
                         correcao = xmlRetornoTratado.GetElementsByTagName("Correcao")[i].InnerText;
 
                     if (i > 0)
