@@ -117,17 +117,19 @@ namespace Jalritor.NFS_e.Digifred_2_2
 					string _descErro = doc.GetElementsByTagName("Mensagem")[i].InnerText;
 					string _corrigir = "";
 
-					if (doc.GetElementsByTagName("Correcao").Count > 0) _corrigir = doc.GetElementsByTagName("Correcao")[i].InnerText;
+					if (doc.GetElementsByTagName("Correcao").Count > i) _corrigir = doc.GetElementsByTagName("Correcao")[i].InnerText;
 
 					#region Validação E79 
 					// E79 still marks the note as cancelled, so the loop can finish with status
-					// Cancelado even though the status was set to Inconformidade above.
+					// Cancelado even though the status was set to Inconformidade above; the date
+					// is set to now only when the reply holds none.
 					if (_codigoErro.Equals("E79"))
 					{
 						if (nfse.Situacao != TipoSituacaoNFSe.Cancelado)
 						{
 							nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-							nfse.DataCancelamento = System.DateTime.Now;
+							if (_strDataHora == string.Empty)
+								nfse.DataCancelamento = System.DateTime.Now;
 						}
 					}
 					#endregion Validação E79 
