@@ -131,7 +131,7 @@ namespace Jalritor.NFS_e.Digifred_2_2
 					descErroPrimario = doc.GetElementsByTagName("Mensagem")[i].InnerText;
 					corrigirPrimario = string.Empty;
 
-					if (doc.GetElementsByTagName("Correcao").Count > 0) corrigirPrimario = doc.GetElementsByTagName("Correcao")[i].InnerText;
+					if (doc.GetElementsByTagName("Correcao").Count > i) corrigirPrimario = doc.GetElementsByTagName("Correcao")[i].InnerText;
 
 					// Errors are appended after whatever Situacao text was set above.
 					if (i > 0) nfse.SituacaoInfo += Environment.NewLine;
