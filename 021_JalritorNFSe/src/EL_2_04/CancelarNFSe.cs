@@ -126,20 +126,21 @@ namespace Jalritor.NFS_e.EL_2_04
                     // elements would throw.
                     string vErroMsg = xmlDoc.GetElementsByTagName("Mensagem")[i].InnerText;
                     string vErroCorrecao = "";
-                    // Correcao is read by index once any exists, so a reply where only some errors
-                    // carry a Correcao can throw or pair texts with the wrong code.
-                    if (xmlDoc.GetElementsByTagName("Correcao").Count > 0)
-                        vErroCorrecao = xmlDoc.GetElementsByTagName("Correcao")[i].InnerText;
+                    // Correcao is read from the same error entry as its Codigo, since only some
+                    // errors may carry one.
+                    XmlElement vErroNo = xmlDoc.GetElementsByTagName("Codigo")[i].ParentNode as XmlElement;
+                    if (vErroNo != null && vErroNo.GetElementsByTagName("Correcao").Count > 0)
+                        vErroCorrecao = vErroNo.GetElementsByTagName("Correcao")[0].InnerText;
 
                     //Nota pode ja ter sido cancelada por outro processo
                     if (vErroCod.Equals("E79"))
                     {
-                        // Situacao was just set to Inconformidade above, so this branch always
-                        // runs and sets DataCancelamento to the current time.
+                        // The date is set to now only when the reply holds no cancellation date.
                         if (nfse.Situacao != NFS_e.Entidade.TipoSituacaoNFSe.Cancelado)
                         {
                             nfse.Situacao = NFS_e.Entidade.TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (vDataHora == string.Empty)
+                                nfse.DataCancelamento = DateTime.Now;
                         }
                     }
 
