@@ -126,13 +126,13 @@ namespace Jalritor.NFS_e.EL_2_04
                     for(int i = 0; i < totalRegs; i++)
                     {
                         erro = xmlRet.GetElementsByTagName("Codigo")[i].InnerText;
-                        // Codigo, Mensagem and Correcao are paired by position; fewer Mensagem or
-                        // Correcao elements than Codigo elements throws here. Correcao is read per
-                        // index once any exists at all.
+                        // Codigo and Mensagem are paired by position; fewer Mensagem elements than
+                        // Codigo elements throws here. Correcao is read from the same parent as Codigo.
                         mensagem = xmlRet.GetElementsByTagName("Mensagem")[i].InnerText;
                         correcao = string.Empty;
-                        if (xmlRet.GetElementsByTagName("Correcao").Count > 0)
-                            correcao = xmlRet.GetElementsByTagName("Correcao")[i].InnerText;
+                        XmlNodeList correcoes = ((XmlElement)xmlRet.GetElementsByTagName("Codigo")[i].ParentNode).GetElementsByTagName("Correcao");
+                        if (correcoes.Count > 0)
+                            correcao = correcoes[0].InnerText;
 
                         if (i > 0)
                             nfse.SituacaoInfo += System.Environment.NewLine;
