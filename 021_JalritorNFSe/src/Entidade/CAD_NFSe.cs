@@ -184,13 +184,11 @@ namespace Jalritor.NFS_e.Entidade
         }
 
         /// <summary>
-        /// Matches on the owning invoice's Id, not on the item itself, so it removes the first item
-        /// belonging to that invoice, which is not necessarily the one passed. Throws if an item's
-        /// Nota is null.
+        /// Matches on the item itself, so it removes the item passed from this invoice's items.
         /// </summary>
         public virtual void RemoverItemNota(CAD_NFSeItem itemNota)
         {
-            CAD_NFSeItem vItem = this.ItensNota.Where(x => x.Nota.Id == itemNota.Nota.Id).FirstOrDefault();
+            CAD_NFSeItem vItem = this.ItensNota.Where(x => Equals(x, itemNota)).FirstOrDefault();
             if (vItem != null)
                 ItensNota.Remove(vItem);
         }
