@@ -80,7 +80,7 @@ namespace Jalritor.NFS_e.Ginfes_1_0
             tcInfPedidoCancelamento infPedidoCancelamento = new tcInfPedidoCancelamento()
             {
                 Id = "C" + Nfse.NumeroNFSe,
-                CodigoCancelamento = Nfse.CodigoCancelamento.ToString().PadLeft(4),
+                CodigoCancelamento = Nfse.CodigoCancelamento.ToString(),
                 IdentificacaoNfse = identificacaoNfse
             };
 
