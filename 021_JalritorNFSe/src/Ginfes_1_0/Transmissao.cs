@@ -117,13 +117,13 @@ namespace Jalritor.NFS_e.Ginfes_1_0
         }
 
         /// <summary>
-        /// Builds a new client per call. Transport security with message credentials means HTTPS,
+        /// Builds a new client per call. Transport security means HTTPS,
         /// with the certificate from the constructor presented as the transport client credential.
         /// </summary>
         private ServiceGinfesImplClient MontaClientComunicaoPrefeitura(string url)
         {
             BasicHttpBinding binding_basicHttp = new BasicHttpBinding();
-            binding_basicHttp.Security.Mode = BasicHttpSecurityMode.TransportWithMessageCredential;
+            binding_basicHttp.Security.Mode = BasicHttpSecurityMode.Transport;
             binding_basicHttp.Security.Transport.ClientCredentialType = HttpClientCredentialType.Certificate;
 
             EndpointAddress endPointAddress_basicHttp;
