@@ -58,10 +58,8 @@ namespace Jalritor.NFS_e.Ginfes_1_0
 
             // Protocol and receive date are copied before the messages are examined, so the
             // follow-up status query can use them.
-            if(!string.IsNullOrWhiteSpace(enviarLoteRpsResposta.Protocolo)) Nfse.NumeroProtocolo = enviarLoteRpsResposta.Protocolo;
-            // The response is dereferenced here without a null check, although the line above
-            // reads it with the null-conditional operator.
-            if(enviarLoteRpsResposta.DataRecebimento != null) Nfse.DataRecebimento = (DateTime)(enviarLoteRpsResposta.DataRecebimento.HasValue ? enviarLoteRpsResposta.DataRecebimento : DateTime.Now);
+            if(!string.IsNullOrWhiteSpace(enviarLoteRpsResposta?.Protocolo)) Nfse.NumeroProtocolo = enviarLoteRpsResposta.Protocolo;
+            if(enviarLoteRpsResposta?.DataRecebimento != null) Nfse.DataRecebimento = (DateTime)(enviarLoteRpsResposta.DataRecebimento.HasValue ? enviarLoteRpsResposta.DataRecebimento : DateTime.Now);
 
             if (listaMensagemRetorno != null && listaMensagemRetorno.Any())
             {
@@ -82,7 +80,7 @@ namespace Jalritor.NFS_e.Ginfes_1_0
                     consulta.Consultar(Nfse, Certificado, TipoServicoNFSe.Servico_consultar_situacao_lote_rps);
                 }
             }
-            else if(!string.IsNullOrWhiteSpace(enviarLoteRpsResposta.Protocolo) && enviarLoteRpsResposta.DataRecebimento != null)
+            else if(!string.IsNullOrWhiteSpace(enviarLoteRpsResposta?.Protocolo) && enviarLoteRpsResposta.DataRecebimento != null)
             {
                 var consulta = new ConsultaNFSe();
                 consulta.Consultar(Nfse, Certificado, TipoServicoNFSe.Servico_consultar_situacao_lote_rps);
