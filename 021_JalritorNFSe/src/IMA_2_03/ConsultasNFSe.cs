@@ -207,9 +207,9 @@ namespace Jalritor.NFS_e.IMA_2_03
                 var identificacaoTomador = infNfse?.DeclaracaoPrestacaoServico?.InfDeclaracaoPrestacaoServico?.Tomador?.IdentificacaoTomador;
                 if (identificacaoTomador != null)
                 {
-                    // The CPF is taken when present, otherwise the CNPJ. CpfCnpj is dereferenced
-                    // without ?., so a taker with no CpfCnpj throws here.
-                    string cpfCnpj = identificacaoTomador?.CpfCnpj.Cpf != null ? identificacaoTomador?.CpfCnpj.Cpf : identificacaoTomador?.CpfCnpj?.Cnpj;
+                    // The CPF is taken when present, otherwise the CNPJ. A taker with no CpfCnpj
+                    // yields null here.
+                    string cpfCnpj = identificacaoTomador?.CpfCnpj?.Cpf != null ? identificacaoTomador?.CpfCnpj?.Cpf : identificacaoTomador?.CpfCnpj?.Cnpj;
 
                     if (!string.IsNullOrEmpty(cpfCnpj))
                     {
