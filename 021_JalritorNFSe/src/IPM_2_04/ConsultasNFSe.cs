@@ -8,6 +8,7 @@ using System.Text;
 using System.Xml.Serialization;
 using Evvavex.Util;
 using System;
+using System.Linq;
 
 namespace Jalritor.NFS_e.IPM_2_04
 {
@@ -28,7 +29,7 @@ namespace Jalritor.NFS_e.IPM_2_04
 
             tcCpfCnpj tcCnpj = new tcCpfCnpj();
             tcCnpj.Item = nfse.Emi_CPF_CNPJ;
-            tcCnpj.ItemElementName = ItemChoiceType.Cnpj;
+            tcCnpj.ItemElementName = nfse.Emi_CPF_CNPJ.Count(char.IsDigit) == 11 ? ItemChoiceType.Cpf : ItemChoiceType.Cnpj;
             faixaEnvio.Prestador.CpfCnpj = tcCnpj;
 
             //Inscrição no Serviço Municipais
@@ -94,10 +95,10 @@ namespace Jalritor.NFS_e.IPM_2_04
             var xml = new XmlDocument();
             xml.LoadXml(xmlRetorno);
 
-            // A "Correcao" element anywhere in the reply is treated as failure. Without it the
+            // A "Correcao" or "ListaMensagemRetorno" element anywhere in the reply is treated as failure. Without them the
             // reply counts as success, so a success reply missing CodigoVerificacao, Numero or
             // DataEmissao throws on the [0] index.
-            if (((XmlElement)xml.GetElementsByTagName("Correcao")[0]) != null)
+            if (((XmlElement)xml.GetElementsByTagName("Correcao")[0]) != null || ((XmlElement)xml.GetElementsByTagName("ListaMensagemRetorno")[0]) != null)
             {
                 int count = 0;
                 // Error codes are appended to whatever SituacaoInfo already holds, one per line.
