@@ -18,10 +18,9 @@ namespace Jalritor.NFS_e.IPM_2_04
         private X509Certificate2 _certificado;
         private SIS_ServicoNFSe _servicoNFSe;
         /// <summary>
-        /// Static, so every instance shares the flag and the last constructor call sets it for all
-        /// of them.
+        /// Per instance, so each service keeps its own Basic authentication setting.
         /// </summary>
-        private static bool _autenticaocaoBasic;
+        private bool _autenticaocaoBasic;
 
         internal Transmissao(SIS_ServicoNFSe servicoNFSe, X509Certificate2 certificado)
         {
@@ -48,9 +47,8 @@ namespace Jalritor.NFS_e.IPM_2_04
             }
 
             byte[] bytes;
-            // The body is encoded as ASCII, so any character above 127 is sent as '?'; text must
-            // already be escaped before it reaches this point.
-            bytes = System.Text.Encoding.ASCII.GetBytes(GeraEnvelope(docXML.InnerXml).InnerXml);
+            // The body is encoded as UTF-8, matching the charset declared in the content type.
+            bytes = System.Text.Encoding.UTF8.GetBytes(GeraEnvelope(docXML.InnerXml).InnerXml);
             req.ContentLength = bytes.Length;
             Stream os = req.GetRequestStream();
             os.Write(bytes, 0, bytes.Length);
