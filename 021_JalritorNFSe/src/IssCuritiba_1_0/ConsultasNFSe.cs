@@ -145,15 +145,15 @@ namespace Jalritor.NFS_e.IssCuritiba_1_0
                 string Correcao = string.Empty;
 
                 // Codigo, Mensagem and Correcao are matched by position, which assumes the reply
-                // has one Mensagem and, when present, one Correcao for every Codigo. A missing
-                // sibling raises an out-of-range error.
+                // has one Mensagem for every Codigo; a Codigo past the last Correcao gets an empty
+                // correction.
                 for (int i = 0, length = xmlRet.GetElementsByTagName("Codigo").Count; i < length; i++)
                 {
                     Codigo = xmlRet.GetElementsByTagName("Codigo")[i].InnerText;
                     Mensagem = xmlRet.GetElementsByTagName("Mensagem")[i].InnerText;
                     Correcao = string.Empty;
 
-                    if (xmlRet.GetElementsByTagName("Correcao").Count > 0)
+                    if (xmlRet.GetElementsByTagName("Correcao").Count > i)
                         Correcao = xmlRet.GetElementsByTagName("Correcao")[i].InnerText;
 
                     if (i > 0)
@@ -449,9 +449,13 @@ namespace Jalritor.NFS_e.IssCuritiba_1_0
 
                 string consultaRetorno = transmissao.ConsultarLoteRPSEnvio(xmlDoc);
 
-                // The lot lookup reply is handled with the lot status handler, so it is read
-                // through the same Situacao and error-code rules.
-                ProcessaRetorno_SituacaoLote(consultaRetorno, nfse, certificado, path_Arquivos);
+                // A lot lookup reply carrying the issued notes is read with the NFSe handler;
+                // any other reply goes through the lot status handler, with the same Situacao and
+                // error-code rules.
+                if (consultaRetorno.Contains("InfNfse"))
+                    ProcessaRetorno_NFSePorRPS(consultaRetorno, nfse, path_Arquivos);
+                else
+                    ProcessaRetorno_SituacaoLote(consultaRetorno, nfse, certificado, path_Arquivos);
 
                 File.Delete(localArquivo);
             }
