@@ -258,6 +258,7 @@ namespace Jalritor.NFS_e.IssDSF_1_0
 
             XmlDocument xmlRet = new XmlDocument();
 
+            bool consultaRpsIniciada = false;
             try
             {
                 xmlRet.LoadXml(xmlRetorno);
@@ -302,6 +303,7 @@ namespace Jalritor.NFS_e.IssDSF_1_0
 
                             // Code 218 means the invoice exists, so the flow chains on to the RPS
                             // query to get its number and verification code.
+                            consultaRpsIniciada = true;
                             _consultaObj.Consultar(nfse, certificado, TipoServicoNFSe.Servico_consultar_nfse_rps);
                         }
                     }
@@ -315,12 +317,16 @@ namespace Jalritor.NFS_e.IssDSF_1_0
 
                     ConsultaNFSe _consultaObj = new ConsultaNFSe();
 
+                    consultaRpsIniciada = true;
                     _consultaObj.Consultar(nfse, certificado, TipoServicoNFSe.Servico_consultar_nfse_rps);
                 }
             }
             catch (Exception)
             {
-                // This path runs when the reply could not be parsed or a step above threw, and it
+                if (consultaRpsIniciada)
+                    throw;
+                // This path runs when the reply could not be parsed or a step above, other than
+                // the chained RPS query, threw, and it
                 // falls back to splitting the raw text. Index 1 is the content of the first Erro
                 // element when text precedes it.
                 String[] XMLRetorno = xmlRetorno.Split(new String[] { "<Erro>", "</Erro>" }, StringSplitOptions.RemoveEmptyEntries);
