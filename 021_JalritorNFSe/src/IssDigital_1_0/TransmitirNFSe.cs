@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Security.Cryptography;
@@ -369,13 +370,13 @@ namespace Jalritor.NFS_e.IssDigital_1_0
                 , "NF   "
                 , nfse.NumeroRPS.PadLeft(12, '0')
                 , nfse.DataEmissao.ToString("yyyyMMdd")
-                , "T "
+                , rps.Tributacao.ToString().PadRight(2, ' ')
                 , "N"
                 , OptanteSimplesNacional
-                , nfse.Valor_Total_Liquido.ToString().Replace(".", "").PadLeft(15, '0')
-                , nfse.Outras_Deducoes.ToString().Replace(".", "").PadLeft(15, '0')
+                , Math.Round(nfse.Valor_Total_Liquido, 2).ToString("F2", CultureInfo.InvariantCulture).Replace(".", "").PadLeft(15, '0')
+                , Math.Round(nfse.Outras_Deducoes, 2).ToString("F2", CultureInfo.InvariantCulture).Replace(".", "").PadLeft(15, '0')
                 , nfse.Cod_TributacaoMunicipio.PadLeft(10, '0')
-                , nfse.Emi_CPF_CNPJ.PadLeft(14, '0'));
+                , nfse.Cli_CPF_CNPJ.PadLeft(14, '0'));
 
             SHA1 sha1 = new SHA1CryptoServiceProvider();
             byte[] sha1in = ASCIIEncoding.ASCII.GetBytes(sAssinatura);
