@@ -119,12 +119,13 @@ namespace Jalritor.NFS_e.IssNet_1_0
                 for (int i = 0; i < count; i++)
                 {
                     string codigo = doc.GetElementsByTagName("Codigo")[i].InnerText.Trim();
-                    // Mensagem and Correcao are read by the same index as Codigo, assuming the
-                    // lists line up one to one.
+                    // Mensagem is read by the same index as Codigo, assuming the lists line up
+                    // one to one; Correcao is read from the same message as the Codigo.
                     string mensagem = doc.GetElementsByTagName("Mensagem")[i].InnerText;
                     string correcao = "";
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = doc.GetElementsByTagName("Correcao")[i].InnerText;
+                    XmlElement mensagemRetorno = doc.GetElementsByTagName("Codigo")[i].ParentNode as XmlElement;
+                    if (mensagemRetorno != null && mensagemRetorno.GetElementsByTagName("Correcao").Count > 0)
+                        correcao = mensagemRetorno.GetElementsByTagName("Correcao")[0].InnerText;
 
                     // E079 is treated as already cancelled: the note becomes Cancelado and,
                     // because Inconformidade was just set, the date becomes now.
