@@ -370,7 +370,7 @@ namespace Jalritor.NFS_e.IssNet_1_0
                     codigo = doc.GetElementsByTagName("Codigo")[i].InnerText;
                     mensagem = doc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
+                    if (doc.GetElementsByTagName("Correcao").Count > i)
                         correcao = doc.GetElementsByTagName("Correcao")[i].InnerText;
 
                     if (i > 0)
