@@ -394,9 +394,10 @@ namespace Jalritor.NFS_e.IssNet_1_0
 
             if(nfse.Cli_Inscricao_Municipal != "")
             {
-                // IdentificacaoTomador exists only when Cli_CPF_CNPJ is non-empty. Here a
-                // municipal registration with no document throws NullReferenceException. A null
+                // IdentificacaoTomador is created here when Cli_CPF_CNPJ was empty. A null
                 // Cli_Inscricao_Municipal passes this check.
+                if (tomador.IdentificacaoTomador == null)
+                    tomador.IdentificacaoTomador = new IssNet_1_0.Serializacao.servico_enviar_lote_rps_envio.tcIdentificacaoTomador();
                 tomador.IdentificacaoTomador.InscricaoMunicipal = nfse.Cli_Inscricao_Municipal;
             }
 
