@@ -134,16 +134,16 @@ namespace Jalritor.NFS_e.IssNet_2_04
                 string codigoErro = string.Empty;
                 string Mensagem = string.Empty;
                 string Correcao = string.Empty;
-                // Mensagem and Correcao are read at the same index as Codigo, which assumes the
-                // lists line up. If Correcao is present but has fewer entries than Codigo, the
-                // index goes out of range.
+                // Mensagem is read at the same index as Codigo, which assumes the lists line up.
+                // Correcao is read from the same message element as Codigo, when present.
                 for (int i = 0, j = xmlRetornoDoc.GetElementsByTagName("Codigo").Count; i < j; i++)
                 {
                     codigoErro = xmlRetornoDoc.GetElementsByTagName("Codigo")[i].InnerText;
                     Mensagem = xmlRetornoDoc.GetElementsByTagName("Mensagem")[i].InnerText;
                     Correcao = string.Empty;
-                    if (xmlRetornoDoc.GetElementsByTagName("Correcao").Count > 0)
-                        Correcao = xmlRetornoDoc.GetElementsByTagName("Correcao")[i].InnerText;
+                    XmlNode correcaoNode = xmlRetornoDoc.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                    if (correcaoNode != null)
+                        Correcao = correcaoNode.InnerText;
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
                     nfse.SituacaoInfo += string.Format("Erro:{0} | Mensagem:{1} | Correção:{2}", codigoErro, Mensagem, Correcao);
@@ -377,8 +377,9 @@ namespace Jalritor.NFS_e.IssNet_2_04
                     Mensagem = xmlRetornoDoc.GetElementsByTagName("Mensagem")[i].InnerText;
                     Correcao = string.Empty;
 
-                    if (xmlRetornoDoc.GetElementsByTagName("Correcao").Count > 0)
-                        Correcao = xmlRetornoDoc.GetElementsByTagName("Correcao")[i].InnerText;
+                    XmlNode correcaoNode = xmlRetornoDoc.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                    if (correcaoNode != null)
+                        Correcao = correcaoNode.InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
