@@ -62,9 +62,8 @@ namespace Jalritor.NFS_e.IssNet_2_04
             request.ContentType = "application/xml;charset=utf-8";
             request.ClientCertificates.Add(_certificado);
             request.UserAgent = "Mozilla/4.0 (compatible; ERP360 2023.03.07.18.01.49.31218 ; ADVPL WSDL Client 1.120703)";
-            // The envelope is ASCII-encoded although the header declares utf-8, so any non-ASCII
-            // character becomes '?'.
-            byte[] bytes = ASCIIEncoding.ASCII.GetBytes(GeraEnvelope(xmlDoc, metodo));
+            // The envelope is UTF-8 encoded, matching the charset declared in the header.
+            byte[] bytes = Encoding.UTF8.GetBytes(GeraEnvelope(xmlDoc, metodo));
             // ContentLength must equal the exact byte count written below, or the request fails.
             request.ContentLength = bytes.Length;
 
