@@ -411,10 +411,10 @@ namespace Jalritor.NFS_e.IssNet_2_04
             }
             tcTomador.RazaoSocial = nfse.Cli_RazaoSocial;
 
-            if (nfse.Cli_Inscricao_Municipal != "")
+            if (nfse.Cli_Inscricao_Municipal != "" && tcTomador.IdentificacaoTomador != null)
             {
                 // IdentificacaoTomador is null when Cli_CPF_CNPJ is empty, so a municipal
-                // registration without a document throws here; a null registration also enters
+                // registration without a document is not sent; a null registration also enters
                 // this branch.
                 tcTomador.IdentificacaoTomador.InscricaoMunicipal = nfse.Cli_Inscricao_Municipal;
             }
@@ -450,9 +450,10 @@ namespace Jalritor.NFS_e.IssNet_2_04
             tcEnderecoTomador.Cep = nfse.Cli_CEP;
 
             tcEnderecoTomador.Cep = nfse.Cli_CEP;
-            // This overwrites the 99999 set above for foreign customers, so the customer
-            // municipality code is always what gets sent.
-            tcEnderecoTomador.CodigoMunicipio = nfse.Cli_Cod_Municipio;
+            // The 99999 set above for foreign customers is kept; otherwise the customer
+            // municipality code is what gets sent.
+            if (nfse.Cli_Estado != "EX")
+                tcEnderecoTomador.CodigoMunicipio = nfse.Cli_Cod_Municipio;
             tcTomador.Item = tcEnderecoTomador;
 
             tcContato tcContatoTomador = new tcContato();
