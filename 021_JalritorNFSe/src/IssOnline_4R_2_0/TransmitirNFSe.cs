@@ -106,8 +106,9 @@ namespace Jalritor.NFS_e.IssOnline_4R_2_0
                     codigo = xmlDoc.GetElementsByTagName("Codigo")[i].InnerText;
                     mensagem = xmlDoc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
-                    if (xmlDoc.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = xmlDoc.GetElementsByTagName("Correcao")[i].InnerText; ;
+                    XmlElement noErro = xmlDoc.GetElementsByTagName("Codigo")[i].ParentNode as XmlElement;
+                    if (noErro != null && noErro.GetElementsByTagName("Correcao").Count > 0)
+                        correcao = noErro.GetElementsByTagName("Correcao")[0].InnerText;
 
                     // Each error goes on its own line. SituacaoInfo is appended to, not reset, so
                     // earlier text on the invoice is kept.
