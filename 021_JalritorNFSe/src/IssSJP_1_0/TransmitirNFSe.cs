@@ -119,8 +119,9 @@ namespace Jalritor.NFS_e.IssSJP_1_0
 
                     // Correcao is optional in the reply. When it is absent, the correction part of
                     // the message stays empty.
-                    if (xmlDoc.GetElementsByTagName("ns2:Correcao").Count > 0)
-                        Aretorno = xmlDoc.GetElementsByTagName("ns2:Correcao")[i].InnerText;
+                    XmlElement msgRetorno = xmlDoc.GetElementsByTagName("ns2:Codigo")[i].ParentNode as XmlElement;
+                    if (msgRetorno != null && msgRetorno.GetElementsByTagName("ns2:Correcao").Count > 0)
+                        Aretorno = msgRetorno.GetElementsByTagName("ns2:Correcao")[0].InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
