@@ -139,10 +139,10 @@ namespace Jalritor.NFS_e.IssWeb_2_01
                     // least as many Mensagem elements as Codigo elements.
                     erroMensagem = docXML.GetElementsByTagName("Mensagem")[i].InnerText;
                     erroCorrecao = string.Empty;
-                    // The check only confirms that some "Correcao" exists, not that there is one
-                    // for index i.
-                    if (docXML.GetElementsByTagName("Correcao").Count > 0)
-                        erroCorrecao = docXML.GetElementsByTagName("Correcao")[i].InnerText;
+                    // The correction is read from the same error entry as the code, when present.
+                    XmlNode noCorrecao = docXML.GetElementsByTagName("Codigo")[i].ParentNode.SelectSingleNode("*[local-name()='Correcao']");
+                    if (noCorrecao != null)
+                        erroCorrecao = noCorrecao.InnerText;
 
                     if (i > 0)                
                         nfse.SituacaoInfo += Environment.NewLine;
