@@ -132,8 +132,9 @@ namespace Jalritor.NFS_e.Isse_2_01
                     codigoMsg = XMLRetorno.GetElementsByTagName("Codigo")[ld_loop].InnerText;
                     msg = XMLRetorno.GetElementsByTagName("Mensagem")[ld_loop].InnerText;
                     correcao = string.Empty;
-                    if (XMLRetorno.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = XMLRetorno.GetElementsByTagName("Correcao")[ld_loop].InnerText;
+                    var noCorrecao = XMLHelper.FindNode(XMLRetorno.GetElementsByTagName("Codigo")[ld_loop].ParentNode.ChildNodes, "Correcao");
+                    if (noCorrecao != null)
+                        correcao = noCorrecao.InnerText;
                     
                     if (ld_loop > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
