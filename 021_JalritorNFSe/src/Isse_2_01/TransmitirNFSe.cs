@@ -124,7 +124,7 @@ namespace Jalritor.NFS_e.Isse_2_01
                     erro = xmlDoc.GetElementsByTagName("Codigo")[i].InnerText;
                     mensagem = xmlDoc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = "";
-                    if (xmlDoc.GetElementsByTagName("Correcao").Count > 0)
+                    if (xmlDoc.GetElementsByTagName("Correcao").Count > i)
                         correcao = xmlDoc.GetElementsByTagName("Correcao")[i].InnerText;
                     
                     if (i > 0)
