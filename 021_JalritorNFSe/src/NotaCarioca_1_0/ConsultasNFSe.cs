@@ -124,11 +124,11 @@ namespace Jalritor.NFS_e.NotaCarioca_1_0
                     codErro = xmlResultado.GetElementsByTagName("Codigo")[i].InnerText;
                     mensagem = xmlResultado.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
-                    // Correction text is read only when at least one Correcao element exists, and
-                    // it is read at the same index as the error; without this check, replies that
-                    // carry no corrections would throw.
-                    if (xmlResultado.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = xmlResultado.GetElementsByTagName("Correcao")[i].InnerText;
+                    // Correction text is read only when the error's own message element carries a
+                    // Correcao element; errors without one keep an empty correction.
+                    XmlElement erroNode = xmlResultado.GetElementsByTagName("Codigo")[i].ParentNode as XmlElement;
+                    if (erroNode != null && erroNode.GetElementsByTagName("Correcao").Count > 0)
+                        correcao = erroNode.GetElementsByTagName("Correcao")[0].InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += System.Environment.NewLine;
