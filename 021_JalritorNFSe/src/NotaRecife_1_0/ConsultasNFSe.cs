@@ -117,13 +117,13 @@ namespace Jalritor.NFS_e.NotaRecife_1_0 {
                 string strCodigo = string.Empty;
                 string strMensagem = string.Empty;
                 string strCorrecao = string.Empty;
-                // Codigo, Mensagem and Correcao are matched by position. Correcao is read for
-                // every index once any one exists, so fewer Correcao than Codigo elements throws.
+                // Codigo, Mensagem and Correcao are matched by position. Correcao is read only
+                // for indexes that have one; otherwise it stays empty.
                 for (int i = 0, j = xmldoc.GetElementsByTagName("Codigo").Count; i < j; i++) {
                     strCodigo = xmldoc.GetElementsByTagName("Codigo")[i].InnerText;
                     strMensagem = xmldoc.GetElementsByTagName("Mensagem")[i].InnerText;
                     strCorrecao = string.Empty;
-                    if (xmldoc.GetElementsByTagName("Correcao").Count > 0)
+                    if (xmldoc.GetElementsByTagName("Correcao").Count > i)
                         strCorrecao = xmldoc.GetElementsByTagName("Correcao")[i].InnerText;
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
@@ -148,10 +148,9 @@ namespace Jalritor.NFS_e.NotaRecife_1_0 {
                 }
             }
 
-            // Unlike the query by receipt, the rate is stored here as returned, without
-            // multiplying by 100.
+            // As in the query by receipt, the returned fraction is multiplied by 100.
             if (xmldoc.GetElementsByTagName("Aliquota").Count > 0) {
-                nfse.Ret_Aliquota = ConversorHelper.RetornaValorDecimal(xmldoc.GetElementsByTagName("Aliquota")[0].InnerText);
+                nfse.Ret_Aliquota = ConversorHelper.RetornaValorDecimal(xmldoc.GetElementsByTagName("Aliquota")[0].InnerText) * 100;
             }
             //Valor do ISS
             if (xmldoc.GetElementsByTagName("ValorIss").Count > 0) {
