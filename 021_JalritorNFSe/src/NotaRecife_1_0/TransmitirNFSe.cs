@@ -114,9 +114,9 @@ namespace Jalritor.NFS_e.NotaRecife_1_0
                         consultaNFSe.Consultar(nfse, certificado, UtilNfse.TipoServicoNFSe.Servico_consultar_nfse_rps);
                     }
                     correcaoErro = string.Empty;
-                    // Only the total count of Correcao elements is checked. A reply whose Correcao
-                    // elements cover only some of the errors still fails at index i.
-                    if (xDoc.GetElementsByTagName("Correcao").Count > 0)
+                    // Correcao is read only when an element exists at index i. A reply whose Correcao
+                    // elements cover only some of the errors leaves the rest empty.
+                    if (xDoc.GetElementsByTagName("Correcao").Count > i)
                         correcaoErro = xDoc.GetElementsByTagName("Correcao")[i].InnerText;
                     // A line break separates the entries so that each error stays on its own line
                     // in SituacaoInfo.
@@ -124,12 +124,14 @@ namespace Jalritor.NFS_e.NotaRecife_1_0
                     nfse.SituacaoInfo += string.Format("Erro:{0} | Mensagem:{1} | Correção:{2}", codigoErro, mensagemErro, correcaoErro);
                 }
             }
+            else
+            {
+                nfse.SituacaoInfo = "4 – Processado com Sucesso;";
+                nfse.Situacao = TipoSituacaoNFSe.Processado_Com_Sucesso;
 
-            nfse.SituacaoInfo = "4 – Processado com Sucesso;";
-            nfse.Situacao = TipoSituacaoNFSe.Processado_Com_Sucesso;
-
-            ConsultaNFSe consultaNFSe2 = new ConsultaNFSe();
-            consultaNFSe2.Consultar(nfse, certificado, UtilNfse.TipoServicoNFSe.Servico_consultar_nfse_rps);
+                ConsultaNFSe consultaNFSe2 = new ConsultaNFSe();
+                consultaNFSe2.Consultar(nfse, certificado, UtilNfse.TipoServicoNFSe.Servico_consultar_nfse_rps);
+            }
         }
 
         private EnviarLoteRpsEnvio GeraLote(CAD_NFSe nfse)
@@ -154,7 +156,7 @@ namespace Jalritor.NFS_e.NotaRecife_1_0
             enviarLoteRps.LoteRps = new tcLoteRps();
             // A new lot number is built from the clock on every send. It is also stored on the
             // note so that later queries can use it.
-            string xNumeroLote = DateTime.Now.ToString("yyyyddmmss");
+            string xNumeroLote = DateTime.Now.ToString("yyyyMMddHHmmss");
 
             nfse.NumeroLote = xNumeroLote.ToString();
             enviarLoteRps.LoteRps.NumeroLote = xNumeroLote.ToString();
