@@ -119,7 +119,7 @@ namespace Jalritor.NFS_e.Pronim_1_0
                 string Mensagem = string.Empty;
                 string Correcao = string.Empty;
 
-                // Codigo, Mensagem and Correcao are matched by position across the whole document.
+                // Codigo and Mensagem are matched by position across the whole document.
                 // Mensagem[i] must exist for every Codigo, or the indexer returns null and
                 // InnerText throws.
                 for (int i = 0, len = xmlDoc.GetElementsByTagName("Codigo").Count; i < len; i++)
@@ -128,11 +128,11 @@ namespace Jalritor.NFS_e.Pronim_1_0
                     Mensagem = xmlDoc.GetElementsByTagName("Mensagem")[i].InnerText;
                     Correcao = string.Empty;
 
-                    // The check is only that some Correcao exists, not one per message. If fewer
-                    // Correcao elements than Codigo elements come back, index i yields null and
-                    // InnerText throws.
-                    if (xmlDoc.GetElementsByTagName("Correcao").Count > 0)
-                        Correcao = xmlDoc.GetElementsByTagName("Correcao")[i].InnerText;
+                    // Correcao is optional and is read from the same parent element as this
+                    // Codigo, so it stays empty when this message carries none.
+                    XmlElement noCorrecao = xmlDoc.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                    if (noCorrecao != null)
+                        Correcao = noCorrecao.InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
