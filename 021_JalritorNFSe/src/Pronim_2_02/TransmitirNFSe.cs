@@ -101,16 +101,16 @@ namespace Jalritor.NFS_e.Pronim_2_02
                 string correcao = string.Empty;
 
                 // Codigo, Mensagem and Correcao are read by the same index, so the reply must list
-                // them in matching order; a reply with fewer Mensagem or Correcao elements than
-                // Codigo elements throws here.
+                // them in matching order; a reply with fewer Mensagem elements than Codigo
+                // elements throws here.
                 for (int i = 0, c = docRetorno.GetElementsByTagName("Codigo").Count; i < c; i++)
                 {
                     codigoInconformidade = docRetorno.GetElementsByTagName("Codigo")[i].InnerText;
                     mensagemInconformidade = docRetorno.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
-                    // The count check only guards against no Correcao element at all; with at
-                    // least one Correcao it is read at every index.
-                    if (docRetorno.GetElementsByTagName("Correcao").Count > 0)
+                    // Correcao is optional, so it is read only when the reply holds one at this
+                    // index.
+                    if (docRetorno.GetElementsByTagName("Correcao").Count > i)
                         correcao = docRetorno.GetElementsByTagName("Correcao")[i].InnerText;
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
