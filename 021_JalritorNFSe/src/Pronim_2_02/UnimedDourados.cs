@@ -139,8 +139,8 @@ namespace Jalritor.NFS_e.Pronim_2_02
                 string mensagem = string.Empty;
                 string correcao = string.Empty;
 
-                // Codigo, Mensagem and Correcao are matched by position. Item i of each list
-                // belongs to the same error.
+                // Codigo and Mensagem are matched by position. Item i of each list belongs to the
+                // same error. Correcao is read from the element that holds that Codigo.
                 int qtdeItens = doc.GetElementsByTagName("Codigo").Count;
 
                 for (int i = 0; i < qtdeItens; i++)
@@ -149,10 +149,11 @@ namespace Jalritor.NFS_e.Pronim_2_02
                     mensagem = doc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
 
-                    // Correcao is read only when at least one exists in the reply. Otherwise the
-                    // correction text stays empty.
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = doc.GetElementsByTagName("Correcao")[i].InnerText;
+                    // Correcao is read only when this error has one. Otherwise the correction
+                    // text stays empty.
+                    XmlElement correcaoNode = doc.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                    if (correcaoNode != null)
+                        correcao = correcaoNode.InnerText;
 
                     // A newline goes between messages, never before the first one. Each message is
                     // appended to whatever SituacaoInfo already holds.
@@ -394,8 +395,9 @@ namespace Jalritor.NFS_e.Pronim_2_02
                     mensagem = doc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
 
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = doc.GetElementsByTagName("Correcao")[i].InnerText;
+                    XmlElement correcaoNode = doc.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                    if (correcaoNode != null)
+                        correcao = correcaoNode.InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += System.Environment.NewLine;
