@@ -104,14 +104,14 @@ namespace Jalritor.NFS_e.Pronim_2_03
 
                 // Each pass re-queries Codigo, Mensagem and Correcao by index, so the i-th
                 // Mensagem and Correcao are assumed to pair with the i-th Codigo. A reply with
-                // fewer Mensagem than Codigo elements throws here. Correcao is only checked for
-                // presence, not for count.
+                // fewer Mensagem than Codigo elements throws here. Correcao is read only when one
+                // exists at that index.
                 for (int i = 0, limit = retornoXml.GetElementsByTagName("Codigo").Count; i < limit; i++)
                 {
                     codigo = retornoXml.GetElementsByTagName("Codigo")[i].InnerText;
                     mensagem = retornoXml.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
-                    if (retornoXml.GetElementsByTagName("Correcao").Count > 0)
+                    if (retornoXml.GetElementsByTagName("Correcao").Count > i)
                         correcao = retornoXml.GetElementsByTagName("Correcao")[i].InnerText;
 
                     if (i > 0)
