@@ -142,16 +142,17 @@ namespace Jalritor.NFS_e.Publica_1_0
                 string codigo = string.Empty;
                 string mensagem = string.Empty;
                 string correcao = string.Empty;
-                // Codigo, Mensagem and Correcao are matched by position in document order. If the
+                // Codigo and Mensagem are matched by position in document order. If the
                 // reply has fewer Mensagem nodes than Codigo nodes, the indexer returns null and
-                // InnerText throws. Correcao is indexed the same way as soon as at least one
-                // exists.
+                // InnerText throws. Correcao is read from the same parent element as the Codigo,
+                // when that element has one.
                 for (int i = 0, tamanho = xRetorno.GetElementsByTagName("Codigo").Count; i < tamanho; i++)
                 {
                     codigo = xRetorno.GetElementsByTagName("Codigo")[i].InnerText.Trim();
                     mensagem = xRetorno.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
-                    if (xRetorno.GetElementsByTagName("Correcao").Count > 0) correcao = xRetorno.GetElementsByTagName("Correcao")[i].InnerText;
+                    XmlElement mensagemRetorno = xRetorno.GetElementsByTagName("Codigo")[i].ParentNode as XmlElement;
+                    if (mensagemRetorno != null && mensagemRetorno.GetElementsByTagName("Correcao").Count > 0) correcao = mensagemRetorno.GetElementsByTagName("Correcao")[0].InnerText;
                     // Builds one line per error, for example two codes give "Erro:E1 |
                     // ...\nErro:E2 | ...". Any status text set above is kept in front of the first
                     // line.
