@@ -146,7 +146,7 @@ namespace Jalritor.NFS_e.Publica_1_0
                     erroCorrecao = string.Empty;
 
                     // Correcao is optional. When absent, the line shows an empty correction text.
-                    if (xDoc.GetElementsByTagName("Correcao").Count > 0)
+                    if (xDoc.GetElementsByTagName("Correcao").Count > i)
                         erroCorrecao = xDoc.GetElementsByTagName("Correcao")[i].InnerText;
 
                     // Entries are separated by a newline, with no leading newline before the
