@@ -124,10 +124,10 @@ namespace Jalritor.NFS_e.Safeweb_2_0
                     var erroMensagem = xDoc.GetElementsByTagName("Mensagem")[i].InnerText;
 
                     var erroCorrecao = "";
-                    // The count check only confirms at least one Correcao exists; a reply with
-                    // fewer Correcao elements than Codigo elements still yields null at the higher
-                    // indexes.
-                    if (xDoc.GetElementsByTagName("Correcao").Count > 0)
+                    // The count check confirms a Correcao exists at this index; a reply with
+                    // fewer Correcao elements than Codigo elements leaves the correction empty
+                    // at the higher indexes.
+                    if (xDoc.GetElementsByTagName("Correcao").Count > i)
                         erroCorrecao = xDoc.GetElementsByTagName("Correcao")[i].InnerText;
 
                     // E79 is the one code handled as a cancellation; it puts the status back to
