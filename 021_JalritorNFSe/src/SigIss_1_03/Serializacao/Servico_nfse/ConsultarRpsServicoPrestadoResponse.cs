@@ -11,7 +11,7 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse {
         
         [System.Xml.Serialization.XmlArrayAttribute(ElementName="Mensagens", Namespace="")]
         [System.Xml.Serialization.XmlArrayItemAttribute("item", Namespace="")]
-        [System.Xml.Serialization.XmlElementAttribute(ElementName="Mensagens", Namespace="http://iss.londrina.pr.gov.br/ws/v1_03")]
+        [System.ServiceModel.MessageBodyMemberAttribute(Namespace="")]
         public tcEstruturaDescricaoErros[] Mensagens;
         
         public ConsultarRpsServicoPrestadoResponse() {
