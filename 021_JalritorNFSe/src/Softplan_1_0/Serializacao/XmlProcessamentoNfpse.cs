@@ -289,6 +289,7 @@ namespace Jalritor.NFS_e.Softplan_1_0.Serializacao {
             }
         }
         
+        [System.Xml.Serialization.XmlElementAttribute(ElementName="Signature", Namespace="http://www.w3.org/2000/09/xmldsig#")]
         public SignatureType signature {
             get => this.signatureSignature;
             set => this.signatureSignature = value;
