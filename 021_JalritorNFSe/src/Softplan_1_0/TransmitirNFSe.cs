@@ -148,9 +148,8 @@ namespace Jalritor.NFS_e.Softplan_1_0
                 {
                     item.baseCalculo = itemNota.ValorServico.Round(2);
                     // The rate is stored as a percentage and sent as a fraction: 5 becomes 0.05.
-                    // Rounding to two places turns 2.5% into 0.03 if Round uses
-                    // midpoint-away-from-zero, or 0.02 under banker's rounding.
-                    item.aliquota = (nfse.AliquotaISS / 100).Round(2);
+                    // Rounding to four places keeps two decimals of the percentage, so 2.5% becomes 0.025.
+                    item.aliquota = (nfse.AliquotaISS / 100).Round(4);
                 }
                 else
                 {
