@@ -119,7 +119,7 @@ namespace Jalritor.NFS_e.SpeedGov_1_0
                     string mensagem = doc.GetElementsByTagName("Mensagem")[j].InnerText;
                     string correcao = "";
 
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
+                    if (doc.GetElementsByTagName("Correcao").Count > j)
                         correcao = doc.GetElementsByTagName("Correcao")[j].InnerText;
 
                     if (codigo.Equals("E79"))
