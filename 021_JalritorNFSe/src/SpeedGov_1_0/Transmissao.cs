@@ -89,6 +89,9 @@ namespace Jalritor.NFS_e.SpeedGov_1_0
         internal string ConsultarLoteRPSEnvio(XmlDocument xmlDoc)
         {
             var listaBinding = new BasicHttpBinding();
+            listaBinding.MaxReceivedMessageSize = int.MaxValue;
+            listaBinding.MaxBufferSize = int.MaxValue;
+            listaBinding.ReaderQuotas = XmlDictionaryReaderQuotas.Max;
             var listaEndpoint = new EndpointAddress(_servicoNFSe.URLConsultarLoteRPS);
 
             string cabecalho = Cabecalho();
