@@ -146,9 +146,9 @@ namespace Jalritor.NFS_e.SystemPro_2_01
                         string mensagem = xmlNfse.GetElementsByTagName("Mensagem")[i].InnerText;
                         string correcao = "";
 
-                        // Correcao is optional overall, but once any Correcao exists it is read by
-                        // the same index, so replies must carry one per Codigo.
-                        if (xmlNfse.GetElementsByTagName("Correcao").Count > 0) correcao = xmlNfse.GetElementsByTagName("Correcao")[i].InnerText;
+                        // Correcao is optional; it is read by the same index as Codigo only when
+                        // one exists at that position.
+                        if (xmlNfse.GetElementsByTagName("Correcao").Count > i) correcao = xmlNfse.GetElementsByTagName("Correcao")[i].InnerText;
 
                         // An L9 code leaves the note cancelled while its message is still appended
                         // to SituacaoInfo below.
