@@ -245,7 +245,7 @@ namespace Jalritor.NFS_e.SystemPro_2_01
                     mensagem = xmlNfse.GetElementsByTagName("Mensagem")[i].InnerText;
 
                     correcao = string.Empty;
-                    if (xmlNfse.GetElementsByTagName("Correcao").Count > 0)
+                    if (xmlNfse.GetElementsByTagName("Correcao").Count > i)
                         correcao = xmlNfse.GetElementsByTagName("Correcao")[i].InnerText;
 
                     if (i > 0) nfse.SituacaoInfo += Environment.NewLine;
