@@ -219,17 +219,18 @@ namespace Jalritor.NFS_e.TcheInfo_2_04
                 string mensagem = string.Empty;
                 string correcao = string.Empty;
 
-                // Codigo, Mensagem and Correcao are matched by index, which assumes each error has
-                // a Mensagem, and a Correcao whenever any Correcao exists; otherwise the indexer
-                // returns null and InnerText throws.
+                // Codigo and Mensagem are matched by index, which assumes each error has a
+                // Mensagem; otherwise the indexer returns null and InnerText throws. Correcao is
+                // read from the same error element as Codigo and is left empty when absent.
                 for (int i = 0, qtd = xmlDoc.GetElementsByTagName("Codigo").Count; i < qtd; i++)
                 {
                     code = xmlDoc.GetElementsByTagName("Codigo")[i].InnerText;
                     mensagem = xmlDoc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
 
-                    if (xmlDoc.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = xmlDoc.GetElementsByTagName("Correcao")[i].InnerText;
+                    XmlNode correcaoNode = xmlDoc.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                    if (correcaoNode != null)
+                        correcao = correcaoNode.InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
