@@ -98,10 +98,10 @@ namespace Jalritor.NFS_e.TcheInfo_2_04
 
                 request.ContentType = "text/xml; charset=utf-8";
 
-                // ASCII encoding turns non-ASCII characters into '?'. It is still correct here
-                // only because HtmlEncode has already escaped accented characters as numeric
-                // entities, and ContentLength must be the byte count.
-                byte[] requestBytes = Encoding.ASCII.GetBytes(xml.InnerXml);
+                // UTF-8 encoding matches the declared charset and keeps accented characters,
+                // which InnerXml holds as raw text once the entities are parsed, and
+                // ContentLength must be the byte count.
+                byte[] requestBytes = Encoding.UTF8.GetBytes(xml.InnerXml);
 
                 request.ContentLength = requestBytes.Length;
 
