@@ -128,8 +128,9 @@ namespace Jalritor.NFS_e.TcheInfo_2_04
                     mensagem = doc.GetElementsByTagName("Mensagem")[nMsg].InnerText;
                     correcao = string.Empty;
 
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = doc.GetElementsByTagName("Correcao")[nMsg].InnerText;
+                    XmlNode noCorrecao = doc.GetElementsByTagName("Codigo")[nMsg].ParentNode?["Correcao"];
+                    if (noCorrecao != null)
+                        correcao = noCorrecao.InnerText;
 
 
                     if (nMsg > 0) nfse.SituacaoInfo += Environment.NewLine;
