@@ -77,15 +77,16 @@ namespace Jalritor.NFS_e.Tecnos_1_0
                 string codigo = String.Empty;
                 string mensagem = String.Empty;
                 string correcao = String.Empty;
-                // Codigo, Mensagem and Correcao are matched by position, so the reply must hold
-                // one Mensagem per Codigo.
+                // Codigo and Mensagem are matched by position, so the reply must hold one
+                // Mensagem per Codigo; Correcao is read from the same entry as Codigo.
                 for (int i = 0, n = doc.GetElementsByTagName("Codigo").Count; i < n; i++)
                 {
                     codigo = doc.GetElementsByTagName("Codigo")[i].InnerText;
                     mensagem = doc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = String.Empty;
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = doc.GetElementsByTagName("Correcao")[i].InnerText;
+                    XmlNode noCorrecao = doc.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                    if (noCorrecao != null)
+                        correcao = noCorrecao.InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
