@@ -27,7 +27,7 @@ namespace Jalritor.NFS_e.Tecnos_1_0
         private string Cabecalho()
         {
             string cabecalho = string.Empty;
-            cabecalho = "<? xml version=\"1.0\" encoding=\"utf-8\"?>";
+            cabecalho = "<?xml version=\"1.0\" encoding=\"utf-8\"?>";
             cabecalho += "      <cabecalho xmlns:xsi=\"http://www.w3.org/2001/XMLSchema-instance \" xmlns:xsd=\"http://www.w3.org/2001/XMLSchema \" versao=\"20.01\" xmlns=\"http://www.nfse-tecnos.com.br/nfse.xsd \">";
             cabecalho += "      <versaoDados>20.01</versaoDados>";
             cabecalho += "</cabecalho>";
