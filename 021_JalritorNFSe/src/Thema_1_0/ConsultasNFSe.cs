@@ -107,8 +107,7 @@ namespace Jalritor.NFS_e.Thema_1_0
             }
 
             // Codigo, Mensagem and Correcao are matched by position. This assumes each error
-            // carries a Mensagem, and a Correcao whenever any error has one, or the indexer
-            // throws.
+            // carries a Mensagem, or the indexer throws.
             if (xmlDoc.GetElementsByTagName("Codigo").Count > 0)
             {
                 string codigoErro = string.Empty;
@@ -120,7 +119,7 @@ namespace Jalritor.NFS_e.Thema_1_0
                     mensagemErro = xmlDoc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcaoErro = string.Empty;
 
-                    if (xmlDoc.GetElementsByTagName("Correcao").Count > 0)
+                    if (xmlDoc.GetElementsByTagName("Correcao").Count > i)
                         correcaoErro = xmlDoc.GetElementsByTagName("Correcao")[i].InnerText;
 
                     // Errors are appended to whatever SituacaoInfo the status switch already set,
@@ -343,7 +342,7 @@ namespace Jalritor.NFS_e.Thema_1_0
                     mensagemErro = xmlDoc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcaoErro = string.Empty;
 
-                    if (xmlDoc.GetElementsByTagName("Correcao").Count > 0)
+                    if (xmlDoc.GetElementsByTagName("Correcao").Count > i)
                         correcaoErro = xmlDoc.GetElementsByTagName("Correcao")[i].InnerText;
 
                     if (i > 0)
