@@ -115,9 +115,9 @@ namespace Jalritor.NFS_e.UtilNfse
             if (_certificado != null)
                 myReq.ClientCertificates.Add(_certificado);
 
-            // The body is encoded as ASCII, so non-ASCII characters are sent as '?'. ContentLength
+            // The body is encoded as UTF-8. ContentLength
             // must equal this byte count.
-            byte[] postBytes = System.Text.Encoding.ASCII.GetBytes(xmlEnvioPrefeitura.OuterXml);
+            byte[] postBytes = System.Text.Encoding.UTF8.GetBytes(xmlEnvioPrefeitura.OuterXml);
             myReq.ContentLength = postBytes.Length;
             using (Stream requestStream = myReq.GetRequestStream())
             {
