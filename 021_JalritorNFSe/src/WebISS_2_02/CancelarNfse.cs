@@ -94,12 +94,14 @@ namespace Jalritor.NFS_e.WebISS_2_02
                 for (var i = 0; i < count; i++)
                 {
                     var codErro = doc.GetElementsByTagName("Codigo")[i].InnerText.Trim();
-                    // Mensagem, and Correcao when it exists, are read by the same index as Codigo,
-                    // so the reply must carry them in matching counts.
+                    // Mensagem is read by the same index as Codigo, so the reply must carry them
+                    // in matching counts. Correcao, when it exists, is read from Codigo's parent.
                     var mensagemErro = doc.GetElementsByTagName("Mensagem")[i].InnerText;
                     var correcao = "";
-                    if (doc.GetElementsByTagName("Correcao").Count>0)
-                        correcao = doc.GetElementsByTagName("Correcao")[i].InnerText;
+                    var noPai = doc.GetElementsByTagName("Codigo")[i].ParentNode as XmlElement;
+                    var noCorrecao = noPai != null ? noPai.GetElementsByTagName("Correcao") : null;
+                    if (noCorrecao != null && noCorrecao.Count>0)
+                        correcao = noCorrecao[0].InnerText;
 
                     if (codErro.Equals("E79"))
                     {
