@@ -113,15 +113,16 @@ namespace Jalritor.NFS_e.WebISS_2_02
                 string mensagemErro= string.Empty;
                 string correcao= string.Empty;
 
-                // Mensagem and Correcao are indexed alongside Codigo, so their counts must match.
+                // Mensagem is indexed alongside Codigo, so their counts must match.
                 int count = doc.GetElementsByTagName("Codigo").Count;
                 for (var i = 0; i < count; i++)
                 {
                     codErro = doc.GetElementsByTagName("Codigo")[i].InnerText;
                     mensagemErro = doc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = doc.GetElementsByTagName("Correcao")[i].InnerText;
+                    XmlElement nodeCorrecao = doc.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                    if (nodeCorrecao != null)
+                        correcao = nodeCorrecao.InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
@@ -343,8 +344,9 @@ namespace Jalritor.NFS_e.WebISS_2_02
                     codErro = doc.GetElementsByTagName("Codigo")[i].InnerText;
                     mensagemErro = doc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
-                        correcao = doc.GetElementsByTagName("Correcao")[i].InnerText;
+                    XmlElement nodeCorrecao = doc.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                    if (nodeCorrecao != null)
+                        correcao = nodeCorrecao.InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
