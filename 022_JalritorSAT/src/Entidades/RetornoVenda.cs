@@ -46,9 +46,8 @@ namespace Jalritor.SAT.Entidades
             {
                 // The literal text "null" is the marker meaning "no message was set", so the alert
                 // code picks the text. If _mensagem was never assigned it is a null reference, and
-                // calling Equals on it throws NullReferenceException out of this getter, because
-                // the throw happens before the try.
-                if (_mensagem.Equals("null"))
+                // it is treated the same way as the marker, so the alert code picks the text too.
+                if (_mensagem == null || _mensagem.Equals("null"))
                 {
                     try
                     {
