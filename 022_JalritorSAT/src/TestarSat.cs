@@ -25,6 +25,7 @@ namespace Jalritor.SAT
         public void Testar(int numeroTentativas = 5)
         {
             Thread thread = new Thread(ProcessarTeste);
+            thread.IsBackground = true;
             thread.Start();
             for (int i = 0; i < numeroTentativas; i++)
             {
