@@ -375,7 +375,7 @@ namespace Jalritor.SAT.XML
             envCFeInfCFeDetImpostoCOFINSCOFINSQtde entCofinsQtde = new envCFeInfCFeDetImpostoCOFINSCOFINSQtde();            
             entCofinsQtde.CST = string.Format("{0}", nfeItem.Prod_CofinsCst.ToString().PadLeft(2, '0'));
             entCofinsQtde.qBCProd = FormatHelper.ValorDecimalToString(nfeItem.Prod_CofinsQ_QuantBCProd, _decimal4casas);
-            entCofinsQtde.vAliqProd = FormatHelper.ValorDecimalToString(nfeItem.Prod_CofinsAliq_PercAliquota, _decimal4casas);
+            entCofinsQtde.vAliqProd = FormatHelper.ValorDecimalToString(nfeItem.Prod_CofinsQ_ValorAliProd, _decimal4casas);
             return entCofinsQtde;
         }
 
