@@ -52,12 +52,13 @@ namespace Jalritor.TEF
                 else if (conteudoLinha.Substring(0, 3).Equals("009")) retornoTransacao.Status = ArquivoHelper.RetornaConteudoLinha(conteudoLinha);
                 else if (conteudoLinha.Substring(0, 3).Equals("010"))
                 {
-                    retornoTransacao.RedeArquirente = ArquivoHelper.RetornaConteudoLinha(conteudoLinha);
+                    if (TipoTEF != TipoTEF.Sitef || string.IsNullOrEmpty(retornoTransacao.RedeArquirente))
+                        retornoTransacao.RedeArquirente = ArquivoHelper.RetornaConteudoLinha(conteudoLinha);
 
                     if (TipoTEF == TipoTEF.Sitef)
                     {
                         // For Sitef the 010 field has sub-indices; the generic assignment above
-                        // already stored the value as RedeArquirente for every sub-index.
+                        // stores the value as RedeArquirente only while it is still empty.
                         if (conteudoLinha.Contains("010-000"))
                         {
                             // A PIX value in 010-000 is stored as the brand code, so a later
