@@ -556,7 +556,7 @@ namespace Jalritor.Util.API
         {
             var content = response.Content.ReadAsStringAsync().Result.ToString();
 
-            if ((response.StatusCode == HttpStatusCode.OK || response.StatusCode == HttpStatusCode.Created) || response.StatusCode == HttpStatusCode.Accepted)
+            if ((response.StatusCode == HttpStatusCode.OK || response.StatusCode == HttpStatusCode.Created) || response.StatusCode == HttpStatusCode.Accepted || response.StatusCode == HttpStatusCode.NoContent)
             {
                 return content;
             }
