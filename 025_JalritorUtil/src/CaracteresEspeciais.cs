@@ -1,3 +1,4 @@
+using System.Net;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Xml;
@@ -54,17 +55,17 @@ namespace Jalritor.Util
         /// </summary>
         private void CarregaRegras()
         {
-            regAmin = new Regex((@"[ã|à|â|ä|á|å]"));
-            regAmai = new Regex((@"[Ã|À|Â|Ä|Á|Å]"));
-            regEmin = new Regex((@"[é|è|ê|ë]"));
-            regEmai = new Regex((@"[É|È|Ê|Ë]"));
-            regImin = new Regex((@"[í|ì|î|ï]"));
-            regImai = new Regex((@"[Í|Ì|Î|Ï]"));
-            regOmin = new Regex((@"[õ|ò|ó|ô|ö]"));
-            regOmai = new Regex((@"[Õ|Ó|Ò|Ô|Ö]"));
-            regUmin = new Regex((@"[ù|ú|û|ü|µ]"));
-            regUmai = new Regex((@"[Ü|Ú|Ù|Û]"));
-            regYmin = new Regex((@"[ý|ÿ]"));
+            regAmin = new Regex((@"[ãàâäáå]"));
+            regAmai = new Regex((@"[ÃÀÂÄÁÅ]"));
+            regEmin = new Regex((@"[éèêë]"));
+            regEmai = new Regex((@"[ÉÈÊË]"));
+            regImin = new Regex((@"[íìîï]"));
+            regImai = new Regex((@"[ÍÌÎÏ]"));
+            regOmin = new Regex((@"[õòóôö]"));
+            regOmai = new Regex((@"[ÕÓÒÔÖ]"));
+            regUmin = new Regex((@"[ùúûüµ]"));
+            regUmai = new Regex((@"[ÜÚÙÛ]"));
+            regYmin = new Regex((@"[ýÿ]"));
             regYmai = new Regex((@"[Ý]"));
             regAEmin = new Regex((@"[æ]"));
             regAEmai = new Regex((@"[Æ]"));
@@ -116,7 +117,7 @@ namespace Jalritor.Util
                 {
                     // Leaves whose text is empty are skipped and left as they are.
                     if (node.InnerText.ToString() != string.Empty)
-                        node.InnerText = RemoverCaracteresEspeciais(node.InnerText);
+                        node.InnerText = WebUtility.HtmlDecode(RemoverCaracteresEspeciais(node.InnerText));
                 }
 
             }
