@@ -212,9 +212,11 @@ namespace Jalritor.Util.Etiqueta
                         case TipoDados.CodigoBarra:
                             // Each value is left-padded with zeros to the minimum length for its
                             // symbology. For example, EAN_13 turns "12345" into "0000000012345".
-                            // PadLeft never shortens a longer value. In this generator Texto is
-                            // padded without a null check, so a barcode line must carry a value.
+                            // PadLeft never shortens a longer value. A barcode line with empty
+                            // text is skipped, as in the other generators.
                             // Unknown types print "000000".
+                            if (string.IsNullOrEmpty(etiquetaLinha.Texto))
+                                break;
                             switch (etiquetaLinha.CodigoBarrasTipo)
                             {
                                 case CodigoBarrasTipo.Code_128:
@@ -452,8 +454,8 @@ namespace Jalritor.Util.Etiqueta
                 }
             }
             // This extra close is written only when the label count is not a whole multiple of
-            // QuantidadeEtiquetasLinha.
-            if (QtdeEtiquetas % EtiquetaLayout.QuantidadeEtiquetasLinha != 0)
+            // QuantidadeEtiquetasLinha and a partial row was left open by the loop.
+            if (QtdeEtiquetas % EtiquetaLayout.QuantidadeEtiquetasLinha != 0 && ColunaEtiqueta > 1)
                 Comandos += ImpressaoTSPL.FinalizaEtiqueta();
             return Comandos;
         }
@@ -1034,9 +1036,9 @@ namespace Jalritor.Util.Etiqueta
                         }
                     }
                     // Closing the document writes out the remaining PDF content into memStream
-                    // before it is returned.
+                    // before its contents are returned.
                     Doc.Close();
-                    return memStream;
+                    return new MemoryStream(memStream.ToArray());
                 }
             }
             catch (IOException ex)
