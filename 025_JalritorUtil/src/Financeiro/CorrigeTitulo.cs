@@ -89,6 +89,7 @@ namespace Jalritor.Util.Financeiro
         /// <returns></returns>
         public decimal CalcularNormal(List<TituloPagamento> ListTituloPagamento, bool RetornaValorJurosDescontosMulta = false)
         {
+            Saldo = Valor;
             foreach (TituloPagamento tituloPagamento in ListTituloPagamento)
             {
                 // Payments with a return amount add no interest but still reduce the balance.
@@ -114,8 +115,7 @@ namespace Jalritor.Util.Financeiro
                     }
                 }
 
-                // Saldo is never set from Valor in this method, so it starts at zero and payments
-                // drive it negative.
+                // Saldo starts from Valor at the top of this method and each payment reduces it.
                 Saldo -= tituloPagamento.Valor;
             }
 
