@@ -67,6 +67,7 @@ namespace Jalritor.Util
         public static string RetornaCaminhoImagemQRCode(string texto, string pathQRCode, int tamanho = 180)
         {
             MemoryStream memoryFormat = GerarQRCode(texto, tamanho);
+            memoryFormat.Position = 0;
             System.Drawing.Image img = System.Drawing.Image.FromStream(memoryFormat);
             img.Save(pathQRCode, System.Drawing.Imaging.ImageFormat.Bmp);
 
