@@ -21,9 +21,9 @@ namespace Jalritor.Util
             if (propertyInfo == null)
                 return null;
 
-            // This is the body's static type. When the body is the object conversion that boxes a
-            // value-type property, this type is object, not the property's type.
-            return expression.Body.Type;
+            // This is the property's declared type, also when the body is the object conversion
+            // that boxes a value-type property.
+            return propertyInfo.PropertyType;
         }
 
 
