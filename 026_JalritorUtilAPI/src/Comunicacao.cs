@@ -385,7 +385,14 @@ namespace Jalritor.Util.API
                 if (string.IsNullOrEmpty(url))
                     return null;
 
-                return httpClient.PostAsync(new Uri(url), multipartFormDataContent).Result;
+                HttpContent content = null;
+                if (multipartFormDataContent != null)
+                {
+                    content = new ByteArrayContent(multipartFormDataContent.ReadAsByteArrayAsync().Result);
+                    content.Headers.ContentType = multipartFormDataContent.Headers.ContentType;
+                }
+
+                return httpClient.PostAsync(new Uri(url), content).Result;
             }
         }
 
