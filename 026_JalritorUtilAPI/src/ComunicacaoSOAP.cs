@@ -53,8 +53,9 @@ namespace Jalritor.Util.API
                 // Overwrites the process-wide protocol setting with TLS 1.2 only, which also
                 // affects Comunicacao instances in the same process.
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
-                // Adds the handler again on every call, so the global callback list grows each
-                // time; it only accepts certificates with no policy errors.
+                // Removes and re-adds the handler so the global callback list holds a single copy;
+                // it only accepts certificates with no policy errors.
+                ServicePointManager.ServerCertificateValidationCallback -= CustomValidation;
                 ServicePointManager.ServerCertificateValidationCallback += CustomValidation;
                 HttpWebRequest httpWebRequest = (HttpWebRequest)WebRequest.Create(url);
                 httpWebRequest.Method = "POST";
