@@ -129,25 +129,25 @@ namespace Jalritor.Util.Report
                             {
                                 case TypeCode.Boolean:
                                     if (coluna.AllowDBNull)
-                                        dr.SetField(coluna.ColumnName, Evvavex.Util.ConversorHelper.Bool(stringValue));
+                                        dr.SetField(coluna.ColumnName, string.IsNullOrEmpty(stringValue) ? (object)DBNull.Value : Evvavex.Util.ConversorHelper.Bool(stringValue));
                                     else
                                         dr.SetField(coluna.ColumnName, Evvavex.Util.ConversorHelper.Bool(stringValue));
                                     break;
                                 case TypeCode.Byte:
                                     if (coluna.AllowDBNull)
-                                        dr.SetField(coluna.ColumnName, Evvavex.Util.ConversorHelper.Byte(stringValue));
+                                        dr.SetField(coluna.ColumnName, string.IsNullOrEmpty(stringValue) ? (object)DBNull.Value : Evvavex.Util.ConversorHelper.Byte(stringValue));
                                     else
                                         dr.SetField(coluna.ColumnName, Evvavex.Util.ConversorHelper.Byte(stringValue));
                                     break;
                                 case TypeCode.Int32:
                                     if (coluna.AllowDBNull)
-                                        dr.SetField(coluna.ColumnName, Evvavex.Util.ConversorHelper.Int(stringValue.ToString()));
+                                        dr.SetField(coluna.ColumnName, string.IsNullOrEmpty(stringValue) ? (object)DBNull.Value : Evvavex.Util.ConversorHelper.Int(stringValue.ToString()));
                                     else
                                         dr.SetField(coluna.ColumnName, Evvavex.Util.ConversorHelper.Int(stringValue));
                                     break;
                                 case TypeCode.Decimal:
                                     if (coluna.AllowDBNull)
-                                        dr.SetField(coluna.ColumnName, Evvavex.Util.ConversorHelper.Decimal(stringValue.ToString()));
+                                        dr.SetField(coluna.ColumnName, string.IsNullOrEmpty(stringValue) ? (object)DBNull.Value : Evvavex.Util.ConversorHelper.Decimal(stringValue.ToString()));
                                     else
                                         dr.SetField(coluna.ColumnName, Evvavex.Util.ConversorHelper.Decimal(stringValue));
                                     break;
