@@ -80,12 +80,19 @@ namespace Jalritor.Util.Report
 
         public void Gerar(Microsoft.Reporting.WebForms.ReportViewer rptViewer, ModoImpressao ModoImpressao)
         {
-            Gerar(rptViewer, ModoImpressao, OrientacaoImpressao.PADRAO, 0, 0);
+            Gerar(rptViewer, ModoImpressao, OrientacaoImpressao.PADRAO);
         }
 
         public void Gerar(Microsoft.Reporting.WebForms.ReportViewer rptViewer, ModoImpressao ModoImpressao, OrientacaoImpressao OrientacaoImpressao)
         {
-            Gerar(rptViewer, ModoImpressao, OrientacaoImpressao, 0, 0);
+            bool registrar = upp == null && !retornaScript && !retornaLink;
+            string script = Gerar(rptViewer, ModoImpressao, OrientacaoImpressao, 0, 0);
+            if (registrar)
+            {
+                retornaScript = false;
+                if (HttpContext.Current.Handler is Page pagina)
+                    ScriptManager.RegisterStartupScript(pagina, typeof(Page), "script_" + Guid.NewGuid().ToString(), script, true);
+            }
         }
 
         public string Gerar(Microsoft.Reporting.WebForms.ReportViewer rptViewer, ModoImpressao ModoImpressao, OrientacaoImpressao OrientacaoImpressao, decimal Width, decimal Height)
@@ -231,14 +238,14 @@ namespace Jalritor.Util.Report
                 else if (retornaLink)
                     return link;
 
-                ScriptManager.RegisterClientScriptBlock(upp, typeof(Page), "script_" + nameKey,
+                ScriptManager.RegisterClientScriptBlock(upp ?? (Control)(HttpContext.Current.Handler as Page), typeof(Page), "script_" + nameKey,
                          string.Format("window.open('{0}', '_blank', 'popup');", link), true);
             }
             else
             {
                 script = string.Format("window.location.href='{0}';", link);
                 if (!retornaScript && !retornaLink)
-                    ScriptManager.RegisterStartupScript(upp, typeof(Page), string.Format("script_{0}", nameKey), script, true);
+                    ScriptManager.RegisterStartupScript(upp ?? (Control)(HttpContext.Current.Handler as Page), typeof(Page), string.Format("script_{0}", nameKey), script, true);
             }
             return script;
         }
