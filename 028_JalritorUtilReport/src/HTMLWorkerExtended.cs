@@ -50,7 +50,7 @@ namespace Jalritor.Util.Report
                         }
 
                         if (altura > 0 && largura > 0)
-                            img.ScaleToFit(altura, largura);
+                            img.ScaleToFit(largura, altura);
                     }
 
                     UpdateChain(tag, h);
