@@ -10,6 +10,8 @@ namespace Jalritor.Util.UI
 {
     public static class ArquivoLogTEFHelper
     {
+        private static readonly object LockArquivo = new object();
+
         #region Métodos ********************************
 
         public static void Salvar(string Acao, Exception ex)
@@ -33,6 +35,8 @@ namespace Jalritor.Util.UI
         {
             try
             {
+                lock (LockArquivo)
+                {
                 List<Log> Logs = null;
                 var xml = XMLHelper.ReaderXML(AppDomain.CurrentDomain.BaseDirectory, "LogTEF.xml");
                 if (xml != null)
@@ -53,6 +57,7 @@ namespace Jalritor.Util.UI
                 ns.Add("", "");
                 xml = Logs.Serialize(ns);
                 XMLHelper.SaveXML(xml, AppDomain.CurrentDomain.BaseDirectory, "LogTEF.xml", false);
+                }
             }
             catch (Exception)
             {
