@@ -429,7 +429,7 @@ namespace Jalritor.Util.UI
                     HttpContext.Current.Session.Add(sessionGUID, arquivoBytes);
 
                     string pagina = HttpContext.Current.Request.AppRelativeCurrentExecutionFilePath.Replace("~/", "");
-                    string redirect = VirtualPathUtility.ToAbsolute(string.Format(@"~/RL_Visualizacao.aspx?Pagina={0}&DownloadFileBytes={1}&FileName={2}&ForcarBaixarArquivo={3}", pagina, sessionGUID, arquivoNomeComExtensao, forcarBaixarArquivo));
+                    string redirect = VirtualPathUtility.ToAbsolute(string.Format(@"~/RL_Visualizacao.aspx?Pagina={0}&DownloadFileBytes={1}&FileName={2}&ForcarBaixarArquivo={3}", pagina, sessionGUID, Uri.EscapeDataString(arquivoNomeComExtensao).Replace("'", "%27"), forcarBaixarArquivo));
 
                     redirect = string.Format("window.open('{0}', '_blank');", redirect);
                     JavaScriptHelper.ExecutaScript(redirect, false, true);
@@ -567,6 +567,7 @@ namespace Jalritor.Util.UI
                     if (ArquivoPostado != null)
                     {
                         Stream stream = ArquivoPostado.InputStream;
+                        stream.Position = 0;
                         BinaryReader binaryReader = new BinaryReader(stream);
                         return binaryReader.ReadBytes((Int32)stream.Length);
                     }
