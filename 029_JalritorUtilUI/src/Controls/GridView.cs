@@ -149,7 +149,7 @@ namespace Jalritor.Util.UI.Controls
             {
                 RecordsPageEnum? records = null;
                 if (ViewState["pgv_records"] == null)
-                    ViewState["pgv_records"] = RecordsPageEnum.Todos;
+                    ViewState["pgv_records"] = (RecordsPageEnum._25).RetornaIdDoEnumerado<RecordsPageEnum>();
                 else
                     records = EnumHelper.RetornaEnum<RecordsPageEnum>(ViewState["pgv_records"].ToString());
 
