@@ -315,15 +315,10 @@ namespace Jalritor.Util.UI.Controls
             }
             else
             {
-                TreeListSortOrder direction = TreeListSortOrder.Ascending;
+                TreeListSortOrder direction = e.NewSortOrder;
 
-                // Same per-column toggle as the plain grid, keyed by the sort expression in view
+                // Direction follows the control's new sort order, kept per sort expression in view
                 // state.
-                if (ViewState[e.SortExpression] != null && (TreeListSortOrder)ViewState[e.SortExpression] == TreeListSortOrder.Ascending)
-                {
-                    direction = TreeListSortOrder.Descending;
-                }
-
                 ViewState[e.SortExpression] = direction;
 
                 OrderBy = e.SortExpression;
