@@ -71,7 +71,7 @@ namespace Jalritor.Util.UI.Email
 
                     for (int i = 0; i < emails.Length; i++)
                     {
-                        if (string.IsNullOrEmpty(emails[i]))
+                        if (string.IsNullOrWhiteSpace(emails[i]))
                             continue;
 
                         // Removes line breaks pasted into an address, because MailAddress rejects
