@@ -401,8 +401,8 @@ namespace Jalritor.Util.UI
 		public static void JSValidaHora(object componente)
         {
             var txt = (TextBox)componente;
-            var tag = txt.ID;
-            // Unlike the other helpers, this passes the server ID and not the ClientID.
+            var tag = txt.ClientID;
+            // Like the other helpers, this passes the ClientID and not the server ID.
             txt.Attributes.Add("onBlur", "javascript:" + "ValidaHora('" + tag + "')");
         }
     }
