@@ -48,11 +48,11 @@ namespace Jalritor.Util.UI
                         if (radcmb.Items.Count > 0)
                         {
 
-                            if (radcmb.Items[0].Controls.Count > 0)
+                            if (radcmb.Items[0].Controls.Count > 1)
                             {
                                 // A combo holding a tree in its first item expects that tree at
-                                // Controls[1]. This assumes at least two child controls whenever
-                                // there are any.
+                                // Controls[1]. This is only checked when there are at least two
+                                // child controls.
                                 if (radcmb.Items[0].Controls[1].GetType().Name.Equals("RadTreeView"))
                                 {
                                     var radcmbTree = (RadTreeView)radcmb.Items[0].Controls[1];
