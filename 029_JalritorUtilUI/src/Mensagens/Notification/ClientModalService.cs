@@ -155,8 +155,8 @@ namespace Jalritor.Util.UI.Mensagens.Notification
             switch (typeNotificator)
             {
                 case TypeNotificatorModal.Alert:
-                    script = @" var dialog = bootbox.alert({ title: """ + title
-                            + @""", message: """ + message
+                    script = @" var dialog = bootbox.alert({ title: """ + HttpUtility.JavaScriptStringEncode(title)
+                            + @""", message: """ + HttpUtility.JavaScriptStringEncode(message)
                             + @""",  size: """ + classModal
                             + @""",  backdrop: ""static"", locale: ""pt"", callback: function(result){ } });";
 
@@ -184,7 +184,7 @@ namespace Jalritor.Util.UI.Mensagens.Notification
                         btnVoltarClassName = "btn-danger";
 
                     script = " bootbox.confirm({ "
-                        + " title: \"" + title + "\", message: \"" + message + " " + "\",  size: \"" + classModal + "\",  buttons: {"
+                        + " title: \"" + HttpUtility.JavaScriptStringEncode(title) + "\", message: \"" + HttpUtility.JavaScriptStringEncode(message) + " " + "\",  size: \"" + classModal + "\",  buttons: {"
                         + "      confirm: {"
                         + "          label: '" + btnConfirma + "',"
                         + "          className: '" + btnConfirmaClassName + "'"
@@ -195,7 +195,7 @@ namespace Jalritor.Util.UI.Mensagens.Notification
                         + "      }"
                         + "  },  locale: \"pt\", callback: function (result) {"
                         + "      if(result) {"
-                        + "          __doPostBack('" + updatePanel.ClientID + "','" + valueReturn + "');"
+                        + "          __doPostBack('" + updatePanel.ClientID + "','" + HttpUtility.JavaScriptStringEncode(valueReturn) + "');"
                         + "      }"
                         + "  } });";
                     break;
@@ -211,7 +211,7 @@ namespace Jalritor.Util.UI.Mensagens.Notification
                         btnVoltarClassName = "btn-secondary";
 
                     script = " bootbox.prompt({ ";
-                    script += " title: \"" + title + "\",";
+                    script += " title: \"" + HttpUtility.JavaScriptStringEncode(title) + "\",";
                     script += " size: \"" + classModal + "\", ";
 
 
@@ -247,7 +247,7 @@ namespace Jalritor.Util.UI.Mensagens.Notification
                         script += " }";
                     }
 
-                    script += "         __doPostBack('" + updatePanel.ClientID + "','" + valueReturn + "#' + result); ";
+                    script += "         __doPostBack('" + updatePanel.ClientID + "','" + HttpUtility.JavaScriptStringEncode(valueReturn) + "#' + result); ";
                     script += "     } else if (result == \"\") { ";
                     script += "                                  $(function() { RemoveAllNotify();}); ";
                     script += "                                  $(\".bootbox-input\").addClass(\"has-error\"); ";
@@ -255,7 +255,7 @@ namespace Jalritor.Util.UI.Mensagens.Notification
                     script += "                                  return false; ";
                     script += "                                } ";
                     script += "                                         } ";
-                    script += " }).find('.bootbox-form').prepend('<div class=\"bootbox-prompt-message\"><p>" + message + "</p></div>');";
+                    script += " }).find('.bootbox-form').prepend('<div class=\"bootbox-prompt-message\"><p>" + HttpUtility.JavaScriptStringEncode(message) + "</p></div>');";
                     break;
             }
 
