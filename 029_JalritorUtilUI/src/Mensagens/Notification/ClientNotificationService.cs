@@ -1,6 +1,7 @@
 using Evvavex.Util;
 using System;
 using System.Collections.Generic;
+using System.Web;
 using System.Web.UI;
 
 namespace Jalritor.Util.UI.Mensagens.Notification
@@ -72,7 +73,7 @@ namespace Jalritor.Util.UI.Mensagens.Notification
                 }
             }
             string typeAsString = EnumHelper.RetornaDescricaoDoEnumerado(type, true);
-            string script = "$(function() { notify('" + title + "', '" + message + "', '" + typeAsString + "', '" + updatePanel.ClientID + "', '" + attributeNames + "', '" + attributeTypes + "', '" + classe + "');});";
+            string script = "$(function() { notify('" + HttpUtility.JavaScriptStringEncode(title) + "', '" + HttpUtility.JavaScriptStringEncode(message) + "', '" + typeAsString + "', '" + updatePanel.ClientID + "', '" + attributeNames + "', '" + attributeTypes + "', '" + classe + "');});";
 
             JavaScriptHelper.ExecutaScript(script, updatePanel);
         }
