@@ -139,6 +139,7 @@ namespace Jalritor.Util.UI
 			if (radGrid.MasterTableView.ShowHeadersWhenNoRecords)
 			{
 				radGrid.DataSource = new List<Object>();
+				radGrid.VirtualItemCount = 0;
 				radGrid.DataBind();
 				radGrid.Visible = true;
 			}
