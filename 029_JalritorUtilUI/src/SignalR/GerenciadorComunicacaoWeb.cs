@@ -282,7 +282,14 @@ namespace Jalritor.Util.UI.SignalR
         public async Task ReceberJson()
         {
             IHubProxy hubProxy = await RetornaConexao(true);
-            await hubProxy.Invoke("receberJson", JsonHelper.SerializeObject(_dados), _nomeGrupo);
+            try
+            {
+                await hubProxy.Invoke("receberJson", JsonHelper.SerializeObject(_dados), _nomeGrupo);
+            }
+            finally
+            {
+                _conexao.Dispose();
+            }
         }
 
         /// <summary>
@@ -298,44 +305,8 @@ namespace Jalritor.Util.UI.SignalR
 
             _tokenTransacao = string.Empty;
 
-            try
-            {
-                await _conexao.Start();
-                await HubProxy.Invoke("entrarGrupo", _nomeGrupo);
-
-                //Identifica a transação para TEF
-                if (_dados.TipoComunicacao == TipoComunicacao.TEF)
-                {
-                    _tokenTransacao = TokenHelper.GerarToken();
-                    _dados.TokenTransacao = _tokenTransacao;
-                }
-
-                //Converte o objeto de Dados para Json e envia 
-                string envioJson = JsonHelper.SerializeObject(_dados);
-
-                //Caso seja Stone, quem envia a mensagem é o GerenciadorComunicacao que está rodando na maquina do Caixa que tem o dispositivo POSStone
-                if (!_dados.TipoComunicacao.Equals(TipoComunicacao.POSStone))
-                    await HubProxy.Invoke("enviarJson", envioJson, _nomeGrupo);
-            }
-            catch (Exception ex)
-            {
-                throw new Exception(ex.Message, ex.InnerException);
-            }
-
             //Espera uma transação, a transação é finalizada no método on abaixo
             _waitHandle = new EventWaitHandle(false, EventResetMode.AutoReset);
-
-            if (_dados.TipoComunicacao == TipoComunicacao.TEF && codUsuarios > 0)
-            {
-                try
-                {
-                    ArquivoLogTEFHelper.Salvar($"TEF", $"Usuário: {codUsuarios} iniciou transação TEF {JsonHelper.SerializeObject(_dados)}");
-                }
-                catch (Exception ex)
-                {
-                    //Caso ocorra exceção não interrompe o fluxo, apenas o log não será gravado
-                }
-            }
 
             //Inicia o evento.
             HubProxy.On("receberJson", mensagem =>
@@ -363,6 +334,42 @@ namespace Jalritor.Util.UI.SignalR
                 }
                 else _waitHandle.Set();
             });
+
+            try
+            {
+                //Identifica a transação para TEF
+                if (_dados.TipoComunicacao == TipoComunicacao.TEF)
+                {
+                    _tokenTransacao = TokenHelper.GerarToken();
+                    _dados.TokenTransacao = _tokenTransacao;
+                }
+
+                //Converte o objeto de Dados para Json e envia 
+                string envioJson = JsonHelper.SerializeObject(_dados);
+
+                await _conexao.Start();
+                await HubProxy.Invoke("entrarGrupo", _nomeGrupo);
+
+                //Caso seja Stone, quem envia a mensagem é o GerenciadorComunicacao que está rodando na maquina do Caixa que tem o dispositivo POSStone
+                if (!_dados.TipoComunicacao.Equals(TipoComunicacao.POSStone))
+                    await HubProxy.Invoke("enviarJson", envioJson, _nomeGrupo);
+            }
+            catch (Exception ex)
+            {
+                throw new Exception(ex.Message, ex.InnerException);
+            }
+
+            if (_dados.TipoComunicacao == TipoComunicacao.TEF && codUsuarios > 0)
+            {
+                try
+                {
+                    ArquivoLogTEFHelper.Salvar($"TEF", $"Usuário: {codUsuarios} iniciou transação TEF {JsonHelper.SerializeObject(_dados)}");
+                }
+                catch (Exception ex)
+                {
+                    //Caso ocorra exceção não interrompe o fluxo, apenas o log não será gravado
+                }
+            }
 
             //Inicia  o cálculo para receber o tempo máximo de espera; Caso Webhub dê erro ou Gerenciador de comunicação;
             System.Timers.Timer timer = new System.Timers.Timer(30000);
