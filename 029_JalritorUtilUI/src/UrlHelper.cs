@@ -58,7 +58,7 @@ namespace Jalritor.Util.UI
 
             if(string.IsNullOrEmpty(caminhoArquivo))
                 NomeArquivo = nomeArquivo;
-            else NomeArquivo = $"{caminhoArquivo}/{nomeArquivo}";
+            else NomeArquivo = $"{caminhoArquivo}{nomeArquivo}";
 
             return NomeArquivo;
         }
