@@ -111,12 +111,12 @@ namespace Jalritor.Util.UI.Usuario
                                 }
                                 else
                                 {
-                                    yy.SetValue(session, Convert.ChangeType(valorDynamic, yy.PropertyType));
+                                    yy.SetValue(session, Convert.ChangeType(valorDynamic, Nullable.GetUnderlyingType(yy.PropertyType) ?? yy.PropertyType));
                                 }
                             }
                             else
                             {
-                                yy.SetValue(session, Convert.ChangeType(valorDynamic, yy.PropertyType));
+                                yy.SetValue(session, Convert.ChangeType(valorDynamic, Nullable.GetUnderlyingType(yy.PropertyType) ?? yy.PropertyType));
                             }
                         }
                     }
