@@ -5,6 +5,7 @@ using System.Security.Cryptography.X509Certificates;
 using System.Xml;
 using Jalritor.MDF_e.Entidade;
 using System.Linq;
+using System.Net;
 
 namespace Jalritor.MDF_e
 {
@@ -194,7 +195,7 @@ namespace Jalritor.MDF_e
 
             // Special characters are removed and the text trimmed first, so a justification made
             // up only of such characters falls back to the default text below.
-            justificativa = new CaracteresEspeciais().RemoverCaracteresEspeciais(justificativa);
+            justificativa = WebUtility.HtmlDecode(new CaracteresEspeciais().RemoverCaracteresEspeciais(justificativa));
             justificativa = justificativa.Trim();
 
             if(string.IsNullOrEmpty(justificativa))
