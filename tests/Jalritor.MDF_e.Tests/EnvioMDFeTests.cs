@@ -1,6 +1,7 @@
 using System;
 using System.Globalization;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Security.Cryptography.Xml;
 using System.Web;
@@ -123,6 +124,20 @@ namespace Jalritor.MDF_e.Tests
             var validar = typeof(EnvioMDFe).Assembly.GetType("Jalritor.MDF_e.UtilMDFe.ValidarXml");
             validar.GetMethod("ValidarXMLEnvio").Invoke(null, new object[] { envelope });
             validar.GetMethod("ValidarXMLModalRodoviario").Invoke(null, new object[] { envelope });
+        }
+
+        /// <summary>An ampersand in a name goes into the manifest once escaped, as typed.</summary>
+        [Fact]
+        public void MDFeComEComercialNoNome()
+        {
+            var manifesto = Manifesto();
+            manifesto.Emit_NomeRazaoSocial = "SILVA & FILHOS LTDA";
+
+            var mdfe = new EnvioMDFe().GerarXMLEnvio(manifesto, CertificadoTeste.Certificado());
+
+            var envelope = new XmlDocument();
+            envelope.LoadXml(mdfe.XmlEnvio);
+            Assert.Equal("SILVA & FILHOS LTDA", envelope.GetElementsByTagName("xNome")[0].InnerText);
         }
 
         /// <summary>
