@@ -141,6 +141,25 @@ namespace Jalritor.MDF_e.Tests
         }
 
         /// <summary>
+        /// The situation of a manifest that holds a driver inclusion event: its authorization and
+        /// protocol come back on the manifest.
+        /// </summary>
+        [Fact]
+        public void ConsultaDeMDFeComInclusaoDeCondutor()
+        {
+            using (new ServicoFiscalLocal(p => ServicoFiscalLocal.Envelope("<mdfeConsultaMDFResult xmlns=\"http://www.portalfiscal.inf.br/mdfe/wsdl/MDFeConsulta\"><retConsSitMDFe versao=\"3.00\" xmlns=\"http://www.portalfiscal.inf.br/mdfe\"><tpAmb>2</tpAmb><cStat>100</cStat><xMotivo>Autorizado o uso do MDF-e</xMotivo><cUF>43</cUF>"
+                + "<protMDFe versao=\"3.00\"><infProt><dhRecbto>2024-03-05T10:01:00-03:00</dhRecbto><nProt>943240000000001</nProt><cStat>100</cStat></infProt></protMDFe>"
+                + "<procEventoMDFe versao=\"3.00\"><eventoMDFe versao=\"3.00\"><infEvento><tpEvento>110114</tpEvento><detEvento versaoEvento=\"3.00\"><evIncCondutorMDFe><descEvento>Inclusao Condutor</descEvento><condutor><xNome>OUTRO MOTORISTA</xNome><CPF>12345678909</CPF></condutor></evIncCondutorMDFe></detEvento></infEvento></eventoMDFe>"
+                + "<retEventoMDFe versao=\"3.00\"><infEvento><cStat>135</cStat><nProt>943240000000003</nProt></infEvento></retEventoMDFe></procEventoMDFe></retConsSitMDFe></mdfeConsultaMDFResult>")))
+            {
+                var mdfe = new ConsultaMDFe().ConsultaSituacaoMDFE(Manifesto(), CertificadoTeste.Certificado());
+
+                Assert.Equal("100 - Autorizado o uso do MDF-e", mdfe.Motivo);
+                Assert.Equal("943240000000001", mdfe.Protocolo);
+            }
+        }
+
+        /// <summary>
         /// The manifest sent and then closed as the ERP does it, inside a web request of a site
         /// on the root path: both reach the national MDF-e services, the service's protocols come
         /// back on the manifest, and the files are kept in the MDFe folder beside the site.
