@@ -167,12 +167,7 @@ namespace Jalritor.MDF_e.Tests
         [Fact]
         public void MDFeEnviadoEEncerrado()
         {
-            var raiz = Path.Combine(Path.GetTempPath(), "mdfe_" + Guid.NewGuid().ToString("N"));
-            var site = Path.Combine(raiz, "site");
-            Directory.CreateDirectory(site);
-            AppDomain.CurrentDomain.SetData(".appPath", site + Path.DirectorySeparatorChar);
-            AppDomain.CurrentDomain.SetData(".appVPath", "/");
-            HttpContext.Current = new HttpContext(new SimpleWorkerRequest("default.aspx", "", new StringWriter()));
+            var raiz = AbrirSite();
             var certificado = CertificadoTeste.Certificado();
             try
             {
@@ -198,9 +193,53 @@ namespace Jalritor.MDF_e.Tests
             }
             finally
             {
-                HttpContext.Current = null;
-                try { Directory.Delete(raiz, true); } catch (IOException) { }
+                FecharSite(raiz);
             }
+        }
+
+        /// <summary>The cancellation sends the justification as typed, in UTF-8.</summary>
+        [Fact]
+        public void CancelamentoEnviaAJustificativaComoDigitada()
+        {
+            var raiz = AbrirSite();
+            try
+            {
+                using (var sefaz = new ServicoFiscalLocal(p => ServicoFiscalLocal.Envelope("<mdfeRecepcaoEventoResult xmlns=\"http://www.portalfiscal.inf.br/mdfe/wsdl/MDFeRecepcaoEvento\"><retEventoMDFe versao=\"3.00\" xmlns=\"http://www.portalfiscal.inf.br/mdfe\"><infEvento><cStat>135</cStat><xMotivo>Evento registrado e vinculado ao MDF-e</xMotivo><nProt>943240000000004</nProt></infEvento></retEventoMDFe></mdfeRecepcaoEventoResult>")))
+                {
+                    var mdfe = Manifesto();
+                    mdfe.Ide_ChaveAcessoMDFe = "43240361099008000141580010000012341050324340";
+                    mdfe.Protocolo = "943240000000001";
+
+                    new CancelamentoMDFe().SolicitarCamcelamento(mdfe, "Carga devolvida – cliente & transportadora", CertificadoTeste.Certificado());
+
+                    Assert.Contains("<xJust>Carga devolvida – cliente &amp; transportadora</xJust>", sefaz.Pedidos.Single().Corpo);
+                }
+            }
+            finally
+            {
+                FecharSite(raiz);
+            }
+        }
+
+        /// <summary>
+        /// A web request of a site on the root path, in a new folder whose "site" holds the site;
+        /// returns that folder.
+        /// </summary>
+        private static string AbrirSite()
+        {
+            var raiz = Path.Combine(Path.GetTempPath(), "mdfe_" + Guid.NewGuid().ToString("N"));
+            var site = Path.Combine(raiz, "site");
+            Directory.CreateDirectory(site);
+            AppDomain.CurrentDomain.SetData(".appPath", site + Path.DirectorySeparatorChar);
+            AppDomain.CurrentDomain.SetData(".appVPath", "/");
+            HttpContext.Current = new HttpContext(new SimpleWorkerRequest("default.aspx", "", new StringWriter()));
+            return raiz;
+        }
+
+        private static void FecharSite(string raiz)
+        {
+            HttpContext.Current = null;
+            try { Directory.Delete(raiz, true); } catch (IOException) { }
         }
     }
 }
