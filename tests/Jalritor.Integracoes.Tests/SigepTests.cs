@@ -56,6 +56,17 @@ namespace Jalritor.Integracoes.Tests
         }
 
         [Fact]
+        public void MontaXMLPLP_NamesKeepTheirAmpersand()
+        {
+            var lista = Lista(0);
+            lista.RazaoSocialEmpresa = "Silva & Filhos Ltda";
+            var xml = new XmlDocument();
+            xml.LoadXml(new Sigep.PreListagemPostagem().MontaXMLPLP(lista, new List<ServicoXServicosAdicionais>()));
+
+            Assert.Equal("Silva & Filhos Ltda", xml.SelectSingleNode("/correioslog/remetente/nome_remetente").InnerText);
+        }
+
+        [Fact]
         public void MontaXMLPLP_DeclaredValueBelowTheFloor_IsRefused()
         {
             var ex = Assert.Throws<Exception>(() => new Sigep.PreListagemPostagem().MontaXMLPLP(Lista(10m), new List<ServicoXServicosAdicionais>()));
