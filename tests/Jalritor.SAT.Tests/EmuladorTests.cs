@@ -116,6 +116,22 @@ namespace Jalritor.SAT.Tests
             Assert.Contains("| Dinheiro | 21,00", texto);
         }
 
+        /// <summary>COFINS taxed per unit of quantity goes with its amount per unit.</summary>
+        [Fact]
+        public void CofinsPorQuantidadeLevaOValorPorUnidade()
+        {
+            var nfe = Venda();
+            var item = nfe.ListaItens.Single();
+            item.Prod_CofinsCst = 3;
+            item.Prod_CofinsQ_QuantBCProd = 2m;
+            item.Prod_CofinsQ_ValorAliProd = 0.5m;
+
+            var venda = new EnviarVenda().Enviar(nfe, Configuracao());
+
+            Assert.True(venda.Autorizado, venda.CodigoRetorno + " " + venda.Mensagem);
+            Assert.Matches("<COFINSQtde><CST>03</CST><qBCProd>2[.,]0000</qBCProd><vAliqProd>0[.,]5000</vAliqProd>", venda.XmlAutorizado);
+        }
+
         [Fact]
         public void CancelamentoDeOutroCupomRecusado()
         {
