@@ -78,6 +78,21 @@ namespace Jalritor.TEF.Tests
         }
 
         [Fact]
+        public void VendaSitefGuardaARedeEABandeira()
+        {
+            var gerenciador = Gerenciador(string.Join("\r\n",
+                "000-000 = CRT", "001-000 = 1", "002-000 = 123", "003-000 = 1050", "009-000 = 0",
+                "010-001 = REDECARD", "010-003 = 00001", "012-000 = 998877", "022-000 = 14122026",
+                "023-000 = 153045", "027-000 = FIN123", "030-000 = APROVADA", "999-999 = 0", ""));
+
+            var retorno = new Transacao(_diretorio, Enumerados.TipoTEF.Sitef, "61.099.008/0001-41").Venda(10.50m, "123", false);
+
+            Assert.NotNull(gerenciador.Result);
+            Assert.Equal("REDECARD", retorno.RedeArquirente);
+            Assert.Equal("00001", retorno.CodigoBandeira);
+        }
+
+        [Fact]
         public void VendaRecusadaLevaStatusEMensagemAoErro()
         {
             var gerenciador = Gerenciador("000-000 = CRT\r\n009-000 = 5\r\n030-000 = TRANSACAO NEGADA\r\n999-999 = 0\r\n");
