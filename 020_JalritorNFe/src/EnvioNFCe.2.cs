@@ -219,6 +219,7 @@ namespace Jalritor.NF_e
                     case 2:
                     case 3:
                     case 4:
+                    case 5:
                     case 51:
                     case 52:
                     case 53:
@@ -411,7 +412,7 @@ namespace Jalritor.NF_e
         {
             TIpiIPINT tag = new TIpiIPINT();
 
-            // Single-digit CSTs 1 to 4 become "Item01" to "Item04"; 51 to 55 keep their two
+            // Single-digit CSTs 1 to 5 become "Item01" to "Item05"; 51 to 55 keep their two
             // digits.
             var strIpiCst = $"Item{nfeItem.Prod_IpiCST.ToString().PadLeft(2, '0')}";
             tag.CST = (TIpiIPINTCST)Enum.Parse(typeof(TIpiIPINTCST), strIpiCst);
