@@ -275,6 +275,7 @@ namespace Jalritor.NF_e
                     case 2:
                     case 3:
                     case 4:
+                    case 5:
                     case 51:
                     case 52:
                     case 53:
