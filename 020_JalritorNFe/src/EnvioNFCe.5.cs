@@ -109,9 +109,7 @@ namespace Jalritor.NF_e
                     {
                         veicReb = new TVeiculo();
                         veicReb.placa = reb.Placa.ToUpper();
-                        // Unlike the vehicle UF, the trailer UF is parsed without ToUpper, so it
-                        // must already match the enum casing.
-                        TUf uf = (TUf)Enum.Parse(typeof(TUf), reb.UF);
+                        TUf uf = (TUf)Enum.Parse(typeof(TUf), reb.UF.ToUpper());
                         veicReb.UF = uf;
 
                         if (!string.IsNullOrEmpty(reb.RNTC))
