@@ -195,9 +195,7 @@ namespace Jalritor.NF_e
                     {
                         var veiculo = new TVeiculo();
                         veiculo.placa = (entReboque.Placa.ToUpper().Replace("-", "").Replace(" ", ""));
-                        // The trailer UF is parsed as given, without upper-casing, so a lower-case
-                        // code throws here.
-                        TUf oUF = (TUf)Enum.Parse(typeof(TUf), entReboque.UF);
+                        TUf oUF = (TUf)Enum.Parse(typeof(TUf), entReboque.UF.ToUpper());
                         veiculo.UF = oUF;
                         if (!string.IsNullOrEmpty(oUF.ToString())) veiculo.UFSpecified = true;
                         if (!string.IsNullOrEmpty(entReboque.RNTC)) veiculo.RNTC = entReboque.RNTC;
