@@ -116,9 +116,7 @@ namespace Jalritor.NF_e
                 {
                     item = new TVeiculo();
                     item.placa = reboque.Placa.ToUpper();
-                    // Unlike the vehicle UF, the trailer UF is not upper-cased, so it must already
-                    // match the enum member's case.
-                    var tUf = (TUf)Enum.Parse(typeof(TUf), reboque.UF);
+                    var tUf = (TUf)Enum.Parse(typeof(TUf), reboque.UF.ToUpper());
                     item.UF = tUf;
                     if (!string.IsNullOrEmpty(reboque.RNTC)) item.RNTC = reboque.RNTC;
 
