@@ -89,7 +89,8 @@ namespace Jalritor.NF_e
                     }
                 }
 
-                ValidarXml.ValidarXMLEnvio_4_00(xmlEsqueletoNFCe);
+                if (nfce.TransmitirNFe4_00)
+                    ValidarXml.ValidarXMLEnvio_4_00(xmlEsqueletoNFCe);
 
                 XmlHelper xmlHelper = new XmlHelper();
 
