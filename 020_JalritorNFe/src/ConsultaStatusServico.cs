@@ -51,7 +51,8 @@ namespace Jalritor.NF_e
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12 | SecurityProtocolType.Tls11 | SecurityProtocolType.Tls;
 
                 //Validar o xml da consulta do status do serviço, antes de enviar para o webservice
-                ValidarXml.ValidarXMLStatusServico_4_00(envelope);
+                if (nfe.TransmitirNFe4_00)
+                    ValidarXml.ValidarXMLStatusServico_4_00(envelope);
 
                 //Transmitir
                 Transmissao transmissao = new Transmissao();
