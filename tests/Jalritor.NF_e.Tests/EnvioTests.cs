@@ -120,5 +120,99 @@ namespace Jalritor.NF_e.Tests
             Assert.Equal("Erro: UF do emitente inválido!", nota.Motivo);
             Assert.True(string.IsNullOrEmpty(nota.XmlEnvio));
         }
+
+        [Fact]
+        public void ItemComIpiSuspensoECofinsPorQuantidade()
+        {
+            var certificado = NotaTeste.Certificado();
+            foreach (var modelo in new[] { "55", "65" })
+            {
+                var nota = NotaTeste.Nota(modelo);
+                var item = nota.ListaItens[0];
+                item.Prod_IpiCST = 5;
+                item.Prod_PisCst = 3;
+                item.Prod_PisQ_QuantBCProd = 2m;
+                item.Prod_PisQ_ValorAliquota = 0.1m;
+                item.Prod_Pis_Valor = 0.2m;
+                item.Prod_CofinsCst = 3;
+                item.Prod_CofinsQ_QuantBCProd = 2m;
+                item.Prod_CofinsQ_ValorAliProd = 0.5m;
+                item.Prod_Cofins_Valor = 1m;
+
+                XmlDocument doc;
+                if (modelo == "55")
+                {
+                    nota = new EnvioNFe().GerarXMLEnvio(nota, certificado);
+                    Assert.True(string.IsNullOrEmpty(nota.Motivo), nota.Motivo);
+                    doc = Documento(nota.XmlEnvio);
+                }
+                else
+                    doc = Documento(new EnvioNFCe().GerarNFCe_4_00(nota, certificado).OuterXml);
+
+                var ns = Nomes(doc);
+                Assert.Equal("05", doc.SelectSingleNode("//n:imposto/n:IPI/n:IPINT/n:CST", ns)?.InnerText);
+                Assert.Equal("03", doc.SelectSingleNode("//n:imposto/n:COFINS/n:COFINSQtde/n:CST", ns)?.InnerText);
+                Assert.Equal("2.00", doc.SelectSingleNode("//n:imposto/n:COFINS/n:COFINSQtde/n:qBCProd", ns).InnerText);
+                Assert.Equal("0.50", doc.SelectSingleNode("//n:imposto/n:COFINS/n:COFINSQtde/n:vAliqProd", ns).InnerText);
+            }
+        }
+
+        /// <summary>The exit date is 15/03, which a month-first culture cannot read back as dd/MM.</summary>
+        [Fact]
+        public void NFeGeradaEmCulturaComMesPrimeiro()
+        {
+            CultureInfo.CurrentCulture = new CultureInfo("en-US");
+            var nota = NotaTeste.Nota("55");
+
+            nota = new EnvioNFe().GerarXMLEnvio(nota, NotaTeste.Certificado());
+
+            Assert.True(string.IsNullOrEmpty(nota.Motivo), nota.Motivo);
+            var doc = Documento(nota.XmlEnvio);
+            Assert.StartsWith("2026-03-15T10:00:00", doc.SelectSingleNode("//n:ide/n:dhSaiEnt", Nomes(doc)).InnerText);
+        }
+
+        /// <summary>
+        /// The signed lot goes to a local HTTP service through Transmissao, as each job sends it,
+        /// and arrives with the dash of its item (a character the lot's cleaning keeps) and a
+        /// signature that still checks.
+        /// </summary>
+        [Fact]
+        public void EnvioLevaOTextoEmUtf8()
+        {
+            var certificado = NotaTeste.Certificado();
+            var nota = NotaTeste.Nota("55");
+            nota.ListaItens[0].Prod_Descricao = "ARROZ TIPO 1 – 5KG";
+            nota = new EnvioNFe().GerarXMLEnvio(nota, certificado);
+
+            var livre = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            livre.Start();
+            var url = "http://127.0.0.1:" + ((System.Net.IPEndPoint)livre.LocalEndpoint).Port + "/";
+            livre.Stop();
+            var escuta = new System.Net.HttpListener();
+            escuta.Prefixes.Add(url);
+            escuta.Start();
+            byte[] recebido = null;
+            var servico = System.Threading.Tasks.Task.Run(() =>
+            {
+                var contexto = escuta.GetContext();
+                using (var corpo = new System.IO.MemoryStream())
+                {
+                    contexto.Request.InputStream.CopyTo(corpo);
+                    recebido = corpo.ToArray();
+                }
+                var resposta = System.Text.Encoding.UTF8.GetBytes("<retorno/>");
+                contexto.Response.OutputStream.Write(resposta, 0, resposta.Length);
+                contexto.Response.Close();
+            });
+
+            new Jalritor.NF_e.UtilNFe.Transmissao().TransmitirNFE(Documento(nota.XmlEnvio), certificado, url, null);
+            servico.Wait();
+            escuta.Close();
+
+            var envelope = Documento(System.Text.Encoding.UTF8.GetString(recebido));
+            var doc = Documento(envelope.GetElementsByTagName("enviNFe", Nfe)[0].OuterXml);
+            Assert.Equal("ARROZ TIPO 1 – 5KG", doc.SelectSingleNode("//n:det/n:prod/n:xProd", Nomes(doc)).InnerText);
+            Assert.True(AssinaturaConfere(doc, certificado));
+        }
     }
 }
