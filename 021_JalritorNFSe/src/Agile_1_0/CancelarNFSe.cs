@@ -111,13 +111,12 @@ namespace Jalritor.NFS_e.Agile_1_0 {
                     string Correcao = "";
                     if (xmlDoc.GetElementsByTagName("Correcao").Count > i)
                         Correcao = xmlDoc.GetElementsByTagName("Correcao")[i].InnerText;
-                    // Code E79 is treated as already cancelled. The check always passes here
-                    // because the status was just set to Inconformidade, so the date is
-                    // overwritten with the current time.
+                    // Code E79 is treated as already cancelled; the date is set to now only
+                    // when the reply holds no cancellation date.
                     if (CodErro.Equals("E79")) {
                         if (nfse.Situacao != TipoSituacaoNFSe.Cancelado) {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (Codigo_Retorno == string.Empty) nfse.DataCancelamento = DateTime.Now;
                         }
                     }
                     // Errors are appended one per line to whatever SituacaoInfo already held.
