@@ -121,7 +121,7 @@ namespace Jalritor.NFS_e.DBSeller_1_0
                     correcao = string.Empty;
 
 
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
+                    if (doc.GetElementsByTagName("Correcao").Count > j)
                         correcao = doc.GetElementsByTagName("Correcao")[j].InnerText;
 
                     if (j > 0) nfse.SituacaoInfo += Environment.NewLine;
