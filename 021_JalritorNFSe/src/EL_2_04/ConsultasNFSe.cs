@@ -156,16 +156,15 @@ namespace Jalritor.NFS_e.EL_2_04
                 string correcao = string.Empty;
 
                 // i caches the Codigo count once; Mensagem and Correcao are indexed by the same j,
-                // so each error must carry both in the same order or indexing throws.
+                // so each error must carry a Mensagem in the same order or indexing throws.
                 for (int i = xmlDoc.GetElementsByTagName("Codigo").Count, j = 0; j < i; j++)
                 {
                     codigo = xmlDoc.GetElementsByTagName("Codigo")[j].InnerText;
                     mensagem = xmlDoc.GetElementsByTagName("Mensagem")[j].InnerText;
                     correcao = string.Empty;
 
-                    // Once any Correcao exists, each j is read by index, so a reply with fewer
-                    // Correcao than Codigo elements throws here.
-                    if (xmlDoc.GetElementsByTagName("Correcao").Count > 0)
+                    // A Correcao is read only when one exists at index j.
+                    if (xmlDoc.GetElementsByTagName("Correcao").Count > j)
                         correcao = xmlDoc.GetElementsByTagName("Correcao")[j].InnerText;
 
                     if (j > 0)
@@ -408,7 +407,7 @@ namespace Jalritor.NFS_e.EL_2_04
                     mensagem = xmlDoc.GetElementsByTagName("Mensagem")[j].InnerText;
                     correcao = string.Empty;
 
-                    if (xmlDoc.GetElementsByTagName("Correcao").Count > 0)
+                    if (xmlDoc.GetElementsByTagName("Correcao").Count > j)
                         correcao = xmlDoc.GetElementsByTagName("Correcao")[j].InnerText;
 
                     if (j > 0)
