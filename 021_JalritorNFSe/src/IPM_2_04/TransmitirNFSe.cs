@@ -313,8 +313,7 @@ namespace Jalritor.NFS_e.IPM_2_04
 
             tcCpfCnpj cpfCnpj = new tcCpfCnpj();
             cpfCnpj.Item = nfse.Emi_CPF_CNPJ;
-            // The provider document is always tagged as a CNPJ, whatever its length.
-            cpfCnpj.ItemElementName = ItemChoiceType.Cnpj;
+            cpfCnpj.ItemElementName = nfse.Emi_CPF_CNPJ.Count() > 11 ? ItemChoiceType.Cnpj : ItemChoiceType.Cpf;
 
             prestador.CpfCnpj = cpfCnpj;
 
