@@ -18,10 +18,9 @@ namespace Jalritor.NFS_e.IPM_1_0
         private X509Certificate2 _certificado;
         private SIS_ServicoNFSe _servicoNFSe;
         /// <summary>
-        /// This field is static, so it holds the setting of the most recently built Transmissao.
-        /// sendHttpRequest is static too and reads it from here rather than from an instance.
+        /// Per instance, so each service keeps its own Basic authentication setting.
         /// </summary>
-        private static bool _autenticaocaoBasic;
+        private bool _autenticaocaoBasic;
 
         internal Transmissao(SIS_ServicoNFSe servicoNFSe,
                              X509Certificate2 certificado)
@@ -62,7 +61,7 @@ namespace Jalritor.NFS_e.IPM_1_0
         /// <param name="values"></param>
         /// <param name="files"></param>
         /// <returns></returns>
-        private static string sendHttpRequest(string url, NameValueCollection values, NameValueCollection files = null)
+        private string sendHttpRequest(string url, NameValueCollection values, NameValueCollection files = null)
         {
             #region Configuração inicial
 
