@@ -127,14 +127,15 @@ namespace Jalritor.NFS_e.IssNet_1_0
                     if (mensagemRetorno != null && mensagemRetorno.GetElementsByTagName("Correcao").Count > 0)
                         correcao = mensagemRetorno.GetElementsByTagName("Correcao")[0].InnerText;
 
-                    // E079 is treated as already cancelled: the note becomes Cancelado and,
-                    // because Inconformidade was just set, the date becomes now.
+                    // E079 is treated as already cancelled: the note becomes Cancelado, dated now
+                    // when the reply carries no cancellation date.
                     if (codigo.Equals("E079"))
                     {
                         if (nfse.Situacao != TipoSituacaoNFSe.Cancelado)
                         {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (dataCancelamento == string.Empty)
+                                nfse.DataCancelamento = DateTime.Now;
                         } 
                     }
 
