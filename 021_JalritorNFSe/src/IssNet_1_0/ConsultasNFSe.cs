@@ -25,8 +25,8 @@ namespace Jalritor.NFS_e.IssNet_1_0
         }
         #region Consultar_LoteRPS
         /// <summary>
-        /// Consults the batch by protocol but reuses the batch-status parser, so the reply is read
-        /// the same way as Consultar_SituacaoLote.
+        /// Consults the batch by protocol; a reply carrying the issued notes is read with the NFSe
+        /// parser, any other reply the same way as Consultar_SituacaoLote.
         /// </summary>
         internal override void Consultar_LoteRPS(CAD_NFSe nfse, X509Certificate2 certificado, Path_Arquivos path_Arquivos)
         {
@@ -54,7 +54,10 @@ namespace Jalritor.NFS_e.IssNet_1_0
 
                 Transmissao transmissao = new Transmissao(this._servicoNfse, certificado);
                 string xmlRetorno = transmissao.ConsultarLoteRPSEnvio(doc);
-                ProcessaRetorno_SituacaoLote(xmlRetorno, nfse, certificado, path_Arquivos);
+                if (xmlRetorno.Contains("InfNfse"))
+                    ProcessaRetorno_NFSePorRPS(xmlRetorno, nfse, path_Arquivos);
+                else
+                    ProcessaRetorno_SituacaoLote(xmlRetorno, nfse, certificado, path_Arquivos);
 
                 File.Delete(caminhoXml);
             }
