@@ -418,9 +418,12 @@ namespace Jalritor.NFS_e.IssSJP_1_0
 
                 string RetornoXML = transmissao.ConsultarLoteRPSEnvio(Doc);
 
-                // The lote reply is processed by the same routine as the status query and goes
-                // through the same status codes and error handling.
-                this.ProcessaRetorno_SituacaoLote(RetornoXML, nfse, certificado, path_Arquivos);
+                // A lote reply carrying the issued notes is read with the NFSe routine; any other
+                // reply goes through the status query's routine, status codes and error handling.
+                if (RetornoXML.Contains("InfNfse"))
+                    this.ProcessaRetorno_NFSePorRPS(RetornoXML, nfse, path_Arquivos);
+                else
+                    this.ProcessaRetorno_SituacaoLote(RetornoXML, nfse, certificado, path_Arquivos);
 
                 File.Delete(strNomeArquivo);
             }
