@@ -45,6 +45,11 @@ namespace Jalritor.NFS_e.Tests
                 conteudo = "<CancelarNfseResposta><Cancelamento><Confirmacao><InfConfirmacaoCancelamento><Sucesso>true</Sucesso>" +
                            "<DataHora>2026-12-11T10:00:00</DataHora></InfConfirmacaoCancelamento></Confirmacao></Cancelamento></CancelarNfseResposta>";
             }
+            return Retorno(operacao, conteudo);
+        }
+
+        private static string Retorno(string operacao, string conteudo)
+        {
             return ServicoMunicipalLocal.Envelope("<" + operacao + "Response xmlns=\"http://www.issnetonline.com.br/webservice/nfd\"><" + operacao + "Result>" +
                                                   ServicoMunicipalLocal.Escapar(conteudo) + "</" + operacao + "Result></" + operacao + "Response>");
         }
@@ -107,6 +112,35 @@ namespace Jalritor.NFS_e.Tests
                 Assert.True(assinatura.CheckSignature(certificado, true));
 
                 Assert.Equal(TipoSituacaoNFSe.Cancelado, nfse.Situacao);
+            }
+        }
+
+        [Fact]
+        public void RespostaDoCancelamentoComErrosSemCorrecaoOuJaCanceladaELidaNaNota()
+        {
+            var certificado = CertificadoTeste.Certificado();
+            var nfse = NotaTeste.Nota();
+            nfse.NumeroNFSe = "4404";
+            using (new ServicoMunicipalLocal(Provedor.IssNet_1_0, corpo => Retorno("CancelarNfse",
+                "<CancelarNfseResposta><ListaMensagemRetorno><MensagemRetorno><Codigo>E1</Codigo><Mensagem>M1</Mensagem><Correcao>C1</Correcao></MensagemRetorno>" +
+                "<MensagemRetorno><Codigo>E2</Codigo><Mensagem>M2</Mensagem></MensagemRetorno></ListaMensagemRetorno></CancelarNfseResposta>")))
+            {
+                new CancelarNFSe().Cancelar(nfse, certificado);
+
+                Assert.Equal(TipoSituacaoNFSe.Inconformidade, nfse.Situacao);
+                Assert.Equal("Erro:E1 | Mensagem:M1 | Correção:C1" + Environment.NewLine + "Erro:E2 | Mensagem:M2 | Correção:", nfse.SituacaoInfo);
+            }
+
+            nfse = NotaTeste.Nota();
+            nfse.NumeroNFSe = "4404";
+            using (new ServicoMunicipalLocal(Provedor.IssNet_1_0, corpo => Retorno("CancelarNfse",
+                "<CancelarNfseResposta><Cancelamento><Confirmacao><InfConfirmacaoCancelamento><DataHora>2026-12-11T10:00:00</DataHora></InfConfirmacaoCancelamento></Confirmacao></Cancelamento>" +
+                "<ListaMensagemRetorno><MensagemRetorno><Codigo>E079</Codigo><Mensagem>Nota ja cancelada</Mensagem></MensagemRetorno></ListaMensagemRetorno></CancelarNfseResposta>")))
+            {
+                new CancelarNFSe().Cancelar(nfse, certificado);
+
+                Assert.Equal(TipoSituacaoNFSe.Cancelado, nfse.Situacao);
+                Assert.Equal(new DateTime(2026, 12, 11, 10, 0, 0), nfse.DataCancelamento);
             }
         }
     }
