@@ -143,5 +143,22 @@ namespace Jalritor.NFS_e.Tests
                 Assert.Equal(new DateTime(2026, 12, 11, 10, 0, 0), nfse.DataCancelamento);
             }
         }
+
+        [Fact]
+        public void ConsultaDoLoteComANotaEmitidaLeANota()
+        {
+            var nfse = NotaTeste.Nota();
+            nfse.NumeroProtocolo = "NET-3";
+            using (new ServicoMunicipalLocal(Provedor.IssNet_1_0, corpo => Retorno("ConsultarLoteRps",
+                "<ConsultarLoteRpsResposta xmlns:tc=\"" + Tipos + "\"><ListaNfse><tc:CompNfse><tc:Nfse><tc:InfNfse><tc:Numero>4404</tc:Numero>" +
+                "<tc:CodigoVerificacao>NET-CV</tc:CodigoVerificacao></tc:InfNfse></tc:Nfse></tc:CompNfse></ListaNfse></ConsultarLoteRpsResposta>")))
+            {
+                new ConsultaNFSe().Consultar(nfse, CertificadoTeste.Certificado(), UtilNfse.TipoServicoNFSe.Servico_consultar_lote_rps);
+
+                Assert.Equal(TipoSituacaoNFSe.Processado_Com_Sucesso, nfse.Situacao);
+                Assert.Equal("4404", nfse.NumeroNFSe);
+                Assert.Equal("NET-CV", nfse.Codigo_Verificacao);
+            }
+        }
     }
 }
