@@ -100,5 +100,23 @@ namespace Jalritor.NFS_e.Tests
                 Assert.Equal("IPM-77", nfse.ProtocoloCancelamento);
             }
         }
+
+        [Fact]
+        public void ConsultaIpm204DePrestadorPessoaFisicaGuardaOsErrosDoServico()
+        {
+            var nfse = Nota();
+            nfse.Emi_CPF_CNPJ = "12345678909";
+            nfse.NumeroNFSe = "321";
+            const string recusa = "<ConsultarNfseFaixaResposta><ListaMensagemRetorno><MensagemRetorno><Codigo>E160</Codigo>" +
+                                  "<Mensagem>Nota nao encontrada</Mensagem></MensagemRetorno></ListaMensagemRetorno></ConsultarNfseFaixaResposta>";
+            using (var servico = new ServicoMunicipalLocal(Provedor.IPM_2_4, corpo => recusa, "text/xml"))
+            {
+                new ConsultaNFSe().Consultar(nfse, CertificadoTeste.Certificado(), UtilNfse.TipoServicoNFSe.Servico_consultar_situacao_lote_rps);
+
+                Assert.Contains("<Cpf>12345678909</Cpf>", servico.Pedidos.Single());
+                Assert.Equal(TipoSituacaoNFSe.Processado_Com_Erro, nfse.Situacao);
+                Assert.Equal("E160", nfse.SituacaoInfo);
+            }
+        }
     }
 }
