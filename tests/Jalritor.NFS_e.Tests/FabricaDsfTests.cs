@@ -100,6 +100,19 @@ namespace Jalritor.NFS_e.Tests
         }
 
         [Fact]
+        public void RpsJaUsadoParaOutroTomadorEAvisadoNoEnvio()
+        {
+            var nfse = Nota();
+            nfse.Cli_CPF_CNPJ = "99888777000166";
+            using (new ServicoMunicipalLocal(Provedor.IssDSF_1_0, Resposta))
+            {
+                var erro = Assert.Throws<NFSeCustomException>(() => new EnvioNFSe().Transmitir(nfse, CertificadoTeste.Certificado()));
+
+                Assert.Contains("Número de RPS: 55, Série: NF já utilizado", erro.Message);
+            }
+        }
+
+        [Fact]
         public void CancelamentoLevaOMotivoEmTextoEConfirmacaoCancelaANota()
         {
             var certificado = CertificadoTeste.Certificado();
