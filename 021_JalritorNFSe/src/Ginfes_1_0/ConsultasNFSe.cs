@@ -269,7 +269,7 @@ namespace Jalritor.NFS_e.Ginfes_1_0
 
                 if (tomador != null)
                 {
-                    var taker = tomador?.IdentificacaoTomador?.CpfCnpj.GetCpfCnpj();
+                    var taker = tomador?.IdentificacaoTomador?.CpfCnpj?.GetCpfCnpj();
 
                     if (!string.IsNullOrWhiteSpace(taker))
                         if (!taker.Equals(Nfse.Cli_CPF_CNPJ))
