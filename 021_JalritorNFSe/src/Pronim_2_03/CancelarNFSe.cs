@@ -118,7 +118,7 @@ namespace Jalritor.NFS_e.Pronim_2_03
                     var codigoErro = XMLRetorno.GetElementsByTagName("Codigo")[ld_loop].InnerText.Trim();
                     var mensagemErro = XMLRetorno.GetElementsByTagName("Mensagem")[ld_loop].InnerText;
                     var correcao = "";
-                    if (XMLRetorno.GetElementsByTagName("Correcao").Count > 0)
+                    if (XMLRetorno.GetElementsByTagName("Correcao").Count > ld_loop)
                         correcao = XMLRetorno.GetElementsByTagName("Correcao")[ld_loop].InnerText;
 
                     // E79 is handled as a note that is already cancelled, so the status becomes
