@@ -150,9 +150,9 @@ namespace Jalritor.NFS_e.Pronim_2_03
                     mensagem = doc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
 
-                    // Correcao is read only when at least one exists in the reply. Otherwise the
+                    // Correcao is read only when one exists at this index. Otherwise the
                     // correction text stays empty.
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
+                    if (doc.GetElementsByTagName("Correcao").Count > i)
                         correcao = doc.GetElementsByTagName("Correcao")[i].InnerText;
 
                     // A newline goes between messages, never before the first one. Each message is
@@ -395,7 +395,7 @@ namespace Jalritor.NFS_e.Pronim_2_03
                     mensagem = doc.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
 
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
+                    if (doc.GetElementsByTagName("Correcao").Count > i)
                         correcao = doc.GetElementsByTagName("Correcao")[i].InnerText;
 
                     if (i > 0)
