@@ -303,7 +303,7 @@ namespace Jalritor.NFS_e.SigCorp_2_04
                     // reply with fewer messages than codes throws here.
                     mensagem = retorno.GetElementsByTagName("Mensagem")[i].InnerText;
                     correcao = string.Empty;
-                    if (retorno.GetElementsByTagName("Correcao").Count > 0)
+                    if (retorno.GetElementsByTagName("Correcao").Count > i)
                         correcao = retorno.GetElementsByTagName("Correcao")[i].InnerText;
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
