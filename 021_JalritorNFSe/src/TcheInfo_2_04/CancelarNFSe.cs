@@ -135,9 +135,9 @@ namespace Jalritor.NFS_e.TcheInfo_2_04
                     string mensagem = doc.GetElementsByTagName("Mensagem")[nMsg].InnerText;
                     string correcao = "";
 
-                    // Correcao is read by index once any exists, so a reply where only some
-                    // messages carry it can throw.
-                    if (doc.GetElementsByTagName("Correcao").Count > 0)
+                    // Correcao is read by index only when one exists at that position; otherwise it
+                    // stays empty.
+                    if (doc.GetElementsByTagName("Correcao").Count > nMsg)
                         correcao = doc.GetElementsByTagName("Correcao")[nMsg].InnerText;
 
 
