@@ -104,13 +104,14 @@ namespace Jalritor.NFS_e.NotaCarioca_1_0 {
                         correcao = xmlResposta.GetElementsByTagName("Correcao")[i].InnerText;
 
                     // E79 is the one code that still ends as Cancelado. Situacao was set to
-                    // Inconformidade just before, so this branch always stamps DataCancelamento
-                    // with the current local time, replacing any parsed date.
+                    // Inconformidade just before, so this branch always runs; it stamps
+                    // DataCancelamento with the current local time only when the reply had no date.
                     if (cod.Equals("E79"))
                     {
                         if (nfse.Situacao != TipoSituacaoNFSe.Cancelado) {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (dataCancelamento == string.Empty)
+                                nfse.DataCancelamento = DateTime.Now;
                         }
                     }
 
