@@ -131,14 +131,14 @@ namespace Jalritor.NFS_e.Safeweb_2_0
                         erroCorrecao = xDoc.GetElementsByTagName("Correcao")[i].InnerText;
 
                     // E79 is the one code handled as a cancellation; it puts the status back to
-                    // Cancelado, and because the loop set Inconformidade first, this branch also
-                    // replaces any date taken from the reply with the current time.
+                    // Cancelado, and takes the current time only when the reply gave no date.
                     if (erroCodigo.Equals("E79"))
                     {
                         if (nfse.Situacao != TipoSituacaoNFSe.Cancelado)
                         {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (datahora == string.Empty)
+                                nfse.DataCancelamento = DateTime.Now;
                         }
                     }
 
