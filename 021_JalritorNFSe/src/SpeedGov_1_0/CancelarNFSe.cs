@@ -125,12 +125,13 @@ namespace Jalritor.NFS_e.SpeedGov_1_0
                     if (codigo.Equals("E79"))
                     {
                         // The status was set to Inconformidade above, so this branch always runs
-                        // on the first E79 and stamps the local time, replacing any parsed
+                        // on the first E79; it stamps the local time only when the reply had no
                         // timestamp.
                         if (nfse.Situacao != TipoSituacaoNFSe.Cancelado)
                         {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (dataHora == string.Empty)
+                                nfse.DataCancelamento = DateTime.Now;
                         }
                     }
 
