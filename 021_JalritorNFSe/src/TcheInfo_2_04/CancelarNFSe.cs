@@ -150,7 +150,8 @@ namespace Jalritor.NFS_e.TcheInfo_2_04
                         if (nfse.Situacao != TipoSituacaoNFSe.Cancelado)
                         {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (DataCancelamento == string.Empty)
+                                nfse.DataCancelamento = DateTime.Now;
                         }
                     }
 
