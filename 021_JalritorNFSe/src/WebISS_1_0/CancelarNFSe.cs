@@ -114,12 +114,13 @@ namespace Jalritor.NFS_e.WebISS_1_0
                     if (codigo.Equals("E79"))
                     {
                         // Situacao was just set to Inconformidade, so this branch runs on the
-                        // first E79. It replaces any parsed cancellation date with the current
-                        // time.
+                        // first E79. It takes the current time only when the reply gave no
+                        // cancellation date.
                         if (!nfse.Situacao.Equals(TipoSituacaoNFSe.Cancelado))
                         {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (DataHora == string.Empty)
+                                nfse.DataCancelamento = DateTime.Now;
                         }
                     }
 
