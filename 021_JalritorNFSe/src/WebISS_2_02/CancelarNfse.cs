@@ -106,12 +106,13 @@ namespace Jalritor.NFS_e.WebISS_2_02
                     if (codErro.Equals("E79"))
                     {
                         // The status was set to Inconformidade just above, so every E79 sets
-                        // Cancelado and overwrites DataCancelamento with the current time, even
-                        // when the reply held a date.
+                        // Cancelado; DataCancelamento takes the current time only when the reply
+                        // held no date.
                         if (nfse.Situacao != TipoSituacaoNFSe.Cancelado)
                         {
                             nfse.Situacao = TipoSituacaoNFSe.Cancelado;
-                            nfse.DataCancelamento = DateTime.Now;
+                            if (dataHoraCancelamento == string.Empty)
+                                nfse.DataCancelamento = DateTime.Now;
                         }
                     }
 
