@@ -86,9 +86,8 @@ namespace Jalritor.NFS_e.Softplan_1_0
 
                 if (!string.IsNullOrWhiteSpace(body))
                 {
-                    // ASCII encoding turns every non-ASCII character into '?', so accented text
-                    // does not reach the service as written.
-                    byte[] byteArray = Encoding.ASCII.GetBytes(body);
+                    // UTF-8 encoding keeps accented text as written.
+                    byte[] byteArray = Encoding.UTF8.GetBytes(body);
                     httpWReq.ContentLength = byteArray.Length;
                     using (Stream dataStream = httpWReq.GetRequestStream())
                     {
