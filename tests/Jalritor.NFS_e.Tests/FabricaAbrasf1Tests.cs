@@ -122,5 +122,28 @@ namespace Jalritor.NFS_e.Tests
                 Assert.Equal(new DateTime(2026, 12, 11, 10, 0, 0), nfse.DataCancelamento);
             }
         }
+
+        [Fact]
+        public void NotaJaCanceladaGuardaADataDaRespostaETodasAsMensagens()
+        {
+            var nfse = NotaTeste.Nota();
+            nfse.NumeroNFSe = "9001";
+            const string conteudo = "<CancelarNfseResposta><Cancelamento><Confirmacao><InfConfirmacaoCancelamento><Sucesso>true</Sucesso>" +
+                                    "<DataHora>2026-12-11T10:00:00</DataHora></InfConfirmacaoCancelamento></Confirmacao></Cancelamento>" +
+                                    "<ListaMensagemRetorno><MensagemRetorno><Codigo>E79</Codigo><Mensagem>NFS-e ja cancelada</Mensagem><Correcao>Nenhuma</Correcao></MensagemRetorno>" +
+                                    "<MensagemRetorno><Codigo>A01</Codigo><Mensagem>Aviso</Mensagem></MensagemRetorno></ListaMensagemRetorno></CancelarNfseResposta>";
+            System.Func<string, string> resposta = corpo => ServicoMunicipalLocal.Envelope(
+                "<CancelarNfseResponse xmlns=\"http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd\"><return xmlns=\"\">" +
+                ServicoMunicipalLocal.Escapar(conteudo) + "</return></CancelarNfseResponse>");
+            using (new ServicoMunicipalLocal(Provedor.SpeedGov_1_0, resposta))
+            {
+                new CancelarNFSe().Cancelar(nfse, CertificadoTeste.Certificado());
+
+                Assert.Equal(TipoSituacaoNFSe.Cancelado, nfse.Situacao);
+                Assert.Equal(new DateTime(2026, 12, 11, 10, 0, 0), nfse.DataCancelamento);
+                Assert.Equal("Erro:E79 | Mensagem:NFS-e ja cancelada | Correção:Nenhuma" + Environment.NewLine +
+                             "Erro:A01 | Mensagem:Aviso | Correção:", nfse.SituacaoInfo);
+            }
+        }
     }
 }
