@@ -77,6 +77,22 @@ namespace Jalritor.NFS_e.Tests
         }
 
         [Fact]
+        public void AliquotaFracionariaVaiSemArredondarAsCasasDoPercentual()
+        {
+            var nfse = NotaSoftplan();
+            nfse.AliquotaISS = 2.5m;
+            int consultas = 0;
+            System.Func<string, string> resposta = corpo => corpo.StartsWith("grant_type=password") ? Token
+                : corpo.Contains("<xmlProcessamentoNfpse") || ++consultas > 1 ? Nota : "{\"Id\":8800,\"Numero\":123}";
+            using (var servico = new ServicoMunicipalLocal(Provedor.Softplan_1_0, resposta, "application/xml", Configuracao))
+            {
+                new EnvioNFSe().Transmitir(nfse, CertificadoTeste.Certificado());
+
+                Assert.Equal("0.025", Documento(servico.Pedidos[1]).DocumentElement["itensServico"]["itemServico"]["aliquota"].InnerText);
+            }
+        }
+
+        [Fact]
         public void ErroDoServicoFicaComoInconformidade()
         {
             var nfse = NotaSoftplan();
