@@ -104,5 +104,23 @@ namespace Jalritor.NFS_e.Tests
                 Assert.Equal(TipoSituacaoNFSe.Cancelado, nfse.Situacao);
             }
         }
+
+        [Fact]
+        public void CabecalhoVaiComoXmlBemFormado()
+        {
+            var nfse = NotaTeste.Nota();
+            nfse.NumeroNFSe = "6006";
+            nfse.NumeroProtocolo = "TEC-5";
+            using (var servico = new ServicoMunicipalLocal(Provedor.Tecnos_1_0, Resposta))
+            {
+                new CancelarNFSe().Cancelar(nfse, CertificadoTeste.Certificado());
+
+                var envelope = new XmlDocument();
+                envelope.LoadXml(servico.Pedidos.Single());
+                var cabecalho = new XmlDocument();
+                cabecalho.LoadXml(envelope.GetElementsByTagName("cabecalho")[0].InnerText);
+                Assert.Equal("20.01", cabecalho.DocumentElement.GetAttribute("versao"));
+            }
+        }
     }
 }
