@@ -53,6 +53,31 @@ namespace Jalritor.Util.Tests
         }
 
         [Fact]
+        public void GerarImpressao_Epl_SkipsABarcodeLineWithoutText()
+        {
+            var layout = new EtiquetaLayout { ModeloImpressora = ModeloImpressora.Zebra, Largura = 50, Altura = 30, QuantidadeEtiquetasLinha = 1 };
+            var etiquetas = Etiquetas();
+            etiquetas[0].EtiquetaLinhas[1].Texto = null;
+
+            var comandos = (string)new Impressao(layout, false).GerarImpressao(etiquetas);
+
+            Assert.Contains("Prod: Cafe Acucar", comandos);
+            Assert.DoesNotContain("B24,80", comandos);
+        }
+
+        [Fact]
+        public void GerarImpressao_Tspl_PrintsEachRowOnce()
+        {
+            var layout = new EtiquetaLayout { ModeloImpressora = ModeloImpressora.ZetexTSPL, Largura = 50, Altura = 30, QuantidadeEtiquetasLinha = 3 };
+            var etiquetas = new List<Etiqueta.Entidades.Etiqueta>();
+            for (int i = 0; i < 5; i++) etiquetas.AddRange(Etiquetas());
+
+            var comandos = (string)new Impressao(layout, false).GerarImpressao(etiquetas);
+
+            Assert.Equal(2, comandos.Split(new[] { "PRINT 1,1" }, System.StringSplitOptions.None).Length - 1);
+        }
+
+        [Fact]
         public void GerarImpressao_Pdf_WritesAPdfDocument()
         {
             var layout = new EtiquetaLayout { ModeloImpressora = ModeloImpressora.PDF, Largura = 50, Altura = 30, QuantidadeEtiquetasLinha = 1,
