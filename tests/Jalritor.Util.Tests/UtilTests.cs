@@ -26,6 +26,17 @@ namespace Jalritor.Util.Tests
         }
 
         [Fact]
+        public void RemoverCaracteresEspeciais_NodeList_EscapesTheTextOnceAndBlanksThePipe()
+        {
+            var xml = new System.Xml.XmlDocument();
+            xml.LoadXml("<enviNFe><NFe><xProd>Porca &amp; parafuso | M8</xProd></NFe></enviNFe>");
+
+            new CaracteresEspeciais().RemoverCaracteresEspeciais(xml.GetElementsByTagName("enviNFe"));
+
+            Assert.Equal("Porca &amp; parafuso   M8", xml.GetElementsByTagName("xProd")[0].InnerXml);
+        }
+
+        [Fact]
         public void MargePaginasPorFolha_PutsTwoPagesOnEachLandscapeSheet()
         {
             var saida = new MemoryStream();
