@@ -1,4 +1,6 @@
+using System;
 using System.Collections.Generic;
+using System.Data;
 using System.Text;
 using System.Xml;
 using Xunit;
@@ -74,6 +76,26 @@ namespace Jalritor.Util.Report.Tests
             var tabela = dataSet.Tables["dsProdutos"];
             Assert.Equal(typeof(int), tabela.Columns["Cod"].DataType);
             Assert.Equal(typeof(string), tabela.Columns["Descricao"].DataType);
+        }
+
+        [Fact]
+        public void CarregarDadosRelatorio_KeepsANullableFieldWithoutValueEmpty()
+        {
+            var xml = new XmlDocument();
+            xml.LoadXml("<Report xmlns:rd=\"urn:rd\"><DataSets><DataSet Name=\"dsProdutos\"><Fields>" +
+                        "<Field Name=\"Cod\"><rd:TypeName>System.Int32</rd:TypeName></Field>" +
+                        "<Field Name=\"Preco\"><rd:TypeName>System.Nullable`1[System.Decimal]</rd:TypeName></Field>" +
+                        "</Fields></DataSet></DataSets></Report>");
+            var consulta = new DataSet();
+            var produtos = consulta.Tables.Add("dsProdutos");
+            produtos.Columns.Add("Cod", typeof(int));
+            produtos.Columns.Add("Preco", typeof(decimal));
+            produtos.Rows.Add(1, DBNull.Value);
+
+            var linha = DatasetHelper.CarregarDadosRelatorio(consulta, DatasetHelper.CarregarDataSetRelatorio(xml)).Tables["dsProdutos"].Rows[0];
+
+            Assert.Equal(1, linha["Cod"]);
+            Assert.Equal(DBNull.Value, linha["Preco"]);
         }
     }
 }
