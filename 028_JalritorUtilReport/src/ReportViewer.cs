@@ -114,7 +114,9 @@ namespace Jalritor.Util.Report
             if (AbrirNaPaginaLocal)
                 gerarrep = gerarrep.asAbrirNaPaginaLocal();
 
-            gerarrep.Gerar(rptViewer, ModoImpressao, OrientacaoImpressao, Width, Height);
+            string script = gerarrep.Gerar(rptViewer, ModoImpressao, OrientacaoImpressao, Width, Height);
+            if (upp == null && HttpContext.Current.Handler is Page pagina)
+                ScriptManager.RegisterStartupScript(pagina, typeof(Page), "script_" + Guid.NewGuid().ToString(), script, true);
 
             return rptViewer;
 
