@@ -63,6 +63,22 @@ namespace Jalritor.Util.Report.Tests
         }
 
         [Fact]
+        public void GerarMemoryStreamReport_SizesAnImageToItsStyle()
+        {
+            string png;
+            using (var imagem = new System.Drawing.Bitmap(50, 10))
+            using (var saida = new System.IO.MemoryStream())
+            {
+                imagem.Save(saida, System.Drawing.Imaging.ImageFormat.Png);
+                png = Convert.ToBase64String(saida.ToArray());
+            }
+
+            var pdf = new GerarReport().GerarMemoryStreamReport("<p><img src=\"data:image/png;base64," + png + "\" style=\"height:20px;width:100px\" /></p>").ToArray();
+
+            Assert.Contains("100 0 0 20 ", Encoding.ASCII.GetString(new iTextSharp.text.pdf.PdfReader(pdf).GetPageContent(1)));
+        }
+
+        [Fact]
         public void CarregarDataSetRelatorio_BuildsATablePerDataSet()
         {
             var xml = new XmlDocument();
