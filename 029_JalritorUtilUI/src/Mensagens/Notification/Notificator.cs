@@ -90,7 +90,7 @@ namespace Jalritor.Util.UI.Mensagens.Notification
         {
             string message = ex.Message;
             if (ex.InnerException != null)
-                message += string.Format(" {0}", ex.InnerException.ToString());
+                message += string.Format(" {0}", ex.InnerException.Message);
             notification(titulo, message, updatePanel);
         }
 
