@@ -238,15 +238,8 @@ namespace Jalritor.Util.UI.Controls
             }
             else
             {
-                // The direction is kept per sort expression. Clicking a column that was last
-                // ascending makes it descending; any other stored value, or none, makes it
-                // ascending. Example: the first click on "Nome" gives ascending, the second gives
-                // descending, the third ascending again.
-                GridSortOrder direcao = GridSortOrder.Ascending;
-                if (ViewState[e.SortExpression] != null && EnumHelper.RetornaEnum<SortDirection>(ViewState[e.SortExpression].ToString()) == SortDirection.Ascending)
-                {
-                    direcao = GridSortOrder.Descending;
-                }
+                // The direction follows the grid's new sort order, kept per sort expression.
+                GridSortOrder direcao = e.NewSortOrder;
                 ViewState[e.SortExpression] = direcao;
                 OrderBy = e.SortExpression;
                 OrderByDirection = direcao;
