@@ -66,5 +66,20 @@ namespace Jalritor.Util.UI.Tests
             Assert.False(marcado.Checked);
             Assert.Equal(0, combo.SelectedIndex);
         }
+
+        [Fact]
+        public void Limpar_ClearsAComboWhoseFirstItemHoldsOneControl()
+        {
+            var combo = new RadComboBox();
+            combo.Items.Add(new RadComboBoxItem("", "0"));
+            combo.Items.Add(new RadComboBoxItem("Soja", "5"));
+            combo.Items[0].Controls.Add(new Literal());
+            combo.SelectedIndex = 1;
+
+            LimparCamposHelper.Limpar(combo);
+
+            Assert.Equal(0, combo.SelectedIndex);
+        }
+
     }
 }
