@@ -81,5 +81,31 @@ namespace Jalritor.Util.UI.Tests
             Assert.Equal(0, combo.SelectedIndex);
         }
 
+        private class Grade : RadGrid
+        {
+            public void Ordena(string coluna, GridSortOrder nova) { OnSortCommand(new GridSortCommandEventArgs(coluna, GridSortOrder.None, nova)); }
+        }
+
+        private class Arvore : Jalritor.Util.UI.Controls.RadTreeList
+        {
+            public void Ordena(string coluna, TreeListSortOrder nova) { OnSorting(new TreeListSortEventArgs(coluna, TreeListSortOrder.None, nova)); }
+        }
+
+        [Fact]
+        public void Sorting_ColumnAThenBThenAAgain_KeepsTheControlsAscendingOrder()
+        {
+            var grade = new Grade();
+            grade.Ordena("Nome", GridSortOrder.Ascending);
+            grade.Ordena("Codigo", GridSortOrder.Ascending);
+            grade.Ordena("Nome", GridSortOrder.Ascending);
+
+            var arvore = new Arvore();
+            arvore.Ordena("Nome", TreeListSortOrder.Ascending);
+            arvore.Ordena("Codigo", TreeListSortOrder.Ascending);
+            arvore.Ordena("Nome", TreeListSortOrder.Ascending);
+
+            Assert.Equal(GridSortOrder.Ascending, grade.OrderByDirection);
+            Assert.Equal(TreeListSortOrder.Ascending, arvore.OrderByDirection);
+        }
     }
 }
