@@ -1,4 +1,10 @@
+using System.Collections.Generic;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading.Tasks;
 using System.Web.UI.WebControls;
+using Jalritor.Util.UI.Email;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Telerik.Web.UI;
 using Xunit;
@@ -106,6 +112,38 @@ namespace Jalritor.Util.UI.Tests
 
             Assert.Equal(GridSortOrder.Ascending, grade.OrderByDirection);
             Assert.Equal(TreeListSortOrder.Ascending, arvore.OrderByDirection);
+        }
+
+        [Fact]
+        public void EnviarEmail_SendsToAListEndingWithASeparatorAndASpace()
+        {
+            var servidor = new TcpListener(IPAddress.Loopback, 0);
+            servidor.Start();
+            var destinatarios = new List<string>();
+            var sessao = Task.Run(() =>
+            {
+                using (var cliente = servidor.AcceptTcpClient())
+                using (var leitor = new StreamReader(cliente.GetStream()))
+                using (var escritor = new StreamWriter(cliente.GetStream()) { AutoFlush = true, NewLine = "\r\n" })
+                {
+                    escritor.WriteLine("220 local");
+                    string linha;
+                    while ((linha = leitor.ReadLine()) != null)
+                    {
+                        if (linha.StartsWith("RCPT")) destinatarios.Add(linha);
+                        if (linha == "DATA") { escritor.WriteLine("354 envie"); while (leitor.ReadLine() != ".") { } }
+                        escritor.WriteLine(linha == "QUIT" ? "221 fim" : "250 ok");
+                        if (linha == "QUIT") break;
+                    }
+                }
+            });
+            var email = new Email.Email("erp@exemplo.com", "erp", "senha", "127.0.0.1", ((IPEndPoint)servidor.LocalEndpoint).Port, false, null, null);
+
+            email.EnviarEmail("Pedido", new List<DestinatarioEmail> { new DestinatarioEmail("cliente@exemplo.com; ") }, "Cliente", "Seu pedido saiu.", "");
+            sessao.Wait(5000);
+            servidor.Stop();
+
+            Assert.Equal(new[] { "RCPT TO:<cliente@exemplo.com>" }, destinatarios);
         }
     }
 }
