@@ -158,8 +158,9 @@ namespace Jalritor.NFS_e.Coplan_2_02
                     cor = string.Empty;
                     // Correcao is read from the same parent as Codigo, so an entry without one
                     // leaves it empty.
-                    if (xmlEleitura.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"] != null)
-                        cor = xmlEleitura.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"].InnerText;
+                    XmlElement noCorrecao = xmlEleitura.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                    if (noCorrecao != null)
+                        cor = noCorrecao.InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
@@ -437,8 +438,9 @@ namespace Jalritor.NFS_e.Coplan_2_02
                     cod = xmlEleitura.GetElementsByTagName("Codigo")[i].InnerText;
                     msg = xmlEleitura.GetElementsByTagName("Mensagem")[i].InnerText;
                     cor = string.Empty;
-                    if (xmlEleitura.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"] != null)
-                        cor = xmlEleitura.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"].InnerText;
+                    XmlElement noCorrecao = xmlEleitura.GetElementsByTagName("Codigo")[i].ParentNode["Correcao"];
+                    if (noCorrecao != null)
+                        cor = noCorrecao.InnerText;
 
                     if (i > 0)
                         nfse.SituacaoInfo += Environment.NewLine;
