@@ -1,6 +1,0 @@
-namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes
-{
-    public partial class Movimentacoes
-    {
-    }
-}
