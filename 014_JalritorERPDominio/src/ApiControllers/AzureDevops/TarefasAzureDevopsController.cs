@@ -369,24 +369,24 @@ namespace Jalritor.ERP.Dominio.ApiControllers.AzureDevops
                 indice = 0;
 
             var txtImpedimento = TextoHelper.Substring(description, indice).Trim();
-            var aux = TextoHelper.RetirarTagHtml(txtImpedimento).Replace("&nbsp;", "").Replace(" ", "").ToLower();
+            var impedimentoSemTags = TextoHelper.RetirarTagHtml(txtImpedimento).Replace("&nbsp;", "").Replace(" ", "").ToLower();
 
             var txtIncial = "";
-            var aux2 = "";
+            var inicialSemTags = "";
             if (indice > 0)
             {
                 txtIncial = TextoHelper.Substring(description, 0, indice).Trim();
-                aux2 = TextoHelper.RetirarTagHtml(txtIncial).Replace("&nbsp;", "").Replace(" ", "").ToLower();
+                inicialSemTags = TextoHelper.RetirarTagHtml(txtIncial).Replace("&nbsp;", "").Replace(" ", "").ToLower();
 
                 // Leading text is kept only if something other than tags or spaces remains.
-                if (!String.IsNullOrWhiteSpace(aux2))
+                if (!String.IsNullOrWhiteSpace(inicialSemTags))
                     textoFinal += txtIncial;
             }
 
             // The check runs on lowercased text with tags, "&nbsp;" and spaces removed. So an
             // impediment block still holding the unfilled "Incluído dia: dd/mm/xxxx" template is
             // dropped, and any other impediment text is kept.
-            if(!aux.Contains("incluídodia:dd/mm/xxxx"))
+            if(!impedimentoSemTags.Contains("incluídodia:dd/mm/xxxx"))
                 textoFinal += txtImpedimento.Trim();
 
             return textoFinal;
