@@ -124,8 +124,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 // A separate context reads the row as stored in the database rather than the
                 // tracked copy in _db. This lets the audit compare the stored values with the new
                 // ones.
-                var obj = new DataBaseEntities().TAB_RegrasPisCofins.Find(this.Cod);
-                new Auditoria(_db).Gravar<TAB_RegrasPisCofins>(obj, this, _db);
+                var anterior = new DataBaseEntities().TAB_RegrasPisCofins.Find(this.Cod);
+                new Auditoria(_db).Gravar<TAB_RegrasPisCofins>(anterior, this, _db);
             }
         }
 
