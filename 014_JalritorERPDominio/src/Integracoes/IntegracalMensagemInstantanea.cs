@@ -110,9 +110,7 @@ namespace Jalritor.ERP.Dominio.Integracoes
             {
                 // Only phones of type 3 in the client table with EnviarSMS set are returned; a
                 // null EnviarSMS counts as false, and a client with none yields an empty list.
-                List<string> telefones = db.TAB_Telefones.Where(tel => tel.CodCadastro == codClientes && tel.CodTelefonesTipos == 3 && tel.Tabela.Equals("TAB_Clientes") && (tel.EnviarSMS ?? false) == true).Select(tel => tel.Descricao).ToList();
-
-                return telefones;
+                return db.TAB_Telefones.Where(tel => tel.CodCadastro == codClientes && tel.CodTelefonesTipos == 3 && tel.Tabela.Equals("TAB_Clientes") && (tel.EnviarSMS ?? false) == true).Select(tel => tel.Descricao).ToList();
             }
 
             #endregion Rotinas compartilhadas

@@ -50,9 +50,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.AzureDevops
 
             assignedTo = assignedTo.Split('\\').LastOrDefault();
 
-            var codUsu = db.TAB_Usuarios.Where(usu => usu.UsuarioAzureDevops == assignedTo).Select(usu => usu.CodContatos).FirstOrDefault();
-
-            return codUsu;
+            return db.TAB_Usuarios.Where(usu => usu.UsuarioAzureDevops == assignedTo).Select(usu => usu.CodContatos).FirstOrDefault();
         }
 
         internal static string AjustaImagensTexto(string texto, DataBaseEntities db)

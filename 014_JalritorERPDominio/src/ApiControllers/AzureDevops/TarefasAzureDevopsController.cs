@@ -282,8 +282,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.AzureDevops
                         select tf.Cod;
 
             // Returns 0 when no CRM task is linked, and Editar reads that as "not created yet".
-            var result = query.FirstOrDefault();
-            return result;
+            return query.FirstOrDefault();
         }
 
         /// <summary>

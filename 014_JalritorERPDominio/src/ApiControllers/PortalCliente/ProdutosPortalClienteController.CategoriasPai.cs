@@ -45,8 +45,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.PortalCliente
                 }
             }
 
-            List<int> numList = retornoCategoriasPai;
-        return numList;
+            return retornoCategoriasPai;
         }
     }// End Class
  

@@ -770,8 +770,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
 
             // Truncation runs last, so the limit covers the grid too, and the grid may be cut
             // mid-entry.
-            string resultado = RetornaTextoLimitadoProvedor(mvEnvioSms, texto);
-            return resultado;
+            return RetornaTextoLimitadoProvedor(mvEnvioSms, texto);
         }
 
         /// <summary>

@@ -92,9 +92,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
 
             // AsExpandable is needed so the combined PredicateBuilder expression can be translated
             // by Entity Framework.
-            var clientesRetornar = _cliente.AsExpandable().Where(filtrosAnd).ToList();
-
-            return clientesRetornar;
+            return _cliente.AsExpandable().Where(filtrosAnd).ToList();
         }
 
 
@@ -377,9 +375,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
             var texto = mvEnvioSms.TAB_RotinasAutomaticasEnvioMensagens.TextoEnvio;
             TrocarTag(ref texto, "[cli_Descricao]", (mvEnvioSms.DescricaoCliente));
 
-            var textoRetornar = RetornaTextoLimitadoProvedor(mvEnvioSms, texto);
-
-            return textoRetornar;
+            return RetornaTextoLimitadoProvedor(mvEnvioSms, texto);
         }
 
         /// <summary>

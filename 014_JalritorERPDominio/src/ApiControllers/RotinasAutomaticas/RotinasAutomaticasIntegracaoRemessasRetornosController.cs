@@ -576,8 +576,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
 
             // Distinct drops a name that came back from more than one mailbox, so each saved file
             // is imported once.
-            var arquivosDownload = resultTemp.Distinct().ToList();
-            return arquivosDownload;
+            return resultTemp.Distinct().ToList();
         }
 
         private void BaixarTitulosCobrancas(List<TAB_Bancos> bancos, List<MV_Titulos> titulosRetornos, TAB_RotinasAutomaticasIntegracaoRemessasRetornos tabRotinasAutomaticasIntegracaoRemessasRetornos)

@@ -348,15 +348,13 @@ namespace Jalritor.ERP.Dominio.Integracoes.Pix
             // This is the token as it was stored before any bank call. Callers compare it with
             // configuracaoPix.TokenAPIPix afterwards, and AtualizaTokenApiPix saves it if the
             // token changed.
-            var tokenAtual = configuracao.TokenAPIPix;
-            return tokenAtual;
+            return configuracao.TokenAPIPix;
         }
 
         public int PegaBancoDaBandeira(int codBandeira)
         {
             // A missing brand, or a brand with no linked bank, yields 0.
-            var codBancos = _db.TAB_BandeirasCartao.Where(ban => ban.Cod == codBandeira).Select(ban => ban.CodBancosVinculado ?? 0).FirstOrDefault();
-            return codBancos;
+            return _db.TAB_BandeirasCartao.Where(ban => ban.Cod == codBandeira).Select(ban => ban.CodBancosVinculado ?? 0).FirstOrDefault();
         }
 
         public void AtualizaTokenApiPix(int codBandeira, string tokenNovo, string tokenAtual)

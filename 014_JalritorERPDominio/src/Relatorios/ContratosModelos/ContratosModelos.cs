@@ -303,8 +303,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.ContratosModelos
             sql += " Inner Join TAB_Cidades cid On cid.Cod = emp.CodCidades";
             sql += " Where emp.Cod = " + codEmpresas.ToString();
 
-            DataTable dtEmpresa = _db.GerarTabela(sql, "dsEmpresa");
-            return dtEmpresa;
+            return _db.GerarTabela(sql, "dsEmpresa");
         }
 
         private DataTable RetornaDadosItensAtendidos(int codContrato)
@@ -325,9 +324,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.ContratosModelos
 
             // The table name dsItensAtendidos is what TrocaTagsDadosContrato,
             // TrocaTagsDadosDocumentoAuxiliarNota and the reports look up.
-            DataTable dtItensAtendidos = _db.GerarTabela(sql, "dsItensAtendidos");
-
-            return dtItensAtendidos;
+            return _db.GerarTabela(sql, "dsItensAtendidos");
         }
 
         /// <summary>

@@ -390,9 +390,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Especifico.DemonstrativoCreditosSTDecr
             query.AppendLine(" Where SomaAnteriorQuantidade < (Select Quantidade From #tmpComprasProdutos tmp Where tmp.CodProdutos = mov.CodProdutos and tmp.CodEmpresas = mov.CodEmpresas)");
             query.AppendLine(" Order by CodProdutos, CodNotasItens Desc ");
 
-            List<MV_DemonstrativoCreditosNotas> listSt = _db.Database.SqlQuery<MV_DemonstrativoCreditosNotas>(query.ToString()).ToList();
-
-            return listSt;
+            return _db.Database.SqlQuery<MV_DemonstrativoCreditosNotas>(query.ToString()).ToList();
         }
 
         void MontaFiltros()
