@@ -174,7 +174,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                             if (imagem.CodProdutos == 0)
                             {
                                 codProdutos = db.TAB_AurynProdutos
-                                    .Where(x => x.CodigoIntegracaoProduto == 4 &&
+                                    .Where(x => x.CodigoIntegracaoProduto == (int)CodigoIntegracaoProduto.ProdutoImpressao &&
                                         x.CodigoIntegracaoTamanho == imagem.tamanho.id &&
                                         x.CodIntegracaoTipoPapel == imagem.tipoPapel.id &&
                                         x.CodIntegracaoSubtipoPapel == imagem.subtipoPapel.id)
@@ -237,18 +237,18 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                             lista.Add(new MV_ProdutosCapaEstojo()
                             {
                                 CodProdutos = db.TAB_AurynProdutos
-                                        .Where(x => x.CodigoIntegracaoProduto == 1 && x.CodigoIntegracaoModelo == produto.idModelo && x.CodigoIntegracaoTamanho == produto.tamanho.id && x.CodigoIntegracaoCapa == produto.capa.idCapa)
+                                        .Where(x => x.CodigoIntegracaoProduto == (int)CodigoIntegracaoProduto.Livro && x.CodigoIntegracaoModelo == produto.idModelo && x.CodigoIntegracaoTamanho == produto.tamanho.id && x.CodigoIntegracaoCapa == produto.capa.idCapa)
                                         .Select(x => x.CodProdutos)
                                         .FirstOrDefault() ?? 0,
-                                CodigoIntegracaoProduto = 1
+                                CodigoIntegracaoProduto = (int)CodigoIntegracaoProduto.Livro
                             });
                             lista.Add(new MV_ProdutosCapaEstojo()
                             {
                                 CodProdutos = db.TAB_AurynProdutos
-                                    .Where(x => x.CodigoIntegracaoProduto == 3 && x.CodigoIntegracaoModelo == produto.idModelo && x.CodigoIntegracaoTamanho == produto.tamanho.id && x.CodigoIntegracaoEstojo == produto.estojo.idEstojo)
+                                    .Where(x => x.CodigoIntegracaoProduto == (int)CodigoIntegracaoProduto.Estojo && x.CodigoIntegracaoModelo == produto.idModelo && x.CodigoIntegracaoTamanho == produto.tamanho.id && x.CodigoIntegracaoEstojo == produto.estojo.idEstojo)
                                     .Select(x => x.CodProdutos)
                                     .FirstOrDefault() ?? 0,
-                                CodigoIntegracaoProduto = 3
+                                CodigoIntegracaoProduto = (int)CodigoIntegracaoProduto.Estojo
                             });
                             #endregion
                         }
@@ -256,7 +256,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                         {
                             // When the product is already given, only one line is made. It counts
                             // as a case when a case id is present and as a cover otherwise.
-                            lista.Add(new MV_ProdutosCapaEstojo { CodProdutos = produto.CodProdutos, CodigoIntegracaoProduto = produto.estojo.idEstojo > 0 ? 3 : 1 });
+                            lista.Add(new MV_ProdutosCapaEstojo { CodProdutos = produto.CodProdutos, CodigoIntegracaoProduto = produto.estojo.idEstojo > 0 ? (int)CodigoIntegracaoProduto.Estojo : (int)CodigoIntegracaoProduto.Livro });
                         }
                         foreach (MV_ProdutosCapaEstojo prod in lista)
                         {
@@ -266,7 +266,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                             // pending; a book without a case just has no case line.
                             if (prod.CodProdutos == 0)
                             {
-                                if (prod.CodigoIntegracaoProduto == 1 || produto.estojo.idEstojo > 0)
+                                if (prod.CodigoIntegracaoProduto == (int)CodigoIntegracaoProduto.Livro || produto.estojo.idEstojo > 0)
                                     Logs.Add(new Log()
                                     {
                                         Chave = string.Format("{0}|{1}|{2}|{3}", produto.idModelo, produto.tamanho.id, produto.capa.idCapa, produto.estojo.idEstojo),
@@ -299,7 +299,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                                 ordemProduto.CodProdutosPrecosTipos = aurynConf.CodProdutosPrecosTipos;
                                 // The cover price is used for type 1 and the case price for any
                                 // other type.
-                                ordemProduto.ValorUnidade = Evvavex.Util.ConversorHelper.Decimal(prod.CodigoIntegracaoProduto == 1 ? produto.capa.valorProdutoERP : produto.estojo.valorProdutoERP);
+                                ordemProduto.ValorUnidade = Evvavex.Util.ConversorHelper.Decimal(prod.CodigoIntegracaoProduto == (int)CodigoIntegracaoProduto.Livro ? produto.capa.valorProdutoERP : produto.estojo.valorProdutoERP);
                                 ordemProduto.ValorTotal = ordemProduto.ValorUnidade * ordemProduto.Quantidade;
                                 ordemProduto.CodOrdensServicosNew = ordem.Cod;
                                 ordemProduto.CodFuncionarios = 0;
@@ -318,7 +318,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                             else
                             {
                                 ordemProduto.Quantidade += Evvavex.Util.ConversorHelper.Int(produto.quantidade);
-                                ordemProduto.ValorTotal += Evvavex.Util.ConversorHelper.Int(produto.quantidade) * (prod.CodigoIntegracaoProduto == 1 ? produto.capa.valorProdutoERP : produto.estojo.valorProdutoERP);
+                                ordemProduto.ValorTotal += Evvavex.Util.ConversorHelper.Int(produto.quantidade) * (prod.CodigoIntegracaoProduto == (int)CodigoIntegracaoProduto.Livro ? produto.capa.valorProdutoERP : produto.estojo.valorProdutoERP);
                             }
                         }
                     }
@@ -335,7 +335,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                             // Other products map under integration product 2, by model and size
                             // only.
                             codProdutos = db.TAB_AurynProdutos
-                                .Where(x => x.CodigoIntegracaoProduto == 2 &&
+                                .Where(x => x.CodigoIntegracaoProduto == (int)CodigoIntegracaoProduto.ProdutoEncadernado &&
                                 x.CodigoIntegracaoModelo == produto.idModelo &&
                                 x.CodigoIntegracaoTamanho == produto.tamanho.id)
                                 .Select(x => x.CodProdutos)

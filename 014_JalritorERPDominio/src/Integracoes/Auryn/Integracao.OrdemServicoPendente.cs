@@ -47,7 +47,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                                                     && (pendProd.IdCapa ?? 0) == (x.CodigoIntegracaoCapa ?? 0)
                                                     && (pendProd.IdEstojo ?? 0) == (x.CodigoIntegracaoEstojo ?? 0))
                                                 .DefaultIfEmpty()
-                                            where pendProd.CodAurynPendencias == codRegistroPedido && (pendProd.IdProduto == 1 || pendProd.IdProduto == 3)
+                                            where pendProd.CodAurynPendencias == codRegistroPedido && (pendProd.IdProduto == (int)CodigoIntegracaoProduto.Livro || pendProd.IdProduto == (int)CodigoIntegracaoProduto.Estojo)
                                             select new ProdutoLivro
                                             {
                                                 CodProdutos = aurynProd.CodProdutos ?? 0,
@@ -85,7 +85,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                                                && pendProd.IdModelo == x.CodigoIntegracaoModelo
                                                && pendProd.IdTamanho == x.CodigoIntegracaoTamanho)
                                            .DefaultIfEmpty()
-                                       where pendProd.CodAurynPendencias == codRegistroPedido && pendProd.IdProduto == 2 && aurynProd != null
+                                       where pendProd.CodAurynPendencias == codRegistroPedido && pendProd.IdProduto == (int)CodigoIntegracaoProduto.ProdutoEncadernado && aurynProd != null
                                        select new Produto
                                        {
                                            CodProdutos = aurynProd.CodProdutos ?? 0,
@@ -111,7 +111,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                                                     && x.CodIntegracaoTipoPapel == pendProd.CodIntegracaoTipoPapel
                                                     && x.CodIntegracaoSubtipoPapel == pendProd.CodIntegracaoSubtipoPapel)
                                                 .DefaultIfEmpty()
-                                            where pendProd.CodAurynPendencias == codRegistroPedido && pendProd.IdProduto == 4
+                                            where pendProd.CodAurynPendencias == codRegistroPedido && pendProd.IdProduto == (int)CodigoIntegracaoProduto.ProdutoImpressao
                                             select new Imagens
                                             {
                                                 CodProdutos = aurynProd.CodProdutos ?? 0,

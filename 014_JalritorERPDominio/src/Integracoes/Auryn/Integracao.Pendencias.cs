@@ -62,7 +62,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                         // IdProduto. With no matching Padrao log the line gets an empty string.
                         tabAurynPendencias.TAB_AurynPendenciasProdutos.Add(new TAB_AurynPendenciasProdutos
                         {
-                            IdProduto = 4,
+                            IdProduto = (int)CodigoIntegracaoProduto.ProdutoImpressao,
                             DescricaoProduto = string.Format("IMPRESSAO - {0} {1} {2}", imagem.tamanho.nome, imagem.tipoPapel.nome, imagem.subtipoPapel.nome),
                             IdTamanho = imagem.tamanho.id,
                             DescricaoTamanho = imagem.tamanho.nome,
@@ -91,7 +91,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                     // do the same.
                     tabAurynPendencias.TAB_AurynPendenciasProdutos.Add(new TAB_AurynPendenciasProdutos
                     {
-                        IdProduto = 2,
+                        IdProduto = (int)CodigoIntegracaoProduto.ProdutoEncadernado,
                         DescricaoProduto = "PRODUTO - " + produto.nomeModelo,
                         IdModelo = produto.idModelo,
                         DescricaoModelo = produto.nomeModelo,
@@ -113,7 +113,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                 {
                     tabAurynPendencias.TAB_AurynPendenciasProdutos.Add(new TAB_AurynPendenciasProdutos
                     {
-                        IdProduto = 1,
+                        IdProduto = (int)CodigoIntegracaoProduto.Livro,
                         DescricaoProduto = "LIVRO - " + produto.nomeModelo,
                         IdModelo = produto.idModelo,
                         DescricaoModelo = produto.nomeModelo,
@@ -132,7 +132,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                     {
                         tabAurynPendencias.TAB_AurynPendenciasProdutos.Add(new TAB_AurynPendenciasProdutos
                         {
-                            IdProduto = 3,
+                            IdProduto = (int)CodigoIntegracaoProduto.Estojo,
                             DescricaoProduto = "ESTOJO - " + produto.estojo.nome,
                             IdModelo = produto.idModelo,
                             DescricaoModelo = produto.nomeModelo,
