@@ -174,7 +174,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Atividades
             // At the top level, shares are taken from the sum of all rows. Drill-down levels
             // divide by the revenue passed in the filters, so a subset's shares stay relative to
             // the whole. For example, 250 of 1000 gives 25.0.
-            if (filtros.NivelGrid == 0)
+            if (filtros.NivelGrid == (int)Enumerados.NivelGrid.Atividades)
             {
                 _Total = Retorno.DadosPainel.Sum(x => x.Total);
                 if (_Total > 0)
