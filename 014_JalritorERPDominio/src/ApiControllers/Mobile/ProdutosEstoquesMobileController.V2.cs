@@ -79,7 +79,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                                             EstoqueProprio = (double?)(from est in db.VIEW_ProdutosEstoque
                                                                       where (est.CodProdutos == p.Cod
                                                                       && est.CodEmpresas == usuEmp.CodEmpresas
-                                                                      && est.TipoEstoque == 1)
+                                                                      && est.TipoEstoque == (int)RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque)
                                                                       select est).GroupBy(x => new { x.CodProdutos })
                                                                       .Select(j => j.Sum(x => x.EstoqueAtual)).FirstOrDefault() ?? 0
                                         });
@@ -102,7 +102,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                                             EstoqueProprio = (double?)(from est in db.VIEW_ProdutosEstoque
                                                                       where (est.CodProdutos == p.Cod
                                                                       && est.CodEmpresas == usuEmp.CodEmpresas
-                                                                      && est.TipoEstoque == 1)
+                                                                      && est.TipoEstoque == (int)RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque)
                                                                       select est).GroupBy(x => new { x.CodProdutos })
                                                                       .Select(j => j.Sum(x => x.EstoqueAtual)).FirstOrDefault() ?? 0
                                         });

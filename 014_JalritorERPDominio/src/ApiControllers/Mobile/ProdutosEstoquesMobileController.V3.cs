@@ -58,7 +58,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                             (p, emp) => new { p, emp })
                 .SelectMany(
                     it => db.VIEW_ProdutosEstoque
-                           .Where(x => x.CodProdutos == it.p.Cod && x.CodEmpresas == it.emp.Cod && (int)x.TipoEstoque == 1)
+                           .Where(x => x.CodProdutos == it.p.Cod && x.CodEmpresas == it.emp.Cod && (int)x.TipoEstoque == (int)RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque)
                            .DefaultIfEmpty(),
                     (it, est) => new ProdutoEstoqueDisponivel()
                     {

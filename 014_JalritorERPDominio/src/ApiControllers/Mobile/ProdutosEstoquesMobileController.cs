@@ -63,7 +63,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                                 &&
                                 est.CodEmpresas == x.disp.CodEmpresas
                                 &&
-                                (int)est.TipoEstoque == 1)
+                                (int)est.TipoEstoque == (int)RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque)
                             .GroupBy(est => new { est.CodProdutos })
                             .Select(g => g.Sum(s => s.EstoqueAtual))
                             .FirstOrDefault()
