@@ -1,5 +1,5 @@
 ' Completion delegates and event-args classes of WS_PDV operations that the client declares
-' events for but whose types the generated files lack; same shape as Reference.2.vb/Reference.3.vb.
+' events for but whose types the generated files lack; same shape as Reference.Delegates.vb/Reference.EventArgs.vb.
 Namespace WS_PDV
 
     Public Delegate Sub AtualizaCupomPDVCompletedEventHandler(ByVal sender As Object, ByVal e As AtualizaCupomPDVCompletedEventArgs)
