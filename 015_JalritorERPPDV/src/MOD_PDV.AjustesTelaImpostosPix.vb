@@ -407,12 +407,12 @@ Partial Public Class MOD_PDV
         ' GetControlFromPosition on Linha2 would return the moved controls.
         For i = 0 To tab.ColumnCount - 1
             tab.Controls.Remove(linha1Controls(i))
-            tab.Controls.Add(linha1Controls(i), i, CInt(Linha2))
+            tab.Controls.Add(linha1Controls(i), i, Linha2)
         Next
 
         For i = 0 To tab.ColumnCount - 1
             tab.Controls.Remove(linha2Controls(i))
-            tab.Controls.Add(linha2Controls(i), i, CInt(Linha1))
+            tab.Controls.Add(linha2Controls(i), i, Linha1)
         Next
     End Sub
 
