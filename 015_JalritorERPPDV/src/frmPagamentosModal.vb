@@ -71,7 +71,7 @@ Public Class frmPagamentosModal
             '------------------------------------------------------------
 
             If modiPDV.RetornaZero(txtValor.Text) <= 0 Then
-                MsgBox("Erro: " & "Valor Inválido, verifique!", 16)
+                MsgBox("Erro: " & "Valor Inválido, verifique!", MsgBoxStyle.Critical)
                 txtValor.Select()
                 modiPDV.HabilitaForm(Me)
                 Exit Sub
@@ -97,7 +97,7 @@ Public Class frmPagamentosModal
                 ' Both sides are midnight dates, so today is accepted and only earlier days are
                 ' rejected.
                 If CDate(txtData.Text) < CDate(Format(Now, "dd/MM/yyyy")) Then
-                    MsgBox("Erro: " & "Data de vencimento não pode ser anterior à data de emissão, verifique!", 16)
+                    MsgBox("Erro: " & "Data de vencimento não pode ser anterior à data de emissão, verifique!", MsgBoxStyle.Critical)
                     txtData.Select()
                     modiPDV.HabilitaForm(Me)
                     Exit Sub
@@ -105,7 +105,7 @@ Public Class frmPagamentosModal
 
             Catch
 
-                MsgBox("Erro: " & "Data Inválida, verifique!", 16)
+                MsgBox("Erro: " & "Data Inválida, verifique!", MsgBoxStyle.Critical)
                 txtData.Select()
                 modiPDV.HabilitaForm(Me)
                 Exit Sub
@@ -128,7 +128,7 @@ Public Class frmPagamentosModal
 
         Catch exp As Exception
 
-            MsgBox("Erro: " & "Erro ao alterar a parcela: " & exp.Message, 16)
+            MsgBox("Erro: " & "Erro ao alterar a parcela: " & exp.Message, MsgBoxStyle.Critical)
 
         End Try
 
