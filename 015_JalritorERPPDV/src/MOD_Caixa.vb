@@ -36,12 +36,12 @@ Public Class MOD_Caixa
     Public Function UsarControleFechamentoCaixa() As Boolean
         ' When Rede is 0 the permission comes from the connected path. Otherwise both the
         ' general permission must equal 1 and the offline permission must be true.
-        If modiPDV.Configuracao.Rede = 0 Then Return modiPDV.VerificaPermissao("UsarControleFechamentoCaixa", "N") Else Return modiPDV.VerificaPermissao("UsarControleFechamentoCaixa", "N") = 1 AndAlso ConversorHelper.Bool(modiPDV.VerificaPermissao("UsarControleFechamentoCaixaPDVOffline", ""))
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return modiPDV.VerificaPermissao("UsarControleFechamentoCaixa", "N") Else Return modiPDV.VerificaPermissao("UsarControleFechamentoCaixa", "N") = 1 AndAlso ConversorHelper.Bool(modiPDV.VerificaPermissao("UsarControleFechamentoCaixaPDVOffline", ""))
     End Function
     Public Function RetornaCaixaAberto() As DataTable
         ' Rede 0 means every call goes through the web service. Any other value works on the
         ' local database.
-        If modiPDV.Configuracao.Rede = 0 Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Return modiPDV.WS.RetornaCaixaAberto()
         Else
             Dim sSQL As String
@@ -67,13 +67,13 @@ Public Class MOD_Caixa
         End If
     End Function
     Public Function AbrirCaixa(ByVal codBancos As Integer, ByVal valor As Decimal) As String
-        If modiPDV.Configuracao.Rede = 0 Then Return modiPDV.WS.AbrirCaixa(modiPDV.Configuracao.CodEmpresas, codBancos, valor) Else Return AbrirCaixaOffline(modiPDV.Configuracao.CodEmpresas, codBancos, modiPDV.Configuracao.CodUsuarioLogado, valor)
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return modiPDV.WS.AbrirCaixa(modiPDV.Configuracao.CodEmpresas, codBancos, valor) Else Return AbrirCaixaOffline(modiPDV.Configuracao.CodEmpresas, codBancos, modiPDV.Configuracao.CodUsuarioLogado, valor)
     End Function
     Public Function Suprimento(ByVal valor As Decimal, ByVal observacao As String, ByVal tipoLancamento As Integer) As String
-        If modiPDV.Configuracao.Rede = 0 Then Return modiPDV.WS.Suprimento(modiPDV.Configuracao.CodBancosCaixaAberto, valor, observacao, tipoLancamento) Else Return SuprimentoOffline(modiPDV.Configuracao.CodBancosCaixaAberto, valor, observacao, tipoLancamento)
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return modiPDV.WS.Suprimento(modiPDV.Configuracao.CodBancosCaixaAberto, valor, observacao, tipoLancamento) Else Return SuprimentoOffline(modiPDV.Configuracao.CodBancosCaixaAberto, valor, observacao, tipoLancamento)
     End Function
     Public Function Sangria(ByVal valor As Decimal, ByVal observacao As String, ByVal tipoLancamento As Integer, ByVal modoImpressao As Util.ModoImpressao, Optional numeroViasSangria As Integer = 1) As Object
-        If modiPDV.Configuracao.Rede = 0 Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Return modiPDV.WS.Sangria(modiPDV.Configuracao.CodBancosCaixaAberto, valor, observacao, tipoLancamento, modoImpressao, numeroViasSangria)
         Else
             ' With retornaSQL False the lancamento is written at once, and success returns an
@@ -92,10 +92,10 @@ Public Class MOD_Caixa
         End If
     End Function
     Public Function FecharCaixa() As String
-        If modiPDV.Configuracao.Rede = 0 Then Return modiPDV.WS.FecharCaixa(modiPDV.Configuracao.CodBancosCaixaAberto) Else Return FecharCaixaOffline(modiPDV.Configuracao.CodBancosCaixaAberto)
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return modiPDV.WS.FecharCaixa(modiPDV.Configuracao.CodBancosCaixaAberto) Else Return FecharCaixaOffline(modiPDV.Configuracao.CodBancosCaixaAberto)
     End Function
     Public Function ImprimirFechamentoCaixa(tipoRelatorio As Integer) As Byte()
-        If modiPDV.Configuracao.Rede = 0 Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Return modiPDV.WS.ImprimirFechamentoCaixa(modiPDV.Configuracao.CodBancosCaixaAberto, tipoRelatorio, modiPDV.Configuracao.CodEmpresas)
         Else
 
@@ -109,13 +109,13 @@ Public Class MOD_Caixa
         End If
     End Function
     Public Function GravarLancamentoCaixaCego(caixaCego As MV_LancamentosCaixaCego) As String
-        If modiPDV.Configuracao.Rede = 0 Then Return modiPDV.WS.GravarLancamentoCaixaCego(caixaCego) Else Return GravarLancamentoCaixaCegoOffline(caixaCego)
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return modiPDV.WS.GravarLancamentoCaixaCego(caixaCego) Else Return GravarLancamentoCaixaCegoOffline(caixaCego)
     End Function
     Public Function RetornaCaixaCego(ByVal codCaixa As Integer) As DataTable
-        If modiPDV.Configuracao.Rede = 0 Then Return modiPDV.WS.RetornaCaixaCego(codCaixa) Else Return RetornaCaixaCegoOffline(codCaixa)
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return modiPDV.WS.RetornaCaixaCego(codCaixa) Else Return RetornaCaixaCegoOffline(codCaixa)
     End Function
     Public Function PesquisaCaixaLancamento(codCaixa As Integer) As DataTable
-        If modiPDV.Configuracao.Rede = 0 Then Return modiPDV.WS.PesquisaCaixaLançamento(codCaixa) Else Return PesquisaCaixaLancamentoOffline(codCaixa)
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return modiPDV.WS.PesquisaCaixaLançamento(codCaixa) Else Return PesquisaCaixaLancamentoOffline(codCaixa)
     End Function
     Public Function ControlaFechamentoCaixaCego() As Boolean
         ' Reads row Cod 1 of TAB_ConfiguradorGeral, the same way in both modes.

@@ -86,7 +86,7 @@ L0:
         End If
 
         Dim dsCombo As DataSet
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             dsCombo = WS.RetornaProdutosEstoqueGrade(CodEmpresa, CodProduto)
         Else
 
@@ -117,7 +117,7 @@ L0:
                     dt.Rows(i).Item("Grade") = _
                         dt.Rows(i).Item("Grade") &
                         " [Qtd: " & Evvavex.Util.FormatHelper.Valor(dt.Rows(i).Item("Estoque").ToString(), 2, 2) &
-                        IIf(Configuracao.Rede = 0, " Disp: " & Evvavex.Util.FormatHelper.Valor(dt.Rows(i).Item("EstoqueDisponivel").ToString(), 2, 2), "") &
+                        IIf(Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor, " Disp: " & Evvavex.Util.FormatHelper.Valor(dt.Rows(i).Item("EstoqueDisponivel").ToString(), 2, 2), "") &
                         "]"
                 Next
 
@@ -147,7 +147,7 @@ L0:
             End If
 
             Dim dsCombo As DataSet
-            If Configuracao.Rede = 0 Then
+            If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
                 dsCombo = WS.RetornaProdutosLotes(CodProduto, CodEmpresa)
             Else
                 _Consulta = " Select distinct Case isnull(l.validade,'') "
@@ -273,7 +273,7 @@ L0:
 
     Public Function RetornaVendedores() As DataSet
         Dim ds As New DataSet
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             ds = WS.RetornaVendedores()
         Else
             Dim _sql As String
@@ -301,7 +301,7 @@ L0:
         Else
             Dim lSenha As String = ""
 
-            If Configuracao.Rede = 0 Then
+            If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
                 lSenha = WS.RetornaSenhaFuncionario(codFuncionarios)
             Else
                 lSenha = PegaCampo("TAB_Funcionarios", "Senha", codFuncionarios, "", "Cod")

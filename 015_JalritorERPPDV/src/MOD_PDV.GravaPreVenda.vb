@@ -59,7 +59,7 @@ Partial Public Class MOD_PDV
         If codPreVenda > 0 Then
             ' With Rede = 0, finished means status = 1. Otherwise it means emitido = 1. The
             ' same Rede value picks the web-service path below.
-            If Configuracao.Rede = 0 Then
+            If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
                 If RetornaZero(PegaCampo("TAB_PreVenda", "status", codPreVenda, "", "Cod")) = 1 Then
                     Return "Erro: Pré-Venda Cod: [" & codPreVenda & "] já finalizada. Para realizar a venda click em " & Chr(34) & "Nova Venda" & Chr(34) & "!"
                 End If
@@ -70,7 +70,7 @@ Partial Public Class MOD_PDV
             End If
         End If
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Dim ds As New DataSet
             ds.DataSetName = "Itens"
             Dim dt As DataTable = ConvertToDataTable(itensVenda)

@@ -222,7 +222,7 @@ Partial Public Class MOD_PDV
                 Dim frmListaPreco As New MOD_RegrasPromocoes
                 ' With Rede = 0 the rule passed in is written onto the item as given, and no rules
                 ' are applied locally.
-                If Configuracao.Rede = 0 AndAlso frmListaPreco.ValidaRegraPromocaoFaturamento(Origem) Then
+                If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor AndAlso frmListaPreco.ValidaRegraPromocaoFaturamento(Origem) Then
 
                     'Rede deve gravar apenas as regras aplicadas.
                     frmListaPreco.GravaRegraItem(
@@ -398,7 +398,7 @@ Partial Public Class MOD_PDV
     ''' </summary>
     Public Function PegaCampo(ByVal Tabela As String, ByVal Campo As String, ByVal Chave As Integer, Optional SQL As String = "", Optional campoChave As String = "Cod") As String
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Mensagem = WS.PegaCampo(Tabela, Campo, Chave, SQL)
         Else
             Mensagem = modiDB.PegaCampo(Tabela, Campo, Chave, "", SQL, campoChave)
@@ -421,7 +421,7 @@ Partial Public Class MOD_PDV
             CodTerminal = Configuracao.CodTerminal
         End If
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
 
             RetornaNFCePendentes = WS.RetornaNFCePendentes(Configuracao.CodEmpresas, CodTerminal)
 
@@ -478,7 +478,7 @@ Partial Public Class MOD_PDV
 
         RetornaNFCeConsulta = New DataSet
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
 
             RetornaNFCeConsulta = WS.RetornaNFCeConsulta(Configuracao.CodEmpresas, NumeroNota, DataInicio, DataFim)
 
@@ -550,7 +550,7 @@ Partial Public Class MOD_PDV
 
         Dim Resultado As String = String.Empty
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
 
             Resultado = WS.CancelaTefFormasPagamentoNFCe(cod, idTransacaoCartao)
 
@@ -584,7 +584,7 @@ Partial Public Class MOD_PDV
 
         FormasPagamentoNFCe = New List(Of ParcelasVenda)
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
 
             Dim ds As DataSet = WS.RetornaFormasPagamentoNFCe(cod)
 
@@ -672,7 +672,7 @@ Partial Public Class MOD_PDV
     ''' </summary>
     Public Function CancelarNFCe(cod As Integer, motivo As String, Optional canceladoTransmitidoViaPDV As Boolean = False) As String
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
 
             Return WS.CancelarNFCe(cod, motivo, canceladoTransmitidoViaPDV)
 
@@ -704,7 +704,7 @@ Partial Public Class MOD_PDV
 
         Dim novoPaf As New MOD_PDV
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Return WS.TransmiteNFCePendente(codNotas, reemprimir, enviaEmail)
 
         Else

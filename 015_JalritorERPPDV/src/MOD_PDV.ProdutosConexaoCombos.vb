@@ -24,7 +24,7 @@ Partial Public Class MOD_PDV
 
         ' Rede = 0 queries through the web service, and any other value queries the local database
         ' directly.
-        If Configuracao.Rede = 0 Then 'WEB
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then 'WEB
             ds = WS.RetornaProdutos(CodEmpresas, Configuracao.CodTabelaPreco, CodProdutos, Descricao, CodigoBarras, Referencia, Estoque, Configuracao.CodTabelaPreco2, Configuracao.CodTabelaPreco3, Configuracao.MostrarEstoqueDisponivel, LerProdutoCodigoGeradoBalanca, codClientes)
 
         Else
@@ -226,7 +226,7 @@ Partial Public Class MOD_PDV
     ''' the configured company.
     ''' </summary>
     Friend Function VerificarSeEmpresaUsaPaf() As Boolean
-        If Configuracao.Rede = 0 _
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor _
             AndAlso VerificarModuloAtivo(AtualizacaoDataBase.Enumerados.ModuloMenuEnum.ModuloMenu.Jalritor_PDV_Online_PAF) Then
             Return ConversorHelper.Bool(PegaCampo("TAB_Empresas", "UtilizaPaf", Configuracao.CodEmpresas, "", "Cod"))
         End If
@@ -237,7 +237,7 @@ Partial Public Class MOD_PDV
     Public Function RetornaProdutosGertec(ByVal CodEmpresas As Integer, ByVal CodTabelaPreco As Integer, Optional ByVal codTabelaPreco2 As Integer = Nothing, Optional ByVal codTabelaPreco3 As Integer = Nothing) As DataTable
         Dim ds As New DataSet
 
-        If Configuracao.Rede = 0 Then 'WEB
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then 'WEB
             ds = WS.RetornaProdutosGertec(CodEmpresas, CodTabelaPreco)
         Else
             Try
@@ -276,7 +276,7 @@ Partial Public Class MOD_PDV
 
 
         ' In local mode this returns False without timing anything or touching the controls.
-        If Configuracao.Rede = 1 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente Then
             ok = False
         Else
             ' Placeholder controls let the rest of the method write unconditionally when the
@@ -318,7 +318,7 @@ Partial Public Class MOD_PDV
         Dim tempoInicial, tempoFinal As Integer
         Dim ok As Boolean = False
 
-        If Configuracao.Rede = 1 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente Then
             VerificaConexaoTHREAD = "OFF"
         Else
             tempoInicial = Now.Millisecond + (Now.Second * 1000) + (Now.Minute * 60000)
@@ -450,7 +450,7 @@ Partial Public Class MOD_PDV
         Dim ds As DataSet
 
         Try
-            If Configuracao.Rede = 0 Then 'WEB
+            If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then 'WEB
                 ds = WS.ConsultaSQLDataset(SQL)
 
             Else
@@ -512,7 +512,7 @@ Partial Public Class MOD_PDV
 
     Public Function SetaStatusIntegrado(ByVal CodPreVenda As Integer) As String
         ' Only the local database is marked. In web mode this does nothing and returns "".
-        If Configuracao.Rede = 1 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente Then
             Mensagem = modiDB.ExecutaSQLDBLocal("Update TAB_PreVenda set Integrado = 1 where cod = " & CodPreVenda)
             If VerificaErro(Mensagem) <> "" Then
                 Return Mensagem
@@ -522,7 +522,7 @@ Partial Public Class MOD_PDV
     End Function
 
     Public Function SetaStatusIntegradoCancelamentoNota(codNotasCanceladas As Integer) As String
-        If Configuracao.Rede = 1 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente Then
             Mensagem = modiDB.ExecutaSQLDBLocal("UPDATE TAB_NotasCanceladas SET Integrado = 1 WHERE Cod = " & codNotasCanceladas)
             If Not String.IsNullOrWhiteSpace(VerificaErro(Mensagem)) Then
                 Return Mensagem
@@ -536,7 +536,7 @@ Partial Public Class MOD_PDV
 
         ' In web mode the server's reply is returned as-is, without the "Erro:" check used
         ' locally.
-        If Configuracao.Rede = 0 Then 'WEB
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then 'WEB
             Mensagem = WS.SetaStatusEmitido(CodPreVenda, Configuracao.CodTerminal)
             Return Mensagem
         Else
@@ -598,7 +598,7 @@ Partial Public Class MOD_PDV
                         Or Exists (Select 1 From TAB_BancosEmpresas bce Where bce.CodBancos = b.Cod And Isnull(bce.CodEmpresas, 0) = {1})
                         Or (Isnull(b.CodEmpresas, 0) = 0 And Not Exists (Select 1 From TAB_BancosEmpresas bce Where bce.CodBancos = b.Cod))) ", Configuracao.CodEmpresas, Configuracao.CodEmpresas)
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             ' Only web mode requires IntegrarPDV.
             SQL += " And b.IntegrarPDV = 1 "
         End If
@@ -623,7 +623,7 @@ Partial Public Class MOD_PDV
         strSQL.AppendLine("        c.Descricao ")
         strSQL.AppendLine(" FROM TAB_Condicoes c ")
 
-        If Configuracao.Rede = 0 Then 'WEB
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then 'WEB
             ' In web mode, conditions with no company link pass the company filter, as do those
             ' linked to this company.
             strSQL.AppendLine(" LEFT JOIN TAB_CondicoesEmpresas ce on c.Cod = ce.CodCondicoes ")
@@ -658,7 +658,7 @@ Partial Public Class MOD_PDV
         SQL = "Select bc.Cod, "
         SQL += " bc.Descricao "
         SQL += " From TAB_BandeirasCartao bc "
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             SQL += " Left JOIN TAB_BandeirasCartaoEmpresas bce on bce.CodBandeirasCartao = bc.cod "
         End If
 
@@ -673,7 +673,7 @@ Partial Public Class MOD_PDV
             End If
         End If
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             ' Brands with no company link are listed, and so are brands linked to the configured
             ' company.
             SQL += " and (isnull(bce.codEmpresas, 0) = 0 Or isnull(bce.codEmpresas, 0) = " & Configuracao.CodEmpresas & ")"

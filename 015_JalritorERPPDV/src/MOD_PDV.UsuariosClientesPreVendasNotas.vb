@@ -10,7 +10,7 @@ Partial Public Class MOD_PDV
     ''' SQL text only, with the values written in as literals.
     ''' </summary>
     Private Function ConsultaSQL(ByVal sql As String, ParamArray parametros() As SqlClient.SqlParameter) As DataSet
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             For Each parametro In parametros.OrderByDescending(Function(p) p.ParameterName.Length)
                 Dim valor As String = If(TypeOf parametro.Value Is String, "'" & Replace(parametro.Value, "'", "''") & "'", Convert.ToString(parametro.Value, Globalization.CultureInfo.InvariantCulture))
                 sql = sql.Replace(parametro.ParameterName, valor)
@@ -71,7 +71,7 @@ Partial Public Class MOD_PDV
     ''' TipoCampo "N" (number) and "B" (yes/no) give "0" when none is set.
     ''' </summary>
     Public Function VerificaPermissao(ByVal Campo As String, ByVal TipoCampo As String) As String
-        If Configuracao.Rede = 0 Then Return WS.VerificaPermissoesUsuario(Campo, TipoCampo, Configuracao.CodUsuarioLogado)
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return WS.VerificaPermissoesUsuario(Campo, TipoCampo, Configuracao.CodUsuarioLogado)
 
         Dim dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT MAX(CAST(" & Campo & " AS INT)) AS Valor FROM TAB_UsuariosPermissoes WHERE CodUsuarios = @CodUsuarios " &
                                                  "OR CodUsuariosGrupos IN (SELECT CodUsuariosGrupos FROM TAB_UsuariosGruposUsuarios WHERE CodUsuarios = @CodUsuarios)",
@@ -84,7 +84,7 @@ Partial Public Class MOD_PDV
     ''' Code of the user whose release password this is, 0 when none.
     ''' </summary>
     Public Function VerificaSenhaLiberacao(ByVal Login As String, ByVal Senha As String) As Integer
-        If Configuracao.Rede = 0 Then Return WS.VerificaSenhaLiberacao(Login, Senha)
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return WS.VerificaSenhaLiberacao(Login, Senha)
 
         Dim dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT Cod FROM TAB_Usuarios WHERE Login = @Login AND SenhaLiberacao = @Senha AND isnull(SenhaLiberacao, '') <> ''",
                                                  New SqlClient.SqlParameter("@Login", Login), New SqlClient.SqlParameter("@Senha", Senha)))
@@ -97,7 +97,7 @@ Partial Public Class MOD_PDV
 #Region "Clientes, Condições e Naturezas"
 
     Public Function PegaDadosCliente(ByVal CodClientes As Integer) As DataTable
-        If Configuracao.Rede = 0 Then Return Tabela(WS.DadosCliente(CodClientes))
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return Tabela(WS.DadosCliente(CodClientes))
         Return Tabela(modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_Clientes WHERE Cod = @Cod", New SqlClient.SqlParameter("@Cod", CodClientes)))
     End Function
 
@@ -105,7 +105,7 @@ Partial Public Class MOD_PDV
     ''' Active customers by code, or else whose name, CPF or CNPJ holds Qualquer.
     ''' </summary>
     Public Function RetornaClientes(ByVal CodClientes As Integer, ByVal Descricao As String, ByVal Qualquer As String) As DataTable
-        If Configuracao.Rede = 0 Then Return Tabela(WS.RetornaClientes(CodClientes, Descricao, Qualquer))
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return Tabela(WS.RetornaClientes(CodClientes, Descricao, Qualquer))
 
         ' The customer pop-up lays out Endereco, Cidade and UF as well.
         Dim sql = "SELECT cli.Cod, cli.Descricao, isnull(cli.Endereco, '') AS Endereco, isnull(cid.Descricao, '') AS Cidade, isnull(cid.Estado, '') AS UF, " &
@@ -120,7 +120,7 @@ Partial Public Class MOD_PDV
     End Function
 
     Public Function RetornaCondicoes(ByVal Cod As Integer) As DataSet
-        If Configuracao.Rede = 0 Then Return WS.RetornaCondicoes(Cod)
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return WS.RetornaCondicoes(Cod)
         Return modiDB.ConsultaSQLDataSet("SELECT Cod, Descricao, Parcelas, TaxaJuros, IntervaloDias, 0 AS Carencia FROM TAB_Condicoes WHERE Cod = @Cod", New SqlClient.SqlParameter("@Cod", Cod))
     End Function
 
@@ -130,7 +130,7 @@ Partial Public Class MOD_PDV
     ''' </summary>
     Public Function RetornaDadosNatureza(ByVal Cod As Integer) As DataTable
         Dim dt As DataTable
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             dt = Tabela(WS.RetornaNaturezas(Cod, Configuracao.CodEmpresas, Configuracao.CodUsuarioLogado))
         Else
             dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_NaturezaOperacao WHERE Cod = @Cod", New SqlClient.SqlParameter("@Cod", Cod)))
@@ -148,12 +148,12 @@ Partial Public Class MOD_PDV
     End Function
 
     Public Function ObrigarInformarValePresente(ByVal CodNaturezaOperacao As Integer) As Boolean
-        If Configuracao.Rede <> 0 Then Return False
+        If Configuracao.Rede <> Entidades.Enumerados.TipoRede.Servidor Then Return False
         Return RetornaZero(WS.PegaCampo("TAB_NaturezaOperacao", "ObrigarInformarValePresente", CodNaturezaOperacao, "")) = 1
     End Function
 
     Public Function UtilizarControleCondicaoPagamentoVendas() As Boolean
-        If Configuracao.Rede <> 0 Then Return False
+        If Configuracao.Rede <> Entidades.Enumerados.TipoRede.Servidor Then Return False
         Return RetornaZero(WS.PegaCampo("TAB_ConfiguradorGeral", "UtilizarControleCondicaoPagamentoVendas", 1, "")) = 1
     End Function
 
@@ -161,7 +161,7 @@ Partial Public Class MOD_PDV
     ''' Credit left to the customer after ValorVenda (negative when the sale goes over it).
     ''' </summary>
     Public Function RetornaLimiteCredito(ByVal CodClientes As Integer, ByVal ValorVenda As Decimal) As Decimal
-        If Configuracao.Rede = 0 Then Return WS.RetornaLimiteCredito(CodClientes, ValorVenda)
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return WS.RetornaLimiteCredito(CodClientes, ValorVenda)
 
         Dim dt = Tabela(modiDB.ConsultaSQLDataSet("SELECT isnull(LimiteCredito, 0) AS LimiteCredito FROM TAB_Clientes WHERE Cod = @Cod", New SqlClient.SqlParameter("@Cod", CodClientes)))
         If dt Is Nothing OrElse dt.Rows.Count = 0 Then Return -ValorVenda
@@ -172,12 +172,12 @@ Partial Public Class MOD_PDV
     ''' Overdue debt of the customer. The local database holds no receivables, so it is 0 there.
     ''' </summary>
     Public Function RetornaSaldoDevedor(ByVal CodClientes As Integer, ByVal ToleranciaAtrasoTitulos As Integer, ByVal TipoDiasToleranciaAtrasoTitulos As Integer) As Decimal
-        If Configuracao.Rede = 0 Then Return WS.RetornaSaldoDevedor(CodClientes, ToleranciaAtrasoTitulos, TipoDiasToleranciaAtrasoTitulos)
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return WS.RetornaSaldoDevedor(CodClientes, ToleranciaAtrasoTitulos, TipoDiasToleranciaAtrasoTitulos)
         Return 0
     End Function
 
     Public Function RetornaPromocoesAtivas(ByVal Produto As String) As DataSet
-        If Configuracao.Rede = 0 Then Return WS.RetornaPromocoesAtivas(Configuracao.CodEmpresas, Produto)
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return WS.RetornaPromocoesAtivas(Configuracao.CodEmpresas, Produto)
         Return modiDB.ConsultaSQLDataSet("SELECT reg.*, isnull(gru.Descricao, '') AS GrupoProdutos, isnull(pro.Descricao, '') AS Produto FROM TAB_RegrasPromocoes reg " &
                                          "LEFT JOIN TAB_ProdutosGrupos gru ON gru.Cod = reg.CodProdutosGrupos LEFT JOIN TAB_Produtos pro ON pro.Cod = reg.CodProdutos " &
                                          "WHERE isnull(reg.Ativo, 0) = 1 AND (@Produto = '' OR pro.Descricao LIKE @Filtro)", New SqlClient.SqlParameter("@Produto", Produto), New SqlClient.SqlParameter("@Filtro", "%" & Produto & "%"))
@@ -199,7 +199,7 @@ Partial Public Class MOD_PDV
     ''' Pre-sales of the company not yet billed nor cancelled, with the columns of the pending list.
     ''' </summary>
     Public Function RetornaPreVendasPendentes() As DataSet
-        If Configuracao.Rede = 0 Then Return WS.RetornaPreVendasPendentes(Configuracao.CodOrdensServicosStatus, Configuracao.CodEmpresas, Configuracao.UsarNumeroAtendimento)
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return WS.RetornaPreVendasPendentes(Configuracao.CodOrdensServicosStatus, Configuracao.CodEmpresas, Configuracao.UsarNumeroAtendimento)
 
         Dim sql = "SELECT pre.Cod, pre.NumeroControle, pre.NumeroControle AS NumeroControleOrdenacao, pre.CodClientes, isnull(cli.Descricao, pre.DescricaoCliente) AS Cliente, " &
                   " isnull(pre.CNPJCPFCliente, '') AS CPFCNPJ, pre.CodNaturezaOperacao, pre.CodFuncionarios, pre.CodFuncionariosAuxiliar, isnull(aux.Descricao, '') AS VendedorAux, " &
@@ -218,7 +218,7 @@ Partial Public Class MOD_PDV
     ''' </summary>
     Public Sub GravaItensVenda(ByVal CodPreVenda As Integer, ByVal Origem As String)
         Dim dt As DataTable
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             dt = Tabela(WS.RetornaPreVendaItens(CodPreVenda, Origem, Configuracao.CodEmpresas))
         Else
             dt = Tabela(modiDB.ConsultaSQLDataSet(SqlItensPreVenda, New SqlClient.SqlParameter("@CodPreVenda", CodPreVenda)))
@@ -241,7 +241,7 @@ Partial Public Class MOD_PDV
     End Function
 
     Public Function RetornaPreVendaParcelas(ByVal CodPreVenda As Integer, ByVal Origem As String) As List(Of Entidades.ParcelasVenda)
-        If Configuracao.Rede = 0 Then Return ListaDe(Of Entidades.ParcelasVenda)(Tabela(WS.RetornaPreVendaTitulos(CodPreVenda, Origem)))
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return ListaDe(Of Entidades.ParcelasVenda)(Tabela(WS.RetornaPreVendaTitulos(CodPreVenda, Origem)))
         Return ListaDe(Of Entidades.ParcelasVenda)(Tabela(modiDB.ConsultaSQLDataSet("SELECT * FROM TAB_PreVendaTitulos WHERE CodPreVenda = @CodPreVenda ORDER BY Data, Cod", New SqlClient.SqlParameter("@CodPreVenda", CodPreVenda))))
     End Function
 
@@ -301,7 +301,7 @@ Partial Public Class MOD_PDV
 #Region "Notas e Impressões"
 
     Public Function RetornaDadosNF(ByVal CodNotas As Integer) As DataSet
-        If Configuracao.Rede = 0 Then Return WS.RetornaDadosNF(CodNotas)
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return WS.RetornaDadosNF(CodNotas)
         Return modiDB.ConsultaSQLDataSet(SqlDadosPreVenda, New SqlClient.SqlParameter("@Cod", CodNotas))
     End Function
 
@@ -318,12 +318,12 @@ Partial Public Class MOD_PDV
                                                " LEFT JOIN TAB_NaturezaOperacao nat ON nat.Cod = pre.CodNaturezaOperacao WHERE pre.Cod = @Cod"
 
     Public Function RetornaDadosNFItens(ByVal CodNotas As Integer) As List(Of Entidades.ItemVenda)
-        If Configuracao.Rede = 0 Then Return ListaDe(Of Entidades.ItemVenda)(Tabela(WS.RetornaDadosNFItens(CodNotas)))
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return ListaDe(Of Entidades.ItemVenda)(Tabela(WS.RetornaDadosNFItens(CodNotas)))
         Return Numera(ListaDe(Of Entidades.ItemVenda)(Tabela(modiDB.ConsultaSQLDataSet(SqlItensPreVenda, New SqlClient.SqlParameter("@CodPreVenda", CodNotas)))))
     End Function
 
     Public Function RetornaDadosNFPagamentos(ByVal CodNotas As Integer) As List(Of Entidades.ParcelasVenda)
-        If Configuracao.Rede = 0 Then Return ListaDe(Of Entidades.ParcelasVenda)(Tabela(WS.RetornaDadosNFPagamentos(CodNotas)))
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return ListaDe(Of Entidades.ParcelasVenda)(Tabela(WS.RetornaDadosNFPagamentos(CodNotas)))
         Return RetornaPreVendaParcelas(CodNotas, "PV")
     End Function
 
@@ -359,7 +359,7 @@ Partial Public Class MOD_PDV
     End Function
 
     Public Function ImprimirTicketTroca(ByVal CodNotas As Integer) As String
-        If Configuracao.Rede = 0 Then Return MostraPDF(WS.ImprimirTicketTroca(CodNotas, WS_AlvoLin.ModoImpressao.PDF))
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then Return MostraPDF(WS.ImprimirTicketTroca(CodNotas, WS_AlvoLin.ModoImpressao.PDF))
         Dim ticket As New Impressao.TicketTroca.TicketTroca
         ticket.Imprimir(CodNotas)
         Return ""

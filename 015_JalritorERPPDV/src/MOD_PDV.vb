@@ -261,7 +261,7 @@ Falha:  ' Se ocorrer algum erro
 
     Public Function RetornaProdutosLotes(ByVal CodProdutos As Integer) As DataTable
         Dim DtsLote As New DataSet
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
 
             If DtsLote IsNot Nothing Then
                 If DtsLote.Tables.Count > 0 Then
@@ -283,7 +283,7 @@ Falha:  ' Se ocorrer algum erro
     Public Function RetornaGrupos() As DataTable
         Dim dts As New DataSet
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             dts = WS.RetornaGrupos
 
         Else
@@ -339,7 +339,7 @@ Falha:  ' Se ocorrer algum erro
 
         End If
 
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Return (WS.RetornaEstoque(CodEmpresas, CodProdutos, Lote)) - QtdeItems
         Else
             ' The open sale's code is kept so that its own pre-sale rows are not subtracted twice,
@@ -391,7 +391,7 @@ Falha:  ' Se ocorrer algum erro
     ''' </summary>
     Public Function RetornaProdutosKit(codProdutos As Integer, codTabelaPreco As Integer, quantidade As Decimal, ByRef dtProdutosKit As DataTable) As String
         dtProdutosKit = Nothing
-        If Configuracao.Rede = 0 Then
+        If Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
             Dim Dts As New DataSet
             Dts = WS.RetornaProdutosKit(codProdutos, codTabelaPreco, quantidade)
             If Dts IsNot Nothing Then

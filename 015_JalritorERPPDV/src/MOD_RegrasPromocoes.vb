@@ -14,7 +14,7 @@ Public Class MOD_RegrasPromocoes
         Get
             If _regras Is Nothing Then
                 Dim ds As DataSet
-                If modiPDV.Configuracao.Rede = 0 Then
+                If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
                     ds = modiPDV.WS.RetornaRegrasPromocoes(modiPDV.Configuracao.CodEmpresas, "")
                 Else
                     ds = New MOD_DB().ConsultaSQLDataSet("SELECT * FROM TAB_RegrasPromocoes WHERE isnull(Ativo, 0) = 1 AND isnull(CodEmpresas, 0) IN (0, @CodEmpresas)", New SqlClient.SqlParameter("@CodEmpresas", modiPDV.Configuracao.CodEmpresas))

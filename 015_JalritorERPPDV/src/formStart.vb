@@ -93,7 +93,7 @@ Public Class formStart
 
     Private Sub AbreTerminal()
         If modiPDV.Configuracao.AtualizarBanco Then
-            If modiPDV.Configuracao.Rede = 1 Then
+            If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente Then
 
                 Dim modDB As New MOD_DB
                 Dim modPDV As New MOD_PDV

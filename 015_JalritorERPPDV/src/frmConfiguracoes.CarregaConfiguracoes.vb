@@ -168,13 +168,13 @@ Partial Public Class frmConfiguracoes
         ' SolicitarSenhaLiberacaoPreco by forcing it to False and hiding it. A Rede value other
         ' than 0 or 1 leaves both radios unchecked and the visibility unchanged.
         Select Case Configuracao.Rede
-            Case 0
+            Case Entidades.Enumerados.TipoRede.Servidor
                 rbtRedeOnLine.Checked = True
                 ' Online mode makes these visible again, in case the form was left in the offline
                 ' state.
                 chkImprimirListagemConferencia.Visible = True
                 chkSolicitarSenhaLiberacaoPreco.Visible = True
-            Case 1
+            Case Entidades.Enumerados.TipoRede.Cliente
                 rbtRedeOffLine.Checked = True
                 chkImprimirListagemConferencia.Visible = False
                 chkSolicitarSenhaLiberacaoPreco.Checked = False

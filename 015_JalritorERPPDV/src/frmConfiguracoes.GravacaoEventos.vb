@@ -121,7 +121,7 @@ Partial Public Class frmConfiguracoes
         If rbtImpressoraWindows.Checked Then Configuracao.ModeloImpressora = Jalritor.NF_e.ModeloImpressora_NFCE.ImpressoraTermicaWindows
         Configuracao.ImpressoraNFCe = cmbImpressoraNFCe.Text
         Configuracao.LimiteCredito = If(rbtLimiteCreditoAvisar.Checked, 1, If(rbtLimiteCreditoBloquear.Checked, 2, If(rbtLimiteCreditoBloquearLiberarSenha.Checked, 3, 0)))
-        Configuracao.Rede = If(rbtRedeOffLine.Checked, 1, 0)
+        Configuracao.Rede = If(rbtRedeOffLine.Checked, Entidades.Enumerados.TipoRede.Cliente, Entidades.Enumerados.TipoRede.Servidor)
         Configuracao.Cor1 = cmbCor1.Text
         Configuracao.Cor2 = cmbCor2.Text
         Configuracao.Cor3 = cmbCor3.Text

@@ -187,7 +187,7 @@ Public Class frmCuponsPendentes
                 dgwCupons.Columns("ValorLiquido").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
                 dgwCupons.Columns("ValorLiquido").DefaultCellStyle.Format = "###,##0.00"
                 ' The net value column shows only when Rede is 0.
-                dgwCupons.Columns("ValorLiquido").Visible = modiPDV.Configuracao.Rede = 0
+                dgwCupons.Columns("ValorLiquido").Visible = modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor
 
                 dgwCupons.Columns("ValorDescontoPromocoes").Visible = False
                 dgwCupons.Columns("ValorFrete").Visible = False
@@ -248,7 +248,7 @@ Public Class frmCuponsPendentes
 
         'PROCURA VENDAS JÁ RESERVADAS^^^
 
-        If modiPDV.Configuracao.Rede = 1 Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente Then
 
             If ConversorHelper.Bool(modiPDV.PegaCampo("TAB_PreVenda", "VendaReservada", CInt(modiPDV.RetornaZero(dgwCupons.Rows(CInt(Index)).Cells("Cod").Value)), "", "Cod")) Then
 
@@ -312,7 +312,7 @@ Public Class frmCuponsPendentes
         Entidades.Serializacao(Of Entidades.ParcelasVenda).Serialize(Parcelas, Entidades.Enumerados.pathArquivo.ParcelasVenda)
 
         ' Marca a prevenda como LEITURA para evitar abertura em mais de um terminal
-        If modiPDV.Configuracao.Rede = 1 Then
+        If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Cliente Then
             ' The reservation is written only after the files exist, as two separate updates on
             ' the local database.
             modiDB.ExecutaSQLDBLocal("UPDATE TAB_PreVenda SET VendaReservada = 1 Where Cod = " & modiPDV.RetornaZero(dgwCupons.Rows(CInt(Index)).Cells("Cod").Value))

@@ -127,7 +127,7 @@ Public Class frmSenhaLiberacao
 
         ' Skipping the check returns an empty result, which the caller treats as approval. This
         ' happens when Rede is 1 or no product list was given.
-        If confs.Rede = 1 OrElse _produtosLiberacao Is Nothing Then Return percentualDesconto
+        If confs.Rede = Entidades.Enumerados.TipoRede.Cliente OrElse _produtosLiberacao Is Nothing Then Return percentualDesconto
 
         If (_produtosLiberacao Is Nothing OrElse _produtosLiberacao.Count = 0) Then Return percentualDesconto
 

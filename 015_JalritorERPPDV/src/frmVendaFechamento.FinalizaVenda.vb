@@ -645,7 +645,7 @@ Partial Public Class frmVendaFechamento
                 End If
 
                 'Validação do vale presente.
-                If modiPDV.Configuracao.Rede = 0 Then
+                If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
                     If modiPDV.ObrigarInformarValePresente(ConversorHelper.Int(txtNatureza.Text)) = False Then
                         txtIDValePresente.Text = ""
                     Else
@@ -672,7 +672,7 @@ Partial Public Class frmVendaFechamento
                         End If
                     Next
 
-                    If modiPDV.Configuracao.Rede = 0 Then
+                    If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
                         Dim pix As New MOD_Pix(ParcelasVenda, ConversorHelper.Int(txtCodClientes.Text))
                         Dim mensagemRetornoValidacaoPix As String = pix.VerificaPagamentoPix()
 
@@ -1124,7 +1124,7 @@ Partial Public Class frmVendaFechamento
             Try
                 Dim Regras As New MOD_RegrasPromocoes
 
-                If modiPDV.Configuracao.Rede = 0 Then
+                If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
                     ' When the billing promotion rule validates the sale, the item quantity check
                     ' is turned off for AplicarRegras and for the server call at 1211.
                     If Regras.ValidaRegraPromocaoFaturamento(Venda) Then
@@ -1232,7 +1232,7 @@ Partial Public Class frmVendaFechamento
                     Serie = ConversorHelper.[String](Natureza.Rows(0).Item("Serie"))
                 End If
 
-                If modiPDV.Configuracao.Rede = 0 Then
+                If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
                     ' Especie comes from the nature only when Rede is 0. Otherwise it stays "CF"
                     ' for notes.
                     Especie = Natureza.Rows(0).Item("Especie")
@@ -1309,7 +1309,7 @@ Partial Public Class frmVendaFechamento
 
             Dim tefVenda = New MOD_TEF
 
-            If modiPDV.Configuracao.Rede = 0 Then
+            If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
 
                 Dim ItensVendaXml As DataSet = New DataSet
                 Dim ParcelasVendaXml As DataSet = New DataSet
@@ -1712,7 +1712,7 @@ Partial Public Class frmVendaFechamento
             End If
 
             'aqui tenho que ir um por um para poder imprimir o comprovante de cada cartão, com nome da loja, cnpj, CPF, etc...
-            If modiPDV.Configuracao.Rede = 0 Then
+            If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
                 If IsNothing(DadosNotas) Then
                     DadosNotas = modiPDV.RetornaNFCeConsulta(CInt(NotaNum))
                 End If
@@ -1861,7 +1861,7 @@ Partial Public Class frmVendaFechamento
             End If
 
             If modiPDV.Configuracao.ImprimirOrdemEntrega Then
-                If modiPDV.Configuracao.Rede = 0 Then
+                If modiPDV.Configuracao.Rede = Entidades.Enumerados.TipoRede.Servidor Then
                     If ConversorHelper.Bool(modiPDV.PegaCampo("TAB_NaturezaOperacao", "EmiteOrdemEntrega", Val(cmbNatureza.SelectedValue))) Then
                         Dim URL As String = modiPDV.Configuracao.URLWebService.ToUpper()
                         ' Stripping the service file name from the upper-cased URL leaves its
