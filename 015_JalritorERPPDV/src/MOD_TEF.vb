@@ -30,7 +30,7 @@ Public Class MOD_TEF
 
             Serializacao(Of ParcelasVenda).Deserialize(list_parcelas, Enumerados.pathArquivo.ParcelasVenda)
 
-            Dim list_where = (From p In list_parcelas Where p.CodFormasPagamento = 3 AndAlso p.UtilizaTef = True).ToList
+            Dim list_where = (From p In list_parcelas Where p.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão AndAlso p.UtilizaTef = True).ToList
 
             If list_where.Count > 0 Then
 
@@ -114,7 +114,7 @@ Public Class MOD_TEF
 
                 ' Only card parcels, form 3, with the same transaction ID as the given parcel are
                 ' removed. A finalized sale leaves the file untouched.
-                list_where = (From p In list_parcelas Where p.CodFormasPagamento = 3 And p.IDTransacaoCartao.Equals(Parcela.IDTransacaoCartao)).ToList
+                list_where = (From p In list_parcelas Where p.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão And p.IDTransacaoCartao.Equals(Parcela.IDTransacaoCartao)).ToList
 
             End If
 
@@ -161,7 +161,7 @@ Public Class MOD_TEF
 
                 Serializacao(Of ParcelasVenda).Deserialize(list_parcelas, Enumerados.pathArquivo.ParcelasVenda)
 
-                list_where = (From p In list_parcelas Where p.CodFormasPagamento = 3 And p.IDTransacaoCartao.Equals(Parcela.IDTransacaoCartao)).ToList
+                list_where = (From p In list_parcelas Where p.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão And p.IDTransacaoCartao.Equals(Parcela.IDTransacaoCartao)).ToList
 
             End If
 
@@ -311,7 +311,7 @@ Public Class MOD_TEF
 
             Serializacao(Of ParcelasVenda).Deserialize(list_parcelas, Enumerados.pathArquivo.ParcelasVenda)
 
-            Dim list_where = (From p In list_parcelas Where p.CodFormasPagamento = 3 And p.UtilizaTef = True).ToList
+            Dim list_where = (From p In list_parcelas Where p.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão And p.UtilizaTef = True).ToList
 
             If list_where.Count > 0 Then
 

@@ -104,7 +104,7 @@ Public Class MOD_TEFAccipiens
     ''' </summary>
     Public Function ConfirmaTransacao(Venda As Venda, Parcelas As List(Of ParcelasVenda), Optional RetornaTexto As Boolean = False) As List(Of String)
         For Each Parcela In Parcelas.Where(Function(x) x.UtilizaTef).ToList
-            If Parcela.CodFormasPagamento = 3 Then
+            If Parcela.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão Then
                 Mensagem = ProcessaTransacao("0", Venda.Cod.ToString, Parcela.DataTransacaoTef, Parcela.HoraTransacaoTef, Parcela.Valor, "[11;12]", "1")
                 If InStr(Mensagem, "Erro:") Then
                     Dim ListaMensagem As New List(Of String)
@@ -136,7 +136,7 @@ Public Class MOD_TEFAccipiens
     ''' for parcels that are not form 3.
     ''' </summary>
     Public Function CancelaTransacao(Venda As Venda, Parcela As ParcelasVenda)
-        If Parcela.CodFormasPagamento = 3 Then
+        If Parcela.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão Then
             Mensagem = ProcessaTransacao("0", Venda.Cod.ToString, Parcela.DataTransacaoTef, Parcela.HoraTransacaoTef, Parcela.Valor, "[11;12]", "0")
             If InStr(Mensagem, "Erro:") Then
                 Return Mensagem
@@ -152,7 +152,7 @@ Public Class MOD_TEFAccipiens
         ' Installments of one card transaction are merged back into one amount to cancel. For
         ' example, 33.33 + 33.33 + 33.34 becomes a single 100.00 cancellation.
         Parcelas = (From p In Parcelas
-                    Where p.CodFormasPagamento = 3 And p.UtilizaTef
+                    Where p.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão And p.UtilizaTef
                     Group By p.ChequeNumero, p.CodBancos, p.CodBandeirasCartao, p.CodFormasPagamento, p.Data, p.DataTransacaoTef, p.DescricaoFormaPagamento, p.HoraTransacaoTef, p.IDTransacaoCartao, p.NSUCartao
                     Into Group Select New ParcelasVenda With {.CodBancos = CodBancos, .ChequeNumero = ChequeNumero, .CodBandeirasCartao = CodBandeirasCartao, .CodFormasPagamento = CodFormasPagamento, .Data = Data, .DataTransacaoTef = DataTransacaoTef, .HoraTransacaoTef = HoraTransacaoTef, .DescricaoFormaPagamento = String.Empty, .IDTransacaoCartao = IDTransacaoCartao, .NSUCartao = NSUCartao, .Valor = Group.Sum(Function(v) v.Valor)}).ToList
         Dim CodigoCupom As Integer
@@ -352,7 +352,7 @@ Public Class MOD_TEFAccipiens
                         ValorParcela = ValorTransacao - TotalParcela
                     End If
                     ' The due date of installment i is the transaction date plus i months.
-                    Mensagem = modiPDV.GravaParcelas(Format(DataTransacao.AddMonths(i), "dd/MM/yyy"), ValorParcela, 3, Cod, 0, "", Format(DataTransacao, "dd/MM/yyyy"), HoraTransacao, "", Cod2, RedeAdquirinte, "", "", "", 0, ModalidadeCartao, i, QtdParcelas, CodRedeCartao, 0, ValorTransacao, "", "", "", Nothing, False, NumeroDocumento)
+                    Mensagem = modiPDV.GravaParcelas(Format(DataTransacao.AddMonths(i), "dd/MM/yyy"), ValorParcela, Entidades.Enumerados.FormasPagto.Cartão, Cod, 0, "", Format(DataTransacao, "dd/MM/yyyy"), HoraTransacao, "", Cod2, RedeAdquirinte, "", "", "", 0, ModalidadeCartao, i, QtdParcelas, CodRedeCartao, 0, ValorTransacao, "", "", "", Nothing, False, NumeroDocumento)
                     If InStr(Mensagem, "Erro") Then
                         Return Mensagem
                     End If

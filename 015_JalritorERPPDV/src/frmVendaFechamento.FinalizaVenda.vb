@@ -523,7 +523,7 @@ Partial Public Class frmVendaFechamento
             Dim fiado As Boolean = False
 
             'Verifica se tem cheque, prazo ou A prazo no painel de parcelamento
-            Dim ValorCartao = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 2 Or x.CodFormasPagamento = 4 Or x.CodFormasPagamento = 5).Sum(Function(x) x.Valor))
+            Dim ValorCartao = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cheque Or x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Troca Or x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.aPrazo).Sum(Function(x) x.Valor))
 
             If ValorCartao > 0 Then
                 fiado = True
@@ -552,7 +552,7 @@ Partial Public Class frmVendaFechamento
                             Exit Sub
                         Else
                             If ParcelasVenda.Count = 0 Then
-                                modiPDV.GravaParcelas(Format(Now, "dd/MM/yyyy"), modiPDV.RetornaZero(lblValorLiquido.Text), 1, , Banco)
+                                modiPDV.GravaParcelas(Format(Now, "dd/MM/yyyy"), modiPDV.RetornaZero(lblValorLiquido.Text), Entidades.Enumerados.FormasPagto.Dinheiro, , Banco)
                                 Call Entidades.Serializacao(Of Entidades.ParcelasVenda).Deserialize(ParcelasVenda, Entidades.Enumerados.pathArquivo.ParcelasVenda)
                             End If
                         End If
@@ -571,7 +571,7 @@ Partial Public Class frmVendaFechamento
                     ' Change comes out of the last cash parcel, which must be larger than the
                     ' change. Cash 50,00 against a 42,00 sale records 42,00 with change 8,00. Cash
                     ' equal to the change is rejected.
-                    Dim parcelaDinheiro = ParcelasVenda.LastOrDefault(Function(x) x.CodFormasPagamento = 1)
+                    Dim parcelaDinheiro = ParcelasVenda.LastOrDefault(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Dinheiro)
 
                     If parcelaDinheiro Is Nothing Then
                         MessageBox.Show("Atenção! Só é permitido venda com troco, se tiver a forma de pagamento dinheiro adicionada.", "Atenção!", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -596,7 +596,7 @@ Partial Public Class frmVendaFechamento
 
                     'Verifica no Dinheiro
                     If Natureza.Rows(0).Item("FormaPagamentoDinheiro") = 0 Then
-                        If modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 1).Sum(Function(x) x.Valor)) > 0 Then
+                        If modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Dinheiro).Sum(Function(x) x.Valor)) > 0 Then
                             MessageBox.Show("Erro: Foi informado valor para a forma de pagamento 'Dinheiro', mas a natureza de operação utilizada não permite, verifique as formas de pagamento!", "Erro!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             modiPDV.HabilitaForm(Me)
                             lblErrosVenda.Text = "Erro: Foi informado valor para a forma de pagamento 'Dinheiro', mas a natureza de operação utilizada não permite, verifique as formas de pagamento!"
@@ -606,7 +606,7 @@ Partial Public Class frmVendaFechamento
 
                     'Verifica no Cheque
                     If Natureza.Rows(0).Item("FormaPagamentoCheque") = 0 Then
-                        If modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 2).Sum(Function(x) x.Valor)) > 0 Then
+                        If modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cheque).Sum(Function(x) x.Valor)) > 0 Then
                             MessageBox.Show("Erro: Foi informado valor para a forma de pagamento 'Cheque', mas a natureza de operação utilizada não permite, verifique as formas de pagamento!", "Erro!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             modiPDV.HabilitaForm(Me)
                             lblErrosVenda.Text = "Erro: Foi informado valor para a forma de pagamento 'Cheque', mas a natureza de operação utilizada não permite, verifique as formas de pagamento!"
@@ -616,7 +616,7 @@ Partial Public Class frmVendaFechamento
 
                     'Verifica no Cartão
                     If Natureza.Rows(0).Item("FormaPagamentoCartao") = 0 Then
-                        If modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 3).Sum(Function(x) x.Valor)) > 0 Then
+                        If modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão).Sum(Function(x) x.Valor)) > 0 Then
                             MessageBox.Show("Erro: Foi informado valor para a forma de pagamento 'Cartão', mas a natureza de operação utilizada não permite, verifique as formas de pagamento!", "Erro!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             modiPDV.HabilitaForm(Me)
                             lblErrosVenda.Text = "Erro: Foi informado valor para a forma de pagamento 'Cartão', mas a natureza de operação utilizada não permite, verifique as formas de pagamento!"
@@ -626,7 +626,7 @@ Partial Public Class frmVendaFechamento
 
                     'Verifica no Faturado
                     If Natureza.Rows(0).Item("FormaPagamentoAPrazo") = 0 Then
-                        If modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 5).Sum(Function(x) x.Valor)) > 0 Then
+                        If modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.aPrazo).Sum(Function(x) x.Valor)) > 0 Then
                             MessageBox.Show("Erro: Foi informado valor para a forma de pagamento 'A Prazo', mas a natureza de operação utilizada não permite, verifique as formas de pagamento!", "Erro!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             modiPDV.HabilitaForm(Me)
                             lblErrosVenda.Text = "Erro: Foi informado valor para a forma de pagamento 'A Prazo', mas a natureza de operação utilizada não permite, verifique as formas de pagamento!"
@@ -661,7 +661,7 @@ Partial Public Class frmVendaFechamento
 
                 'Validação para não permitir data da forma de pagamento menor que a data de emissão
                 If Not GerarApenasPreVenda Then
-                    For Each parcela In ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 1)
+                    For Each parcela In ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Dinheiro)
                         ' Only cash parcels are checked against today's date.
                         If parcela.Data.Date < Date.Now.Date Then
                             MessageBox.Show("Atenção! A data da forma de pagamento não pode ser menor que a data de emissão. Verifique.", "Atenção!", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -691,7 +691,7 @@ Partial Public Class frmVendaFechamento
                     ' TipoTEF 4 is the value mapped to Shipay at 629.
                     If modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.TEFDual Or modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.Ciotef Or modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.ZooP Or modiPDV.Configuracao.TipoTEF = 4 Then
                         'Verificar existem parcelas com cartão e que elas não tem codigos de finalização do Pagamento por TEF
-                        Dim ParcelasTransacaoCartaoNaoRealizadas = ParcelasVenda.Where(Function(b) b.CodFormasPagamento = 3 And b.CodigoFinalizacaoTransacaoCartao = String.Empty And b.UtilizaTef) _
+                        Dim ParcelasTransacaoCartaoNaoRealizadas = ParcelasVenda.Where(Function(b) b.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão And b.CodigoFinalizacaoTransacaoCartao = String.Empty And b.UtilizaTef) _
                             .GroupBy(Function(b) New With {Key .CodBandeirasCartao = b.CodBandeirasCartao, Key .DescricaoBandeiraCartao = b.DescricaoBandeiraCartao, Key .UtilizaTEF = b.UtilizaTef, Key .TipoCartao = b.TipoCartao},
                                 Function(b, e) New With {.CodBandeirasCartao = b.CodBandeirasCartao, .DescricaoBandeiraCartao = b.DescricaoBandeiraCartao, .Valor = e.Sum(Function(x) x.Valor), .UtilizaTEF = b.UtilizaTEF, .TipoCartao = b.TipoCartao}).ToList
 
@@ -732,7 +732,7 @@ Partial Public Class frmVendaFechamento
 
 
                                     'Remove as parcelas de cartão da venda caso obtenha sucesso no pagamento Tef.
-                                    ParcelasVenda.RemoveAll(Function(x) x.CodFormasPagamento = 3 And x.UtilizaTef = True And x.CodBandeirasCartao = transacao.CodBandeirasCartao)
+                                    ParcelasVenda.RemoveAll(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão And x.UtilizaTef = True And x.CodBandeirasCartao = transacao.CodBandeirasCartao)
 
                                     'Escrevendo as parcelas no Array ListaParcelas
                                     Call Entidades.Serializacao(Of Entidades.ParcelasVenda).Serialize(ParcelasVenda, Entidades.Enumerados.pathArquivo.ParcelasVenda)
@@ -770,7 +770,7 @@ Partial Public Class frmVendaFechamento
 
                                         ' Arguments are positional and must follow GravaParcelas'
                                         ' parameter order.
-                                        Mensagem = modiPDV.GravaParcelas(CStr(D_atual.Date), ValorParcela, 3, transacao.CodBandeirasCartao, 0, "", CStr(retornoTef.DataTransacao.Date), FormatHelper.Hora(retornoTef.DataTransacao), retornoTef.IDTransacaoCartao, transacao.DescricaoBandeiraCartao, retornoTef.RedeArquirente, retornoTef.CodigoFinalizacaoTransacaoCartao, retornoTef.FirstVia, retornoTef.SecondVia, 0, transacao.TipoCartao, I, quantidadeParcelasTef, transacao.UtilizaTEF, 0, valorTotalParcelasTef, "", "", "", Nothing, False, retornoTef.NSUCartao)
+                                        Mensagem = modiPDV.GravaParcelas(CStr(D_atual.Date), ValorParcela, Entidades.Enumerados.FormasPagto.Cartão, transacao.CodBandeirasCartao, 0, "", CStr(retornoTef.DataTransacao.Date), FormatHelper.Hora(retornoTef.DataTransacao), retornoTef.IDTransacaoCartao, transacao.DescricaoBandeiraCartao, retornoTef.RedeArquirente, retornoTef.CodigoFinalizacaoTransacaoCartao, retornoTef.FirstVia, retornoTef.SecondVia, 0, transacao.TipoCartao, I, quantidadeParcelasTef, transacao.UtilizaTEF, 0, valorTotalParcelasTef, "", "", "", Nothing, False, retornoTef.NSUCartao)
 
                                         If InStr(Mensagem, "Erro") <> 0 Then
                                             MsgBox(Mensagem, MsgBoxStyle.Critical)
@@ -804,7 +804,7 @@ Partial Public Class frmVendaFechamento
                 If Not IsNothing(dispositivosPOS) AndAlso dispositivosPOS.Any Then
 
                     'Verificar existem parcelas com cartão e que elas não tem codigos de finalização do Pagamento por POS
-                    Dim ParcelasTransacaoCartaoNaoRealizadas = ParcelasVenda.Where(Function(b) b.CodFormasPagamento = 3 And b.IDTransacaoCartao = String.Empty And b.CodigoFinalizacaoTransacaoCartao = String.Empty And b.UtilizaPos) _
+                    Dim ParcelasTransacaoCartaoNaoRealizadas = ParcelasVenda.Where(Function(b) b.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão And b.IDTransacaoCartao = String.Empty And b.CodigoFinalizacaoTransacaoCartao = String.Empty And b.UtilizaPos) _
                             .GroupBy(Function(b) New With {Key .CodBandeirasCartao = b.CodBandeirasCartao, Key .DescricaoBandeiraCartao = b.DescricaoBandeiraCartao, Key .UtilizaPos = b.UtilizaPos, Key .TipoCartao = b.TipoCartao},
                                 Function(b, e) New With {.CodBandeirasCartao = b.CodBandeirasCartao, .DescricaoBandeiraCartao = b.DescricaoBandeiraCartao, .Valor = e.Sum(Function(x) x.Valor), .UtilizaStone = b.UtilizaPos, .TipoCartao = b.TipoCartao, .NumParcelas = e.Count}).ToList
 
@@ -849,7 +849,7 @@ Partial Public Class frmVendaFechamento
                                     Exit Sub
                                 Else
                                     'Remove as parcelas de cartão da venda caso obtenha sucesso no pagamento pelo POS.
-                                    ParcelasVenda.RemoveAll(Function(x) x.CodFormasPagamento = 3 And x.UtilizaPos = True And x.CodBandeirasCartao = transacao.CodBandeirasCartao)
+                                    ParcelasVenda.RemoveAll(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão And x.UtilizaPos = True And x.CodBandeirasCartao = transacao.CodBandeirasCartao)
 
                                     'Escrevendo as parcelas no Array ListaParcelas
                                     Call Entidades.Serializacao(Of Entidades.ParcelasVenda).Serialize(ParcelasVenda, Entidades.Enumerados.pathArquivo.ParcelasVenda)
@@ -868,7 +868,7 @@ Partial Public Class frmVendaFechamento
                                         End If
 
                                         'Passando 0 no banco pois o pagamento por cartão não verifica o codBanco
-                                        Mensagem = modiPDV.GravaParcelas(CStr(Now.AddMonths(i).Date), valorParcela, 3, transacao.CodBandeirasCartao, 0, "", "", "", retornoPOS.IDTransacao, transacao.DescricaoBandeiraCartao, "", "", "", "", 0, transacao.TipoCartao, i, quantidadeParcelasTef, False, 0, valorTotalParcelasTef, "", "", "", Nothing, False, "")
+                                        Mensagem = modiPDV.GravaParcelas(CStr(Now.AddMonths(i).Date), valorParcela, Entidades.Enumerados.FormasPagto.Cartão, transacao.CodBandeirasCartao, 0, "", "", "", retornoPOS.IDTransacao, transacao.DescricaoBandeiraCartao, "", "", "", "", 0, transacao.TipoCartao, i, quantidadeParcelasTef, False, 0, valorTotalParcelasTef, "", "", "", Nothing, False, "")
 
                                         If InStr(Mensagem, "Erro") <> 0 Then
                                             MsgBox(Mensagem, MsgBoxStyle.Critical)
@@ -892,7 +892,7 @@ Partial Public Class frmVendaFechamento
 
                 ' Verifica se tem cliente
                 If ParcelasVenda.Count > 0 Then 'Verifica o crédito do cliente.
-                    Dim Credito = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 6).Sum(Function(x) x.Valor))
+                    Dim Credito = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Credito).Sum(Function(x) x.Valor))
 
                     ' Credit parcels are form 6, as the existing comment describes.
                     If Credito > 0 Then 'Se tiver crédito com o cliente, 
@@ -1102,7 +1102,7 @@ Partial Public Class frmVendaFechamento
             If modiPDV.Configuracao.PercentualDescontoMaximoDinheiro > 0 Then
                 If modiPDV.RetornaZero(lblTotalDescontos.Text) > 0 Then
                     'Verifica se tem desconto nas parcelas.                
-                    If modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) Not x.CodFormasPagamento = 1).Sum(Function(x) x.Valor)) > 0 Then ' Se tiver desconto, só deicha se tiver apenas parcelas de DINHEIRO
+                    If modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) Not x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Dinheiro).Sum(Function(x) x.Valor)) > 0 Then ' Se tiver desconto, só deicha se tiver apenas parcelas de DINHEIRO
                         MessageBox.Show("Atenção! Não é permitido desconto em vendas que possuem formas de pagamento diferente de DINHEIRO! Verifique.", "Atenção!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         modiPDV.HabilitaForm(Me)
                         lblErrosVenda.Text = "Atenção! Não é permitido desconto em vendas que possuem formas de pagamento diferente de DINHEIRO! Verifique."
@@ -1467,7 +1467,7 @@ Partial Public Class frmVendaFechamento
                                 'No caso do Tef, se a nota retornar rejeição, a transação já foi confirmada, então é impresso apenas o comprovante do TEF.
                                 If modiPDV.Configuracao.UtilizaTef And (modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.TEFDual Or modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.Ciotef Or
                                     modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.ZooP Or modiPDV.Configuracao.TipoTEF = 4) Then
-                                    Dim valorParcelas = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 3 And x.UtilizaTef = True).Sum(Function(x) x.Valor))
+                                    Dim valorParcelas = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão And x.UtilizaTef = True).Sum(Function(x) x.Valor))
                                     If valorParcelas > 0 Then
                                         'Mensagem para usuários
                                         MessageBox.Show("Transação do TEF foi confirmada! Será impresso o comprovante apenas do TEF.", "Erro", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1640,9 +1640,9 @@ Partial Public Class frmVendaFechamento
             End If
 
             If modiPDV.Configuracao.AbriGavetaFinalizaVeda Then
-                Dim ValorDinheiro = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 1).Sum(Function(x) x.Valor))
-                Dim ValorCheques = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 2).Sum(Function(x) x.Valor))
-                Dim ValorCartoes = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 3).Sum(Function(x) x.Valor))
+                Dim ValorDinheiro = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Dinheiro).Sum(Function(x) x.Valor))
+                Dim ValorCheques = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cheque).Sum(Function(x) x.Valor))
+                Dim ValorCartoes = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão).Sum(Function(x) x.Valor))
 
                 ' The drawer opens only for cash, cheque or card parcels, and only on the
                 ' custom-command thermal printer.
@@ -1665,7 +1665,7 @@ Partial Public Class frmVendaFechamento
                 If modiPDV.Configuracao.UtilizaTef Then
                     'ControlID
                     If modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.ControlID Then
-                        Dim valorParcelas = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 3 And x.UtilizaTef = True).Sum(Function(x) x.Valor))
+                        Dim valorParcelas = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão And x.UtilizaTef = True).Sum(Function(x) x.Valor))
                         If valorParcelas > 0 Then
                             '<---Impressão VIA TEF TEF --->'
 
@@ -1770,7 +1770,7 @@ Partial Public Class frmVendaFechamento
                 If modiPDV.Configuracao.UtilizaTef Then
                     'ControlID
                     If modiPDV.Configuracao.TipoTEF = Jalritor.TEF.Enumerados.TipoTEF.ControlID Then
-                        Dim valorParcelas = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 3 And x.UtilizaTef = True).Sum(Function(x) x.Valor))
+                        Dim valorParcelas = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.Cartão And x.UtilizaTef = True).Sum(Function(x) x.Valor))
                         If valorParcelas > 0 Then
                             '<---Impressão VIA TEF TEF --->'
                             Dim TefVTCli As New MOD_TEFAccipiens
@@ -1793,7 +1793,7 @@ Partial Public Class frmVendaFechamento
             'Inicia a impressão do carnê com as parcelas a prazo
             If chkImprimirCarne.Checked = True Then
 
-                Dim ValorCrediario = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 5).Sum(Function(x) x.Valor))
+                Dim ValorCrediario = modiPDV.RetornaZero(ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.aPrazo).Sum(Function(x) x.Valor))
                 If ValorCrediario > 0 Then
                     Dim carne As New clsCarne
 
@@ -1802,8 +1802,8 @@ Partial Public Class frmVendaFechamento
                     Dim cod As Integer = 0
 
                     'Carrega os itens da Grid com os dados necessários para impressão do carne
-                    Dim codAux = ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 5).Count()
-                    For Each parcela In ParcelasVenda.Where(Function(x) x.CodFormasPagamento = 5)
+                    Dim codAux = ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.aPrazo).Count()
+                    For Each parcela In ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.aPrazo)
 
                         p = New clsCarne.Parcela
                         'Aqui será carregado os dados da Empresa Junto com o endereço

@@ -241,7 +241,7 @@ Namespace Impressao
             For i As Integer = 0 To Parcelas.Count - 1
                 ' Slips and booklet pages use the same filter on code 5, so the two lists stay the
                 ' same length and order as the matching instalments.
-                If Parcelas(i).CodFormasPagamento = 5 Then
+                If Parcelas(i).CodFormasPagamento = Entidades.Enumerados.FormasPagto.aPrazo Then
                     Dim ComprovanteVendaParcelamentos As New MV_ComprovanteVendaParcelamentos
                     ComprovanteVendaParcelamentos.Cliente = Cliente
                     ComprovanteVendaParcelamentos.NumeroNFCe = NumeroCupom
@@ -268,7 +268,7 @@ Namespace Impressao
             'CARNÊ
             listComprovanteVendaCarne = New List(Of MV_ComprovanteVendaCarne)
             For i As Integer = 0 To Parcelas.Count - 1
-                If Parcelas(i).CodFormasPagamento = 5 Then
+                If Parcelas(i).CodFormasPagamento = Entidades.Enumerados.FormasPagto.aPrazo Then
                     Dim ComprovanteVendaCarne As New MV_ComprovanteVendaCarne
                     ComprovanteVendaCarne.Cliente = Cliente
                     ComprovanteVendaCarne.CPFCNPJCliente = CPFCNPJCliente
