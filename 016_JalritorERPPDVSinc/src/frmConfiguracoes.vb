@@ -746,10 +746,9 @@ Public Class frmConfiguracoes
         ' enum values, so the stored integer is looked up as the enum.
         cmbTipoSincronizador.SelectedValue = CType(config.TipoSincronizador, Enumerados.TipoSincronizador)
 
-        ' These branches compare the stored type with plain integers, while the rest of the form
-        ' uses the Enumerados names. A stored value with no branch here loads only the type
-        ' selection.
-        If config.TipoSincronizador = 2 Then
+        ' These branches compare the stored type with the Enumerados names, as the rest of the form
+        ' does. A stored value with no branch here loads only the type selection.
+        If config.TipoSincronizador = Enumerados.TipoSincronizador.Integracao_Neogrid Then
             ucConfiguracoesNeogrid.Instance.txtDiretorioSalvarNeoGrid.Text = config.Diretorio
             ucConfiguracoesNeogrid.Instance.txtCodEmpresasNeoGrid.Text = config.CodEmpresas
             ucConfiguracoesNeogrid.Instance.txtCodFornecedoresNeoGrid.Text = config.CodFornecedores
@@ -761,7 +760,7 @@ Public Class frmConfiguracoes
             txtUsuarioSQL.Text = config.UserSQL
             txtSenhaSQL.Text = config.SenhaSQL
 
-        ElseIf config.TipoSincronizador = 3 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Accera Then
             ucConfiguracoesAccera.Instance.txtUrlSistemaAccera.Text = config.UrlSistema
             ucConfiguracoesAccera.Instance.txtTokenApiAccera.Text = config.TokenApi
             ucConfiguracoesAccera.Instance.txtDiretorioSalvarAccera.Text = config.Diretorio
@@ -771,7 +770,7 @@ Public Class frmConfiguracoes
             ucConfiguracoesAccera.Instance.txtHorarioSalvarAccera.Text = config.HorarioSalvar
             ucConfiguracoesAccera.Instance.chkNaoEnviarPedidosAccera.Checked = config.NaoEnviarPedidos
 
-        ElseIf config.TipoSincronizador = 0 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Vendas_PDV Then
             txtBancoSQL.Text = config.BancoSQL
             txtServidorSQL.Text = config.ServidorSQL
             txtUsuarioSQL.Text = config.UserSQL
@@ -779,7 +778,7 @@ Public Class frmConfiguracoes
             txtUrlWebServicePDV.Text = config.UrlWebServiceSQL
             txtUrlWebServicePDVDSi.Text = config.UrlWebServiceEvraLixPDVSQL
 
-        ElseIf config.TipoSincronizador = 1 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Pedidos_Qion Then
 
             txtBancoSQL.Text = config.BancoSQL
             txtServidorSQL.Text = config.ServidorSQL
@@ -788,7 +787,7 @@ Public Class frmConfiguracoes
             txtUrlWebServicePDV.Text = config.UrlWebServiceSQL
             txtUrlWebServicePDVDSi.Text = config.UrlWebServiceEvraLixPDVSQL
 
-        ElseIf config.TipoSincronizador = 4 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Loreal_Accera Then
 
             ucConfiguracoesLorealAccera.Instance.txtDiretorioSalvarLorealAccera.Text = config.Diretorio
             ucConfiguracoesLorealAccera.Instance.txtCodEmpresasLorealAccera.Text = config.CodEmpresas
@@ -800,7 +799,7 @@ Public Class frmConfiguracoes
             txtUsuarioSQL.Text = config.UserSQL
             txtSenhaSQL.Text = config.SenhaSQL
 
-        ElseIf config.TipoSincronizador = 6 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Syngenta Then
 
             ucConfiguracoesSyngenta.Instance.txtDiretorioSalvarSyngenta.Text = config.Diretorio
             ucConfiguracoesSyngenta.Instance.txtCodEmpresasSyngenta.Text = config.CodEmpresas
@@ -812,7 +811,7 @@ Public Class frmConfiguracoes
             txtUsuarioSQL.Text = config.UserSQL
             txtSenhaSQL.Text = config.SenhaSQL
 
-        ElseIf config.TipoSincronizador = 8 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.DOW Then
 
             ucConfiguracoesDow.Instance.txtDiretorioSalvarDow.Text = config.Diretorio
             ucConfiguracoesDow.Instance.txtCodEmpresasDow.Text = config.CodEmpresas
@@ -825,7 +824,7 @@ Public Class frmConfiguracoes
             txtUsuarioSQL.Text = config.UserSQL
             txtSenhaSQL.Text = config.SenhaSQL
 
-        ElseIf config.TipoSincronizador = 7 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Red_Bull Then
 
             ucConfiguracoesRedBull.Instance.txtDiretorioSalvarRedBull.Text = config.Diretorio
             ucConfiguracoesRedBull.Instance.txtCodEmpresasRedBull.Text = config.CodEmpresas
@@ -837,7 +836,7 @@ Public Class frmConfiguracoes
             txtUsuarioSQL.Text = config.UserSQL
             txtSenhaSQL.Text = config.SenhaSQL
 
-        ElseIf config.TipoSincronizador = 9 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Integracao_Campari Then
 
             ucConfiguracoesCampari.Instance.txtDiretorioSalvarCampari.Text = config.Diretorio
             ucConfiguracoesCampari.Instance.txtCodEmpresasCampari.Text = config.CodEmpresas
@@ -850,7 +849,7 @@ Public Class frmConfiguracoes
             txtUsuarioSQL.Text = config.UserSQL
             txtSenhaSQL.Text = config.SenhaSQL
 
-        ElseIf config.TipoSincronizador = 10 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.DJPDV Then
 
             ucConfiguracoesDJPDV.Instance.txtDiretorioLeituraDJPDV.Text = config.DiretorioLeituraDJPDV
             ucConfiguracoesDJPDV.Instance.txtDiretorioGravacaoDJPDV.Text = config.DiretorioGravacaoDJPDV
@@ -872,7 +871,7 @@ Public Class frmConfiguracoes
 
             End If
 
-        ElseIf config.TipoSincronizador = 11 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Importacao_PreVendas Then
 
             ucConfiguracoesImpPreVenda.Instance.txtDiretorioLeituraImpPreVenda.Text = config.DiretorioLeituraDJPDV
             ucConfiguracoesImpPreVenda.Instance.txtCodEmpresasImpPreVenda.Text = config.CodEmpresaDJPDV
@@ -883,7 +882,7 @@ Public Class frmConfiguracoes
             txtUrlWebServicePDV.Text = config.UrlWebServiceSQL
             txtUrlWebServicePDVDSi.Text = config.UrlWebServiceEvraLixPDVSQL
 
-        ElseIf config.TipoSincronizador = 12 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Importacao_ItensPreVenda Then
 
             ucConfiguracoesImpItensPreVenda.Instance.txtCodTabelaPrecoImpItensPreVenda.Text = config.CodTabelaPrecoDJPDV
             ucConfiguracoesImpItensPreVenda.Instance.txtCodUsuarioImpItensPreVenda.Text = config.CodUsuario
@@ -891,7 +890,7 @@ Public Class frmConfiguracoes
             txtUrlWebServicePDV.Text = config.UrlWebServiceSQL
             txtUrlWebServicePDVDSi.Text = config.UrlWebServiceEvraLixPDVSQL
 
-        ElseIf config.TipoSincronizador = 13 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.SigiAuryn Then
 
             ucConfiguracoesSigiAuryn.Instance.txtTokenApiAuryn.Text = config.TokenApiAuryn
             ucConfiguracoesSigiAuryn.Instance.txtUrlSistemaAuryn.Text = config.UrlSistemaAuryn
@@ -901,7 +900,7 @@ Public Class frmConfiguracoes
             ucConfiguracoesSigiAuryn.Instance.txtUrlSistemaSigi.Text = config.UrlSistema
             ucConfiguracoesSigiAuryn.Instance.txtDiretorioSigi.Text = config.Diretorio
 
-        ElseIf config.TipoSincronizador = 14 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.ECommerces Then
 
             ucConfiguracoesECommerces.Instance.txtTokenApiECommerces.Text = config.TokenApi
             ucConfiguracoesECommerces.Instance.txtUrlSistemaECommerces.Text = config.UrlSistema
@@ -912,7 +911,7 @@ Public Class frmConfiguracoes
 
             ucConfiguracoesECommerces.Instance.CarregaGridECommerces()
 
-        ElseIf config.TipoSincronizador = 15 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.TELTENIX Then
 
             ucConfiguracoesTELTENIX.Instance.txtDiretorioSalvarTELTENIX.Text = config.Diretorio
             ucConfiguracoesTELTENIX.Instance.txtValorCreditoTELTENIX.Text = FormatHelper.ValorDecimalToString(config.ValorLimiteCredito, 2, ","c)
@@ -922,7 +921,7 @@ Public Class frmConfiguracoes
             txtUsuarioSQL.Text = config.UserSQL
             txtSenhaSQL.Text = config.SenhaSQL
 
-        ElseIf config.TipoSincronizador = 16 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Uniagro Then
 
             ucConfiguracoesUniagro.Instance.txtUrlSistemaUniagro.Text = config.UrlSistema
             ucConfiguracoesUniagro.Instance.txtTokenApiUniagro.Text = config.TokenApi
@@ -949,7 +948,7 @@ Public Class frmConfiguracoes
         ' the file.
         config.TipoSincronizador = cmbTipoSincronizador.SelectedValue
 
-        If config.TipoSincronizador = 2 Then
+        If config.TipoSincronizador = Enumerados.TipoSincronizador.Integracao_Neogrid Then
             config.Diretorio = ucConfiguracoesNeogrid.Instance.txtDiretorioSalvarNeoGrid.Text
             config.CodEmpresas = ucConfiguracoesNeogrid.Instance.txtCodEmpresasNeoGrid.Text
             config.CodFornecedores = ucConfiguracoesNeogrid.Instance.txtCodFornecedoresNeoGrid.Text
@@ -960,7 +959,7 @@ Public Class frmConfiguracoes
             config.UserSQL = txtUsuarioSQL.Text
             config.SenhaSQL = txtSenhaSQL.Text
 
-        ElseIf config.TipoSincronizador = 3 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Accera Then
             config.UrlSistema = ucConfiguracoesAccera.Instance.txtUrlSistemaAccera.Text
             config.TokenApi = ucConfiguracoesAccera.Instance.txtTokenApiAccera.Text
             config.Diretorio = ucConfiguracoesAccera.Instance.txtDiretorioSalvarAccera.Text
@@ -970,7 +969,7 @@ Public Class frmConfiguracoes
             config.HorarioSalvar = ucConfiguracoesAccera.Instance.txtHorarioSalvarAccera.Text
             config.NaoEnviarPedidos = ucConfiguracoesAccera.Instance.chkNaoEnviarPedidosAccera.Checked
 
-        ElseIf config.TipoSincronizador = 0 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Vendas_PDV Then
             config.BancoSQL = txtBancoSQL.Text
             config.ServidorSQL = txtServidorSQL.Text
             config.UserSQL = txtUsuarioSQL.Text
@@ -978,7 +977,7 @@ Public Class frmConfiguracoes
             config.UrlWebServiceSQL = txtUrlWebServicePDV.Text
             config.UrlWebServiceEvraLixPDVSQL = txtUrlWebServicePDVDSi.Text
 
-        ElseIf config.TipoSincronizador = 1 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Pedidos_Qion Then
 
             config.BancoSQL = txtBancoSQL.Text
             config.ServidorSQL = txtServidorSQL.Text
@@ -987,7 +986,7 @@ Public Class frmConfiguracoes
             config.UrlWebServiceSQL = txtUrlWebServicePDV.Text
             config.UrlWebServiceEvraLixPDVSQL = txtUrlWebServicePDVDSi.Text
 
-        ElseIf config.TipoSincronizador = 4 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Loreal_Accera Then
 
             config.Diretorio = ucConfiguracoesLorealAccera.Instance.txtDiretorioSalvarLorealAccera.Text
             config.CodEmpresas = ucConfiguracoesLorealAccera.Instance.txtCodEmpresasLorealAccera.Text
@@ -998,7 +997,7 @@ Public Class frmConfiguracoes
             config.UserSQL = txtUsuarioSQL.Text
             config.SenhaSQL = txtSenhaSQL.Text
 
-        ElseIf config.TipoSincronizador = 6 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Syngenta Then
 
             config.Diretorio = ucConfiguracoesSyngenta.Instance.txtDiretorioSalvarSyngenta.Text
             config.CodEmpresas = ucConfiguracoesSyngenta.Instance.txtCodEmpresasSyngenta.Text
@@ -1009,7 +1008,7 @@ Public Class frmConfiguracoes
             config.UserSQL = txtUsuarioSQL.Text
             config.SenhaSQL = txtSenhaSQL.Text
 
-        ElseIf config.TipoSincronizador = 8 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.DOW Then
 
             config.Diretorio = ucConfiguracoesDow.Instance.txtDiretorioSalvarDow.Text
             config.CodEmpresas = ucConfiguracoesDow.Instance.txtCodEmpresasDow.Text
@@ -1021,7 +1020,7 @@ Public Class frmConfiguracoes
             config.UserSQL = txtUsuarioSQL.Text
             config.SenhaSQL = txtSenhaSQL.Text
 
-        ElseIf config.TipoSincronizador = 7 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Red_Bull Then
 
             config.Diretorio = ucConfiguracoesRedBull.Instance.txtDiretorioSalvarRedBull.Text
             config.CodEmpresas = ucConfiguracoesRedBull.Instance.txtCodEmpresasRedBull.Text
@@ -1032,7 +1031,7 @@ Public Class frmConfiguracoes
             config.UserSQL = txtUsuarioSQL.Text
             config.SenhaSQL = txtSenhaSQL.Text
 
-        ElseIf config.TipoSincronizador = 9 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Integracao_Campari Then
 
             config.Diretorio = ucConfiguracoesCampari.Instance.txtDiretorioSalvarCampari.Text
             config.CodEmpresas = ucConfiguracoesCampari.Instance.txtCodEmpresasCampari.Text
@@ -1044,7 +1043,7 @@ Public Class frmConfiguracoes
             config.UserSQL = txtUsuarioSQL.Text
             config.SenhaSQL = txtSenhaSQL.Text
 
-        ElseIf config.TipoSincronizador = 10 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.DJPDV Then
 
             config.DiretorioLeituraDJPDV = ucConfiguracoesDJPDV.Instance.txtDiretorioLeituraDJPDV.Text
             config.DiretorioGravacaoDJPDV = ucConfiguracoesDJPDV.Instance.txtDiretorioGravacaoDJPDV.Text
@@ -1068,7 +1067,7 @@ Public Class frmConfiguracoes
 
             End If
 
-        ElseIf config.TipoSincronizador = 11 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Importacao_PreVendas Then
 
             config.DiretorioLeituraDJPDV = ucConfiguracoesImpPreVenda.Instance.txtDiretorioLeituraImpPreVenda.Text
             config.CodEmpresaDJPDV = ucConfiguracoesImpPreVenda.Instance.txtCodEmpresasImpPreVenda.Text
@@ -1079,7 +1078,7 @@ Public Class frmConfiguracoes
             config.UrlWebServiceSQL = txtUrlWebServicePDV.Text
             config.UrlWebServiceEvraLixPDVSQL = txtUrlWebServicePDVDSi.Text
 
-        ElseIf config.TipoSincronizador = 12 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Importacao_ItensPreVenda Then
 
             config.CodTabelaPrecoDJPDV = ucConfiguracoesImpItensPreVenda.Instance.txtCodTabelaPrecoImpItensPreVenda.Text
             config.CodUsuario = ucConfiguracoesImpItensPreVenda.Instance.txtCodUsuarioImpItensPreVenda.Text
@@ -1087,7 +1086,7 @@ Public Class frmConfiguracoes
             config.UrlWebServiceSQL = txtUrlWebServicePDV.Text
             config.UrlWebServiceEvraLixPDVSQL = txtUrlWebServicePDVDSi.Text
 
-        ElseIf config.TipoSincronizador = 13 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.SigiAuryn Then
 
             config.TokenApi = ucConfiguracoesSigiAuryn.Instance.txtTokenApiSigi.Text
             config.UrlSistema = ucConfiguracoesSigiAuryn.Instance.txtUrlSistemaSigi.Text
@@ -1097,7 +1096,7 @@ Public Class frmConfiguracoes
             config.UrlSistemaAuryn = ucConfiguracoesSigiAuryn.Instance.txtUrlSistemaAuryn.Text
             config.IntervaloMinutos = ucConfiguracoesSigiAuryn.Instance.txtIntervaloMinutosAuryn.Text
 
-        ElseIf config.TipoSincronizador = 14 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.ECommerces Then
 
             config.TokenApi = ucConfiguracoesECommerces.Instance.txtTokenApiECommerces.Text
             config.UrlSistema = ucConfiguracoesECommerces.Instance.txtUrlSistemaECommerces.Text
@@ -1124,7 +1123,7 @@ Public Class frmConfiguracoes
 
             Next
 
-        ElseIf config.TipoSincronizador = 15 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.TELTENIX Then
 
             config.Diretorio = ucConfiguracoesTELTENIX.Instance.txtDiretorioSalvarTELTENIX.Text
             ' Saves the number RetornaZero returns for the box text, not the text itself.
@@ -1134,7 +1133,7 @@ Public Class frmConfiguracoes
             config.UserSQL = txtUsuarioSQL.Text
             config.SenhaSQL = txtSenhaSQL.Text
 
-        ElseIf config.TipoSincronizador = 16 Then
+        ElseIf config.TipoSincronizador = Enumerados.TipoSincronizador.Uniagro Then
 
             config.UrlSistema = ucConfiguracoesUniagro.Instance.txtUrlSistemaUniagro.Text
             config.TokenApi = ucConfiguracoesUniagro.Instance.txtTokenApiUniagro.Text
