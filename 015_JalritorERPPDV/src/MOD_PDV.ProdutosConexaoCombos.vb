@@ -483,14 +483,14 @@ Partial Public Class MOD_PDV
     ''' </summary>
     Public Function VerificaErro(ByVal Retorno As ArrayList) As String
         Dim Msg As String
-        Dim Temp As String
+        Dim ErroElemento As String
         Dim i As Integer
 
         Msg = ""
         For i = 0 To Retorno.Count - 1
-            Temp = VerificaErro(Retorno(i))
-            If InStr(Temp, "Erro:") Then
-                Msg = Temp
+            ErroElemento = VerificaErro(Retorno(i))
+            If InStr(ErroElemento, "Erro:") Then
+                Msg = ErroElemento
                 Exit For
             End If
         Next

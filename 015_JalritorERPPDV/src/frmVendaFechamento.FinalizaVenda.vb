@@ -1802,7 +1802,7 @@ Partial Public Class frmVendaFechamento
                     Dim cod As Integer = 0
 
                     'Carrega os itens da Grid com os dados necessários para impressão do carne
-                    Dim codAux = ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.aPrazo).Count()
+                    Dim totalParcelasAPrazo = ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.aPrazo).Count()
                     For Each parcela In ParcelasVenda.Where(Function(x) x.CodFormasPagamento = Entidades.Enumerados.FormasPagto.aPrazo)
 
                         p = New clsCarne.Parcela
@@ -1839,7 +1839,7 @@ Partial Public Class frmVendaFechamento
 
                         ' Shows the booklet position, for example "02 de 03" for the second of
                         ' three a-prazo parcels.
-                        p.pb = String.Concat(Format(cod + 1, "00"), " de ", Format(codAux, "00"))
+                        p.pb = String.Concat(Format(cod + 1, "00"), " de ", Format(totalParcelasAPrazo, "00"))
                         p.Vencimento = parcela.Data
                         p.Valor = parcela.Valor
 
