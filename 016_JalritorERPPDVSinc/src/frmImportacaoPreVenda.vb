@@ -259,8 +259,7 @@ Public Class frmImportacaoPreVenda
             sql = sql & " or ISNULL(cli.CNPJ, '') = '" & valor & "' "
         End If
 
-        Dim dt As DataTable = modi.WS_AlvoLin.GeraTabelaWeb(sql)
-        Return dt
+        Return modi.WS_AlvoLin.GeraTabelaWeb(sql)
     End Function
 
 End Class
