@@ -40,7 +40,7 @@ Public Class frmQrCodePix
         lblTempoAtual.Text = "(" & lblTempoAtual.Text & ")"
         tmrConsultaPagamento.Enabled = True
         tmrContagemRegressiva.Enabled = True
-        btnImprimirQrCode.Visible = modiPDV.Configuracao.ModeloImpressora <> 0
+        btnImprimirQrCode.Visible = modiPDV.Configuracao.ModeloImpressora <> NF_e.ModeloImpressora_NFCE.SemImpressora
     End Sub
 
     Private Sub GeraImagem(valorQRCode As String)

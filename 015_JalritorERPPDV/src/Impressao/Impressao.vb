@@ -22,25 +22,25 @@ Public Class Impressao
         Dim retorno As Integer = 0
 
         Select Case modiPDV.Configuracao.ModeloImpressora
-            Case 1
+            Case NF_e.ModeloImpressora_NFCE.Bematech_32
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.IniciaPorta(porta)
 
-            Case 2
+            Case NF_e.ModeloImpressora_NFCE.Bematech_64
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.IniciaPorta(porta)
 
-            Case 3
+            Case NF_e.ModeloImpressora_NFCE.Epson_32
                 retorno = Epson32.IniciaPorta(porta)
 
-            Case 4
+            Case NF_e.ModeloImpressora_NFCE.Epson_64
                 retorno = Epson64.IniciaPorta(porta)
 
             ' The porta argument is not passed for Daruma models. retorno ends with the result of
             ' eDefinirProduto_Daruma.
-            Case 6
+            Case NF_e.ModeloImpressora_NFCE.Daruma_32
                 retorno = Daruma32.eBuscarPortaVelocidade_DUAL_DarumaFramework()
                 retorno = Daruma32.eDefinirProduto_Daruma("DUAL")
 
-            Case 7
+            Case NF_e.ModeloImpressora_NFCE.Daruma_64
                 retorno = Daruma64.eBuscarPortaVelocidade_DUAL_DarumaFramework()
                 retorno = Daruma64.eDefinirProduto_Daruma("DUAL")
 
@@ -53,16 +53,16 @@ Public Class Impressao
         Dim retorno As Integer = 0
 
         Select Case modiPDV.Configuracao.ModeloImpressora
-            Case 1
+            Case NF_e.ModeloImpressora_NFCE.Bematech_32
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.FechaPorta()
 
-            Case 2
+            Case NF_e.ModeloImpressora_NFCE.Bematech_64
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.FechaPorta()
 
-            Case 3
+            Case NF_e.ModeloImpressora_NFCE.Epson_32
                 retorno = Epson32.FechaPorta()
 
-            Case 4
+            Case NF_e.ModeloImpressora_NFCE.Epson_64
                 retorno = Epson64.FechaPorta()
 
         End Select
@@ -78,9 +78,9 @@ Public Class Impressao
         Dim retorno As Integer = 0
 
         Select Case modiPDV.Configuracao.ModeloImpressora
-            Case 1
+            Case NF_e.ModeloImpressora_NFCE.Bematech_32
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.FormataTX(texto, TipoLetra, italico, sublinhado, expandido, enfatizado)
-            Case 2
+            Case NF_e.ModeloImpressora_NFCE.Bematech_64
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.FormataTX(texto, TipoLetra, italico, sublinhado, expandido, enfatizado)
         End Select
 
@@ -94,13 +94,13 @@ Public Class Impressao
         Dim retorno As Integer = 0
 
         Select Case modiPDV.Configuracao.ModeloImpressora
-            Case 3
+            Case NF_e.ModeloImpressora_NFCE.Epson_32
                 retorno = Epson32.ImprimeTextoTag(texto)
-            Case 4
+            Case NF_e.ModeloImpressora_NFCE.Epson_64
                 retorno = Epson64.ImprimeTextoTag(texto)
-            Case 6
+            Case NF_e.ModeloImpressora_NFCE.Daruma_32
                 retorno = Daruma32.iImprimirTexto_DUAL_DarumaFramework(texto, 0)
-            Case 7
+            Case NF_e.ModeloImpressora_NFCE.Daruma_64
                 retorno = Daruma64.iImprimirTexto_DUAL_DarumaFramework(texto, 0)
         End Select
 
@@ -111,10 +111,10 @@ Public Class Impressao
         Dim retorno As Integer = 0
 
         Select Case modiPDV.Configuracao.ModeloImpressora
-            Case 1
+            Case NF_e.ModeloImpressora_NFCE.Bematech_32
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.AcionaGuilhotina(0)
 
-            Case 2
+            Case NF_e.ModeloImpressora_NFCE.Bematech_64
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.AcionaGuilhotina(0)
         End Select
 
@@ -136,27 +136,27 @@ Public Class Impressao
 
         ' The branch follows the configured model, not the modeloImpressora argument.
         Select Case modiPDV.Configuracao.ModeloImpressora
-            Case 1
+            Case NF_e.ModeloImpressora_NFCE.Bematech_32
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.ComandoTX(super_comando, super_comando.Length)
 
-            Case 2
+            Case NF_e.ModeloImpressora_NFCE.Bematech_64
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.ComandoTX(super_comando, super_comando.Length)
 
-            Case 3, 4
+            Case NF_e.ModeloImpressora_NFCE.Epson_32, NF_e.ModeloImpressora_NFCE.Epson_64
                 ' The Epson ComandoTX takes a Byte array, so this command is sent as four raw
                 ' bytes with length 4.
                 Dim comando_gaveta() As Byte = {27, 0, 25, 250}
 
-                If modiPDV.Configuracao.ModeloImpressora = 3 Then
+                If modiPDV.Configuracao.ModeloImpressora = NF_e.ModeloImpressora_NFCE.Epson_32 Then
                     retorno = Epson32.ComandoTX(comando_gaveta, comando_gaveta.Length)
                 Else
                     retorno = Epson64.ComandoTX(comando_gaveta, comando_gaveta.Length)
                 End If
 
-            Case 6
+            Case NF_e.ModeloImpressora_NFCE.Daruma_32
                 retorno = Daruma32.iAcionarGaveta_DUAL_DarumaFramework()
 
-            Case 7
+            Case NF_e.ModeloImpressora_NFCE.Daruma_64
                 retorno = Daruma64.iAcionarGaveta_DUAL_DarumaFramework()
         End Select
 
@@ -172,16 +172,16 @@ Public Class Impressao
         Dim retorno As Integer = 0
 
         Select Case modiPDV.Configuracao.ModeloImpressora
-            Case 1
+            Case NF_e.ModeloImpressora_NFCE.Bematech_32
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2032.Le_Status()
 
-            Case 2
+            Case NF_e.ModeloImpressora_NFCE.Bematech_64
                 retorno = NF_e.ImpressaoNFCe.Impressoras.MP2064.Le_Status()
 
-            Case 3
+            Case NF_e.ModeloImpressora_NFCE.Epson_32
                 retorno = Epson32.Le_Status()
 
-            Case 4
+            Case NF_e.ModeloImpressora_NFCE.Epson_64
                 retorno = Epson64.Le_Status()
 
         End Select
