@@ -267,8 +267,7 @@ namespace Jalritor.NF_e
                     case 49:
                     case 50:
                     case 99:
-                        var ipiTrib = CriarTag_IPITrib(nfeItem);
-                        ipi.Item = ipiTrib;
+                        ipi.Item = CriarTag_IPITrib(nfeItem);
                         break;
 
                     case 1:
@@ -281,8 +280,7 @@ namespace Jalritor.NF_e
                     case 53:
                     case 54:
                     case 55:
-                        var ipiInt = CriarTag_IPIINT(nfeItem);
-                        ipi.Item = ipiInt;
+                        ipi.Item = CriarTag_IPIINT(nfeItem);
                         break;
                 }
                 // IPI goes into the same Items list as ICMS and ISSQN. The list order is always

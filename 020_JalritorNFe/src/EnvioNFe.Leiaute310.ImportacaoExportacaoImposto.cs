@@ -178,7 +178,7 @@ namespace Jalritor.NF_e
             if (tagICMS != null)
             {
                 TNFeInfNFeDetImpostoICMS icms = new TNFeInfNFeDetImpostoICMS();
-                icms.Item = (object)tagICMS;
+                icms.Item = tagICMS;
                 itens.Add(icms);
             }
             #endregion
@@ -207,57 +207,44 @@ namespace Jalritor.NF_e
                 switch (nfeItem.Prod_IpiCST)
                 {
                     case 0:
-                        var tagIPITrib = CriarTag_IPITrib(nfeItem);
-                        tagIPI.Item = (object)tagIPITrib;
+                        tagIPI.Item = CriarTag_IPITrib(nfeItem);
                         break;
                     case 49:
-                        var tagIPITrib49 = CriarTag_IPITrib(nfeItem);
-                        tagIPI.Item = (object)tagIPITrib49;
+                        tagIPI.Item = CriarTag_IPITrib(nfeItem);
                         break;
                     case 50:
-                        var tagIPITrib50 = CriarTag_IPITrib(nfeItem);
-                        tagIPI.Item = (object)tagIPITrib50;
+                        tagIPI.Item = CriarTag_IPITrib(nfeItem);
                         break;
                     case 99:
-                        var tagIPITrib99 = CriarTag_IPITrib(nfeItem);
-                        tagIPI.Item = (object)tagIPITrib99;
+                        tagIPI.Item = CriarTag_IPITrib(nfeItem);
                         break;
                     case 1:
-                        var tagIPIINT = CriarTag_IPIINT(nfeItem);
-                        tagIPI.Item = (object)tagIPIINT;
+                        tagIPI.Item = CriarTag_IPIINT(nfeItem);
                         break;
                     case 2:
-                        var tagIPIINT52 = CriarTag_IPIINT(nfeItem);
-                        tagIPI.Item = (object)tagIPIINT52;
+                        tagIPI.Item = CriarTag_IPIINT(nfeItem);
                         break;
                     case 3:
-                        var tagIPIINT53 = CriarTag_IPIINT(nfeItem);
-                        tagIPI.Item = (object)tagIPIINT53;
+                        tagIPI.Item = CriarTag_IPIINT(nfeItem);
                         break;
                     case 4:
-                        var tagIPIINT54 = CriarTag_IPIINT(nfeItem);
-                        tagIPI.Item = (object)tagIPIINT54;
+                        tagIPI.Item = CriarTag_IPIINT(nfeItem);
                         break;
                     case 5:
                     case 51:
-                        var tagIPIINT55 = CriarTag_IPIINT(nfeItem);
-                        tagIPI.Item = (object)tagIPIINT55;
+                        tagIPI.Item = CriarTag_IPIINT(nfeItem);
                         break;
                     case 52:
-                        var tagIPIINT56 = CriarTag_IPIINT(nfeItem);
-                        tagIPI.Item = (object)tagIPIINT56;
+                        tagIPI.Item = CriarTag_IPIINT(nfeItem);
                         break;
                     case 53:
-                        var tagIPIINT57 = CriarTag_IPIINT(nfeItem);
-                        tagIPI.Item = (object)tagIPIINT57;
+                        tagIPI.Item = CriarTag_IPIINT(nfeItem);
                         break;
                     case 54:
-                        var tagIPIINT58 = CriarTag_IPIINT(nfeItem);
-                        tagIPI.Item = (object)tagIPIINT58;
+                        tagIPI.Item = CriarTag_IPIINT(nfeItem);
                         break;
                     case 55:
-                        var tagIPIINT59 = CriarTag_IPIINT(nfeItem);
-                        tagIPI.Item = (object)tagIPIINT59;
+                        tagIPI.Item = CriarTag_IPIINT(nfeItem);
                         break;
                 }
                 #endregion
@@ -327,16 +314,13 @@ namespace Jalritor.NF_e
             switch (nfeItem.Prod_PisCst)
             {
                 case 1:
-                    var objPIS = CriarTag_PISAliq(nfeItem);
-                    tagImposto.PIS.Item = (object)objPIS;
+                    tagImposto.PIS.Item = CriarTag_PISAliq(nfeItem);
                     break;
                 case 2:
-                    var objPIS2 = CriarTag_PISAliq(nfeItem);
-                    tagImposto.PIS.Item = (object)objPIS2;
+                    tagImposto.PIS.Item = CriarTag_PISAliq(nfeItem);
                     break;
                 case 3:
-                    var objPIS3 = CriarTag_PISQtde(nfeItem);
-                    tagImposto.PIS.Item = (object)objPIS3;
+                    tagImposto.PIS.Item = CriarTag_PISQtde(nfeItem);
                     break;
                 case 4:
                 case 5:
@@ -344,8 +328,7 @@ namespace Jalritor.NF_e
                 case 7:
                 case 8:
                 case 9:
-                    var objPIS4 = CriarTag_PISNt(nfeItem);
-                    tagImposto.PIS.Item = (object)objPIS4;
+                    tagImposto.PIS.Item = CriarTag_PISNt(nfeItem);
                     break;
                 case 49:
                 case 50:
@@ -371,11 +354,10 @@ namespace Jalritor.NF_e
                 case 75:
                 case 99:
                 case 98:
-                    var objPIS98 = CriarTag_PISOutr(nfeItem);
-                    tagImposto.PIS.Item = (object)objPIS98;
+                    tagImposto.PIS.Item = CriarTag_PISOutr(nfeItem);
                     break;
                 default:
-                    tagImposto.PIS.Item = (object)null;
+                    tagImposto.PIS.Item = null;
                     break;
             }
 
@@ -388,16 +370,13 @@ namespace Jalritor.NF_e
             switch (nfeItem.Prod_CofinsCst)
             {
                 case 1:
-                    var objCofinsAliq = CriarTag_COFINSAliq(nfeItem);
-                    tagImposto.COFINS.Item = (object)objCofinsAliq;
+                    tagImposto.COFINS.Item = CriarTag_COFINSAliq(nfeItem);
                     break;
                 case 2:
-                    var objCofinsAliq2 = CriarTag_COFINSAliq(nfeItem);
-                    tagImposto.COFINS.Item = (object)objCofinsAliq2;
+                    tagImposto.COFINS.Item = CriarTag_COFINSAliq(nfeItem);
                     break;
                 case 3:
-                    var objCofinsAliq3 = CriarTag_COFINSQtde(nfeItem);
-                    tagImposto.COFINS.Item = (object)objCofinsAliq3;
+                    tagImposto.COFINS.Item = CriarTag_COFINSQtde(nfeItem);
                     break;
                 case 4:
                 case 5:
@@ -405,8 +384,7 @@ namespace Jalritor.NF_e
                 case 7:
                 case 8:
                 case 9:
-                    var objCofinsNT = CriarTag_COFINSNT(nfeItem);
-                    tagImposto.COFINS.Item = (object)objCofinsNT;
+                    tagImposto.COFINS.Item = CriarTag_COFINSNT(nfeItem);
                     break;
                 case 49:
                 case 50:
@@ -432,11 +410,10 @@ namespace Jalritor.NF_e
                 case 75:
                 case 99:
                 case 98:
-                    var objCofinsOutr = CriarTag_COFINSOutr(nfeItem);
-                    tagImposto.COFINS.Item = (object)objCofinsOutr;
+                    tagImposto.COFINS.Item = CriarTag_COFINSOutr(nfeItem);
                     break;
                 default:
-                    tagImposto.COFINS.Item = (object)null;
+                    tagImposto.COFINS.Item = null;
                     break;
             }
             #endregion
