@@ -13,35 +13,35 @@ namespace Jalritor.NF_e {
             // Only a one-character code is padded, and the padding goes on the right. So 0 becomes
             // "00" and 4 becomes "40", not "04". Three-digit codes such as 101 or 900 pass through
             // unchanged. A stored value of 1 therefore selects case "10".
-            string str = nfeItem.Prod_IcmsCst.ToString().PadRight(2, '0');
-            string str2 = string.Empty;
-            string str3 = string.Empty;
-            string str4 = string.Empty;
-            string str5 = string.Empty;
+            string cst = nfeItem.Prod_IcmsCst.ToString().PadRight(2, '0');
+            string orig = string.Empty;
+            string modBC = string.Empty;
+            string modBCST = string.Empty;
+            string motDesICMS = string.Empty;
 
             // Two-digit cases are the normal-regime CST codes. Three-digit cases are the
             // simplified-regime CSOSN codes. Each case validates, fills and returns its own group
             // object; nothing runs after the switch.
-            switch (str) {
+            switch (cst) {
                 case "00":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS00 tribIcms00 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS00();
                     // The schema enums name their members "Item" plus the code. Building the same
                     // name lets IsDefined check the raw code before parsing. Origin 0 becomes
                     // "Item0".
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
                     // Checking first turns a bad code into a readable message instead of the
                     // ArgumentException that Enum.Parse would throw. IsDefined on a string
                     // compares exact member names, so a padded value such as "Item00" is rejected.
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcms00.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas.leiauteNFe_v3_10.Torig), str2);
+                    tribIcms00.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas.leiauteNFe_v3_10.Torig), orig);
                     // The CST is fixed by the case rather than taken from the item. The group type
                     // and its CST member always agree.
                     tribIcms00.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS00CST.Item00;
-                    str3 = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS00ModBC), str3))
+                    modBC = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS00ModBC), modBC))
                         throw new Exception("Modalidade da BC do ICMS CST 00 inválido!");
-                    tribIcms00.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS00ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS00ModBC), str3);
+                    tribIcms00.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS00ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS00ModBC), modBC);
                     tribIcms00.vBC = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorBC, _decimal2casas, '.');
                     tribIcms00.pICMS = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsAliquota, _decimal2casas, '.');
                     tribIcms00.vICMS = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValor, _decimal2casas, '.');
@@ -55,19 +55,19 @@ namespace Jalritor.NF_e {
                     return tribIcms00;
                 case "10":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10 tribIcms10 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcms10.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcms10.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     tribIcms10.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10CST.Item10;
                     // Normal ICMS base and amount are filled even for this ST group, whatever
                     // their value.
                     tribIcms10.vBC = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorBC, _decimal2casas, '.');
                     tribIcms10.vICMS = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValor, _decimal2casas, '.');
-                    str3 = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBC), str3))
+                    modBC = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBC), modBC))
                         throw new Exception("Modalidade da BC do ICMS CST 10 inválido!");
-                    tribIcms10.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBC), str3);
+                    tribIcms10.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBC), modBC);
                     tribIcms10.pICMS = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsAliquota, _decimal2casas, '.');
                     // In this group the fund base, rate and value are gated together on the base
                     // alone. A positive rate or value with a zero base is dropped.
@@ -76,10 +76,10 @@ namespace Jalritor.NF_e {
                         tribIcms10.pFCP = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercentualFCP, _decimal2casas, '.');
                         tribIcms10.vFCP = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorFCP, _decimal2casas, '.');
                     }
-                    str4 = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBCST), str4))
+                    modBCST = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBCST), modBCST))
                         throw new Exception("Modalidade da BC do ICMS ST CST 10 inválido!");
-                    tribIcms10.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBCST), str4);
+                    tribIcms10.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS10ModBCST), modBCST);
                     // The margin percentage is filled only when the raw ST method code equals 4.
                     // Any other method leaves pMVAST unset even if the item carries a margin. In
                     // this case it is written with four decimal places.
@@ -101,10 +101,10 @@ namespace Jalritor.NF_e {
                     return tribIcms10;
                 case "20":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20 tribIcms20 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcms20.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcms20.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     tribIcms20.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20CST.Item20;
                     tribIcms20.vBC = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorBC, _decimal2casas, '.');
                     tribIcms20.vICMS = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValor, _decimal2casas, '.');
@@ -112,21 +112,21 @@ namespace Jalritor.NF_e {
                     // In CST 20 the base reduction is always written, even at zero. CST 90 and
                     // CSOSN 900 write it only when positive.
                     tribIcms20.pRedBC = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercReducaoBC, _decimal2casas, '.');
-                    str3 = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20ModBC), str3))
+                    modBC = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20ModBC), modBC))
                         throw new Exception("Modalidade da BC do ICMS CST 20 inválido!");
-                    tribIcms20.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20ModBC), str3);
+                    tribIcms20.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20ModBC), modBC);
                     // The exempted amount and its reason go together. The reason code is validated
                     // only when an exempted amount is present, so a bad reason on an item with no
                     // exemption passes silently.
                     if (nfeItem.Prod_IcmsValorDes > 0M) {
                         tribIcms20.vICMSDeson = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorDes, _decimal2casas, '.');
-                        str4 = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
+                        motDesICMS = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
                         // The error names the product code so the user can find the offending
                         // item.
-                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20MotDesICMS), str4))
+                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20MotDesICMS), motDesICMS))
                             throw new Exception(string.Format("Produto {0} com motivo do ICMS desonerado inválido!", nfeItem.Prod_Codigo));
-                        tribIcms20.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20MotDesICMS), str4);
+                        tribIcms20.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS20MotDesICMS), motDesICMS);
                     }
                     // Same rule as CST 10: the normal fund fields follow the base value.
                     if (nfeItem.Prod_IcmsValorBaseFCP > 0M) {
@@ -137,18 +137,18 @@ namespace Jalritor.NF_e {
                     return tribIcms20;
                 case "30":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30 tribIcms30 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcms30.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas.leiauteNFe_v3_10.Torig), str2);
+                    tribIcms30.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas.leiauteNFe_v3_10.Torig), orig);
                     tribIcms30.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30CST.Item30;
                     // CST 30 carries only ST fields and no normal base, rate or amount.
                     tribIcms30.vBCST = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorBCST, _decimal2casas, '.');
                     tribIcms30.vICMSST = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorST, _decimal2casas, '.');
-                    str4 = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30ModBCST), str4))
+                    modBCST = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30ModBCST), modBCST))
                         throw new Exception("Modalidade da BC do ICMS ST CST 30  inválido!");
-                    tribIcms30.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30ModBCST), str4);
+                    tribIcms30.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30ModBCST), modBCST);
                     tribIcms30.pICMSST = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercAliquotaST, _decimal2casas, '.');
                     // Margin only for ST method code 4, here with two decimal places.
                     if (nfeItem.Prod_IcmsModBCST == 4)
@@ -159,10 +159,10 @@ namespace Jalritor.NF_e {
                     // present.
                     if (nfeItem.Prod_IcmsValorDes > 0M) {
                         tribIcms30.vICMSDeson = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorDes, _decimal2casas, '.');
-                        str5 = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
-                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30MotDesICMS), str5))
+                        motDesICMS = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
+                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30MotDesICMS), motDesICMS))
                             throw new Exception(string.Format("Produto {0} com motivo do ICMS desonerado inválido!", nfeItem.Prod_Codigo));
-                        tribIcms30.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30MotDesICMS), str5);
+                        tribIcms30.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS30MotDesICMS), motDesICMS);
                     }
                     // The ST fund triple is gated on its value. The fund rate in this case is
                     // written with four decimal places.
@@ -176,64 +176,64 @@ namespace Jalritor.NF_e {
                     // CSTs 40, 41 and 50 share this one group type and differ only in the CST
                     // member set below. Only origin and an optional exemption are filled.
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40 tribIcms40 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcms40.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcms40.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     tribIcms40.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40CST.Item40;
                     // The exemption amount is optional here. Without a positive amount, no reason
                     // is read or validated.
                     if (nfeItem.Prod_IcmsValorDes > 0M) {
                         tribIcms40.vICMSDeson = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorDes, _decimal2casas, '.');
-                        str5 = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
-                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), str5))
+                        motDesICMS = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
+                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), motDesICMS))
                             throw new Exception(string.Format("Produto {0} com motivo do ICMS desonerado inválido!", nfeItem.Prod_Codigo));
-                        tribIcms40.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), str5);
+                        tribIcms40.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), motDesICMS);
                     }
                     return tribIcms40;
                 case "41":
                     // CST 41 reuses the group type of CST 40.
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40 tribIcms41 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcms41.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas.leiauteNFe_v3_10.Torig), str2);
+                    tribIcms41.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas.leiauteNFe_v3_10.Torig), orig);
                     tribIcms41.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40CST.Item41;
                     if (nfeItem.Prod_IcmsValorDes > 0M) {
                         tribIcms41.vICMSDeson = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorDes, _decimal2casas, '.');
-                        str5 = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
-                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), str5))
+                        motDesICMS = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
+                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), motDesICMS))
                             throw new Exception(string.Format("Produto {0} com motivo do ICMS desonerado inválido!", nfeItem.Prod_Codigo));
-                        tribIcms41.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), str5);
+                        tribIcms41.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), motDesICMS);
                     }
                     return tribIcms41;
                 case "50":
                     // CST 50 also reuses the group type of CST 40.
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40 tribIcms50 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcms50.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas.leiauteNFe_v3_10.Torig), str2);
+                    tribIcms50.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas.leiauteNFe_v3_10.Torig), orig);
                     tribIcms50.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40CST.Item50;
                     if (nfeItem.Prod_IcmsValorDes > 0M) {
                         tribIcms50.vICMSDeson = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorDes, _decimal2casas, '.');
-                        str5 = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
-                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), str5))
+                        motDesICMS = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
+                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), motDesICMS))
                             throw new Exception(string.Format("Produto {0} com motivo do ICMS desonerado inválido!", nfeItem.Prod_Codigo));
-                        tribIcms50.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), str5);
+                        tribIcms50.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS40MotDesICMS), motDesICMS);
                     }
                     return tribIcms50;
                 case "51":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS51 tribIcms51 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS51();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcms51.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas.leiauteNFe_v3_10.Torig), str2);
+                    tribIcms51.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas.leiauteNFe_v3_10.Torig), orig);
                     tribIcms51.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS51CST.Item51;
-                    str3 = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS51ModBC), str3))
+                    modBC = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS51ModBC), modBC))
                         throw new Exception("Modalidade da BC do ICMS CST 51 inválido!");
-                    tribIcms51.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS51ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS51ModBC), str3);
+                    tribIcms51.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS51ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS51ModBC), modBC);
                     // In the XmlSerializer pattern, a value-type member with a matching Specified
                     // flag is emitted only when the flag is true. Without this line modBC would be
                     // left out of the XML. The other groups set modBC without such a flag.
@@ -261,10 +261,10 @@ namespace Jalritor.NF_e {
                     // group. With pass-through it falls through to the ICMSST group below.
                     if (!nfeItem.Prod_RepasseIcmsST) {
                         Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS60 tribIcms60_1 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS60();
-                        str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                        orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                             throw new Exception("Origem da mercadoria inválido!");
-                        tribIcms60_1.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                        tribIcms60_1.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                         tribIcms60_1.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS60CST.Item60;
                         // Effective-rate fields and retained-ST fields are mutually exclusive
                         // here. The effective fields are used only for a final consumer
@@ -299,10 +299,10 @@ namespace Jalritor.NF_e {
                     // Pass-through form: every amount is written as zero rather than taken from
                     // the item. The group still requires these elements to be present.
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSST tribIcms60_2 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSST();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcms60_2.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcms60_2.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     // This CST member belongs to the ICMSST group's own enum, not to the plain CST
                     // 60 enum.
                     tribIcms60_2.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSTCST.Item60;
@@ -316,17 +316,17 @@ namespace Jalritor.NF_e {
                     return tribIcms60_2;
                 case "70":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70 tribIcms70 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcms70.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcms70.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     tribIcms70.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70CST.Item70;
                     // CST 70 carries both normal ICMS and ST fields. Both method codes are
                     // validated, each with its own message.
-                    str3 = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBC), str3))
+                    modBC = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBC), modBC))
                         throw new Exception("Modalidade da BC do ICMS CST 70 inválido!");
-                    tribIcms70.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBC), str3);
+                    tribIcms70.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBC), modBC);
                     // Reduction, base, rate and amount are written unconditionally, even at zero.
                     tribIcms70.pRedBC = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercReducaoBC, _decimal2casas, '.');
                     tribIcms70.vBC = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorBC, _decimal2casas, '.');
@@ -338,10 +338,10 @@ namespace Jalritor.NF_e {
                         tribIcms70.pFCP = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercentualFCP, _decimal2casas, '.');
                         tribIcms70.vFCP = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorFCP, _decimal2casas, '.');
                     }
-                    str4 = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBCST), str4))
+                    modBCST = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBCST), modBCST))
                         throw new Exception("Modalidade da BC do ICMS ST CST 70 inválido!");
-                    tribIcms70.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBCST), str4);
+                    tribIcms70.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70ModBCST), modBCST);
                     // Margin only for ST method code 4, with two decimal places.
                     if (nfeItem.Prod_IcmsModBCST == 4)
                         tribIcms70.pMVAST = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercMargValAdST, _decimal2casas, '.');
@@ -360,23 +360,23 @@ namespace Jalritor.NF_e {
                     // all.
                     if (nfeItem.Prod_IcmsValorDes > 0M) {
                         tribIcms70.vICMSDeson = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorDes, _decimal2casas, '.');
-                        str5 = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
-                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70MotDesICMS), str5))
+                        motDesICMS = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
+                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70MotDesICMS), motDesICMS))
                             throw new Exception(string.Format("Produto {0} com motivo do ICMS desonerado inválido!", nfeItem.Prod_Codigo));
-                        tribIcms70.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70MotDesICMS), str5);
+                        tribIcms70.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS70MotDesICMS), motDesICMS);
                     }
                     return tribIcms70;
                 case "90":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90 tribIcms90 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcms90.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcms90.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     tribIcms90.CST = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90CST.Item90;
-                    str3 = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBC), str3))
+                    modBC = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBC), modBC))
                         throw new Exception("Modalidade da BC do ICMS CST 90 inválido!");
-                    tribIcms90.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBC), str3);
+                    tribIcms90.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBC), modBC);
                     tribIcms90.vBC = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorBC, _decimal2casas, '.');
                     // In CST 90 the base reduction is optional and written only when positive.
                     if (nfeItem.Prod_IcmsPercReducaoBC > 0M)
@@ -389,10 +389,10 @@ namespace Jalritor.NF_e {
                         tribIcms90.pFCP = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercentualFCP, _decimal2casas, '.');
                         tribIcms90.vFCP = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorFCP, _decimal2casas, '.');
                     }
-                    str4 = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBCST), str4))
+                    modBCST = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBCST), modBCST))
                         throw new Exception("Modalidade da BC do ICMS ST CST 90 inválido!");
-                    tribIcms90.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBCST), str4);
+                    tribIcms90.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90ModBCST), modBCST);
                     // Margin only for ST method code 4.
                     if (nfeItem.Prod_IcmsModBCST == 4)
                         tribIcms90.pMVAST = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercMargValAdST, _decimal2casas, '.');
@@ -411,20 +411,20 @@ namespace Jalritor.NF_e {
                     // Exemption amount and reason are written only when the amount is positive.
                     if (nfeItem.Prod_IcmsValorDes > 0M) {
                         tribIcms90.vICMSDeson = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorDes, _decimal2casas, '.');
-                        str5 = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
-                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90MotDesICMS), str5))
+                        motDesICMS = string.Format("Item{0}", nfeItem.Prod_IcmsMotDes);
+                        if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90MotDesICMS), motDesICMS))
                             throw new Exception(string.Format("Produto {0} com motivo do ICMS desonerado inválido!", nfeItem.Prod_Codigo));
-                        tribIcms90.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90MotDesICMS), str5);
+                        tribIcms90.motDesICMS = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90MotDesICMS)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMS90MotDesICMS), motDesICMS);
                     }
                     return tribIcms90;
                 // Simplified-regime codes start here. These groups use CSOSN instead of CST.
                 case "101":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN101 tribIcmssn101 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN101();
                     tribIcmssn101.CSOSN = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN101CSOSN.Item101;
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcmssn101.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcmssn101.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     // The credit rate and credit amount are written unconditionally, even at zero.
                     tribIcmssn101.pCredSN = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsAliqCredSN, _decimal2casas, '.');
                     tribIcmssn101.vCredICMSSN = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorCredSN, _decimal2casas, '.');
@@ -434,33 +434,33 @@ namespace Jalritor.NF_e {
                 case "102":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102 tribIcmssn102_1 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102();
                     tribIcmssn102_1.CSOSN = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102CSOSN.Item102;
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcmssn102_1.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcmssn102_1.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     return tribIcmssn102_1;
                 case "103":
                     // CSOSN 103 reuses the group type of 102.
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102 tribIcmssn102_2 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102();
                     tribIcmssn102_2.CSOSN = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102CSOSN.Item103;
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcmssn102_2.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcmssn102_2.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     return tribIcmssn102_2;
                 case "201":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN201 tribIcmssn201 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN201();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcmssn201.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcmssn201.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     tribIcmssn201.CSOSN = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN201CSOSN.Item201;
                     // The ST method is validated against the SN201 enum. The message says CST, but
                     // the code checked is a CSOSN.
-                    str4 = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN201ModBCST), str4))
+                    modBCST = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN201ModBCST), modBCST))
                         throw new Exception("Modalidade da BC do ICMS ST CST 201 inválido!");
-                    tribIcmssn201.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN201ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN201ModBCST), str4);
+                    tribIcmssn201.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN201ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN201ModBCST), modBCST);
                     // Margin only for ST method code 4.
                     if (nfeItem.Prod_IcmsModBCST == 4)
                         tribIcmssn201.pMVAST = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercMargValAdST, _decimal2casas, '.');
@@ -485,15 +485,15 @@ namespace Jalritor.NF_e {
                     // CSOSN 202 and 203 share this group type. It has no credit fields, unlike
                     // 201.
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202 tribIcmssn202 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcmssn202.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcmssn202.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     tribIcmssn202.CSOSN = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202CSOSN.Item202;
-                    str4 = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST), str4))
+                    modBCST = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST), modBCST))
                         throw new Exception("Modalidade da BC do ICMS ST CST 202 inválido!");
-                    tribIcmssn202.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST), str4);
+                    tribIcmssn202.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST), modBCST);
                     if (nfeItem.Prod_IcmsModBCST == 4)
                         tribIcmssn202.pMVAST = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercMargValAdST, _decimal2casas, '.');
                     if (nfeItem.Prod_IcmsPercRedBCST > 0M)
@@ -512,15 +512,15 @@ namespace Jalritor.NF_e {
                 case "203":
                     // CSOSN 203 reuses the group type of 202, including its ST-method enum.
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202 tribIcmssn203 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcmssn203.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcmssn203.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     tribIcmssn203.CSOSN = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202CSOSN.Item203;
-                    str4 = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST), str4))
+                    modBCST = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST), modBCST))
                         throw new Exception("Modalidade da BC do ICMS ST CST 203 inválido!");
-                    tribIcmssn203.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST), str4);
+                    tribIcmssn203.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN202ModBCST), modBCST);
                     if (nfeItem.Prod_IcmsModBCST == 4)
                         tribIcmssn203.pMVAST = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercMargValAdST, _decimal2casas, '.');
                     if (nfeItem.Prod_IcmsPercRedBCST > 0M)
@@ -540,26 +540,26 @@ namespace Jalritor.NF_e {
                     // CSOSN 300 reuses the group type of 102.
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102 tribIcmssn300 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102();
                     tribIcmssn300.CSOSN = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102CSOSN.Item300;
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcmssn300.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcmssn300.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     return tribIcmssn300;
                 case "400":
                     // CSOSN 400 reuses the group type of 102.
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102 tribIcmssn400 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102();
                     tribIcmssn400.CSOSN = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN102CSOSN.Item400;
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcmssn400.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcmssn400.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     return tribIcmssn400;
                 case "500":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN500 tribIcmssn500 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN500();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcmssn500.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcmssn500.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     tribIcmssn500.CSOSN = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN500CSOSN.Item500;
                     // Same effective-versus-retained choice as the plain CST 60 group. The
                     // final-consumer flag must be 1, and either a positive effective rate or
@@ -589,27 +589,27 @@ namespace Jalritor.NF_e {
                     return tribIcmssn500;
                 case "900":
                     Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900 tribIcmssn900 = new Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900();
-                    str2 = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2))
+                    orig = string.Format("Item{0}", nfeItem.Prod_IcmsOrig);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig))
                         throw new Exception("Origem da mercadoria inválido!");
-                    tribIcmssn900.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), str2);
+                    tribIcmssn900.orig = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.Torig), orig);
                     tribIcmssn900.CSOSN = Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900CSOSN.Item900;
                     // CSOSN 900 carries the normal base and ST fields plus the credit fields. Both
                     // method codes are validated.
-                    str3 = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBC), str3))
+                    modBC = string.Format("Item{0}", nfeItem.Prod_IcmsModBaseCalculo);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBC), modBC))
                         throw new Exception("Modalidade da BC do ICMS CST 900 inválido!");
-                    tribIcmssn900.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBC), str3);
+                    tribIcmssn900.modBC = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBC)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBC), modBC);
                     tribIcmssn900.vBC = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValorBC, _decimal2casas, '.');
                     // Base reduction is written only when positive.
                     if (nfeItem.Prod_IcmsPercReducaoBC > 0M)
                         tribIcmssn900.pRedBC = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercReducaoBC, _decimal2casas, '.');
                     tribIcmssn900.pICMS = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsAliquota, _decimal2casas, '.');
                     tribIcmssn900.vICMS = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsValor, _decimal2casas, '.');
-                    str4 = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
-                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBCST), str4))
+                    modBCST = string.Format("Item{0}", nfeItem.Prod_IcmsModBCST);
+                    if (!Enum.IsDefined(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBCST), modBCST))
                         throw new Exception("Modalidade da BC do ICMS ST CST 900 inválido!");
-                    tribIcmssn900.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBCST), str4);
+                    tribIcmssn900.modBCST = (Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBCST)Enum.Parse(typeof(Jalritor.NF_e.Schemas._4_00.leiauteNFe_v4_00.TNFeInfNFeDetImpostoICMSICMSSN900ModBCST), modBCST);
                     // Margin only for ST method code 4.
                     if (nfeItem.Prod_IcmsModBCST == 4)
                         tribIcmssn900.pMVAST = Jalritor.NF_e.UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_IcmsPercMargValAdST, _decimal2casas, '.');
