@@ -43,12 +43,11 @@ namespace Jalritor.SAT
 
 		public byte[] RetornaBytes()
 		{
-			byte[] bytes;
 			Microsoft.Reporting.WebForms.ReportViewer reportViewer = this.GerarExtrato(null);
-			string str = string.Empty;
-			string str1 = string.Empty;
-			string str2 = string.Empty;
-			string[] item = null;
+			string mimeType = string.Empty;
+			string encoding = string.Empty;
+			string fileNameExtension = string.Empty;
+			string[] streams = null;
 			Microsoft.Reporting.WebForms.Warning[] warningArray = null;
 			Microsoft.Reporting.WebForms.Report localReport = reportViewer.LocalReport;
 			string[] strArrays = new string[3];
@@ -58,31 +57,25 @@ namespace Jalritor.SAT
 			strArrays[2] = now.ToString("dd/MM/yyyy");
 			localReport.DisplayName = string.Concat(strArrays);
 			// Page height 29.7cm is A4 length; the left margin is narrowed to 0.2cm.
-			string str3 = "<DeviceInfo>";
-			string str4 = str3;
-			str3 = string.Concat(str4, "<PageHeight>29.7cm</PageHeight>");
-			str3 = string.Concat(str3, " <MarginLeft>0.2cm</MarginLeft>");
-			str3 = string.Concat(str3, "</DeviceInfo>");
-			byte[] numArray = reportViewer.LocalReport.Render("PDF", str3, out str, out str1, out str2, out item, out warningArray);
-			bytes = numArray;
-			return bytes;
+			string deviceInfo = "<DeviceInfo>";
+			deviceInfo = string.Concat(deviceInfo, "<PageHeight>29.7cm</PageHeight>");
+			deviceInfo = string.Concat(deviceInfo, " <MarginLeft>0.2cm</MarginLeft>");
+			deviceInfo = string.Concat(deviceInfo, "</DeviceInfo>");
+			return reportViewer.LocalReport.Render("PDF", deviceInfo, out mimeType, out encoding, out fileNameExtension, out streams, out warningArray);
 		}
 
 		public Microsoft.Reporting.WebForms.ReportViewer GerarExtrato(List<string> listTextoTEF = null)
 		{
-			Microsoft.Reporting.WebForms.ReportViewer reportViewer = this.Gerar_ReportViewer(listTextoTEF);
-			return reportViewer;
+			return this.Gerar_ReportViewer(listTextoTEF);
 		}
 
 		public Microsoft.Reporting.WebForms.ReportViewer GerarTEF(List<string> listTextoTEF)
 		{
-			Microsoft.Reporting.WebForms.ReportViewer reportViewer = this.Gerar_TEF(listTextoTEF);
-			return reportViewer;
+			return this.Gerar_TEF(listTextoTEF);
 		}
 
 		private Microsoft.Reporting.WebForms.ReportViewer Gerar_ReportViewer(List<string> listTextoTEF)
 		{
-			Microsoft.Reporting.WebForms.ReportViewer count;
 			// These loaders must run before the data sources are bound, since the lists they fill
 			// are read at render time.
 			this.CarregarDadosExtratoCfe();
@@ -112,8 +105,7 @@ namespace Jalritor.SAT
 			Microsoft.Reporting.WebForms.ReportParameter[] reportParameter = new Microsoft.Reporting.WebForms.ReportParameter[] { new Microsoft.Reporting.WebForms.ReportParameter("mensagemAdicional", this.CFe.MensagemAdicionalParcelamentos) };
 			reportViewer.LocalReport.SetParameters(reportParameter);
 			reportViewer.LocalReport.Refresh();
-			count = reportViewer;
-			return count;
+			return reportViewer;
 		}
 
 		private void LocalReport_SubreportProcessing(object sender, Microsoft.Reporting.WebForms.SubreportProcessingEventArgs e)
@@ -191,10 +183,9 @@ namespace Jalritor.SAT
 			mVExtratoCfe.IeEmi = nfe.Emit_InscricaoEstadual;
 			mVExtratoCfe.ImEmi = nfe.Emit_InscricaoMunicipal;
 			int? ideNumeroCFe = nfe.Ide_NumeroCFe;
-			int num = 0;
 			// A number of zero that has a value is read back from the sent XML (first nCFe and
 			// nserieSAT elements); a null number skips this and prints as six zeros.
-			if (ideNumeroCFe.GetValueOrDefault() == num && ideNumeroCFe.HasValue)
+			if (ideNumeroCFe.GetValueOrDefault() == 0 && ideNumeroCFe.HasValue)
 			{
 				XmlDocument xmlDocument = new XmlDocument();
 				xmlDocument.LoadXml(nfe.XmlEnvio);
@@ -207,26 +198,25 @@ namespace Jalritor.SAT
 			{
 				nfe.Ide_NumeroCFe = new int?(0);
 			}
-			MV_ExtratoCfe mVExtratoCfe1 = mVExtratoCfe;
 			ideNumeroCFe = nfe.Ide_NumeroCFe;
-			mVExtratoCfe1.NumeroCfe = ideNumeroCFe.ToString().PadLeft(6, '0');
+			mVExtratoCfe.NumeroCfe = ideNumeroCFe.ToString().PadLeft(6, '0');
 			mVExtratoCfe.NumeroSerieSat = nfe.Ide_SerieSat;
 			mVExtratoCfe.DataHoraAut = FormatHelper.DataHora(nfe.DataHoraAutorizacao, FormatHelper.FormatHoraMinuto.Nao);
-			string empty = string.Empty;
+			string cnpjCpfConsumidor = string.Empty;
 			// All-zero CPF or CNPJ counts as no consumer, leaving the field empty. CPF wins when
 			// both are filled.
 			if (!nfe.Dest_CPF.Equals("00000000000") && !nfe.Dest_CNPJ.Equals("00000000000000"))
 			{
 				if (!string.IsNullOrEmpty(nfe.Dest_CPF))
 				{
-					empty = string.Format("{0}", FormatHelper.CPF(nfe.Dest_CPF));
+					cnpjCpfConsumidor = string.Format("{0}", FormatHelper.CPF(nfe.Dest_CPF));
 				}
 				else if (!string.IsNullOrEmpty(nfe.Dest_CNPJ))
 				{
-					empty = string.Format("{0}", FormatHelper.CNPJ(nfe.Dest_CNPJ));
+					cnpjCpfConsumidor = string.Format("{0}", FormatHelper.CNPJ(nfe.Dest_CNPJ));
 				}
 			}
-			mVExtratoCfe.CnpjCpfConsumidor = empty;
+			mVExtratoCfe.CnpjCpfConsumidor = cnpjCpfConsumidor;
 			mVExtratoCfe.RazaoSocialCons = nfe.Dest_NomeRazaoSocial;
 			mVExtratoCfe.RazaoSocialEmi = nfe.Emit_NomeRazaoSocial;
 			mVExtratoCfe.NomeFantasia = nfe.Emit_NomeFantasia;
@@ -238,21 +228,19 @@ namespace Jalritor.SAT
 			mVExtratoCfe.ValorDespesas = nfe.Icms_ValorTotalOutro;
 			if (!string.IsNullOrEmpty(nfe.Dest_Logradouro) || !string.IsNullOrEmpty(nfe.Dest_Numero) || !string.IsNullOrEmpty(nfe.Dest_Bairro) || !string.IsNullOrEmpty(nfe.Dest_NomeMunicipio))
 			{
-				MV_ExtratoCfe mVExtratoCfe2 = mVExtratoCfe;
-				object[] dest_Logradouro = new object[] { nfe.Dest_Logradouro, null, null, null, null };
+				object[] partesEnderecoConsumidor = new object[] { nfe.Dest_Logradouro, null, null, null, null };
 				// A street number of "0" prints as blank; the complement gets a leading space only
 				// when it is not empty.
-				dest_Logradouro[1] = (nfe.Dest_Numero == "0" ? string.Empty : nfe.Dest_Numero);
-				dest_Logradouro[2] = (this.CFe.Dest_Complemento != "" ? string.Concat(" ", this.CFe.Dest_Complemento) : "");
-				dest_Logradouro[3] = nfe.Dest_Bairro;
-				dest_Logradouro[4] = nfe.Dest_NomeMunicipio;
-				mVExtratoCfe2.EnderecoCompCons = string.Format("{0} {1}, {2} {3} - {4}", dest_Logradouro);
+				partesEnderecoConsumidor[1] = (nfe.Dest_Numero == "0" ? string.Empty : nfe.Dest_Numero);
+				partesEnderecoConsumidor[2] = (this.CFe.Dest_Complemento != "" ? string.Concat(" ", this.CFe.Dest_Complemento) : "");
+				partesEnderecoConsumidor[3] = nfe.Dest_Bairro;
+				partesEnderecoConsumidor[4] = nfe.Dest_NomeMunicipio;
+				mVExtratoCfe.EnderecoCompCons = string.Format("{0} {1}, {2} {3} - {4}", partesEnderecoConsumidor);
 			}
 			mVExtratoCfe.InfoComplementares = nfe.Info_Complementares;
 			if (nfe.Ide_Ambiente == 2)
 			{
-				MV_ExtratoCfe mVExtratoCfe3 = mVExtratoCfe;
-				mVExtratoCfe3.InfoComplementares = string.Format("{0} {1}", " EMITIDA EM AMBIENTE DE HOMOLOGAÇÃO SEM VALOR FISCAL\n\r", mVExtratoCfe3.InfoComplementares);
+				mVExtratoCfe.InfoComplementares = string.Format("{0} {1}", " EMITIDA EM AMBIENTE DE HOMOLOGAÇÃO SEM VALOR FISCAL\n\r", mVExtratoCfe.InfoComplementares);
 			}
 			if (!string.IsNullOrEmpty(nfe.xMsg))
 			{
@@ -284,34 +272,34 @@ namespace Jalritor.SAT
 			this.listFormas = new List<MV_ExtratoCfe_FormaPag>();
 			// Forms 3 and 4 are merged into one line with the form 3 description; the line appears
 			// only when their sum is positive.
-			decimal num = Enumerable.Sum(Enumerable.Select<NFeFormaPagamento, decimal>(Enumerable.Where<NFeFormaPagamento>(this.CFe.ListaFormasPagamento, (NFeFormaPagamento x) => {
+			decimal valorCartao = Enumerable.Sum(Enumerable.Select<NFeFormaPagamento, decimal>(Enumerable.Where<NFeFormaPagamento>(this.CFe.ListaFormasPagamento, (NFeFormaPagamento x) => {
 				if (x.FormaPagamento == 3)
 				{
 					return true;
 				}
 				return x.FormaPagamento == 4;
 			}), (NFeFormaPagamento x) => x.Valor));
-			if (num > 0M)
+			if (valorCartao > 0M)
 			{
 				MV_ExtratoCfe_FormaPag mVExtratoCfeFormaPag = new MV_ExtratoCfe_FormaPag()
 				{
 					ChaveAcesso = Regex.Replace(TextoHelper.SomenteNumeros(this.CFe.Ide_ChaveAcessoNFe), "(?!^).{4}", " $0", RegexOptions.RightToLeft),
 					Forma = NotaFiscalHelper.RetornaDescricaoFormaPagamento(3, DateTime.Now),
-					Valor = num.ToString("n2")
+					Valor = valorCartao.ToString("n2")
 				};
 				this.listFormas.Add(mVExtratoCfeFormaPag);
 			}
-			foreach (NFeFormaPagamento listaFormasPagamento in this.CFe.ListaFormasPagamento)
+			foreach (NFeFormaPagamento formaPagamento in this.CFe.ListaFormasPagamento)
 			{
-				if (listaFormasPagamento.FormaPagamento == 3 || listaFormasPagamento.FormaPagamento == 4)
+				if (formaPagamento.FormaPagamento == 3 || formaPagamento.FormaPagamento == 4)
 				{
 					continue;
 				}
 				MV_ExtratoCfe_FormaPag mVExtratoCfeFormaPag1 = new MV_ExtratoCfe_FormaPag()
 				{
 					ChaveAcesso = Regex.Replace(TextoHelper.SomenteNumeros(this.CFe.Ide_ChaveAcessoNFe), "(?!^).{4}", " $0", RegexOptions.RightToLeft),
-					Forma = NotaFiscalHelper.RetornaDescricaoFormaPagamento(listaFormasPagamento.FormaPagamento, listaFormasPagamento.DataVencimento),
-					Valor = listaFormasPagamento.Valor.ToString("n2")
+					Forma = NotaFiscalHelper.RetornaDescricaoFormaPagamento(formaPagamento.FormaPagamento, formaPagamento.DataVencimento),
+					Valor = formaPagamento.Valor.ToString("n2")
 				};
 				this.listFormas.Add(mVExtratoCfeFormaPag1);
 			}
@@ -320,9 +308,9 @@ namespace Jalritor.SAT
 		private void CarregarParcelamentos()
 		{
 			this.listParcelamentos = new List<MV_ExtratoCfe_Parcelamentos>();
-			foreach (NFeFormaPagamento listaFormasPagamento in this.CFe.ListaFormasPagamento)
+			foreach (NFeFormaPagamento formaPagamento in this.CFe.ListaFormasPagamento)
 			{
-				if (listaFormasPagamento.FormaPagamento != 5)
+				if (formaPagamento.FormaPagamento != 5)
 				{
 					continue;
 				}
@@ -336,8 +324,8 @@ namespace Jalritor.SAT
 					TelefoneEmi = this.CFe.Emit_Telefone,
 					NumeroCfe = this.CFe.Ide_NumeroCFe.ToString(),
 					DataHoraEmissao = this.CFe.Ide_DataHoraEmissao.ToString("dd/MM/yyyy HH:mm:ss"),
-					Vencimento = listaFormasPagamento.DataVencimento.ToString("dd/MM/yyyy"),
-					Valor = listaFormasPagamento.Valor.ToString("n2"),
+					Vencimento = formaPagamento.DataVencimento.ToString("dd/MM/yyyy"),
+					Valor = formaPagamento.Valor.ToString("n2"),
 					Cliente = this.CFe.Dest_NomeRazaoSocial
 				};
 				this.listParcelamentos.Add(mVExtratoCfeParcelamento);
@@ -347,51 +335,51 @@ namespace Jalritor.SAT
 		private void CarregarProdutos()
 		{
 			this.listProdutos = new List<MV_ExtratoCfe_Produtos>();
-			foreach (NFeItem listaItens in this.CFe.ListaItens)
+			foreach (NFeItem item in this.CFe.ListaItens)
 			{
 				MV_ExtratoCfe_Produtos mVExtratoCfeProduto = new MV_ExtratoCfe_Produtos()
 				{
 					ChaveAcesso = Regex.Replace(TextoHelper.SomenteNumeros(this.CFe.Ide_ChaveAcessoNFe), "(?!^).{4}", " $0", RegexOptions.RightToLeft),
-					Codigo = listaItens.Prod_Codigo,
-					Quantidade = listaItens.Prod_QuantidadeComercial,
-					Unidade = listaItens.Prod_UnidadeComercial,
-					ValorUnitario = listaItens.Prod_ValorUnitario,
-					ValorDesconto = listaItens.Prod_ValorTotalDesconto,
-					ValorTotal = listaItens.Prod_ValorTotalProdutos
+					Codigo = item.Prod_Codigo,
+					Quantidade = item.Prod_QuantidadeComercial,
+					Unidade = item.Prod_UnidadeComercial,
+					ValorUnitario = item.Prod_ValorUnitario,
+					ValorDesconto = item.Prod_ValorTotalDesconto,
+					ValorTotal = item.Prod_ValorTotalProdutos
 				};
-				if (!string.IsNullOrEmpty(listaItens.Prod_InfoAdicionais))
+				if (!string.IsNullOrEmpty(item.Prod_InfoAdicionais))
 				{
-					mVExtratoCfeProduto.InfoAdicionais = listaItens.Prod_InfoAdicionais.ToUpper();
+					mVExtratoCfeProduto.InfoAdicionais = item.Prod_InfoAdicionais.ToUpper();
 				}
-				object[] numeroSequencialItem = new object[] { listaItens.NumeroSequencialItem.ToString().PadLeft(4, '0'), null, null };
+				object[] partesDescricao = new object[] { item.NumeroSequencialItem.ToString().PadLeft(4, '0'), null, null };
 				// EAN is padded to 14 digits, otherwise the code to 8, e.g. code "12" becomes
 				// "00000012".
-				numeroSequencialItem[1] = (!string.IsNullOrEmpty(listaItens.Prod_CodigoEAN) ? listaItens.Prod_CodigoEAN.PadLeft(14, '0') : listaItens.Prod_Codigo.PadLeft(8, '0'));
-				numeroSequencialItem[2] = listaItens.Prod_Descricao;
-				string str = string.Format("{0} {1} {2}", numeroSequencialItem);
+				partesDescricao[1] = (!string.IsNullOrEmpty(item.Prod_CodigoEAN) ? item.Prod_CodigoEAN.PadLeft(14, '0') : item.Prod_Codigo.PadLeft(8, '0'));
+				partesDescricao[2] = item.Prod_Descricao;
+				string descricao = string.Format("{0} {1} {2}", partesDescricao);
 				// Up to 30 chars fit the short column. From 31 to 56 the text goes to the
 				// full-width line without its first char. Above 56, chars 1 to 56 fill that line
 				// and chars from 57 on, at most 30, go to the short column; char 0 is dropped in
 				// both long cases.
-				if (str.Length <= 30)
+				if (descricao.Length <= 30)
 				{
-					mVExtratoCfeProduto.Descricao = str.ToUpper();
+					mVExtratoCfeProduto.Descricao = descricao.ToUpper();
 				}
-				else if (str.Length > 56)
+				else if (descricao.Length > 56)
 				{
-					mVExtratoCfeProduto.DescricaoLinhaInteira = str.ToUpper().Substring(1, 56);
-					if (str.Substring(57).Length <= 30)
+					mVExtratoCfeProduto.DescricaoLinhaInteira = descricao.ToUpper().Substring(1, 56);
+					if (descricao.Substring(57).Length <= 30)
 					{
-						mVExtratoCfeProduto.Descricao = str.ToUpper().Substring(57);
+						mVExtratoCfeProduto.Descricao = descricao.ToUpper().Substring(57);
 					}
 					else
 					{
-						mVExtratoCfeProduto.Descricao = str.ToUpper().Substring(57, 30);
+						mVExtratoCfeProduto.Descricao = descricao.ToUpper().Substring(57, 30);
 					}
 				}
 				else
 				{
-					mVExtratoCfeProduto.DescricaoLinhaInteira = str.ToUpper().Substring(1);
+					mVExtratoCfeProduto.DescricaoLinhaInteira = descricao.ToUpper().Substring(1);
 				}
 				this.listProdutos.Add(mVExtratoCfeProduto);
 			}
@@ -402,11 +390,11 @@ namespace Jalritor.SAT
 			this.listComprovanteTEF = new List<MV_ExtratoCfe_ComprovanteTEF>();
 			if (listTextoTEF != null)
 			{
-				foreach (string str in listTextoTEF)
+				foreach (string textoComprovante in listTextoTEF)
 				{
 					MV_ExtratoCfe_ComprovanteTEF mVExtratoCfeComprovanteTEF = new MV_ExtratoCfe_ComprovanteTEF()
 					{
-						TextoComprovante = str
+						TextoComprovante = textoComprovante
 					};
 					this.listComprovanteTEF.Add(mVExtratoCfeComprovanteTEF);
 				}
