@@ -26,8 +26,8 @@ namespace Jalritor.SAT
 			try
 			{
 				// The device answer is an ANSI C string pointer turned into a managed string.
-				IntPtr zero = sessao.EquipamentoSat(configuracaoSat).EnviarVenda(dadosVenda);
-				string stringAnsi = Marshal.PtrToStringAnsi(zero);
+				IntPtr respostaSat = sessao.EquipamentoSat(configuracaoSat).EnviarVenda(dadosVenda);
+				string stringAnsi = Marshal.PtrToStringAnsi(respostaSat);
 				retornoVenda = TratarRetornoSat.PegarRetornoVenda(stringAnsi);
 				if (retornoVenda.Autorizado)
 				{
@@ -48,8 +48,8 @@ namespace Jalritor.SAT
 
 		private static void SalvarXmlNoDisco(string xml, string nome, string path)
 		{
-			string empty = string.Concat(path, nome, ".xml");
-			File.WriteAllText(empty, xml);
+			string caminhoArquivo = string.Concat(path, nome, ".xml");
+			File.WriteAllText(caminhoArquivo, xml);
 		}
 	}
 }
