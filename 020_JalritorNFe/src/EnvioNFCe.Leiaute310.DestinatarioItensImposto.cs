@@ -145,9 +145,9 @@ namespace Jalritor.NF_e
                 #endregion CEST
 
                 //6,7
-                var item3 = $"Item{nfeItem.Prod_CFOP}";
+                var cfop = $"Item{nfeItem.Prod_CFOP}";
                 // The CFOP must match an existing "Item" member of TCfop, or Enum.Parse throws.
-                prod.CFOP = (TCfop)Enum.Parse(typeof(TCfop), item3);
+                prod.CFOP = (TCfop)Enum.Parse(typeof(TCfop), cfop);
                 prod.uCom = nfeItem.Prod_UnidadeComercial;
 
                 //8
@@ -181,9 +181,9 @@ namespace Jalritor.NF_e
                     prod.vOutro = UtilNFe.ValidarCampo.ValidarCampoDecimal(nfeItem.Prod_ValorOutro, _decimal2casas, '.');
 
                 // The total indicator is parsed the same way and throws for an unknown value.
-                var item2 = $"Item{nfeItem.Prod_IndicadorTotal}";
+                var indTot = $"Item{nfeItem.Prod_IndicadorTotal}";
                 //17
-                prod.indTot = (TNFeInfNFeDetProdIndTot)Enum.Parse(typeof(TNFeInfNFeDetProdIndTot), item2);
+                prod.indTot = (TNFeInfNFeDetProdIndTot)Enum.Parse(typeof(TNFeInfNFeDetProdIndTot), indTot);
 
                 //18
                 if (!string.IsNullOrEmpty(nfeItem.Prod_NumeroPedidoCompra))
@@ -301,12 +301,12 @@ namespace Jalritor.NF_e
                                     nfeItem.Prod_Issqn_Valor, _decimal2casas, '.');
                 issqn.cMunFG = nfeItem.Prod_Issqn_CodMunGerador.ToString();
 
-                var item = $"Item{nfeItem.Prod_Issqn_CodListServ}";
+                var cListServ = $"Item{nfeItem.Prod_Issqn_CodListServ}";
                 // Checking IsDefined first turns an unknown service code into this message instead
                 // of the ArgumentException from Enum.Parse.
-                if (!Enum.IsDefined(typeof(TCListServ), item))
+                if (!Enum.IsDefined(typeof(TCListServ), cListServ))
                     throw new Exception("Item da Lista de Serviços inválida!");
-                issqn.cListServ = (TCListServ)Enum.Parse(typeof(TCListServ), item);
+                issqn.cListServ = (TCListServ)Enum.Parse(typeof(TCListServ), cListServ);
 
                 // The retained ISS is written only when it is positive.
                 if (nfeItem.Prod_Issqn_ValorRetencao > decimal.Zero)
@@ -314,21 +314,21 @@ namespace Jalritor.NF_e
                                         nfeItem.Prod_Issqn_ValorRetencao, _decimal2casas,
                                         '.');
 
-                var item2 = $"Item{nfeItem.Prod_Issqn_IndISS}";
+                var indISS = $"Item{nfeItem.Prod_Issqn_IndISS}";
                 // This check does the same for the ISS enforceability indicator.
-                if (!Enum.IsDefined(typeof(TNFeInfNFeDetImpostoISSQNIndISS), item2))
+                if (!Enum.IsDefined(typeof(TNFeInfNFeDetImpostoISSQNIndISS), indISS))
                     throw new Exception("Indicador de exigibilidade do ISS inválido!");
 
                 issqn.indISS = (TNFeInfNFeDetImpostoISSQNIndISS)Enum.Parse(
-                    typeof(TNFeInfNFeDetImpostoISSQNIndISS), item2);
+                    typeof(TNFeInfNFeDetImpostoISSQNIndISS), indISS);
 
-                var item3 = $"Item{nfeItem.Prod_Issqn_IndIncentivo}";
+                var indIncentivo = $"Item{nfeItem.Prod_Issqn_IndIncentivo}";
                 // This check does the same for the incentive indicator.
-                if (!Enum.IsDefined(typeof(TNFeInfNFeDetImpostoISSQNIndIncentivo), item3))
+                if (!Enum.IsDefined(typeof(TNFeInfNFeDetImpostoISSQNIndIncentivo), indIncentivo))
                     throw new Exception("Indicador de incentivo fiscal inválido!");
 
                 issqn.indIncentivo = (TNFeInfNFeDetImpostoISSQNIndIncentivo)Enum.Parse(
-                    typeof(TNFeInfNFeDetImpostoISSQNIndIncentivo), item3);
+                    typeof(TNFeInfNFeDetImpostoISSQNIndIncentivo), indIncentivo);
 
                 lstImpICMS.Add(issqn);
             }
