@@ -363,12 +363,12 @@ namespace Jalritor.NF_e
             if (docFiscais.SalvarXMLsConsulta != true) return;
             // Replies go to a folder derived from the download path, with "Entrada" replaced by
             // "RetornoConsultaNotasDestinadas".
-            var estrutura1 = string.Format(@"{0}\", new Patch_Arquivos(DateTime.Now, docFiscais.Path_Salvar)
+            var pastaRetorno = string.Format(@"{0}\", new Patch_Arquivos(DateTime.Now, docFiscais.Path_Salvar)
                 .NFeDownload_Retorno.Replace("Entrada", "RetornoConsultaNotasDestinadas"));
             // The file name is the CNPJ plus the sub-second fraction of the current time. FFFFFFF
             // drops trailing zeros, so names can differ in length.
-            var estrutura2 = docFiscais.CNPJ + "_" + DateTime.Now.ToString("FFFFFFF");
-            new XmlHelper().SalvarXML(xmlRetorno, estrutura2, estrutura1, Tipo_Prefixo_Arquivo_NFE.dist_);
+            var nomeArquivoRetorno = docFiscais.CNPJ + "_" + DateTime.Now.ToString("FFFFFFF");
+            new XmlHelper().SalvarXML(xmlRetorno, nomeArquivoRetorno, pastaRetorno, Tipo_Prefixo_Arquivo_NFE.dist_);
 
             //Salvar arquivos XML
             if (retDist.loteDistDFeInt == null) return;
@@ -385,7 +385,7 @@ namespace Jalritor.NF_e
                 var xmlParaSalvar = new XmlDocument();
                 xmlParaSalvar.LoadXml(result);
 
-                var caminho = estrutura1 + @"\XMLS\" + estrutura2;
+                var caminho = pastaRetorno + @"\XMLS\" + nomeArquivoRetorno;
                 var protocolo = item.NSU + "_" + item.schema.Replace(".", "_");
 
                 new XmlHelper().SalvarXML(xmlParaSalvar, protocolo, caminho, Tipo_Prefixo_Arquivo_NFE.dist_);
