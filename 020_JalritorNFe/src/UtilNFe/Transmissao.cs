@@ -43,11 +43,11 @@ namespace Jalritor.NF_e.UtilNFe
                 postData.Close();
 
                 WebResponse wrResponse = webRequest.GetResponse();
-                StreamReader str = new StreamReader(wrResponse.GetResponseStream());
+                StreamReader leitorResposta = new StreamReader(wrResponse.GetResponseStream());
 
-                string stringContent = str.ReadToEnd();
+                string stringContent = leitorResposta.ReadToEnd();
                 wrResponse.Close();
-                str.Close();
+                leitorResposta.Close();
 
                 XmlDocument XmlResult = new XmlDocument();
                 XmlResult.LoadXml(stringContent);
