@@ -50,12 +50,12 @@ namespace Jalritor.SAT
 			string[] streams = null;
 			Microsoft.Reporting.WebForms.Warning[] warningArray = null;
 			Microsoft.Reporting.WebForms.Report localReport = reportViewer.LocalReport;
-			string[] strArrays = new string[3];
-			strArrays[0] = this.CFe.Ide_ChaveAcessoNFe;
-			strArrays[1] = "_";
+			string[] partesNomeExibicao = new string[3];
+			partesNomeExibicao[0] = this.CFe.Ide_ChaveAcessoNFe;
+			partesNomeExibicao[1] = "_";
 			DateTime now = DateTime.Now;
-			strArrays[2] = now.ToString("dd/MM/yyyy");
-			localReport.DisplayName = string.Concat(strArrays);
+			partesNomeExibicao[2] = now.ToString("dd/MM/yyyy");
+			localReport.DisplayName = string.Concat(partesNomeExibicao);
 			// Page height 29.7cm is A4 length; the left margin is narrowed to 0.2cm.
 			string deviceInfo = "<DeviceInfo>";
 			deviceInfo = string.Concat(deviceInfo, "<PageHeight>29.7cm</PageHeight>");
