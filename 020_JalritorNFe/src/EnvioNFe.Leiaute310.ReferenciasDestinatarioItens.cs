@@ -142,12 +142,12 @@ namespace Jalritor.NF_e
             if (nCNPJ > 0)
             {
                 TagDest.ItemElementName = Schemas.leiauteNFe_v3_10.ItemChoiceType3.CNPJ;
-                TagDest.Item = entNfe.Dest_CNPJ.ToString().PadLeft(14, '0');
+                TagDest.Item = entNfe.Dest_CNPJ.PadLeft(14, '0');
             }
             else if (nCPF > 0)
             {
                 TagDest.ItemElementName = Schemas.leiauteNFe_v3_10.ItemChoiceType3.CPF;
-                TagDest.Item = entNfe.Dest_CPF.ToString().PadLeft(11, '0');
+                TagDest.Item = entNfe.Dest_CPF.PadLeft(11, '0');
             }
             else
             {
@@ -282,7 +282,7 @@ namespace Jalritor.NF_e
                         if (xml.CPF_CNPJ.Length == 11)
                         {
                             Schemas.leiauteNFe_v3_10.TNFeInfNFeAutXML source1 = new Schemas.leiauteNFe_v3_10.TNFeInfNFeAutXML();
-                            source1.Item = xml.CPF_CNPJ.ToString().PadLeft(11, '0');
+                            source1.Item = xml.CPF_CNPJ.PadLeft(11, '0');
                             source1.ItemElementName = Schemas.leiauteNFe_v3_10.ItemChoiceType5.CPF;
                             lista.Add(source1);
                             continue;
@@ -290,7 +290,7 @@ namespace Jalritor.NF_e
                         if (xml.CPF_CNPJ.Length == 14)
                         {
                             Schemas.leiauteNFe_v3_10.TNFeInfNFeAutXML source2 = new Schemas.leiauteNFe_v3_10.TNFeInfNFeAutXML();
-                            source2.Item = xml.CPF_CNPJ.ToString().PadLeft(14, '0');
+                            source2.Item = xml.CPF_CNPJ.PadLeft(14, '0');
                             source2.ItemElementName = Schemas.leiauteNFe_v3_10.ItemChoiceType5.CNPJ;
                             lista.Add(source2);
                         }

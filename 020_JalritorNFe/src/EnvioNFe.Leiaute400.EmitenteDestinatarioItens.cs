@@ -125,12 +125,12 @@ namespace Jalritor.NF_e
             if (Dest_CNPJ > decimal.Zero)
             {
                 retorno.ItemElementName = ItemChoiceType3.CNPJ;
-                retorno.Item = entNfe.Dest_CNPJ.ToString().PadLeft(14, '0');
+                retorno.Item = entNfe.Dest_CNPJ.PadLeft(14, '0');
             }
             else if (Dest_CPF > decimal.Zero)
             {
                 retorno.ItemElementName = ItemChoiceType3.CPF;
-                retorno.Item = entNfe.Dest_CPF.ToString().PadLeft(11, '0');
+                retorno.Item = entNfe.Dest_CPF.PadLeft(11, '0');
             }
             else
             {
@@ -340,14 +340,14 @@ namespace Jalritor.NF_e
                         if (item.CPF_CNPJ.Length == 11)
                         {
                             var newItem = new TNFeInfNFeAutXML();
-                            newItem.Item = item.CPF_CNPJ.ToString().PadLeft(11, '0');
+                            newItem.Item = item.CPF_CNPJ.PadLeft(11, '0');
                             newItem.ItemElementName = ItemChoiceType5.CPF;
                             retorno.Add(newItem);
                         }
                         else if (item.CPF_CNPJ.Length == 14)
                         {
                             var newItem = new TNFeInfNFeAutXML();
-                            newItem.Item = item.CPF_CNPJ.ToString().PadLeft(14, '0');
+                            newItem.Item = item.CPF_CNPJ.PadLeft(14, '0');
                             newItem.ItemElementName = ItemChoiceType5.CNPJ;
                             retorno.Add(newItem);
                         }

@@ -433,7 +433,7 @@ namespace Jalritor.NF_e
         {
             Schemas.leiauteNFe_v3_10.TNFeInfNFeEmit TNFeInfNFeEmit = new Schemas.leiauteNFe_v3_10.TNFeInfNFeEmit();
             TNFeInfNFeEmit.ItemElementName = Schemas.leiauteNFe_v3_10.ItemChoiceType2.CNPJ;
-            TNFeInfNFeEmit.Item = entNfe.Emit_CNPJ.ToString().PadLeft(14, '0');
+            TNFeInfNFeEmit.Item = entNfe.Emit_CNPJ.PadLeft(14, '0');
             TNFeInfNFeEmit.xNome = entNfe.Emit_NomeRazaoSocial;
 
             // In the test environment (Item2), the issuer name is replaced with the fixed

@@ -68,12 +68,12 @@ namespace Jalritor.SAT.XML
                 dest.ItemElementName = ItemChoiceType.CNPJ;
                 // The number is left-padded to the fixed length, so "1234" becomes ten zeros
                 // followed by 1234.
-                dest.Item = entNfe.Dest_CNPJ.ToString().PadLeft(14, '0');
+                dest.Item = entNfe.Dest_CNPJ.PadLeft(14, '0');
             }
             else if (cpfDest > 0)
             {
                 dest.ItemElementName = ItemChoiceType.CPF;
-                dest.Item = entNfe.Dest_CPF.ToString().PadLeft(11, '0');
+                dest.Item = entNfe.Dest_CPF.PadLeft(11, '0');
             }
 
             dest.xNome = entNfe.Dest_NomeRazaoSocial;
