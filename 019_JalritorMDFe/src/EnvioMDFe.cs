@@ -556,7 +556,7 @@ namespace Jalritor.MDF_e
             //------------------------------------------
             // verProc
             //------------------------------------------
-            ide.verProc = entMdfe.Ide_VersaoProcesso.ToString().Trim();
+            ide.verProc = entMdfe.Ide_VersaoProcesso.Trim();
 
             //------------------------------------------
             // UFIni
@@ -721,7 +721,7 @@ namespace Jalritor.MDF_e
             // CEP
             //------------------------------------------
             if (!string.IsNullOrEmpty(entMdfe.Emit_CEP))
-                emit.enderEmit.CEP = entMdfe.Emit_CEP.ToString().PadLeft(8, '0');
+                emit.enderEmit.CEP = entMdfe.Emit_CEP.PadLeft(8, '0');
 
             //------------------------------------------
             // UF
@@ -801,12 +801,12 @@ namespace Jalritor.MDF_e
                 if (!string.IsNullOrEmpty(mdfeSeguroCarga.ResponsavelSeguro_CNPJ))
                 {
                     infResp.ItemElementName = ItemChoiceType1.CNPJ;
-                    infResp.Item = mdfeSeguroCarga.ResponsavelSeguro_CNPJ.ToString().PadLeft(14, '0');
+                    infResp.Item = mdfeSeguroCarga.ResponsavelSeguro_CNPJ.PadLeft(14, '0');
                 }
                 else if (!string.IsNullOrEmpty(mdfeSeguroCarga.ResponsavelSeguro_CPF))
                 {
                     infResp.ItemElementName = ItemChoiceType1.CPF;
-                    infResp.Item = mdfeSeguroCarga.ResponsavelSeguro_CPF.ToString().PadLeft(11, '0');
+                    infResp.Item = mdfeSeguroCarga.ResponsavelSeguro_CPF.PadLeft(11, '0');
                 }
 
                 //------------------------------------------
@@ -822,7 +822,7 @@ namespace Jalritor.MDF_e
                         seguradoraNome = seguradoraNome.Substring(0, 30);
                     infSegRg.xSeg = seguradoraNome;
 
-                    infSegRg.CNPJ = mdfeSeguroCarga.Seguradora_CNPJ.ToString().PadLeft(14, '0');
+                    infSegRg.CNPJ = mdfeSeguroCarga.Seguradora_CNPJ.PadLeft(14, '0');
                 }
 
                 //------------------------------------------
@@ -949,7 +949,7 @@ namespace Jalritor.MDF_e
                 var infMdfe = new TMDFeInfMDFeInfMunDescarga();
 
                 infMdfe.cMunDescarga = mdfeMunicipioCarregamento.CodMunicipio.ToString();
-                infMdfe.xMunDescarga = mdfeMunicipioCarregamento.NomeMunicipio.ToString().ToString();
+                infMdfe.xMunDescarga = mdfeMunicipioCarregamento.NomeMunicipio.ToString();
                 infMdfe.infCTe = CriarTag_TMDFeInfMDFeInfMunDescargaInfCTe(mdfeMunicipioCarregamento.MDFeCTe);
                 infMdfe.infNFe = CriarTag_TMDFeInfMDFeInfMunDescargaInfNFe(mdfeMunicipioCarregamento.MDFeNFe);
 
@@ -1145,12 +1145,12 @@ namespace Jalritor.MDF_e
             if (!string.IsNullOrEmpty(entMdfe.VeiTra_CNPJProprietario))
             {
                 veicTraProp.ItemElementName = ItemChoiceType3.CNPJ;
-                veicTraProp.Item = entMdfe.VeiTra_CNPJProprietario.ToString().PadLeft(14, '0');
+                veicTraProp.Item = entMdfe.VeiTra_CNPJProprietario.PadLeft(14, '0');
             }
             else
             {
                 veicTraProp.ItemElementName = ItemChoiceType3.CPF;
-                veicTraProp.Item = entMdfe.VeiTra_CPFProprietario.ToString().PadLeft(11, '0');
+                veicTraProp.Item = entMdfe.VeiTra_CPFProprietario.PadLeft(11, '0');
             }
 
             veicTraProp.RNTRC = entMdfe.VeiTra_RNTRCProprietario;
@@ -1181,7 +1181,7 @@ namespace Jalritor.MDF_e
             {
                 var motorista = new rodoVeicTracaoCondutor();
                 motorista.xNome = condutor.Nome.ToString();
-                motorista.CPF = condutor.CPF.ToString().PadLeft(11, '0');
+                motorista.CPF = condutor.CPF.PadLeft(11, '0');
 
                 condutores.Add(motorista);
             }
@@ -1244,12 +1244,12 @@ namespace Jalritor.MDF_e
             if (!string.IsNullOrEmpty(veicReb.CNPJProprietario))
             {
                 veicReboqueProp.ItemElementName = ItemChoiceType4.CNPJ;
-                veicReboqueProp.Item = veicReb.CNPJProprietario.ToString().PadLeft(14, '0');
+                veicReboqueProp.Item = veicReb.CNPJProprietario.PadLeft(14, '0');
             }
             else
             {
                 veicReboqueProp.ItemElementName = ItemChoiceType4.CPF;
-                veicReboqueProp.Item = veicReb.CPFProprietario.ToString().PadLeft(11, '0');
+                veicReboqueProp.Item = veicReb.CPFProprietario.PadLeft(11, '0');
             }
 
             veicReboqueProp.RNTRC = veicReb.RNTRCProprietario;
@@ -1285,12 +1285,12 @@ namespace Jalritor.MDF_e
                 if (!string.IsNullOrEmpty(entMdfe.Rodo_ResponsavelCIOT_CNPJ))
                 {
                     itemInfCIOT.ItemElementName = Jalritor.MDF_e.Schemas.leiauteModalRodoviario_v3_00.ItemChoiceType.CNPJ;
-                    itemInfCIOT.Item = entMdfe.Rodo_ResponsavelCIOT_CNPJ.ToString().PadLeft(14, '0');
+                    itemInfCIOT.Item = entMdfe.Rodo_ResponsavelCIOT_CNPJ.PadLeft(14, '0');
                 }
                 else
                 {
                     itemInfCIOT.ItemElementName = Jalritor.MDF_e.Schemas.leiauteModalRodoviario_v3_00.ItemChoiceType.CPF;
-                    itemInfCIOT.Item = entMdfe.Rodo_ResponsavelCIOT_CPF.ToString().PadLeft(11, '0');
+                    itemInfCIOT.Item = entMdfe.Rodo_ResponsavelCIOT_CPF.PadLeft(11, '0');
                 }
 
                 return infCIOTs.ToArray();
@@ -1315,12 +1315,12 @@ namespace Jalritor.MDF_e
                 if (!string.IsNullOrEmpty(entMdfe.Rodo_Contratante_CNPJ))
                 {
                     itemContratante.ItemElementName = ItemChoiceType2.CNPJ;
-                    itemContratante.Item = entMdfe.Rodo_Contratante_CNPJ.ToString().PadLeft(14, '0');
+                    itemContratante.Item = entMdfe.Rodo_Contratante_CNPJ.PadLeft(14, '0');
                 }
                 else
                 {
                     itemContratante.ItemElementName = ItemChoiceType2.CPF;
-                    itemContratante.Item = entMdfe.Rodo_Contratante_CPF.ToString().PadLeft(11, '0');
+                    itemContratante.Item = entMdfe.Rodo_Contratante_CPF.PadLeft(11, '0');
                 }
 
                 return contratantes.ToArray();
