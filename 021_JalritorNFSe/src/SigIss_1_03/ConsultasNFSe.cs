@@ -105,19 +105,19 @@ namespace Jalritor.NFS_e.SigIss_1_03
                 // missing zero values do not overwrite stored ones.
                 if (infoNfse.Aliquota > 0)
                 {
-                    Nfse.Ret_Aliquota = ConversorHelper.Decimal((object)infoNfse.Aliquota);
+                    Nfse.Ret_Aliquota = ConversorHelper.Decimal(infoNfse.Aliquota);
                 }
                 if (infoNfse.ValorIssSpecified)
                 {
-                    Nfse.Ret_ValorIss = ConversorHelper.Decimal((object)infoNfse.ValorIss);
+                    Nfse.Ret_ValorIss = ConversorHelper.Decimal(infoNfse.ValorIss);
                 }
                 if (infoNfse.BaseCalculo > 0)
                 {
-                    Nfse.Ret_BaseCalculo = ConversorHelper.Decimal((object)infoNfse.BaseCalculo);
+                    Nfse.Ret_BaseCalculo = ConversorHelper.Decimal(infoNfse.BaseCalculo);
                 }
                 if (infoNfse.ValorLiquidoNfse > 0)
                 {
-                    Nfse.Ret_ValorTotalLiquido = ConversorHelper.Decimal((object)infoNfse.ValorLiquidoNfse);
+                    Nfse.Ret_ValorTotalLiquido = ConversorHelper.Decimal(infoNfse.ValorLiquidoNfse);
                 }
             }
             else if (erros != null && erros.Any())
