@@ -74,7 +74,7 @@ namespace Jalritor.NFS_e.Agile_1_0
             cpfCnpj.ItemElementName = servico_nfse.ItemChoiceType.Cnpj;
             // Pads the provider's number to 14 digits, the CNPJ width, so a value with dropped
             // leading zeros still fills the field.
-            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.ToString().PadLeft(14, '0');
+            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.PadLeft(14, '0');
             identificacaoPrestador.CpfCnpj = cpfCnpj;
             identificacaoPrestador.InscricaoMunicipal = nfse.Emi_Inscricao_Municipal;
 
@@ -332,7 +332,7 @@ namespace Jalritor.NFS_e.Agile_1_0
             var identificacaoPrestador = consultarNFSeRPS.IdentificacaoPrestador = new servico_nfse.tcIdentificacaoPrestador();
             var cpfCnpj = new servico_nfse.tcCpfCnpj();
             cpfCnpj.ItemElementName = servico_nfse.ItemChoiceType.Cnpj;
-            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.ToString().PadLeft(14, '0');
+            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.PadLeft(14, '0');
             identificacaoPrestador.CpfCnpj = cpfCnpj;
             identificacaoPrestador.InscricaoMunicipal = nfse.Emi_Inscricao_Municipal;
             identificacaoPrestador.Item = nfse.TokenNFSeEmpresa;

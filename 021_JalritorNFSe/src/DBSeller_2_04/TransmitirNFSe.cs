@@ -214,7 +214,7 @@ namespace Jalritor.NFS_e.DBSeller_2_04
             tcCpfCnpj item = new tcCpfCnpj();
             // The provider document is left-padded to 14 digits and always tagged as a CNPJ here.
             // For example, "1234567000199" becomes "01234567000199".
-            item.Item = nfse.Emi_CPF_CNPJ.ToString().PadLeft(14, '0');
+            item.Item = nfse.Emi_CPF_CNPJ.PadLeft(14, '0');
 
             item.ItemElementName = ItemChoiceType.Cnpj;
           
@@ -449,7 +449,7 @@ namespace Jalritor.NFS_e.DBSeller_2_04
             tcIdentificacaoPessoaEmpresa prestador = infDps.Prestador = new tcIdentificacaoPessoaEmpresa();
 
             tcCpfCnpj cnpj = new tcCpfCnpj();
-            cnpj.Item = nfse.Emi_CPF_CNPJ.ToString().PadLeft(14, '0');
+            cnpj.Item = nfse.Emi_CPF_CNPJ.PadLeft(14, '0');
             cnpj.ItemElementName = ItemChoiceType.Cnpj;
 
             prestador.CpfCnpj = cnpj;

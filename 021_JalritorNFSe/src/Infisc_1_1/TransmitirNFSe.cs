@@ -196,7 +196,7 @@ namespace Jalritor.NFS_e.Infisc_1_1
             // refNF is the 18-character prefix, the series padded right with '0' to at least 3
             // characters, the note number padded left to 9, then the 9-digit check code. For a
             // three-character series that is 39 characters. A series longer than three is not cut.
-            chaveAcessoCompleta = string.Format("{0}{1}{2}{3}", chaveAcessoCompleta, serie.ToString().PadRight(3, '0').ToUpper(), nfse.NumeroNota.ToString().PadLeft(9, '0'), cNfse);
+            chaveAcessoCompleta = string.Format("{0}{1}{2}{3}", chaveAcessoCompleta, serie.PadRight(3, '0').ToUpper(), nfse.NumeroNota.ToString().PadLeft(9, '0'), cNfse);
 
             id.cNFSe = cNfse;
             id.refNF = chaveAcessoCompleta;

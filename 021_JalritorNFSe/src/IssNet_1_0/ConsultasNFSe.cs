@@ -72,7 +72,7 @@ namespace Jalritor.NFS_e.IssNet_1_0
             cpfCnpj.ItemElementName = servico_consultar_lote_rps_envio.ItemChoiceType.Cnpj;
             // The document is always sent as a CNPJ, left padded to 14 digits, e.g.
             // "1234567000189" becomes "01234567000189".
-            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.ToString().PadLeft(14, '0');
+            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.PadLeft(14, '0');
             prestador.CpfCnpj = cpfCnpj;
             long aux = 0;
             // A non-numeric municipal registration is sent as "0"; numeric ones lose leading zeros
@@ -253,7 +253,7 @@ namespace Jalritor.NFS_e.IssNet_1_0
             servico_consultar_nfse_rps_envio.tcIdentificacaoPrestador prestador = consultar.Prestador = new servico_consultar_nfse_rps_envio.tcIdentificacaoPrestador();
             servico_consultar_nfse_rps_envio.tcCpfCnpj cpfCnpj = new servico_consultar_nfse_rps_envio.tcCpfCnpj();
             cpfCnpj.ItemElementName = servico_consultar_nfse_rps_envio.ItemChoiceType.Cnpj;
-            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.ToString().PadLeft(14, '0');
+            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.PadLeft(14, '0');
             prestador.CpfCnpj = cpfCnpj;
             prestador.InscricaoMunicipal = nfse.Emi_Inscricao_Municipal;
 
@@ -412,7 +412,7 @@ namespace Jalritor.NFS_e.IssNet_1_0
             servico_consultar_situacao_lote_rps_envio.tcIdentificacaoPrestador prestador = lote.Prestador = new servico_consultar_situacao_lote_rps_envio.tcIdentificacaoPrestador();
             servico_consultar_situacao_lote_rps_envio.tcCpfCnpj cpfCnpj = new servico_consultar_situacao_lote_rps_envio.tcCpfCnpj();
             cpfCnpj.ItemElementName = servico_consultar_situacao_lote_rps_envio.ItemChoiceType.Cnpj;
-            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.ToString().PadLeft(14, '0');
+            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.PadLeft(14, '0');
             prestador.CpfCnpj = cpfCnpj;
 
             lote.Protocolo = nfse.NumeroProtocolo;

@@ -198,7 +198,7 @@ namespace Jalritor.NFS_e.IssNet_1_0
 
             // The issuer is always sent as a CNPJ, left-padded with zeros to 14 digits. A CPF
             // issuer would also be labelled Cnpj.
-            tcCpfCnpj.Item = nfse.Emi_CPF_CNPJ.ToString().PadLeft(14, '0');
+            tcCpfCnpj.Item = nfse.Emi_CPF_CNPJ.PadLeft(14, '0');
             tcCpfCnpj.ItemElementName = IssNet_1_0.Serializacao.servico_enviar_lote_rps_envio.ItemChoiceType.Cnpj;
 
             enviarLoteRps.LoteRps.CpfCnpj = tcCpfCnpj;
@@ -357,7 +357,7 @@ namespace Jalritor.NFS_e.IssNet_1_0
 
             IssNet_1_0.Serializacao.servico_enviar_lote_rps_envio.tcCpfCnpj cpfCnpj = new IssNet_1_0.Serializacao.servico_enviar_lote_rps_envio.tcCpfCnpj();
 
-            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.ToString().PadLeft(14, '0');
+            cpfCnpj.Item = nfse.Emi_CPF_CNPJ.PadLeft(14, '0');
             cpfCnpj.ItemElementName = IssNet_1_0.Serializacao.servico_enviar_lote_rps_envio.ItemChoiceType.Cnpj;
 
             prestador.CpfCnpj = cpfCnpj;

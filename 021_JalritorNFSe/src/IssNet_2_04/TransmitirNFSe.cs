@@ -205,7 +205,7 @@ namespace Jalritor.NFS_e.IssNet_2_04
             tcCpfCnpj tcCpfCnpj = new tcCpfCnpj();
             // The batch provider is always sent as a CNPJ padded to 14 digits, for example "123"
             // becomes "00000000000123"; the declaration provider is sent without padding.
-            tcCpfCnpj.Item = nfse.Emi_CPF_CNPJ.ToString().PadLeft(14, '0');
+            tcCpfCnpj.Item = nfse.Emi_CPF_CNPJ.PadLeft(14, '0');
             tcCpfCnpj.ItemElementName = ItemChoiceType.Cnpj;
 
             enviarLoteRps.LoteRps.Prestador = new tcIdentificacaoPessoaEmpresa();

@@ -69,8 +69,8 @@ namespace Jalritor.NFS_e.UtilNfse
             // Both texts are upper-cased, HTML-decoded and reduced to letters, digits and spaces
             // before comparing, so case and punctuation differences are ignored. A null argument
             // throws here.
-            mensagemAdicionalPrefeitura = Evvavex.Util.TextoHelper.SomenteLetrasNumeros(Evvavex.Util.TextoHelper.SubstituiCaracteresHTML(mensagemAdicionalPrefeitura.ToString().ToUpper()), false);
-            mensagemAdicional = Evvavex.Util.TextoHelper.SomenteLetrasNumeros(Evvavex.Util.TextoHelper.SubstituiCaracteresHTML(mensagemAdicional.ToString().ToUpper()), false);
+            mensagemAdicionalPrefeitura = Evvavex.Util.TextoHelper.SomenteLetrasNumeros(Evvavex.Util.TextoHelper.SubstituiCaracteresHTML(mensagemAdicionalPrefeitura.ToUpper()), false);
+            mensagemAdicional = Evvavex.Util.TextoHelper.SomenteLetrasNumeros(Evvavex.Util.TextoHelper.SubstituiCaracteresHTML(mensagemAdicional.ToUpper()), false);
 
             // A city-hall message that is empty after cleaning never counts as a duplicate.
             if (!String.IsNullOrWhiteSpace(mensagemAdicionalPrefeitura))
