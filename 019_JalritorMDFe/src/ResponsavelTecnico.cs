@@ -76,8 +76,7 @@ namespace Jalritor.MDF_e
             // ASCII encoding turns any non-ASCII character into '?' before hashing. The result is
             // always 20 bytes.
             byte[] temp = Encoding.ASCII.GetBytes(input);
-            byte[] hashName = shaM.ComputeHash(temp);
-            return hashName;
+            return shaM.ComputeHash(temp);
         }
     }
 }

@@ -135,8 +135,7 @@ namespace Jalritor.MDF_e.UtilMDFe
                 parametros = $"chMDFe=" + chave + "&tpAmb=" + tpAmb;
                 parametroExtra = string.Empty;
             }
-            string codigoqrcode = $"{url}{parametros}{parametroExtra}";
-            return codigoqrcode;
+            return $"{url}{parametros}{parametroExtra}";
         }
 
         private string ConverterParaSHA1(string valor)
@@ -145,9 +144,7 @@ namespace Jalritor.MDF_e.UtilMDFe
             byte[] bytePreenchido = codificacaoUTF8.GetBytes(valor);
             SHA1CryptoServiceProvider cryptoTransformSHA1 = new SHA1CryptoServiceProvider();
             byte[] hash = cryptoTransformSHA1.ComputeHash(bytePreenchido);
-            string valorConvertido = Convert.ToBase64String(hash);
-
-            return valorConvertido;
+            return Convert.ToBase64String(hash);
         }
 
         /// <summary>

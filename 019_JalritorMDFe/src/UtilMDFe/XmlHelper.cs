@@ -243,9 +243,7 @@ namespace Jalritor.MDF_e.UtilMDFe
                 elemento.Name = elemento.Name.LocalName;
 
             // XDocument.ToString omits the XML declaration and indents the output.
-            string xmlRetorno = doc.ToString();
-
-            return xmlRetorno;
+            return doc.ToString();
         }
     }
 }
