@@ -134,9 +134,7 @@ namespace Jalritor.NFS_e
 
             byte[] bytes = reportViewer.LocalReport.Render("PDF", null, out mimeType, out encoding, out fileNameExtension, out streamIds, out warnings);
 
-            MemoryStream ms = new MemoryStream(bytes);
-
-            return ms;
+            return new MemoryStream(bytes);
         }
 
         private void LocalReport_SubreportProcessing(object sender, SubreportProcessingEventArgs e)

@@ -60,8 +60,7 @@ namespace Jalritor.NFS_e.Agile_1_0
                 // as a general exception.
                 xmlRetorno.LoadXml(stringContent);
 
-                var result = xmlRetorno.InnerXml;
-                return result;
+                return xmlRetorno.InnerXml;
 
             }
             catch (WebException ex)

@@ -53,8 +53,7 @@ namespace Jalritor.NFS_e.AmbienteNacional
                 objComunicacao.asCertificado(_certificado);
                 var strXmlRetorno = objComunicacao.PostJsonAsync(json, null);
 
-                var response = JsonHelper.DeserializeObject<AmbienteNacional.Entidades.DPSResponse>(strXmlRetorno);
-                return response;
+                return JsonHelper.DeserializeObject<AmbienteNacional.Entidades.DPSResponse>(strXmlRetorno);
             }
             catch (Exception ex)
             {
@@ -87,8 +86,7 @@ namespace Jalritor.NFS_e.AmbienteNacional
 
                 var strJsonRetorno = objComunicacao.PostJsonAsync(json, null);
 
-                var response = JsonHelper.DeserializeObject<Jalritor.NFS_e.AmbienteNacional.Entidades.EventoResponse>(strJsonRetorno);
-                return response;
+                return JsonHelper.DeserializeObject<Jalritor.NFS_e.AmbienteNacional.Entidades.EventoResponse>(strJsonRetorno);
 
             }
             catch (Exception ex)
@@ -116,8 +114,7 @@ namespace Jalritor.NFS_e.AmbienteNacional
                 objComunicacao.asCertificado(_certificado);
                 strXmlRetorno = objComunicacao.GetAsync();
 
-                var response = JsonHelper.DeserializeObject<Jalritor.NFS_e.AmbienteNacional.Entidades.DPSResponse>(strXmlRetorno);
-                return response;
+                return JsonHelper.DeserializeObject<Jalritor.NFS_e.AmbienteNacional.Entidades.DPSResponse>(strXmlRetorno);
             }
             catch (Exception ex)
             {

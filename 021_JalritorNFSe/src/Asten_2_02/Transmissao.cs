@@ -53,8 +53,7 @@ namespace Jalritor.NFS_e.Asten_2_02
             // processing result rather than just a protocol number.
             _retorno = _servico.RecepcionarLoteRpsSincrono(_msg);
 
-            string xmlRetorno = _retorno.outputXML;
-            return xmlRetorno;
+            return _retorno.outputXML;
         }
         internal string ConsultarLoteRPSEnvio(XmlDocument xmlDoc)
         {
@@ -73,8 +72,7 @@ namespace Jalritor.NFS_e.Asten_2_02
             output _retorno = new output();
             _retorno = _servico.ConsultarLoteRps(_msg);
 
-            string xmlRetorno = _retorno.outputXML;
-            return xmlRetorno;
+            return _retorno.outputXML;
         }
         internal string ConsultarNFSeRpsEnvio(XmlDocument xmlDoc)
         {
@@ -93,8 +91,7 @@ namespace Jalritor.NFS_e.Asten_2_02
             output _retorno = new output();
             _retorno = _servico.ConsultarNfsePorRps(_msg);
 
-            string xmlRetorno = _retorno.outputXML;
-            return xmlRetorno;
+            return _retorno.outputXML;
         }
         internal string Cancelar(XmlDocument xmlDoc)
         {
@@ -113,8 +110,7 @@ namespace Jalritor.NFS_e.Asten_2_02
             output _retorno = new output();
             _retorno = _servico.CancelarNfse(_msg); // Cancela NFSe Municipal
 
-            string xmlRetorno = _retorno.outputXML;
-            return xmlRetorno;
+            return _retorno.outputXML;
         }
     }
 }

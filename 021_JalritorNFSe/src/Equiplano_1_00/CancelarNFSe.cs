@@ -120,9 +120,7 @@ namespace Jalritor.NFS_e.Equiplano_1_00
 
         private string Cancelar(X509Certificate2 certificado, XmlDocument xml)
         {
-            var resultado = new Transmissao(_servicoNfse, certificado).CancelarNfse(xml);
-
-            return resultado;
+            return new Transmissao(_servicoNfse, certificado).CancelarNfse(xml);
         }
 
         private XmlDocument RemoveCaracteresEspeciais(ref XmlDocument xml)

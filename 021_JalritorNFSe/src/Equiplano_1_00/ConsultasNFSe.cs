@@ -74,8 +74,7 @@ namespace Jalritor.NFS_e.Equiplano_1_00
 
         private string ConsultarLote(XmlDocument xmlDoc, X509Certificate2 certificado)
         {
-            var resultado = new Transmissao(_servicoNfse, certificado).ConsultarLoteRps(xmlDoc);
-            return resultado;
+            return new Transmissao(_servicoNfse, certificado).ConsultarLoteRps(xmlDoc);
         }
 
         private void ProcessaRetornoLote(CAD_NFSe nfse,
@@ -180,9 +179,7 @@ namespace Jalritor.NFS_e.Equiplano_1_00
         private string ConsultarNFSePorLote(XmlDocument xmlDoc, X509Certificate2 certificado)
         {
             var transmissao = new Transmissao(_servicoNfse, certificado);
-            var resultado = transmissao.ConsultarNfsePorRps(xmlDoc);
-
-            return resultado;
+            return transmissao.ConsultarNfsePorRps(xmlDoc);
         }
 
         private void ProcessaRetorno_NFSePorRPS(CAD_NFSe nfse, X509Certificate2 certificado,

@@ -35,8 +35,7 @@ namespace Jalritor.NFS_e.Equiplano_1_00
 
             // The first argument is sent as "1" on every operation; a null reply becomes an empty
             // string so callers can always parse it.
-            var result = proxy.esRecepcionarLoteRps("1", xmlDoc.InnerXml) ?? string.Empty;
-            return result;
+            return proxy.esRecepcionarLoteRps("1", xmlDoc.InnerXml) ?? string.Empty;
         }
 
         public string ConsultarLoteRps(XmlDocument xmlDoc)
@@ -46,8 +45,7 @@ namespace Jalritor.NFS_e.Equiplano_1_00
             proxy.ClientCredentials.ClientCertificate.Certificate = _certificado;
 
             // Same fixed first argument and null-to-empty handling as the batch submission.
-            var result = proxy.esConsultarLoteRps("1", xmlDoc.InnerXml) ?? string.Empty;
-            return result;
+            return proxy.esConsultarLoteRps("1", xmlDoc.InnerXml) ?? string.Empty;
         }
 
         public string ConsultarNfsePorRps(XmlDocument xmlDoc)
@@ -56,8 +54,7 @@ namespace Jalritor.NFS_e.Equiplano_1_00
             var proxy = new EnfsPortTypeClient(_binding, endPoint);
             proxy.ClientCredentials.ClientCertificate.Certificate = _certificado;
 
-            var result = proxy.esConsultarNfsePorRps("1", xmlDoc.InnerXml) ?? string.Empty;
-            return result;
+            return proxy.esConsultarNfsePorRps("1", xmlDoc.InnerXml) ?? string.Empty;
         }
 
         public string CancelarNfse(XmlDocument xmlDoc)
@@ -66,8 +63,7 @@ namespace Jalritor.NFS_e.Equiplano_1_00
             var proxy = new EnfsPortTypeClient(_binding, endPoint);
             proxy.ClientCredentials.ClientCertificate.Certificate = _certificado;
 
-            var result = proxy.esCancelarNfse("1", xmlDoc.InnerXml) ?? string.Empty;
-            return result;
+            return proxy.esCancelarNfse("1", xmlDoc.InnerXml) ?? string.Empty;
         }
 
     }

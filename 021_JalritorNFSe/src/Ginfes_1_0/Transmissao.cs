@@ -33,9 +33,7 @@ namespace Jalritor.NFS_e.Ginfes_1_0
             var respostaXml = clientComunicacaoPrefeitura.RecepcionarLoteRpsV3(cabecalho.InnerXml, nfseXml.InnerXml);
 
             var xmlMemoriaNFSeRetorno = XMLHelper.CarregarXmlMemoria(respostaXml, false);
-            var enviarLoteRpsResposta = XmlHelper.Deserialize<EnviarLoteRpsResposta>(xmlMemoriaNFSeRetorno);
-
-            return enviarLoteRpsResposta;
+            return XmlHelper.Deserialize<EnviarLoteRpsResposta>(xmlMemoriaNFSeRetorno);
         }
 
         internal ConsultarLoteRpsResposta ConsultarLoteRPS(ConsultarLoteRpsEnvio consultarLoteRpsEnvio)
@@ -54,9 +52,7 @@ namespace Jalritor.NFS_e.Ginfes_1_0
             var respostaXml = clientComunicacaoPrefeitura.ConsultarLoteRpsV3(cabecalho.InnerXml, nfseXml.InnerXml);
 
             var xmlMemoriaNFSeRetorno = XMLHelper.CarregarXmlMemoria(respostaXml, false);
-            var consultarLoteRpsResposta = XmlHelper.Deserialize<ConsultarLoteRpsResposta>(xmlMemoriaNFSeRetorno);
-
-            return consultarLoteRpsResposta;
+            return XmlHelper.Deserialize<ConsultarLoteRpsResposta>(xmlMemoriaNFSeRetorno);
         }
 
         internal ConsultarNfseRpsResposta ConsultarNFSeRps(ConsultarNfseRpsEnvio consultarNfseRpsEnvio)
@@ -78,9 +74,7 @@ namespace Jalritor.NFS_e.Ginfes_1_0
             respostaXml = respostaXml.Replace("servico_consultar_nfse_resposta_v03.xsd", "servico_consultar_nfse_rps_resposta_v03.xsd");
 
             var xmlMemoriaNFSeRetorno = XMLHelper.CarregarXmlMemoria(respostaXml, false);
-            var consultarNfseRpsResposta = XmlHelper.Deserialize<ConsultarNfseRpsResposta>(xmlMemoriaNFSeRetorno);
-
-            return consultarNfseRpsResposta;
+            return XmlHelper.Deserialize<ConsultarNfseRpsResposta>(xmlMemoriaNFSeRetorno);
         }
 
         internal ConsultarSituacaoLoteRpsResposta ConsultarSituacaoLoteRPS(ConsultarSituacaoLoteRpsEnvio consultarNfseRpsEnvio)
@@ -96,9 +90,7 @@ namespace Jalritor.NFS_e.Ginfes_1_0
             var respostaXml = clientComunicacaoPrefeitura.ConsultarSituacaoLoteRpsV3(cabecalho.InnerXml, nfseXml.InnerXml);
 
             var xmlMemoriaNFSeRetorno = XMLHelper.CarregarXmlMemoria(respostaXml, false);
-            var consultarNfseRpsResposta = XmlHelper.Deserialize<ConsultarSituacaoLoteRpsResposta>(xmlMemoriaNFSeRetorno);
-
-            return consultarNfseRpsResposta;
+            return XmlHelper.Deserialize<ConsultarSituacaoLoteRpsResposta>(xmlMemoriaNFSeRetorno);
         }
 
         internal CancelarNfseResposta CancelarNfse(CancelarNfseEnvio cancelarNfseEnvio)
@@ -111,9 +103,7 @@ namespace Jalritor.NFS_e.Ginfes_1_0
             var respostaXml = clientComunicacaoPrefeitura.CancelarNfseV3(cabecalho.InnerXml, nfseXml.InnerXml);
 
             var xmlMemoriaNFSeRetorno = XMLHelper.CarregarXmlMemoria(respostaXml, false);
-            var cancelarNfseResposta = XmlHelper.Deserialize<CancelarNfseResposta>(xmlMemoriaNFSeRetorno);
-
-            return cancelarNfseResposta;
+            return XmlHelper.Deserialize<CancelarNfseResposta>(xmlMemoriaNFSeRetorno);
         }
 
         /// <summary>
@@ -146,9 +136,7 @@ namespace Jalritor.NFS_e.Ginfes_1_0
             nameSpace.Add("xsi", "http://www.w3.org/2001/XMLSchema-instance");
             nameSpace.Add("ns2", "http://www.ginfes.com.br/cabecalho_v03.xsd");
 
-            var cabecalhoXml = XmlHelper.Serialize(cabecalho, nameSpace);
-
-            return cabecalhoXml;
+            return XmlHelper.Serialize(cabecalho, nameSpace);
         }
 
     }

@@ -66,8 +66,7 @@ namespace Jalritor.NFS_e.IMA_2_03
         private ConsultarLoteRpsResponseConsultarLoteRpsResposta TransmitirConsultaLote(ConsultarLoteRpsConsultarLoteRpsEnvio consultarLoteRpsEnvio)
         {
             var transmissao = new Transmissao(ServicoNfse, Certificado);
-            var consultarLoteRpsResposta = transmissao.ConsultarLoteRps(consultarLoteRpsEnvio);
-            return consultarLoteRpsResposta;
+            return transmissao.ConsultarLoteRps(consultarLoteRpsEnvio);
         }
 
         /// <summary>
@@ -189,8 +188,7 @@ namespace Jalritor.NFS_e.IMA_2_03
             ConsultarNfsePorRpsConsultarNfseRpsEnvio consultarNfseRpsEnvio)
         {
             var transmissao = new Transmissao(ServicoNfse, Certificado);
-            var consultaLoteRpsResposta = transmissao.ConsultarNfsePorRps(consultarNfseRpsEnvio);
-            return consultaLoteRpsResposta;
+            return transmissao.ConsultarNfsePorRps(consultarNfseRpsEnvio);
         }
 
         /// <summary>

@@ -42,8 +42,7 @@ namespace Jalritor.NFS_e.IMA_2_03
             {
                 notaFiscalSoap.ClientCertificates.Add(_certificado);
                 notaFiscalSoap.Url = _servicoNFSe.URLConsultarLoteRPS;
-                var consultaLoteRpsResposta = notaFiscalSoap.ConsultarLoteRps(consultarLoteRpsEnvio);
-                return consultaLoteRpsResposta;
+                return notaFiscalSoap.ConsultarLoteRps(consultarLoteRpsEnvio);
             }
         }
 
@@ -56,8 +55,7 @@ namespace Jalritor.NFS_e.IMA_2_03
             {
                 notaFiscalSoap.ClientCertificates.Add(_certificado);
                 notaFiscalSoap.Url = _servicoNFSe.URLConsultarNfsePorRPS;
-                var consultarNfsePorRpsReposta = notaFiscalSoap.ConsultarNfsePorRps(consultarNfseRpsEnvio);
-                return consultarNfsePorRpsReposta;
+                return notaFiscalSoap.ConsultarNfsePorRps(consultarNfseRpsEnvio);
             }
         }
 

@@ -303,9 +303,7 @@ namespace Jalritor.NFS_e.IPM_1_0
 
         private Produtos Gerar_Produtos(CAD_NFSe nfse)
         {
-            Produtos item = new Produtos();
-
-            return item;
+            return new Produtos();
         }
 
     }

@@ -26,8 +26,7 @@ namespace Jalritor.NFS_e.SigIss_1_03
             // Emission goes to the lot reception URL even though a single note is sent.
             var ws = HttpClientHelper.CriarRequest(_servicoNFSe.URLRecepcionarLoteRPS);
             var gerarNotaRequest = new GerarNotaRequest(tcDescricaoRps);
-            var retorno = ws.Enviar<GerarNotaResponse, GerarNotaRequest>(gerarNotaRequest, GerarEnvelope);
-            return retorno;
+            return ws.Enviar<GerarNotaResponse, GerarNotaRequest>(gerarNotaRequest, GerarEnvelope);
         }
 
         /// <summary>
@@ -38,8 +37,7 @@ namespace Jalritor.NFS_e.SigIss_1_03
         {
             var ws = HttpClientHelper.CriarRequest(_servicoNFSe.URLConsultarNfse);
             var consultarNFSeRequest = new ConsultarNfseServicoPrestadoRequest(tcConsultarNfseServicoPrestadoEnvio);
-            var retorno = ws.Enviar<ConsultarNfseServicoPrestadoResponse, ConsultarNfseServicoPrestadoRequest>(consultarNFSeRequest, GerarEnvelope);
-            return retorno;
+            return ws.Enviar<ConsultarNfseServicoPrestadoResponse, ConsultarNfseServicoPrestadoRequest>(consultarNFSeRequest, GerarEnvelope);
         }
 
         /// <summary>
@@ -50,8 +48,7 @@ namespace Jalritor.NFS_e.SigIss_1_03
         {
             var ws = HttpClientHelper.CriarRequest(_servicoNFSe.URLCancelarNfse);
             var cancelarNotaRequest = new CancelarNotaRequest(tcDescricaoCancelaNota);
-            var retorno = ws.Enviar<CancelarNotaResponse, CancelarNotaRequest>(cancelarNotaRequest, GerarEnvelope);
-            return retorno;
+            return ws.Enviar<CancelarNotaResponse, CancelarNotaRequest>(cancelarNotaRequest, GerarEnvelope);
         }
 
         /// <summary>
@@ -71,8 +68,7 @@ namespace Jalritor.NFS_e.SigIss_1_03
             strXMLEnvelope.AppendLine("\t\t\t" + strDados);
             strXMLEnvelope.AppendLine("\t\t</soapenv:Body>");
             strXMLEnvelope.AppendLine("</soapenv:Envelope>");
-            XmlDocument doc = XMLHelper.CarregarXmlMemoria(strXMLEnvelope.ToString(), false);
-            return doc;
+            return XMLHelper.CarregarXmlMemoria(strXMLEnvelope.ToString(), false);
         }
     }
 }

@@ -28,9 +28,7 @@ namespace Jalritor.NFS_e.SigIss_1_03 {
 
             var transmissao = new Transmissao(ServicoNfse, Certificado);
 
-            var gerarNotaResponse = transmissao.GerarNota(nfseEnvio);
-
-            return gerarNotaResponse;
+            return transmissao.GerarNota(nfseEnvio);
 
         }
 

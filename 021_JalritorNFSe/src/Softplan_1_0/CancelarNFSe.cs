@@ -102,8 +102,7 @@ namespace Jalritor.NFS_e.Softplan_1_0
         private string Cancelar(X509Certificate2 certificado, XmlDocument xml)
         {
             var transmissao = new Transmissao(_servicoNfse, certificado);
-            string retorno = transmissao.Cancelar(xml);
-            return retorno;
+            return transmissao.Cancelar(xml);
         }
 
         private XmlDocument RemoveCaracteresEspeciais(ref XmlDocument xml)

@@ -45,8 +45,7 @@ namespace Jalritor.NFS_e.Softplan_1_0
         private string ConsultarLote(CAD_NFSe nfse, X509Certificate2 certificado)
         {
             var transmissao = new Transmissao(_servicoNfse, certificado);
-            string retorno = transmissao.ConsultarLote(nfse.Codigo_Verificacao, nfse.Emi_Inscricao_Municipal);
-            return retorno;
+            return transmissao.ConsultarLote(nfse.Codigo_Verificacao, nfse.Emi_Inscricao_Municipal);
         }
 
         internal override void Consultar_NFSePorRPS(CAD_NFSe nfse, X509Certificate2 certificado, Path_Arquivos path_Arquivos)
@@ -109,8 +108,7 @@ namespace Jalritor.NFS_e.Softplan_1_0
         private string ConsultarNFSe(CAD_NFSe nfse, X509Certificate2 certificado)
         {
             var transmissao = new Transmissao(_servicoNfse, certificado);
-            string retorno = transmissao.ConsultarNFSe(nfse.NumeroLote, nfse.Emi_Inscricao_Municipal);
-            return retorno;
+            return transmissao.ConsultarNFSe(nfse.NumeroLote, nfse.Emi_Inscricao_Municipal);
         }
 
         internal override void Consultar_SituacaoLote(CAD_NFSe nfse, X509Certificate2 certificado, Path_Arquivos path_Arquivos)

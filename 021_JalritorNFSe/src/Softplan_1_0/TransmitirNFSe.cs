@@ -196,8 +196,7 @@ namespace Jalritor.NFS_e.Softplan_1_0
         private string Transmitir(X509Certificate2 certificado, XmlDocument xml)
         {
             var transmissao = new Transmissao(_servicoNfse, certificado);
-            var retorno = transmissao.Transmitir(xml);
-            return retorno;
+            return transmissao.Transmitir(xml);
         }
 
         private XmlDocument RemoveCaracteresEspeciais(ref XmlDocument xml)
