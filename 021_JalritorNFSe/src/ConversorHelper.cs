@@ -49,20 +49,20 @@ namespace Jalritor.NFS_e
 
         public static bool RetornaBool(string Valor)
         {
-            bool b = false;
-            return bool.TryParse(Valor, out b) ? b : false;
+            bool resultado = false;
+            return bool.TryParse(Valor, out resultado) ? resultado : false;
         }
 
         public static int RetornaInt(string Valor)
         {
-            int b = 0;
-            return int.TryParse(Valor, out b) ? b : 0;
+            int resultado = 0;
+            return int.TryParse(Valor, out resultado) ? resultado : 0;
         }
 
         public static decimal RetornaDecimal(string Valor)
         {
-            decimal b = 0;
-            return decimal.TryParse(Valor, out b) ? b : decimal.Zero;
+            decimal resultado = 0;
+            return decimal.TryParse(Valor, out resultado) ? resultado : decimal.Zero;
         }
 
         /// <summary>
@@ -75,20 +75,20 @@ namespace Jalritor.NFS_e
         /// <seealso cref="Decimal.TryParse(string, NumberStyles, IFormatProvider, out decimal)"/>
         public static decimal RetornaValorDecimal(string valor)
         {
-            decimal b = 0;
+            decimal resultado = 0;
             NumberFormatInfo numf = new NumberFormatInfo();
             numf.NumberDecimalSeparator = ".";
             // NumberStyles.Float allows no group separator, so "1,5" fails here and is read as 1.5
             // by the comma attempt.
-            decimal.TryParse(valor, System.Globalization.NumberStyles.Float, numf, out b);
+            decimal.TryParse(valor, System.Globalization.NumberStyles.Float, numf, out resultado);
             // A real zero such as "0.00" also lands here and gets a second parse; the result is
             // still zero.
-            if (b.Equals(decimal.Zero))
+            if (resultado.Equals(decimal.Zero))
             {
                 numf.NumberDecimalSeparator = ",";
-                decimal.TryParse(valor, System.Globalization.NumberStyles.Float, numf, out b);
+                decimal.TryParse(valor, System.Globalization.NumberStyles.Float, numf, out resultado);
             }
-            return b;
+            return resultado;
         }
 
         public static DateTime? RetornaDataHora(string Valor)

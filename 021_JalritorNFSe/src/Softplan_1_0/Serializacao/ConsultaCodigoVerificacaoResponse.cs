@@ -13,9 +13,9 @@ namespace Jalritor.NFS_e.Softplan_1_0.Serializacao
 
         public static ConsultaCodigoVerificacaoResponse Deserialize(string json)
         {
-            var obj = JsonHelper.DeserializeObject<ConsultaCodigoVerificacaoResponse>(json);
-            obj.VerificaErro();
-            return obj;
+            var resposta = JsonHelper.DeserializeObject<ConsultaCodigoVerificacaoResponse>(json);
+            resposta.VerificaErro();
+            return resposta;
         }
 
         private void VerificaErro()

@@ -27,9 +27,9 @@ namespace Jalritor.NFS_e.Softplan_1_0.Serializacao
 
         public static ResponseError Deserialize(string json)
         {
-            var obj = JsonHelper.DeserializeObject<ResponseError>(json);
-            obj.VerificaErro();
-            return obj;
+            var resposta = JsonHelper.DeserializeObject<ResponseError>(json);
+            resposta.VerificaErro();
+            return resposta;
         }
 
         public override string ToString()
