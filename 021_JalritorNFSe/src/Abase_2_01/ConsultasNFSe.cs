@@ -210,11 +210,11 @@ namespace Jalritor.NFS_e.Abase_2_01
             // and would be sent as a CNPJ.
             rps.Prestador.CpfCnpj = new tcCpfCnpj() { ItemElementName = nfse.Emi_CPF_CNPJ.Count() > 11 ? ItemChoiceType.Cnpj : ItemChoiceType.Cpf, Item = nfse.Emi_CPF_CNPJ };
 
-            long tmpLong = 0;
+            long inscricaoMunicipal = 0;
             // A municipal registration that is not numeric is sent as "0". Leading zeros are
             // dropped, so "00123" becomes "123".
-            tmpLong = long.TryParse(nfse.Emi_Inscricao_Municipal, out tmpLong) ? tmpLong : 0;
-            rps.Prestador.InscricaoMunicipal = tmpLong.ToString();
+            inscricaoMunicipal = long.TryParse(nfse.Emi_Inscricao_Municipal, out inscricaoMunicipal) ? inscricaoMunicipal : 0;
+            rps.Prestador.InscricaoMunicipal = inscricaoMunicipal.ToString();
 
             rps.Protocolo = nfse.NumeroProtocolo;
 
@@ -396,11 +396,11 @@ namespace Jalritor.NFS_e.Abase_2_01
 
             rps.IdentificacaoRps = new tcIdentificacaoRps();
 
-            long tmpLong = 0;
+            long numeroRps = 0;
             // An RPS number that does not parse is sent as "0", which queries RPS 0 rather than
             // failing.
-            tmpLong = long.TryParse(nfse.NumeroRPS, out tmpLong) ? tmpLong : 0;
-            rps.IdentificacaoRps.Numero = tmpLong.ToString();
+            numeroRps = long.TryParse(nfse.NumeroRPS, out numeroRps) ? numeroRps : 0;
+            rps.IdentificacaoRps.Numero = numeroRps.ToString();
             rps.IdentificacaoRps.Serie = nfse.SerieRPS;
             // TipoRPS must fit a signed byte (-128 to 127), otherwise the conversion throws
             // OverflowException.

@@ -190,11 +190,11 @@ namespace Jalritor.NFS_e.Digifred_2_2
 			};
 			cnpjInfo.CpfCnpj = cnpjPrestador;
 
-			long tmpLong = 0;
+			long inscricaoMunicipal = 0;
 			// A registration number that is not numeric is sent as "0"; parsing also drops leading
 			// zeros, so "00123" becomes "123".
-			tmpLong = long.TryParse(nfse.Emi_Inscricao_Municipal, out tmpLong) ? tmpLong : 0;
-			cnpjInfo.InscricaoMunicipal = tmpLong.ToString();
+			inscricaoMunicipal = long.TryParse(nfse.Emi_Inscricao_Municipal, out inscricaoMunicipal) ? inscricaoMunicipal : 0;
+			cnpjInfo.InscricaoMunicipal = inscricaoMunicipal.ToString();
 			#endregion - Prestador
 
 			#region - Lote RPS
@@ -262,17 +262,17 @@ namespace Jalritor.NFS_e.Digifred_2_2
 					XmlNode idTomador = XMLHelper.FindNode(infNfse.ChildNodes, "IdentificacaoTomador");
 					if (idTomador != null)
 					{
-						XmlNode cpcpTomador = XMLHelper.FindNode(idTomador.ChildNodes, "CpfCnpj");
-						if (cpcpTomador != null)
+						XmlNode cpfCnpjTomador = XMLHelper.FindNode(idTomador.ChildNodes, "CpfCnpj");
+						if (cpfCnpjTomador != null)
 						{
 							string cpfCnpjRetorno = string.Empty;
-							XmlNode _cpf = XMLHelper.FindNode(cpcpTomador.ChildNodes, "Cpf");
+							XmlNode _cpf = XMLHelper.FindNode(cpfCnpjTomador.ChildNodes, "Cpf");
 							if (_cpf != null)
 							{
 								if (!string.IsNullOrEmpty(_cpf.InnerText)) cpfCnpjRetorno = _cpf.InnerText;
 							}
 
-							XmlNode _cnpj = XMLHelper.FindNode(cpcpTomador.ChildNodes, "Cnpj");
+							XmlNode _cnpj = XMLHelper.FindNode(cpfCnpjTomador.ChildNodes, "Cnpj");
 							if (_cnpj != null)
 							{
 								if (!string.IsNullOrEmpty(_cnpj.InnerText)) cpfCnpjRetorno = _cnpj.InnerText;
@@ -362,10 +362,10 @@ namespace Jalritor.NFS_e.Digifred_2_2
 
 			tcIdentificacaoRps identificacaoRps = nfseRPS.IdentificacaoRps = new tcIdentificacaoRps();
 
-			long tmpLong = 0;
+			long numeroRps = 0;
 			// A non-numeric RPS number is sent as "0".
-			tmpLong = long.TryParse(nfse.NumeroRPS, out tmpLong) ? tmpLong : 0;
-			identificacaoRps.Numero = tmpLong.ToString();
+			numeroRps = long.TryParse(nfse.NumeroRPS, out numeroRps) ? numeroRps : 0;
+			identificacaoRps.Numero = numeroRps.ToString();
 
 			identificacaoRps.Serie = nfse.SerieRPS;
 

@@ -42,8 +42,8 @@ namespace Jalritor.NFS_e.IPM_2_04
             // password, alongside the default credentials.
             if (_autenticaocaoBasic)
             {
-                var teste = Evvavex.Cryptography.Base64.Base64Helper.Base64Encode(string.Format("{0}:{1}", _servicoNFSe.Username, _servicoNFSe.Password));
-                req.Headers.Add("Authorization", "Basic " + teste);
+                var credenciais = Evvavex.Cryptography.Base64.Base64Helper.Base64Encode(string.Format("{0}:{1}", _servicoNFSe.Username, _servicoNFSe.Password));
+                req.Headers.Add("Authorization", "Basic " + credenciais);
             }
 
             byte[] bytes;

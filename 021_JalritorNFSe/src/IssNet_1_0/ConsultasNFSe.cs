@@ -74,11 +74,11 @@ namespace Jalritor.NFS_e.IssNet_1_0
             // "1234567000189" becomes "01234567000189".
             cpfCnpj.Item = nfse.Emi_CPF_CNPJ.PadLeft(14, '0');
             prestador.CpfCnpj = cpfCnpj;
-            long aux = 0;
+            long inscricaoMunicipal = 0;
             // A non-numeric municipal registration is sent as "0"; numeric ones lose leading zeros
             // through the long round trip.
-            aux = long.TryParse(nfse.Emi_Inscricao_Municipal, out aux) ? aux : 0;
-            prestador.InscricaoMunicipal = aux.ToString();
+            inscricaoMunicipal = long.TryParse(nfse.Emi_Inscricao_Municipal, out inscricaoMunicipal) ? inscricaoMunicipal : 0;
+            prestador.InscricaoMunicipal = inscricaoMunicipal.ToString();
             lote.Protocolo = nfse.NumeroProtocolo;
 
             return lote;
@@ -259,10 +259,10 @@ namespace Jalritor.NFS_e.IssNet_1_0
 
             servico_consultar_nfse_rps_envio.tcIdentificacaoRps lote = consultar.IdentificacaoRps = new servico_consultar_nfse_rps_envio.tcIdentificacaoRps();
 
-            long aux = 0;
+            long numeroRps = 0;
             // A non-numeric RPS number is sent as "0".
-            aux = long.TryParse(nfse.NumeroRPS, out aux) ? aux : 0;
-            lote.Numero = aux.ToString();
+            numeroRps = long.TryParse(nfse.NumeroRPS, out numeroRps) ? numeroRps : 0;
+            lote.Numero = numeroRps.ToString();
             lote.Serie = nfse.SerieRPS;
             // Convert.ToSByte throws when TipoRPS does not fit in -128 to 127.
             lote.Tipo = Convert.ToSByte(nfse.TipoRPS);
@@ -340,8 +340,8 @@ namespace Jalritor.NFS_e.IssNet_1_0
                             nfse.SituacaoInfo = "4 – Processado com Sucesso;";
                             nfse.Situacao = TipoSituacaoNFSe.Processado_Com_Sucesso;
 
-                            ConsultaNFSe c = new ConsultaNFSe();
-                            c.Consultar(nfse, certificado, TipoServicoNFSe.Servico_consultar_nfse_rps);
+                            ConsultaNFSe consulta = new ConsultaNFSe();
+                            consulta.Consultar(nfse, certificado, TipoServicoNFSe.Servico_consultar_nfse_rps);
                             break;
                         }
                     case "5":
@@ -351,8 +351,8 @@ namespace Jalritor.NFS_e.IssNet_1_0
                             // the cancellation shown only in SituacaoInfo.
                             nfse.Situacao = TipoSituacaoNFSe.Processado_Com_Sucesso;
 
-                            ConsultaNFSe c = new ConsultaNFSe();
-                            c.Consultar(nfse, certificado, TipoServicoNFSe.Servico_consultar_nfse_rps);
+                            ConsultaNFSe consulta = new ConsultaNFSe();
+                            consulta.Consultar(nfse, certificado, TipoServicoNFSe.Servico_consultar_nfse_rps);
                             break;
                         }
                 }
@@ -397,8 +397,8 @@ namespace Jalritor.NFS_e.IssNet_1_0
                     nfse.SituacaoInfo = "4 – Processado com Sucesso;";
                     nfse.Situacao = TipoSituacaoNFSe.Processado_Com_Sucesso;
 
-                    ConsultaNFSe c = new ConsultaNFSe();
-                    c.Consultar(nfse, certificado, TipoServicoNFSe.Servico_consultar_nfse_rps);
+                    ConsultaNFSe consulta = new ConsultaNFSe();
+                    consulta.Consultar(nfse, certificado, TipoServicoNFSe.Servico_consultar_nfse_rps);
                 }
             }
             else if (nfse.Situacao == TipoSituacaoNFSe.Processado_Com_Erro)
@@ -417,10 +417,10 @@ namespace Jalritor.NFS_e.IssNet_1_0
 
             lote.Protocolo = nfse.NumeroProtocolo;
 
-            long aux = 0;
+            long inscricaoMunicipal = 0;
             // Same numeric normalisation as Gera_LoteRPS: non-numeric registrations become "0".
-            aux = long.TryParse(nfse.Emi_Inscricao_Municipal, out aux) ? aux : 0;
-            prestador.InscricaoMunicipal = aux.ToString();
+            inscricaoMunicipal = long.TryParse(nfse.Emi_Inscricao_Municipal, out inscricaoMunicipal) ? inscricaoMunicipal : 0;
+            prestador.InscricaoMunicipal = inscricaoMunicipal.ToString();
 
             return lote;
         }

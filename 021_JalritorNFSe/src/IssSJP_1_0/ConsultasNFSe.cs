@@ -41,10 +41,10 @@ namespace Jalritor.NFS_e.IssSJP_1_0
             string strArquivo = string.Format("consulta_situacao_lote_{0}_{1}.xml", nfse.NumeroNota, nfse.CodEmpresas);
             string strNomeArquivo = path_Arquivos.NFSe_Consulta + @"\" + strArquivo;
             XmlSerializer objSerializar = new System.Xml.Serialization.XmlSerializer(typeof(ConsultarSituacaoLoteRpsEnvio));
-            Stream objStreamWriteSgdSO = new FileStream(strNomeArquivo, FileMode.Create);
-            StreamWriter SW = new System.IO.StreamWriter(objStreamWriteSgdSO, System.Text.Encoding.UTF8);
-            objSerializar.Serialize(objStreamWriteSgdSO, loteMsg);
-            objStreamWriteSgdSO.Close();
+            Stream streamArquivo = new FileStream(strNomeArquivo, FileMode.Create);
+            StreamWriter SW = new System.IO.StreamWriter(streamArquivo, System.Text.Encoding.UTF8);
+            objSerializar.Serialize(streamArquivo, loteMsg);
+            streamArquivo.Close();
 
 
             // The request file is deleted only after the reply has been processed. An exception
@@ -207,10 +207,10 @@ namespace Jalritor.NFS_e.IssSJP_1_0
             string strArquivo = string.Format("consulta_nfse_por_rps_{0}_{1}.xml", nfse.NumeroNota, nfse.CodEmpresas);
             string strNomeArquivo = path_Arquivos.NFSe_Consulta + @"\" + strArquivo;
             XmlSerializer objSerializar = new XmlSerializer(typeof(ConsultarNfseRpsEnvio));
-            Stream objStreamWriteSgdSO = new FileStream(strNomeArquivo, FileMode.Create);
-            StreamWriter SW = new System.IO.StreamWriter(objStreamWriteSgdSO, System.Text.Encoding.UTF8);
-            objSerializar.Serialize(objStreamWriteSgdSO, nfseRpsMsg);
-            objStreamWriteSgdSO.Close();
+            Stream streamArquivo = new FileStream(strNomeArquivo, FileMode.Create);
+            StreamWriter SW = new System.IO.StreamWriter(streamArquivo, System.Text.Encoding.UTF8);
+            objSerializar.Serialize(streamArquivo, nfseRpsMsg);
+            streamArquivo.Close();
 
 
             if (File.Exists(strNomeArquivo))
@@ -400,10 +400,10 @@ namespace Jalritor.NFS_e.IssSJP_1_0
             string strArquivo = string.Format("consulta_lote_rps{0}_{1}.xml", nfse.NumeroNota, nfse.CodEmpresas);
             string strNomeArquivo = path_Arquivos.NFSe_Consulta + @"\" + strArquivo;
             XmlSerializer objSerializar = new System.Xml.Serialization.XmlSerializer(typeof(ConsultarLoteRpsEnvio));
-            Stream objStreamWriteSgdSO = new FileStream(strNomeArquivo, FileMode.Create);
-            StreamWriter SW = new System.IO.StreamWriter(objStreamWriteSgdSO, System.Text.Encoding.UTF8);
-            objSerializar.Serialize(objStreamWriteSgdSO, loteMsg);
-            objStreamWriteSgdSO.Close();
+            Stream streamArquivo = new FileStream(strNomeArquivo, FileMode.Create);
+            StreamWriter SW = new System.IO.StreamWriter(streamArquivo, System.Text.Encoding.UTF8);
+            objSerializar.Serialize(streamArquivo, loteMsg);
+            streamArquivo.Close();
 
 
             if (File.Exists(strNomeArquivo))

@@ -80,21 +80,21 @@ namespace Jalritor.NFS_e.NotaGoiania_2_0
                     XmlNode node = XMLHelper.FindNode(nodeInfNfse.ChildNodes, "IdentificacaoTomador");
                     if(node!=null)
                     {
-                        XmlNode node1 = XMLHelper.FindNode(node.ChildNodes, "CpfCnpj");
-                        if(node1!=null)
+                        XmlNode nodeCpfCnpj = XMLHelper.FindNode(node.ChildNodes, "CpfCnpj");
+                        if(nodeCpfCnpj!=null)
                         {
                             string cpfcnpj = string.Empty;
-                            XmlNode node2 = XMLHelper.FindNode(node1.ChildNodes, "Cpf");
-                            if(node2!=null)
+                            XmlNode nodeCpf = XMLHelper.FindNode(nodeCpfCnpj.ChildNodes, "Cpf");
+                            if(nodeCpf!=null)
                             {
-                                if (!string.IsNullOrEmpty(node2.InnerText))
-                                    cpfcnpj = node2.InnerText;
+                                if (!string.IsNullOrEmpty(nodeCpf.InnerText))
+                                    cpfcnpj = nodeCpf.InnerText;
                             }
-                            XmlNode node3 = XMLHelper.FindNode(node1.ChildNodes, "Cnpj");
-                            if (node3 != null)
+                            XmlNode nodeCnpj = XMLHelper.FindNode(nodeCpfCnpj.ChildNodes, "Cnpj");
+                            if (nodeCnpj != null)
                             {
-                                if (!string.IsNullOrEmpty(node3.InnerText))
-                                    cpfcnpj = node3.InnerText;
+                                if (!string.IsNullOrEmpty(nodeCnpj.InnerText))
+                                    cpfcnpj = nodeCnpj.InnerText;
                             }
                             // A differing customer CPF/CNPJ means this receipt number already
                             // belongs to another customer's invoice, so the number is rejected

@@ -103,13 +103,13 @@ namespace Jalritor.NFS_e.SpeedGov_1_0
                 String codigo = string.Empty;
                 String mensagem = string.Empty;
                 String correcao = string.Empty;
-                int temp = xmlRetornoDoc.GetElementsByTagName("Codigo").Count;
+                int quantidadeCodigos = xmlRetornoDoc.GetElementsByTagName("Codigo").Count;
 
                 // Each error entry concatenates Codigo[i], Mensagem[i] and an optional
                 // Correcao[i], matched by position across the whole reply. If the reply has fewer
                 // Mensagem elements than Codigo elements, the indexer returns null and InnerText
                 // throws.
-                for (int i = 0; i < temp; i++)
+                for (int i = 0; i < quantidadeCodigos; i++)
                 {
                     codigo = xmlRetornoDoc.GetElementsByTagName("Codigo")[i].InnerText;
                     mensagem = xmlRetornoDoc.GetElementsByTagName("Mensagem")[i].InnerText;
@@ -273,13 +273,13 @@ namespace Jalritor.NFS_e.SpeedGov_1_0
             valores.DescontoCondicionadoSpecified = valores.DescontoCondicionado > 0 ? true : false;
 
             servico.ItemListaServico = nfse.Cod_Servico;
-            var temp_int = 0;
+            var cnae = 0;
             // The CNAE is sent only when it parses as a positive integer.
-            if (int.TryParse(nfse.Emi_CNAE, out temp_int))
+            if (int.TryParse(nfse.Emi_CNAE, out cnae))
             {
-                if (temp_int > 0)
+                if (cnae > 0)
                 {
-                    servico.CodigoCnae = temp_int;
+                    servico.CodigoCnae = cnae;
                     servico.CodigoCnaeSpecified = true;
                 } ;
             }

@@ -219,12 +219,12 @@ namespace Jalritor.NFS_e.WebISS_1_0
             valores.DescontoCondicionadoSpecified = valores.DescontoCondicionado > 0 ? true : false;
 
             servico.ItemListaServico = nfse.Cod_Servico;
-            var temp_int = 0;
-            if (int.TryParse(nfse.Emi_CNAE, out temp_int))
+            var cnae = 0;
+            if (int.TryParse(nfse.Emi_CNAE, out cnae))
             {
-                if (temp_int > 0)
+                if (cnae > 0)
                 {
-                    servico.CodigoCnae = temp_int;
+                    servico.CodigoCnae = cnae;
                     servico.CodigoCnaeSpecified = true;
                 } ;
             }

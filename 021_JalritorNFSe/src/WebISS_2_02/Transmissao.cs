@@ -30,12 +30,12 @@ namespace Jalritor.NFS_e.WebISS_2_02
         /// </summary>
         private string GeraCabecalho()
         {
-            string xmlCbec = string.Empty;
-            xmlCbec += "<cabecalho xmlns=\"http://www.abrasf.org.br/nfse.xsd\" xmlns:dsig=\"http://www.w3.org/2000/09/xmldsig#\" versao=\"2.02\">";
-            xmlCbec += "    <versaoDados>2.02</versaoDados>";
-            xmlCbec += "</cabecalho>";
+            string xmlCabecalho = string.Empty;
+            xmlCabecalho += "<cabecalho xmlns=\"http://www.abrasf.org.br/nfse.xsd\" xmlns:dsig=\"http://www.w3.org/2000/09/xmldsig#\" versao=\"2.02\">";
+            xmlCabecalho += "    <versaoDados>2.02</versaoDados>";
+            xmlCabecalho += "</cabecalho>";
 
-            return xmlCbec;
+            return xmlCabecalho;
         }
         internal string EnviarLoteRpsEnvio(XmlDocument xmlDoc)
         {
