@@ -54,7 +54,7 @@ namespace Jalritor.MDF_e
         {
             // Situacao defaults to 3 so that a reply with no infEvento element is reported as not
             // processed.
-            int codStatus = 3;
+            int codStatus = (int)Tipo_Situacao_MDFe.Rejeitado;
             string motivo = "Retorno do cancelamento não processado.";
             string protocolo = null;
             var xmlRetEvento = new XmlDocument();
@@ -69,7 +69,7 @@ namespace Jalritor.MDF_e
                 // Only cStat 135 counts as a successful cancellation here; every other code keeps
                 // status 3 unless the 631 branch below resolves it.
                 if (cStat.Equals("135"))
-                    codStatus = 2;
+                    codStatus = (int)Tipo_Situacao_MDFe.Autorizado;
                 string xMotivo = string.Empty;
                 if (xmlRetEvento.GetElementsByTagName("xMotivo").Count > 0)
                     xMotivo = xmlRetEvento.GetElementsByTagName("xMotivo")[0].InnerText;
@@ -91,7 +91,7 @@ namespace Jalritor.MDF_e
                         // The message is cleared on success so the earlier 631 text is not shown
                         // as an error.
                         motivo = "";
-                        codStatus = 2;
+                        codStatus = (int)Tipo_Situacao_MDFe.Autorizado;
                         protocolo = mdfe2.ProtocoloCancelameto;
                     }
                     else
@@ -105,7 +105,7 @@ namespace Jalritor.MDF_e
             mdfe.Motivo = motivo;
             mdfe.ProtocoloCancelameto = protocolo;
             // Processa o xml para Guardar em NFE
-            if (mdfe.Situacao == 2 && !string.IsNullOrEmpty(mdfe.ProtocoloCancelameto))
+            if (mdfe.Situacao == (int)Tipo_Situacao_MDFe.Autorizado && !string.IsNullOrEmpty(mdfe.ProtocoloCancelameto))
                 ProcessarDocumentoParaCancelamento(mdfe);
         }
 

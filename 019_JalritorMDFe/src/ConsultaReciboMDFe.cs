@@ -85,9 +85,9 @@ namespace Jalritor.MDF_e
             if (xmlRetorno.GetElementsByTagName("xMotivo").Count > 0)
                 xMotivo = xmlRetorno.GetElementsByTagName("xMotivo")[0].InnerText;
 
-            int codError = 3;
+            int codError = (int)Tipo_Situacao_MDFe.Rejeitado;
             if (codStatus.Equals("100") || codStatus.Equals("104"))  //"Lote Processado"
-                codError = 2;
+                codError = (int)Tipo_Situacao_MDFe.Autorizado;
 
             var xmlRetProt = new XmlDocument();
             string protocolo = null;
@@ -105,9 +105,9 @@ namespace Jalritor.MDF_e
                 if (xmlRetProt.GetElementsByTagName("cStat").Count > 0)
                     codStatus = xmlRetProt.GetElementsByTagName("cStat")[0].InnerText;
                 if (codStatus.Equals("100"))
-                    codError = 2;
+                    codError = (int)Tipo_Situacao_MDFe.Autorizado;
                 else
-                    codError = 1;
+                    codError = (int)Tipo_Situacao_MDFe.Processado;
                 if (xmlRetProt.GetElementsByTagName("xMotivo").Count > 0)
                     xMotivo = xmlRetProt.GetElementsByTagName("xMotivo")[0].InnerText;
             }
@@ -125,7 +125,7 @@ namespace Jalritor.MDF_e
             mdfe.DataHoraAutorizacao = FormatHelper.DataHora(dtRec, FormatHelper.FormatHoraMinuto.HM);
 
             // Processa o xml para Guardar em NFE
-            if (codError == 2 && !string.IsNullOrEmpty(protocolo))
+            if (codError == (int)Tipo_Situacao_MDFe.Autorizado && !string.IsNullOrEmpty(protocolo))
             {
                 var valid = new DistribuicaoMDFe();
                 valid.ProcessarDocumentoParaDistribuicao(mdfe);

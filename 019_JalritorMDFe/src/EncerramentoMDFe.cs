@@ -51,7 +51,7 @@ namespace Jalritor.MDF_e
         {
             // Defaults to situation 3 with a generic message when the reply has no infEvento; only
             // cStat 135 (event registered) moves the manifest to situation 2.
-            int situacao = 3;
+            int situacao = (int)Tipo_Situacao_MDFe.Rejeitado;
             string mensagem = "Retorno e encerramento não processado.";
             string protocolo = null;
 
@@ -64,7 +64,7 @@ namespace Jalritor.MDF_e
                 if (xmlResult.GetElementsByTagName("cStat").Count > 0)
                     cStat = xmlResult.GetElementsByTagName("cStat")[0].InnerText;
                 if (cStat.Equals("135"))
-                    situacao = 2;
+                    situacao = (int)Tipo_Situacao_MDFe.Autorizado;
 
                 string motivo = string.Empty;
                 if (xmlResult.GetElementsByTagName("xMotivo").Count > 0)

@@ -140,9 +140,9 @@ namespace Jalritor.MDF_e
                 xMotivo = xmlRetorno.GetElementsByTagName("xMotivo")[0].InnerText;
 
             // Code 3 is the default and stays in place whenever no protMDFe element comes back.
-            int situacao = 3; // Rejeitada
+            int situacao = (int)Tipo_Situacao_MDFe.Rejeitado; // Rejeitada
             if (cStat.Equals("100")) // Autorizada
-                situacao = 2;
+                situacao = (int)Tipo_Situacao_MDFe.Autorizado;
 
             var doc = new XmlDocument();
             string protocoloAuthMDFe = null;
@@ -172,9 +172,9 @@ namespace Jalritor.MDF_e
                 // tell a processed-but-not-authorized result apart from a response that has no
                 // protocol.
                 if (cStat.Equals("100")) // Autorizada
-                    situacao = 2;
+                    situacao = (int)Tipo_Situacao_MDFe.Autorizado;
                 else
-                    situacao = 1;
+                    situacao = (int)Tipo_Situacao_MDFe.Processado;
 
                 if (doc.GetElementsByTagName("xMotivo").Count > 0)
                     xMotivo = doc.GetElementsByTagName("xMotivo")[0].InnerText;
@@ -197,7 +197,7 @@ namespace Jalritor.MDF_e
 
             #region Processo Start 2
                 // Caso a operação tenha ocorrido com sucesso
-                if (situacao == 2 && !string.IsNullOrEmpty(protocoloAuthMDFe))
+                if (situacao == (int)Tipo_Situacao_MDFe.Autorizado && !string.IsNullOrEmpty(protocoloAuthMDFe))
                 {
                     DistribuicaoMDFe distribuicao = new DistribuicaoMDFe();
                     distribuicao.ProcessarDocumentoParaDistribuicao(mdfe);                    
@@ -233,11 +233,11 @@ namespace Jalritor.MDF_e
 
             if (cStat.Equals("103")) // Lote recebido com sucesso
             {
-                mdfe.Situacao = 2;
+                mdfe.Situacao = (int)Tipo_Situacao_MDFe.Autorizado;
             }
             else
             {
-                mdfe.Situacao = 3;
+                mdfe.Situacao = (int)Tipo_Situacao_MDFe.Rejeitado;
             }
 
             // Pegar o conteúdo do lote enviado
