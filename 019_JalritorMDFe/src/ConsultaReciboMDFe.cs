@@ -85,9 +85,9 @@ namespace Jalritor.MDF_e
             if (xmlRetorno.GetElementsByTagName("xMotivo").Count > 0)
                 xMotivo = xmlRetorno.GetElementsByTagName("xMotivo")[0].InnerText;
 
-            int codError = (int)Tipo_Situacao_MDFe.Rejeitado;
+            int situacao = (int)Tipo_Situacao_MDFe.Rejeitado;
             if (codStatus.Equals("100") || codStatus.Equals("104"))  //"Lote Processado"
-                codError = (int)Tipo_Situacao_MDFe.Autorizado;
+                situacao = (int)Tipo_Situacao_MDFe.Autorizado;
 
             var xmlRetProt = new XmlDocument();
             string protocolo = null;
@@ -105,9 +105,9 @@ namespace Jalritor.MDF_e
                 if (xmlRetProt.GetElementsByTagName("cStat").Count > 0)
                     codStatus = xmlRetProt.GetElementsByTagName("cStat")[0].InnerText;
                 if (codStatus.Equals("100"))
-                    codError = (int)Tipo_Situacao_MDFe.Autorizado;
+                    situacao = (int)Tipo_Situacao_MDFe.Autorizado;
                 else
-                    codError = (int)Tipo_Situacao_MDFe.Processado;
+                    situacao = (int)Tipo_Situacao_MDFe.Processado;
                 if (xmlRetProt.GetElementsByTagName("xMotivo").Count > 0)
                     xMotivo = xmlRetProt.GetElementsByTagName("xMotivo")[0].InnerText;
             }
@@ -116,7 +116,7 @@ namespace Jalritor.MDF_e
             // Atualiza
             mdfe.cStat = codStatus;
             mdfe.Protocolo = protocolo;
-            mdfe.Situacao = codError;
+            mdfe.Situacao = situacao;
             mdfe.Motivo = pMotivo;
             DateTime dtRec;
             // If dhRecbto is missing or cannot be parsed, the current time is stored as the
@@ -125,7 +125,7 @@ namespace Jalritor.MDF_e
             mdfe.DataHoraAutorizacao = FormatHelper.DataHora(dtRec, FormatHelper.FormatHoraMinuto.HM);
 
             // Processa o xml para Guardar em NFE
-            if (codError == (int)Tipo_Situacao_MDFe.Autorizado && !string.IsNullOrEmpty(protocolo))
+            if (situacao == (int)Tipo_Situacao_MDFe.Autorizado && !string.IsNullOrEmpty(protocolo))
             {
                 var valid = new DistribuicaoMDFe();
                 valid.ProcessarDocumentoParaDistribuicao(mdfe);
