@@ -166,9 +166,9 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                     // The header date at position 143 becomes the fallback fee date.
                     if (TextoHelper.Substring(linhaarquivo, 7, 1) == "0")
                     {
-                        string teste = TextoHelper.Substring(linhaarquivo, 143, 2) + "/" + TextoHelper.Substring(linhaarquivo, 145, 2) + "/" + TextoHelper.Substring(linhaarquivo, 147, 4);
-                        if (teste != "00/00/0000" && teste != "  /  /    ") 
-                            dataTarifaTemp = teste;
+                        string data = TextoHelper.Substring(linhaarquivo, 143, 2) + "/" + TextoHelper.Substring(linhaarquivo, 145, 2) + "/" + TextoHelper.Substring(linhaarquivo, 147, 4);
+                        if (data != "00/00/0000" && data != "  /  /    ") 
+                            dataTarifaTemp = data;
                         else 
                             dataTarifaTemp = string.Empty;
                     }

@@ -296,7 +296,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
             string dataTarifa = string.Empty;
             string ocorrenciaRetorno = string.Empty;
             decimal valorTarifa = 0;
-            string teste = string.Empty;
+            string data = string.Empty;
             System.Collections.Generic.List<string> titulosBaixa = new System.Collections.Generic.List<string>();
             bool achou = false;
             /*
@@ -340,9 +340,9 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                     // zero date clears it.
                     if (TextoHelper.Substring(linha, 7, 1) == "0")//DATA DO MOVIMENTO
                     {
-                        teste = $"{TextoHelper.Substring(linha, 143, 2)}/{TextoHelper.Substring(linha, 145, 2)}/{TextoHelper.Substring(linha, 147, 4)}";
-                        if (teste != "00/00/0000" && teste != "  /  /    ")
-                            dataTarifa = teste;
+                        data = $"{TextoHelper.Substring(linha, 143, 2)}/{TextoHelper.Substring(linha, 145, 2)}/{TextoHelper.Substring(linha, 147, 4)}";
+                        if (data != "00/00/0000" && data != "  /  /    ")
+                            dataTarifa = data;
                         else
                             dataTarifa = string.Empty;
                     }
@@ -381,11 +381,11 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                         // line adds nothing.
                         if (!achou)
                         {
-                            teste = $"{TextoHelper.Substring(linha, 137, 2)}/{TextoHelper.Substring(linha, 139, 2)}/{TextoHelper.Substring(linha, 141, 4)}";
-                            if (teste == "00/00/0000" || teste == "  /  /    ")
+                            data = $"{TextoHelper.Substring(linha, 137, 2)}/{TextoHelper.Substring(linha, 139, 2)}/{TextoHelper.Substring(linha, 141, 4)}";
+                            if (data == "00/00/0000" || data == "  /  /    ")
                                 dataCredito = string.Empty;
                             else
-                                dataCredito = teste;
+                                dataCredito = data;
 
                             // The fallback order for the fee date is the U line date, then the
                             // file's movement date, then today.
