@@ -76,15 +76,12 @@ namespace Jalritor.EFDReinf
                 envioLote.eventos = eventosEnvio;
                 reinfEnvio.envioLoteEventos = envioLote;
 
-                XmlDocument doc = Evvavex.Serialization.Xml.XmlHelper.Serialize(reinfEnvio, null);
-                XmlDocument documento = doc;
+                XmlDocument documento = Evvavex.Serialization.Xml.XmlHelper.Serialize(reinfEnvio, null);
                 documento.LoadXml(MetodosXml.RemoverNameSpaceXML(documento));
 
-                string aux = Patch.Reinf_Envio;
-                
                 // The signed batch is saved before XSD validation and transmission, so a copy
                 // exists on disk even when validation or sending fails.
-                reinf.XmlEnvio = MetodosXml.SalvarXML(documento, aux, MetodosXml.GeraNomeArquivoReinf(reinf.IdLote, Tipo_Prefixo_Arquivo_Reinf.ev4099_env), reinf);
+                reinf.XmlEnvio = MetodosXml.SalvarXML(documento, Patch.Reinf_Envio, MetodosXml.GeraNomeArquivoReinf(reinf.IdLote, Tipo_Prefixo_Arquivo_Reinf.ev4099_env), reinf);
                 #endregion
 
                 //VALIAÇÃO DO XML DO EVENTO DE ABERTURA E FECHAMENTO NO XSD
@@ -150,12 +147,11 @@ namespace Jalritor.EFDReinf
 
             reinfEnvio.evtFech = evtFechamento;
 
-            XmlDocument doc = Evvavex.Serialization.Xml.XmlHelper.Serialize(reinfEnvio, null);
-            XmlDocument documento = doc;
+            XmlDocument documento = Evvavex.Serialization.Xml.XmlHelper.Serialize(reinfEnvio, null);
             XmlHelper metodosXml = new Jalritor.EFDReinf.UtilReinf.XmlHelper();
             // Namespaces are stripped before the document is returned, so the signature is
             // computed over the namespace-free XML.
-            documento.LoadXml(metodosXml.RemoverNameSpaceXML(doc));
+            documento.LoadXml(metodosXml.RemoverNameSpaceXML(documento));
             return documento;
         }
 

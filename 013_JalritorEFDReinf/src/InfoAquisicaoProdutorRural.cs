@@ -320,7 +320,7 @@ namespace Jalritor.EFDReinf
             string _DescRetorno = string.Empty;
             // Per-event results are read only for cdResposta 2 or 3. Other codes go to the
             // occurrence handling below.
-            if ((int)_Status.cdResposta == 2 || (int)_Status.cdResposta == 3)
+            if (_Status.cdResposta == 2 || _Status.cdResposta == 3)
             {
                 if (_Retornoreinf.retornoLoteEventosAssincrono.retornoEventos != null)
                 {
@@ -405,9 +405,7 @@ namespace Jalritor.EFDReinf
 
                                     Entidade.Retornos _retEventos = new Retornos();
                                     _retEventos.codRetorno = _TStatus.cdRetorno;
-                                    // The cast from the nullable processing date throws
-                                    // InvalidOperationException when the answer omits dhProcess.
-                                    _retEventos.dhProcess = (DateTime)_evtInfoRecEv.dhProcess;
+                                    _retEventos.dhProcess = _evtInfoRecEv.dhProcess;
                                     _retEventos.hash = _evtInfoRecEv.hash;
                                     _retEventos.tpEv = _evtInfoRecEv.tpEv;
                                     // In this layout nrRecArqBase is read from infoRecEv. V1 reads
@@ -428,7 +426,7 @@ namespace Jalritor.EFDReinf
 
                                     Entidade.Retornos _retEventos = new Retornos();
                                     _retEventos.codRetorno = _TStatus.cdRetorno;
-                                    _retEventos.dhProcess = (DateTime)_evtInfoRecEv.dhProcess;
+                                    _retEventos.dhProcess = _evtInfoRecEv.dhProcess;
                                     _retEventos.hash = _evtInfoRecEv.hash;
                                     _retEventos.tpEv = _evtInfoRecEv.tpEv;
                                     _retEventos.nrProtEnt = _evtInfoRecEv.nrProtEntr;
@@ -470,7 +468,7 @@ namespace Jalritor.EFDReinf
             reinf.Motivo = _DescRetorno + strErrosRetornoEvento;
 
             int iRetRecepcao = 0;
-            iRetRecepcao = (int)_Status.cdResposta;
+            iRetRecepcao = _Status.cdResposta;
 
 
             return iRetRecepcao;
@@ -799,7 +797,7 @@ namespace Jalritor.EFDReinf
                                         {
                                             Entidade.Retornos _retEventos = new Retornos();
                                             _retEventos.codRetorno = _TStatus.cdRetorno;
-                                            _retEventos.dhProcess = (DateTime)_evtInfoRecEv.dhProcess;
+                                            _retEventos.dhProcess = _evtInfoRecEv.dhProcess;
                                             _retEventos.hash = _evtInfoRecEv.hash;
                                             _retEventos.tpEv = _evtInfoRecEv.tpEv;
                                             // In this layout the base receipt number comes from
@@ -829,7 +827,7 @@ namespace Jalritor.EFDReinf
                                         {
                                             Entidade.Retornos _retEventos = new Retornos();
                                             _retEventos.codRetorno = _TStatus.cdRetorno;
-                                            _retEventos.dhProcess = (DateTime)_evtInfoRecEv.dhProcess;
+                                            _retEventos.dhProcess = _evtInfoRecEv.dhProcess;
                                             _retEventos.hash = _evtInfoRecEv.hash;
                                             _retEventos.tpEv = _evtInfoRecEv.tpEv;
                                             _retEventos.nrProtEnt = _evtInfoRecEv.nrProtEntr;

@@ -219,13 +219,13 @@ namespace Jalritor.EFDReinf
                         var eventos = retornoEventos.evento;
                         foreach (var retornoXML in eventos)
                         {
-                            var teste = retornoXML.retornoEvento;
+                            var xmlEvento = retornoXML.retornoEvento;
                             XmlDocument documentoRetornoCorreto = new XmlDocument();
 
                             // Each returned event is reloaded into its own document so it can be
                             // deserialized as a standalone evtRet return. Entries without an
                             // evtRet element are ignored.
-                            documentoRetornoCorreto.LoadXml(teste.OuterXml);
+                            documentoRetornoCorreto.LoadXml(xmlEvento.OuterXml);
 
                             if (documentoRetornoCorreto.GetElementsByTagName("evtRet").Count > 0)
                             {

@@ -34,8 +34,7 @@ namespace Jalritor.EFDReinf.Recibos
             ProcessarRetornoConsulta processarRetorno = new ProcessarRetornoConsulta(retorno);
             // For R1000 the result holds only DataInicioR1000 and can be null when no event
             // carries iniValid.
-            EventosRecibosRetorno evento = processarRetorno.Processar(_idEvento, _codigoEvento);
-            return evento;
+            return processarRetorno.Processar(_idEvento, _codigoEvento);
         }
     }
 }

@@ -34,8 +34,7 @@ namespace Jalritor.EFDReinf.Recibos
             var apiUrl = WebServiceURL.RetornaApiURLConsultaReciboAssincrono(_codigoEvento, $"{tipoInscricaoContribuinte}/{numeroInscricaoContribuinte}/{periodoApuracao}/{tipoInscricaoEstabelecimento}/{numeroInscricaoEstabelecimento}/{cnpjPrestador}");
             var transmissao = new Transmissao();
             var respostaXml = transmissao.Transmitir(_certificado, webServiceUrl, apiUrl);
-            var retorno = new ProcessarRetornoConsulta(respostaXml).Processar(_idEvento, _codigoEvento);
-            return retorno;
+            return new ProcessarRetornoConsulta(respostaXml).Processar(_idEvento, _codigoEvento);
         }
     }
 }

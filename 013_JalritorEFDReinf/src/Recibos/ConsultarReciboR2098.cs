@@ -32,8 +32,7 @@ namespace Jalritor.EFDReinf.Recibos
 
             ProcessarRetornoConsulta processarRetorno = new ProcessarRetornoConsulta(retorno);
             // Returns null when no returned event has an id equal to the stored event ID.
-            EventosRecibosRetorno evento = processarRetorno.Processar(_idEvento, _codigoEvento);
-            return evento;
+            return processarRetorno.Processar(_idEvento, _codigoEvento);
         }
     }
 }

@@ -32,8 +32,7 @@ namespace Jalritor.EFDReinf.Recibos
 
             ProcessarRetornoConsulta processarRetorno = new ProcessarRetornoConsulta(retorno);
             // The result is null when the reply lists no event with the stored ID.
-            EventosRecibosRetorno evento = processarRetorno.Processar(_idEvento, _codigoEvento);
-            return evento;
+            return processarRetorno.Processar(_idEvento, _codigoEvento);
         }
     }
 }

@@ -35,8 +35,7 @@ namespace Jalritor.EFDReinf.Recibos
             XmlDocument retorno = transmissao.Transmitir(_certificado, url, api);
 
             ProcessarRetornoConsulta processarRetorno = new ProcessarRetornoConsulta(retorno);
-            EventosRecibosRetorno evento = processarRetorno.Processar(_idEvento, _codigoEvento);
-            return evento;
+            return processarRetorno.Processar(_idEvento, _codigoEvento);
         }
     }
 }
