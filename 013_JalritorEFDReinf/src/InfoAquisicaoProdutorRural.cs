@@ -411,7 +411,7 @@ namespace Jalritor.EFDReinf
                                     // In this layout nrRecArqBase is read from infoRecEv. V1 reads
                                     // it from infoTotal.
                                     _retEventos.nrRecArqBase = _evtInfoRecEv.nrRecArqBase;
-                                    _retEventos.XmlEnvio = funcoesXMLHelper.PegarXML(xmlEnvio, _evtInfoRecEv.idEv, "Id"); ;
+                                    _retEventos.XmlEnvio = funcoesXMLHelper.PegarXML(xmlEnvio, _evtInfoRecEv.idEv, "Id");
                                     _retEventos.XmlRetEnvio = funcoesXMLHelper.PegarXML(xmlRetorno, _evtInfoRecEv.idEv, "Id");
                                     _AquisicaoProdutorRural.retEventos = _retEventos;
                                     _DescRetorno = "@" + _TStatus.descRetorno + ": " + _evtInfoRecEv.idEv;

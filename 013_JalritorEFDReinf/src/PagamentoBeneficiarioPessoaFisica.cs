@@ -515,7 +515,7 @@ namespace Jalritor.EFDReinf
 
             // This builds exempt entries from facts with code "12001" on the given date, one entry
             // with their summed gross amount. Exemption type 99 and the description are fixed.
-            var valoresIsentos = fatosGeradores.Where(f => f.DataFatoGerador == dataFatoGerador && f.CodigoNaturezaRendimento.Equals("12001")).Select(f => new { ValorRendimentoBruto = f.ValorRendimentoBruto }).ToList(); ;
+            var valoresIsentos = fatosGeradores.Where(f => f.DataFatoGerador == dataFatoGerador && f.CodigoNaturezaRendimento.Equals("12001")).Select(f => new { ValorRendimentoBruto = f.ValorRendimentoBruto }).ToList();
 
             if (valoresIsentos.Count() > 0)
             {

@@ -24,7 +24,7 @@ namespace Jalritor.EFDReinf.Recibos
 
         public EventosRecibosRetorno Consultar(byte tipoInscricaoContribuinte, string numeroInscricaoContribuinte)
         {
-            var url = WebServiceURL.RetornaBaseURLAssincrono(_ambiente); ;
+            var url = WebServiceURL.RetornaBaseURLAssincrono(_ambiente);
             // Path with only two segments, registration type and number, for example 1/12345678.
             var api = WebServiceURL.RetornaApiURLConsultaReciboAssincrono(_codigoEvento, $"{tipoInscricaoContribuinte}/{numeroInscricaoContribuinte}");
 

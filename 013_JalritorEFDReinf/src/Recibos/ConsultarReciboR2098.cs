@@ -22,7 +22,7 @@ namespace Jalritor.EFDReinf.Recibos
         {
             // The base address depends only on the environment byte, while the event code and the
             // taxpayer and period segments go into the API path built on the next line.
-            var url = WebServiceURL.RetornaBaseURLAssincrono(_ambiente); ;
+            var url = WebServiceURL.RetornaBaseURLAssincrono(_ambiente);
             var api = WebServiceURL.RetornaApiURLConsultaReciboAssincrono(_codigoEvento, $"{tipoInscricaoContribuinte}/{numeroInscricaoContribuinte}/{periodoApuracao}");
 
             Transmissao transmissao = new Transmissao();

@@ -22,7 +22,7 @@ namespace Jalritor.EFDReinf.Recibos
         {
             // The API path has three segments in this order: registration type, registration
             // number and assessment period.
-            var url = WebServiceURL.RetornaBaseURLAssincrono(_ambiente); ;
+            var url = WebServiceURL.RetornaBaseURLAssincrono(_ambiente);
             var api = WebServiceURL.RetornaApiURLConsultaReciboAssincrono(_codigoEvento, $"{tipoInscricaoContribuinte}/{numeroInscricaoContribuinte}/{periodoApuracao}");
 
             Transmissao transmissao = new Transmissao();

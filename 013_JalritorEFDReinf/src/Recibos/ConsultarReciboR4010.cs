@@ -24,7 +24,7 @@ namespace Jalritor.EFDReinf.Recibos
         /// </summary>
         public EventosRecibosRetorno Consultar(byte tipoInscricaoContribuinte, string numeroInscricaoContribuinte, string periodoApuracao, byte tipoInscricaoEstabelecimento,string numeroInscricaoEstabelecimento, string cpfBeneficiario)
         {
-            var url = WebServiceURL.RetornaBaseURLAssincrono(_ambiente); ;
+            var url = WebServiceURL.RetornaBaseURLAssincrono(_ambiente);
             // Path segments in order: type/number/period/establishment type/establishment
             // number/CPF, for example 1/12345678/2024-01/1/12345678000190/12345678901.
             var api = WebServiceURL.RetornaApiURLConsultaReciboAssincrono(_codigoEvento, $"{tipoInscricaoContribuinte}/{numeroInscricaoContribuinte}/{periodoApuracao}/{tipoInscricaoEstabelecimento}/{numeroInscricaoEstabelecimento}/{cpfBeneficiario}");

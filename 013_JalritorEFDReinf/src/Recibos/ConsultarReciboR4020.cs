@@ -24,7 +24,7 @@ namespace Jalritor.EFDReinf.Recibos
         /// </summary>
         public EventosRecibosRetorno Consultar(byte tipoInscricaoContribuinte, string numeroInscricaoContribuinte, string periodoApuracao, byte tipoInscricaoEstabelecimento,string numeroInscricaoEstabelecimento , string cnpjBeneficiario)
         {
-            var url = WebServiceURL.RetornaBaseURLAssincrono(_ambiente); ;
+            var url = WebServiceURL.RetornaBaseURLAssincrono(_ambiente);
             // Values are interpolated without escaping, so the segments must not contain '/' or
             // characters that are special in a URL.
             var api = WebServiceURL.RetornaApiURLConsultaReciboAssincrono(_codigoEvento, $"{tipoInscricaoContribuinte}/{numeroInscricaoContribuinte}/{periodoApuracao}/{tipoInscricaoEstabelecimento}/{numeroInscricaoEstabelecimento}/{cnpjBeneficiario}");

@@ -186,7 +186,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                         titulo.OcorrenciaCodigoRetorno = TextoHelper.Substring(linha, 15, 2);
                         titulo.OcorrenciaCodigoMotivo = TextoHelper.Substring(linha, 213, 2);
                         titulo.Layout = Layout.CNAB_240;
-                        titulo.Numero = TextoHelper.Substring(linha, 58, 15).Trim(); ;
+                        titulo.Numero = TextoHelper.Substring(linha, 58, 15).Trim();
                         titulo.NossoNumero = TextoHelper.Substring(linha, 37, 20).Trim();
                         titulo.Cliente = TextoHelper.Substring(linha, 148, 40).Trim();
                         titulo.Valor = TextoHelper.Substring(linha, 81, 15).Decimal() / 100;
