@@ -81,8 +81,7 @@ namespace Evvavex.Cryptography.BouncyCastle
             // Keys are 2048 bits, drawn from a fresh random source on each call.
             KeyGenerationParameters param = new KeyGenerationParameters(new SecureRandom(), 2048);
             rsaKeyPairGenerator.Init(param);
-            AsymmetricCipherKeyPair keypair = rsaKeyPairGenerator.GenerateKeyPair();
-            return keypair;
+            return rsaKeyPairGenerator.GenerateKeyPair();
         }
 
 
@@ -106,16 +105,16 @@ namespace Evvavex.Cryptography.BouncyCastle
                 var pr = new PemReader(parser);
 
                 var key = pr.ReadObject();
-                AsymmetricKeyParameter pub;
+                AsymmetricKeyParameter keyParameter;
                 if (privateKey)
                 {
-                    pub = ((AsymmetricCipherKeyPair)key).Private;
+                    keyParameter = ((AsymmetricCipherKeyPair)key).Private;
                 }
                 else
                 {
-                    pub = ((AsymmetricCipherKeyPair)key).Public;
+                    keyParameter = ((AsymmetricCipherKeyPair)key).Public;
                 }
-                return pub;
+                return keyParameter;
             }
 
         }
@@ -131,10 +130,7 @@ namespace Evvavex.Cryptography.BouncyCastle
                 var pr = new PemReader(parser);
 
                 var key = pr.ReadObject();
-                AsymmetricKeyParameter pub;
-
-                pub = (AsymmetricKeyParameter)(key);
-                return pub;
+                return (AsymmetricKeyParameter)(key);
             }
 
         }
@@ -148,9 +144,8 @@ namespace Evvavex.Cryptography.BouncyCastle
             var privateKeyConvertiedToAsymmetricKeyParameter = (ConvertStringToKeyPair(pemEncodedKey));
             var pubblicKeyConvertiedToAsymmetricKeyParameter = (ConvertStringToKeyPair(pemEncodedKey, false));
             
-            AsymmetricCipherKeyPair keyPair = new AsymmetricCipherKeyPair(pubblicKeyConvertiedToAsymmetricKeyParameter, 
+            return new AsymmetricCipherKeyPair(pubblicKeyConvertiedToAsymmetricKeyParameter, 
                 privateKeyConvertiedToAsymmetricKeyParameter);
-            return keyPair;
         }
 
 
@@ -168,7 +163,7 @@ namespace Evvavex.Cryptography.BouncyCastle
                 var pr = new PemReader(parser);
 
                 var certPem = parser.Peek() == '-' ? (X509Certificate)pr.ReadObject() : null;
-                cert = (X509Certificate)certPem;
+                cert = certPem;
             }
             if (cert == null)
                 cert = new X509Certificate(certificadoBytes);
@@ -199,10 +194,7 @@ namespace Evvavex.Cryptography.BouncyCastle
 
 
             // The store is rewritten with definite-length encoding before it is returned.
-            var dddd = Org.BouncyCastle.Pkcs.Pkcs12Utilities.ConvertToDefiniteLength(pfxBytes);
-
-
-            return dddd;
+            return Org.BouncyCastle.Pkcs.Pkcs12Utilities.ConvertToDefiniteLength(pfxBytes);
         }
 
         public static AsymmetricCipherKeyPair GetKeypair(System.Security.Cryptography.RSA rsa)
