@@ -18,8 +18,7 @@ namespace Evvavex.DigitalSignature.X509Certificates
             var distinguished_name = GetCertificateAuthorData(certificado.Subject);
             // The date uses local time and the current culture's format.
             var dataAssinatura = DateTime.Now.ToString();
-            string result = "Assinado digitalmente por: " + distinguished_name + Environment.NewLine + "Data: " + dataAssinatura;
-            return result;
+            return "Assinado digitalmente por: " + distinguished_name + Environment.NewLine + "Data: " + dataAssinatura;
         }
 
         public static MemoryStream SignBytes(MemoryStream memoryStream, X509Certificate2 certificado)

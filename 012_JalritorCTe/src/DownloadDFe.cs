@@ -91,8 +91,7 @@ namespace Jalritor.CT_e
                 distInt.Item1 = _distNSU;
             }
 
-            var xmlDocument = Serializacao.Serializar(distInt, "http://www.portalfiscal.inf.br/cte");
-            return xmlDocument;
+            return Serializacao.Serializar(distInt, "http://www.portalfiscal.inf.br/cte");
         }
         /// <summary>
         /// codUF is accepted but not written into this envelope.

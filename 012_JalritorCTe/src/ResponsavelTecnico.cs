@@ -61,8 +61,7 @@ namespace Jalritor.CT_e
             // Encoding.ASCII turns any non-ASCII character into '?' before hashing. The SHA-1
             // result is always 20 bytes.
             byte[] data = Encoding.ASCII.GetBytes(input);
-            byte[] hash = sha.ComputeHash(data);
-            return hash;
+            return sha.ComputeHash(data);
         }
     }
 }

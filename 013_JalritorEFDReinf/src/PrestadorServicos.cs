@@ -594,9 +594,7 @@ namespace Jalritor.EFDReinf
             // Success texts come first and accumulated error texts after them; the whole Motivo is
             // replaced on each query.
             reinf.Motivo = retornoMensagem + retornoMensagemErro;
-            int cdResposta  = status.cdResposta;
-
-            return cdResposta;
+            return status.cdResposta;
         }
 
         /// <summary>

@@ -99,8 +99,7 @@ namespace Jalritor.EFDReinf
         /// <returns>Api do URL</returns>
         public static string RetornaApiURLRecepcaoAssincrono()
         {
-            string BaseUrl = string.Format("/recepcao/lotes");
-            return BaseUrl;
+            return string.Format("/recepcao/lotes");
         }
 
         /// <summary>
@@ -111,8 +110,7 @@ namespace Jalritor.EFDReinf
         {
             // protocolo is inserted unescaped; a null protocolo formats as empty, giving
             // "/consulta/lotes/".
-            string BaseUrl = string.Format("/consulta/lotes/{0}", protocolo);
-            return BaseUrl;
+            return string.Format("/consulta/lotes/{0}", protocolo);
         }
 
         /// <summary>
@@ -124,8 +122,7 @@ namespace Jalritor.EFDReinf
             // The recibo path interpolates evento through string.Format, so the CodigoEvento
             // member name (via ToString) lands in the path, not its numeric value; renaming enum
             // members changes the URL.
-            string BaseUrl = string.Format("/consulta/reciboevento/{0}/{1}", evento, endPoint);
-            return BaseUrl;
+            return string.Format("/consulta/reciboevento/{0}/{1}", evento, endPoint);
         }
         #endregion
         #endregion "Métodos"

@@ -1830,8 +1830,7 @@ namespace Jalritor.Impostos
 		private decimal RateiaValorISSQN(decimal baseCalculoTotalISSQN, decimal valorTotalISSQN, decimal baseCalculoItem)
 		{
 			decimal percentualItem = baseCalculoItem * 100 / baseCalculoTotalISSQN;
-			decimal valorItem = Evvavex.Util.ConversorHelper.Round(valorTotalISSQN * percentualItem / 100, 2);
-			return valorItem;
+			return Evvavex.Util.ConversorHelper.Round(valorTotalISSQN * percentualItem / 100, 2);
 
 		}
 
@@ -1872,9 +1871,7 @@ namespace Jalritor.Impostos
 
 			// Rows with an empty origin and the company's state as destination hold the company
 			// state's internal rate. If there is no such row the result is 0.
-			decimal aliquota = Venda.RegrasICMSInterestadual.Where(icms => icms.EstadoDestino.Equals(empresa.Estado) && icms.EstadoOrigem == "").Select(icms => icms.AliquotaICMSInterna).FirstOrDefault();
-
-			return aliquota;
+			return Venda.RegrasICMSInterestadual.Where(icms => icms.EstadoDestino.Equals(empresa.Estado) && icms.EstadoOrigem == "").Select(icms => icms.AliquotaICMSInterna).FirstOrDefault();
 		}
 
 		private decimal ValorPauta(Empresa empresa, decimal precoPauta, decimal valorUnitario, decimal quantidadeLiquida)

@@ -858,8 +858,7 @@ namespace Jalritor.CT_e.EnvioCTeOS_4_00
             List<TCTeOSInfCteInfCTeNorm> norm = new List<TCTeOSInfCteInfCTeNorm>();
             norm.Add(inf);
 
-            object[] listaNormal = norm.ToArray();
-            return listaNormal;
+            return norm.ToArray();
         }
 
         private TCTeOSInfCteInfCTeNormInfServico CriarTag_TCTeOSInfCteInfCTeNormInfServico(CTe entCte)

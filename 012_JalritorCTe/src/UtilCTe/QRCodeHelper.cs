@@ -121,8 +121,7 @@ namespace Jalritor.CT_e.UtilCTe
                 strSign = string.Empty;
             }
 
-            string urlFinal = string.Format("{0}{1}{2}", strQrCode, strChave, strSign);
-            return urlFinal;
+            return string.Format("{0}{1}{2}", strQrCode, strChave, strSign);
         }
 
         private string ConverterParaSHA1(string valor)
@@ -133,9 +132,7 @@ namespace Jalritor.CT_e.UtilCTe
             var sha1 = new SHA1CryptoServiceProvider();
 
             byte[] hashBytes = sha1.ComputeHash(bytes);
-            string hashString = Convert.ToBase64String(hashBytes);
-
-            return hashString;
+            return Convert.ToBase64String(hashBytes);
         }
 
         /// <summary>

@@ -136,15 +136,13 @@ namespace Jalritor.CT_e.UtilCTe
 
         public static string ToBase64(byte[] data)
         {
-            string dataBase64 = System.Convert.ToBase64String(data);
-            return dataBase64;
+            return System.Convert.ToBase64String(data);
         }
 
         public static byte[] FromBase64(string base64String)
         {
             // Throws FormatException for input that is not valid Base64.
-            byte[] data = System.Convert.FromBase64String(base64String);
-            return data;
+            return System.Convert.FromBase64String(base64String);
         }
     }
 }

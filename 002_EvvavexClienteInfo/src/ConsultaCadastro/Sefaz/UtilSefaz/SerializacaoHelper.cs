@@ -23,8 +23,7 @@ namespace Evvavex.ClienteInfo.ConsultaCadastro.Sefaz.UtilSefaz
             // The empty prefix maps the uri as the default namespace, keeping the output free of
             // xsi/xsd prefixes.
             ns.Add("", uri);
-            var xmlObj = XmlHelper.Serialize(xml, ns);
-            return xmlObj;
+            return XmlHelper.Serialize(xml, ns);
         }
     }
 }
