@@ -16,7 +16,7 @@ namespace Jalritor.Util.Forms
             // each later one 3.
             int larguraEspacoExceto = RetornaLarguraTexto("  ", fonte) - RetornaLarguraTexto(" ", fonte);
 
-            string preenco = string.Empty;
+            string preenchimento = string.Empty;
             int retornoEspacos;
 
             int larguraTexto = RetornaLarguraTexto(texto, fonte);
@@ -51,18 +51,18 @@ namespace Jalritor.Util.Forms
                         // overshoot by one space.
                         for (int b = 0; retornoEspacos > b; b += b == 0 ? larguraEspaco : larguraEspacoExceto)
                         {
-                            preenco += " ";
+                            preenchimento += " ";
                         }
 
                         if (ladoEsquerdo)
-                            linha += preenco;
+                            linha += preenchimento;
                         else
-                            linha = preenco + linha;
+                            linha = preenchimento + linha;
 
                         // Lines are joined with no separator, each padded to larguraTotal.
                         retorno += linha;
                         linha = string.Empty;
-                        preenco = string.Empty;
+                        preenchimento = string.Empty;
                     }
                     i++;
                 }
@@ -72,13 +72,13 @@ namespace Jalritor.Util.Forms
                 retornoEspacos = larguraTotal - RetornaLarguraTexto(texto, fonte);
                 for (int a = 0; retornoEspacos > a; a += a == 0 ? larguraEspaco : larguraEspacoExceto)
                 {
-                    preenco += " ";
+                    preenchimento += " ";
                 }
 
                 if (ladoEsquerdo)
-                    texto += preenco;
+                    texto += preenchimento;
                 else
-                    texto = preenco + texto;
+                    texto = preenchimento + texto;
 
                 retorno = texto;
             }

@@ -244,8 +244,8 @@ namespace Jalritor.EFDReinf
                 throw new RegraDeNegocioException("Erro: Arquivo xml de retorno está em branco!");
             }
 
-            string RetorofOk = "";
-            string RetorofNOk = "";
+            string retornoMensagem = "";
+            string retornoMensagemErro = "";
             XmlHelper xmlHelper = new Jalritor.EFDReinf.UtilReinf.XmlHelper();
 
             Schemas.v2_01_02.retornoLoteEventosAssincrono.Reinf retorno = Evvavex.Serialization.Xml.XmlHelper.Deserialize<Schemas.v2_01_02.retornoLoteEventosAssincrono.Reinf>(xmlRetorno);
@@ -323,10 +323,10 @@ namespace Jalritor.EFDReinf
                                     reinf.evtAberturaFechamento4000.ID = infoRecEv.idEv.ToString();
                                     reinf.evtAberturaFechamento4000.retEventos = retornos;
 
-                                    // RetorofOk is overwritten, not appended, so with several
-                                    // events only the last success message is kept. RetorofNOk
+                                    // retornoMensagem is overwritten, not appended, so with several
+                                    // events only the last success message is kept. retornoMensagemErro
                                     // accumulates across events.
-                                    RetorofOk = "@" + ideStatus.descRetorno + ": " + infoRecEv.idEv.ToString();
+                                    retornoMensagem = "@" + ideStatus.descRetorno + ": " + infoRecEv.idEv.ToString();
                                 }
                                 else if (ideStatus.cdRetorno == 1)
                                 {
@@ -343,7 +343,7 @@ namespace Jalritor.EFDReinf
                                     }
 
                                     if (contagem.Length > 0)
-                                        RetorofNOk += "@Erro:" + evento.Id.ToString() + "\n " + contagem;
+                                        retornoMensagemErro += "@Erro:" + evento.Id.ToString() + "\n " + contagem;
 
                                     Entidade.Retornos retornos = new Entidade.Retornos();
                                     retornos.codRetorno = ideStatus.cdRetorno;
@@ -366,7 +366,7 @@ namespace Jalritor.EFDReinf
                                     reinf.evtAberturaFechamento4000.ID = infoRecEv.idEv.ToString();
                                     reinf.evtAberturaFechamento4000.retEventos = retornos;
 
-                                    RetorofOk = "@" + ideStatus.descRetorno + ": " + infoRecEv.idEv;
+                                    retornoMensagem = "@" + ideStatus.descRetorno + ": " + infoRecEv.idEv;
                                 }
                             }
                         }
@@ -382,13 +382,13 @@ namespace Jalritor.EFDReinf
                 }
                 else
                 {
-                    RetorofOk = string.Format("Erro: {0}-{1}", statusRetorno.cdResposta, statusRetorno.descResposta);
+                    retornoMensagem = string.Format("Erro: {0}-{1}", statusRetorno.cdResposta, statusRetorno.descResposta);
 
                     // With no occurrences, status 1 means the batch is still being processed. It
                     // is returned with an "Erro:" motive so the polling loop tries again.
                     if (statusRetorno.cdResposta != 1)
                     {
-                        throw new RegraDeNegocioException(RetorofOk);
+                        throw new RegraDeNegocioException(retornoMensagem);
                     }
 
                 }
@@ -396,7 +396,7 @@ namespace Jalritor.EFDReinf
 
             // The motive joins the success and error texts. An empty result is possible when no
             // event was matched.
-            reinf.Motivo = RetorofOk + RetorofNOk;
+            reinf.Motivo = retornoMensagem + retornoMensagemErro;
 
             // The caller uses this value to decide whether polling continues, where 1 means retry.
             return statusRetorno.cdResposta;

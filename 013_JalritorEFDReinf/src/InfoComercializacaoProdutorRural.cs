@@ -70,7 +70,7 @@ namespace Jalritor.EFDReinf
 
             // The event is signed before it is embedded in the batch. The batch envelope itself is
             // not signed.
-            XmlDocument xmlSig2 = AssinarXML.AssinarXml(xmldoc, "evtComProd", certificado);
+            XmlDocument xmlSig = AssinarXML.AssinarXml(xmldoc, "evtComProd", certificado);
 
             Schemas.v2_01_02.envioLoteEventosAssincrono.Reinf _envioLote = new Schemas.v2_01_02.envioLoteEventosAssincrono.Reinf();
             Schemas.v2_01_02.envioLoteEventosAssincrono.TIdeContribuinte ideContribuinte = new Schemas.v2_01_02.envioLoteEventosAssincrono.TIdeContribuinte();
@@ -85,7 +85,7 @@ namespace Jalritor.EFDReinf
             Schemas.v2_01_02.envioLoteEventosAssincrono.TArquivoReinf arquivo = new Schemas.v2_01_02.envioLoteEventosAssincrono.TArquivoReinf();
             // The signed DocumentElement is placed as-is inside the batch. Changing it after this
             // point would invalidate the signature.
-            arquivo.Any = xmlSig2.DocumentElement;
+            arquivo.Any = xmlSig.DocumentElement;
             // The batch item Id repeats the event ID, because IdLote was set from it in
             // GerarReinf.
             arquivo.Id = reinf.IdLote.ToString();

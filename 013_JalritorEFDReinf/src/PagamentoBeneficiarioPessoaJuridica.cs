@@ -168,8 +168,8 @@ namespace Jalritor.EFDReinf {
 			string apiURLConsulta = WebServiceURL.RetornaApiURLConsultaAssincrono(reinf.ProtocoloEnvioLote);
 
 			/// Controle de tentativa de consulta, serão 3 tentativas, a cada 3 segundos.
-			int tentativa1 = 1;
-			while (tentativa1 <= 3) {
+			int tentativas = 1;
+			while (tentativas <= 3) {
 				// The sleep comes before each query, so even a batch that is ready at once waits 3
 				// seconds, and three rounds with code 1 add up to at least 9 seconds on the
 				// calling thread.
@@ -185,7 +185,7 @@ namespace Jalritor.EFDReinf {
 				if (retorno != 1)
 					break;
 
-				tentativa1++;
+				tentativas++;
 			}
 		}
 

@@ -519,8 +519,8 @@ namespace Jalritor.CT_e.EnvioCTeOS_4_00
             if (!string.IsNullOrEmpty(entCte.Emit_CEP))
                 enderEmit.CEP = entCte.Emit_CEP.ToString().PadLeft(8, '0');
 
-            var type1 = entCte.Emit_SiglaUF.ToUpper();
-            enderEmit.UF = (TUF_sem_EX)Enum.Parse(typeof(TUF_sem_EX), type1);
+            var siglaUF = entCte.Emit_SiglaUF.ToUpper();
+            enderEmit.UF = (TUF_sem_EX)Enum.Parse(typeof(TUF_sem_EX), siglaUF);
 
             // Phones shorter than 6 characters are dropped rather than sent.
             if (!string.IsNullOrEmpty(entCte.Emit_Telefone))

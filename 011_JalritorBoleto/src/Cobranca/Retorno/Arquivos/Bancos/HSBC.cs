@@ -245,11 +245,11 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                         case "U":
                             if (!addTarifa)
                             {
-                                string testeDataPag = TextoHelper.Substring(linhaarquivo, 137, 2) + "/" + TextoHelper.Substring(linhaarquivo, 139, 2) + "/" + TextoHelper.Substring(linhaarquivo, 141, 4);
-                                if (testeDataPag == "00/00/0000" || testeDataPag == "  /  /    ")
+                                string dataPagamento = TextoHelper.Substring(linhaarquivo, 137, 2) + "/" + TextoHelper.Substring(linhaarquivo, 139, 2) + "/" + TextoHelper.Substring(linhaarquivo, 141, 4);
+                                if (dataPagamento == "00/00/0000" || dataPagamento == "  /  /    ")
                                     dataTarifa = string.Empty;
                                 else
-                                    dataTarifa = testeDataPag;
+                                    dataTarifa = dataPagamento;
 
                                 if (dataTarifa == "") dataTarifa = dataTarifaTemp;
                                 // Final fallback is today's date when both the U line and the
