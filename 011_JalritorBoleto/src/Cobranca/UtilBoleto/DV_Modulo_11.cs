@@ -28,20 +28,20 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
             while (true)
             {
                 int PesoTemp = 2;
-                int temp = 0;
-                int temp2 = 0;
+                int digito = 0;
+                int soma = 0;
                 // Weights run 2 up to 7 from the right and then repeat.
                 for (int i = (NossoNumero.Length - 1); i >= 0; i--)
                 {
-                    temp = ConversorHelper.Int(NossoNumero.Substring(i, 1));
-                    temp2 += (temp * PesoTemp);
+                    digito = ConversorHelper.Int(NossoNumero.Substring(i, 1));
+                    soma += (digito * PesoTemp);
                     if (PesoTemp >= 7)
                         PesoTemp = 2;
                     else
                         PesoTemp++;
                 }
                 
-                DV = (temp2 % 11);
+                DV = (soma % 11);
                 if (DV != 1)
                     break;
 
@@ -102,13 +102,13 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
             while (true)
             {
                 int PesoTemp = 2;
-                int temp = 0;
-                int temp2 = 0;
+                int digito = 0;
+                int soma = 0;
 
                 for (int i = (NossoNumero.Length - 1); i >= 0; i--)
                 {
-                    temp = ConversorHelper.Int(NossoNumero.Substring(i, 1));
-                    temp2 += (temp * PesoTemp);
+                    digito = ConversorHelper.Int(NossoNumero.Substring(i, 1));
+                    soma += (digito * PesoTemp);
                     if (PesoTemp >= 7)
                         PesoTemp = 2;
                     else
@@ -117,7 +117,7 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
 
                 // Same loop as the Banrisul method, but only the digit is returned. Any bump to
                 // the last digit is dropped.
-                DV = (temp2 % 11);
+                DV = (soma % 11);
                 if (DV != 1)
                     break;
 
@@ -153,21 +153,21 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
         private int RestoDivisaoNossoNumero_Inicio_9(string NossoNumero)
         {
             int PesoTemp = 9;
-            int temp = 0;
-            int temp2 = 0;
+            int digito = 0;
+            int soma = 0;
 
             // For example, "12" gives 2*9 + 1*8 = 26, so the remainder is 4.
             for (int i = (NossoNumero.Length - 1); i >= 0; i--)
             {
-                temp = ConversorHelper.Int(NossoNumero.Substring(i, 1));
-                temp2 = (temp2 + (temp * PesoTemp));
+                digito = ConversorHelper.Int(NossoNumero.Substring(i, 1));
+                soma = (soma + (digito * PesoTemp));
                 if (PesoTemp == 2)
                     PesoTemp = 9;
                 else
                     PesoTemp = (PesoTemp - 1);
             }
 
-            return (temp2 % 11);
+            return (soma % 11);
         }
         /// <summary>
         /// Prefixes carteira and weights from 2 up to moduloFim, starting at the rightmost digit.
@@ -177,44 +177,44 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
         {
             string fullStr = carteira + nossoNumero;
             int PesoTemp = 2;
-            int temp = 0;
-            int temp2 = 0;
+            int digito = 0;
+            int soma = 0;
 
             for (int i = (fullStr.Length - 1); i >= 0; i--)
             {
-                temp = ConversorHelper.Int(fullStr.Substring(i, 1));
-                temp2 += (temp * PesoTemp);
+                digito = ConversorHelper.Int(fullStr.Substring(i, 1));
+                soma += (digito * PesoTemp);
                 if (PesoTemp == moduloFim)
                     PesoTemp = 2;
                 else
                     PesoTemp++;
             }
 
-            return (temp2 % 11);
+            return (soma % 11);
         }
         public int CodigoBarras(string CodigoBarras)
         {
             int s = 2;
-            int num1 = 0;
-            int num2 = 0;
-            int num3 = 0;
+            int digito = 0;
+            int soma = 0;
+            int resto = 0;
             int DV_Mod11;
             // Reads only the last 43 characters, from right to left, with weights 2..9. The input
             // must be at least 43 characters long.
             for (int index = 1; index <= 43; ++index)
             {
-                num1 = ConversorHelper.Int(CodigoBarras.Substring(CodigoBarras.Length - index).Substring(0, 1));
+                digito = ConversorHelper.Int(CodigoBarras.Substring(CodigoBarras.Length - index).Substring(0, 1));
                 if (s > 9)
                 {
                     s = 2;
                 }
 
-                num2 += num1 * s;
+                soma += digito * s;
                 ++s;
             }
 
-            num3 = num2 % 11;
-            DV_Mod11 = 11 - num3;
+            resto = soma % 11;
+            DV_Mod11 = 11 - resto;
             // Results of 0, 1, 10 or 11 all map to 1, so the barcode digit is never 0.
             if (DV_Mod11 == 0 || DV_Mod11 > 9 || DV_Mod11 == 1)
                 return 1;
@@ -224,28 +224,28 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
         public int CodigoBarras_Caixa(string CodigoBarras)
         {
             int s = 2;
-            int num1 = 0;
-            int num2 = 0;
-            int num3 = 0;
+            int digito = 0;
+            int soma = 0;
+            int resto = 0;
             int DV_Mod11;
             for (int index = 1; index <= 43; ++index)
             {
-                num1 = ConversorHelper.Int(CodigoBarras.Substring(CodigoBarras.Length - index).Substring(0, 1));
+                digito = ConversorHelper.Int(CodigoBarras.Substring(CodigoBarras.Length - index).Substring(0, 1));
                 if (s > 9)
                 {
                     s = 2;
                 }
 
-                num2 = num2 + num1 * s;
+                soma = soma + digito * s;
                 ++s;
             }
 
             // A sum below 11 skips the modulo. For example, a sum of 4 gives 7, and a sum of 0
             // gives 11.
-            if (num2 < 11)
-                return 11 - num2;
-            num3 = num2 % 11;
-            DV_Mod11 = 11 - num3;
+            if (soma < 11)
+                return 11 - soma;
+            resto = soma % 11;
+            DV_Mod11 = 11 - resto;
             if (DV_Mod11 == 0 || DV_Mod11 > 9)
                 return 1;
             return DV_Mod11;
@@ -253,27 +253,27 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
 
         public int CampoLivre_Caixa(string CampoLivre)
         {
-            int num1 = 2;
-            int num2 = 0;
-            int num3 = 0;
-            int num4 = 0;
+            int peso = 2;
+            int digito = 0;
+            int soma = 0;
+            int resto = 0;
             int DV_Mod11;
             for (int index = CampoLivre.Length - 1; index >= 0; --index)
             {
-                num2 = ConversorHelper.Int(CampoLivre.Substring(index, 1));
-                num3 += num2 * num1;
-                if (num1 == 9)
-                    num1 = 2;
+                digito = ConversorHelper.Int(CampoLivre.Substring(index, 1));
+                soma += digito * peso;
+                if (peso == 9)
+                    peso = 2;
                 else
-                    ++num1;
+                    ++peso;
             }
 
             // As above, a sum below 11 returns 11 - sum directly, which can be 11 for an all-zero
             // field. Otherwise results above 9 become 0.
-            if (num3 < 11)
-                return 11 - num3;
-            num4 = num3 % 11;
-            DV_Mod11 = 11 - num4;
+            if (soma < 11)
+                return 11 - soma;
+            resto = soma % 11;
+            DV_Mod11 = 11 - resto;
             if (DV_Mod11 > 9)
                 return 0;
             return DV_Mod11;
@@ -299,40 +299,40 @@ namespace Jalritor.Boleto.Cobranca.UtilBoleto
 
         public string NossoNumero_Sicoob(string strNumero)
         {
-            int num1 = 0;
-            int num2 = 0;
-            int num3 = 0;
+            int soma = 0;
+            int digito = 0;
+            int posicao = 0;
 
             int i;
             // Weights 3, 1, 9, 7 cycle from the leftmost digit. Zero digits still advance the
-            // cycle, because num3 increments for every character.
+            // cycle, because posicao increments for every character.
             for (i = 0; i <= strNumero.Length - 1; i++)
             {
                 if (ConversorHelper.Int(strNumero[i].ToString()) > 0)
                 {
-                    if (num3 == 0)
-                        num1 = (num1 + (ConversorHelper.Int(strNumero[i].ToString()) * 3));
-                    else if (num3 == 1)
-                        num1 = (num1 + ConversorHelper.Int(strNumero[i].ToString()));
-                    else if (num3 == 2)
-                        num1 = (num1 + (ConversorHelper.Int(strNumero[i].ToString()) * 9));
-                    else if (num3 == 3)
-                        num1 = (num1 + (ConversorHelper.Int(strNumero[i].ToString()) * 7));
+                    if (posicao == 0)
+                        soma = (soma + (ConversorHelper.Int(strNumero[i].ToString()) * 3));
+                    else if (posicao == 1)
+                        soma = (soma + ConversorHelper.Int(strNumero[i].ToString()));
+                    else if (posicao == 2)
+                        soma = (soma + (ConversorHelper.Int(strNumero[i].ToString()) * 9));
+                    else if (posicao == 3)
+                        soma = (soma + (ConversorHelper.Int(strNumero[i].ToString()) * 7));
                 }
 
-                num3++;
-                if (num3 > 3)
-                    num3 = 0;
+                posicao++;
+                if (posicao > 3)
+                    posicao = 0;
             }
 
-            num2 = (num1 % 11);
+            digito = (soma % 11);
             // Remainders 0 and 1 give 0, otherwise 11 - r.
-            if (num2 == 0 || num2 == 1)
-                num2 = 0;
+            if (digito == 0 || digito == 1)
+                digito = 0;
             else
-                num2 = 11 - num2;
+                digito = 11 - digito;
 
-            return num2.ToString();
+            return digito.ToString();
         }
 
         public string Sisprime(string nossoNumero, string carteira)
