@@ -121,7 +121,7 @@ namespace Jalritor.DIME
             // The name is padded and cut to exactly 50 characters.
             linha += x.Nome.PadRight(50, espaco).Substring(0, 50);
             // A short DataHora is padded on the right with zeros up to 14 characters.
-            linha += x.DataHora.PadRight(14, '0').ToString();
+            linha += x.DataHora.PadRight(14, '0');
             sb.AppendLine(linha);
         }
         private void GeraRegistroContribuinte(Dime dime)
@@ -134,7 +134,7 @@ namespace Jalritor.DIME
             // A registration number longer than 9 digits keeps its last 9. For example,
             // "0012345678901" becomes "345678901", and "1234" becomes "000001234".
             if (!(x.NumeroInscricao.Length > 9))
-                linha += x.NumeroInscricao.PadLeft(9, zero).ToString();
+                linha += x.NumeroInscricao.PadLeft(9, zero);
             else
                 linha += x.NumeroInscricao.ToString().Substring(x.NumeroInscricao.Length - 9, 9);
             linha += x.NomeContribuinte.PadRight(50, espaco).Substring(0, 50);
@@ -151,7 +151,7 @@ namespace Jalritor.DIME
             linha += x.Substitutotributario.ToString();
             linha += x.PossuiEscritaContabil.ToString();
             // QuantidadeTrabalhadores is a string, left-padded to 5 digits; "12" becomes "00012".
-            linha += x.QuantidadeTrabalhadores.PadLeft(5, zero).ToString();
+            linha += x.QuantidadeTrabalhadores.PadLeft(5, zero);
             sb.AppendLine(linha);
         }
         private void GeraRegistroValoresFiscaisEntrada(Dime dime)
@@ -166,7 +166,7 @@ namespace Jalritor.DIME
                 // 31 - Valores Fiscais (Entrada)
                 linha = x.Registro;
                 linha += x.Quadro.ToString();
-                linha += ConversorHelper.SomenteNumeros(x.CFOP).PadLeft(5, zero).ToString();
+                linha += ConversorHelper.SomenteNumeros(x.CFOP).PadLeft(5, zero);
                 linha += FormatHelper.FormataDecimal(x.ValorContabil);
                 linha += FormatHelper.FormataDecimal(x.ValorBaseCalculo);
                 linha += FormatHelper.FormataDecimal(x.ValorImpostoCreditado);

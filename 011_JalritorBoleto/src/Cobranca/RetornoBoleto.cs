@@ -39,10 +39,10 @@ namespace Jalritor.Boleto.Cobranca
                         // Only segment T and U detail lines are read; header, trailer and other
                         // segments are skipped. Every line must be at least 14 characters long, or
                         // Substring throws.
-                        if (!linha.Substring(13, 1).ToString().Equals("T") && !linha.Substring(13, 1).ToString().Equals("U"))
+                        if (!linha.Substring(13, 1).Equals("T") && !linha.Substring(13, 1).Equals("U"))
                             continue;
 
-                        if (linha.Substring(13, 1).ToString().Equals("T"))
+                        if (linha.Substring(13, 1).Equals("T"))
                         {
                             // A T line opens a new record that the following U line completes, so
                             // T must come before its U. A U line with no T before it fills the
@@ -85,7 +85,7 @@ namespace Jalritor.Boleto.Cobranca
                             retorno.ValorTarifa = ConversorHelper.Decimal(linha.Substring(198, 15).Trim()) / 100;
                         }
 
-                        if (linha.Substring(13, 1).ToString().Equals("U"))
+                        if (linha.Substring(13, 1).Equals("U"))
                         {
                             int codigoMovimento = 0;
                             // The U line's value and interest replace the values from the T line;

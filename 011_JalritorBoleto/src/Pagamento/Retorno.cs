@@ -49,8 +49,8 @@ namespace Jalritor.Boleto.Pagamento
 
                             // The J-52 test reads positions 18 and 19, the same place where the
                             // remittance writes "52" after the blank and movement code.
-                            if (!(x.Substring(13, 1).ToString().Equals("J"))
-                                || (x.Substring(13, 1).ToString().Equals("J") && x.Substring(17, 2).ToString().Equals("52"))) 
+                            if (!(x.Substring(13, 1).Equals("J"))
+                                || (x.Substring(13, 1).Equals("J") && x.Substring(17, 2).Equals("52"))) 
                                 continue;
 
                             retorno.Add(new Entidades.Retorno()

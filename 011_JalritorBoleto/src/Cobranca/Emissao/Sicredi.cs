@@ -80,7 +80,7 @@ namespace Jalritor.Boleto.Cobranca.Emissao
             // which the typeable line slices at positions 0, 5 and 15.
             campoLivre += "1";
             campoLivre += "1";
-            campoLivre += boleto.NossoNumero.PadLeft(9, '0').ToString();
+            campoLivre += boleto.NossoNumero.PadLeft(9, '0');
             campoLivre += string.Format("{0:0000}", ConversorHelper.Int(boleto.Agencia));//4
             campoLivre += string.Format("{0:00}", ConversorHelper.Int(boleto.Posto));//2
             campoLivre += string.Format("{0:00000}", ConversorHelper.Int(boleto.CodigoCedente));//5
