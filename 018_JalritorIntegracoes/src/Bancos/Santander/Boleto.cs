@@ -190,7 +190,7 @@ namespace Jalritor.Integracoes.Bancos.Santander
 
                 string jsonCancelamento = JsonHelper.SerializeObject(bankSlipsCancel);
                 Comunicacao comunicacao = new Comunicacao(this._configuracao.URLAPIBoletos, "/collection_bill_management/v2/workspaces/" + boletoCancelamento.IDBoletoAPI + "/bank_slips", "");
-                var teste = comunicacao.asCertificado(this._configuracao.Certificado).asParameterHeader(new Santander(this._configuracao).MontaParameterHeaders()).PatchJsonAsync(jsonCancelamento);
+                comunicacao.asCertificado(this._configuracao.Certificado).asParameterHeader(new Santander(this._configuracao).MontaParameterHeaders()).PatchJsonAsync(jsonCancelamento);
             }
             catch (Exception ex)
             {
