@@ -224,7 +224,7 @@ namespace Jalritor.Integracoes.Sigep
             string numeroEtiquetaSemSigla = numeroEtiqueta.Substring(2, 10);
             string siglaPaisEtiqueta = numeroEtiqueta.Substring(10).Trim();
             string nfinal = numeroEtiquetaSemSigla;
-            string teste;
+            string digitoVerificador;
             int[] multiplicador = { 8, 6, 4, 2, 3, 5, 9, 7 };
             int soma = 0;
             int resto;
@@ -261,18 +261,18 @@ namespace Jalritor.Integracoes.Sigep
 
             if (resto == 0)
             {
-                teste = "5";
+                digitoVerificador = "5";
             }
             else if (resto == 1)
             {
-                teste = "0";
+                digitoVerificador = "0";
             }
             else
             {
-                teste = Evvavex.Util.ConversorHelper.Int((decimal)(11 - resto)) + "";
+                digitoVerificador = Evvavex.Util.ConversorHelper.Int((decimal)(11 - resto)) + "";
             }
 
-            nfinal = nfinal + teste;
+            nfinal = nfinal + digitoVerificador;
             // The result is the two-letter prefix, then the eight digits, then the check digit,
             // then the trimmed text from index 10 onward.
             nfinal = siglaEtiqueta + nfinal + siglaPaisEtiqueta;

@@ -42,9 +42,9 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
             var categorias = new List<Entidades.Categoria>();
             try
             {
-                var teste = GetCategories();
+                var categoryResponse = GetCategories();
                 // Only id and name are copied; Cod holds the store id as text.
-                categorias = teste.data.items.Where(x => x.pai == categoria).Select(item => new Entidades.Categoria()
+                categorias = categoryResponse.data.items.Where(x => x.pai == categoria).Select(item => new Entidades.Categoria()
                 {
                     Cod = item.id.ToString(),
                     Descricao = item.nome,

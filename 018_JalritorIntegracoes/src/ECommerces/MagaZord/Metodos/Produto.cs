@@ -143,12 +143,12 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
             p.comprimento = produto.Comprimento;
             try
             {
-                string obj = p.SerializeObject();
+                string json = p.SerializeObject();
 
                 // Força o Tls1.2
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
 
-                string retorno = new Comunicacao(urlComunicacao, "/api/v2/site/produto", "").asParameterHeader(listaParameterHeader).PostJsonAsync(obj);
+                string retorno = new Comunicacao(urlComunicacao, "/api/v2/site/produto", "").asParameterHeader(listaParameterHeader).PostJsonAsync(json);
 
                 // The integration code is recorded only after the POST returns without throwing,
                 // and it comes from the code that was sent, not from the response.
@@ -254,9 +254,9 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
 
             try
             {
-                string obj = p.SerializeObject(NullValueHandling.Ignore);
+                string json = p.SerializeObject(NullValueHandling.Ignore);
 
-                string retorno = new Comunicacao(urlComunicacao, "/api/v2/site/produto/" + produto.CodigoProdutoIntegracao, "").asParameterHeader(listaParameterHeader).PutJsonAsync(obj);
+                string retorno = new Comunicacao(urlComunicacao, "/api/v2/site/produto/" + produto.CodigoProdutoIntegracao, "").asParameterHeader(listaParameterHeader).PutJsonAsync(json);
 
                 produto.CodigoProdutoIntegracao = p.codigo;
             }

@@ -89,12 +89,12 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
             v.ean = produtoVariante.CodigoBarra;
             try
             {
-                string obj = v.SerializeObject();
+                string json = v.SerializeObject();
 
                 // Força o Tls1.2
                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
 
-                string retorno = new Comunicacao(urlComunicacao, "/api/v2/site/produto/" + codProdutoIntegracao + "/derivacao", "").asParameterHeader(listaParameterHeader).PostJsonAsync(obj);
+                string retorno = new Comunicacao(urlComunicacao, "/api/v2/site/produto/" + codProdutoIntegracao + "/derivacao", "").asParameterHeader(listaParameterHeader).PostJsonAsync(json);
 
                 // The local Cod is used as the derivation code, so Put and Delete address it by
                 // that same value.
@@ -159,9 +159,9 @@ namespace Jalritor.Integracoes.ECommerces.MagaZord.Metodos
 
             try
             {
-                string obj = v.SerializeObject();
+                string json = v.SerializeObject();
 
-                string retorno = new Comunicacao(urlComunicacao, "/api/v2/site/produto/" + codProdutoIntegracao + "/derivacao/" + produtoVariante.CodigoVarianteIntegracao, "").asParameterHeader(listaParameterHeader).PutJsonAsync(obj);
+                string retorno = new Comunicacao(urlComunicacao, "/api/v2/site/produto/" + codProdutoIntegracao + "/derivacao/" + produtoVariante.CodigoVarianteIntegracao, "").asParameterHeader(listaParameterHeader).PutJsonAsync(json);
 
                 produtoVariante.CodigoVarianteIntegracao = v.codigo;
             }
