@@ -31,8 +31,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
         {
             try
             {
-                var tmp = comuni.GetAsync(cod);
-                List<Cultura> entCollection = JsonHelper.DeserializeObjectList<Cultura>(tmp);
+                var jsonRetornado = comuni.GetAsync(cod);
+                List<Cultura> entCollection = JsonHelper.DeserializeObjectList<Cultura>(jsonRetornado);
                 if (entCollection != null && entCollection.Count == 1)
                     return entCollection[0];
                 else
@@ -60,8 +60,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
 				parametros.Add("tamanhoPagina", tamanhoPagina);
 				parametros.Add("retornarIntegracoes", retornarIntegracoes);
 
-                var tmp = comuni.GetAsync(parametros);
-                return JsonHelper.DeserializeObjectList<Cultura>(tmp); ;
+                var jsonRetornado = comuni.GetAsync(parametros);
+                return JsonHelper.DeserializeObjectList<Cultura>(jsonRetornado); ;
             }
             catch (Exception ex)
             {
@@ -79,8 +79,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
                 var parametros = new Dictionary<string, object>();
                 parametros.Add("retornarIntegracoes", retornarIntegracoes);
 
-                var tmp = comuni.GetAsync(parametros);
-                return JsonHelper.DeserializeObjectList<Cultura>(tmp); ;
+                var jsonRetornado = comuni.GetAsync(parametros);
+                return JsonHelper.DeserializeObjectList<Cultura>(jsonRetornado); ;
             }
             catch (Exception ex)
             {

@@ -32,8 +32,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
         {
             try
             {
-                var tmp = comuni.GetAsync(cod);
-                List<Diagnostico> entCollection = JsonHelper.DeserializeObjectList<Diagnostico>(tmp);
+                var jsonRetornado = comuni.GetAsync(cod);
+                List<Diagnostico> entCollection = JsonHelper.DeserializeObjectList<Diagnostico>(jsonRetornado);
                 if (entCollection != null && entCollection.Count == 1)
                     return entCollection[0];
                 else
@@ -63,8 +63,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
 				parametros.Add("tamanhoPagina", tamanhoPagina);
 				parametros.Add("retornarIntegracoes", retornarIntegracoes);
 
-                var tmp = comuni.GetAsync(parametros);
-                return JsonHelper.DeserializeObjectList<Diagnostico>(tmp); ;
+                var jsonRetornado = comuni.GetAsync(parametros);
+                return JsonHelper.DeserializeObjectList<Diagnostico>(jsonRetornado); ;
             }
             catch (Exception ex)
             {
@@ -82,8 +82,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
                 var parametros = new Dictionary<string, object>();
                 parametros.Add("retornarIntegracoes", retornarIntegracoes);
 
-                var tmp = comuni.GetAsync(parametros);
-                return JsonHelper.DeserializeObjectList<Diagnostico>(tmp); ;
+                var jsonRetornado = comuni.GetAsync(parametros);
+                return JsonHelper.DeserializeObjectList<Diagnostico>(jsonRetornado); ;
             }
             catch (Exception ex)
             {

@@ -32,8 +32,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
         {
             try
             {
-                var tmp = comuni.GetAsync(cod);
-                List<MV_ProdutoCultura> entCollection = JsonHelper.DeserializeObjectList<MV_ProdutoCultura>(tmp);
+                var jsonRetornado = comuni.GetAsync(cod);
+                List<MV_ProdutoCultura> entCollection = JsonHelper.DeserializeObjectList<MV_ProdutoCultura>(jsonRetornado);
                 if (entCollection != null && entCollection.Count == 1)
                     return entCollection[0];
                 else
@@ -55,8 +55,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
 				var parametros = new Dictionary<string, object>();
 				parametros.Add("codProduto", codProduto);
 				
-                var tmp = comuni.GetAsync(parametros);
-                return JsonHelper.DeserializeObjectList<MV_ProdutoCultura>(tmp); ;
+                var jsonRetornado = comuni.GetAsync(parametros);
+                return JsonHelper.DeserializeObjectList<MV_ProdutoCultura>(jsonRetornado); ;
             }
             catch (Exception ex)
             {

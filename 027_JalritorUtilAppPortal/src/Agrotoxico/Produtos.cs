@@ -30,8 +30,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
         {
             try
             {
-                var tmp = comuni.GetAsync(cod);
-                List<MV_Produto> entCollection = JsonHelper.DeserializeObjectList<MV_Produto>(tmp);
+                var jsonRetornado = comuni.GetAsync(cod);
+                List<MV_Produto> entCollection = JsonHelper.DeserializeObjectList<MV_Produto>(jsonRetornado);
                 if (entCollection != null && entCollection.Count == 1)
                     return entCollection[0];
                 else
@@ -62,8 +62,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
 				parametros.Add("pagina", pagina);
 				parametros.Add("tamanhoPagina", tamanhoPagina);
 
-                var tmp = comuni.GetAsync(parametros);
-                return JsonHelper.DeserializeObjectList<MV_Produto>(tmp); ;
+                var jsonRetornado = comuni.GetAsync(parametros);
+                return JsonHelper.DeserializeObjectList<MV_Produto>(jsonRetornado); ;
             }
             catch (Exception ex)
             {

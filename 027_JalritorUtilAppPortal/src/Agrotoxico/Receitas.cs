@@ -41,10 +41,10 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
                     parametros.Append($"&codReceitas={receita}");
                 }
 
-                var tmp = comuni.GetAsync(parametros.ToString());
+                var jsonRetornado = comuni.GetAsync(parametros.ToString());
 
                 // Expects a single object, not a list as the other catalogue calls do.
-                return JsonHelper.DeserializeObject<Produto>(tmp);
+                return JsonHelper.DeserializeObject<Produto>(jsonRetornado);
             }
             catch (Exception ex)
             {

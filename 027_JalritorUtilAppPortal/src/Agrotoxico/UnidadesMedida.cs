@@ -33,8 +33,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
         {
             try
             {
-                var tmp = comuni.GetAsync(cod);
-                List<UnidadeMedida> entCollection = JsonHelper.DeserializeObjectList<UnidadeMedida>(tmp);
+                var jsonRetornado = comuni.GetAsync(cod);
+                List<UnidadeMedida> entCollection = JsonHelper.DeserializeObjectList<UnidadeMedida>(jsonRetornado);
                 if (entCollection != null && entCollection.Count == 1)
                     return entCollection[0];
                 else
@@ -64,8 +64,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
 				parametros.Add("tamanhoPagina", tamanhoPagina);
 				parametros.Add("retornarIntegracoes", retornarIntegracoes);
 
-                var tmp = comuni.GetAsync(parametros);
-                return JsonHelper.DeserializeObjectList<UnidadeMedida>(tmp); ;
+                var jsonRetornado = comuni.GetAsync(parametros);
+                return JsonHelper.DeserializeObjectList<UnidadeMedida>(jsonRetornado); ;
             }
             catch (Exception ex)
             {
@@ -84,8 +84,8 @@ namespace Jalritor.Util.AppPortal.Agrotoxico
                 var parametros = new Dictionary<string, object>();
                 parametros.Add("retornarIntegracoes", retornarIntegracoes);
 
-                var tmp = comuni.GetAsync(parametros);
-                return JsonHelper.DeserializeObjectList<UnidadeMedida>(tmp); ;
+                var jsonRetornado = comuni.GetAsync(parametros);
+                return JsonHelper.DeserializeObjectList<UnidadeMedida>(jsonRetornado); ;
             }
             catch (Exception ex)
             {
