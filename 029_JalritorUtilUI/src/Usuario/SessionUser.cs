@@ -90,33 +90,33 @@ namespace Jalritor.Util.UI.Usuario
                 HttpCookie _httpCookie = _context.Request.Cookies[this.SessionName];
                 if (_httpCookie != null)
                 {
-                    PropertyDescriptorCollection y = TypeDescriptor.GetProperties(typeof(T));
+                    PropertyDescriptorCollection propriedades = TypeDescriptor.GetProperties(typeof(T));
                     session = new T();
-                    foreach (PropertyDescriptor yy in y)
+                    foreach (PropertyDescriptor propriedade in propriedades)
                     {
-                        if (_httpCookie[yy.Description] != null)
+                        if (_httpCookie[propriedade.Description] != null)
                         {
-                            dynamic valorDynamic = HttpUtility.UrlDecode(_httpCookie[yy.Description]);
+                            dynamic valorDynamic = HttpUtility.UrlDecode(_httpCookie[propriedade.Description]);
 
-                            if (yy.PropertyType.IsEnum)
+                            if (propriedade.PropertyType.IsEnum)
                             {
-                                yy.SetValue(session, Enum.Parse(yy.PropertyType, valorDynamic));
+                                propriedade.SetValue(session, Enum.Parse(propriedade.PropertyType, valorDynamic));
                             }
-                            else if (yy.PropertyType == typeof(DateTime?) || yy.PropertyType == typeof(DateTime))
+                            else if (propriedade.PropertyType == typeof(DateTime?) || propriedade.PropertyType == typeof(DateTime))
                             {
                                 if (String.IsNullOrEmpty(valorDynamic))
                                 {
-                                    if (yy.PropertyType != typeof(DateTime?))
-                                        yy.SetValue(session, DateTime.MinValue);
+                                    if (propriedade.PropertyType != typeof(DateTime?))
+                                        propriedade.SetValue(session, DateTime.MinValue);
                                 }
                                 else
                                 {
-                                    yy.SetValue(session, Convert.ChangeType(valorDynamic, Nullable.GetUnderlyingType(yy.PropertyType) ?? yy.PropertyType));
+                                    propriedade.SetValue(session, Convert.ChangeType(valorDynamic, Nullable.GetUnderlyingType(propriedade.PropertyType) ?? propriedade.PropertyType));
                                 }
                             }
                             else
                             {
-                                yy.SetValue(session, Convert.ChangeType(valorDynamic, Nullable.GetUnderlyingType(yy.PropertyType) ?? yy.PropertyType));
+                                propriedade.SetValue(session, Convert.ChangeType(valorDynamic, Nullable.GetUnderlyingType(propriedade.PropertyType) ?? propriedade.PropertyType));
                             }
                         }
                     }
@@ -131,12 +131,12 @@ namespace Jalritor.Util.UI.Usuario
 
         internal void CreateSession(T session)
         {
-            var y = TypeDescriptor.GetProperties(typeof(T));
+            var propriedades = TypeDescriptor.GetProperties(typeof(T));
             var httpCookie = new HttpCookie(this.SessionName);
-            foreach (PropertyDescriptor yy in y)
+            foreach (PropertyDescriptor propriedade in propriedades)
             {
-                var valor = HttpUtility.UrlEncode((yy.GetValue(session) ?? DBNull.Value).ToString());
-                httpCookie.Values.Add(yy.Description, valor);
+                var valor = HttpUtility.UrlEncode((propriedade.GetValue(session) ?? DBNull.Value).ToString());
+                httpCookie.Values.Add(propriedade.Description, valor);
             }
 
             _context.Response.Cookies.Add(httpCookie);
