@@ -146,9 +146,9 @@ namespace Jalritor.Integracoes.Sigep
                         // The service table can supply a declared-value code other than 019 for
                         // this posting service. The range checks below only recognise 019 and 064,
                         // so any other code passes without a limit.
-                        var t = servicosXServicosAdicionais.Where(x => x.CodServicos == obj.CodigoServicoPostagem && x.SiglaServicosAdicionais.Contains("VD")).Select(x => x.IDServicosAdicionais).FirstOrDefault();
-                        if (!string.IsNullOrWhiteSpace(t))
-                            listCodigoServicoAdicional.Add(ConversorHelper.Short(t));
+                        var codigoValorDeclarado = servicosXServicosAdicionais.Where(x => x.CodServicos == obj.CodigoServicoPostagem && x.SiglaServicosAdicionais.Contains("VD")).Select(x => x.IDServicosAdicionais).FirstOrDefault();
+                        if (!string.IsNullOrWhiteSpace(codigoValorDeclarado))
+                            listCodigoServicoAdicional.Add(ConversorHelper.Short(codigoValorDeclarado));
                         else
                             listCodigoServicoAdicional.Add(ConversorHelper.Short("019"));
                     }
