@@ -254,10 +254,10 @@ public class PathCliente
 
     public string Path_NFSeAssinadasLotes(DateTime DataEmissao)
     {
-        // Despite the variable name, the format "yyyyMM" gives year and month. A March 2024 issue
+        // The format "yyyyMM" gives year and month. A March 2024 issue
         // goes to "...\Assinadas\Lotes\202403", so NFSe files are split per month.
-        string Ano = DataEmissao.ToString("yyyyMM");
-        string diretorio = String.Format(@"{0}\Assinadas\Lotes\{1}", Path_NFSe(), Ano);
+        string AnoMes = DataEmissao.ToString("yyyyMM");
+        string diretorio = String.Format(@"{0}\Assinadas\Lotes\{1}", Path_NFSe(), AnoMes);
         return diretorio;
     }
 
@@ -269,8 +269,8 @@ public class PathCliente
 
     public string Path_NFSeDistribuicao(DateTime DataEmissao)
     {
-        string Ano = DataEmissao.ToString("yyyyMM");
-        string diretorio = String.Format(@"{0}\Distribuicao\{1}", Path_NFSe(), Ano);
+        string AnoMes = DataEmissao.ToString("yyyyMM");
+        string diretorio = String.Format(@"{0}\Distribuicao\{1}", Path_NFSe(), AnoMes);
         return diretorio;
     }
 
@@ -283,15 +283,15 @@ public class PathCliente
 
     public string Path_NFSeCanceladas(DateTime DataEmissao)
     {
-        string Ano = DataEmissao.ToString("yyyyMM");
-        string diretorio = String.Format(@"{0}\Distribuicao\{1}\Canceladas", Path_NFSe(), Ano);
+        string AnoMes = DataEmissao.ToString("yyyyMM");
+        string diretorio = String.Format(@"{0}\Distribuicao\{1}\Canceladas", Path_NFSe(), AnoMes);
         return diretorio;
     }
 
     public string Path_NFSeDanfse(DateTime DataEmissao)
     {
-        string Ano = DataEmissao.ToString("yyyyMM");
-        string diretorio = String.Format(@"{0}\Danfse\{1}", Path_NFSe(), Ano);
+        string AnoMes = DataEmissao.ToString("yyyyMM");
+        string diretorio = String.Format(@"{0}\Danfse\{1}", Path_NFSe(), AnoMes);
         return diretorio;
     }
 
@@ -307,8 +307,8 @@ public class PathCliente
     /// </summary>
     public string Path_NFSeDanfseCanceladas(DateTime DataEmissao, int CodCliente = 0)
     {
-        string Ano = DataEmissao.ToString("yyyyMM");
-        string diretorio = String.Format(@"{0}\Danfse\{1}\Canceladas", Path_NFSe(), Ano);
+        string AnoMes = DataEmissao.ToString("yyyyMM");
+        string diretorio = String.Format(@"{0}\Danfse\{1}\Canceladas", Path_NFSe(), AnoMes);
         return diretorio;
     }    
 
