@@ -172,7 +172,7 @@ namespace Jalritor.Util.UI.Controls
                 tabelaDetalhe.AllowCustomSorting = false;
             }
 
-            int pageSize = (int)RecordsPage == 0 ? VirtualItemCount : (int)RecordsPage;
+            int pageSize = RecordsPage == RecordsPageEnum.Todos ? VirtualItemCount : (int)RecordsPage;
             if (pageSize == 0) pageSize = 1;
             PageSize = pageSize;
             base.OnLoad(e);
@@ -269,7 +269,7 @@ namespace Jalritor.Util.UI.Controls
                 DropDownHelper.MontaCombo<RecordsPageEnum>(drlitens, false, "Value", "Value", false, false);
                 drlitens.SelectedIndexChanged += new EventHandler(drlPageSizeDropDownList_SelectedIndexChanged);
                 DropDownHelper.MostraCombo(drlitens, (int)RecordsPage);
-                PageSize = (int)RecordsPage == 0 ? VirtualItemCount == 0 ? 1 : VirtualItemCount : (int)RecordsPage;
+                PageSize = RecordsPage == RecordsPageEnum.Todos ? VirtualItemCount == 0 ? 1 : VirtualItemCount : (int)RecordsPage;
 
                 TableCell linkLabel = new TableCell();
 
@@ -444,7 +444,7 @@ namespace Jalritor.Util.UI.Controls
             RecordsPage = EnumHelper.RetornaEnum<RecordsPageEnum>(drlist.SelectedItem.Value);
             // The same size rule as OnLoad applies. The change is then raised as a jump to page 0,
             // so the page can rebind from the first page.
-            int pageSize = (int)RecordsPage == 0 ? VirtualItemCount : (int)RecordsPage;
+            int pageSize = RecordsPage == RecordsPageEnum.Todos ? VirtualItemCount : (int)RecordsPage;
             if (pageSize == 0) pageSize = 1;
             PageSize = pageSize;
             OnPageIndexChanged(new GridPageChangedEventArgs(null, "Page", 0));
