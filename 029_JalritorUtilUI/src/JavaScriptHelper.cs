@@ -324,9 +324,9 @@ namespace Jalritor.Util.UI
 		/// <param name="mostrarTodasCasasDecimais">if set to <c>true</c> [mostrar todas casas decimais].</param>
 		public static void JSTabEnter(this object Componente, string[] Proximo, TipoDeCampo tipoDeCampo = TipoDeCampo.Automatico, bool mostrarTodasCasasDecimais = false)
 		{
-            // decimal_ is 1 only when the enum value is -1, which is not one of the decimal
+            // decimal_ is 1 only for ApenasNumero (-1), which is not one of the decimal
             // members listed in the switch below.
-            int decimal_ = (int)tipoDeCampo == -1 ? 1 : 0;
+            int decimal_ = tipoDeCampo == TipoDeCampo.ApenasNumero ? 1 : 0;
             int hour = tipoDeCampo == TipoDeCampo.Hora ? 1 : 0;
             int valor = 0;
             int tipoDeCampo_ = 0;
