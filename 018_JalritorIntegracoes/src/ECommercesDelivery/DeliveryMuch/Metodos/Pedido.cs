@@ -111,7 +111,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.DeliveryMuch.Metodos
                     formaPagamento.Add(new PedidoFormaPagamento()
                     {
                         TipoPagamento = RetornaTipoPagamentoDelivery(pagamento),
-                        Descricao = (int)pagamento == 0 ? "Dinheiro" : (pagamento == TipoPagamento.Maquininha && pedido.payment.payment_form.card != null ? pedido.payment.payment_form.card.name : "Pago Online"),
+                        Descricao = pagamento == TipoPagamento.Dinheiro ? "Dinheiro" : (pagamento == TipoPagamento.Maquininha && pedido.payment.payment_form.card != null ? pedido.payment.payment_form.card.name : "Pago Online"),
                         PagamentoOnlineAprovado = pagamento == TipoPagamento.Online ? true : false
                     });
 
