@@ -286,7 +286,6 @@ namespace SqlServerStandIn
         public TsqlException MapError(SqliteException e)
         {
             string m = e.Message;
-            int i = m.IndexOf("SQLite Error", StringComparison.Ordinal);
             string msg = m.Contains("': ") ? m.Substring(m.IndexOf("': ", StringComparison.Ordinal) + 3) : m;
             if (msg.EndsWith("'.")) msg = msg.Substring(0, msg.Length - 2);
             int tag = msg.IndexOf(Functions.ErrorTag, StringComparison.Ordinal);

@@ -781,7 +781,6 @@ namespace SqlServerStandIn
 
         public static string MapTableName(SchemaObjectName so, Session session = null)
         {
-            var ids = so.Identifiers;
             string bas = so.BaseIdentifier.Value.TrimEnd(' ');
             string schema = so.SchemaIdentifier?.Value;
             if (schema != null && schema.Equals("sys", StringComparison.OrdinalIgnoreCase)) return "sys_" + bas.ToLowerInvariant();
