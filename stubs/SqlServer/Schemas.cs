@@ -1,6 +1,6 @@
 // Stand-in for SQL Server: schemas, database users and server logins. An object of a schema other than dbo is kept
-// under the SQLite name "schema.name" once CREATE SCHEMA made that schema; dbo's, and those of a schema never made
-// (as in databases made before schemas were kept), under their bare name. Logins live in master.
+// under the SQLite name "schema.name" once CREATE SCHEMA made that schema; dbo's, and those of a schema never made,
+// under their bare name. Logins live in master.
 using System;
 using System.Collections.Generic;
 using System.Linq;
