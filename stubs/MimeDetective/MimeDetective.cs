@@ -1,5 +1,6 @@
-// Small working replacement for the content-inspector API of the Mime-Detective package (the only
-// version served has an older API): a file type is known by the bytes it starts with.
+// Small working replacement for the content-inspector API of the Mime-Detective package as the code calls it (the
+// served version names its default definitions DefaultDefinitions, not Definitions.Default): a file type is known by
+// the bytes it starts with.
 using MimeDetective.Engine;
 using MimeDetective.Storage;
 using System;
