@@ -105,7 +105,7 @@ namespace SqlServerStandIn
         FunctionStatementBody Function(string name)
         {
             var def = Catalog.Scalar(Conn(), "SELECT definition FROM __tsql_modules WHERE type = 'FN' AND name = " + Catalog.Lit(name)) as string;
-            return def == null ? null : new TSql160Parser(true).Parse(new StringReader(def), out IList<ParseError> errs) is TSqlScript sc
+            return def == null ? null : new TSql160Parser(true).Parse(new StringReader(def), out _) is TSqlScript sc
                 ? sc.Batches.SelectMany(b => b.Statements).OfType<FunctionStatementBody>().FirstOrDefault() : null;
         }
 

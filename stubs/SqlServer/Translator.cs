@@ -257,7 +257,7 @@ namespace SqlServerStandIn
             {
                 var ids = (e as ColumnReferenceExpression)?.MultiPartIdentifier?.Identifiers;
                 if (ids == null || ids.Count != 2 || !ids[0].Value.Equals(alias, StringComparison.OrdinalIgnoreCase)) return null;
-                var copy = (ScalarSubquery)new TSql160Parser(true).ParseExpression(new StringReader(text), out IList<ParseError> errs);
+                var copy = (ScalarSubquery)new TSql160Parser(true).ParseExpression(new StringReader(text), out _);
                 var q = (QuerySpecification)copy.QueryExpression;
                 var item = q.SelectElements.OfType<SelectScalarExpression>().FirstOrDefault(x => ids[1].Value.Equals(ItemName(x), StringComparison.OrdinalIgnoreCase));
                 if (item == null) throw new TsqlException(207, "Invalid column name '" + ids[1].Value + "'.", 16, true);

@@ -60,7 +60,7 @@ namespace SqlServerStandIn
         /// <summary>A CROSS APPLY's outer rows are those for which its subquery gives a row: WHERE (...) AND EXISTS (subquery).</summary>
         static void KeepRowsWhereExists(QuerySpecification spec, QuerySpecification sub)
         {
-            var copy = (ScalarSubquery)new TSql160Parser(true).ParseExpression(new StringReader(Session.Tsql(new ScalarSubquery { QueryExpression = sub })), out IList<ParseError> errs);
+            var copy = (ScalarSubquery)new TSql160Parser(true).ParseExpression(new StringReader(Session.Tsql(new ScalarSubquery { QueryExpression = sub })), out _);
             BooleanExpression exists = new ExistsPredicate { Subquery = copy };
             if (spec.WhereClause != null)
                 exists = new BooleanBinaryExpression { BinaryExpressionType = BooleanBinaryExpressionType.And, FirstExpression = new BooleanParenthesisExpression { Expression = spec.WhereClause.SearchCondition }, SecondExpression = exists };

@@ -38,7 +38,7 @@ namespace SqlServerStandIn
             {
                 string name = "__a" + q.SelectElements.Count;
                 if (q.GroupByClause != null)
-                    q.GroupByClause.GroupingSpecifications.Add(new ExpressionGroupingSpecification { Expression = new TSql160Parser(true).ParseExpression(new StringReader(Session.Tsql(e)), out IList<ParseError> errs) });
+                    q.GroupByClause.GroupingSpecifications.Add(new ExpressionGroupingSpecification { Expression = new TSql160Parser(true).ParseExpression(new StringReader(Session.Tsql(e)), out _) });
                 q.SelectElements.Add(new SelectScalarExpression { Expression = e, ColumnName = new IdentifierOrValueExpression { Identifier = Id(name) } });
                 var c = new ColumnReferenceExpression { MultiPartIdentifier = new MultiPartIdentifier() };
                 c.MultiPartIdentifier.Identifiers.Add(Id(d.Alias.Value));

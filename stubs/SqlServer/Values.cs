@@ -47,7 +47,7 @@ namespace SqlServerStandIn
                 case string s:
                     s = s.Trim();
                     if (long.TryParse(s, NumberStyles.Integer, Inv, out var r)) return r;
-                    if (decimal.TryParse(s, NumberStyles.Float, Inv, out var dm) && s.IndexOfAny(new[] { 'e', 'E' }) < 0 && s.Contains('.'))
+                    if (decimal.TryParse(s, NumberStyles.Float, Inv, out _) && s.IndexOfAny(new[] { 'e', 'E' }) < 0 && s.Contains('.'))
                         throw new TsqlException(245, "Conversion failed when converting the varchar value '" + s + "' to data type int.");
                     if (s.Length == 0) return 0;
                     throw new TsqlException(245, "Conversion failed when converting the varchar value '" + s + "' to data type int.");
