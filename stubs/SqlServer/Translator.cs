@@ -815,8 +815,7 @@ namespace SqlServerStandIn
                 }
                 case SchemaObjectFunctionTableReference sf:
                 {
-                    var nt = new NamedTableReference { SchemaObject = OneName(MapTableName(sf.SchemaObject, s)), Alias = sf.Alias };
-                    return nt;
+                    return new NamedTableReference { SchemaObject = OneName(MapTableName(sf.SchemaObject, s)), Alias = sf.Alias };
                 }
                 case ColumnReferenceExpression cr:
                 {
