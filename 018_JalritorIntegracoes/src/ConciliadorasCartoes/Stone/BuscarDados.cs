@@ -138,13 +138,12 @@ namespace Jalritor.Integracoes.ConciliadorasCartoes.Stone
             // The date goes into the path as yyyyMMdd, so 5 March 2024 becomes
             // .../conciliation-file/20240305.
             string parameter = $@"{_configuracoes.StoneCode}/conciliation-file/{data:yyyyMMdd}";
-            string jsonRetorno = new Comunicacao(_configuracoes.urlBase, parameter, "")
+            string xmlRetorno = new Comunicacao(_configuracoes.urlBase, parameter, "")
                 .asAcceptedEncoding("gzip")
                 .asParameterHeader(_parameterHeaders)
                 .GetAsync();
-            // The body is parsed as XML even though the variable is named jsonRetorno.
             var xmlDocument = new System.Xml.XmlDocument();
-            xmlDocument.LoadXml(jsonRetorno);
+            xmlDocument.LoadXml(xmlRetorno);
             return XmlHelper.Deserialize<Conciliation>(xmlDocument);
         }
 

@@ -36,8 +36,8 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
             var titulo = new MV_Titulos();
             var linha = string.Empty;
             decimal valorTarifa = 0;
-            decimal vlValorDaTarifa = 0;
-            string dataDaTarifa = string.Empty;
+            decimal valorPago = 0;
+            string dataCredito = string.Empty;
             DateTime? dataPagamentoBoleto = null;
 
             // "06" is passed as a default settlement code. Only segments whose code at offset 15
@@ -100,32 +100,30 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
 
                     if (TextoHelper.Substring(linha, 13, 1) == "U")
                     {
-                        // Despite its name, this holds the amount received from the same field as
-                        // ValorRecebido.
-                        vlValorDaTarifa = TextoHelper.Substring(linha, 77, 15).Decimal();
-                        if (vlValorDaTarifa > 0)
-                            vlValorDaTarifa /= 100;
+                        valorPago = TextoHelper.Substring(linha, 77, 15).Decimal();
+                        if (valorPago > 0)
+                            valorPago /= 100;
 
-                        dataDaTarifa = TextoHelper.Substring(linha, 145, 2) + @"/" + TextoHelper.Substring(linha, 147, 2) + @"/" + TextoHelper.Substring(linha, 149, 4);
+                        dataCredito = TextoHelper.Substring(linha, 145, 2) + @"/" + TextoHelper.Substring(linha, 147, 2) + @"/" + TextoHelper.Substring(linha, 149, 4);
                         // An empty or zeroed credit date falls back to today, so DataCredito is
                         // never empty for settled slips.
-                        if (dataDaTarifa == "00/00/0000" || dataDaTarifa == "  /  /    ")
-                            dataDaTarifa = DateTime.Now.ToString("dd/MM/yyyy");
+                        if (dataCredito == "00/00/0000" || dataCredito == "  /  /    ")
+                            dataCredito = DateTime.Now.ToString("dd/MM/yyyy");
 
                         dataPagamentoBoleto = (TextoHelper.Substring(linha, 137, 2) + @"/" + TextoHelper.Substring(linha, 139, 2) + @"/" + TextoHelper.Substring(linha, 141, 4)).Date();
                         // An unreadable occurrence date becomes DateTime.MinValue after Date(). It
                         // then falls back to the credit date, which itself may be today.
                         if (dataPagamentoBoleto == DateTime.MinValue)
-                            dataPagamentoBoleto = dataDaTarifa.Date();
+                            dataPagamentoBoleto = dataCredito.Date();
                     }
 
                     // Only 6 and 9 map to a name. Other settlement codes configured by the caller
                     // get an empty TipoRetorno.
                     titulo.TipoRetorno = RetornaTipoRetorno(TextoHelper.Substring(linha, 15, 2).Int());
-                    titulo.DataCredito = dataDaTarifa.Date();
+                    titulo.DataCredito = dataCredito.Date();
                     titulo.DataPagamentoBoleto = dataPagamentoBoleto;
                     titulo.DataTarifa = dataPagamentoBoleto;
-                    titulo.ValorPago = vlValorDaTarifa;
+                    titulo.ValorPago = valorPago;
                     titulo.Baixa = true;
                 }
             }

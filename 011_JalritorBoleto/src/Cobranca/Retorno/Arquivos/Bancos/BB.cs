@@ -28,7 +28,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
             MV_Titulos retorno = new MV_Titulos();
             string linha = string.Empty;
             decimal valorTarifa = 0;
-            decimal valorJuros = 0;
+            decimal valorPago = 0;
             DateTime? dataEfetivaCredito = null;
             DateTime? dataLiquidacao = null;
 
@@ -92,11 +92,10 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                             continue;
                         }
 
-                        // Despite its name, this holds the amount received, columns 253–265
-                        // divided by 100. It becomes ValorPago.
-                        valorJuros = TextoHelper.Substring(linha, 253, 13).Decimal();
+                        // The amount received, columns 253–265 divided by 100.
+                        valorPago = TextoHelper.Substring(linha, 253, 13).Decimal();
 
-                        if (valorJuros > 0) valorJuros /= 100;
+                        if (valorPago > 0) valorPago /= 100;
 
                         // Unlike the due and payment dates, this date gets an explicit 20 prefix,
                         // giving 05/03/2024 from 050324.
@@ -114,7 +113,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                             retorno.DataPagamentoBoleto = retorno.DataOcorrencia.Date();
 
                         retorno.DataTarifa = dataEfetivaCredito;
-                        retorno.ValorPago = valorJuros;
+                        retorno.ValorPago = valorPago;
                         retorno.Baixa = true;
 
                         continue;
@@ -171,8 +170,8 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
 
                     if (TextoHelper.Substring(linha, 13, 1) == "U")
                     {
-                        valorJuros = TextoHelper.Substring(linha, 77, 15).Decimal();
-                        if (valorJuros > 0) valorJuros /= 100;
+                        valorPago = TextoHelper.Substring(linha, 77, 15).Decimal();
+                        if (valorPago > 0) valorPago /= 100;
 
                         dataLiquidacao = $"{TextoHelper.Substring(linha, 137, 2)}/{TextoHelper.Substring(linha, 139, 2)}/{TextoHelper.Substring(linha, 141, 4)}".Date();
                         dataEfetivaCredito = $"{TextoHelper.Substring(linha, 145, 2)}/{TextoHelper.Substring(linha, 147, 2)}/{TextoHelper.Substring(linha, 149, 4)}".Date();
@@ -192,7 +191,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                     retorno.DataPagamentoBoleto = dataLiquidacao.Date();
 
                     retorno.DataTarifa = dataEfetivaCredito.Date();
-                    retorno.ValorPago = valorJuros;
+                    retorno.ValorPago = valorPago;
                     retorno.Baixa = true;
                 }
             }
