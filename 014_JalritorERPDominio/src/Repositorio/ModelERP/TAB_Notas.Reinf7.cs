@@ -1,4 +1,4 @@
-// Names that only Reinf.RetornaNotas (RegrasDeNegocio/Fiscal/REINF/Reinf.7.cs) reads: a query over the
+// Names that only Reinf.RetornaNotas (RegrasDeNegocio/Fiscal/REINF/Reinf.NotasComercializacao.cs) reads: a query over the
 // notes of an older schema (service notes with the client's name, document and town on the note, the cash
 // entry's payment form and value) that nothing calls. This model's tables have no such columns, so they
 // are not mapped: the names let Reinf's parts compile together, and no query of this model reads them.

@@ -1,7 +1,7 @@
 // The SQL pieces of the stock class that the available stock (EstoqueDisponivel.QuerySQL), the stock
 // reports and the inventory embed in their queries: each returns an expression over
 // TAB_ProdutosEstoque (or TAB_ProdutosValorComercial) correlated to the caller's product alias, in
-// the form of the SQL pieces of EstoqueDisponivel.8.cs.
+// the form of the SQL pieces of EstoqueDisponivel.ConsultasSQL.cs.
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
 {
     using System;

@@ -1,5 +1,5 @@
 // The sources of available stock that the formula names (OS, PRV, PRDS, PRDSET) and whose SQL
-// forms stand in EstoqueDisponivel.8.cs/.9.cs, as queries on the context like the other sources.
+// forms stand in EstoqueDisponivel.ConsultasSQL.cs/.ProducoesSQL.cs, as queries on the context like the other sources.
 using System.Collections.Generic;
 using System.Linq;
 

@@ -168,7 +168,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.REINF.Entidades
         public bool? GerarRegistroR4010 { get; set; }
         public byte ValorAdicionalBaixaTitulos { get; set; } = 0;
 
-        // Set by Reinf.RetornaNotas (Reinf.7.cs), a query of an older notes schema that nothing calls.
+        // Set by Reinf.RetornaNotas (Reinf.NotasComercializacao.cs), a query of an older notes schema that nothing calls.
         public int? CodFormPag { get; set; }
         public string DataEmissaoDate { get; set; }
         public decimal ValorBruto { get; set; }
