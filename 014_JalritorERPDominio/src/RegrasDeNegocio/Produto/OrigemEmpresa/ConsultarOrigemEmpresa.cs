@@ -36,7 +36,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.OrigemEmpresa
         /// </summary>
         public IQueryable<MV_OrigemEmpresa> CarregaDados(FiltrosOrigemEmpresa filtros, string ordem = "", SortDirection direcaoOrdem = SortDirection.Descending)
         {
-            var b = db.TAB_ProdutosOrigemEmpresa.Join(db.TAB_Produtos, ori => ori.CodProdutos, prod => prod.Cod,
+            var consulta = db.TAB_ProdutosOrigemEmpresa.Join(db.TAB_Produtos, ori => ori.CodProdutos, prod => prod.Cod,
                 (ori, prod) => new
                 {
                     ori,
@@ -62,28 +62,28 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.OrigemEmpresa
 
             // AsExpandable lets LinqKit inline the predicate so Entity Framework can translate it
             // to SQL.
-            b = b.AsExpandable().Where(predicate);
+            consulta = consulta.AsExpandable().Where(predicate);
 
             switch (ordem)
             {
                 // Sorts by the numeric Origem code. DescricaoOrigem is computed in memory and
                 // cannot be translated into the query.
                 case "DescricaoOrigem":
-                    b = direcaoOrdem == SortDirection.Ascending ? b.OrderBy(x => x.Origem) : b.OrderByDescending(x => x.Origem);
+                    consulta = direcaoOrdem == SortDirection.Ascending ? consulta.OrderBy(x => x.Origem) : consulta.OrderByDescending(x => x.Origem);
                     break;
                 case "CodEmpresas":
-                    b = direcaoOrdem == SortDirection.Ascending ? b.OrderBy(x => x.CodEmpresas) : b.OrderByDescending(x => x.CodEmpresas);
+                    consulta = direcaoOrdem == SortDirection.Ascending ? consulta.OrderBy(x => x.CodEmpresas) : consulta.OrderByDescending(x => x.CodEmpresas);
                     break;
                 case "Empresa":
-                    b = direcaoOrdem == SortDirection.Ascending ? b.OrderBy(x => x.Empresa) : b.OrderByDescending(x => x.Empresa);
+                    consulta = direcaoOrdem == SortDirection.Ascending ? consulta.OrderBy(x => x.Empresa) : consulta.OrderByDescending(x => x.Empresa);
                     break;
                 // An empty or unknown sort key falls back to the highest Cod first and ignores the
                 // requested direction.
                 default:
-                    b = b.OrderByDescending(x => x.Cod);
+                    consulta = consulta.OrderByDescending(x => x.Cod);
                     break;
             }
-            return b;
+            return consulta;
         }
         #endregion
     }

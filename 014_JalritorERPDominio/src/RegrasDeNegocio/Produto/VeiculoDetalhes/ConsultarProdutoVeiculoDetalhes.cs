@@ -69,21 +69,21 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.VeiculoDetalhes
 
             // Starts from true so that each filter that is set narrows the result by AND. Codes
             // that are zero or negative and blank strings count as unset and add nothing.
-            var waa = LinqKit.PredicateBuilder.True<MV_ProdutoVeiculoDetalhes>();
+            var predicate = LinqKit.PredicateBuilder.True<MV_ProdutoVeiculoDetalhes>();
 
             if (filtros.CodEmpresas > 0)
-                waa = waa.And(x => x.CodEmpresas == filtros.CodEmpresas);
+                predicate = predicate.And(x => x.CodEmpresas == filtros.CodEmpresas);
             if (filtros.CodProdutos > 0)
-                waa = waa.And(x => x.CodProdutos == filtros.CodProdutos);
+                predicate = predicate.And(x => x.CodProdutos == filtros.CodProdutos);
             if (!string.IsNullOrWhiteSpace(filtros.Lote))
-                waa = waa.And(x => x.Lote == filtros.Lote);
+                predicate = predicate.And(x => x.Lote == filtros.Lote);
             if (filtros.TipoEstoque > 0)
-                waa = waa.And(x => x.TipoEstoque == filtros.TipoEstoque);
+                predicate = predicate.And(x => x.TipoEstoque == filtros.TipoEstoque);
             if (!string.IsNullOrWhiteSpace(filtros.Chassi))
-                waa = waa.And(x => x.Chassi == filtros.Chassi);
+                predicate = predicate.And(x => x.Chassi == filtros.Chassi);
 
             // AsExpandable lets Entity Framework translate the predicate that LinqKit combined.
-            consulta = consulta.AsExpandable().Where(waa);
+            consulta = consulta.AsExpandable().Where(predicate);
             dados = consulta;
             // The query is deferred. It runs on enumeration, reads filtros at that moment, and
             // needs the context to still be alive.
