@@ -102,9 +102,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Clientes.Email
         {
             int tipo = EnumHelper.RetornaIdDoEnumerado(Tipo);
             // Returns null when no customer has the given code.
-            var z = db.TAB_Clientes.Where(cli => cli.Cod == CodClientes).Select(cli => db.FUN_EmailCliente(cli.Cod, tipo)).FirstOrDefault();
-
-            return z;
+            return db.TAB_Clientes.Where(cli => cli.Cod == CodClientes).Select(cli => db.FUN_EmailCliente(cli.Cod, tipo)).FirstOrDefault();
         }
         #endregion [/Retronos]
 
