@@ -60,9 +60,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Anexos
 
             path = HttpContext.Current.Server.MapPath(path);
 
-            var fullPath = Path.Combine(path, nomeImagem);
-
-            return fullPath;
+            return Path.Combine(path, nomeImagem);
         }
     }
 }

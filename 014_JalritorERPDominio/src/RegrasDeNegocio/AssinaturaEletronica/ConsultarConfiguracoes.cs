@@ -89,9 +89,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica
             // Matches the company's own row or a shared row with CodEmpresas null or 0. Descending
             // order puts a positive company code ahead of the shared 0 row. Returns null when
             // nothing matches.
-            var list = db.TAB_AssinaturasEletronicasConfiguracoes.Where(conf => conf.CodEmpresas == codEmpresas || (conf.CodEmpresas ?? 0) == 0).OrderByDescending(conf => conf.CodEmpresas).Select(conf => conf.Token).FirstOrDefault();
-
-            return list;
+            return db.TAB_AssinaturasEletronicasConfiguracoes.Where(conf => conf.CodEmpresas == codEmpresas || (conf.CodEmpresas ?? 0) == 0).OrderByDescending(conf => conf.CodEmpresas).Select(conf => conf.Token).FirstOrDefault();
         }
 
         public string RetornaTokenChaveDocumento(string chaveDocumento)

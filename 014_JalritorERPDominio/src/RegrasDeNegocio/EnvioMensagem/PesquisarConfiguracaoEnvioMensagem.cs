@@ -36,9 +36,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem
         {
             // A descending sort puts nulls last in SQL Server, so the company's own row wins over
             // the shared row. Returns null if neither exists.
-            var configuracao = db.TAB_ConfiguradorEnvioMensagem.Where(x => x.CodEmpresas == codEmpresa || x.CodEmpresas == null).OrderByDescending(x => x.CodEmpresas).FirstOrDefault();
-
-            return configuracao;
+            return db.TAB_ConfiguradorEnvioMensagem.Where(x => x.CodEmpresas == codEmpresa || x.CodEmpresas == null).OrderByDescending(x => x.CodEmpresas).FirstOrDefault();
         }
     }
 }

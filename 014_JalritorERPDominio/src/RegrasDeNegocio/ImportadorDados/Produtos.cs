@@ -941,8 +941,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
         /// </summary>
         private Repositorio.ModelERP.TAB_ProdutosGrupos RetornaGrupo(string descricao, int? codGrupoPai, List<Repositorio.ModelERP.TAB_ProdutosGrupos> produtosGrupos)
         {
-            TAB_ProdutosGrupos grupoPai = produtosGrupos.Where(g => g.Descricao.ToLower().Equals(descricao.ToLower()) && g.CodGrupoPai == codGrupoPai).FirstOrDefault();
-            return grupoPai;
+            return produtosGrupos.Where(g => g.Descricao.ToLower().Equals(descricao.ToLower()) && g.CodGrupoPai == codGrupoPai).FirstOrDefault();
         }
 
         /// <summary>

@@ -428,9 +428,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
                     break;
             }
 
-            string retorno = declareIndicadorComposicao.ToString();
-
-            return retorno;
+            return declareIndicadorComposicao.ToString();
         }
 
         private List<Dados> RetornaDadosIndicador(string consultaIndicador, string aliasLimiarIndicador)

@@ -26,9 +26,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ReceitaAgronomica
         /// </summary>
         public RepositorioAgrotox.agrotoxico_TAB_ReceitaAgronomicaArquivos Pesquisar(int codReceitaAgronomica)
         {
-            var arquivo = _db.agrotoxico_TAB_ReceitaAgronomicaArquivos.Where(x => x.CodReceitaAgronomica == codReceitaAgronomica).FirstOrDefault();
-
-            return arquivo;
+            return _db.agrotoxico_TAB_ReceitaAgronomicaArquivos.Where(x => x.CodReceitaAgronomica == codReceitaAgronomica).FirstOrDefault();
         }
     }
 }

@@ -43,8 +43,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
             // Distinct removes banks reached both directly and through a group. For example, banks
             // 3, 7 and 12 give "3, 7, 12".
             var query = QueryBancoMovimentacao(codUsuario).Distinct().ToList();
-            var listProd = string.Join(", ", query);
-            return listProd;
+            return string.Join(", ", query);
         }
 
         public IQueryable<int> QueryBancoMovimentacao(int codUsuario = 0)

@@ -19,8 +19,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.Destaques
         /// </summary>
         public TAB_EcommerceDestaques Pesquisar(int Cod)
         {
-            var destaque = _db.TAB_EcommerceDestaques.Find(Cod);
-            return destaque;
+            return _db.TAB_EcommerceDestaques.Find(Cod);
         }
     }
 }

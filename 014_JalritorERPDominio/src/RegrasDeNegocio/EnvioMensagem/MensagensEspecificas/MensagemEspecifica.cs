@@ -330,8 +330,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.MensagensEspecifica
                 arquivos.Add(ordemEntrega.GerarBytes(filtros));
             }
             var pdf = new PDFMerge(arquivos);
-            var retorno = pdf.Marge().ToArray();
-            return retorno;
+            return pdf.Marge().ToArray();
         }
     }
 }

@@ -259,8 +259,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento
                 }
             }
 
-            var codFinanceiroTitulos = new GravarTitulos(_db).Gravar(titulo, persisteEntidade).Cod;
-            return codFinanceiroTitulos;
+            return new GravarTitulos(_db).Gravar(titulo, persisteEntidade).Cod;
         }
 
         /// <summary>

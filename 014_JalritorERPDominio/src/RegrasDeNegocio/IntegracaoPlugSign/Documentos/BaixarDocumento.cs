@@ -25,9 +25,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Documentos
         {
             try
             {
-                var consultarSolicitacao = new Integracoes.PlugSign.PlugSign().BaixarDocumento(chaveDocumento, token);
-
-                return consultarSolicitacao;
+                return new Integracoes.PlugSign.PlugSign().BaixarDocumento(chaveDocumento, token);
             }
             catch (Exception err)
             {

@@ -45,9 +45,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Documentos
         {
             try
             {
-                var documento = new PlugSign().ConsultarDocumento(chaveDocumento, token);
-
-                return documento;
+                return new PlugSign().ConsultarDocumento(chaveDocumento, token);
             }
             catch (Exception e)
             {

@@ -31,8 +31,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Documentos
             try
             {
                 // The service's response text is returned unchanged.
-                string retorno = new PlugSign().ExcluirDocumentoSolicitacaoAssinatura(idDocumento, token);
-                return retorno;
+                return new PlugSign().ExcluirDocumentoSolicitacaoAssinatura(idDocumento, token);
             }
             catch (Exception ex)
             {

@@ -27,9 +27,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Solicitacoes
             try
             {
                 // A new PlugSign client is created on every call.
-                var resultado = new PlugSign().ConsultarHistoricoAssinatura(chaveDocumento, token);
-
-                return resultado;
+                return new PlugSign().ConsultarHistoricoAssinatura(chaveDocumento, token);
             }
             catch (Exception ex)
             {

@@ -34,9 +34,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Solicitacoes
         {
             try
             {
-                var consultarSolicitacao = new Integracoes.PlugSign.PlugSign().EnviarSolicitacaoAssinatura(solicitacaoAssinatura, token);
-
-                return consultarSolicitacao;
+                return new Integracoes.PlugSign.PlugSign().EnviarSolicitacaoAssinatura(solicitacaoAssinatura, token);
             }
             catch (Exception err)
             {

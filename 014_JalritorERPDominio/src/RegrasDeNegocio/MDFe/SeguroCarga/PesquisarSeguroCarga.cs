@@ -20,9 +20,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.MDFe.SeguroCarga
         /// </summary>
         public TAB_MDFeSeguroCarga Pesquisar(int Cod)
         {
-            TAB_MDFeSeguroCarga seguroCargaDb = _db.TAB_MDFeSeguroCarga.Find(Cod);
-
-            return seguroCargaDb;
+            return _db.TAB_MDFeSeguroCarga.Find(Cod);
         }
     }
 }

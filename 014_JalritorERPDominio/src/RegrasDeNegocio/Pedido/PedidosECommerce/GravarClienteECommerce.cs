@@ -255,9 +255,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Pedido.PedidosECommerce
                 cliente.EstadoCivilModified = false;
                 cliente.CodAtividadesModified = false;
 
-                TAB_Clientes clienteRetorno = new GravarCliente(db).Gravar(cliente, true, pedido.VerificarConfiguracaoTelefoneObrigatorio, pedido.CpfConsumidorFinal, true);
-
-                return clienteRetorno;
+                return new GravarCliente(db).Gravar(cliente, true, pedido.VerificarConfiguracaoTelefoneObrigatorio, pedido.CpfConsumidorFinal, true);
             }
             catch (RegraDeNegocioException ex)
             {

@@ -252,8 +252,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
 
             subQuery.AppendLine(") ");
 
-            var query = subQuery.ToString();
-            return query;
+            return subQuery.ToString();
         }
 
         public string QueryOrdensServicosSQL(string codEmpresas, string aliasProduto = "prod.Cod", string aliasGrupo = "", string linhaGrade = "", string colunaGrade = "")

@@ -52,8 +52,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque
             kardex = kardex.OrderByDescending(x => x.Cod).ToList();
 
             List<MV_EstoqueKardexDivergente> estoqueKardexDivergente = CarregaKardexDivergente(ref kardex);
-            Tuple<List<MV_EstoqueKardex>, List<MV_EstoqueKardexDivergente>> result = new Tuple<List<MV_EstoqueKardex>, List<MV_EstoqueKardexDivergente>>(kardex, estoqueKardexDivergente);
-            return result;
+            return new Tuple<List<MV_EstoqueKardex>, List<MV_EstoqueKardexDivergente>>(kardex, estoqueKardexDivergente);
         }
 
         public void Reprocessar(Entidades.EstoqueKardexReprocessar estoqueKardexReprocessar)

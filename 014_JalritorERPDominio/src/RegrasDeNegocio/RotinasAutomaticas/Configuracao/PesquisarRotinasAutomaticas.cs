@@ -26,8 +26,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Configuracao
     /// </summary>
     public TAB_RotinasAutomaticas Pesquisar()
     {
-      TAB_RotinasAutomaticas tabRotinasAutomaticas = db.TAB_RotinasAutomaticas.FirstOrDefault();
-      return tabRotinasAutomaticas;
+      return db.TAB_RotinasAutomaticas.FirstOrDefault();
     }
   }
   #endregion

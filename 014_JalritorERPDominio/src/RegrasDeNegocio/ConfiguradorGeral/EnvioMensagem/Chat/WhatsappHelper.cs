@@ -97,8 +97,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ConfiguradorGeral.EnvioMensagem.C
             var regex = new Regex(@"(\n+)");
             // Newlines are kept, and one "<br />" is added after each run of them, so "a\n\nb"
             // becomes "a\n\n<br />b".
-            var result = regex.Replace(input, "$1<br />");
-            return result;
+            return regex.Replace(input, "$1<br />");
         }
 
     }

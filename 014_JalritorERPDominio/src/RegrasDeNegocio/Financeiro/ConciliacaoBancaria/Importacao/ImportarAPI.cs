@@ -32,9 +32,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoBancaria.Im
             ConciliacaoBancariaConfiguracao conciliacaoBancariaConfiguracao = RetornaConfiguracao(conciliacaoBancariaAPI);
             Jalritor.Integracoes.ConciliacaoBancaria.ConciliacaoBancaria importarConciliacaoBancaria = new Jalritor.Integracoes.ConciliacaoBancaria.ConciliacaoBancaria(conciliacaoBancariaConfiguracao);
 
-            var dadosRetorno = importarConciliacaoBancaria.BuscarExtrato();
-
-            return dadosRetorno;
+            return importarConciliacaoBancaria.BuscarExtrato();
         }
 
         private ConciliacaoBancariaConfiguracao RetornaConfiguracao(MV_ConciliacaoBancariaAPIFiltros conciliacaoBancariaAPIFiltros)

@@ -126,8 +126,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.Con
                 listaFinanceiro.AddRange(titulosFinanceiro.Where(queryParcelas.Compile()).ToList());
             }
 
-            List<DadosGrid> retorno = listaFinanceiro.OrderBy(x => x.DataEmissao).ThenBy(x => x.IDTransacaoCartao).ThenBy(x => x.NSUCartao).ToList();
-            return retorno;
+            return listaFinanceiro.OrderBy(x => x.DataEmissao).ThenBy(x => x.IDTransacaoCartao).ThenBy(x => x.NSUCartao).ToList();
         }
     }
 }

@@ -44,9 +44,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Agrotoxicos.Receita
         {
             // Pending means created by the session user with no receita yet, which Gravar does
             // when neither receita link is given. SessionUser must be set on the context.
-            var dataBaseDiagnostico = _db.agrotoxico_TAB_ReceitaDiagnosticos.Where(x => x.CodUsuarios == _db.SessionUser.Cod && x.CodReceita == null).ToList();
-
-            return dataBaseDiagnostico;
+            return _db.agrotoxico_TAB_ReceitaDiagnosticos.Where(x => x.CodUsuarios == _db.SessionUser.Cod && x.CodReceita == null).ToList();
         }
     }
 }

@@ -43,9 +43,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Tarefas.Tarefas.Entidades
         /// </summary>
         public Tarefa ClonarEntidade()
         {
-            var clone = (Tarefa)MemberwiseClone();
-
-            return clone;
+            return (Tarefa)MemberwiseClone();
         }
         #endregion
     }

@@ -61,8 +61,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.CRM.Atividades.Cards.Configuracoe
                 }
             }
             // Removes repeated codes while keeping the order in which they were first seen.
-            var listDistinct = atividadesTiposPais.Distinct().ToList();
-            return listDistinct;
+            return atividadesTiposPais.Distinct().ToList();
         }
     }
 }

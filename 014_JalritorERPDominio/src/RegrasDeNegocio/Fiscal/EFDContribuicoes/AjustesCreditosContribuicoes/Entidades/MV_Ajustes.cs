@@ -52,8 +52,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.AjustesCr
             {
                 // Expects a six-digit yyyyMM, so 202311 gives "11/2023". A shorter value such as 0
                 // makes Substring throw.
-                var periodo = string.Format("{0}/{1}", AnoMes.ToString().Substring(4, 2), AnoMes.ToString().Substring(0, 4));
-                return periodo;
+                return string.Format("{0}/{1}", AnoMes.ToString().Substring(4, 2), AnoMes.ToString().Substring(0, 4));
             }
         }
 
@@ -61,8 +60,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.AjustesCr
         {
             get
             {
-                var descricao = Evvavex.Util.EnumHelper.RetornaDescricaoDoEnumerado(IndicadorAjuste, true);
-                return descricao;
+                return Evvavex.Util.EnumHelper.RetornaDescricaoDoEnumerado(IndicadorAjuste, true);
             }
         }
 
@@ -70,8 +68,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.AjustesCr
         {
             get
             {
-                var descricao = Evvavex.Util.EnumHelper.RetornaDescricaoDoEnumerado(Tipo, true);
-                return descricao;
+                return Evvavex.Util.EnumHelper.RetornaDescricaoDoEnumerado(Tipo, true);
             }
         }
     }

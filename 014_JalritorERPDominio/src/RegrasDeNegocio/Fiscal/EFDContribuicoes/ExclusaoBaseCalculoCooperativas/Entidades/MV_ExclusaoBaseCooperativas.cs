@@ -49,9 +49,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ExclusaoB
             get
             {
                 // Needs AnoMes as six digits YYYYMM; 202403 formats as "03/2024".
-                string periodoFormatado = string.Format("{0}/{1}", AnoMes.ToString().Substring(4, 2), AnoMes.ToString().Substring(0, 4));
-
-                return periodoFormatado;
+                return string.Format("{0}/{1}", AnoMes.ToString().Substring(4, 2), AnoMes.ToString().Substring(0, 4));
             }
         }
 
@@ -59,9 +57,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ExclusaoB
         {
             get
             {
-                string tipoFormatado = EnumHelper.RetornaDescricaoDoEnumerado(Tipo, true);
-
-                return tipoFormatado;
+                return EnumHelper.RetornaDescricaoDoEnumerado(Tipo, true);
             }
         }
     }

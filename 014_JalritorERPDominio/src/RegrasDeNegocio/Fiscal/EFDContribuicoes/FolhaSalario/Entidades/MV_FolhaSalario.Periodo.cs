@@ -35,9 +35,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.FolhaSala
         {
             get
             {
-                string periodoFormatado = string.Format("{0}/{1}", AnoMes.ToString().Substring(4, 2), AnoMes.ToString().Substring(0, 4));
-
-                return periodoFormatado;
+                return string.Format("{0}/{1}", AnoMes.ToString().Substring(4, 2), AnoMes.ToString().Substring(0, 4));
             }
         }
     }

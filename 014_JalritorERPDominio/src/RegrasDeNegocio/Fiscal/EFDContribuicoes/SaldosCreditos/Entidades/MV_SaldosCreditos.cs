@@ -148,10 +148,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.SaldosCre
             {
                 // Requires AnoMes of at least six digits in year-month order, e.g. 202403 gives
                 // "03/2024". A shorter value such as 0 makes Substring throw.
-                string mesAno = $"{AnoMes.ToString().Substring(4, 2)}/{AnoMes.ToString().Substring(0, 4)}";
-
-
-                return mesAno;
+                return $"{AnoMes.ToString().Substring(4, 2)}/{AnoMes.ToString().Substring(0, 4)}";
 
             }
         }
@@ -161,9 +158,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.SaldosCre
             get
             {
 
-                string tipo = Evvavex.Util.EnumHelper.RetornaDescricaoDoEnumerado(Tipo, true);
-
-                return tipo;
+                return Evvavex.Util.EnumHelper.RetornaDescricaoDoEnumerado(Tipo, true);
             }
         }
 

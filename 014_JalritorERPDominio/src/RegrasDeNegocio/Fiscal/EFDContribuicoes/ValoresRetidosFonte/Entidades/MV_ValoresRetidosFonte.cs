@@ -100,8 +100,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ValoresRe
             {
                 // Expects AnoMes as a six-digit yyyyMM value: 202403 becomes "03/2024". Shorter
                 // values make Substring throw.
-                string periodo = $"{AnoMes.ToString().Substring(4, 2)}/{AnoMes.ToString().Substring(0, 4)}";
-                return periodo;
+                return $"{AnoMes.ToString().Substring(4, 2)}/{AnoMes.ToString().Substring(0, 4)}";
             }
         }
 
@@ -109,8 +108,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ValoresRe
         {
             get
             {
-                string tipowDescricao = UtilHelper.EnumHelper.RetornaDescricaoDoEnumerado(Tipo, true);
-                return tipowDescricao;
+                return UtilHelper.EnumHelper.RetornaDescricaoDoEnumerado(Tipo, true);
             }
         }
     }
