@@ -27,11 +27,11 @@ namespace Jalritor.ERP.Dominio.Tests
     /// The customers' financial position report built from its filter, and a customers' sheet
     /// imported by the data importer, on the context over the SQL Server stand-in.
     /// </summary>
-    public class Financeiro2Tests : IClassFixture<SqlServerStub>
+    public class FinanceiroClientesTests : IClassFixture<SqlServerStub>
     {
         private readonly SqlServerStub _servidor;
 
-        public Financeiro2Tests(SqlServerStub servidor)
+        public FinanceiroClientesTests(SqlServerStub servidor)
         {
             _servidor = servidor;
             ContextoSemServidor.Abrir().Dispose();

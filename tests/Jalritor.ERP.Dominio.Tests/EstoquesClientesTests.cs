@@ -17,11 +17,11 @@ namespace Jalritor.ERP.Dominio.Tests
     /// Stock reports on the context over the SQL Server stand-in: the customers' stock follow-up
     /// (sell-out) from the customers' informed stock and their purchases.
     /// </summary>
-    public class Estoque2Tests : IClassFixture<SqlServerStub>
+    public class EstoquesClientesTests : IClassFixture<SqlServerStub>
     {
         private readonly SqlServerStub _servidor;
 
-        public Estoque2Tests(SqlServerStub servidor)
+        public EstoquesClientesTests(SqlServerStub servidor)
         {
             _servidor = servidor;
             ContextoSemServidor.Abrir().Dispose();

@@ -31,11 +31,11 @@ namespace Jalritor.ERP.Dominio.Tests
     /// DevOps interaction moving an open activity (a finished one stays), and the PAF evidence check
     /// finding a record changed and then deleted outside the program.
     /// </summary>
-    public class rotinasTests : IClassFixture<SqlServerStub>
+    public class TarefasRotinasTests : IClassFixture<SqlServerStub>
     {
         private readonly SqlServerStub _servidor;
 
-        public rotinasTests(SqlServerStub servidor)
+        public TarefasRotinasTests(SqlServerStub servidor)
         {
             _servidor = servidor;
             ContextoSemServidor.Abrir().Dispose();

@@ -13,11 +13,11 @@ namespace Jalritor.ERP.Dominio.Tests
     /// <summary>
     /// The ICMS-ST reports built from their filters on the context over the SQL Server stand-in.
     /// </summary>
-    public class Fiscal3Tests : IClassFixture<SqlServerStub>
+    public class RelatoriosIcmsSTTests : IClassFixture<SqlServerStub>
     {
         private readonly SqlServerStub _servidor;
 
-        public Fiscal3Tests(SqlServerStub servidor)
+        public RelatoriosIcmsSTTests(SqlServerStub servidor)
         {
             _servidor = servidor;
             ContextoSemServidor.Abrir().Dispose();

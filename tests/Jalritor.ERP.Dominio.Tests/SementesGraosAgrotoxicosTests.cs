@@ -29,11 +29,11 @@ namespace Jalritor.ERP.Dominio.Tests
     /// The seed and grain reports and the pesticide integrations' loaders brought in by the last
     /// agro pass, on the context over the SQL Server stand-in.
     /// </summary>
-    public class Agro2Tests : IClassFixture<SqlServerStub>
+    public class SementesGraosAgrotoxicosTests : IClassFixture<SqlServerStub>
     {
         private readonly SqlServerStub _servidor;
 
-        public Agro2Tests(SqlServerStub servidor)
+        public SementesGraosAgrotoxicosTests(SqlServerStub servidor)
         {
             _servidor = servidor;
             ContextoSemServidor.Abrir().Dispose();

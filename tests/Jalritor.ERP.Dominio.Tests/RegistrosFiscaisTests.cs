@@ -19,11 +19,11 @@ namespace Jalritor.ERP.Dominio.Tests
     /// <summary>
     /// Fiscal records built from their filters on the context over the SQL Server stand-in.
     /// </summary>
-    public class Fiscal2Tests : IClassFixture<SqlServerStub>
+    public class RegistrosFiscaisTests : IClassFixture<SqlServerStub>
     {
         private readonly SqlServerStub _servidor;
 
-        public Fiscal2Tests(SqlServerStub servidor)
+        public RegistrosFiscaisTests(SqlServerStub servidor)
         {
             _servidor = servidor;
             ContextoSemServidor.Abrir().Dispose();

@@ -19,11 +19,11 @@ namespace Jalritor.ERP.Dominio.Tests
     /// Reports brought in by the second reports pass, built from their filters on the context over
     /// the SQL Server stand-in.
     /// </summary>
-    public class Relatorios2Tests : IClassFixture<SqlServerStub>
+    public class RelatoriosComissaoImportacaoTests : IClassFixture<SqlServerStub>
     {
         private readonly SqlServerStub _servidor;
 
-        public Relatorios2Tests(SqlServerStub servidor)
+        public RelatoriosComissaoImportacaoTests(SqlServerStub servidor)
         {
             _servidor = servidor;
             ContextoSemServidor.Abrir().Dispose();
