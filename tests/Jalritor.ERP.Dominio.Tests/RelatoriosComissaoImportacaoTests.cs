@@ -16,8 +16,8 @@ using Xunit;
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
-    /// Reports brought in by the second reports pass, built from their filters on the context over
-    /// the SQL Server stand-in.
+    /// The broker's commission and the import processes' stock analysis reports, built from their
+    /// filters on the context over the SQL Server stand-in.
     /// </summary>
     public class RelatoriosComissaoImportacaoTests : IClassFixture<SqlServerStub>
     {

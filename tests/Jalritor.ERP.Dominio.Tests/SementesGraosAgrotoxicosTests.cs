@@ -26,8 +26,8 @@ using Xunit;
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
-    /// The seed and grain reports and the pesticide integrations' loaders brought in by the last
-    /// agro pass, on the context over the SQL Server stand-in.
+    /// The seed and grain reports and the pesticide integrations' loaders, on the context over the
+    /// SQL Server stand-in.
     /// </summary>
     public class SementesGraosAgrotoxicosTests : IClassFixture<SqlServerStub>
     {
