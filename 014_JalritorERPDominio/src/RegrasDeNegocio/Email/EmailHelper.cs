@@ -187,10 +187,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Email
                 emailConfirmacaoLeitura = configuracao.EmailConfirmacaoLeitura;
                 // The SMTP field may carry a port after a colon, as in "host:2525", giving host
                 // "host" and port 2525; with no colon the port stays 587.
-                var aux = (smtp ?? string.Empty).Split(':');
-                smtp = aux[0];
-                if (aux.Length > 1)
-                    porta = aux[1].Int();
+                var partesSmtp = (smtp ?? string.Empty).Split(':');
+                smtp = partesSmtp[0];
+                if (partesSmtp.Length > 1)
+                    porta = partesSmtp[1].Int();
             }
 
             // When no configuration row exists or no e-mail is set in it, the fixed fallback

@@ -52,13 +52,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
             {
                 // Both values are known to be set here. They are copied to plain DateTime so they
                 // can be passed by ref.
-                DateTime aux = Evvavex.Util.ConversorHelper.Date(dataInicio);
-                DateTime auxf = Evvavex.Util.ConversorHelper.Date(dataFim);
+                DateTime dataInicioRetroativo = Evvavex.Util.ConversorHelper.Date(dataInicio);
+                DateTime dataFimRetroativo = Evvavex.Util.ConversorHelper.Date(dataFim);
 
-                AjustarPeriodoRetroativo(ref aux, ref auxf, intervalo, valuePeriodo);
+                AjustarPeriodoRetroativo(ref dataInicioRetroativo, ref dataFimRetroativo, intervalo, valuePeriodo);
 
-                dataInicio = aux;
-                dataFim = auxf;
+                dataInicio = dataInicioRetroativo;
+                dataFim = dataFimRetroativo;
             }
 
             // Any date still missing comes from the indicator's stored period, and if that is also
