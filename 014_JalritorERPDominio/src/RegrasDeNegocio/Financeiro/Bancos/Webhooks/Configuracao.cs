@@ -28,7 +28,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos.Webhooks
             //empresas cadastradas ERP
             var empresasCadastradas = _db.TAB_Empresas.Where(x => x.Ativo).Select(x => x.Cod).ToList();
 
-            var obj = _db.TAB_Bancos.Where(ban => ban.Cod == codBanco)
+            var banco = _db.TAB_Bancos.Where(ban => ban.Cod == codBanco)
                 .Select(ban => new
                 {
                     ban.Cod,
@@ -41,16 +41,16 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos.Webhooks
 
             // Throws when the bank row is missing or no company was found. The message shows the
             // requested code when there is no row.
-            if (obj == null || obj.CodEmpresas == 0)
+            if (banco == null || banco.CodEmpresas == 0)
             {
                 throw new Util.UI.Mensagens.Exception.RegraDeNegocioException(string.Format(
                     "Empresa padrão não selecionada para o banco {0} - {1}",
-                    obj?.Cod ?? codBanco,
-                    obj?.Descricao));
+                    banco?.Cod ?? codBanco,
+                    banco?.Descricao));
             }
 
             // Through ref, the callee fills the object that is returned below.
-            new Jalritor.ERP.Dominio.Integracoes.Pix.Integracao(Evvavex.Util.ConversorHelper.Int(obj.CodEmpresas), this._db)
+            new Jalritor.ERP.Dominio.Integracoes.Pix.Integracao(Evvavex.Util.ConversorHelper.Int(banco.CodEmpresas), this._db)
                 .CarregaConfiguracaoPix(ref configuracaoBancoSicrediExemplo, 0, codBanco, Enumerados.Origem.Outros);
 
             return configuracaoBancoSicrediExemplo;
