@@ -16,8 +16,7 @@ namespace Jalritor.SAT
             {
                 // Each getter builds its path and creates the folder on demand, grouped by year
                 // and month, e.g. 202405.
-                string str = this.CriarPath(string.Concat(this.pathCFe, string.Format("\\Cancelamentos\\{0}\\", this.anoMes)));
-                return str;
+                return this.CriarPath(string.Concat(this.pathCFe, string.Format("\\Cancelamentos\\{0}\\", this.anoMes)));
             }
         }
 
@@ -25,8 +24,7 @@ namespace Jalritor.SAT
         {
             get
             {
-                string str = this.CriarPath(string.Concat(this.pathCFe, string.Format("\\Cancelamentos\\Retorno\\{0}\\", this.anoMes)));
-                return str;
+                return this.CriarPath(string.Concat(this.pathCFe, string.Format("\\Cancelamentos\\Retorno\\{0}\\", this.anoMes)));
             }
         }
 
@@ -34,8 +32,7 @@ namespace Jalritor.SAT
         {
             get
             {
-                string str = this.CriarPath(string.Concat(this.pathCFe, string.Format("\\VendaEnvio\\{0}\\", this.anoMes)));
-                return str;
+                return this.CriarPath(string.Concat(this.pathCFe, string.Format("\\VendaEnvio\\{0}\\", this.anoMes)));
             }
         }
 
@@ -43,8 +40,7 @@ namespace Jalritor.SAT
         {
             get
             {
-                string str = this.CriarPath(string.Concat(this.pathCFe, string.Format("\\VendaRetornoAutorizado\\{0}\\", this.anoMes)));
-                return str;
+                return this.CriarPath(string.Concat(this.pathCFe, string.Format("\\VendaRetornoAutorizado\\{0}\\", this.anoMes)));
             }
         }
 

@@ -64,11 +64,11 @@ namespace Jalritor.Boleto.Pagamento.Remessa.Bradesco.Layouts
 			StringBuilder stringBuilder = new StringBuilder();
 			_totalRegistrosArquivo = 0;
 			_totalLotesArquivo = 0;
-			List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo> list = new List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo>();
-			List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo> list2 = new List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo>();
-			List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo> list3 = new List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo>();
-			List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo> list4 = new List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo>();
-			List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo> list5 = new List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo>();
+			List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo> linhaDigitavelBradesco = new List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo>();
+			List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo> linhaDigitavelOutrosBancos = new List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo>();
+			List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo> pixTransferencia = new List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo>();
+			List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo> pixQRCode = new List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo>();
+			List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo> concessionariaTributo = new List<Jalritor.Boleto.Pagamento.Entidades.MV_Titulo>();
 			// The order of these checks decides the batch. PIX kinds are taken first. Next, any
 			// barcode whose first three digits match the issuer's bank number joins the same-bank
 			// batch, even a utility or tax bill. Only after that do utility and tax bills go to
@@ -77,48 +77,48 @@ namespace Jalritor.Boleto.Pagamento.Remessa.Bradesco.Layouts
 			{
 				if (titulo.FormaLancamento == UtilPagamento.FormaLancamento.PIXTransferencia)
 				{
-					list3.Add(titulo);
+					pixTransferencia.Add(titulo);
 				}
 				else if (titulo.FormaLancamento == UtilPagamento.FormaLancamento.PIXQRCode)
 				{
-					list4.Add(titulo);
+					pixQRCode.Add(titulo);
 				}
 				else if (ConversorHelper.Int(TextoHelper.Substring(titulo.CodigoBarras, 0, 3)) == _remessaPagamento.EmitenteBanco.NumeroBanco)
 				{
-					list.Add(titulo);
+					linhaDigitavelBradesco.Add(titulo);
 				}
 				else if (titulo.TipoCodigoBarrasPagamento == UtilPagamento.TipoCodigoBarrasPagamento.ConcessionariasTributos)
 				{
-					list5.Add(titulo);
+					concessionariaTributo.Add(titulo);
 				}
 				else
 				{
-					list2.Add(titulo);
+					linhaDigitavelOutrosBancos.Add(titulo);
 				}
 			}
 			// The batches are written in a fixed order, and each is written only if it has titles,
 			// so batch numbers stay consecutive with no gaps. The utility and tax batch uses
 			// form code "11" and is built from segment O instead of J and J52.
 			stringBuilder.AppendLine(GerarHeader());
-			if (list.Count > 0)
+			if (linhaDigitavelBradesco.Count > 0)
 			{
-				stringBuilder.Append(GerarLote(list, "30"));
+				stringBuilder.Append(GerarLote(linhaDigitavelBradesco, "30"));
 			}
-			if (list2.Count > 0)
+			if (linhaDigitavelOutrosBancos.Count > 0)
 			{
-				stringBuilder.Append(GerarLote(list2, "31"));
+				stringBuilder.Append(GerarLote(linhaDigitavelOutrosBancos, "31"));
 			}
-			if (list3.Count > 0)
+			if (pixTransferencia.Count > 0)
 			{
-				stringBuilder.Append(GerarLote(list3, "45"));
+				stringBuilder.Append(GerarLote(pixTransferencia, "45"));
 			}
-			if (list4.Count > 0)
+			if (pixQRCode.Count > 0)
 			{
-				stringBuilder.Append(GerarLote(list4, "47"));
+				stringBuilder.Append(GerarLote(pixQRCode, "47"));
 			}
-			if (list5.Count > 0)
+			if (concessionariaTributo.Count > 0)
 			{
-				stringBuilder.Append(GerarLoteConcessionariasTributos(list5, "11"));
+				stringBuilder.Append(GerarLoteConcessionariasTributos(concessionariaTributo, "11"));
 			}
 			stringBuilder.AppendLine(GerarTrailer());
 			return stringBuilder.ToString();
