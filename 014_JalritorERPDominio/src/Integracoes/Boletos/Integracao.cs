@@ -8,6 +8,7 @@ using Jalritor.Util.UI;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System.Linq;
 using System.Security.Cryptography.X509Certificates;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 namespace Jalritor.ERP.Dominio.Integracoes.Boletos
 {
@@ -89,7 +90,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Boletos
             boleto.Banco = BancoHelper.PegaCodigoBancoEnumerado(retorno.Numero);
             // The environment depends only on the session user's client code. Code 1000 selects
             // Homologacao, and every other client goes to Producao.
-            boleto.Ambiente = (_db.SessionUser.CodigoCliente == 1000 ? Ambiente.Homologacao : Ambiente.Producao);
+            boleto.Ambiente = (_db.SessionUser.CodigoCliente == (int)EnumCodigoClienteFixo.EmpresaJalvoTro ? Ambiente.Homologacao : Ambiente.Producao);
             boleto.URLAPIOAuth = retorno.URLAPIOAuth;
             boleto.URLAPIBoletos = retorno.URLAPIBoletos;
             boleto.TokenBasic = retorno.TokenBasic;

@@ -7,6 +7,7 @@ using Jalritor.Util.UI.Mensagens.Exception;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Email;
 using static Jalritor.ERP.Dominio.RegrasDeNegocio.Email.Email;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
 {
@@ -92,7 +93,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
             if (propriedadeClasse == null)
             {
                 //SOMENTE DEVELOPMENT
-                if (_db.SessionUser.CodigoCliente == 1000) throw new RegraDeNegocioException("Campo [" + campo + "] não mapeado");
+                if (_db.SessionUser.CodigoCliente == (int)EnumCodigoClienteFixo.EmpresaJalvoTro) throw new RegraDeNegocioException("Campo [" + campo + "] não mapeado");
 
                 try
                 {

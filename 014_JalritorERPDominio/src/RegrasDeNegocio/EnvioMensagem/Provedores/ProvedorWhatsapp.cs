@@ -13,6 +13,7 @@ using Jalritor.Util;
 using Jalritor.Util.UI;
 using Jalritor.Util.UI.Mensagens.Exception;
 using Evvavex.Util;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores
 {
@@ -46,7 +47,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores
             {
                 // For client code 1000 the method returns silently. Nothing is validated,
                 // registered, sent or recorded.
-                if (_db.SessionUser.CodigoCliente == 1000) return;
+                if (_db.SessionUser.CodigoCliente == (int)EnumCodigoClienteFixo.EmpresaJalvoTro) return;
 
                 // Keeps only digits before validation. For example, "(11) 98765-4321" becomes
                 // "11987654321", which validation then prefixes with 55.
@@ -220,7 +221,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores
         /// </summary>
         public override void EnviarRespostaPadrao(ParametrosEnvioMensagem envioMensagem)
         {
-            if (_db.SessionUser.CodigoCliente == 1000) return;
+            if (_db.SessionUser.CodigoCliente == (int)EnumCodigoClienteFixo.EmpresaJalvoTro) return;
 
             if (new ValidaEnvioWhatsapp(envioMensagem).Validar())
             {

@@ -12,6 +12,7 @@ using Hangfire;
 using System.Security.Cryptography;
 using Newtonsoft.Json.Linq;
 using Jalritor.Util.UI.Mensagens.Exception;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas
 {
@@ -36,7 +37,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas
                     var clienteInfo = repository.connection.DataBase.FirstOrDefault();
 
                     // Nothing is sent when the client code is 1000.
-                    if (clienteInfo.CodigoCliente != 1000)
+                    if (clienteInfo.CodigoCliente != (int)EnumCodigoClienteFixo.EmpresaJalvoTro)
                     {
                         var db = new DataBaseEntities(true);
 

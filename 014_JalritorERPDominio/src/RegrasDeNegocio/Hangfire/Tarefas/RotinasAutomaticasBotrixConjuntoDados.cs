@@ -5,6 +5,7 @@ using Jalritor.Util.Conn;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Linq;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas
 {
@@ -25,7 +26,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas
                 if (conexoes != null && conexoes.connection.DataBase != null && conexoes.connection.DataBase.Any())
                 {
                     var conexao = conexoes.connection.DataBase.FirstOrDefault();
-                    if (conexao.CodigoCliente != 1000) // ID de segurança para o banco de dados gerenciador
+                    if (conexao.CodigoCliente != (int)EnumCodigoClienteFixo.EmpresaJalvoTro) // ID de segurança para o banco de dados gerenciador
                     {
                         var daBase = new DataBaseEntities(true);
                         // Gated by the BotrixDashBoard plan module; when it is off the job ends

@@ -6,6 +6,7 @@ using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.Util.API;
 using Jalritor.Util.Conn;
 using Jalritor.Util.UI.Mensagens.Exception;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas
 {
@@ -24,7 +25,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas
                 if (conexoes != null && conexoes.connection.DataBase != null && conexoes.connection.DataBase.Any())
                 {
                     var conexao = conexoes.connection.DataBase.FirstOrDefault();
-                    if (conexao.CodigoCliente != 1000) // ID de segurança para o banco de dados gerenciador
+                    if (conexao.CodigoCliente != (int)EnumCodigoClienteFixo.EmpresaJalvoTro) // ID de segurança para o banco de dados gerenciador
                     {
                         var daBase = new DataBaseEntities(true);
                         // Gated by the GiverTransportes plan module, not a routine module like the

@@ -6,6 +6,7 @@ using Jalritor.ERP.Dominio.Repositorio.ModelERP;
 using Jalritor.Util.UI.Mensagens.Exception;
 using static AtualizacaoDataBase.Enumerados.ModuloMenuEnum;
 using Newtonsoft.Json;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas
 {
@@ -28,7 +29,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas
                 {
                     var dataBase = conn.connection.DataBase.FirstOrDefault();
                     //Como está usando o Banco Instanciado o código sempre será 1000 o que o faz executar nos bancos de clientes mesmo com a opção desativada. Adicionando esse if impede isso.
-                    if (dataBase.CodigoCliente != 1000)
+                    if (dataBase.CodigoCliente != (int)EnumCodigoClienteFixo.EmpresaJalvoTro)
                     {
                         DataBaseEntities db = new DataBaseEntities(true);
 

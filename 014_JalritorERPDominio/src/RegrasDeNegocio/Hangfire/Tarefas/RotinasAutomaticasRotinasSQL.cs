@@ -8,6 +8,7 @@ using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.Linq;
 using System.Web;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas
 {
@@ -27,7 +28,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire.Tarefas
                     var conexao = conexoes.connection.DataBase.FirstOrDefault();
                     // On the manager database this job does nothing, so it must run under a client
                     // connection.
-                    if (conexao.CodigoCliente != 1000) // ID de segurança para o banco de dados gerenciador
+                    if (conexao.CodigoCliente != (int)EnumCodigoClienteFixo.EmpresaJalvoTro) // ID de segurança para o banco de dados gerenciador
                     {
                         var daBase = new DataBaseEntities(true);
                         // Returns without a request when the SQL routines plan module is off.

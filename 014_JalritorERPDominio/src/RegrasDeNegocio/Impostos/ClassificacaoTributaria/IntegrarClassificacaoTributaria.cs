@@ -8,6 +8,7 @@ using Jalritor.Util.AppPortal.Tributacao;
 using Jalritor.Util.AppPortal.Tributacao.Entidades;
 using Jalritor.Util.UI.Mensagens.Exception;
 using static Evvavex.Util.ConversorHelper;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.ClassificacaoTributaria
@@ -35,7 +36,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.ClassificacaoTributaria
         public void VerificaAlteracaoClassificacaoTributaria()
         {
             // Client 1000 never synchronizes.
-            if (_db.SessionUser.CodigoCliente == 1000)
+            if (_db.SessionUser.CodigoCliente == (int)EnumCodigoClienteFixo.EmpresaJalvoTro)
                 return;
 
             var dataUltimaVerificacaoClassificacaoTributaria = _db.ConfGeral.DataUltimaVerificacaoClassificacaoTributaria;

@@ -5,6 +5,7 @@ using System;
 using System.Collections.Generic;
 using System.Data.Entity;
 using System.Linq;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
 {
@@ -32,7 +33,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
             //Como o conceito de integração de tabelas do IBPT vai mudar por conta da integração da resolução do WebService em nivel de estado
             //O cliente de la nunca será segregado para integração dos dados de NCM visto que trata-se de uma informação de importancia global/
             //nacional.
-            if (db.SessionUser.CodigoCliente == 1000)
+            if (db.SessionUser.CodigoCliente == (int)EnumCodigoClienteFixo.EmpresaJalvoTro)
                 return;
 
             // Runs once a month, and again after a failed run. Only the month number is compared,
@@ -51,7 +52,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.NCM
         /// </summary>
         public void VerificaAlteracaoNCM(string UF)
         {
-            if (db.SessionUser.CodigoCliente == 1000)
+            if (db.SessionUser.CodigoCliente == (int)EnumCodigoClienteFixo.EmpresaJalvoTro)
                 return;
 
             var consulta = db.TAB_NCM.Where(x => x.UF.Equals(UF));

@@ -10,6 +10,7 @@ using Jalritor.Util;
 using Jalritor.Util.API;
 using System.Collections.Generic;
 using System.Linq;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoBancaria.Importacao
 {
@@ -43,7 +44,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoBancaria.Im
 
             // Client code 1000 sends the import to the development environment. Every other client
             // goes to production.
-            if (_db.SessionUser.CodigoCliente == 1000)
+            if (_db.SessionUser.CodigoCliente == (int)EnumCodigoClienteFixo.EmpresaJalvoTro)
                 conciliacaoBancariaConfiguracao.Ambiente = Ambiente.Homologacao;
             else
                 conciliacaoBancariaConfiguracao.Ambiente = Ambiente.Producao;

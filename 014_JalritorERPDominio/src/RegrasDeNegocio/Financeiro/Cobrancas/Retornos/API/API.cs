@@ -12,6 +12,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Text;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.FinanceiroDRE;
 
 namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.API
 {
@@ -54,7 +55,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Cobrancas.Retornos.API
 
             // Client code 1000 uses the homologation environment. Every other client uses
             // production.
-            if (_db.SessionUser.CodigoCliente == 1000)
+            if (_db.SessionUser.CodigoCliente == (int)EnumCodigoClienteFixo.EmpresaJalvoTro)
                 configuracoes.Ambiente = Ambiente.Homologacao;
             else
                 configuracoes.Ambiente = Ambiente.Producao;
