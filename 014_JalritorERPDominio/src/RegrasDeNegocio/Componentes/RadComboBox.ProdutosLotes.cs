@@ -131,7 +131,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Componentes
                 // The stock type label is appended only when neither the requested filter nor the
                 // row's own type is 1. The label comes from the matching ConfGeral column, e.g.
                 // type 3 reads TipoEstoque3. Types outside 1 to 15 get empty brackets.
-                if (TipoEstoque != 1 && item.TipoEstoque != 1)
+                if (TipoEstoque != (int)RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque && item.TipoEstoque != (int)RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque)
                 {
                     string nomeColuna = "TipoEstoque" + item.TipoEstoque.ToString();
                     descricao += " [";

@@ -305,7 +305,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                                 if (acertoEstoque.CodEmpresas == 0) acertoEstoque.CodEmpresas = 1;
 
                                 acertoEstoque.TipoEstoque = RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque.Byte();
-                                if (acertoEstoque.TipoEstoque == 0) acertoEstoque.TipoEstoque = 1;
+                                if (acertoEstoque.TipoEstoque == 0) acertoEstoque.TipoEstoque = (byte)RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque;
 
                                 // The stock lot is the variant code as text. This string ties
                                 // stock and kardex rows to the variant, and it is the same key

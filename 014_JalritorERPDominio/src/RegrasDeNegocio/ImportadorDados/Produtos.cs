@@ -818,7 +818,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                                                 acertoEstoque.CodEmpresas = 1;
                                             acertoEstoque.TipoEstoque = ConversorHelper.Byte(vetLinha[23]);
                                             if (acertoEstoque.TipoEstoque == 0)
-                                                acertoEstoque.TipoEstoque = 1;
+                                                acertoEstoque.TipoEstoque = (byte)RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque;
                                             acertoEstoque.CodProdutos = produto.Cod;
                                             // Going by the assignments: Quantidade comes from
                                             // column 21, Custo from column 24 and CustoMedio from

@@ -13,7 +13,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Entidades
             // Defaults to the current local time, not to the date of any document.
             Data = DateTime.Now;
             Tipo = TipoAcertoEstoque.Acerto;
-            TipoEstoque = 1;
+            TipoEstoque = (byte)RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque;
             LocalEstoque = null;
             Lote = string.Empty;
             NumeroSerie = string.Empty;

@@ -14,7 +14,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades
             // Local clock time taken at construction, not when the adjustment is saved.
             Data = DateTime.Now;
             Tipo = TipoAcertoEstoque.Acerto;
-            TipoEstoque = 1;
+            TipoEstoque = (byte)RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque;
             // LocalEstoque starts null, while Lote, NumeroSerie and MotivoAcerto start empty, so
             // checks on them must differ.
             LocalEstoque = null;
