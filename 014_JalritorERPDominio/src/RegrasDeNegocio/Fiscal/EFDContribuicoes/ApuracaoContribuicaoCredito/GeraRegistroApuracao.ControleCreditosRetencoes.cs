@@ -139,7 +139,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             List<SaldosCreditosAnteriores> saldosCreditosAnteriores = saldosCreditos
                 .Where(pis => pis.CodEmpresasMatriz == _codEmpresasMatriz
                 && pis.AnoMes <= _anoMes
-                && (int)pis.Tipo == 1
+                && pis.Tipo == TipoPISCOFINS.PIS
                 && (pis.ValorCredito - pis.ValorCreditoUsado) > 0
                 && !codigosCreditosSaldosUsadosPeriodoAnterior.Contains(pis.Cod))
                 .Select(pis => new SaldosCreditosAnteriores()
@@ -185,7 +185,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             saldosCreditosAnteriores = saldosCreditos
                 .Where(cof => cof.CodEmpresasMatriz == _codEmpresasMatriz
                 && cof.AnoMes <= _anoMes
-                && (int)cof.Tipo == 2
+                && cof.Tipo == TipoPISCOFINS.COFINS
                 && (cof.ValorCredito - cof.ValorCreditoUsado) > 0
                 && !codigosCreditosSaldosUsadosPeriodoAnterior.Contains(cof.Cod))
                 .Select(cof => new SaldosCreditosAnteriores()
