@@ -75,7 +75,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros
                 _db.TAB_FiltrosParametrosPersonalizados.Where(
                     x =>
                         x.CodGeradorRelatoriosVersoes == filtroParametroPersonalizado.CodGeradorRelatoriosVersoes &&
-                        ((int)x.TipoRegistro == 1 ||
+                        (x.TipoRegistro == TipoRegistroFiltrosParametros.Filtro ||
                          ((int?)x.TipoParametro ==
                           (int?) TipoParametroFiltrosParametros.ParametroConsultaSQL)))
                     .AsEnumerable()

@@ -184,7 +184,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
 
         private List<MV_ValoresComponentes> RecuperaParametrosRelatorio(List<int> codGeradorRelatoriosVersoes, List<MV_FiltrosParametrosPersonalizados> valoresListView)
         {
-            return _db.TAB_FiltrosParametrosPersonalizados.Where(x => (int?)x.TipoParametro == (int)TipoParametroFiltrosParametros.ParametroRelatorio && (int?)x.TipoRegistro == 2 &&
+            return _db.TAB_FiltrosParametrosPersonalizados.Where(x => (int?)x.TipoParametro == (int)TipoParametroFiltrosParametros.ParametroRelatorio && x.TipoRegistro == TipoRegistroFiltrosParametros.Parametro &&
                 (int?)x.TipoParametro == (int)TipoParametroFiltrosParametros.ParametroRelatorio &&
                 codGeradorRelatoriosVersoes.Contains(x.CodGeradorRelatoriosVersoes ?? 0)).AsEnumerable().Join(valoresListView, fp => fp.Cod, vlv => vlv.CodFiltrosParametrosPersonalizados, (fp, vlv) => new MV_ValoresComponentes
                 {
@@ -225,7 +225,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
             }, listFiltrosParametrosPersonalizados);
 
             filtrosParametrosPersonalizados = _db.TAB_FiltrosParametrosPersonalizados.Where(x => x.CodGeradorRelatoriosVersoes == geradorRelatoriosVersoes.Cod &&
-                ((int?)x.TipoRegistro == 1 || (int?)x.TipoParametro == (int)TipoParametroFiltrosParametros.ParametroConsultaSQL)).AsEnumerable().Join(listFiltrosParametrosPersonalizados, fp => fp.Cod, vlv => vlv.CodFiltrosParametrosPersonalizados, (fp, vlv) => new MV_ValoresComponentes
+                (x.TipoRegistro == TipoRegistroFiltrosParametros.Filtro || (int?)x.TipoParametro == (int)TipoParametroFiltrosParametros.ParametroConsultaSQL)).AsEnumerable().Join(listFiltrosParametrosPersonalizados, fp => fp.Cod, vlv => vlv.CodFiltrosParametrosPersonalizados, (fp, vlv) => new MV_ValoresComponentes
                 {
                     Nome = fp.Nome,
                     Componente = fp.Componente,
@@ -764,7 +764,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
             var queryDefinicoesSQLs = _db.TAB_GeradorRelatoriosSQLs.Where(defs => defs.CodGeradorRelatoriosVersoes == tabRotinasAutomaticasEnvioRelatorios.TAB_GeradorRelatoriosArquivos.CodGeradorRelatoriosVersoes).AsQueryable();
 
             parametrosRelatorio = _db.TAB_FiltrosParametrosPersonalizados.Join(_db.TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros, fp => fp.Cod, erfp => erfp.CodFiltrosParametrosPersonalizados, (fp, erfp) => new { fp, erfp })
-                                    .Where(x => x.erfp.CodRotinasAutomaticasEnvioRelatorios == tabRotinasAutomaticasEnvioRelatorios.Cod && (int?)x.fp.TipoParametro == (int)TipoParametroFiltrosParametros.ParametroRelatorio && (int?)x.fp.TipoRegistro == 2 && x.erfp.Valor != string.Empty).Select(x => new MV_ValoresComponentes
+                                    .Where(x => x.erfp.CodRotinasAutomaticasEnvioRelatorios == tabRotinasAutomaticasEnvioRelatorios.Cod && (int?)x.fp.TipoParametro == (int)TipoParametroFiltrosParametros.ParametroRelatorio && x.fp.TipoRegistro == TipoRegistroFiltrosParametros.Parametro && x.erfp.Valor != string.Empty).Select(x => new MV_ValoresComponentes
                                     {
                                         Nome = x.fp.Nome,
                                         Componente = x.fp.Componente,
@@ -780,7 +780,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
                                     }).ToList();
             
             filtrosParametrosPersonalizados = _db.TAB_FiltrosParametrosPersonalizados.Join(_db.TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros, fp => fp.Cod, erfp => erfp.CodFiltrosParametrosPersonalizados, (fp, erfp) => new { fp, erfp })
-                                    .Where(x => x.erfp.CodRotinasAutomaticasEnvioRelatorios == tabRotinasAutomaticasEnvioRelatorios.Cod && ((int?)x.fp.TipoRegistro == 1 || (int?)x.fp.TipoParametro == (int)TipoParametroFiltrosParametros.ParametroConsultaSQL )).Select(x => new MV_ValoresComponentes
+                                    .Where(x => x.erfp.CodRotinasAutomaticasEnvioRelatorios == tabRotinasAutomaticasEnvioRelatorios.Cod && (x.fp.TipoRegistro == TipoRegistroFiltrosParametros.Filtro || (int?)x.fp.TipoParametro == (int)TipoParametroFiltrosParametros.ParametroConsultaSQL )).Select(x => new MV_ValoresComponentes
                                     {
                                         Nome = x.fp.Nome,
                                         Componente = x.fp.Componente,
