@@ -117,12 +117,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Documentos
 
         public List<MV_Documento> ConsultaDocumentosAssinaturEletronicaDuplicatas(int codOrigem, int codEmpresa)
         {
-            // Only origin types with numeric values 3 and 4 match, compared as integers, so
-            // renumbering the enum changes this filter. A document matches when its origin code is
-            // codOrigem itself or any title belonging to invoice codOrigem.
+            // Only Duplicatas and DuplicatasNF documents match. A document matches when its origin
+            // code is codOrigem itself or any title belonging to invoice codOrigem.
             List<MV_Documento> retornaDocInfo = (from documento in db.TAB_AssinaturasEletronicasDocumentos
-                                                 where ((int)documento.TipoDocumentoOrigem == 3
-                                                    || (int)documento.TipoDocumentoOrigem == 4)
+                                                 where (documento.TipoDocumentoOrigem == TipoDocumentoOrigem.Duplicatas
+                                                    || documento.TipoDocumentoOrigem == TipoDocumentoOrigem.DuplicatasNF)
                                                  && documento.CodEmpresas == codEmpresa
                                                  && ((from tit in db.TAB_FinanceiroTitulos
                                                       join nt in db.TAB_Notas on tit.CodNotas equals nt.Cod
@@ -140,13 +139,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoPlugSign.Documentos
 
         public List<MV_Documento> ConsultaDocumentosAssinaturEletronicaReceituario(int codOrigem, int codEmpresa)
         {
-            // Only origin types 5 and 6 match, compared as integers. A document matches in three
+            // Only Receituarios and ReceituariosNF documents match. A document matches in three
             // ways: its origin is a prescription linked through an invoice item, where the item's
             // invoice or the prescription is codOrigem; its origin is the invoice of an item tied
             // to prescription codOrigem; or its origin code equals codOrigem.
             List<MV_Documento> retornaDocInfo = (from documento in db.TAB_AssinaturasEletronicasDocumentos
-                                                 where ((int)documento.TipoDocumentoOrigem == 5
-                                                    || (int)documento.TipoDocumentoOrigem == 6)
+                                                 where (documento.TipoDocumentoOrigem == TipoDocumentoOrigem.Receituarios
+                                                    || documento.TipoDocumentoOrigem == TipoDocumentoOrigem.ReceituariosNF)
                                                  && documento.CodEmpresas == codEmpresa
                                                  && ((from it in db.TAB_NotasItens
                                                       join ra in db.agrotoxico_TAB_ReceitaAgronomica on it.Receituario equals ra.NumeroReceita
