@@ -1,3 +1,4 @@
+using static Jalritor.ERP.Dominio.Integracoes.ConciliadorasCartoes.Entidades.Enumerados;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.ConciliadorasCartoesExtratos.Entidades;
 using System;
 using System.Collections.Generic;
@@ -27,7 +28,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.Con
             var cnpjEmpresas = _db.TAB_Empresas.Where(emp => filtros.CodEmpresas.Contains(emp.Cod)).Select(emp => new { emp.Cod, emp.CNPJ });
             // Entries without a company CNPJ pass the company filter and get an empty CodEmpresas
             // list. Both date bounds are inclusive. A null Situacao or an empty IdsTransacao turns
-            // that filter off. Any TipoOperacao other than 1 is shown as debit.
+            // that filter off. Any TipoOperacao other than Credito is shown as debit.
             var extratos = _db.TAB_ConciliadorasCartoesExtratos.Where(ext => ext.ConciliadoraCartao == filtros.Conciliadora && ext.DataPagamento >= filtros.DataInicial && ext.DataPagamento <= filtros.DataFinal && ext.DataPagamento != null &&
                                                                         (filtros.Situacao == null || ext.ConciliacaoRealizada == filtros.Situacao) &&
                                                                         (!filtros.IdsTransacao.Any() || filtros.IdsTransacao.Contains(ext.IDTransacaoCartao)) &&
@@ -35,7 +36,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.ConciliacaoCartoes.Con
                                               .Select(ext => new DadosGrid
                                               {
                                                   Cod = ext.Cod,
-                                                  TipoCartao = (int)ext.TipoOperacao == 1 ? "Crédito" : "Débito",
+                                                  TipoCartao = ext.TipoOperacao == TipoOperacao.Credito ? "Crédito" : "Débito",
                                                   IDTransacaoCartao = ext.IDTransacaoCartao ?? "",
                                                   NSUCartao = ext.NSUCartao ?? "",
                                                   CodEmpresas = cnpjEmpresas.Where(emp => emp.CNPJ == ext.CNPJEmpresa).Select(emp => emp.Cod).ToList(),
