@@ -102,7 +102,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 					codAgrupamento = agrupamento.CodAgrupamento;
 					if (indicador.FonteDados == FonteDados.NotasQuantidade || indicador.FonteDados == FonteDados.NotasValor)
 					{
-						if (indicador.Agrupamento == 11)
+						if (indicador.Agrupamento == (int)AgrupamentoIndicadorNotas.Estado)
 						{
 							var estado = EnumHelper.RetornaEnum<Jalritor.Util.EstadosBrasileiros>(agrupamento.CodAgrupamento);
 							codAgrupamento = EnumHelper.RetornaIdDoEnumerado(estado).ToString();
@@ -110,7 +110,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Indicadores
 					}
 					else if (indicador.FonteDados == FonteDados.PedidosQuantidade || indicador.FonteDados == FonteDados.PedidosValor)
 					{
-						if (indicador.Agrupamento == 11)
+						if (indicador.Agrupamento == (int)AgrupamentoIndicadorPedidos.Estado)
 						{
 							var estado = EnumHelper.RetornaEnum<Jalritor.Util.EstadosBrasileiros>(agrupamento.CodAgrupamento);
 							codAgrupamento = EnumHelper.RetornaIdDoEnumerado(estado).ToString();
