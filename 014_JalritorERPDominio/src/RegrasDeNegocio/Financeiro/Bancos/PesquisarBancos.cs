@@ -278,9 +278,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos
                         mv_DadosBanco.SequenciaArquivo = ConversorHelper.Int((object)tabBancos.BradescoSequenciaArquivo);
                     }
 
-                    // When TipoComunicacao converts to 2, the layout becomes "API" whatever
+                    // When TipoComunicacao is API, the layout becomes "API" whatever
                     // BradescoLayout or the generic layout says.
-                    if (ConversorHelper.Int((object)tabBancos.TipoComunicacao) == 2)
+                    if (tabBancos.TipoComunicacao == TipoComunicacao.API)
                         Layout = "API";
 
                     // Every Bradesco layout ends with PadraoJuros 2; only layout 400 also clears
@@ -679,9 +679,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Financeiro.Bancos
 
                     Layout = "240";
 
-                    // Cresol keeps layout 240 even when TipoComunicacao converts to 2. That value
+                    // Cresol keeps layout 240 even when TipoComunicacao is API. That value
                     // only changes PadraoJuros to 2.
-                    if (ConversorHelper.Int((object)tabBancos.TipoComunicacao) == 2)
+                    if (tabBancos.TipoComunicacao == TipoComunicacao.API)
                         mv_DadosBanco.PadraoJuros = 2;
                     else
                         mv_DadosBanco.PadraoJuros = mv_DadosBanco.CodigoJuros;
