@@ -78,7 +78,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                          CodUsuario = ntAss.CodUsuarios,
                          DataAssinatura = ntAss.DataAssinatura
                      }).ToList(),
-                     Arquivos = db.TAB_NotasArquivos.Where(ntArq => ntArq.CodNotas == n.Cod && (int)ntArq.Origem == 1).Select(ntArq => new NotaArquivo()
+                     Arquivos = db.TAB_NotasArquivos.Where(ntArq => ntArq.CodNotas == n.Cod && ntArq.Origem == OrigemArquivosNotas.CanhotosDuplicatas).Select(ntArq => new NotaArquivo()
                      {
                          Cod = ntArq.Cod,
                          CodNota = ntArq.CodNotas ?? 0,
