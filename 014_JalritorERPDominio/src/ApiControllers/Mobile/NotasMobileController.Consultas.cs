@@ -121,14 +121,14 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                 join fp in db.TAB_NotasFormasPagamento on (int?)n.Cod equals fp.CodNotas
                 from banco in db.TAB_Bancos.Where(b => b.Cod == fp.CodBancos).DefaultIfEmpty()
                 from bandeira in db.TAB_BandeirasCartao.Where(b => b.Cod == fp.CodBandeirasCartao).DefaultIfEmpty()
-                where fp.Tipo != 4 && fp.Tipo != 5
+                where fp.Tipo != (int)Jalritor.Util.FormaPagamento.Boleto && fp.Tipo != (int)Jalritor.Util.FormaPagamento.APrazo
                 select new NotaFormaPagamento
                 {
                     Cod = fp.Cod,
                     CodNota = n.Cod,
-                    FormaPagamento = fp.Tipo == 1 ? "Dinheiro"
-                        : fp.Tipo == 2 ? "Cheque"
-                        : fp.Tipo == 3 ? "Cartão"
+                    FormaPagamento = fp.Tipo == (int)Jalritor.Util.FormaPagamento.Dinheiro ? "Dinheiro"
+                        : fp.Tipo == (int)Jalritor.Util.FormaPagamento.Cheque ? "Cheque"
+                        : fp.Tipo == (int)Jalritor.Util.FormaPagamento.Cartao ? "Cartão"
                         : fp.Tipo == 6 ? "Crédito/Adiantamento"
                         : fp.Tipo == 7 ? "Devolução"
                         : null,
