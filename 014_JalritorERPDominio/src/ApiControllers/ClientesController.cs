@@ -147,7 +147,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers
                                    Bairro = cli.Bairro,
                                    CodCidades = cli.CodCidades ?? 0,
                                    CEP = cli.CEP,
-                                   Email = db.FUN_EmailCliente(cli.Cod, 1),
+                                   Email = db.FUN_EmailCliente(cli.Cod, (int)TipoEmail.Geral),
                                    OptantePeloSimples = cli.OptantePeloSimples ?? 0,
                                    ContribuinteICMS = (cli.ContribuinteICMS ?? 0) == 0 ? false : true,
                                    CodClientesAtividadeFiscal = cli.CodClientesAtividadeFiscal,

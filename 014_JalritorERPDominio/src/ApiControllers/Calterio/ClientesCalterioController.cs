@@ -41,7 +41,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Calterio
                         RG_IE           = ((bool?) cli.TipoPessoa ?? false) == false ? cli.RG : cli.InscricaoEstadual,
 
                         // Contatos de e-mail
-                        Email           = db.FUN_EmailCliente(cli.Cod, 2),
+                        Email           = db.FUN_EmailCliente(cli.Cod, (int)TipoEmail.NotaFiscal),
 
                         // Telefones
                         Fone = (from tel in db.TAB_Telefones where

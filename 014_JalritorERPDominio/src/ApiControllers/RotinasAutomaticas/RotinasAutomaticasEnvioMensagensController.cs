@@ -81,7 +81,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.RotinasAutomaticas
                 CodClientes = cli.Cod,
                 DataAniversario = cli.DataNascimento,
                 DescricaoClientes = cli.Descricao,
-                Email = _db.FUN_EmailCliente(cli.Cod, 4),
+                Email = _db.FUN_EmailCliente(cli.Cod, (int)TipoEmail.Financeiro),
                 Telefones = _db.TAB_Telefones
                     .Where(tel => tel.CodCadastro == cli.Cod && tel.CodTelefonesTipos == 3 && tel.Tabela.Equals("TAB_Clientes") &&
                                   (tel.EnviarSMS ?? false) == true)
