@@ -133,7 +133,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques
                 Formula = "",
                 Mobile = false,
                 RemoveParentesesCodEmpresasEstoqueAtual = false,
-                TipoEstoque = 1
+                TipoEstoque = (int)RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque
             };
             sql.AppendLine(" (SELECT " + new RegrasDeNegocio.Produto.Estoque.Estoque(_db).LocalEstoqueSQL(filtros) + ") like '%" + mvFiltros.FiltroPesquisa.Replace("'", "''") + "%') OR " + CondicoesFiltroPesquisa.ToString() + " ");
         }

@@ -151,7 +151,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Estoques.Movimentacao
                 Formula = string.Empty,
                 Mobile = false,
                 RemoveParentesesCodEmpresasEstoqueAtual = true,
-                TipoEstoque = 1,
+                TipoEstoque = (int)Jalritor.ERP.Dominio.RegrasDeNegocio.Produto.Estoque.Entidades.TipoEstoque.Estoque,
             };
 
             // Disponivel needs its trailing comma because a Custo column always follows.
