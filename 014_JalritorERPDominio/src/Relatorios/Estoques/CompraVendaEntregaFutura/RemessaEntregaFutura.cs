@@ -321,9 +321,9 @@ namespace Jalritor.ERP.Dominio.Relatorios.Estoques.CompraVendaEntregaFutura
 
             // Purchases are stored as 0 and every other type as 1.
             if (filtros.TipoCompraVenda == TipoCompraVenda.Compra)
-                Where = Where.And(x => x.TipoCompraVenda == 0);
+                Where = Where.And(x => x.TipoCompraVenda == (int)TipoCompraVenda.Compra);
             else
-                Where = Where.And(x => x.TipoCompraVenda == 1);
+                Where = Where.And(x => x.TipoCompraVenda == (int)TipoCompraVenda.Venda);
 
             // Seller visibility limits apply only when no seller is chosen and the user cannot see
             // all employees. A null seller is compared as 0.
