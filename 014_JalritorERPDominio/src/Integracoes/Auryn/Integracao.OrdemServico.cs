@@ -196,7 +196,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                             {
                                 Logs.Add(new Log()
                                 {
-                                    Chave = string.Format("{0}|{1}|{2}|{3}", 4, imagem.tamanho.id, imagem.tipoPapel.id, imagem.subtipoPapel.id),
+                                    Chave = string.Format("{0}|{1}|{2}|{3}", (int)CodigoIntegracaoProduto.ProdutoImpressao, imagem.tamanho.id, imagem.tipoPapel.id, imagem.subtipoPapel.id),
                                     Descricao = string.Format("Produto {0} {1} {2} {3} não está associado com o produto do ERP.", "IMPRESSAO", imagem.tamanho.nome, imagem.tipoPapel.nome, imagem.subtipoPapel.nome),
                                     TipoLog = TipoLog.Produto
                                 });

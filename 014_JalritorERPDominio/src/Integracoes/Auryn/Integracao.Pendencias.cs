@@ -72,7 +72,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                             DescricaoTipoPapel = imagem.tipoPapel.nome,
                             CodIntegracaoSubtipoPapel = imagem.subtipoPapel.id,
                             DescricaoSubtipoPapel = imagem.subtipoPapel.nome,
-                            LogSincronizacao = Logs.Where(x => x.TipoLog == TipoLog.Padrao && x.Chave.Equals(string.Format("{0}|{1}|{2}|{3}", 4, imagem.tamanho.id, imagem.tipoPapel.id, imagem.subtipoPapel.id))).Select(x => x.Descricao).FirstOrDefault() ?? string.Empty,
+                            LogSincronizacao = Logs.Where(x => x.TipoLog == TipoLog.Padrao && x.Chave.Equals(string.Format("{0}|{1}|{2}|{3}", (int)CodigoIntegracaoProduto.ProdutoImpressao, imagem.tamanho.id, imagem.tipoPapel.id, imagem.subtipoPapel.id))).Select(x => x.Descricao).FirstOrDefault() ?? string.Empty,
                             TemBorda = imagem.temBorda,
                         });
 
@@ -103,7 +103,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                         DescricaoEstojo = string.Empty,
                         Quantidade = produto.quantidade,
                         Valor = ConversorHelper.Decimal(produto.valorTotal.Replace(".", ",")),
-                        LogSincronizacao = Logs.Where(x => x.TipoLog == TipoLog.Padrao && x.Chave.Equals(string.Format("{0}|{1}", 2, produto.tamanho.id))).Select(x => x.Descricao).FirstOrDefault() ?? string.Empty,
+                        LogSincronizacao = Logs.Where(x => x.TipoLog == TipoLog.Padrao && x.Chave.Equals(string.Format("{0}|{1}", (int)CodigoIntegracaoProduto.ProdutoEncadernado, produto.tamanho.id))).Select(x => x.Descricao).FirstOrDefault() ?? string.Empty,
                     });
                 }
             }
@@ -123,7 +123,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                         DescricaoCapa = produto.capa.nome,
                         Valor = ConversorHelper.Decimal(produto.capa.valor?.Replace(".", ",")),
                         Quantidade = produto.quantidade,
-                        LogSincronizacao = Logs.Where(x => x.TipoLog == TipoLog.Padrao && x.Chave.Equals(string.Format("{0}|{1}|{2}", 1, produto.tamanho.id, produto.capa.idCapa))).Select(x => x.Descricao).FirstOrDefault() ?? string.Empty,
+                        LogSincronizacao = Logs.Where(x => x.TipoLog == TipoLog.Padrao && x.Chave.Equals(string.Format("{0}|{1}|{2}", (int)CodigoIntegracaoProduto.Livro, produto.tamanho.id, produto.capa.idCapa))).Select(x => x.Descricao).FirstOrDefault() ?? string.Empty,
                     });
 
                     // A case gets its own line (IdProduto 3) only when idEstojo is positive. It
@@ -144,7 +144,7 @@ namespace Jalritor.ERP.Dominio.Integracoes.Auryn
                             DescricaoEstojo = produto.estojo.nome,
                             Quantidade = produto.quantidade,
                             Valor = ConversorHelper.Decimal(produto.estojo.valor.Replace(".", ",")),
-                            LogSincronizacao = Logs.Where(x => x.TipoLog == TipoLog.Padrao && x.Chave.Equals(string.Format("{0}|{1}", 3, produto.tamanho.id))).Select(x => x.Descricao).FirstOrDefault() ?? string.Empty,
+                            LogSincronizacao = Logs.Where(x => x.TipoLog == TipoLog.Padrao && x.Chave.Equals(string.Format("{0}|{1}", (int)CodigoIntegracaoProduto.Estojo, produto.tamanho.id))).Select(x => x.Descricao).FirstOrDefault() ?? string.Empty,
                         });
                     }
                 }
