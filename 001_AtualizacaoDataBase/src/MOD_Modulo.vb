@@ -177,6 +177,7 @@ Friend Class MOD_Modulo
             End Using
         Catch ex As Exception
             PegaCampo = "Erro: " & Err.Description
+            ConnAlerta.Close()
         End Try
 
     End Function
@@ -267,9 +268,9 @@ L0:
                 RetornaBoolean = False
                 Exit Function
             End If
-            ' Anything other than DBNull, FALSE, NULL, empty or "0" yields True. This includes an
-            ' "Erro:" text returned by PegaCampo.
-            If UCase(Valor) = "FALSE" Or UCase(Valor) = "NULL" Or String.IsNullOrEmpty(Valor) Or Valor.ToString.Equals("0") Then
+            ' Anything other than DBNull, FALSE, NULL, empty, "0" or an "Erro:" text returned by
+            ' PegaCampo yields True.
+            If UCase(Valor) = "FALSE" Or UCase(Valor) = "NULL" Or String.IsNullOrEmpty(Valor) Or Valor.ToString.Equals("0") Or Valor.ToString.StartsWith("Erro:") Then
                 RetornaBoolean = False
                 Exit Function
             Else
@@ -354,8 +355,8 @@ L0:
                         Indicecolunas = Leitor.GetOrdinal(Campos(Indice))
                     Catch e As Exception
                         ' An unknown column is skipped with an error, but the statement is still
-                        ' built from the remaining fields. A successful execution later resets
-                        ' Retorno to "".
+                        ' built from the remaining fields. The error is kept in Retorno even
+                        ' after a successful execution.
                         Retorno += "Erro: Campo """ & Campos(Indice) & """ inexistente. <BR>"
                         Continue For
                     End Try
@@ -486,6 +487,7 @@ L0:
             End Using
         Catch ex As Exception
             Retorno += "Erro: " & ex.Message
+            cn.Close()
         End Try
 
         ' A value that fails numeric parsing stops here, before any SQL is built or run.
@@ -527,7 +529,7 @@ L0:
             cmdb.CommandText = SQL
             Try
                 cmdb.ExecuteNonQuery()
-                Retorno = ""
+                Retorno = VerificaErro(Retorno)
             Catch ex As Exception
                 Retorno += "Erro: " & Err.Description
                 Try
@@ -629,16 +631,21 @@ L0:
         cn.Open()
         Dim cmd As New SqlCommand(SQL, cn)
 
-        Using Leitor As SqlDataReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-            ' The highest existing value plus one, or 1 when no row matches.
-            If Not Leitor.Read Then
-                NovoCodigo = 1
-            Else
-                NovoCodigo = Leitor.Item(Codigo) + 1
-            End If
-            Leitor.Close()
+        Try
+            Using Leitor As SqlDataReader = cmd.ExecuteReader(CommandBehavior.CloseConnection)
+                ' The highest existing value plus one, or 1 when no row matches.
+                If Not Leitor.Read Then
+                    NovoCodigo = 1
+                Else
+                    NovoCodigo = Leitor.Item(Codigo) + 1
+                End If
+                Leitor.Close()
+                cn.Close()
+            End Using
+        Catch
             cn.Close()
-        End Using
+            Throw
+        End Try
     End Function
     Public Function Ponto(ByVal Valor As String) As String
         Valor = Replace(Valor, ".", "")
