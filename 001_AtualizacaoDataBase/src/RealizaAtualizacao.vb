@@ -766,12 +766,15 @@ Public Class RealizaAtualizacao
 
                                 Using ms As New MemoryStream()
                                     ScaledBmp.Save(ms, ImageFormat.Jpeg)
-                                    ScaledBmp.Save(String.Format("{0}\\{1}", DiretorioNovoServidor, ArquivoNome))
+                                    ScaledBmp.Save(String.Format("{0}\\{1}", DiretorioNovoServidor, ArquivoNome), ImageFormat.Jpeg)
 
                                     ScaledBmp.Dispose()
                                 End Using
 
                             End Using
+
+                            bmp.Dispose()
+                            fs.Dispose()
 
                             modi.ExecutaSQL("Update TAB_Usuarios Set ImagemPerfil = '" & ArquivoNome & "' Where Cod = " & dtRows("Cod"))
 
