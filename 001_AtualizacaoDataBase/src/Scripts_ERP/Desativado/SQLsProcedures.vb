@@ -51,7 +51,7 @@ Class SQLsProcedures
         tempString = tempString & "         AND c.name = @col_name; "
 
         'Indice
-        tempString = tempString & "         SELECT @CommandIndex = 'DROP INDEX ' + ind.Name + ' ON [' + @schema_name + '].[' + @table_name + ']'"
+        tempString = tempString & "         SELECT @CommandIndex = ISNULL(@CommandIndex + '; ', '') + 'DROP INDEX ' + ind.Name + ' ON [' + @schema_name + '].[' + @table_name + ']'"
         tempString = tempString & "         FROM sys.indexes ind"
         tempString = tempString & "         JOIN sys.index_columns ic ON ind.object_id = ic.object_id AND ind.index_id = ic.index_id"
         tempString = tempString & "         JOIN sys.columns col ON ic.object_id = col.object_id AND ic.column_id = col.column_id"
