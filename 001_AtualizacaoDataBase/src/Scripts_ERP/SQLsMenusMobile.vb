@@ -43,6 +43,7 @@ Namespace Scripts_ERP
             ' Subtypes are deleted before types, and only after no menu still points at a removed
             ' subtype.
             SQLs.Add(" Delete From TAB_MenuMobileSubTipo Where Cod not in (" & String.Join(",", objMenuSubTipo.Select(Function(x) x.Cod)) & ") ")
+            SQLs.Add(" Update TAB_MenuMobileSubTipo Set CodMenuMobileTipo = " & objMenuTipo.First.Cod & " Where CodMenuMobileTipo not in (" & String.Join(",", objMenuTipo.Select(Function(x) x.Cod)) & ") ")
             SQLs.Add(" Delete From TAB_MenuMobileTipo Where Cod not in (" & String.Join(",", objMenuTipo.Select(Function(x) x.Cod)) & ") ")
 
             ' Each string is one IF EXISTS … UPDATE … ELSE INSERT, so running the list again
