@@ -22,7 +22,7 @@ Class SQLsNCM
                     VetValue = Linha.Split(";"c)
                     If (Not LstValue.Contains(VetValue(0))) Then 'Adicionamos o SQL, apenas se o Codigo ainda nao foi adicionado
                         CodChavePrimaria += 1
-                        SQLS.Add(String.Format("{0} ({1}, '{2}', '{3}', {4}, {5}, {6}, {7}, '{8}', '{9}', '{10}', {11});", SQLInsert, CodChavePrimaria, VetValue(0).Replace("'", "''"), VetValue(3).Replace("'", "''"), VetValue(4), VetValue(4), VetValue(6), VetValue(7), VetValue(12).Replace("'", "''"), VetValue(10).Replace("'", "''"), Estado.Replace("'", "''"), VetValue(2)))
+                        SQLS.Add(String.Format("{0} ({1}, '{2}', '{3}', {4}, {5}, {6}, {7}, '{8}', '{9}', '{10}', {11});", SQLInsert, CodChavePrimaria, VetValue(0).Replace("'", "''"), VetValue(3).Replace("'", "''"), VetValue(4), VetValue(5), VetValue(6), VetValue(7), VetValue(12).Replace("'", "''"), VetValue(10).Replace("'", "''"), Estado.Replace("'", "''"), VetValue(2)))
 
                         LstValue.Add(VetValue(0))
                     End If
