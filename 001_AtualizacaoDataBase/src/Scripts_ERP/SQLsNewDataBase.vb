@@ -106,12 +106,12 @@ Partial Class SQLsNewDataBase
         ' Spreads the line's extras over its net quantity, adds that to the unit price, then
         ' multiplies back. For example, unit 10, quantity 4, freight 8 and discount 4 give
         ' ((8-4)/4+10)*4 = 44.
-        strSQL &= " (((ISNULL(it.ValorDespesas,0) + isnull(it.ValorFrete,0) + isnull(it.ValorSubstituicaoTributaria,0) + isnull(it.ValorIPI,0) + isnull(it.ValorAcrescimo,0) - isnull(it.ValorDesconto,0)) / isnull(it.QuantidadeLiquida, 0)) + isnull(it.ValorUnitario,0)) * isnull(it.QuantidadeLiquida, 0) "
+        strSQL &= " (ISNULL((ISNULL(it.ValorDespesas,0) + isnull(it.ValorFrete,0) + isnull(it.ValorSubstituicaoTributaria,0) + isnull(it.ValorIPI,0) + isnull(it.ValorAcrescimo,0) - isnull(it.ValorDesconto,0)) / NULLIF(it.QuantidadeLiquida, 0), 0) + isnull(it.ValorUnitario,0)) * isnull(it.QuantidadeLiquida, 0) "
         strSQL &= " else"
         strSQL &= " 0"
         strSQL &= " end Valor,"
         strSQL &= " case nat.DevolucaoNotaOrigem when 1 then"
-        strSQL &= "   (((ISNULL(it.ValorDespesas,0) + isnull(it.ValorFrete,0) + isnull(it.ValorSubstituicaoTributaria,0) + isnull(it.ValorIPI,0) + isnull(it.ValorAcrescimo,0) - isnull(it.ValorDesconto,0)) / isnull(it.QuantidadeLiquida, 0)) + isnull(it.ValorUnitario,0)) * isnull(it.QuantidadeLiquida, 0)"
+        strSQL &= "   (ISNULL((ISNULL(it.ValorDespesas,0) + isnull(it.ValorFrete,0) + isnull(it.ValorSubstituicaoTributaria,0) + isnull(it.ValorIPI,0) + isnull(it.ValorAcrescimo,0) - isnull(it.ValorDesconto,0)) / NULLIF(it.QuantidadeLiquida, 0), 0) + isnull(it.ValorUnitario,0)) * isnull(it.QuantidadeLiquida, 0)"
         strSQL &= " else"
         strSQL &= "   0"
         strSQL &= " end ValorDevolucao,"
