@@ -16,9 +16,9 @@ Class SQLsTabelasAuditoria
         Dim ListaSQL As New ArrayList
         Dim SQLs As String
 
-        ' IF NOT EXISTS applies only to the CREATE TABLE. The INSERT after the semicolon runs
-        ' every time this script runs and adds a row with 0.
-        SQLs = " IF NOT EXISTS (Select Name From sys.tables where name = 'TAB_ConfiguradorGeral') "
+        ' IF NOT EXISTS applies to the CREATE TABLE and the INSERT inside BEGIN ... END, so the
+        ' row with 0 is added only when the table is created.
+        SQLs = " IF NOT EXISTS (Select Name From sys.tables where name = 'TAB_ConfiguradorGeral') BEGIN "
         SQLs = SQLs & " CREATE TABLE [dbo].[TAB_ConfiguradorGeral]( "
         SQLs = SQLs & " 	[Cod] [int] IDENTITY(1,1) NOT NULL, "
         SQLs = SQLs & " 	[CodigoAtualizacaoDB] [int] NOT NULL, "
@@ -26,7 +26,7 @@ Class SQLsTabelasAuditoria
         SQLs = SQLs & " ( "
         SQLs = SQLs & " 	[Cod] ASC "
         SQLs = SQLs & " )) ON [PRIMARY]; "
-        SQLs = SQLs & " INSERT INTO TAB_ConfiguradorGeral (CodigoAtualizacaoDB) VALUES (0);"
+        SQLs = SQLs & " INSERT INTO TAB_ConfiguradorGeral (CodigoAtualizacaoDB) VALUES (0); END "
         ListaSQL.Add(SQLs)
 
         ' SELECT INTO copies the rows into a new TAB_AuditoriaTemp before the drop. If a later
