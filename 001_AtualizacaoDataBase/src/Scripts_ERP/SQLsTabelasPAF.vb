@@ -248,7 +248,7 @@ Class SQLsTabelasPAF
         SQL &= " 	IF @gravouOS = 1 " & vbCrLf
         ' In the attach case no 'A' row is written. Instead, the log rows recorded under that user
         ' with no DAV yet are moved to the new order, and their user is cleared.
-        SQL &= " 		UPDATE paf.TAB_DavLogs SET CodUsuarios = NULL, CodDAV = @codDAV WHERE CodUsuarios = @codUsuarios AND isnull(CodDAV, 0) = 0 " & vbCrLf
+        SQL &= " 		UPDATE paf.TAB_DavLogs SET CodUsuarios = NULL, CodDAV = @codDAV WHERE CodUsuarios = @codUsuarios AND isnull(CodDAV, 0) = 0 AND TipoDAV = 1 " & vbCrLf
         ' Without BEGIN/END the IF governs only the next statement, the INSERT. The blank line in
         ' between does not change that. Any statement added here needs a block.
         SQL &= " 	IF @gravouOS = 0 " & vbCrLf
@@ -346,7 +346,7 @@ Class SQLsTabelasPAF
         SQL &= " 	IF @gravouPreVenda = 1 " & vbCrLf
         ' This moves the user's log rows that have no DAV to the new pre-sale instead of logging
         ' the attach itself.
-        SQL &= " 		UPDATE paf.TAB_DavLogs SET CodUsuarios = NULL, CodDAV = @codDAV WHERE CodUsuarios = @codUsuarios AND isnull(CodDAV, 0) = 0 " & vbCrLf
+        SQL &= " 		UPDATE paf.TAB_DavLogs SET CodUsuarios = NULL, CodDAV = @codDAV WHERE CodUsuarios = @codUsuarios AND isnull(CodDAV, 0) = 0 AND TipoDAV = 2 " & vbCrLf
         ' Only the following INSERT is conditional on this IF.
         SQL &= " 	IF @gravouPreVenda = 0 " & vbCrLf
         SQL &= " 	    INSERT INTO paf.TAB_DavLogs (DataHora, CodDAV, CodUsuarios, TipoDAV, CodProdutos, Descricao, Quantidade, ValorUnitario, ValorDesconto, ValorAcrescimo, ValorTotal, TipoAlteracao) " & vbCrLf
