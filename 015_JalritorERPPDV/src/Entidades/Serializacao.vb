@@ -89,11 +89,14 @@ Public Class Serializacao(Of T)
                 Dim reader As StreamReader = New StreamReader(pathCarregado)
 
 
-                ' obj must not be Nothing, since its type picks the serializer.
-                Dim x = New System.Xml.Serialization.XmlSerializer(obj.GetType)
+                Try
+                    ' obj must not be Nothing, since its type picks the serializer.
+                    Dim x = New System.Xml.Serialization.XmlSerializer(obj.GetType)
 
-                obj = x.Deserialize(reader)
-                reader.Close()
+                    obj = x.Deserialize(reader)
+                Finally
+                    reader.Close()
+                End Try
             End If
 
         End Sub
