@@ -255,12 +255,14 @@ Public Class Fechamento
         ' When the logo file is missing, Logo stays unset and the report gets no image.
         If File.Exists(_modiPDV.Configuracao.Logomarca) Then
 
-            Dim img As Drawing.Image = Drawing.Image.FromFile(_modiPDV.Configuracao.Logomarca)
-            Dim ms As New MemoryStream()
+            Using img As Drawing.Image = Drawing.Image.FromFile(_modiPDV.Configuracao.Logomarca)
+            Using ms As New MemoryStream()
             ' Re-encoded as JPEG bytes because the report takes the logo as a byte array, whatever
             ' the file's own format.
             img.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
             ModelView.Logo = ms.ToArray
+            End Using
+            End Using
 
         End If
 
