@@ -89,7 +89,7 @@ Namespace Impressao
 
                     ' The invoice row columns are converted implicitly to the parameter types, so
                     ' a DBNull in any of them throws and the outer Catch returns the message.
-                    Imprimir(itens, pgto, dt.Rows(0)("DescricaoCliente"), dt.Rows(0)("CNPJCPFCliente"), dt.Rows(0)("Funcionario"), dt.Rows(0)("NumeroNota"), dt.Rows(0)("ValorDesconto"), dt.Rows(0)("ValorAcrescimo"), textosTEF, dt.Rows(0)("Mensagem"),
+                    Dim retorno As String = Imprimir(itens, pgto, dt.Rows(0)("DescricaoCliente"), dt.Rows(0)("CNPJCPFCliente"), dt.Rows(0)("Funcionario"), dt.Rows(0)("NumeroNota"), dt.Rows(0)("ValorDesconto"), dt.Rows(0)("ValorAcrescimo"), textosTEF, dt.Rows(0)("Mensagem"),
                        dt.Rows(0)("ValorFrete"), dt.Rows(0)("Natureza"), dt.Rows(0)("EnderecoCliente"), dt.Rows(0)("ClienteDescricaoCodigo"))
 
                     If File.Exists(Serializacao(Of Venda).CarregaPathArquivo(Enumerados.pathArquivo.Venda)) Then
@@ -101,6 +101,7 @@ Namespace Impressao
                     If File.Exists(Serializacao(Of ItemVenda).CarregaPathArquivo(Enumerados.pathArquivo.ParcelasVendaTemporario)) Then
                         Kill(Serializacao(Of ParcelasVenda).CarregaPathArquivo(Enumerados.pathArquivo.ParcelasVendaTemporario))
                     End If
+                    Return retorno
                 End If
             Catch ex As Exception
                 Return ex.Message
@@ -179,13 +180,12 @@ Namespace Impressao
                 ElseIf DescLinhaUM.Length > 56 Then
                     ComprovanteVendaProdutos.DescricaoLinhaInteira = DescLinhaUM.ToUpper.Substring(0, 56)
                     ' Above 56 characters, the first 56 go on the full-width line and the text
-                    ' from index 57 on, cut to 30 characters, goes on the short line. Anything
-                    ' past index 86 is not printed, and a length of exactly 57 leaves the short
-                    ' line empty.
-                    If DescLinhaUM.Substring(57).Length > 30 Then
-                        ComprovanteVendaProdutos.Descricao = DescLinhaUM.ToUpper.Substring(57, 30)
+                    ' from index 56 on, cut to 30 characters, goes on the short line. Anything
+                    ' past index 85 is not printed.
+                    If DescLinhaUM.Substring(56).Length > 30 Then
+                        ComprovanteVendaProdutos.Descricao = DescLinhaUM.ToUpper.Substring(56, 30)
                     Else
-                        ComprovanteVendaProdutos.Descricao = DescLinhaUM.ToUpper.Substring(57)
+                        ComprovanteVendaProdutos.Descricao = DescLinhaUM.ToUpper.Substring(56)
                     End If
                 Else
                     ComprovanteVendaProdutos.DescricaoLinhaInteira = DescLinhaUM.ToUpper.Substring(0)
@@ -393,6 +393,7 @@ Namespace Impressao
                 rptViewer.LocalReport.LoadSubreportDefinition("dts_comprovanteTEF", rptStream)
             End If
 
+            RemoveHandler rptViewer.LocalReport.SubreportProcessing, AddressOf LocalReport_SubreportProcessing
             AddHandler rptViewer.LocalReport.SubreportProcessing, AddressOf LocalReport_SubreportProcessing
 
             rptViewer.LocalReport.DataSources.Clear()
