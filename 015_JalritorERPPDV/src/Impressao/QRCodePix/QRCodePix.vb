@@ -31,8 +31,8 @@ Public Class QRCodePix
         _rptViewer.LocalReport.Refresh()
 
         Randomize()
-        ' The display name becomes the suggested export file name, e.g. "423.71_05/03/2024".
-        _rptViewer.LocalReport.DisplayName = $"{ Rnd() * 1000 }_{ DateTime.Now.ToString("dd/MM/yyyy") }"
+        ' The display name becomes the suggested export file name, e.g. "423.71_05-03-2024".
+        _rptViewer.LocalReport.DisplayName = $"{ Rnd() * 1000 }_{ DateTime.Now.ToString("dd-MM-yyyy") }"
 
         Return _rptViewer
 
