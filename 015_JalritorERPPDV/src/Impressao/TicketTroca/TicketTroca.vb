@@ -157,10 +157,11 @@ Public Class TicketTroca
             ' The logo is optional: Image stays Nothing when the file is absent. When present, it
             ' is re-encoded as JPEG whatever its original format.
             If File.Exists(_modiPDV.Configuracao.Logomarca) Then
-                Dim img As Image = Image.FromFile(_modiPDV.Configuracao.Logomarca)
-                Dim ms As MemoryStream = New MemoryStream()
-                img.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
-                item.Image = ms.ToArray
+                Using img As Image = Image.FromFile(_modiPDV.Configuracao.Logomarca)
+                    Dim ms As MemoryStream = New MemoryStream()
+                    img.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
+                    item.Image = ms.ToArray
+                End Using
             End If
 
             listaItens.Add(item)
