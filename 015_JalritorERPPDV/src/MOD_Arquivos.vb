@@ -11,6 +11,7 @@ Public Class MOD_Arquivos
     Public DownloadEmProcesso As Boolean = False
     Public DownloadConcluido As Boolean = False
     Dim wc As New WebClient
+    Private ErroDownload As Exception = Nothing
     ''' <summary>
     ''' DownloadViaHTTP replaces PB and lblMSN with the caller's controls, so the progress callbacks
     ''' update those controls.
@@ -39,6 +40,7 @@ Public Class MOD_Arquivos
 
                 'abre o arquivo zip para edição
                 Zp = New ZipFile(ArquivoDestino)
+                Try
                 Zp.BeginUpdate() 'começa a pesquisa
 
                 Dim Achou As Boolean = False
@@ -56,7 +58,7 @@ Public Class MOD_Arquivos
                                 'achou ponto "." começando a excecao.
                                 ' Identificar pela terminação do arquivo. "Ex: .exe .txt .mp3 ... Etc"
 
-                                If Mid(UCase(Zp.EntryByIndex(j).Name), InStr(UCase(Zp.EntryByIndex(j).Name), ".")) = UCase(VExcecao(i)) Then 'final do arquivo
+                                If InStr(Zp.EntryByIndex(j).Name, ".") > 0 AndAlso Mid(UCase(Zp.EntryByIndex(j).Name), InStr(UCase(Zp.EntryByIndex(j).Name), ".")) = UCase(VExcecao(i)) Then 'final do arquivo
                                     Achou = True ' 'BANDEIRADA!!' o arquivo é igual portanto deverá ser excluido é confirmado('True')
                                 End If
 
@@ -71,6 +73,7 @@ Public Class MOD_Arquivos
                             If Achou = True Then 'Se encontrou exclui o arquivo como 'verdadeiro'
                                 NomeArquivo = Zp.EntryByIndex(j).Name
                                 Zp.Delete(Zp.EntryByIndex(j).Name)
+                                Exit For
                             End If
 
                         End If
@@ -79,7 +82,9 @@ Public Class MOD_Arquivos
 
                 ' The deletions are written to the file only on CommitUpdate.
                 Zp.CommitUpdate()
-                Zp.Close()
+                Finally
+                    Zp.Close()
+                End Try
 
             End If
 
@@ -127,7 +132,7 @@ Public Class MOD_Arquivos
                     ' separators. For example, "docs/sub/a.txt" gives LocalDestino & "docs\sub\".
                     Pasta = LocalDestino &
                     Replace(Mid(Z.EntryByIndex(i).Name, 1,
-                    InStr(Z.EntryByIndex(i).Name, My.Computer.FileSystem.GetName(Z.EntryByIndex(i).Name)) - 1), "/", "\")
+                    InStrRev(Z.EntryByIndex(i).Name, My.Computer.FileSystem.GetName(Z.EntryByIndex(i).Name)) - 1), "/", "\")
 
                     If Not IO.Directory.Exists(Pasta) Then
                         IO.Directory.CreateDirectory(Pasta)
@@ -136,6 +141,7 @@ Public Class MOD_Arquivos
             Next
             Z.Close()
         Catch ex As Exception
+            Z.Close()
             Return "Erro Ao Descompactar o arquivo ZIP: " & ex.Message
         End Try
 
@@ -271,6 +277,9 @@ Public Class MOD_Arquivos
             PBForm.Value = 100
 
         Catch ex As Exception
+            FechaSemErro(fileStream)
+            FechaSemErro(ftpStream)
+            FechaSemErro(ftpResponse)
             Return "Erro durante a realização do FTP: " & ex.Message
         End Try
 
@@ -328,6 +337,7 @@ Public Class MOD_Arquivos
             DownloadEmProcesso = False
             ' Both flags are reset so that a previous download cannot satisfy the wait loop below.
             DownloadConcluido = False
+            ErroDownload = Nothing
             wc.DownloadFileAsync(fileURL, localFile) ' coloquei asincrono
 
             'Associa eventos para capturar progresso e saber quando termina
@@ -347,6 +357,10 @@ Public Class MOD_Arquivos
             'apenas libera a fila de processos da máquina para fazer alguma outra coisa, no caso, esperar terminar o Download
             Application.DoEvents()
         Loop Until DownloadConcluido
+
+        If ErroDownload IsNot Nothing Then
+            Return "Erro durante a realização do Download: " & ErroDownload.Message
+        End If
 
         Return "Download completo!"
     End Function
@@ -368,11 +382,10 @@ Public Class MOD_Arquivos
         'Libera para poder continuar
         RemoveHandler wc.DownloadProgressChanged, AddressOf DownloadProgressChangedCallback
         RemoveHandler wc.DownloadFileCompleted, AddressOf DownloadFileCompletedCallback
-        ' DownloadConcluido is set only after at least one progress event has arrived. The wait
-        ' loop in DownloadViaHTTP returns only then.
-        If DownloadEmProcesso = True Then
-            DownloadConcluido = True
-        End If
+        ' DownloadConcluido is set when the download ends, with or without progress events. The
+        ' wait loop in DownloadViaHTTP returns only then.
+        ErroDownload = e.Error
+        DownloadConcluido = True
     End Sub
 
     Public Function UploadViaFTP(arquivoLocal As String, arquivoRemoto As String, userName As String, password As String, Optional msn As Label = Nothing) As String
@@ -390,10 +403,10 @@ Public Class MOD_Arquivos
         msn.Text = Msg & " [Upando... Aguarde]"
         Application.DoEvents()
         'tenta fazer o upload do arquivo
+        Dim ftpStream As System.IO.Stream = Nothing
+        Dim fs As System.IO.FileStream = Nothing
         Try
             Dim ftpRequest As System.Net.FtpWebRequest
-            Dim ftpStream As System.IO.Stream
-            Dim fs As System.IO.FileStream
             Dim Tamanho As Integer
 
             'determina a conexão FTP
@@ -435,6 +448,8 @@ Public Class MOD_Arquivos
             'Libera o request
             ftpRequest = Nothing
         Catch ex As Exception
+            FechaSemErro(fs)
+            FechaSemErro(ftpStream)
             msn.Text = Msg & " " & "Erro: " & ex.Message
             Application.DoEvents()
             'cairá no exception se algo falhar
@@ -451,13 +466,16 @@ Public Class MOD_Arquivos
     ''' caller.
     ''' </summary>
     Sub compactaArquivo(arquivoOrigem As String, arquivoDestino As String)
+        Dim fsLeitura As IO.FileStream = Nothing
+        Dim fsGravacao As IO.FileStream = Nothing
+        Dim zipStream As System.IO.Compression.GZipStream = Nothing
         Try
-            Dim fsLeitura As New IO.FileStream(arquivoOrigem, IO.FileMode.Open, IO.FileAccess.Read)
+            fsLeitura = New IO.FileStream(arquivoOrigem, IO.FileMode.Open, IO.FileAccess.Read)
 
-            Dim fsGravacao As New IO.FileStream(arquivoDestino, IO.FileMode.Create, IO.FileAccess.Write)
+            fsGravacao = New IO.FileStream(arquivoDestino, IO.FileMode.Create, IO.FileAccess.Write)
             ' leaveOpen is True, so closing zipStream does not close fsGravacao; fsGravacao is
             ' closed separately.
-            Dim zipStream As New System.IO.Compression.GZipStream(fsGravacao, IO.Compression.CompressionMode.Compress, True)
+            zipStream = New System.IO.Compression.GZipStream(fsGravacao, IO.Compression.CompressionMode.Compress, True)
 
 
             Dim buffer(4096) As Byte
@@ -477,6 +495,9 @@ Public Class MOD_Arquivos
             zipStream.Close()
             fsGravacao.Close()
         Catch ex As Exception
+            FechaSemErro(fsLeitura)
+            FechaSemErro(zipStream)
+            FechaSemErro(fsGravacao)
             MsgBox(ex.Message)
         End Try
     End Sub
@@ -499,6 +520,14 @@ Public Class MOD_Arquivos
             fsGravacao.Close()
         Catch ex As Exception
             MsgBox(ex.Message)
+        End Try
+    End Sub
+
+    'fecha o objeto ignorando erros no fechamento
+    Private Sub FechaSemErro(Obj As IDisposable)
+        Try
+            If Obj IsNot Nothing Then Obj.Dispose()
+        Catch
         End Try
     End Sub
 End Class
