@@ -40,7 +40,7 @@ Public Class MOD_Atualizacao
                 Destino = My.Application.Info.DirectoryPath.Replace("\Old_Version", "") & "\Download\" & Destino
 
 
-                PBForm = New ProgressBar
+                If PBForm Is Nothing Then PBForm = New ProgressBar
                 PBForm.Maximum = 100
                 PBForm.Value = 5
                 Application.DoEvents()
@@ -155,7 +155,7 @@ Public Class MOD_Atualizacao
         End If
 
         If NomeBackup = "" Then
-            NomeBackup = "DB_" & Banco & " BackUp" & Format(Now, "yyyy") & Format(Now, "MM") & Format(Now, "dd") & Format(Now, "hh") & Format(Now, "mm")
+            NomeBackup = "DB_" & Banco & " BackUp" & Format(Now, "yyyy") & Format(Now, "MM") & Format(Now, "dd") & Format(Now, "HH") & Format(Now, "mm")
         End If
 
         Try
