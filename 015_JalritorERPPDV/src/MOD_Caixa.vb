@@ -589,6 +589,7 @@ Public Class MOD_Caixa
         If caixaCego.ValorCartaoDebito < 0 Then Throw New Util.Forms.Menssagens.RegraDeNegocioException("Forma de pagamento cartão de débito deve ser maior ou igual a zero.")
         If caixaCego.ValorAPrazo < 0 Then Throw New Util.Forms.Menssagens.RegraDeNegocioException("Forma de pagamento à prazo deve ser maior ou igual a zero.")
         If caixaCego.ValorCheque < 0 Then Throw New Util.Forms.Menssagens.RegraDeNegocioException("Forma de pagamento cheque deve ser maior ou igual a zero.")
+        If caixaCego.ValorPix < 0 Then Throw New Util.Forms.Menssagens.RegraDeNegocioException("Forma de pagamento pix deve ser maior ou igual a zero.")
 
         Mensagem = VerificaEmpresaBancoOffline(caixaCego.CodBancos, caixaCego.CodEmpresas)
         If modiPDV.VerificaErro(Mensagem) <> "" Then Throw New Util.Forms.Menssagens.RegraDeNegocioException(Mensagem)
