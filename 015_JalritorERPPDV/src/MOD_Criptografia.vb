@@ -69,10 +69,7 @@ Public Class MOD_Criptografia
                 ReDim out(num - 1)
                 ms.Read(out, 0, num)
 
-                Dim descript As String = ""
-                For i As Integer = 0 To num - 1
-                    descript += Chr(out(i))
-                Next
+                Dim descript As String = System.Text.Encoding.UTF8.GetString(out, 0, num)
 
                 Return descript
             Finally
