@@ -13,7 +13,7 @@ Public Class MOD_Impressao
         Dim Html As String = ""
         Dim ModPDV As New MOD_PDV
         ' Shell does not wait for the browser, and the function always returns an empty string.
-        Shell(ModPDV.Configuracao.NavegadorHTML & " " & Arquivo, AppWinStyle.MaximizedFocus, False, -1)
+        Shell(ModPDV.Configuracao.NavegadorHTML & " " & Chr(34) & Arquivo & Chr(34), AppWinStyle.MaximizedFocus, False, -1)
 
         Return Html
 
@@ -124,10 +124,10 @@ Public Class MOD_Impressao
             End If
             Dim RandomNumero As Integer
             Randomize()
-            ' Rnd() lies in [0, 1), so the name ends in 1 to 150. FileMode.Create overwrites an
-            ' earlier report with the same number.
+            ' Rnd() lies in [0, 1), so the number is 1 to 150. A GUID is appended so each
+            ' report gets its own file name.
             RandomNumero = Int(Rnd() * 150) + 1
-            Dim NomeArquivo As String = "ExportedReport" & RandomNumero & ".pdf"
+            Dim NomeArquivo As String = "ExportedReport" & RandomNumero & "_" & Guid.NewGuid().ToString("N") & ".pdf"
             Dim fs As New FileStream(RElatorioTemp & "\" & NomeArquivo, FileMode.Create)
             fs.Write(bytes, 0, bytes.Length)
             fs.Close()
