@@ -38,8 +38,8 @@ Public Class MOD_IntegracaoPOS
     Public Function SolicitarPagamento() As RetornoTransacaoPOS
         Dim frmPOS As frmPagamentoPOS
         ' Only DevoloPOS and VeroBanrisul show the dialog. For any other TipoPOS no terminal
-        ' is contacted, and the value already held in _retornoComunicacao goes through the
-        ' check below.
+        ' is contacted, and the result stays flagged OcorreuErro.
+        _retornoComunicacao = New RetornoTransacaoPOS With {.OcorreuErro = True}
         Select Case _parametros.TipoPOS
             Case TipoPOS.DevoloPOS
                 frmPOS = _modal.Acao(AcaoPos.SolicitarPagamento)
@@ -49,15 +49,19 @@ Public Class MOD_IntegracaoPOS
                 frmPOS.ShowDialog()
         End Select
 
+        If _modal IsNot Nothing Then
+            RemoveHandler _modal.CloseModal, AddressOf PopulaRetorno
+            _modal.Dispose()
+            _modal = Nothing
+        End If
+
         ' The payment is confirmed only when a result exists and did not report an error. A
-        ' dialog that closed with empty content still passes this check with the previous
-        ' result.
+        ' dialog that closed with empty content keeps the result flagged OcorreuErro.
         If Not IsNothing(_retornoComunicacao) AndAlso Not _retornoComunicacao.OcorreuErro Then
             Dim retCancelamento = New POS(_parametros).ConfirmarPagamento()
         End If
 
-        ' The result is an instance field. Reusing the same instance for a second payment can
-        ' return the earlier answer when the dialog closes with no content.
+        ' The result is an instance field and is reset at the start of every payment.
         Return _retornoComunicacao
     End Function
 
