@@ -1088,9 +1088,9 @@ Partial Public Class MOD_NFCe31
                     NFCePagto.Valor = rowPg.Item("Valor")
                     NFCe.ListaFormasPagamento.Add(NFCePagto)
 
-                    ' Both flags above need a payment row, and this runs for every row, so the
-                    ' indicator always ends as 1 once either flag was set.
-                    NFCe.Ide_IndicadorFormaPgto = 1
+                    ' This runs for every row and sets the indicator to 1, unless the sale has
+                    ' cash and no card, which keeps the 0 set above.
+                    If Cartao Or Not Dinheiro Then NFCe.Ide_IndicadorFormaPgto = 1
 
                 Next
 
