@@ -107,8 +107,8 @@ Partial Public Class MOD_NFCe31
         Dim LetraAscii As Integer = 0
 
         ' The loop reads the original Texto, so the character from TirarAcento above is
-        ' overwritten on the first pass, and any character whose Asc is 127 or more becomes a
-        ' space.
+        ' overwritten on the first pass; a character whose Asc is 127 or more is de-accented,
+        ' and becomes a space if it still has no plain equivalent.
         For i As Integer = 1 To Len(Texto)
             Letra = Mid$(Texto, i, 1)
             LetraAscii = Asc(Letra)
@@ -139,7 +139,8 @@ Partial Public Class MOD_NFCe31
                 ElseIf LetraAscii = 126 Then 'Til
                     Letra = " "
                 ElseIf LetraAscii >= 127 Then 'DEL
-                    Letra = " "
+                    Letra = TirarAcento(Letra)
+                    If Asc(Letra) >= 127 Then Letra = " "
                 End If
 
             End If
@@ -275,7 +276,7 @@ Partial Public Class MOD_NFCe31
         Else
             ' The trimmed reason must have at least 15 characters; "Venda errada" (12) is
             ' rejected.
-            If Len(Trim(motivo)) < 15 Then Return "Erro: Motivo precisa ter entre 15 e 255 caracteres!"
+            If Len(Trim(motivo)) < 15 OrElse Len(Trim(motivo)) > 255 Then Return "Erro: Motivo precisa ter entre 15 e 255 caracteres!"
         End If
 
         Dim sql As New StringBuilder
@@ -363,7 +364,8 @@ Partial Public Class MOD_NFCe31
                         ValoresCancelamento.Add(nfce.XmlDistribuicao)
 
 
-                        modiDB.GravaDados("TAB_PreVenda", True, codPreVenda, "", False, CamposCancelamento, ValoresCancelamento, "Cod", False, False, "", Nothing)
+                        Dim retornoGrava As String = modiDB.GravaDados("TAB_PreVenda", True, codPreVenda, "", False, CamposCancelamento, ValoresCancelamento, "Cod", False, False, "", Nothing)
+                        If InStr(retornoGrava, "Erro") > 0 Then Return retornoGrava
 
                         ' On success msg stays empty unless a cancellation email is sent, because
                         ' the note's email had already gone out.
