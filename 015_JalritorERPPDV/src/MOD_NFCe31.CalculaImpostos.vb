@@ -331,6 +331,11 @@ Partial Public Class MOD_NFCe31
                         PercentualValorTotalTributosMunicipal = 0
                         ValorTotalTributosMunicipal = 0
 
+                        CFOPDestino = String.Empty
+                        CodigoBeneficioFiscalReducaoBaseCalculo = String.Empty
+                        PercentualCreditoPresumido = 0
+                        CodigoCreditoPresumido = String.Empty
+
                         ' Family "09" marks a service item. It changes the CFOP lookup and
                         ' skips ICMS further down.
                         If dt.Rows(rw)("Familia") = "09" Then
@@ -1032,6 +1037,7 @@ Partial Public Class MOD_NFCe31
                 SQLCONN.Close()
             End Using
         Catch ex As Exception
+            SQLCONN.Dispose()
             CalculaImpostos = "Erro: Ao acessar os itens da nota (ModEstoque_L2919): " & ex.Message
             Exit Function
         End Try
