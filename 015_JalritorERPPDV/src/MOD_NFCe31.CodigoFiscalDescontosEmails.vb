@@ -271,10 +271,12 @@ Partial Public Class MOD_NFCe31
                 Dim lstAnexo As New List(Of Email.AnexoEmail)
 
                 ' Carrega XML
-                Dim xmlCancelamento As New XmlDocument
-                ' An empty NFeXmlCancelamento reads as '' and LoadXml throws XmlException. The
-                ' Catch below does not handle it, so it reaches the caller.
-                xmlCancelamento.LoadXml(dtRow("NFeXmlCancelamento"))
+                Dim xmlCancelamento As XmlDocument = Nothing
+                ' An empty NFeXmlCancelamento reads as '' and is not loaded, so no XML is attached.
+                If Not String.IsNullOrEmpty(dtRow("NFeXmlCancelamento")) Then
+                    xmlCancelamento = New XmlDocument
+                    xmlCancelamento.LoadXml(dtRow("NFeXmlCancelamento"))
+                End If
 
                 '' Anexando XML do Cancelamento
                 If Not IsNothing(xmlCancelamento) Then
@@ -422,6 +424,8 @@ Partial Public Class MOD_NFCe31
             Msg &= "<br><B> -Danfe (PDF)</B>"
             Msg &= "<br><B> -Arquivo de Distribuição (XML)</B>"
 
+            Dim EmailEnviado As Boolean = False
+
             Try
                 'Verifica se o Email da Empresa está configurado e caso esteja, envia para o Cliente
                 If Not String.IsNullOrEmpty(dt.Rows(0)("EmailNFe")) And
@@ -438,6 +442,7 @@ Partial Public Class MOD_NFCe31
 
                     'Envia o Email
                     EmailAux.EnviarEmail(AssuntoAux, DestinatarioEmail, String.Empty, Msg, String.Empty, lstAnexo, False)
+                    EmailEnviado = True
 
                 End If
 
@@ -447,11 +452,11 @@ Partial Public Class MOD_NFCe31
                 Mensagem = "Erro: " & ex.Message
             End Try
 
-            ' The row is marked EmailEnviado = 1 whenever Mensagem checks clean. That includes the
-            ' case where the company mail settings were incomplete and nothing was sent.
+            ' The row is marked EmailEnviado = 1 when Mensagem checks clean and the mail was
+            ' actually sent.
             If String.IsNullOrEmpty(modiPDV.VerificaErro(Mensagem)) Then
                 'Marca que o Email foi enviado
-                modiDB.ExecutaSQLDBLocal("Update TAB_PreVenda Set EmailEnviado = 1 where cod = " & CodNotas)
+                If EmailEnviado Then modiDB.ExecutaSQLDBLocal("Update TAB_PreVenda Set EmailEnviado = 1 where cod = " & CodNotas)
             Else
                 'Caso tenha acontecido algum problema ao enviar o Email informa o usuário 
                 eRetorno = Mensagem
