@@ -133,7 +133,7 @@ Partial Public Class MOD_PDV
                 'quando houver o código do produto, mostra os produtos de acordo com a similaridade na prioridade de cima para baixo.
                 If CodProdutos > 0 Then SQL += "Order By PATINDEX('" & CodProdutos & "%', convert(varchar, prod.Cod)) Desc, prod.Cod "
                 'quando houver a descrição do produto, mostra os produtos de acordo com a similaridade na prioridade de cima para baixo.
-                If Descricao <> "" Then SQL += " Order By PATINDEX('" & Descricao.Split(" ")(0) & "%', prod.Descricao) Desc, prod.Descricao "
+                If Descricao <> "" Then SQL += If(CodProdutos > 0, ", ", " Order By ") & "PATINDEX('" & Descricao.Split(" ")(0) & "%', prod.Descricao) Desc, prod.Descricao "
 
                 ds = modiDB.ConsultaSQLDataSet(SQL, Parametros.ToArray)
                 ' With exactly one product found and exactly one barcode match for it, the
@@ -297,7 +297,7 @@ Partial Public Class MOD_PDV
             End Try
             tempoFinal = Now.Millisecond + (Now.Second * 1000) + (Now.Minute * 60000)
 
-            lblResposta.Text = "(Resposta: " & tempoFinal - tempoInicial & "ms)"
+            lblResposta.Text = "(Resposta: " & ((tempoFinal - tempoInicial + 3600000) Mod 3600000) & "ms)"
 
             If ok Then
                 picConexao.Image = My.Resources.online
