@@ -352,7 +352,7 @@ L0:
         Mensagem = modiDB.GravaDados("TAB_ConfiguradorNumeracoes", lInclusao, lCod, "", True, lcampos, lValores, "Cod", False, False, "", Nothing)
 
         If InStr(Mensagem, "Erro: ") Then
-            Return "Erro: " & Mensagem
+            Return Mensagem
         End If
 
         Return Mensagem
