@@ -274,6 +274,7 @@ Partial Public Class MOD_PDV
                         ' DialogResult.No and MsgBoxResult.No share the value 7, so this
                         ' comparison matches the No button.
                         If dsResp = MsgBoxResult.No Then
+                            WS.Timeout = 9999999
                             Return String.Empty
                         Else
                             Mensagem = String.Empty
