@@ -62,13 +62,15 @@ Public Class MOD_Pix
             Dim descricao As String = descErp & Environment.NewLine
             Dim strValor As String = "R$ " & Format(valor, "#,##0.00")
             formQrCode = New frmQrCodePix(descricao, strValor, urlImagemQrCode, linkPagamento, codBandeirasCartao, idCobranca, idFatura)
-            formQrCode.ShowDialog()
+            Using formQrCode
+                formQrCode.ShowDialog()
 
-            If formQrCode._pagamentoConcluido Then
-                ' On confirmation the payment link is returned, and VerificaPagamentoPix
-                ' stores it as the installment's IDTransacaoPix.
-                Return linkPagamento
-            End If
+                If formQrCode._pagamentoConcluido Then
+                    ' On confirmation the payment link is returned, and VerificaPagamentoPix
+                    ' stores it as the installment's IDTransacaoPix.
+                    Return linkPagamento
+                End If
+            End Using
         End If
         ' Closing the dialog without a confirmed payment ends here.
         Return "Erro: Não foi possível identificar o pagamento da cobrança Pix."
