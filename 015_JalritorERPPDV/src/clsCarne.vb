@@ -74,13 +74,15 @@ Public Class clsCarne
             dr("Endereco") = i.Endereco
             dr("Telefone") = i.Telefone
             ' With no rate, or a zero or negative rate, Mensagem is left as the caller set it.
+            Dim Mensagem As String = i.Mensagem
             If i.TaxaJuros > 0 Then
                 ' The monthly rate is split into 30 days to give a per-day amount. For example,
                 ' Valor 100 at 3% gives 100 * (3 / 30) / 100 = 0.10 per day. The note is appended
-                ' to the Parcela's own Mensagem, so each call adds it again.
-                i.Mensagem &= "Taxa de Juros de " & i.TaxaJuros & "% a.m. (R$" & Format(((i.Valor * (i.TaxaJuros / 30)) / 100), "###,##0.00") & " ao dia de atrazo)"
+                ' to a copy of the Parcela's Mensagem, so the Parcela itself is not changed.
+                If Not String.IsNullOrEmpty(Mensagem) Then Mensagem &= " "
+                Mensagem &= "Taxa de Juros de " & i.TaxaJuros & "% a.m. (R$" & Format(((i.Valor * (i.TaxaJuros / 30)) / 100), "###,##0.00") & " ao dia de atrazo)"
             End If
-            dr("Mensagem") = i.Mensagem
+            dr("Mensagem") = Mensagem
             dr("TaxaJuros") = i.TaxaJuros
             dt.Rows.Add(dr)
         Next
