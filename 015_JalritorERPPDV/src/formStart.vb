@@ -111,6 +111,9 @@ Public Class formStart
 
                         If InStr(mensagem, "Erro") Then
                             MessageBox.Show(mensagem, "Atenção!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            msn.Text = mensagem + " CONTATE O SUPORTE TÉCNICO."
+                            Application.DoEvents()
+                            Exit Sub
                         End If
 
                         ' A terminal that never synchronised has no such file.
