@@ -353,7 +353,7 @@ Partial Public Class frmConfiguracoes
 
         ' The printer list is loaded before the saved printer name is written into the combo.
         modiPDV.CarregaComboImpressoras(cmbImpressoraNFCe)
-        cmbImpressoraNFCe.SelectedText = Configuracao.ImpressoraNFCe
+        cmbImpressoraNFCe.Text = Configuracao.ImpressoraNFCe
 
         ' Informações do SAT:
         modiPDV.CarregaComboModeloSat(cmbModeloSat)
