@@ -264,8 +264,8 @@ Public Class frmEntrega
                 End If
                 lblCodPreVenda.Text = ""
                 txtNumeroAtendimento.Text = ""
-                MontaGridCupons("")
                 dgwItens.DataSource = Nothing
+                MontaGridCupons("")
                 If modiPDV.Configuracao.UsarNumeroAtendimento = True Then
                     txtNumeroAtendimento.Select()
                 End If
