@@ -349,14 +349,14 @@ Public Class frmFechamentoCaixa
 
     ''' <summary>
     ''' Display-only totals. Entradas is Dinheiro+PIX+Cartão+Outros and Saídas is Pagamentos+A
-    ''' Prazo+Devoluções. Total adds the two subtotals rather than subtracting, e.g. 100+50+30+0=180
-    ''' and 20+10+5=35 give 215.
+    ''' Prazo+Devoluções. Total subtracts Saídas from Entradas, e.g. 100+50+30+0=180
+    ''' and 20+10+5=35 give 145.
     ''' </summary>
     Sub CalculaTotais()
         txtSubTotalEntradas.Text = Format(modiPDV.RetornaZero(txtValorDinheiro.Text) + modiPDV.RetornaZero(txtValorPIX.Text) + modiPDV.RetornaZero(txtValorCartao.Text) + modiPDV.RetornaZero(txtValorOutros.Text), "#,##0.00")
         txtSubTotalSaidas.Text = Format(modiPDV.RetornaZero(txtValorPagamentos.Text) + modiPDV.RetornaZero(txtValorAPrazo.Text) + modiPDV.RetornaZero(txtValorDevolucoes.Text), "#,##0.00")
         ' Total is rebuilt from the formatted subtotal labels, not from the inputs.
-        txtTotal.Text = Format(modiPDV.RetornaZero(txtSubTotalEntradas.Text) + modiPDV.RetornaZero(txtSubTotalSaidas.Text), "#,##0.00")
+        txtTotal.Text = Format(modiPDV.RetornaZero(txtSubTotalEntradas.Text) - modiPDV.RetornaZero(txtSubTotalSaidas.Text), "#,##0.00")
 
 
     End Sub
