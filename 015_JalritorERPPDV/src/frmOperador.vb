@@ -19,8 +19,13 @@ Public Class frmOperador
             Ds = modiPDV.RetornaVendedores
             ' With no table returned the list stays empty, and CInt of an empty SelectedValue
             ' gives 0 on Entrar.
-            If Ds.Tables.Count > 0 Then modiPDV.CarregaCombo(cmbVendedores, "", "Cod", "Descricao", "", Ds.Tables(0), False)
+            If Ds.Tables.Count > 0 Then
+                modiPDV.CarregaCombo(cmbVendedores, "", "Cod", "Descricao", "", Ds.Tables(0), False)
+            Else
+                MessageBox.Show("Nenhum vendedor encontrado.", "Vendedores", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            End If
         Catch ex As Exception
+            MessageBox.Show("Não foi possível carregar os vendedores: " & ex.Message, "Vendedores", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
