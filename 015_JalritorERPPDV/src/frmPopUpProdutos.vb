@@ -51,6 +51,7 @@ Public Class frmPopUpProdutos
     ''' </summary>
     Private Sub MontaGrid()
         modiPDV.DesabilitaForm(Me)
+        Try
 
         Dim pintCodProduto As Integer = 0
         Dim pstrCodEAN As String = ""
@@ -152,8 +153,8 @@ Public Class frmPopUpProdutos
 
         If Not modiPDV.Configuracao.MostrarReferencia Then
             dgwProdutos.Columns("Referencia").Visible = False
-            dgwProdutos.Columns("Referencia").Visible = True
         Else
+            dgwProdutos.Columns("Referencia").Visible = True
             dgwProdutos.Columns("Referencia").Width = 80
             intTamanhoGrid = intTamanhoGrid - 80
         End If
@@ -179,6 +180,10 @@ Public Class frmPopUpProdutos
         dgwProdutos.Columns("CodProdutosGrupos").Visible = False
         dgwProdutos.Columns("UsarPesoBalanca").Visible = False
         dgwProdutos.Columns("DescricaoReduzida").Visible = False
+        Catch ex As Exception
+            modiPDV.HabilitaForm(Me)
+            Throw
+        End Try
 
         modiPDV.HabilitaForm(Me)
 
