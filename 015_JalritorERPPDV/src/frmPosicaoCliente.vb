@@ -3,6 +3,7 @@ Imports Jalritor.Integracoes
 Partial Public Class frmPosicaoCliente
     Dim modiPDV As New MOD_PDV
     Dim codigoCliente As Integer
+    Dim fonteAjuda As New Font("Microsoft Sans Serif", 8.5F, FontStyle.Bold)
 
     Public Sub New(ByVal CodClientes As Integer)
         InitializeComponent()
@@ -91,8 +92,7 @@ Partial Public Class frmPosicaoCliente
                     Else
                         dgwPosicaoCliente.Rows(i).Cells("DescricaoAjuda").Value = String.Empty
                     End If
-                    Dim fonte As New Font(New FontFamily("Microsoft Sans Serif"), 8.5, FontStyle.Bold)
-                    dgwPosicaoCliente.Rows(i).Cells("DescricaoAjuda").Style.Font = fonte
+                    dgwPosicaoCliente.Rows(i).Cells("DescricaoAjuda").Style.Font = fonteAjuda
 
                 End If
             Next
@@ -111,6 +111,10 @@ Partial Public Class frmPosicaoCliente
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Erro!", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+    End Sub
+
+    Private Sub frmPosicaoCliente_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        fonteAjuda.Dispose()
     End Sub
 
     Private Sub lnkFichaCompras_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkFichaCompras.LinkClicked
