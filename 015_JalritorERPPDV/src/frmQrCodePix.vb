@@ -187,6 +187,9 @@ Public Class frmQrCodePix
     End Sub
 
     Private Sub ImprimirQrCode()
+        If picQrCode.Image Is Nothing Then
+            Exit Sub
+        End If
         Using img As New MemoryStream()
             picQrCode.Image.Save(img, ImageFormat.Png)
             Dim qrCode As New QRCodePix(img.ToArray())
