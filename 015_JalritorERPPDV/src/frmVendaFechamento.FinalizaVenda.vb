@@ -763,7 +763,7 @@ Partial Public Class frmVendaFechamento
                                             ValorParcela = transacao.Valor - ValorSomado
                                         End If
 
-                                        D_atual = D_atual.AddDays(diasRecebimento * I)
+                                        D_atual = DateTime.Now.AddDays(diasRecebimento * I)
                                         If Not naoConsiderarDiasUteis Then
                                             D_atual = D_atual.AddDays(DateHelper.DiasCorridos(D_atual))
                                         End If
@@ -878,6 +878,7 @@ Partial Public Class frmVendaFechamento
 
                                         valorSomado += valorParcela
                                     Next
+                                    Call Entidades.Serializacao(Of Entidades.ParcelasVenda).Deserialize(ParcelasVenda, Entidades.Enumerados.pathArquivo.ParcelasVenda)
                                 End If
                             Next
                             Call Entidades.Serializacao(Of Entidades.ParcelasVenda).Deserialize(ParcelasVenda, Entidades.Enumerados.pathArquivo.ParcelasVenda)
@@ -1143,7 +1144,7 @@ Partial Public Class frmVendaFechamento
                     Dim messagemSplit = ex0.Message.Split("#")
                     Dim perguntaUsuario = MessageBox.Show(messagemSplit(0) + vbNewLine + "(Para alterar a quantidade clique em SIM, ou clique em NÃO para confirmar a venda)", "Confirmação", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
                     If perguntaUsuario = DialogResult.No Then
-                        FinalizaVenda(validarQuantidadeItensRegraPromocoes:=Evvavex.RegrasPromocoes.Util.Enumerados.ValidarQuantidadeItens.Nao)
+                        FinalizaVenda(validarQuantidadeItensRegraPromocoes:=Evvavex.RegrasPromocoes.Util.Enumerados.ValidarQuantidadeItens.Nao, testaVendaTEF:=testaVendaTEF)
 
                         Exit Sub
                     Else
@@ -1435,7 +1436,7 @@ Partial Public Class frmVendaFechamento
                     Else
                         ' A numeric reply carries only the note number, so NFCe stays an empty
                         ' object. Empty Ide_ModeloDocumento then sends printing to ImprimirNFe at
-                        ' 1532, and NFCe.Ide_NumeroNF at 1665 is empty.
+                        ' 1532, and NFCe.Ide_NumeroNF is empty.
                         If Microsoft.VisualBasic.IsNumeric(Mensagem) Then
                             NotaNum = Mensagem
                             tefVenda.ConfirmaTransacaoPendenteTEF()
@@ -1869,7 +1870,7 @@ Partial Public Class frmVendaFechamento
                         ' upper-cased too.
                         URL = URL.Replace("WS_ALVOLIN.ASMX", "")
 
-                        Dim sqlOrdem As String = "Select Cod From TAB_Notas Where NumeroNota = " & NFCe.Ide_NumeroNF & " and CodEmpresas = " & modiPDV.Configuracao.CodEmpresas & " and Serie = '" & Serie & "'"
+                        Dim sqlOrdem As String = "Select Cod From TAB_Notas Where NumeroNota = " & NotaNum & " and CodEmpresas = " & modiPDV.Configuracao.CodEmpresas & " and Serie = '" & Serie & "'"
                         Dim ordem As Integer = Convert.ToInt32(modiPDV.RetornaZero(modiPDV.PegaCampo("TAB_Notas", "Cod", 0, sqlOrdem)))
 
 
