@@ -91,6 +91,8 @@ Public Class frmVendaFechamentoTimeOut
                 btnFinalizarNovamente.Location = New System.Drawing.Point(605, 80)
             End If
         Catch ex As Exception
+            btnImprimir.Visible = False
+            MessageBox.Show(ex.Message, "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
         ' Runs even if loading the invoice failed.
         modiPDV.AjustarMensagemMenuFiscal(Me)
