@@ -375,9 +375,9 @@ Partial Public Class MOD_PDV
             '4104 - > O codCondicaoPagamento foi removido pois já está sendo gravado em conjunto nas parcelas de pagamento. - 04/10/2017
 
             valorCodigo = modiDB.GravaDados("TAB_PreVenda", UpdateVenda, codPreVenda, "", True, campos, valores, "Cod", False, False, "", Nothing)
-            ' Here any "Erro" substring counts as failure. After the batch runs, only the
-            ' "Erro: " prefix does.
-            If InStr(valorCodigo, "Erro", CompareMethod.Binary) <> 0 Then
+            ' Here the statement is tested with VerificaErro, as the item rows are. After the
+            ' batch runs, only the "Erro: " prefix counts as failure.
+            If VerificaErro(valorCodigo) <> "" Then
                 modiDB.LiberarTabelas(Configuracao.CodTerminal)
                 Return valorCodigo
             Else
