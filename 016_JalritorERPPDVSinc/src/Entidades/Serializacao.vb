@@ -23,11 +23,11 @@ Namespace Entidades
 
         Public Shared Sub Serialize(obj As T, path As Enumerados.pathArquivo)
             Dim _pathArquivo As String = CarregaPathArquivo(path)
-            Dim stwriter As New StreamWriter(_pathArquivo)
-            ' Uses the runtime type of obj, so obj must not be Nothing.
-            Dim xmlser As New XmlSerializer(obj.GetType())
-            xmlser.Serialize(stwriter, obj)
-            stwriter.Close()
+            Using stwriter As New StreamWriter(_pathArquivo)
+                ' Uses the runtime type of obj, so obj must not be Nothing.
+                Dim xmlser As New XmlSerializer(obj.GetType())
+                xmlser.Serialize(stwriter, obj)
+            End Using
         End Sub
 
         Public Shared Sub Serialize(obj As List(Of T), path As Enumerados.pathArquivo)
@@ -45,20 +45,20 @@ Namespace Entidades
         Public Shared Sub Deserialize(ByRef obj As T, path As Enumerados.pathArquivo)
             Dim _pathArquivo As String = CarregaPathArquivo(path)
             If File.Exists(_pathArquivo) Then
-                Dim strreader As New StreamReader(_pathArquivo)
-                Dim xmlser As New XmlSerializer(obj.GetType())
-                obj = xmlser.Deserialize(strreader)
-                strreader.Close()
+                Using strreader As New StreamReader(_pathArquivo)
+                    Dim xmlser As New XmlSerializer(obj.GetType())
+                    obj = xmlser.Deserialize(strreader)
+                End Using
             End If
         End Sub
 
         Public Shared Sub Deserialize(ByRef obj As List(Of T), path As Enumerados.pathArquivo)
             Dim _pathArquivo As String = CarregaPathArquivo(path)
             If File.Exists(_pathArquivo) Then
-                Dim strreader As New StreamReader(_pathArquivo)
-                Dim xmlser As New XmlSerializer(obj.GetType())
-                obj = xmlser.Deserialize(strreader)
-                strreader.Close()
+                Using strreader As New StreamReader(_pathArquivo)
+                    Dim xmlser As New XmlSerializer(obj.GetType())
+                    obj = xmlser.Deserialize(strreader)
+                End Using
             End If
         End Sub
     End Class
