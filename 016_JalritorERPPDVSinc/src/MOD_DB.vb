@@ -25,13 +25,14 @@ Public Class MOD_DB
         End If
         SQL += " order by " & Codigo & " desc "
 
-        Dim Conexao As New SqlConnection(StrSql1)
+        Using Conexao As New SqlConnection(StrSql1)
         Conexao.Open()
         Dim Cmd As New SqlCommand(SQL, Conexao)
         Using Leitor As SqlDataReader = Cmd.ExecuteReader(CommandBehavior.CloseConnection)
             If Not Leitor.Read Then Valor = 1 Else Valor = Leitor(Codigo) + 1
             Leitor.Close()
             Conexao.Close()
+        End Using
         End Using
 
         Return Valor
@@ -94,11 +95,11 @@ Public Class MOD_DB
                                 Else
                                     If Not Virgula Then
                                         If Not CodigoVerificador Then
-                                            Texto2 = NovoCodigo(Tabela) & ", "
+                                            Texto2 = NovoCodigo(Tabela, CodExterno) & ", "
                                         Else
                                             Texto2 = DigitoVerificador(Tabela) & ", "
                                         End If
-                                        Texto = "Cod, "
+                                        Texto = CodExterno & ", "
                                     End If
                                 End If
                             End If
@@ -183,6 +184,7 @@ Public Class MOD_DB
             End Using
         Catch ex As Exception
             GravaDados = GravaDados & "Erro: " & ex.Message
+            Conexao.Close()
         End Try
 
         If Not Atualiza Then
@@ -222,7 +224,7 @@ Public Class MOD_DB
 
         Try
             Cmd2.ExecuteNonQuery()
-            GravaDados = ""
+            If InStr(GravaDados, "Erro:", CompareMethod.Text) = 0 Then GravaDados = ""
         Catch ex As Exception
             GravaDados = GravaDados & "Erro: " & Microsoft.VisualBasic.Err.Description
             Try
@@ -293,6 +295,7 @@ Public Class MOD_DB
             Conex3.Close()
             Exit Function
         End Try
+        Try
         If CampoRetornar <> "" Then
             If Leitor2.Read Then
                 If Not IsDBNull(Leitor2(CampoRetornar)) Then
@@ -304,8 +307,10 @@ Public Class MOD_DB
                 Informacoes = ""
             End If
         End If
-        Leitor2.Close()
-        Conex3.Close()
+        Finally
+            Leitor2.Close()
+            Conex3.Close()
+        End Try
         ExecutaSQL = Informacoes
     End Function
 
@@ -443,6 +448,7 @@ Escreve:
 
         Catch
             PegaCampo = "Erro: " & Microsoft.VisualBasic.Err.Description
+            Conexao.Close()
         End Try
     End Function
 
@@ -453,7 +459,8 @@ Escreve:
         Dim Atualiza As Boolean = False
         Dim CodAtualiza As Integer = 0
         AtualizaTabelaBanco = ""
-        ExecutaSQL("Delete from " & dt.TableName)
+        Dim Etapas As New ArrayList
+        Etapas.Add("Delete from " & dt.TableName)
 
         For C = 0 To dt.Rows.Count - 1
 
@@ -480,18 +487,24 @@ Escreve:
                 End If
             Next x
 
-            Mensagem = GravaDados(dt.TableName, Atualiza, CodAtualiza, "", False, Campos, Itens,)
+            Mensagem = GravaDados(dt.TableName, Atualiza, CodAtualiza, "", True, Campos, Itens,)
 
-            If InStr(Mensagem, "Erro:", CompareMethod.Text) > 0 Then
+            If InStr(Mensagem, "Erro:", CompareMethod.Text) = 1 Then
                 AtualizaTabelaBanco = Mensagem
                 Exit Function
             End If
+            Etapas.Add(Mensagem)
             Campos.Clear()
             Itens.Clear()
 
             Atualiza = False
 
         Next
+        Mensagem = VariasEtapasSQL(CType(Etapas.ToArray(GetType(String)), String()))
+        If Mensagem <> "" Then
+            AtualizaTabelaBanco = Mensagem
+            Exit Function
+        End If
         AtualizaTabelaBanco = "Tabela Atualizada com Sucesso!"
     End Function
 
