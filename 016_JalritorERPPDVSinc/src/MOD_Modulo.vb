@@ -89,14 +89,14 @@ Public Class MOD_Modulo
             Next
 
             TirarAcento = Crct1
-            ' "&" is escaped first, so the ampersands added by the later entity replacements
-            ' are not escaped again.
+            ' The non-breaking-space entity becomes a space first, then "&" is escaped before
+            ' the other entities, so the ampersands they add are not escaped again.
+            TirarAcento = Replace(TirarAcento, "&nbsp;", " ", , , CompareMethod.Text)
             TirarAcento = Replace(TirarAcento, "&", "&amp;", , , CompareMethod.Text)
             TirarAcento = Replace(TirarAcento, "<", "&lt;", , , CompareMethod.Text)
             TirarAcento = Replace(TirarAcento, ">", "&gt;", , , CompareMethod.Text)
             TirarAcento = Replace(TirarAcento, """", "&quot;", , , CompareMethod.Text)
             TirarAcento = Replace(TirarAcento, "'", "&#39;", , , CompareMethod.Text)
-            TirarAcento = Replace(TirarAcento, "&nbsp;", " ", , , CompareMethod.Text)
             ' Slashes become spaces, so "01/02" comes out as "01 02".
             TirarAcento = Replace(TirarAcento, "/", " ", , , CompareMethod.Text)
         End If
@@ -104,7 +104,7 @@ Public Class MOD_Modulo
     Public Function ValidaData(ByVal Data As String) As String
         'Tudo: ([0]?[1-9]|[1|2][0-9]|[3][0|1])[./-]([0]?[1-9]|[1][0-2])[./-]([0-9]{4}|[0-9]{2})
         'expressao regular
-        Dim Regex As New Regex("([0]?[1-9]|[1|2][0-9]|[3][0|1])[./-]([0]?[1-9]|[1][0-2])[./-]([0-9]{4}|[0-9]{2})")
+        Dim Regex As New Regex("^([0]?[1-9]|[1|2][0-9]|[3][0|1])[./-]([0]?[1-9]|[1][0-2])[./-]([0-9]{4}|[0-9]{2})$")
 
         If Not Regex.IsMatch(Data) Then
             Return "Erro: Data inválida! Verifique. Data: " & Data & vbCrLf & "Ex: 01/01/1990 "
@@ -190,6 +190,9 @@ Public Class MOD_Modulo
         strSQL = strSQL & " AND PED1.Status <> 2 "
         ' Parentheses are not stripped here, so CodEmpresas must be a bare list such as "1,2".
         strSQL = strSQL & " AND PED1.CODEMPRESAS in (" & CodEmpresas & ")"
+        If CodPedidosItensEX > 0 Then
+            strSQL = strSQL & " AND IT1.COD <> " & CodPedidosItensEX
+        End If
         If AliasProdutoLote <> "" Then
             strSQL = strSQL & " AND LT1.Lote = " & AliasProdutoLote
         End If
@@ -347,17 +350,17 @@ Public Class MOD_Modulo
     Function RetiraCaracteresEspeciais(ByVal Texto As String, Optional caracterASC As Integer = 0, Optional caracterASCTroca As String = "") As String
         'Criando os regex para tratar caracteres especiais inválidos para XMl e outras funcionalidades do SISTEMA
         Dim retorno As String = ""
-        Dim rgxA As New Regex("[ã|à|â|ä|á|å]")
-        Dim rgxBigA As New Regex("[Ã|À|Â|Ä|Á|Å]")
-        Dim rgxE As New Regex("[é|è|ê|ë]")
-        Dim rgxBigE As New Regex("[É|È|Ê|Ë]")
-        Dim rgxI As New Regex("[í|ì|î|ï]")
-        Dim rgxBigI As New Regex("[Í|Ì|Î|Ï]")
-        Dim rgxO As New Regex("[õ|ò|ó|ô|ö]")
-        Dim rgxBigO As New Regex("[Õ|Ó|Ò|Ô|Ö]")
-        Dim rgxU As New Regex("[ù|ú|û|ü|µ]")
-        Dim rgxBigU As New Regex("[Ü|Ú|Ù|Û]")
-        Dim rgxY As New Regex("[ý|ÿ]")
+        Dim rgxA As New Regex("[ãàâäáå]")
+        Dim rgxBigA As New Regex("[ÃÀÂÄÁÅ]")
+        Dim rgxE As New Regex("[éèêë]")
+        Dim rgxBigE As New Regex("[ÉÈÊË]")
+        Dim rgxI As New Regex("[íìîï]")
+        Dim rgxBigI As New Regex("[ÍÌÎÏ]")
+        Dim rgxO As New Regex("[õòóôö]")
+        Dim rgxBigO As New Regex("[ÕÓÒÔÖ]")
+        Dim rgxU As New Regex("[ùúûüµ]")
+        Dim rgxBigU As New Regex("[ÜÚÙÛ]")
+        Dim rgxY As New Regex("[ýÿ]")
         Dim rgxBigY As New Regex("[Ý]")
         Dim rgxAE As New Regex("[æ]")
         Dim rgxBigAE As New Regex("[Æ]")
