@@ -147,7 +147,7 @@ Public Class MOD_Neogrid
                 Return 198 '"AS - MAIS 9 CHECK-OUTS"
             Case "ASSOCIACOES E COLONIAS"
                 Return 111 '"ASSOCIACOES E COLONIAS"
-            Case "ATACADO BALCÃO"
+            Case "ATACADO BALCAO"
                 Return 199
             Case "ATACAREJO"
                 Return 116 '"ATACAREJO"
@@ -215,7 +215,7 @@ Public Class MOD_Neogrid
                 Return 153 'FLORICULTURA
             Case "FRUTEIRA"
                 Return 154 'FRUTEIRA
-            Case "GOVERNO – Licitação"
+            Case "GOVERNO – LICITACAO"
                 Return 155 'GOVERNO – Licitação
             Case "GRAFICAS"
                 Return 156 'GRAFICAS
@@ -231,7 +231,7 @@ Public Class MOD_Neogrid
                 Return 161 'INFORMATICA / TECNOLOGIA
             Case "INSTITUICAO DE ENSINO"
                 Return 139 '"INSTITUICAO DE ENSINO"
-            Case "INSTITUIÇÕES FINANCEIRAS"
+            Case "INSTITUICOES FINANCEIRAS"
                 Return 184 '"INSTITUICOES FINANCEIRAS"
             Case "LANCHONETES"
                 Return 121 'LANCHONETES
@@ -283,7 +283,7 @@ Public Class MOD_Neogrid
                 Return 149 'SERVICOS / EXPORTACAO
             Case "FARMACIAS E DROGARIAS"
                 Return 151 'SERVICOS / FARMACIAS / DROGARIAS
-            Case "FERRAGENS/MAT DE CONSTRUÇÃO"
+            Case "FERRAGENS MAT DE CONSTRUCAO"
                 Return 152 'SERVICOS / F
             Case " SERVICOS"
                 Return 142 'SERVICOS / OUTROS
