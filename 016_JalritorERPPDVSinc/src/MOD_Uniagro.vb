@@ -45,7 +45,7 @@ Public Class MOD_Uniagro
         End Select
         ' An empty separador returns the field bare, as used for the last column of each line.
         If Not String.IsNullOrEmpty(separador) Then
-            texto = Formata(texto)
+            texto = Formata(texto, separador)
         End If
         Return texto
     End Function
