@@ -52,6 +52,7 @@ Public Class clsCampariClientes
         ' Replace is case-sensitive and changes every ".txt" in the path, directory names
         ' included. A path without ".txt" writes straight to the final name.
         FileOpen(ff, Me.Cabecalho.Arquivo.Replace(".txt", ".tmp"), OpenMode.Output)
+        Try
         modiCam.ff = ff
         Linha = modiCam.Formata(Me.Cabecalho.TipoRegisto, 1, MOD_Campari.TipoCampo.Texto, "")
         Linha &= modiCam.Formata(Me.Cabecalho.Identificador, 7, MOD_Campari.TipoCampo.Texto, "")
@@ -80,7 +81,9 @@ Public Class clsCampariClientes
             Linha &= modiCam.Formata(cliente.Representatividade, 6, MOD_Campari.TipoCampo.Numero, "000.00")
             PrintLine(ff, Linha)
         Next
-        FileClose(ff)
+        Finally
+            FileClose(ff)
+        End Try
         ' File.Move throws if the final file already exists, leaving the .tmp file behind. An old
         ' file must be removed first.
         File.Move(Me.Cabecalho.Arquivo.Replace(".txt", ".tmp"), Me.Cabecalho.Arquivo)
