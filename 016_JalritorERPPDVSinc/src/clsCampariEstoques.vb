@@ -41,6 +41,7 @@ Public Class clsCampariEstoques
         ' coincide.
         FileOpen(ff, Me.Cabecalho.Arquivo.Replace(".txt", ".tmp"), OpenMode.Output)
         modiCam.ff = ff
+        Try
 
         Linha = modiCam.Formata(Me.Cabecalho.TipoRegisto, 1, MOD_Campari.TipoCampo.Texto, "")
         Linha &= modiCam.Formata(Me.Cabecalho.Identificador, 7, MOD_Campari.TipoCampo.Texto, "")
@@ -62,7 +63,9 @@ Public Class clsCampariEstoques
             Linha &= modiCam.Formata(Estoque.TipoUnidade, 4, MOD_Campari.TipoCampo.Numero, "")
             PrintLine(ff, Linha)
         Next
-        FileClose(ff)
+        Finally
+            FileClose(ff)
+        End Try
         ' Throws if the final file already exists, leaving the .tmp file in place.
         File.Move(Me.Cabecalho.Arquivo.Replace(".txt", ".tmp"), Me.Cabecalho.Arquivo)
         Return String.Empty
