@@ -55,6 +55,7 @@ Public Class clsLorealAcceraParceiros
 	Function Gerar() As String
 		For Each Cab As cCabecalho In Cabecalho.Itens
 			FileOpen(modiLor.ff, Cab.Arquivo, OpenMode.Output)
+			Try
 			Linha = modiLor.Formata(Cab.TipoRegistro,, "|")
 			Linha &= modiLor.Formata(Cab.CNPJParceiro, True, "|")
 			Linha &= modiLor.Formata(Cab.DataInicial,, "|")
@@ -62,8 +63,8 @@ Public Class clsLorealAcceraParceiros
 			modiLor.ImprimeLinha(Linha)
 
 			' Every field must be non-Nothing. Formata calls Replace on the value and would
-			' throw, so FileClose is skipped and file number ff stays open for the next
-			' FileOpen.
+			' throw; the Finally below still closes file number ff before the error
+			' leaves this method.
 			For Each Parceiro As cParceiros In Parceiros.Itens
 				Linha = modiLor.Formata(Parceiro.TipoRegistro,, "|")
 				Linha &= modiLor.Formata(Parceiro.CNPJParceiro, True, "|")
@@ -89,7 +90,9 @@ Public Class clsLorealAcceraParceiros
 			' Closing marker, written after the rows.
 			PrintLine(modiLor.ff, "VMIU")
 
-			FileClose(modiLor.ff)
+			Finally
+				FileClose(modiLor.ff)
+			End Try
 		Next
 		Return ""
 	End Function
