@@ -18,6 +18,7 @@ Public Class clsRedBulInvoice
 
         ' Output mode creates the file, or overwrites it if it already exists.
         FileOpen(ff, NomeArquivo, OpenMode.Output)
+        Try
 
         modiRed.ff = ff
 
@@ -83,6 +84,7 @@ Public Class clsRedBulInvoice
                 ' A CNPJ has 14 digits, so after its punctuation is stripped,
                 ' 12.345.678/0001-95 becomes 12345678000195 and fits exactly.
                 Linha &= modiRed.Formata(x.CNPJ, 14, True)          'License No
+                Linha &= modiRed.Formata("", 254)                   'Local KA
                 Linha &= modiRed.Formata(x.CodVendedor, 60, True)   'Cod Rep
 
                 modiRed.ImprimeLinha(Linha)
@@ -90,7 +92,9 @@ Public Class clsRedBulInvoice
             Pri = False
         Next
 
-        FileClose(ff)
+        Finally
+            FileClose(ff)
+        End Try
 
         Gerar = ""
 
