@@ -18,6 +18,7 @@ Public Class clsRedBulStock
         Dim NomeArquivo As String = (x.Arquivo)
 
         FileOpen(ff, NomeArquivo, OpenMode.Output)
+        Try
 
         ' ImprimeLinha writes to modiRed.ff, so it must be set before the title row is
         ' printed.
@@ -52,7 +53,9 @@ Public Class clsRedBulStock
 
         Next
 
-        FileClose(ff)
+        Finally
+            FileClose(ff)
+        End Try
 
         Gerar = ""
 
