@@ -13,7 +13,7 @@ Public Class clsTELTENIXDespesas
         ' Lines go to a .tmp sibling first and are renamed only after FileClose, so the .txt name
         ' appears once every record is written.
         ff = FreeFile()
-        FileOpen(ff, Arquivo.Replace(".txt", ".tmp"), OpenMode.Output)
+        FileOpen(ff, Arquivo & ".tmp", OpenMode.Output)
         modiTELTENIX.ff = ff
         ' A record is 92 characters when each value fits its width. Numero and Data fields are
         ' padded but never cut, so a longer value widens the line and shifts every later field.
@@ -44,7 +44,7 @@ Public Class clsTELTENIXDespesas
         ' File.Move throws if the target exists, so a file already holding that name is removed
         ' first.
         If System.IO.File.Exists(Arquivo) = True Then System.IO.File.Delete(Arquivo)
-        System.IO.File.Move(Arquivo.Replace(".txt", ".tmp"), Arquivo)
+        System.IO.File.Move(Arquivo & ".tmp", Arquivo)
 
         ' Always returns an empty string; failures surface as exceptions.
         Return String.Empty
