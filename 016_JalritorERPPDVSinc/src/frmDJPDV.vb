@@ -678,8 +678,9 @@ Public Class frmDJPDV
 
             ' Each .djm file is handled on its own: an error in one is reported and the loop moves
             ' on to the next file.
+            Dim strArquivo As StreamReader = Nothing
             Try ' importa itens
-                Dim strArquivo As StreamReader = New StreamReader(NomeArquivoDJM)
+                strArquivo = New StreamReader(NomeArquivoDJM)
                 ListaNotas = New List(Of TAB_SincVendas)
                 ListaNotasFormas = New List(Of TAB_SincVendasFormasPagamento)
                 ListaNotasItens = New List(Of TAB_SincVendasItens)
@@ -905,14 +906,15 @@ Public Class frmDJPDV
 
 
                 ' The path is built by plain concatenation, so DiretorioLeituraDJPDV must end with
-                ' a backslash and contain a LIDOS folder. The stamp is day, month, year, minute
-                ' and second with no hour. For example, "cx1.djm" becomes "cx1_", then those
-                ' twelve digits, then ".txt".
-                Dim NomeArquivoLido As String = diretorio & "LIDOS\" & Arquivo.Name.Replace(Arquivo.Extension, "") & "_" & Format(DateTime.Now, "ddMMyyyymmss") & ".txt"
+                ' a backslash and contain a LIDOS folder. The stamp is day, month, year, hour,
+                ' minute and second. For example, "cx1.djm" becomes "cx1_", then those
+                ' fourteen digits, then ".txt".
+                Dim NomeArquivoLido As String = diretorio & "LIDOS\" & Arquivo.Name.Replace(Arquivo.Extension, "") & "_" & Format(DateTime.Now, "ddMMyyyyHHmmss") & ".txt"
                 File.Move(NomeArquivoDJM, NomeArquivoLido)
                 Thread.Sleep(500)
 
             Catch ex As Exception
+                If strArquivo IsNot Nothing Then strArquivo.Close()
                 ' The MsgBox is modal and runs inside the timer tick, which has disabled the
                 ' timer. Synchronization therefore stays paused until the box is dismissed, and
                 ' the next file is tried afterwards.
