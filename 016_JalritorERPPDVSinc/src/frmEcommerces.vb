@@ -28,8 +28,8 @@ Public Class frmECommerces
         End If
         MudaStatus()
         ' Minutes to timer milliseconds, e.g. 5 minutes gives 300000.
-        tmrExecucao.Interval = modi.RetornaZero(modi.Configuracao.IntervaloMinutos) * 60000
-        tmrExecucao.Enabled = True
+        If modi.RetornaZero(modi.Configuracao.IntervaloMinutos) > 0 Then tmrExecucao.Interval = modi.RetornaZero(modi.Configuracao.IntervaloMinutos) * 60000
+        tmrExecucao.Enabled = modi.RetornaZero(modi.Configuracao.IntervaloMinutos) > 0
     End Sub
     Private Sub FrmECommerces_Resize(sender As Object, e As EventArgs) Handles MyBase.Resize
         NotifyIcon1.Visible = True
@@ -58,7 +58,9 @@ Public Class frmECommerces
             frm = New frmConfiguracoes
             If frm.ShowDialog = DialogResult.OK Then
                 modi = New MOD_Modulo
+                If modi.RetornaZero(modi.Configuracao.IntervaloMinutos) > 0 Then tmrExecucao.Interval = modi.RetornaZero(modi.Configuracao.IntervaloMinutos) * 60000 : tmrExecucao.Enabled = True
             End If
+            frm.Dispose()
         End If
     End Sub
     Private Sub tmrExecucao_Tick(sender As Object, e As EventArgs) Handles tmrExecucao.Tick
