@@ -52,6 +52,7 @@ Public Class frmImportacaoItensPreVenda
             If box.ShowDialog() = DialogResult.OK Then
                 modi = New MOD_Modulo
             End If
+            box.Dispose()
         End If
     End Sub
 
@@ -101,8 +102,8 @@ Public Class frmImportacaoItensPreVenda
         modi.CarregaConfiguracoes()
 
         ' HDR=Yes takes the first sheet row as headers, so it must hold CodigoProduto and
-        ' Quantidade. The same string serves both .xls and .xlsx.
-        Dim conn As OleDbConnection = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & MyPlanilha & ";Extended Properties='Excel 8.0;HDR=Yes'")
+        ' Quantidade. The Excel version in the string follows the extension (.xls or .xlsx).
+        Dim conn As OleDbConnection = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & MyPlanilha & ";Extended Properties='" & If(Extensao = "xlsx", "Excel 12.0 Xml", "Excel 8.0") & ";HDR=Yes'")
         MontaDataSetItens(ds)
 
         Try
