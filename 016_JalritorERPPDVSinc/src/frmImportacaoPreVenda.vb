@@ -48,6 +48,7 @@ Public Class frmImportacaoPreVenda
             If t.ShowDialog = DialogResult.OK Then
                 modi = New MOD_Modulo
             End If
+            t.Dispose()
         End If
     End Sub
 
@@ -55,7 +56,7 @@ Public Class frmImportacaoPreVenda
         tmrImportacaoPreVenda.Enabled = False
 
         mensagem = LerArquivos()
-        If InStr(mensagem, "Erro", CompareMethod.Text) > 0 Then
+        If mensagem <> String.Empty Then
             msn.Text = mensagem
             msn.ForeColor = Color.Red
         Else
@@ -100,12 +101,14 @@ Public Class frmImportacaoPreVenda
 
         For Each itemDeArquivo As System.IO.FileInfo In pasta.GetFiles("*.txt")
             Dim nomeArquivoComExtensao As String = itemDeArquivo.FullName
+            HASH_PreVenda.Clear()
+            HASH_PreVendaItens.Clear()
             Dim txt As System.IO.StreamReader = Nothing
             Try
                 txt = New System.IO.StreamReader(nomeArquivoComExtensao)
                 Do While txt.BaseStream.CanRead
                     LinhaArquivo = txt.ReadLine()
-                    If LinhaArquivo = Nothing Then Exit Do
+                    If LinhaArquivo Is Nothing Then Exit Do
 
                     codigoECF = Mid(LinhaArquivo, 1, 1)
 
