@@ -119,7 +119,9 @@ Public Class frmLorealAccera
             If frm.ShowDialog() = DialogResult.OK Then
                 modi = New MOD_Modulo
             End If
+            frm.Dispose()
         End If
+        tmrLorealAccera.Enabled = True
     End Sub
 
     Private Sub btnGerar_Click(sender As Object, e As EventArgs) Handles btnGerar.Click
@@ -478,7 +480,7 @@ Public Class frmLorealAccera
         SQL &= "            inner join TAB_Empresas emp On emp.Cod = nt.CodEmpresas "
         SQL &= "            inner join TAB_Clientes cli On cli.Cod = nt.Codclientes "
         SQL &= "            Where nt.CodEmpresas In (" & modi.Configuracao.CodEmpresas & ") "
-        SQL &= "            And prodF.CodClientes In (" & modi.Configuracao.CodFornecedores & ") "
+        SQL &= "            And prodF.CodClientes = (Select min(pf.CodClientes) From TAB_ProdutosFornecedores pf Where pf.CodProdutos = it.CodProdutos And pf.CodClientes In (" & modi.Configuracao.CodFornecedores & ")) "
         ' Dates are rewritten as dd/MM/yyyy to match SQL Server style 103. DataFinal is compared
         ' as midnight of that day.
         SQL &= "            And nt.DataEmissao >= convert(datetime,'" & Format(CDate(DataInicial), "dd/MM/yyyy") & "',103) "
