@@ -69,6 +69,7 @@ Public Class frmNeogrid
     End Sub
 
     Private Sub picConfiguracao_Click(sender As Object, e As EventArgs) Handles picConfiguracao.Click
+        Dim TimerAtivo As Boolean = tmrNeogrid.Enabled
         tmrNeogrid.Enabled = False
         Dim frm As frmConfiguracoes
         If IsNothing(frm) Then
@@ -78,6 +79,7 @@ Public Class frmNeogrid
                 modi = New MOD_Modulo()
             End If
         End If
+        tmrNeogrid.Enabled = TimerAtivo
 
     End Sub
 
@@ -181,13 +183,21 @@ Public Class frmNeogrid
             Return "Erro: Fora de Operacao. " & vbNewLine & ex.Message.ToString()
         End Try
 
-        ClsClientes.Gerar()
-        ClsVendedores.Gerar()
-        ClsProdutos.Gerar()
-        ClsEstoques.Gerar()
-        ClsVendas.Gerar()
+        Try
+            ClsClientes.Gerar()
+            ClsVendedores.Gerar()
+            ClsProdutos.Gerar()
+            ClsEstoques.Gerar()
+            ClsVendas.Gerar()
+        Catch ex As Exception
+            ' Some files of this run may already exist, so their number is not reused.
+            modi.Configuracao.SeqArquivo = CInt(SequenciaArquivo) + 1
+            modi.SalvaConfiguracao(modi.Configuracao)
+            modi = New MOD_Modulo()
+            Return "Erro: Fora de Operacao. " & vbNewLine & ex.Message.ToString()
+        End Try
 
-        ' Saved only after all five Gerar calls. The next run uses SeqArquivo + 1, e.g. 42 becomes
+        ' The date is saved only after all five Gerar calls. The next run uses SeqArquivo + 1, e.g. 42 becomes
         ' 43.
         modi.Configuracao.DataUltimaGeracao = Format(Now, "dd/MM/yyyy")
         modi.Configuracao.SeqArquivo = CInt(SequenciaArquivo) + 1
@@ -733,7 +743,7 @@ Public Class frmNeogrid
                                             ' net quantity, e.g. 150.00 / 3 = 50.00.
                                             ItensNota.PrecoUnitarioBruto = modiDB.Ponto(Format(drItens.Item("TotalBruto") / drItens.Item("QuantidadeLiquida"), "###,##0.00"))
 
-                                            If dr.Item("Bonificacao") = 1 Then
+                                            If CBool(dr.Item("Bonificacao")) Then
                                                 ItensNota.Bonificacao = "S"
                                             Else
                                                 ItensNota.Bonificacao = "N"
