@@ -154,6 +154,7 @@ Public Class frmPrincipal
     End Function
     Public Sub ImportaNotas(dt As DataTable)
         IniciaImportacao()
+        If Not threadExecutando Then Exit Sub
         Dim x As Integer = 0
         For Each dr As DataRow In dt.Rows
             If Not status Then
@@ -240,16 +241,18 @@ Public Class frmPrincipal
                 If InStr(Mensagem, "Erro: O Cliente ultrapassou o limite de crédito", CompareMethod.Text) Then
                     Mensagem = "Erro: O Cliente ultrapassou o limite de crédito"
                 End If
-                If modi.RetornaBoolean(dr("EmailAlertaEnviado")) = False Then
+                Dim alertaEnviado As Boolean = modi.RetornaBoolean(dr("EmailAlertaEnviado"))
+                If alertaEnviado = False Then
                     Try
                         Dim email = New Email()
                         email.EnviarEmail("Vendas pendentes no sincronizador", "suporte@empresa.example",
                             "Suporte",
                             "Cliente " & modi.RetornaBranco(ModDB.PegaCampo("TAB_Empresas", "RazaoSocial", dr("CodEmpresas"), "", "", "Cod")) & " possuí vendas pendentes no sincronizador, por favor verifique.", "", Nothing, Nothing, False)
+                        alertaEnviado = True
                     Catch ex As Exception
                     End Try
                 End If
-                ModDB.ExecutaSQL("Update TAB_SincVendas set Atualizado = 0, EmailAlertaEnviado=1,Status = '" & Replace(Mid(Mensagem, 1, 200), "'", "''") & "' where cod = " & dr("Cod"), "")
+                ModDB.ExecutaSQL("Update TAB_SincVendas set Atualizado = 0, EmailAlertaEnviado=" & IIf(alertaEnviado, "1", "0") & ",Status = '" & Replace(Mid(Mensagem, 1, 200), "'", "''") & "' where cod = " & dr("Cod"), "")
             Else
                 ModDB.ExecutaSQL("Update TAB_SincVendas set Atualizado = 1, NumeroNota = " & Mensagem & " where cod = " & dr("Cod"), "")
             End If
@@ -287,6 +290,7 @@ Public Class frmPrincipal
     End Function
     Private Sub ImportaPedidosProjetoQion(dt As DataTable)
         IniciaImportacao()
+        If Not threadExecutando Then Exit Sub
         Dim x As Integer = 0
         Dim dt_it As New DataSet
         Dim dt_tab As DataTable
@@ -375,20 +379,27 @@ Public Class frmPrincipal
         Mensagem = modi.TestaConexoes(True, True, True)
         If Mensagem <> String.Empty Then
             MsgBox(Mensagem, vbInformation, "Atenção")
+            threadExecutando = False
             Exit Sub
         End If
 
         threadExecutando = True
-        tmrAjaxLoader.Enabled = True
-        picAjaxLoader.Image = New Drawing.Bitmap(My.Resources.ajax_loader)
+        Dim mostraLoader As New MethodInvoker(Sub()
+                                                  tmrAjaxLoader.Enabled = True
+                                                  picAjaxLoader.Image = New Drawing.Bitmap(My.Resources.ajax_loader)
+                                              End Sub)
+        If InvokeRequired Then Me.Invoke(mostraLoader) Else mostraLoader()
         Application.DoEvents()
         System.Threading.Thread.Sleep(10000)
 
     End Sub
     Private Sub FinalizaImportacao()
-        picAjaxLoader.Image = Nothing
+        Dim ocultaLoader As New MethodInvoker(Sub()
+                                                  picAjaxLoader.Image = Nothing
+                                                  tmrAjaxLoader.Enabled = False
+                                              End Sub)
+        If InvokeRequired Then Me.Invoke(ocultaLoader) Else ocultaLoader()
         Application.DoEvents()
-        tmrAjaxLoader.Enabled = False
         threadExecutando = False
     End Sub
     Private Sub tmrAjaxLoader_Tick(sender As Object, e As EventArgs) Handles tmrAjaxLoader.Tick
@@ -423,8 +434,8 @@ Public Class frmPrincipal
                 thread = New Threading.Thread(AddressOf ImportaPedidosProjetoQion)
             End If
 
-            thread.Start(dt)
             threadExecutando = True
+            thread.Start(dt)
         End If
         tmrExecucao.Interval = 15000
 Final:
@@ -432,6 +443,7 @@ Final:
     End Sub
 
     Private Sub tmrExibicao_Tick(sender As Object, e As EventArgs) Handles tmrExibicao.Tick
+        Dim SQL As String
         tmrExibicao.Enabled = False
         If status Then
             Try
@@ -535,7 +547,7 @@ Final:
         Mensagem = Convert.ToString(dgwVendas.Rows(e.RowIndex).Cells("Status").Value)
 
         If Mensagem.ToString.Contains("Lote/Nro.Série") Then
-            Dim CodProduto As Integer = Convert.ToInt32(ModDB.RetornaZero(modi.SomenteNumeros(Mid(Mensagem, Mensagem.IndexOf("<BR>Produto") + 11, 6))))
+            Dim CodProduto As Integer = Convert.ToInt32(ModDB.RetornaZero(modi.SomenteNumeros(Mid(Mensagem, Mensagem.IndexOf("<BR>Produto") + 12, 6))))
             Dim IDVenda As String = ModDB.RetornaBranco(dgwVendas.Rows(e.RowIndex).Cells("IDVenda").Value)
             If IsNothing(frm) Then
                 frm = New frmPopUpProdutoErro(CodProduto, IDVenda)
