@@ -117,6 +117,7 @@ Public Class frmRalsarexAccera
         ' The timer is stopped while the files are generated, so no further tick fires until
         ' generation completes.
         tmrRalsarexAccera.Enabled = False
+        Try
 
         ' HorarioSalvar is the time of day after which the daily run may start. An empty value
         ' falls back to 00:50.
@@ -148,7 +149,12 @@ Public Class frmRalsarexAccera
             End If
         End If
 
-        tmrRalsarexAccera.Enabled = True
+        Catch ex As Exception
+            msn.Text = ex.Message
+            msn.ForeColor = Color.Red
+        Finally
+            tmrRalsarexAccera.Enabled = True
+        End Try
 
     End Sub
 
@@ -156,6 +162,7 @@ Public Class frmRalsarexAccera
 
         ' The timer is stopped while the settings dialog is open. On OK, a new MOD_Modulo is
         ' created so later runs read the saved settings.
+        Dim timerAtivo As Boolean = tmrRalsarexAccera.Enabled
         tmrRalsarexAccera.Enabled = False
 
         Dim frm As frmConfiguracoes
@@ -164,8 +171,11 @@ Public Class frmRalsarexAccera
             If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
                 modi = New MOD_Modulo
             End If
+            frm.Dispose()
 
         End If
+
+        tmrRalsarexAccera.Enabled = timerAtivo
 
     End Sub
 
