@@ -28,7 +28,7 @@ Public Class frmRedBul
         If WindowState = FormWindowState.Minimized Then Hide()
     End Sub
 
-    Private Sub frmRedBul_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles MyBase.MouseDoubleClick
+    Private Sub frmRedBul_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon1.MouseDoubleClick
         If WindowState = FormWindowState.Minimized Then Show()
         NotifyIcon1.Visible = False
         Me.WindowState = FormWindowState.Normal
@@ -51,6 +51,7 @@ Public Class frmRedBul
                 ' A new module object reloads the configuration that the dialog just saved.
                 modi = New MOD_Modulo
             End If
+            modiForm.Dispose()
         End If
     End Sub
 
@@ -271,9 +272,9 @@ Public Class frmRedBul
                         dataEstoque = Format(Now, "dd/MM/yyyy")
                     End If
 
-                    ' Rows come per lot through the join. DISTINCT merges lots of one product that
-                    ' share the same balance.
-                    sql = "Select distinct prod.Cod, "
+                    ' Rows come per lot through the join. DISTINCT merges repeated kardex rows of
+                    ' the same lot, and lots stay separate.
+                    sql = "Select distinct prod.Cod, k.Lote, "
                     sql &= " prod.Descricao as Produto, "
                     ' Takes the latest kardex balance at or before the date for the same product,
                     ' lot, company and stock type, or 0 when none exists. Ordering by Cod first
