@@ -45,6 +45,7 @@ Public Class frmSigi
             If frmConfiguracao.ShowDialog = DialogResult.OK Then
                 modi = New MOD_Modulo
             End If
+            frmConfiguracao.Dispose()
         End If
     End Sub
 
@@ -94,8 +95,8 @@ Public Class frmSigi
             If arquivosImportados.Length > 0 Then
                 For Each arquivoCSV In arquivosImportados
                     xmldocument = New XmlDocument()
-                    xmldocument.Load(arquivoCSV)
                     Try
+                        xmldocument.Load(arquivoCSV)
                         SigiOnline.PostJsonAsync(xmldocument.InnerXml, Nothing)
                         ' "venda.xml" becomes "venda_" plus yyyyMMddHHmmss plus ".xml"; Replace is
                         ' case-sensitive, so ".XML" stays in the name.
@@ -105,6 +106,10 @@ Public Class frmSigi
                     Catch ex As RegraDeNegocioException
                         Me.Invoke(setText, mensagem + ex.Message)
                     Catch ex As RequestException
+                        Me.Invoke(setText, mensagem + ex.Message)
+                    Catch ex As XmlException
+                        Me.Invoke(setText, mensagem + ex.Message)
+                    Catch ex As IOException
                         Me.Invoke(setText, mensagem + ex.Message)
                     End Try
                 Next
