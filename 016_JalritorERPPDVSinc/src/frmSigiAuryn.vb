@@ -78,6 +78,7 @@ Public Class frmSigiAuryn
             ' Later passes read the reloaded settings.
             modi = New MOD_Modulo
         End If
+        configuracao.Dispose()
 
     End Sub
 
@@ -193,9 +194,11 @@ Public Class frmSigiAuryn
                     Me.Invoke(msn, ex.Message)
                 Catch ex As RequestException
                     Me.Invoke(msn, ex.Message)
+                Catch ex As Threading.ThreadAbortException
                 Catch ex As Exception
-                    ' Other errors show no message; the file stays and is retried.
+                    ' Other errors show their message; the file stays and is retried.
                     Dim texto As String = ex.Message
+                    Me.Invoke(msn, texto)
                 End Try
 
             Next
@@ -251,6 +254,7 @@ Public Class frmSigiAuryn
             Me.Invoke(msn, ex.Message)
         Catch ex As RequestException
             Me.Invoke(msn, ex.Message)
+        Catch ex As Threading.ThreadAbortException
         Catch ex As Exception
             Me.Invoke(msn, ex.Message)
         End Try
