@@ -165,6 +165,8 @@ Public Class frmStart
                     For Each c As String In (From x In codECommerces Select Convert.ToInt32(x)).ToList
                         configs.ConfiguracoesECommerce.Add(New ConfiguracaoECommerce With {.Cod = c, .IntegrarPedidos = True, .DiasSincronizacaoPedidos = 15, .IntegrarProdutos = True, .StatusPedidoIntegrar = String.Empty})
                     Next
+                    Dim objModulo As New MOD_Modulo
+                    objModulo.SalvaConfiguracao(configs)
                 End If
 
                 Dim frm As New frmECommerces
