@@ -34,7 +34,7 @@ Public Class frmSyngenta
         End If
     End Sub
 
-    Private Sub frmSyngenta_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles Me.MouseDoubleClick
+    Private Sub frmSyngenta_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon1.MouseDoubleClick
         If Me.WindowState = FormWindowState.Minimized Then
             Me.Show()
         End If
@@ -46,6 +46,7 @@ Public Class frmSyngenta
 
     Private Sub picConfiguracao_Click(sender As Object, e As EventArgs) Handles picConfiguracao.Click
         ' The timer is paused while the settings are open.
+        Dim timerAtivo As Boolean = tmrSyngenta.Enabled
         tmrSyngenta.Enabled = False
         Dim formConfiguracoes As frmConfiguracoes
         If IsNothing(formConfiguracoes) Then
@@ -55,6 +56,7 @@ Public Class frmSyngenta
                 modi = New MOD_Modulo
             End If
         End If
+        tmrSyngenta.Enabled = timerAtivo
     End Sub
 
     Private Sub btnGerar_Click(sender As Object, e As EventArgs) Handles btnGerar.Click
@@ -368,9 +370,9 @@ Public Class frmSyngenta
                     If Not geraManual Then
                         DataCorrenteSistema = Format(Now(), "dd/MM/yyyy")
                     End If
-                    ' DISTINCT collapses repeated kardex rows. A product with several lots can
-                    ' still give one row per distinct lot balance.
-                    Sql = "Select distinct prod.Cod, "
+                    ' DISTINCT collapses repeated kardex rows. A product with several lots
+                    ' gives one row per lot.
+                    Sql = "Select distinct prod.Cod, k.Lote, "
                     Sql &= " (Select emp.CNPJ From TAB_Empresas emp where emp.Cod = " & Empresas(i) & ") as CNPJEmpresa, "
 
                     Sql &= "  Isnull((Select top(1) k1.EstoqueAtual "
