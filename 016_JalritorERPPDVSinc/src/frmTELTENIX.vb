@@ -344,6 +344,7 @@ Public Class frmTELTENIX
             End While
             Dim SQLS() As String = SQLlist.ToArray(Type.GetType("System.String"))
             mensagem = modiDB.VariasEtapasSQL(SQLS)
+            If InStr(mensagem, "Erro") > 0 Then Throw New Exception(mensagem)
             arquivo.Close()
         Catch ex As Exception
             If arquivo IsNot Nothing Then arquivo.Close()
