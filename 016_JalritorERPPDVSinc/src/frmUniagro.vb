@@ -90,6 +90,7 @@ Public Class frmUniagro
                 ' later reads of Configuracao go through the new instance.
                 modi = New MOD_Modulo
             End If
+            frm.Dispose()
         End If
 
     End Sub
