@@ -52,6 +52,7 @@ Public Class clsCampariProdutos
         ' contain no other ".txt". OpenMode.Output creates the file or empties an existing one.
         FileOpen(ff, Cabecalho.Arquivo.Replace(".txt", ".tmp"), OpenMode.Output)
 
+        Try
         modiCam.ff = ff
 
         ' First header line is 19 characters (1 + 10 + 8); the second is 15 (1 + 14).
@@ -83,6 +84,10 @@ Public Class clsCampariProdutos
 
             PrintLine(ff, Linha)
         Next
+        Catch
+            FileClose(ff)
+            Throw
+        End Try
 
         FileClose(ff)
 
@@ -151,6 +156,7 @@ Public Class clsCampariVendas
         ' Same .tmp naming rule as the catalogue export: Arquivo must end in ".txt".
         FileOpen(ff, Cabecalho.Arquivo.Replace(".txt", ".tmp"), OpenMode.Output)
 
+        Try
         modiCam.ff = ff
 
         ' Criar o Cabeçalho
@@ -190,6 +196,10 @@ Public Class clsCampariVendas
             Linha &= modiCam.Formata(cNotas.TipoUnidade, 4, MOD_Campari.TipoCampo.Numero) 'Tipo de Unidade
             PrintLine(ff, Linha)
         Next
+        Catch
+            FileClose(ff)
+            Throw
+        End Try
 
         FileClose(ff)
 
