@@ -97,9 +97,13 @@ Public Class ucConfiguracoesECommerces
         ConfiguracaoECommerce.IntegrarPedidos = ConversorHelper.Bool(cmbIntegrarPedido.SelectedValue)
         ConfiguracaoECommerce.DiasSincronizacaoPedidos = ConversorHelper.Int(txtDiasSincronizacaoPedidos.Text)
         ConfiguracaoECommerce.IntegrarProdutos = ConversorHelper.Bool(cmbIntegrarProduto.SelectedValue)
-        ' When editing, the entry at the selected index is replaced and the duplicate code check
-        ' is skipped.
+        ' When editing, the entry at the selected index is replaced, and a code already used by
+        ' another entry is rejected.
         If IndexConfiguracaoECommerce > -1 Then
+            If ConfiguracoesECommerce.Where(Function(x, i) i <> IndexConfiguracaoECommerce AndAlso x.Cod = ConfiguracaoECommerce.Cod).Any() Then
+                Me.Enabled = True
+                Return $"Erro: Configuração já adicionada para o e-commerce [{ConversorHelper.Int(txtCodECommerce.Text)}]! Verifique."
+            End If
             ConfiguracoesECommerce(IndexConfiguracaoECommerce) = ConfiguracaoECommerce
         Else
             If ConfiguracoesECommerce.Count > 0 Then
