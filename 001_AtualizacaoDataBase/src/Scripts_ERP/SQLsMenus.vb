@@ -30,6 +30,7 @@ Namespace Scripts_ERP
             Scripts.Add(" Update TAB_Menu Set CodMenuSubTipo = null Where CodMenuSubTipo not in (" & String.Join(",", MenusSubTipos.Select(Function(x) x.Cod)) & ") ")
 
             Scripts.Add(" Delete From TAB_MenuSubTipo Where Cod not in (" & String.Join(",", MenusSubTipos.Select(Function(x) x.Cod)) & ") ")
+            Scripts.Add(" Update TAB_MenuSubTipo Set CodMenuTipo = " & Menus.First.Cod & " Where CodMenuTipo not in (" & String.Join(",", Menus.Select(Function(x) x.Cod)) & ") ")
             Scripts.Add(" Delete From TAB_MenuTipo Where Cod not in (" & String.Join(",", Menus.Select(Function(x) x.Cod)) & ") ")
 
             For Each item In Menus
