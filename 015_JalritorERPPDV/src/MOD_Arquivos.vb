@@ -503,11 +503,14 @@ Public Class MOD_Arquivos
     End Sub
 
     Sub descompactaArquivo(arquivoOrigem As String, arquivoDestino As String)
+        Dim fsLeitura As IO.FileStream = Nothing
+        Dim fsGravacao As IO.FileStream = Nothing
+        Dim zipStream As System.IO.Compression.GZipStream = Nothing
         Try
-            Dim fsLeitura As New IO.FileStream(arquivoOrigem, IO.FileMode.Open, IO.FileAccess.Read)
-            Dim fsGravacao As New IO.FileStream(arquivoDestino, IO.FileMode.Create, IO.FileAccess.Write)
+            fsLeitura = New IO.FileStream(arquivoOrigem, IO.FileMode.Open, IO.FileAccess.Read)
+            fsGravacao = New IO.FileStream(arquivoDestino, IO.FileMode.Create, IO.FileAccess.Write)
             ' leaveOpen is True, so fsLeitura is still closed on its own.
-            Dim zipStream As New System.IO.Compression.GZipStream(fsLeitura, IO.Compression.CompressionMode.Decompress, True)
+            zipStream = New System.IO.Compression.GZipStream(fsLeitura, IO.Compression.CompressionMode.Decompress, True)
             Dim buffer(4096) As Byte
             Dim byteslidos As Integer
             byteslidos = zipStream.Read(buffer, 0, 4096)
@@ -519,6 +522,9 @@ Public Class MOD_Arquivos
             zipStream.Close()
             fsGravacao.Close()
         Catch ex As Exception
+            FechaSemErro(zipStream)
+            FechaSemErro(fsLeitura)
+            FechaSemErro(fsGravacao)
             MsgBox(ex.Message)
         End Try
     End Sub
