@@ -330,7 +330,7 @@ Partial Public Class MOD_PDV
             tempoFinal = Now.Millisecond + (Now.Second * 1000) + (Now.Minute * 60000)
 
             If ok Then
-                VerificaConexaoTHREAD = tempoFinal - tempoInicial
+                VerificaConexaoTHREAD = (tempoFinal - tempoInicial + 3600000) Mod 3600000
             Else
                 VerificaConexaoTHREAD = "OFF"
             End If
