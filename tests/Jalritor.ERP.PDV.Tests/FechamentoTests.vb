@@ -82,6 +82,26 @@ Public Class FechamentoTests
         Assert.Equal({(1, 51D)}, Gravada.Titulos.Rows.Cast(Of DataRow).Select(Function(r) (CInt(r("CodFormasPagamento")), CDec(r("Valor")))))
     End Sub
 
+    ''' <summary>
+    ''' A sale paid in cash alone goes on its NFC-e as paid in cash (indicator 0).
+    ''' </summary>
+    <Fact>
+    Public Sub Dinheiro_NFCeIndicaPagamentoAVista()
+        Using Respostas As New Dialogos
+            Using Venda = Fecha(Respostas, Sub(f)
+                                               Tecla(f, Keys.F6)
+                                               Tecla(f, Keys.F2)
+                                           End Sub, Sub(c) c.Serie2 = "1")
+                Assert.Empty(Respostas.Erros)
+            End Using
+        End Using
+        Assert.Equal("", Banco.Db().ExecutaSQLDBLocal("Update TAB_Produtos Set NCM = '10063021' Where Cod = 10"))
+        Dim Dados As DataTable = Nothing
+        Dim NFCe As New Jalritor.NF_e.Entidade.NFe
+        Assert.Equal("", New MOD_NFCe31().CarregarDados(Dados, NFCe, CInt(PreVenda().Cabecalho("Cod"))))
+        Assert.Equal(0, NFCe.Ide_IndicadorFormaPgto)
+    End Sub
+
     Private Shared Function Rotulo(Tela As Form, Nome As String) As String
         Return Campo(Of Label)(Tela, Nome).Text
     End Function

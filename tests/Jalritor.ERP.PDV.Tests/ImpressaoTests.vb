@@ -96,6 +96,24 @@ Public Class ImpressaoTests
     End Sub
 
     ''' <summary>
+    ''' A receipt item whose code and description pass 56 characters: the first 56 on the full-width
+    ''' line, the rest on the short one.
+    ''' </summary>
+    <Fact>
+    Public Sub ComprovanteVenda_DescricaoLongaEmDuasLinhas()
+        Banco.Entra(Sub(c)
+                        c.ImpressoraNFCe = "PDF"
+                        c.ModeloImpressora = Jalritor.NF_e.ModeloImpressora_NFCE.INNERPRINTER
+                        c.ImprimirComprovanteVenda = True
+                        c.NumeroViasCompVenda = 1
+                    End Sub)
+        Dim Item As New Entidades.ItemVenda With {.CodProdutos = 10, .Descricao = "Arroz parboilizado tipo 1 integral pacote economico de cinco quilos", .Quantidade = 1, .Unidade = "UN", .ValorUnitario = 25.5D, .ValorTotal = 25.5D}
+        Dim Imprimir = GetType(Impressao.ComprovanteVenda).GetMethods(BindingFlags.NonPublic Or BindingFlags.Instance).Single(Function(m) m.Name = "Imprimir")
+        Dim Texto = Impresso(Sub() Assert.Equal("", Imprimir.Invoke(New Impressao.ComprovanteVenda, {New List(Of Entidades.ItemVenda) From {Item}, New List(Of Entidades.ParcelasVenda), "Consumidor Final", "", "Ana Vendedora", "42", 0D, 0D, Nothing, "", 0D, "Venda", "", ""})))
+        Assert.Contains("| CO DE CINCO QUILOS | 000010 ARROZ PARBOILIZADO TIPO 1 INTEGRAL PACOTE ECONOMI | 1 | UN |", Texto)
+    End Sub
+
+    ''' <summary>
     ''' The closing screen's carnê of a sale on term, on the 80 mm layout of the TicketEpson model.
     ''' </summary>
     <Fact>
