@@ -1576,7 +1576,7 @@ Partial Public Class frmVendaFechamento
                     ' Here and at 1405 the error test needs "Erro: " with the space, unlike the
                     ' plain "Erro" tests elsewhere in this method.
                     If InStr(Mensagem, "Erro: ") <> 0 Then
-                        MsgBox("Erro: " & Mensagem, MsgBoxStyle.Critical, "Atenção!")
+                        MsgBox(Mensagem, MsgBoxStyle.Critical, "Atenção!")
                         modiPDV.HabilitaForm(Me)
                         modiDB.LiberarTabelas(modiPDV.Configuracao.CodTerminal)
                         Exit Sub
@@ -1585,7 +1585,7 @@ Partial Public Class frmVendaFechamento
                         ' database here.
                         Mensagem = modiDB.ExecutaSQLDBLocal(Mensagem)
                         If InStr(Mensagem, "Erro: ") <> 0 Then
-                            MsgBox("Erro: " & Mensagem, MsgBoxStyle.Critical, "Atenção!")
+                            MsgBox(Mensagem, MsgBoxStyle.Critical, "Atenção!")
                             modiPDV.HabilitaForm(Me)
                             modiDB.LiberarTabelas(modiPDV.Configuracao.CodTerminal)
                             Exit Sub
