@@ -241,6 +241,35 @@ Public Class BarraFerramentasTests
     End Sub
 
     ''' <summary>
+    ''' Delivery of one of two sales: the sale left is picked with its items shown, so Confirm
+    ''' marks a sale the operator sees.
+    ''' </summary>
+    <Fact>
+    Public Sub Entrega_AVendaQueSobraMostraOsItens()
+        Dim Db = Banco.Db()
+        For Each Comando In {"Insert Into TAB_PreVenda (Cod, CodNaturezaOperacao, CodClientes, CodFuncionarios, Emitido, NumeroControle, CodEmpresas, CodTerminal) Values (901, 1, 2, 1, 1, 78, 1, 1)",
+                             "Insert Into TAB_PreVenda (Cod, CodNaturezaOperacao, CodClientes, CodFuncionarios, Emitido, NumeroControle, CodEmpresas, CodTerminal) Values (902, 1, 2, 1, 1, 79, 1, 1)",
+                             "Insert Into TAB_PreVendaItens (Cod, CodProdutos, Quantidade, Preco, CodPreVenda, Total) Values (901, 11, 1, 8, 901, 8)",
+                             "Insert Into TAB_PreVendaItens (Cod, CodProdutos, Quantidade, Preco, CodPreVenda, Total) Values (902, 11, 1, 8, 902, 8)"}
+            Dim Retorno = Db.ExecutaSQLDBLocal(Comando)
+            Assert.True(Retorno = "", Retorno)
+        Next
+        Using Respostas As New Dialogos
+            Dim Itens As Integer
+            Using Venda = Botao(Of frmEntrega)(Respostas, "tsbEntrega", Sub(f)
+                                                                            Chama(f, "dgwCupons_CellClick", New DataGridViewCellEventArgs(0, 0))
+                                                                            Chama(f, "btnConfirmar_Click")
+                                                                            Itens = Campo(Of DataGridView)(f, "dgwItens").Rows.Count
+                                                                            Chama(f, "btnConfirmar_Click")
+                                                                        End Sub)
+                Assert.Empty(Respostas.Erros)
+                Assert.Equal(1, Itens)
+            End Using
+        End Using
+        Assert.Equal(("S", "S"), (CStr(Db.PegaCampo("TAB_PreVenda", "Entregue", "901")), CStr(Db.PegaCampo("TAB_PreVenda", "Entregue", "902"))))
+    End Sub
+
+    ''' <summary>
     ''' Pending NFC-e: the screen lists the terminal's notes not yet authorised (none here).
     ''' </summary>
     <Fact>

@@ -107,6 +107,24 @@ Public Class FechamentoTests
     End Function
 
     ''' <summary>
+    ''' An observation with the word Erro in it is recorded with the sale.
+    ''' </summary>
+    <Fact>
+    Public Sub ObservacaoComAPalavraErro_GravaAVenda()
+        Using Respostas As New Dialogos
+            Using Venda = Fecha(Respostas, Sub(f)
+                                               Campo(Of TextBox)(f, "txtObservacoes").Text = "Erro de troca corrigido"
+                                               Tecla(f, Keys.F6)
+                                               Tecla(f, Keys.F2)
+                                           End Sub, Sub(c) c.PreVenda = 1)
+                Assert.Empty(Respostas.Mensagens)
+                Assert.Empty(Respostas.Erros)
+            End Using
+        End Using
+        Assert.Equal("Erro de troca corrigido", CStr(PreVenda().Cabecalho("Observacoes")))
+    End Sub
+
+    ''' <summary>
     ''' Card (F7) pays what is missing as one card parcel; the sale is recorded with it.
     ''' </summary>
     <Fact>
