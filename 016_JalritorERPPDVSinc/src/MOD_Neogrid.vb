@@ -87,9 +87,9 @@ Public Class MOD_Neogrid
     ''' </summary>
     Function RetornaSegmentoCliente(Atividade As String) As String
 
-        ' Option Compare Text makes these Case comparisons case-insensitive. The input is
-        ' accent-stripped but not trimmed, so a description only matches a Case whose leading
-        ' spaces are the same as its own.
+        ' Option Compare Text makes these Case comparisons case-insensitive. The input goes
+        ' through TirarAcento (accents stripped, trimmed, "/" made a space, "&" escaped), so each
+        ' Case holds a description in that form.
         Select Case modi.TirarAcento(Atividade.ToUpper)
             Case "ACADEMIAS"
                 ' The integer code is converted implicitly to its decimal string for the String
@@ -99,7 +99,7 @@ Public Class MOD_Neogrid
                 Return 102 'Acessórios de Moda
             Case "ACOUGUE"
                 Return 103 'Açougue
-            Case "ADEGA/DIST. DE BEBIDAS"
+            Case "ADEGA DIST. DE BEBIDAS"
                 Return 104 'Adega
             Case "AEROPORTO"
                 Return 105 'Aeroportos
@@ -155,11 +155,11 @@ Public Class MOD_Neogrid
                 Return 115 '"ATC GRANDE PORTE"
             Case "ATC MEDIO PORTE"
                 Return 113 '"ATC MEDIO PORTE"
-            Case " ATC PEQUENO PORTE"
+            Case "ATC PEQUENO PORTE"
                 Return 114 '" ATC PEQUENO PORTE"
-            Case "AUTO PECAS/VEICULOS"
+            Case "AUTO PECAS VEICULOS"
                 Return 118 'AUTO PECAS/VEICULOS
-            Case "BANCAS / QUIOSQUES"
+            Case "BANCAS   QUIOSQUES"
                 Return 119 'BANCAS / QUIOSQUES
             Case "BAR"
                 Return 120 'BAR
@@ -167,7 +167,7 @@ Public Class MOD_Neogrid
                 Return 108 'BAZAR
             Case "BICICLETARIAS"
                 Return 101 'BICICLETARIAS
-            Case "BOMBONIERE / DOCERIAS"
+            Case "BOMBONIERE   DOCERIAS"
                 Return 126 'BOMBONIERE / DOCERIAS
             Case "BORDADEIRA"
                 Return 127 'BORDADEIRA
@@ -179,7 +179,7 @@ Public Class MOD_Neogrid
                 Return 132 'CALCADOS
             Case "CANTINAS"
                 Return 133 'CANTINAS
-            Case "CASH & CARRY"
+            Case "CASH &amp; CARRY"
                 Return 134 '"ATACADO BAIXO – CASH & CARRY"
             Case "CHURRASCARIA"
                 Return 135 'CHURRASCARIA
@@ -209,7 +209,7 @@ Public Class MOD_Neogrid
                 Return 147 '"ENTIDADE FILANTROPICA"
             Case "EQUIPE VENDAS - ATACADO"
                 Return 187 '"EQUIPE VENDAS - ATACADO"
-            Case " EQUIPE VENDAS - VAREJO"
+            Case "EQUIPE VENDAS - VAREJO"
                 Return 188 '" EQUIPE VENDAS - VAREJO"
             Case "FLORICULTURA"
                 Return 153 'FLORICULTURA
@@ -221,13 +221,13 @@ Public Class MOD_Neogrid
                 Return 156 'GRAFICAS
             Case "HOSPITAIS"
                 Return 157 'HOSPITAIS
-            Case "HOTEIS/MOTEIS"
+            Case "HOTEIS MOTEIS"
                 Return 158 'HOTEIS/MOTEIS
-            Case "IGREJAS/FUNERARIAS"
+            Case "IGREJAS FUNERARIAS"
                 Return 159 'IGREJAS/FUNERARIAS
             Case "INDUSTRIA"
                 Return 160 'INDUSTRIA
-            Case "INFORMATICA / TECNOLOGIA"
+            Case "INFORMATICA   TECNOLOGIA"
                 Return 161 'INFORMATICA / TECNOLOGIA
             Case "INSTITUICAO DE ENSINO"
                 Return 139 '"INSTITUICAO DE ENSINO"
@@ -277,7 +277,7 @@ Public Class MOD_Neogrid
                 Return 130 'SALAO DE BELEZA
             Case "ESTUDIO FOTOGRAFICO"
                 Return 125 'SALAO DE FOTOGRAFICO
-            Case "EVENTOS/FESTAS"
+            Case "EVENTOS FESTAS"
                 Return 148 'SERVICOS / EVENTOS / FESTAS
             Case "EXPORTACAO"
                 Return 149 'SERVICOS / EXPORTACAO
@@ -285,7 +285,7 @@ Public Class MOD_Neogrid
                 Return 151 'SERVICOS / FARMACIAS / DROGARIAS
             Case "FERRAGENS MAT DE CONSTRUCAO"
                 Return 152 'SERVICOS / F
-            Case " SERVICOS"
+            Case "SERVICOS"
                 Return 142 'SERVICOS / OUTROS
             Case "SORVETERIA"
                 Return 177 'SORVETERIA
