@@ -32,10 +32,10 @@ Namespace Entidades
 
         Public Shared Sub Serialize(obj As List(Of T), path As Enumerados.pathArquivo)
             Dim _pathArquivo As String = CarregaPathArquivo(path)
-            Dim stwriter As New StreamWriter(_pathArquivo)
-            Dim xmlser As New XmlSerializer(obj.GetType())
-            xmlser.Serialize(stwriter, obj)
-            stwriter.Close()
+            Using stwriter As New StreamWriter(_pathArquivo)
+                Dim xmlser As New XmlSerializer(obj.GetType())
+                xmlser.Serialize(stwriter, obj)
+            End Using
         End Sub
 
         ''' <summary>
