@@ -44,6 +44,7 @@ Public Class clsCampariForcaVendas
         ' Replace is case-sensitive and changes every ".txt" in the path. Without one, the temp
         ' and final names coincide.
         FileOpen(ff, Me.Cabecalho.Arquivo.Replace(".txt", ".tmp"), OpenMode.Output)
+        Try
         modiCam.ff = ff
 
         Linha = modiCam.Formata(Me.Cabecalho.TipoRegisto, 1, MOD_Campari.TipoCampo.Texto, "")
@@ -64,7 +65,9 @@ Public Class clsCampariForcaVendas
             Linha &= modiCam.Formata(FV.NomeVendedor, 50, MOD_Campari.TipoCampo.Texto, "")
             PrintLine(ff, Linha)
         Next
-        FileClose(ff)
+        Finally
+            FileClose(ff)
+        End Try
         ' Throws if the final file already exists, leaving the .tmp file in place.
         File.Move(Me.Cabecalho.Arquivo.Replace(".txt", ".tmp"), Me.Cabecalho.Arquivo)
 
