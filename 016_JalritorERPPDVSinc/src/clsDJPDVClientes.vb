@@ -20,6 +20,7 @@ Public Class clsDJPDVClientes
         ' backslash, and its GERACAO subfolder must already exist.
         Dim arq As String = conf.DiretorioGravacaoDJPDV & "GERACAO\CLIENTE.txt"
         FileOpen(modiDJPDV.ff, arq, OpenMode.Output)
+        Try
 
         ' Field order and widths form the column layout the point-of-sale import reads. Changing
         ' any width shifts every later column.
@@ -66,7 +67,9 @@ Public Class clsDJPDVClientes
             modiDJPDV.ImprimeLinha(linha)
         Next
 
-        FileClose(modiDJPDV.ff)
+        Finally
+            FileClose(modiDJPDV.ff)
+        End Try
 
         ' File.Move does not overwrite, so the earlier copy is removed first. The move runs only
         ' after FileClose, so the output folder never receives a partly written file.
