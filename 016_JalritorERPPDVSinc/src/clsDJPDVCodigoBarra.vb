@@ -16,6 +16,7 @@ Public Class clsDJPDVCodigoBarra
         modiDJPDV.ff = FreeFile()
         Dim arq As String = conf.DiretorioGravacaoDJPDV & "GERACAO\BARRAS.txt"
         FileOpen(modiDJPDV.ff, arq, OpenMode.Output)
+        Try
 
         For Each CodigoBarra In ListaCodigoBarra
 
@@ -30,7 +31,9 @@ Public Class clsDJPDVCodigoBarra
             modiDJPDV.ImprimeLinha(linha)
         Next
 
-        FileClose(modiDJPDV.ff)
+        Finally
+            FileClose(modiDJPDV.ff)
+        End Try
 
         ' File.Move will not overwrite an existing file, hence the delete.
         If System.IO.File.Exists(conf.DiretorioGravacaoDJPDV & "BARRAS.txt") Then
