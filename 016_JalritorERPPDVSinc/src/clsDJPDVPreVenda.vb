@@ -19,6 +19,7 @@ Public Class clsDJPDVPreVenda
         modiDJPDV.ff = FreeFile()
         Dim arq As String = conf.DiretorioGravacaoDJPDV & "GERACAO\" & nomeArquivo
         FileOpen(modiDJPDV.ff, arq, OpenMode.Output)
+        Try
 
         For Each PreVenda In ListaPreVenda
 
@@ -53,7 +54,9 @@ Public Class clsDJPDVPreVenda
             Next
         Next
 
-        FileClose(modiDJPDV.ff)
+        Finally
+            FileClose(modiDJPDV.ff)
+        End Try
 
         If System.IO.File.Exists(conf.DiretorioGravacaoDJPDV & nomeArquivo) Then
             System.IO.File.Delete(conf.DiretorioGravacaoDJPDV & nomeArquivo)
