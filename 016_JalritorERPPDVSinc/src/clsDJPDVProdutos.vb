@@ -16,6 +16,7 @@ Public Class clsDJPDVProdutos
         modiDJPDV.ff = FreeFile()
         Dim arq As String = conf.DiretorioGravacaoDJPDV & "GERACAO\PRODUTO.txt"
         FileOpen(modiDJPDV.ff, arq, OpenMode.Output)
+        Try
 
         For Each Produto In ListaProdutos
             'Produto
@@ -88,7 +89,9 @@ Public Class clsDJPDVProdutos
             modiDJPDV.ImprimeLinha(linha)
         Next
 
-        FileClose(modiDJPDV.ff)
+        Finally
+            FileClose(modiDJPDV.ff)
+        End Try
 
         ' The replace step matches the other exports: File.Move cannot overwrite, so the old
         ' PRODUTO.txt is deleted first.
