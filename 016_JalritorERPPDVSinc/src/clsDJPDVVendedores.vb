@@ -16,6 +16,7 @@ Public Class clsDJPDVVendedores
         modiDJPDV.ff = FreeFile()
         Dim arq As String = conf.DiretorioGravacaoDJPDV & "GERACAO\VENDEDOR.txt"
         FileOpen(modiDJPDV.ff, arq, OpenMode.Output)
+        Try
 
         For Each Vendedor In ListaVendedores
 
@@ -27,7 +28,9 @@ Public Class clsDJPDVVendedores
 
         ' The file must be closed before the move, since File.Move cannot take a file that is
         ' still open.
-        FileClose(modiDJPDV.ff)
+        Finally
+            FileClose(modiDJPDV.ff)
+        End Try
 
         If System.IO.File.Exists(conf.DiretorioGravacaoDJPDV & "VENDEDOR.txt") Then
             System.IO.File.Delete(conf.DiretorioGravacaoDJPDV & "VENDEDOR.txt")
