@@ -20,6 +20,7 @@ Public Class clsLorealAcceraClientes
             ' OpenMode.Output creates the file at Arquivo or overwrites it. The number modiLor.ff
             ' is the one the closing PrintLine and FileClose use.
             FileOpen(modiLor.ff, iCabecalho.Arquivo, OpenMode.Output)
+            Try
 
             Linha = modiLor.Formata(iCabecalho.TipoRegistro, False, "|")
             Linha &= modiLor.Formata(iCabecalho.CNPJParceiro, True, "|")
@@ -56,7 +57,9 @@ Public Class clsLorealAcceraClientes
 
             ' The file is closed before the next header reuses modiLor.ff. If anything above
             ' throws, this line is not reached.
-            FileClose(modiLor.ff)
+            Finally
+                FileClose(modiLor.ff)
+            End Try
 
         Next
 
