@@ -49,6 +49,7 @@ Public Class clsLorealAcceraEmpresas
 		For Each Cab As cCabecalho In Cabecalho.Itens
 			' Output mode replaces any existing file at this path.
 			FileOpen(modiLor.ff, Cab.Arquivo, OpenMode.Output)
+			Try
 			Linha = modiLor.Formata(Cab.TipoRegistro,, "|")
 			Linha &= modiLor.Formata(Cab.CNPJParceiro, True, "|")
 			Linha &= modiLor.Formata(Cab.DataArquivo,, "")
@@ -70,7 +71,9 @@ Public Class clsLorealAcceraEmpresas
 			' Closing marker line, written even when the company list is empty.
 			PrintLine(modiLor.ff, "VMIL")
 
-			FileClose(modiLor.ff)
+			Finally
+				FileClose(modiLor.ff)
+			End Try
 		Next
 		Return ""
 	End Function
