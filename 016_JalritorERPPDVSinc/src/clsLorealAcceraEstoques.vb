@@ -50,6 +50,7 @@ Public Class clsLorealAcceraEstoques
 			' The file number comes from modiLor.ff, which is 1 unless changed. FileOpen fails
 			' if that number is already open.
 			FileOpen(modiLor.ff, Cab.Arquivo, OpenMode.Output)
+			Try
 			Linha = modiLor.Formata(Cab.TipoRegistro,, "|")
 			Linha &= modiLor.Formata(Cab.CNPJParceiro, True, "|")
 			Linha &= modiLor.Formata(Cab.DataInicial,, "|")
@@ -73,7 +74,9 @@ Public Class clsLorealAcceraEstoques
 			' Closing marker, written even when there are no stock rows.
 			PrintLine(modiLor.ff, "VMIG")
 
-			FileClose(modiLor.ff)
+			Finally
+				FileClose(modiLor.ff)
+			End Try
 
 		Next
 
