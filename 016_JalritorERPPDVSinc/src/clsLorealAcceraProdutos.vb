@@ -59,6 +59,7 @@ Public Class clsLorealAcceraProdutos
 		For Each Cab As cCabecalho In Cabecalho.Itens
 			' Output mode overwrites an existing file with this name.
 			FileOpen(modiLor.ff, Cab.Arquivo, OpenMode.Output)
+			Try
 			Linha = modiLor.Formata(Cab.TipoRegistro,, "|")
 			Linha &= modiLor.Formata(Cab.CNPJParceiro, True, "|")
 			Linha &= modiLor.Formata(Cab.DataArquivo,, "")
@@ -94,7 +95,9 @@ Public Class clsLorealAcceraProdutos
 			' Closing marker, written even when the list is empty.
 			PrintLine(modiLor.ff, "VMIC")
 
-			FileClose(modiLor.ff)
+			Finally
+				FileClose(modiLor.ff)
+			End Try
 		Next
 		Return ""
 	End Function
