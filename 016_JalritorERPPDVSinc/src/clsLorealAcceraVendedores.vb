@@ -48,6 +48,7 @@ Public Class clsLorealAcceraVendedores
 	Function Gerar() As String
 		For Each Cab As cCabecalho In Cabecalho.Itens
 			FileOpen(modiLor.ff, Cab.Arquivo, OpenMode.Output)
+			Try
 			Linha = modiLor.Formata(Cab.TipoRegistro,, "|")
 			Linha &= modiLor.Formata(Cab.CNPJParceiro, True, "|")
 			Linha &= modiLor.Formata(Cab.DataArquivo,, "")
@@ -72,7 +73,9 @@ Public Class clsLorealAcceraVendedores
 			' Closing marker, written after all rows.
 			PrintLine(modiLor.ff, "VMIZ")
 
-			FileClose(modiLor.ff)
+			Finally
+				FileClose(modiLor.ff)
+			End Try
 		Next
 		Return ""
 	End Function
