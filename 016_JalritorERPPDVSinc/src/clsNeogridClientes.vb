@@ -65,6 +65,7 @@ Public Class clsNeogridClientes
             ' overwrites one already at Arquivo.
             ff = FreeFile()
             FileOpen(ff, cCabecalho.Arquivo, OpenMode.Output)
+            Try
             ' Set right after FileOpen and before any ImprimeLinha call, so modiNeo holds the
             ' number of the file just opened.
             modiNeo.ff = ff
@@ -99,7 +100,9 @@ Public Class clsNeogridClientes
 
                 modiNeo.ImprimeLinha(Linha)
             Next
-            FileClose(ff)
+            Finally
+                FileClose(ff)
+            End Try
         Next
         ' Always returns an empty string, so the result carries no status.
         Return ""
