@@ -55,6 +55,7 @@ Public Class clsNeogridEstoques
             ff = FreeFile()
             ' OpenMode.Output replaces any existing file at Arquivo.
             FileOpen(ff, cCabecalho.Arquivo, OpenMode.Output)
+            Try
             ' Must follow FileOpen, so modiNeo holds this header's file number before the first
             ' line is printed.
             modiNeo.ff = ff
@@ -84,7 +85,9 @@ Public Class clsNeogridEstoques
 
                 modiNeo.ImprimeLinha(Linha)
             Next
-            FileClose(ff)
+            Finally
+                FileClose(ff)
+            End Try
         Next
         Return ""
     End Function
