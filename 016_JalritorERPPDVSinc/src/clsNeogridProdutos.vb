@@ -63,6 +63,7 @@ Public Class clsNeogridProdutos
             ff = FreeFile()
             ' Output mode overwrites an existing file at Arquivo.
             FileOpen(ff, cCabecalho.Arquivo, OpenMode.Output)
+            Try
             modiNeo.ff = ff
 
             ' The widths sum to 71 characters, the same as the customer header.
@@ -91,7 +92,9 @@ Public Class clsNeogridProdutos
 
                 modiNeo.ImprimeLinha(Linha)
             Next
-            FileClose(ff)
+            Finally
+                FileClose(ff)
+            End Try
         Next
         Return ""
     End Function
