@@ -100,6 +100,7 @@ Public Class clsNeogridVendas
         For Each cCabecalho As cCabecalho In Cabecalho.Itens
             ff = FreeFile()
             FileOpen(ff, cCabecalho.Arquivo, OpenMode.Output)
+            Try
             modiNeo.ff = ff
 
             ' The widths sum to 87 characters, the same as the stock header with its two dates.
@@ -160,7 +161,9 @@ Public Class clsNeogridVendas
             Next
             ' Closed only after every invoice and item of this header is written. The next header
             ' gets a new number from FreeFile.
-            FileClose(ff)
+            Finally
+                FileClose(ff)
+            End Try
         Next
         Return ""
     End Function
