@@ -18,6 +18,7 @@ Public Class clsRalsarexAcceraClientes
             ff = FreeFile()
             ' OpenMode.Output creates the file or truncates an existing one.
             FileOpen(ff, i.Arquivo, OpenMode.Output)
+            Try
             ' ImprimeLinha and UltimaLinha take no file number, so the handle is passed over
             ' before the first line.
             modRalsarex.ff = ff
@@ -56,7 +57,9 @@ Public Class clsRalsarexAcceraClientes
             ' The closing line has to be written before FileClose releases the handle.
             modRalsarex.UltimaLinha()
 
-            FileClose(ff)
+            Finally
+                FileClose(ff)
+            End Try
         Next
 
         Return ""
