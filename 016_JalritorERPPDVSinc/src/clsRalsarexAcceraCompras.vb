@@ -16,6 +16,7 @@ Public Class clsRalsarexAcceraCompras
         For Each i As cCabecalho In Cabecalho.Itens
             ff = FreeFile()
             FileOpen(ff, i.Arquivo, OpenMode.Output)
+            Try
             ' The handle must reach modRalsarex before ImprimeLinha, which takes no file number.
             modRalsarex.ff = ff
 
@@ -44,7 +45,9 @@ Public Class clsRalsarexAcceraCompras
             ' The closing line is written while the file is still open.
             modRalsarex.UltimaLinha()
 
-            FileClose(ff)
+            Finally
+                FileClose(ff)
+            End Try
         Next
 
         Return ""
