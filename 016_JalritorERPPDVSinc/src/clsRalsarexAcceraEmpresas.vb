@@ -17,6 +17,7 @@ Public Class clsRalsarexAcceraEmpresas
             ff = FreeFile()
             ' OpenMode.Output overwrites any existing file at i.Arquivo.
             FileOpen(ff, i.Arquivo, OpenMode.Output)
+            Try
             ' ImprimeLinha and UltimaLinha write to this handle, so it is set before either is
             ' called.
             modRalsarex.ff = ff
@@ -44,7 +45,9 @@ Public Class clsRalsarexAcceraEmpresas
             ' The closing line must precede FileClose.
             modRalsarex.UltimaLinha()
 
-            FileClose(ff)
+            Finally
+                FileClose(ff)
+            End Try
         Next
 
         Return ""
