@@ -16,6 +16,7 @@ Public Class clsRalsarexAcceraEstoques
         For Each i As cCabecalho In Cabecalho.Itens
             ff = FreeFile()
             FileOpen(ff, i.Arquivo, OpenMode.Output)
+            Try
             ' ImprimeLinha and UltimaLinha take no file number, so the handle is set here before
             ' any line is written.
             modRalsarex.ff = ff
@@ -47,7 +48,9 @@ Public Class clsRalsarexAcceraEstoques
             ' The closing line is written before FileClose releases the handle.
             modRalsarex.UltimaLinha()
 
-            FileClose(ff)
+            Finally
+                FileClose(ff)
+            End Try
         Next
 
         Return ""
