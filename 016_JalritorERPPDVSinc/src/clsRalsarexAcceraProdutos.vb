@@ -64,6 +64,7 @@ Public Class clsRalsarexAcceraProdutos
             ff = FreeFile()
             ' Output mode truncates any existing file of the same name.
             FileOpen(ff, cabec.Arquivo, OpenMode.Output)
+            Try
             ' ImprimeLinha and UltimaLinha take no file number, so the helper is pointed at this
             ' file before the first write.
             modRalsarex.ff = ff
@@ -95,7 +96,9 @@ Public Class clsRalsarexAcceraProdutos
             Next
             ' Runs before FileClose, while the file is still open.
             modRalsarex.UltimaLinha()
-            FileClose(ff)
+            Finally
+                FileClose(ff)
+            End Try
         Next
 
         ' Always empty, so failures surface only as exceptions.
