@@ -73,6 +73,7 @@ Public Class clsRalsarexAcceraVendas
             ArquivoBackup = cabec.ArquivoCopia
             ff = FreeFile()
             FileOpen(ff, ArquivoFinal, OpenMode.Output)
+            Try
             ' The helper writes through this file number without being passed one, so it is set
             ' before the header line.
             modRalsarex.ff = ff
@@ -107,7 +108,9 @@ Public Class clsRalsarexAcceraVendas
                 modRalsarex.ImprimeLinha(Linha)
             Next
             modRalsarex.UltimaLinha()
-            FileClose(ff)
+            Finally
+                FileClose(ff)
+            End Try
         Next
         ' The copy runs after FileClose, so it reads the finished file. Any copy error is
         ' swallowed: the sales file stays written and Gerar still returns an empty string.
