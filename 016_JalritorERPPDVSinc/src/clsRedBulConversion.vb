@@ -20,6 +20,7 @@ Public Class clsRedBulConversion
 
         ' Output mode creates the file, or overwrites it if it already exists.
         FileOpen(ff, NomeArquivo, OpenMode.Output)
+        Try
 
         ' ImprimeLinha writes to modiRed.ff, so it must be set before the first row is
         ' printed.
@@ -53,7 +54,9 @@ Public Class clsRedBulConversion
 
         Next
 
-        FileClose(ff)
+        Finally
+            FileClose(ff)
+        End Try
 
         ' Always returns an empty string; failures surface as exceptions.
         Gerar = ""
