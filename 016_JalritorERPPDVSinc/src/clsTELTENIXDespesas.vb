@@ -14,6 +14,7 @@ Public Class clsTELTENIXDespesas
         ' appears once every record is written.
         ff = FreeFile()
         FileOpen(ff, Arquivo & ".tmp", OpenMode.Output)
+        Try
         modiTELTENIX.ff = ff
         ' A record is 92 characters when each value fits its width. Numero and Data fields are
         ' padded but never cut, so a longer value widens the line and shifts every later field.
@@ -40,7 +41,9 @@ Public Class clsTELTENIXDespesas
             Linha &= modiTELTENIX.Formata(line.FormaDigitacao, 1, MOD_TELTENIX.TipoCampo.Texto)
             PrintLine(ff, Linha)
         Next
-        FileClose(ff)
+        Finally
+            FileClose(ff)
+        End Try
         ' File.Move throws if the target exists, so a file already holding that name is removed
         ' first.
         If System.IO.File.Exists(Arquivo) = True Then System.IO.File.Delete(Arquivo)
