@@ -15,6 +15,7 @@ Public Class clsSyngentaCompras
         ' and later Arquivo values are ignored. With an empty list no file is created.
         Dim Pri As Boolean = True
 
+        Try
         For Each Item As clsSyngentaCompras.cItens In Compra.Itens
 
             If Pri Then
@@ -53,7 +54,9 @@ Public Class clsSyngentaCompras
 
         Next
 
-        FileClose(ff)
+        Finally
+            FileClose(ff)
+        End Try
 
         ' Always returns an empty string; failures surface as exceptions.
         Gerar = ""
