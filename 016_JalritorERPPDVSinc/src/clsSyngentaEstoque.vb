@@ -12,6 +12,7 @@ Public Class clsSyngentaEstoque
 
         Dim Pri As Boolean = True
 
+        Try
         For Each Item As clsSyngentaEstoque.cItens In Estoque.Itens
 
             ' The file is opened on the first entry only, so an empty list creates no file.
@@ -37,7 +38,9 @@ Public Class clsSyngentaEstoque
 
         Next
 
-        FileClose(ff)
+        Finally
+            FileClose(ff)
+        End Try
 
         Gerar = ""
 
