@@ -12,6 +12,7 @@ Public Class clsSyngentaVendas
 
         Dim Pri As Boolean = True
 
+        Try
         For Each Item As clsSyngentaVendas.cItensNota In ItensNota.Itens
 
             ' The file is opened on the first entry only. All rows go to that entry's Arquivo,
@@ -54,7 +55,9 @@ Public Class clsSyngentaVendas
 
         Next
 
-        FileClose(ff)
+        Finally
+            FileClose(ff)
+        End Try
 
         Gerar = ""
 
