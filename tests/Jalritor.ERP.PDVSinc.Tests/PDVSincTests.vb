@@ -164,6 +164,27 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub NeogridSegmentIsFoundForAccentedAndSlashedActivities()
+        Dim neogrid As New MOD_Neogrid
+        Assert.Equal("152", neogrid.RetornaSegmentoCliente("Ferragens/Mat de Construção"))
+        Assert.Equal("158", neogrid.RetornaSegmentoCliente("Hotéis/Motéis"))
+    End Sub
+
+    <Fact>
+    Public Sub RedBullInvoiceRowPutsTheSalesRepUnderItsTitle()
+        Dim notas As New clsRedBulInvoice
+        notas.ItensNota.ADD(New clsRedBulInvoice.cItensNota With {.Arquivo = Pasta & "invoice.txt"})
+        notas.ItensNota.ADD(New clsRedBulInvoice.cItensNota With {.CodClientes = "9", .NumeroNF = "321", .CodProdutos = "10", .DataNF = "01/02/2024",
+            .QtdBonificacao = "0", .QtdVendida = "4", .VlrTotalProduto = "100", .VlrTotalDesconto = "0", .CNPJ = "11222333000144", .CodVendedor = "3"})
+
+        notas.Gerar()
+
+        Dim linhas As String() = File.ReadAllLines(Pasta & "invoice.txt")
+        Dim coluna As Integer = Array.IndexOf(linhas(0).Split(ChrW(9)), "DP Sales Rep")
+        Assert.Equal("3", linhas(1).Split(ChrW(9))(coluna))
+    End Sub
+
+    <Fact>
     Public Sub LorealAcceraExportWritesTheDistributionCentresOfTheCompanies()
         Using sql As New SqlServerStub
             sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .HorarioSalvar = "00:50"})
