@@ -41,8 +41,8 @@ Public Class frmRedBul
     End Sub
 
     Private Sub picConfiguracao_Click(sender As Object, e As EventArgs) Handles picConfiguracao.Click
-        ' The timer is not turned back on here, so automatic generation stays paused after the
-        ' configuration dialog closes.
+        ' The timer is paused while the configuration dialog is open.
+        Dim timerAtivo As Boolean = tmrRedBul.Enabled
         tmrRedBul.Enabled = False
         Dim modiForm As frmConfiguracoes
         If IsNothing(modiForm) Then
@@ -53,6 +53,7 @@ Public Class frmRedBul
             End If
             modiForm.Dispose()
         End If
+        tmrRedBul.Enabled = timerAtivo
     End Sub
 
     Private Sub btnGerar_Click(sender As Object, e As EventArgs) Handles btnGerar.Click
