@@ -78,6 +78,7 @@ Public Class frmNeogrid
                 ' A fresh MOD_Modulo replaces the one holding the previous Configuracao.
                 modi = New MOD_Modulo()
             End If
+            frm.Dispose()
         End If
         tmrNeogrid.Enabled = TimerAtivo
 
