@@ -55,6 +55,7 @@ Public Class frmSyngenta
                 ' When the settings dialog returns OK, the settings are reloaded.
                 modi = New MOD_Modulo
             End If
+            formConfiguracoes.Dispose()
         End If
         tmrSyngenta.Enabled = timerAtivo
     End Sub
