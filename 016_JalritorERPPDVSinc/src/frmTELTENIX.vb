@@ -107,6 +107,7 @@ Public Class frmTELTENIX
                 ' Only an OK result replaces modi; Cancel keeps the current instance.
                 modi = New MOD_Modulo
             End If
+            oForm.Dispose()
         End If
     End Sub
     Private Function GerarArquivos() As String
