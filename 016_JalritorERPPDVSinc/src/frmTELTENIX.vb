@@ -282,8 +282,8 @@ Public Class frmTELTENIX
             arquivo = New System.IO.StreamReader(txtArquivoImportar.Text)
             While arquivo.BaseStream.CanRead
                 line = arquivo.ReadLine()
-                ' In VB an empty string equals Nothing, so a blank line also ends the import.
-                If line = Nothing Then Exit While
+                ' ReadLine returns Nothing only at the end of the file; a blank line is read on.
+                If line Is Nothing Then Exit While
 
                 ' Fixed layout: columns 1-10 code, 11-50 name, 51-53 workplace, 54 dirigente, 55
                 ' vendedor, 56 status.
