@@ -54,6 +54,7 @@ Public Class frmPrincipal
                 AjustaLarguraTela()
 
             End If
+            frm.Dispose()
         End If
 
     End Sub
@@ -552,6 +553,7 @@ Final:
             If IsNothing(frm) Then
                 frm = New frmPopUpProdutoErro(CodProduto, IDVenda)
                 frm.ShowDialog()
+                frm.Dispose()
             End If
         End If
 
