@@ -46,11 +46,14 @@ Public Class frmCampari
     End Sub
 
     Private Sub picConfiguracao_Click(sender As Object, e As EventArgs) Handles picConfiguracao.Click
+        Dim timerAtivo As Boolean = tmrCampari.Enabled
         tmrCampari.Enabled = False
         Dim modiForm As New frmConfiguracoes
         If modiForm.ShowDialog = DialogResult.OK Then
             modi = New MOD_Modulo
         End If
+        modiForm.Dispose()
+        tmrCampari.Enabled = timerAtivo
     End Sub
 
     Private Sub btnGerar_Click(sender As Object, e As EventArgs) Handles btnGerar.Click
