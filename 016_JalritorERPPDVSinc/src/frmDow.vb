@@ -48,11 +48,14 @@ Public Class frmDow
     End Sub
 
     Private Sub picConfiguracao_Click(sender As Object, e As EventArgs) Handles picConfiguracao.Click
+        Dim timerAtivo As Boolean = tmrDow.Enabled
         tmrDow.Enabled = False
         Dim modiForm As New frmConfiguracoes
         If modiForm.ShowDialog = DialogResult.OK Then
             modi = New MOD_Modulo
         End If
+        modiForm.Dispose()
+        tmrDow.Enabled = timerAtivo
     End Sub
 
     Private Sub btnGerar_Click(sender As Object, e As EventArgs) Handles btnGerar.Click
