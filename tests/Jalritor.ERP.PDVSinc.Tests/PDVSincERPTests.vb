@@ -220,6 +220,19 @@ Public Class PDVSincERPTests
         Assert.Single(Directory.GetFiles(Pasta & "LIDOS"))
     End Sub
 
+    <Fact>
+    Public Sub PreSaleFileIsReadPastABlankLine()
+        Configura(New Configuracoes With {.DiretorioLeituraDJPDV = Pasta, .CodEmpresaDJPDV = "1", .CodTabelaPrecoDJPDV = "2", .CodStatusPreVenda = "3", .CodUsuario = "4"})
+        File.WriteAllLines(Pasta & "pv.txt", {"P000124;x;12345678901", "", "I;909;1;10.40;"})
+
+        Using frm As New frmImportacaoPreVenda
+            Assert.Equal("", GetType(frmImportacaoPreVenda).GetMethod("LerArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, Nothing))
+        End Using
+
+        Dim venda As DataRow = Erp.Tabela("Select * From TAB_PreVenda Where NumeroControle = '124'").Rows.Cast(Of DataRow).Single()
+        Assert.Single(Erp.Tabela("Select * From TAB_PreVendaItens Where CodPreVenda = " & venda("Cod")).Rows)
+    End Sub
+
     ''' <summary>
     ''' Neogrid's daily run lists the active sellers (a filled CEP is sent as the seller's code) and today's invoice
     ''' of the supplier's product, with its freight type and item.

@@ -185,6 +185,39 @@ Public Class PDVSincTests
     End Sub
 
     <Fact>
+    Public Sub RedBullStockHasALineForEachLotOfAProduct()
+        Using sql As New SqlServerStub
+            sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .HorarioSalvar = "23:59"})
+            CriaVendaDoFornecedor()
+            Dim db As New MOD_DB
+            db.ExecutaSQL("Create Table TAB_ClientesAtividades (Cod int, Descricao varchar(60))")
+            db.ExecutaSQL("Insert Into TAB_ClientesAtividades Values (4, 'Bar')")
+            Assert.DoesNotContain("Erro", db.ExecutaSQL("Insert Into TAB_Kardex Values (2, 10, 'L2', 1, 1, 12, getdate())"))
+
+            Using frm As New frmRedBul
+                Assert.Equal("", GetType(frmRedBul).GetMethod("GerarArquivos", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {False}))
+            End Using
+
+            Assert.Equal(3, File.ReadAllLines(Pasta & "stock.txt").Length)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartKeepsTheShopsMadeFromTheECommerceCodes()
+        Using sql As New SqlServerStub, start As New frmStart
+            sql.Configura(New Configuracoes With {.TipoSincronizador = Enumerados.TipoSincronizador.ECommerces, .CodECommerces = "3,7", .ConfiguracoesECommerce = New List(Of ConfiguracaoECommerce)})
+            GetType(frmStart).GetMethod("AbreTela", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(start, Nothing)
+            Dim aberta As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) Not TypeOf f Is frmStart)
+            aberta.Hide()
+            aberta.Dispose()
+        End Using
+
+        Dim salvo As New Configuracoes
+        Serializacao(Of Configuracoes).Deserialize(salvo, Enumerados.pathArquivo.Configuracao)
+        Assert.Equal({3, 7}, salvo.ConfiguracoesECommerce.Select(Function(c) c.Cod))
+    End Sub
+
+    <Fact>
     Public Sub LorealAcceraExportWritesTheDistributionCentresOfTheCompanies()
         Using sql As New SqlServerStub
             sql.Configura(New Configuracoes With {.Diretorio = Pasta, .CodEmpresas = "1", .CodFornecedores = "50", .HorarioSalvar = "00:50"})
