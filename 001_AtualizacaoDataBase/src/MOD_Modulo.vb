@@ -389,10 +389,10 @@ L0:
                                         If CodigoVerificador Then
                                             Valor = CStr(DigitoVerificador(Tabela)) & ", "
                                         Else
-                                            Valor = NovoCodigo(Tabela) & ", "
+                                            Valor = NovoCodigo(Tabela, CodExterno) & ", "
                                         End If
 
-                                        Campo = "Cod, "
+                                        Campo = CodExterno & ", "
                                     End If
                                 End If
                             End If
