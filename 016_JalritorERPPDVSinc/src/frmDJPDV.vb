@@ -76,6 +76,7 @@ Public Class frmDJPDV
                 ' A new MOD_Modulo is built so later runs use the settings saved by the dialog.
                 modi = New MOD_Modulo
             End If
+            formConfiguracoes.Dispose()
         End If
         tmrDJPDV.Enabled = True
 
