@@ -688,9 +688,8 @@ Public Class frmDJPDV
 
                 Do While strArquivo.BaseStream.CanRead() = True
                     vLinhaLidaDJMF = strArquivo.ReadLine()
-                    ' In Visual Basic, comparing a String with Nothing is also true for an empty
-                    ' string, so a blank line ends reading just as end of file does.
-                    If vLinhaLidaDJMF = Nothing Then Exit Do
+                    ' ReadLine returns Nothing only at the end of the file; a blank line is read on.
+                    If vLinhaLidaDJMF Is Nothing Then Exit Do
                     ' faz verificações antes de gravar no banco de dados
                     vTipoDocumento = Mid(vLinhaLidaDJMF, 1, 3)
                     ' Option Compare Text makes this Select Case and the = tests on fields ignore
