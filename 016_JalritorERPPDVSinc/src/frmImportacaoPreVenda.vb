@@ -183,7 +183,7 @@ Public Class frmImportacaoPreVenda
 
                 'Move o arquivo lido para a pasta LIDOS
                 System.IO.Directory.CreateDirectory(caminhoFisico + "LIDOS\")
-                Dim caminhoLinhaArquivoEncerrados As String = caminhoFisico + "LIDOS\" + itemDeArquivo.Name.Replace(itemDeArquivo.Extension, "") + "_" + Format(Date.Now, "ddMMyyyymmss") + itemDeArquivo.Extension
+                Dim caminhoLinhaArquivoEncerrados As String = caminhoFisico + "LIDOS\" + itemDeArquivo.Name.Replace(itemDeArquivo.Extension, "") + "_" + Format(Date.Now, "ddMMyyyyHHmmss") + itemDeArquivo.Extension
 
                 System.IO.File.Move(nomeArquivoComExtensao, caminhoLinhaArquivoEncerrados)
 
