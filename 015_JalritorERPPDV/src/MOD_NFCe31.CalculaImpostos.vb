@@ -976,7 +976,7 @@ Partial Public Class MOD_NFCe31
                         ' item leaves the earlier ones updated.
                         Mensagem = modiDB.GravaDados("TAB_PreVendaItens", True, dt.Rows(rw)("Cod"), "", False, arFields, arValues, "Cod", False, False, "", Nothing)
                         If InStr(Mensagem, "Erro: ") <> 0 Then
-                            CalculaImpostos = "Erro: " & Mensagem
+                            CalculaImpostos = Mensagem
                             Exit Function
                         End If
 
@@ -1076,7 +1076,7 @@ Partial Public Class MOD_NFCe31
         arValues.Add(Format(ValorContabil, "###,##0.00"))
         Mensagem = modiDB.GravaDados("TAB_PreVenda", True, CodPreVenda, "", False, arFields, arValues, "Cod", False, False, "", Nothing)
         If InStr(Mensagem, "Erro: ") <> 0 Then
-            CalculaImpostos = "Erro: " & Mensagem
+            CalculaImpostos = Mensagem
             Exit Function
         End If
         ' An empty string tells the caller that every item and the totals were saved.
