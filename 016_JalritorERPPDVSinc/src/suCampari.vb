@@ -84,12 +84,9 @@ Public Class clsCampariProdutos
 
             PrintLine(ff, Linha)
         Next
-        Catch
+        Finally
             FileClose(ff)
-            Throw
         End Try
-
-        FileClose(ff)
 
         ' The file is written under the .tmp name and renamed only after FileClose, so the final
         ' name appears only for a complete file. File.Move throws IOException if the final file
@@ -196,12 +193,9 @@ Public Class clsCampariVendas
             Linha &= modiCam.Formata(cNotas.TipoUnidade, 4, MOD_Campari.TipoCampo.Numero) 'Tipo de Unidade
             PrintLine(ff, Linha)
         Next
-        Catch
+        Finally
             FileClose(ff)
-            Throw
         End Try
-
-        FileClose(ff)
 
         ' As in the catalogue export, the rename throws if the final file already exists.
         File.Move(Cabecalho.Arquivo.Replace(".txt", ".tmp"), Cabecalho.Arquivo)
