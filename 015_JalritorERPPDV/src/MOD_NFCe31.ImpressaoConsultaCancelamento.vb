@@ -365,7 +365,7 @@ Partial Public Class MOD_NFCe31
 
 
                         Dim retornoGrava As String = modiDB.GravaDados("TAB_PreVenda", True, codPreVenda, "", False, CamposCancelamento, ValoresCancelamento, "Cod", False, False, "", Nothing)
-                        If InStr(retornoGrava, "Erro") > 0 Then Return retornoGrava
+                        If modiPDV.VerificaErro(retornoGrava) <> "" Then Return retornoGrava
 
                         ' On success msg stays empty unless a cancellation email is sent, because
                         ' the note's email had already gone out.
