@@ -97,22 +97,15 @@ Public Class ucConfiguracoesECommerces
         ConfiguracaoECommerce.IntegrarPedidos = ConversorHelper.Bool(cmbIntegrarPedido.SelectedValue)
         ConfiguracaoECommerce.DiasSincronizacaoPedidos = ConversorHelper.Int(txtDiasSincronizacaoPedidos.Text)
         ConfiguracaoECommerce.IntegrarProdutos = ConversorHelper.Bool(cmbIntegrarProduto.SelectedValue)
-        ' When editing, the entry at the selected index is replaced, and a code already used by
-        ' another entry is rejected.
+        ' A code already used by another entry is rejected, when adding (the index is -1) or
+        ' editing. When editing, the entry at the selected index is replaced.
+        If ConfiguracoesECommerce.Where(Function(x, i) i <> IndexConfiguracaoECommerce AndAlso x.Cod = ConfiguracaoECommerce.Cod).Any() Then
+            Me.Enabled = True
+            Return $"Erro: Configuração já adicionada para o e-commerce [{ConversorHelper.Int(txtCodECommerce.Text)}]! Verifique."
+        End If
         If IndexConfiguracaoECommerce > -1 Then
-            If ConfiguracoesECommerce.Where(Function(x, i) i <> IndexConfiguracaoECommerce AndAlso x.Cod = ConfiguracaoECommerce.Cod).Any() Then
-                Me.Enabled = True
-                Return $"Erro: Configuração já adicionada para o e-commerce [{ConversorHelper.Int(txtCodECommerce.Text)}]! Verifique."
-            End If
             ConfiguracoesECommerce(IndexConfiguracaoECommerce) = ConfiguracaoECommerce
         Else
-            If ConfiguracoesECommerce.Count > 0 Then
-                ' When adding, a code that is already in the list is rejected.
-                If (From x In ConfiguracoesECommerce Where x.Cod = ConfiguracaoECommerce.Cod).Count > 0 Then
-                    Me.Enabled = True
-                    Return $"Erro: Configuração já adicionada para o e-commerce [{ConversorHelper.Int(txtCodECommerce.Text)}]! Verifique."
-                End If
-            End If
             ConfiguracoesECommerce.Add(ConfiguracaoECommerce)
         End If
 
