@@ -1435,8 +1435,8 @@ Partial Public Class frmVendaFechamento
                         Exit Sub
                     Else
                         ' A numeric reply carries only the note number, so NFCe stays an empty
-                        ' object. Empty Ide_ModeloDocumento then sends printing to ImprimirNFe at
-                        ' 1532, and NFCe.Ide_NumeroNF is empty.
+                        ' object. Empty Ide_ModeloDocumento then sends printing to ImprimirNFe
+                        ' below, and NFCe.Ide_NumeroNF is empty.
                         If Microsoft.VisualBasic.IsNumeric(Mensagem) Then
                             NotaNum = Mensagem
                             tefVenda.ConfirmaTransacaoPendenteTEF()
