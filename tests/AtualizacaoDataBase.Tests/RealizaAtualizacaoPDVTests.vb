@@ -114,6 +114,26 @@ Public Class RealizaAtualizacaoPDVTests
     End Sub
 
     <Fact>
+    Public Sub AtualizarPDV_LevaOClienteDaRegraDeICMSParaTAB_RegrasICMSClientes()
+        Dim Nome As String = CriaBanco()
+        Dim Atualizacoes = Scripts("AtualizacaoDataBase.Scripts_PDV.SQLsTabelas", "CarregaQuerySQL")
+        Dim Passo = Atualizacoes.First(Function(q) q.Query.Contains("DROP COLUMN CodClientes"))
+        ' Back to before the step that drops TAB_RegrasICMS.CodClientes, with a rule of client 7.
+        For Each Script In Atualizacoes.Where(Function(q) q.Cod > Passo.Cod)
+            For Each Achado As Match In Regex.Matches(Script.Query, "CREATE\s+TABLE\s+(?:\[?dbo\]?\.)?\[?(\w+)", RegexOptions.IgnoreCase)
+                Executa(Nome, "DROP TABLE " & Achado.Groups(1).Value)
+            Next
+        Next
+        Executa(Nome, "ALTER TABLE TAB_RegrasICMS ADD CodClientes int; INSERT INTO TAB_RegrasICMS (Cod, CodClientes, PrecoAbaixoPauta) VALUES (3, 7, 0); " &
+                      "Update TAB_ConfiguradorGeral Set CodigoAtualizacaoDB = " & (Passo.Cod - 1))
+
+        Dim Retorno As String = New RealizaAtualizacao().AtualizarPDV(Servidor.StrSQL(Nome))
+        Assert.True(Retorno = String.Empty, Retorno)
+
+        Assert.Equal({7}, Consulta(Nome, "SELECT CodClientes FROM TAB_RegrasICMSClientes WHERE CodRegrasICMS = 3").Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))))
+    End Sub
+
+    <Fact>
     Public Sub CriarDataBasePDV_DeUmaBaseQueJaExisteDevolveOErroDoServidor()
         Dim Nome As String = CriaBanco()
         Dim NumeroAntes = NumeroAtualizacao(Nome)

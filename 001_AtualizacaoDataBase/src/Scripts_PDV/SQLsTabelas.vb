@@ -1563,12 +1563,11 @@ Namespace Scripts_PDV
             ListaQuery.Add(QuaryNew)
 
             ' The index has to be dropped before CodClientes, for the same reason as at 818. The
-            ' client links now live in TAB_RegrasICMSClientes, created at 1377. None of the
-            ' entries in this list copies the existing CodClientes values into that table.
+            ' client links now live in TAB_RegrasICMSClientes, created at 1377.
             ListaQuery.Add(" DROP INDEX FK_TAB_Clientes ON TAB_RegrasICMS; ")
-            ' Any value still held in TAB_RegrasICMS.CodClientes is lost when this column is
-            ' dropped.
-            ListaQuery.Add(" ALTER TABLE TAB_RegrasICMS DROP COLUMN CodClientes; ")
+            ' The same step copies each rule's client into TAB_RegrasICMSClientes, the rule's Cod
+            ' as the link's Cod, before the column is dropped.
+            ListaQuery.Add(" INSERT INTO TAB_RegrasICMSClientes (Cod, CodRegrasICMS, CodClientes) SELECT Cod, Cod, CodClientes FROM TAB_RegrasICMS WHERE isnull(CodClientes, 0) <> 0; ALTER TABLE TAB_RegrasICMS DROP COLUMN CodClientes; ")
 
             ' The sale screen's list of price tables reads these: the active tables, the companies a
             ' table is limited to (none: every company), and the users and user groups it is hidden from.
