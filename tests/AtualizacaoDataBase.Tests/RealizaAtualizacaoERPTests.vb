@@ -36,6 +36,8 @@ Public Class RealizaAtualizacaoERPTests
         ' The settings row is stamped with this version after the seed data, menus and default values.
         Assert.Equal("1.0", Consulta("SELECT VersaoAtual FROM TAB_ConfiguradorGeral WHERE Cod = 1"))
         Assert.Equal(14, Consulta("SELECT COUNT(*) FROM TAB_ContabilidadeDreItens"))
+        ' No item enters the net result of the year (item 14) twice.
+        Assert.Equal(0, Consulta("SELECT COUNT(*) - COUNT(DISTINCT CodPlanoContas) FROM TAB_ContabilidadeDreContas WHERE CodContabilidadeDreItens = 14"))
         Assert.Equal("RF", Consulta("SELECT TipoComissao FROM TAB_ConfiguradorGeral"))
         Assert.NotEqual(0, Consulta("SELECT COUNT(*) FROM TAB_MenuTipo"))
         Assert.Equal(0, Consulta("SELECT COUNT(*) FROM TAB_Clientes"))

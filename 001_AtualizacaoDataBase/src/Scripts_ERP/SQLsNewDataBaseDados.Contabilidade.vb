@@ -57,7 +57,6 @@ Partial Friend Class SQLsNewDataBaseDados
         ' items 3 and 6 being built first.
         sSQL = sSQL & sSQLCompl & " (25, 14, 'I', 6, '+') "
         sSQL = sSQL & sSQLCompl & " (26, 14, 'I', 7, '-') "
-        sSQL = sSQL & sSQLCompl & " (27, 14, 'I', 11, '-') "
         sSQL = sSQL & sSQLCompl & " (28, 14, 'I', 9, '-') "
         sSQL = sSQL & sSQLCompl & " (29, 14, 'I', 10, '-') "
         sSQL = sSQL & sSQLCompl & " (30, 14, 'I', 11, '-') "
@@ -67,8 +66,8 @@ Partial Friend Class SQLsNewDataBaseDados
         ' and 98 OUTRAS RECEITAS.
         sSQL = sSQL & sSQLCompl & " (33, 1, 'P', 93, '+') "
         sSQL = sSQL & sSQLCompl & " (34, 1, 'P', 98, '+') "
-        ' Cod values here are explicit and not contiguous (7, 8, then 12 onward). New rows need a
-        ' Cod that is not already used.
+        ' Cod values here are explicit and not contiguous (7, 8, 12 to 26, then 28 onward). New
+        ' rows need a Cod that is not already used.
         sSQL = sSQL & sSQLCompl & " (35, 14, 'I', 8, '-') "
 
         ' Income-statement lines. Sequencia, not Cod, gives their position. The (+)/(-)/(=)
