@@ -329,6 +329,31 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal(2m, b.JurosMora);
         }
 
+        [Theory]
+        [InlineData(341, Layout.CNAB_240, 2)]
+        [InlineData(341, Layout.CNAB_400, 1)]
+        [InlineData(637, Layout.CNAB_240, 2)]
+        [InlineData(4, Layout.CNAB_240, 2)]
+        [InlineData(85, Layout.CNAB_240, 2)]
+        [InlineData(104, Layout.CNAB_240, 2)]
+        [InlineData(136, Layout.CNAB_240, 2)]
+        [InlineData(246, Layout.CNAB_240, 2)]
+        [InlineData(422, Layout.CNAB_240, 2)]
+        [InlineData(604, Layout.CNAB_240, 2)]
+        [InlineData(748, Layout.CNAB_240, 2)]
+        [InlineData(756, Layout.CNAB_240, 2)]
+        public void RemessaGeradaDuasVezesEscreveOsMesmosJurosEOBoletoGuardaATaxa(int banco, Layout layout, int detalhe)
+        {
+            // Interest code 1: the slip's rate is turned into an amount in the file only (Caixa in
+            // its SIGCB layout).
+            var b = NovoBoleto(banco);
+            b.CodigoJurosMora = 1; b.JurosMora = 2m; b.CaixaLayout = CaixaLayout.SIGCB;
+
+            var primeira = Remessa(layout, b)[detalhe];
+            Assert.Equal(primeira, Remessa(layout, b)[detalhe]);
+            Assert.Equal(2m, b.JurosMora);
+        }
+
         static string Linha400(params (int pos, string valor)[] campos)
         {
             var sb = new StringBuilder(new string('0', 400));

@@ -201,11 +201,10 @@ namespace Jalritor.Boleto.Cobranca.Remessa.ABCBrasil.Layouts
             {
                 // Interest starts the day after the due date.
                 sb.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento.AddDays(1)); // 121 a 128
-                // Rewrites JurosMora on the slip from a percentage into a money amount, e.g.
-                // 200.00 at 1% becomes 2.00; a second call on the same slip would apply the
-                // percentage again.
-                boleto.JurosMora = (boleto.Valor * boleto.JurosMora / 100).Round(2);
-                sb.AppendFormat("{0:000000000000000}", (boleto.JurosMora * 100)); // 129 a 143
+                // Turns JurosMora from a percentage into a money amount, e.g. 200.00 at 1%
+                // becomes 2.00; the slip keeps its percentage.
+                var jurosMoraValor = (boleto.Valor * boleto.JurosMora / 100).Round(2);
+                sb.AppendFormat("{0:000000000000000}", (jurosMoraValor * 100)); // 129 a 143
             }
             else
             {

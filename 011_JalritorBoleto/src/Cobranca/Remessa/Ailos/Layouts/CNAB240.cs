@@ -215,8 +215,8 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Ailos.Layouts
                 if (boleto.CodigoJurosMora == 1)
                 {
                     //1 - Valor por dia	R$	1(a)	
-                    boleto.JurosMora = ConversorHelper.Round((boleto.Valor * boleto.JurosMora / 100), 2);
-                    sb.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100);
+                    var jurosMoraValor = ConversorHelper.Round((boleto.Valor * boleto.JurosMora / 100), 2);
+                    sb.AppendFormat("{0:000000000000000}", jurosMoraValor * 100);
 
                 }
                 else

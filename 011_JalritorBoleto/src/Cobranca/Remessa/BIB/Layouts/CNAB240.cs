@@ -229,13 +229,12 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BIB.Layouts
                 detalhe.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento.AddDays(1)); // [p.26] Juros de mora a ser aplicado a partir de D+1                
                 // With code 1 JurosMora is a percentage of the face value, turned into an amount
                 // here, e.g. 1000.00 at 2 becomes 20.00, written as 2000. The slip's JurosMora is
-                // overwritten, so building the file again would apply the percentage a second
-                // time.
+                // left as it was.
                 if (boleto.CodigoJurosMora == 1)
                 {
-                    boleto.JurosMora = boleto.Valor * boleto.JurosMora / 100;
-                    boleto.JurosMora = ConversorHelper.Round(boleto.JurosMora, 2);
-                    detalhe.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100); // [p.27] Juros de mora
+                    var jurosMoraValor = boleto.Valor * boleto.JurosMora / 100;
+                    jurosMoraValor = ConversorHelper.Round(jurosMoraValor, 2);
+                    detalhe.AppendFormat("{0:000000000000000}", jurosMoraValor * 100); // [p.27] Juros de mora
                 }
                 else
                 {

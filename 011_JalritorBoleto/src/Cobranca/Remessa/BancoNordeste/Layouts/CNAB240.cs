@@ -193,8 +193,8 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BancoNordeste.Layouts
 
         /// <summary>
         /// Segment P holds the slip's title data: account, our number, due date, amount, interest,
-        /// discount, rebate and protest. This method overwrites Aceite and, for interest code 1,
-        /// JurosMora on the slip, so calling it twice for the same slip changes the result.
+        /// discount, rebate and protest. This method overwrites Aceite on the slip; JurosMora
+        /// is left as it was.
         /// </summary>
         private string GerarDetalheSegmentoP(MV_Boleto boleto, ref int sequencial)
         {
@@ -260,9 +260,9 @@ namespace Jalritor.Boleto.Cobranca.Remessa.BancoNordeste.Layouts
                 {
                     // Code 1 turns a monthly percentage into a daily amount in currency: value ×
                     // rate / 100 / 30, rounded to 2 places. For example, 1000.00 at 3% gives 1.00
-                    // per day, written as 100. The converted value replaces JurosMora on the slip.
-                    boleto.JurosMora = ConversorHelper.Round(((boleto.Valor * boleto.JurosMora / 100) / 30), 2);
-                    segmentoP.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100);  // 032         Juros mora por dia/taxa       
+                    // per day, written as 100. JurosMora on the slip is left as it was.
+                    var jurosMoraValor = ConversorHelper.Round(((boleto.Valor * boleto.JurosMora / 100) / 30), 2);
+                    segmentoP.AppendFormat("{0:000000000000000}", jurosMoraValor * 100);  // 032         Juros mora por dia/taxa
                 }
                 else
                 {

@@ -261,12 +261,11 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Caixa.Layouts
                 case 1:
                     sb.Append("1");
                     sb.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento.AddDays(1));
-                    // Code 1 treats JurosMora as a percentage and overwrites it with the amount,
-                    // e.g. 1000.00 at 2 becomes 20.00. Running the same slip again applies the
-                    // percentage a second time.
-                    boleto.JurosMora = boleto.Valor * boleto.JurosMora / 100;
-                    boleto.JurosMora = Evvavex.Util.ConversorHelper.Round(boleto.JurosMora, 2);
-                    sb.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100);
+                    // Code 1 treats JurosMora as a percentage and writes the amount, e.g. 1000.00
+                    // at 2 becomes 20.00; the slip keeps its percentage.
+                    var jurosMoraValor = boleto.Valor * boleto.JurosMora / 100;
+                    jurosMoraValor = Evvavex.Util.ConversorHelper.Round(jurosMoraValor, 2);
+                    sb.AppendFormat("{0:000000000000000}", jurosMoraValor * 100);
                     break;
 
                 case 2:

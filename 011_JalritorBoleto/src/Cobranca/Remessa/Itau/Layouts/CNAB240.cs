@@ -206,11 +206,10 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Itau.Layouts
             sb.AppendFormat("{0:ddMMyyyy}", boleto.DataDocumento); //Data de Emissão
             sb.Append("0");
             sb.Append("00000000");
-            // Overwrites the slip's JurosMora, turning a percentage into a currency amount.
-            // Example: value 200.00 at 1 gives 2.00. Building the same slip twice applies the
-            // conversion again.
-            boleto.JurosMora = (boleto.Valor * boleto.JurosMora / 100).Round(2);
-            sb.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100); //Juros de Mora
+            // Turns the slip's JurosMora, a percentage, into a currency amount; the slip keeps its
+            // percentage. Example: value 200.00 at 1 gives 2.00.
+            var jurosMoraValor = (boleto.Valor * boleto.JurosMora / 100).Round(2);
+            sb.AppendFormat("{0:000000000000000}", jurosMoraValor * 100); //Juros de Mora
             sb.Append("0");
             // When a discount is present the discount date is always the due date. A code outside
             // 1 to 5 writes the date with no amount, which shortens the record.

@@ -147,10 +147,10 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Itau.Layouts
             // layout.
             sb.AppendFormat("{0:00}", boleto.CodigoProtesto); // Cód. Protes
             sb.Append("00"); //Prazo
-            // Turns the slip's JurosMora from a percentage into an amount on the slip object
-            // itself, as in the 240 builder.
-            boleto.JurosMora = (boleto.Valor * boleto.JurosMora / 100).Round(2);
-            sb.AppendFormat("{0:0000000000000}", boleto.JurosMora * 100); // Juros de 1 Dia
+            // Turns the slip's JurosMora from a percentage into an amount, as in the 240 builder;
+            // the slip keeps its percentage.
+            var jurosMoraValor = (boleto.Valor * boleto.JurosMora / 100).Round(2);
+            sb.AppendFormat("{0:0000000000000}", jurosMoraValor * 100); // Juros de 1 Dia
             // Here the discount is a plain percentage of the face value, not divided by 30.
             // Example: 300.00 at 3 gives 9.00, written as 900.
             if (boleto.DescontoAntecipacao > 0)

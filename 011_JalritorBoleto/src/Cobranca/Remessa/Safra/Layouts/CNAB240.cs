@@ -299,12 +299,11 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Safra.Layouts
                 //028 Juros de Mora
                 if (boleto.CodigoJurosMora == 1)
                 {
-                    // Code 1 turns a percentage into a daily money amount and overwrites JurosMora
-                    // with it. Example: Valor 1500.00 and JurosMora 0.033 give 0.50, written as
-                    // 000000000000050. A second call on the same boleto would apply the percentage
-                    // again.
-                    boleto.JurosMora = (boleto.Valor * boleto.JurosMora / 100).Round(2);
-                    retorno.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100);
+                    // Code 1 turns a percentage into a daily money amount; JurosMora on the boleto
+                    // is left as it was. Example: Valor 1500.00 and JurosMora 0.033 give 0.50,
+                    // written as 000000000000050.
+                    var jurosMoraValor = (boleto.Valor * boleto.JurosMora / 100).Round(2);
+                    retorno.AppendFormat("{0:000000000000000}", jurosMoraValor * 100);
                 }
                 else
                 {

@@ -214,14 +214,14 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Sicoob.Layouts
             {
                 detalheSegmentoP.Append(FuncoesHelper.FormataCampo(boleto.CodigoJurosMora.ToString(), 1, "0", AlinhametoValor.Direita)); //Código do Juros de Mora
                 detalheSegmentoP.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento.AddDays(1)); //Data do Juros de Mora
-                // Code 1 turns the percentage into a per-day amount and overwrites JurosMora on
-                // the slip; running the generator twice on the same object applies the conversion
-                // twice. Example: Valor 200.00 at 1% gives 2.00, written as 000000000000200.
+                // Code 1 turns the percentage into a per-day amount; JurosMora on the slip is
+                // left as it was. Example: Valor 200.00 at 1% gives 2.00, written as
+                // 000000000000200.
                 if (boleto.CodigoJurosMora == 1)
                 {
-                    boleto.JurosMora = boleto.Valor * boleto.JurosMora / 100;
-                    boleto.JurosMora = ConversorHelper.Round(boleto.JurosMora, 2);
-                    detalheSegmentoP.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100); //1-Valor por Dia
+                    var jurosMoraValor = boleto.Valor * boleto.JurosMora / 100;
+                    jurosMoraValor = ConversorHelper.Round(jurosMoraValor, 2);
+                    detalheSegmentoP.AppendFormat("{0:000000000000000}", jurosMoraValor * 100); //1-Valor por Dia
                 }
                 else
                 {

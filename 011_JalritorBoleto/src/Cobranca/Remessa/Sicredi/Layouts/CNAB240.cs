@@ -283,13 +283,12 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Sicredi.Layouts
                 sb.Append(FuncoesHelper.FormataCampo(boleto.CodigoJurosMora.ToString(), 1, "0", AlinhametoValor.Direita));
                 sb.Append("00000000");
 
-                // Code 1 converts the percentage into a money amount and overwrites JurosMora with
-                // it, e.g. Valor 200 and JurosMora 1 give 2.00. Generating twice from the same
-                // slip would apply the percentage again.
+                // Code 1 converts the percentage into a money amount, e.g. Valor 200 and JurosMora
+                // 1 give 2.00; the slip keeps its percentage.
                 if (boleto.CodigoJurosMora == 1)
                 {
-                    boleto.JurosMora = ConversorHelper.Round((boleto.Valor * boleto.JurosMora / 100), 2);
-                    sb.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100);
+                    var jurosMoraValor = ConversorHelper.Round((boleto.Valor * boleto.JurosMora / 100), 2);
+                    sb.AppendFormat("{0:000000000000000}", jurosMoraValor * 100);
                 }
                 else
                 {

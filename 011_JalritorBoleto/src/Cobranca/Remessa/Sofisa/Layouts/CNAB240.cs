@@ -240,12 +240,11 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Sofisa.Layouts
                 // 1 – Valor por Dia
                 if (boleto.CodigoJurosMora == 1)
                 {
-                    // Converts a monthly percentage into a daily amount and overwrites JurosMora
-                    // on the slip. For example, 100.00 at 3% gives 100*3/100/30 = 0.10, which is
-                    // written as 000000000000010. Calling this again on the same slip would
-                    // recompute from the already converted value.
-                    boleto.JurosMora = ((boleto.Valor * boleto.JurosMora) / 100 / 30).Round(2);      // Arredonda ATÉ 2 CASAS DECIMAIS
-                    detalhe.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100);
+                    // Converts a monthly percentage into a daily amount; JurosMora on the slip is
+                    // left as it was. For example, 100.00 at 3% gives 100*3/100/30 = 0.10, which
+                    // is written as 000000000000010.
+                    var jurosMoraValor = ((boleto.Valor * boleto.JurosMora) / 100 / 30).Round(2);      // Arredonda ATÉ 2 CASAS DECIMAIS
+                    detalhe.AppendFormat("{0:000000000000000}", jurosMoraValor * 100);
                 }
                 else
                 {

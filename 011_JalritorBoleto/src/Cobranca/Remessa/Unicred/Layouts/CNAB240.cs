@@ -265,8 +265,8 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Unicred.Layouts
 
         /// <summary>
         /// Segment P holds the charge data. Note that this method writes back defaults into the
-        /// slip object (Aceite, CodigoJurosMora, JurosMora, CodigoProtesto), so generating twice
-        /// changes the input data.
+        /// slip object (Aceite, CodigoJurosMora, CodigoProtesto), so the caller sees them after
+        /// generation.
         /// </summary>
         private string GerarDetalheSegmentoP(MV_Boleto boleto, ref int sequencial)
         {
@@ -369,14 +369,13 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Unicred.Layouts
             corpo.Append(boleto.CodigoJurosMora.ToString().FormataCampo(1, "0", AlinhametoValor.Direita));
             #endregion
             #region Campo: 27 - Data do juros de mora
-            // Code 1 turns JurosMora from a percentage into an amount and stores it back. With
-            // Valor 200 and JurosMora 1, it becomes 2.00 and is written as 200. Running this again
-            // on the same slip would apply the percentage a second time.
+            // Code 1 turns JurosMora from a percentage into an amount; the slip keeps its
+            // percentage. With Valor 200 and JurosMora 1, it becomes 2.00 and is written as 200.
             if (boleto.CodigoJurosMora == 1)
             {
-                boleto.JurosMora = (boleto.Valor * boleto.JurosMora / 100m).Round(2);
+                var jurosMoraValor = (boleto.Valor * boleto.JurosMora / 100m).Round(2);
                 corpo.Append("00000000");
-                corpo.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100m);
+                corpo.AppendFormat("{0:000000000000000}", jurosMoraValor * 100m);
             }
             else
             {
