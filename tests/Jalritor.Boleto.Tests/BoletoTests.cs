@@ -434,6 +434,39 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal(new DateTime(2025, 7, 15), pago.DataTarifa);
         }
 
+        [Theory]
+        [InlineData(237)]
+        [InlineData(748)]
+        public void RetornoCnab240LeJurosEDescontoDoSegmentoUComDuasDecimais(int banco)
+        {
+            string Linha(params (int pos, string valor)[] campos)
+            {
+                var sb = new StringBuilder(new string(' ', 240));
+                foreach (var c in campos) { sb.Remove(c.pos - 1, c.valor.Length); sb.Insert(c.pos - 1, c.valor); }
+                return sb.ToString();
+            }
+            string caminho = Path.GetTempFileName();
+            // Segment U: interest 1.50 (18-32) and discount 0.75 (33-47).
+            File.WriteAllLines(caminho, new[]
+            {
+                Linha((1, banco + "00000")),
+                Linha((1, banco + "0001300001"), (14, "T"), (16, "06"), (38, "0000123456"), (59, "NF123"),
+                      (74, "14072025"), (82, "000000000015075")),
+                Linha((1, banco + "0001300002"), (14, "U"), (16, "06"), (18, "000000000000150"), (33, "000000000000075"),
+                      (78, "000000000015150"), (138, "15072025"), (146, "16072025")),
+                Linha((1, banco + "99999"))
+            });
+
+            var lista = new Cobranca.Retorno.Retorno().CarregarRetorno(new Cobranca.Retorno.Entidades.MV_FiltrosParametros
+            {
+                TipoRetorno = Cobranca.Retorno.TipoRetorno.Arquivo, NumeroBanco = banco, DiretorioArquivo = caminho
+            });
+            File.Delete(caminho);
+
+            Assert.Equal(1.50m, lista[0].Juros);
+            Assert.Equal(0.75m, lista[0].Desconto);
+        }
+
         [Fact]
         public void CodigosDeLiquidacaoCadastradosComEspacoDepoisDaVirgula()
         {

@@ -143,12 +143,10 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
 
                         if (TextoHelper.Substring(strLinha, 13, 1) == "U")
                         {
-                            // Juros and Desconto are not divided by 100 here, unlike ValorRecebido
-                            // and every 400-layout amount.
                             DadosRetorno.ValorRecebido = (ConversorHelper.Decimal(TextoHelper.Substring(strLinha, 77, 15)) / 100);
-                            DadosRetorno.Juros = (ConversorHelper.Decimal(TextoHelper.Substring(strLinha, 17, 13)));
+                            DadosRetorno.Juros = (ConversorHelper.Decimal(TextoHelper.Substring(strLinha, 17, 15)) / 100);
                             DadosRetorno.Multa = 0;
-                            DadosRetorno.Desconto = (ConversorHelper.Decimal(TextoHelper.Substring(strLinha, 32, 13)));
+                            DadosRetorno.Desconto = (ConversorHelper.Decimal(TextoHelper.Substring(strLinha, 32, 15)) / 100);
                             DadosRetorno.DataPagamento = ConversorHelper.Date(string.Concat(TextoHelper.Substring(strLinha, 137, 2), @"/", TextoHelper.Substring(strLinha, 139, 2), @"/", TextoHelper.Substring(strLinha, 141, 4)));
                             DadosRetorno.DataOcorrencia = DadosRetorno.DataPagamento;
 

@@ -201,9 +201,9 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                     if (TextoHelper.Substring(linha, 13, 1) == "U")//SEGMENTO U:
                     {
                         titulo.ValorRecebido = TextoHelper.Substring(linha, 77, 15).Decimal() / 100;
-                        titulo.Juros = TextoHelper.Substring(linha, 17, 13).Decimal();
+                        titulo.Juros = TextoHelper.Substring(linha, 17, 15).Decimal() / 100;
                         titulo.Multa = 0;
-                        titulo.Desconto = TextoHelper.Substring(linha, 32, 13).Decimal();
+                        titulo.Desconto = TextoHelper.Substring(linha, 32, 15).Decimal() / 100;
                         titulo.DataPagamento = $"{TextoHelper.Substring(linha, 145, 2)}/{TextoHelper.Substring(linha, 147, 2)}/{TextoHelper.Substring(linha, 149, 4)}".Date();
                         titulo.DataOcorrencia = $"{TextoHelper.Substring(linha, 137, 2)}/{TextoHelper.Substring(linha, 139, 2)}/{TextoHelper.Substring(linha, 141, 4)}".Date();
 
