@@ -468,6 +468,31 @@ namespace Jalritor.Boleto.Tests
         }
 
         [Fact]
+        public void RetornoCnab400DoDaycovalCreditaNaDataDeCreditoDoArquivo()
+        {
+            string caminho = Path.GetTempFileName();
+            // Settled (command 06) on 15/07/25 and credited on 16/07/25 (296-301).
+            File.WriteAllLines(caminho, new[]
+            {
+                Linha400((1, "02RETORNO01COBRANCA")),
+                Linha400((1, "1"), (63, "00000000123"), (109, "06"), (111, "150725"), (117, "NF123     "),
+                         (147, "140725"), (153, "0000000015075"), (254, "0000000015075"), (296, "160725")),
+                Linha400((1, "9"))
+            });
+
+            var lista = new Cobranca.Retorno.Retorno().CarregarRetorno(new Cobranca.Retorno.Entidades.MV_FiltrosParametros
+            {
+                TipoRetorno = Cobranca.Retorno.TipoRetorno.Arquivo, NumeroBanco = 707, DiretorioArquivo = caminho
+            });
+            File.Delete(caminho);
+
+            var pago = Assert.Single(lista);
+            Assert.True(pago.Baixa);
+            Assert.Equal(new DateTime(2025, 7, 16), pago.DataCredito);
+            Assert.Equal(new DateTime(2025, 7, 16), pago.DataTarifa);
+        }
+
+        [Fact]
         public void CodigosDeLiquidacaoCadastradosComEspacoDepoisDaVirgula()
         {
             var codigos = Cobranca.Retorno.Arquivos.Arquivos.RetornaCodigosLiquidacao("06, 9, 17");

@@ -86,8 +86,9 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                                     // dd/MM/yyyy form.
                                     textoData = (TextoHelper.Substring(linhaArquivo, 110, 2) + "/" + TextoHelper.Substring(linhaArquivo, 112, 2) + "/" + TextoHelper.Substring(linhaArquivo, 114, 2)).Date().ToString("dd/MM/yyyy");
 
-                                    // textoDataPago is never filled from the line, so the steps
-                                    // below end with today's date as the credit and fee date.
+                                    // The credit date (columns 296-301); a zero or unreadable date
+                                    // gives today's date as the credit and fee date.
+                                    textoDataPago = TextoHelper.Substring(linhaArquivo, 295, 2) + "/" + TextoHelper.Substring(linhaArquivo, 297, 2) + "/20" + TextoHelper.Substring(linhaArquivo, 299, 2);
                                     if (textoDataPago == "00/00/0000") textoDataPago = DateTime.Now.ToString("dd/MM/yyyy");
                                     try
                                     {
