@@ -145,5 +145,40 @@ namespace Jalritor.Util.UI.Tests
 
             Assert.Equal(new[] { "RCPT TO:<cliente@exemplo.com>" }, destinatarios);
         }
+
+        [Fact]
+        public void EnviarEmail_WithoutAuthenticationSendsNoCredentials()
+        {
+            var servidor = new TcpListener(IPAddress.Loopback, 0);
+            servidor.Start();
+            var comandos = new List<string>();
+            var sessao = Task.Run(() =>
+            {
+                using (var cliente = servidor.AcceptTcpClient())
+                using (var leitor = new StreamReader(cliente.GetStream()))
+                using (var escritor = new StreamWriter(cliente.GetStream()) { AutoFlush = true, NewLine = "\r\n" })
+                {
+                    escritor.WriteLine("220 local");
+                    string linha;
+                    while ((linha = leitor.ReadLine()) != null)
+                    {
+                        comandos.Add(linha);
+                        if (linha.StartsWith("EHLO")) { escritor.WriteLine("250-local"); escritor.WriteLine("250 AUTH PLAIN"); continue; }
+                        if (linha.StartsWith("AUTH")) { escritor.WriteLine("235 ok"); continue; }
+                        if (linha == "DATA") { escritor.WriteLine("354 envie"); while (leitor.ReadLine() != ".") { } }
+                        escritor.WriteLine(linha == "QUIT" ? "221 fim" : "250 ok");
+                        if (linha == "QUIT") break;
+                    }
+                }
+            });
+            var email = new Email.Email("erp@exemplo.com", "erp", "senha", "127.0.0.1", ((IPEndPoint)servidor.LocalEndpoint).Port, false, null, null);
+
+            email.EnviarEmail("Pedido", new List<DestinatarioEmail> { new DestinatarioEmail("cliente@exemplo.com") }, "Cliente", "Seu pedido saiu.", "");
+            sessao.Wait(5000);
+            servidor.Stop();
+
+            Assert.Contains("RCPT TO:<cliente@exemplo.com>", comandos);
+            Assert.DoesNotContain(comandos, c => c.StartsWith("AUTH"));
+        }
     }
 }

@@ -235,12 +235,13 @@ namespace Jalritor.Util.UI.Email
                     Porta = 587;
 
                 var smtp = new SmtpClient(Smtp, Porta);
-                // Credentials are always sent. The authentication flag below only controls SSL.
+                // Credentials are sent only when the server requires authentication, which also
+                // turns on SSL below.
                 smtp.UseDefaultCredentials = false;
                 var cred = new NetworkCredential();
                 cred.UserName = Usuario;
                 cred.Password = Senha;
-                smtp.Credentials = cred;
+                smtp.Credentials = ServidorRequerAutenticacao ? cred : null;
 
                 
                 if(ServidorRequerAutenticacao)
