@@ -1,11 +1,17 @@
+using System;
 using System.Collections.Generic;
+using System.ComponentModel;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
 using System.Threading.Tasks;
+using System.Web;
+using System.Web.Hosting;
 using System.Web.UI.WebControls;
+using Jalritor.Util.AppPortal;
 using Jalritor.Util.UI.Email;
 using Jalritor.Util.UI.Mensagens.Exception;
+using Jalritor.Util.UI.Usuario;
 using Telerik.Web.UI;
 using Xunit;
 using RadGrid = Jalritor.Util.UI.Controls.RadGrid;
@@ -179,6 +185,36 @@ namespace Jalritor.Util.UI.Tests
 
             Assert.Contains("RCPT TO:<cliente@exemplo.com>", comandos);
             Assert.DoesNotContain(comandos, c => c.StartsWith("AUTH"));
+        }
+
+        public class UsuarioSessao : IEntidade
+        {
+            [Description("c")] public int Codigo { get; set; }
+            [Description("n")] public string Nome { get; set; }
+        }
+
+        private class PedidoComCookie : SimpleWorkerRequest
+        {
+            private readonly string _cookie;
+            public PedidoComCookie(string cookie) : base("default.aspx", "", new StringWriter()) { _cookie = cookie; }
+            public override string GetKnownRequestHeader(int index) { return index == HeaderCookie ? _cookie : base.GetKnownRequestHeader(index); }
+        }
+
+        [Fact]
+        public void CreateSession_RestoresTheUserFromItsOwnCookieButNotFromAnEditedOne()
+        {
+            AppDomain.CurrentDomain.SetData(".appPath", Path.GetTempPath());
+            AppDomain.CurrentDomain.SetData(".appVPath", "/");
+            var login = new HttpContext(new PedidoComCookie(null));
+            new SessionUser<UsuarioSessao>(login).CreateSession(Aplicativo.GestaoPonto, new UsuarioSessao { Codigo = 7, Nome = "Ana & Cia" });
+            var cookie = login.Response.Cookies[0];
+
+            var restaurado = new SessionUser<UsuarioSessao>(new HttpContext(new PedidoComCookie(cookie.Name + "=" + cookie.Value))).CreateSession(Aplicativo.GestaoPonto, null);
+            var editado = new SessionUser<UsuarioSessao>(new HttpContext(new PedidoComCookie(cookie.Name + "=c=1&n=Admin"))).CreateSession(Aplicativo.GestaoPonto, null);
+
+            Assert.Equal(7, restaurado.Codigo);
+            Assert.Equal("Ana & Cia", restaurado.Nome);
+            Assert.Null(editado);
         }
     }
 }

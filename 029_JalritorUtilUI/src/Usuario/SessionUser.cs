@@ -3,7 +3,9 @@ using Jalritor.Util.AppPortal;
 using Jalritor.Util.UI.Mensagens.Exception;
 using System;
 using System.ComponentModel;
+using System.Text;
 using System.Web;
+using System.Web.Security;
 
 namespace Jalritor.Util.UI.Usuario
 {
@@ -88,6 +90,10 @@ namespace Jalritor.Util.UI.Usuario
             if (session == null)
             {
                 HttpCookie _httpCookie = _context.Request.Cookies[this.SessionName];
+                // CreateSession seals the cookie with the application's machine key; a cookie that
+                // does not unseal was not written there and restores no user.
+                try { if (_httpCookie != null) _httpCookie = new HttpCookie(this.SessionName, Encoding.UTF8.GetString(MachineKey.Unprotect(HttpServerUtility.UrlTokenDecode(_httpCookie.Value), this.SessionName))); }
+                catch (Exception) { _httpCookie = null; }
                 if (_httpCookie != null)
                 {
                     PropertyDescriptorCollection propriedades = TypeDescriptor.GetProperties(typeof(T));
@@ -138,6 +144,9 @@ namespace Jalritor.Util.UI.Usuario
                 var valor = HttpUtility.UrlEncode((propriedade.GetValue(session) ?? DBNull.Value).ToString());
                 httpCookie.Values.Add(propriedade.Description, valor);
             }
+            // The values are sealed with the application's machine key, so the client can neither
+            // read nor change them.
+            httpCookie.Value = HttpServerUtility.UrlTokenEncode(MachineKey.Protect(Encoding.UTF8.GetBytes(httpCookie.Value), this.SessionName));
 
             _context.Response.Cookies.Add(httpCookie);
 
