@@ -110,10 +110,10 @@ namespace Jalritor.EFDReinf
             }
 
 
-            // Only the exact text "SUCESSO" files the response under the success folder and stores
-            // it in XmlRetEnvio. Any other Motivo sends it to the error folder, and XmlRetEnvio is
-            // left unchanged.
-            if (reinf.Motivo == "SUCESSO")
+            // A Motivo containing "SUCESSO" (polling writes "@<description>: <event id>") files the
+            // response under the success folder and stores it in XmlRetEnvio. Any other Motivo
+            // sends it to the error folder, and XmlRetEnvio is left unchanged.
+            if (reinf.Motivo?.Contains("SUCESSO") == true)
             {
                 reinf.XmlRetEnvio = xmlHelper.SalvarXML(retorno, patch_Arquivos.Reinf_EnvioRetorno, xmlHelper.GeraNomeArquivoReinf(reinf.IdLote, Tipo_Prefixo_Arquivo_Reinf.ev9000_env_ret), null);
             }
