@@ -1,5 +1,6 @@
 using System.Data.SqlClient;
 using System.Linq;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.DePara.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.StatusAtualizacao;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.StatusAtualizacao.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.ECommerce.UsuariosTeste;
@@ -132,6 +133,17 @@ namespace Jalritor.ERP.Dominio.Tests
 
                 Assert.Throws<RegraDeNegocioException>(() => new GravarSolicitacao(db).Gravar(new MV_Solicitacao { ChaveSolicitacaoAssinatura = "sol-000", Status = StatusAssinatura.Signed }, TipoDeValidacao.Edicao));
             }
+        }
+
+        [Fact]
+        public void DeParaDaAssinaturaIgualComparaComoIgualEODiferenteNosDoisSentidos()
+        {
+            var nome = new MV_AssinaturaEletronicaDePara { ValorTag = "{NomeCliente}", NomeComponenteTemplate = "nome" };
+            var cpf = new MV_AssinaturaEletronicaDePara { ValorTag = "{CPF}", NomeComponenteTemplate = "documento" };
+
+            Assert.Equal(0, nome.CompareTo(new MV_AssinaturaEletronicaDePara { ValorTag = "{NomeCliente}", NomeComponenteTemplate = "nome" }));
+            Assert.NotEqual(0, nome.CompareTo(cpf));
+            Assert.Equal(-System.Math.Sign(nome.CompareTo(cpf)), System.Math.Sign(cpf.CompareTo(nome)));
         }
     }
 }

@@ -27,10 +27,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.AssinaturaEletronica.DePara.Entid
 
         public int CompareTo(MV_AssinaturaEletronicaDePara other)
         {
-            if (ValorTag == other.ValorTag || NomeComponenteTemplate == other.NomeComponenteTemplate)
-                return 1;
+            if (ValorTag == other.ValorTag)
+                return string.CompareOrdinal(NomeComponenteTemplate, other.NomeComponenteTemplate);
 
-            return 0;
+            return string.CompareOrdinal(ValorTag, other.ValorTag);
         }
 
         /// <summary>
