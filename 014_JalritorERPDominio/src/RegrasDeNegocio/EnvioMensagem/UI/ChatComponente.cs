@@ -51,7 +51,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.UI
                 DataUltimaMensagem = DateTime.Now,
                 TipoContato = TipoReceptorMensagem.Usuario,
                 UltimaMensagem = "Teste Ultima Mensagem",
-                Mensagens = _db.TAB_MensagensProvedores.Take(15).Select(mensagem => new MensagemContato { ConteudoMensagem = mensagem.ConteudoMensagem }).ToList()
+                Mensagens = _db.TAB_MensagensProvedores.Where(mensagem => mensagem.TAB_ProvedoresContatos.CodUsuarios == contato.Cod).Take(15).Select(mensagem => new MensagemContato { ConteudoMensagem = mensagem.ConteudoMensagem }).ToList()
             });
         }
 
