@@ -258,6 +258,38 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void ParametroCarregadoParaEdicaoEGravadoDeNovoGuardaSuasMarcas()
+        {
+            int cod;
+            using (var db = Abrir(4))
+            {
+                var parametro = new TAB_FiltrosParametrosPersonalizados { TipoRegistro = TipoRegistroFiltrosParametros.Parametro, TipoParametro = TipoParametroFiltrosParametros.ParametroRelatorio, Nome = "#SafraAtual()", Descricao = "Safra atual", Ordem = 1, CodUsuarios = 4,
+                    Obrigatorio = true, SolicitarParametroEmTela = SolicitarParametroEmTela.Nao, ConsultaSQLParametro = "SELECT 24", CarregarInscricoesCliente = true, CarregarGrupoEconomicoCliente = true };
+                db.TAB_FiltrosParametrosPersonalizados.Add(parametro);
+                db.SaveChanges();
+                cod = parametro.Cod;
+            }
+
+            using (var db = Abrir(4))
+            {
+                var pesquisa = new PesquisarFiltrosParametros(db);
+                var mv = pesquisa.RetornaFiltrosParametros(pesquisa.Pesquisar(cod, OrigemFiltrosParametros.GeradorRelatorios));
+                mv.Edit = true;
+                new GravarFiltrosParametros(db).Gravar(mv, true);
+            }
+
+            using (var db = Abrir(4))
+            {
+                var parametro = db.TAB_FiltrosParametrosPersonalizados.Find(cod);
+                Assert.True(parametro.Obrigatorio);
+                Assert.Equal(SolicitarParametroEmTela.Nao, parametro.SolicitarParametroEmTela);
+                Assert.Equal("SELECT 24", parametro.ConsultaSQLParametro);
+                Assert.True(parametro.CarregarInscricoesCliente);
+                Assert.True(parametro.CarregarGrupoEconomicoCliente);
+            }
+        }
+
+        [Fact]
         public void FiltroDeVersaoEmProducaoRecusadoMantemSeuValorNasRotinasDeEnvio()
         {
             int codFiltro;
