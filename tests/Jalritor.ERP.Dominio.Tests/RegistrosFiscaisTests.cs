@@ -1,7 +1,10 @@
 using System;
+using System.Collections.Generic;
 using System.Data.SqlClient;
 using System.Text;
 using System.Linq;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.ApuracaoICMS;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.ApuracaoICMS.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoContribuicaoCredito.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDICMSIPI.Registro1601.Entidades;
@@ -161,6 +164,29 @@ namespace Jalritor.ERP.Dominio.Tests
             var apuracao = ApurarCreditos(Credito(TipoPISCOFINS.PIS, 67, 1.65m));
 
             Assert.Equal(16.5m, apuracao.M100.Single().VL_CRED);
+        }
+
+        [Fact]
+        public void ApuracaoIcmsQueFalhaAoGravarMantemOMesJaApurado()
+        {
+            using (var db = Abrir())
+            {
+                foreach (var tabela in new[] { typeof(TAB_ICMApuracao), typeof(TAB_ICMApuracaoAjustes), typeof(TAB_ICMApuracaoAjustesDocumentos), typeof(Repositorio.ModelAuditoria.TAB_Auditoria) })
+                    TabelasDoModelo.Criar(db, tabela);
+                db.TAB_ICMApuracao.Add(new TAB_ICMApuracao { CodEmpresas = 3, AnoMes = 202404, ValorIcmsRecolher = 100m });
+                db.SaveChanges();
+            }
+
+            // The month again, with an adjustment whose description is longer than its column.
+            var nova = new ApuracaoICMS { CodEmpresas = 3, AnoMes = 202404, AjustesICMS = new List<ApuracaoICMSAjustes> { new ApuracaoICMSAjustes { CodigoAjuste = "MS020001", DescricaoAjuste = new string('x', 60), ValorAjuste = 5m } } };
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 1 };
+                Assert.ThrowsAny<Exception>(() => new GravarApuracaoICMS(db).Gravar(nova, true));
+            }
+
+            using (var db = Abrir())
+                Assert.Equal(100m, db.TAB_ICMApuracao.Single(a => a.CodEmpresas == 3 && a.AnoMes == 202404).ValorIcmsRecolher);
         }
 
         /// <summary>

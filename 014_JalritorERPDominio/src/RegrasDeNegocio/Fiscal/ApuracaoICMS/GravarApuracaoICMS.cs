@@ -33,6 +33,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.ApuracaoICMS
         /// </summary>
         public TAB_ICMApuracao Gravar(Entidades.ApuracaoICMS icmApuracao, bool persisteEntidade, GravarApuracaoICMS.TipoOperacao tipoOperacao = GravarApuracaoICMS.TipoOperacao.ApuracaoICMS)
         {
+            // When this call saves, the old month's deletion and the new month commit together, so
+            // a failure in between leaves the old month in place.
+            var transacao = persisteEntidade && _db.Database.CurrentTransaction == null ? _db.Database.BeginTransaction() : null;
             try
             {
                 TAB_ICMApuracao apuracaoICMS = new TAB_ICMApuracao();
@@ -45,8 +48,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.ApuracaoICMS
                 {
                     if (tipoOperacao == TipoOperacao.ApuracaoICMS)
                     {
-                        // Saves immediately, even when persisteEntidade is false. The old month is
-                        // gone from the database before the new one is validated or inserted.
+                        // Saved at once, so the duplicate check below no longer finds the old month.
+                        // Without persisteEntidade it commits then, unless the caller holds a
+                        // transaction.
                         new ExcluirApuracaoICMS(_db).Excluir(apuracaoExist.Cod, true);
                     }
                     else
@@ -142,7 +146,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.ApuracaoICMS
                     }
                 }
 
-                if (persisteEntidade) { _db.SaveChanges(); }
+                if (persisteEntidade) { _db.SaveChanges(); transacao?.Commit(); }
 
                 return apuracaoICMS;
             }
@@ -151,6 +155,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.ApuracaoICMS
                 // Rewraps business exceptions with the original as the inner exception. Other
                 // exceptions propagate unchanged.
                 throw new RegraDeNegocioException(regraEx.Message, regraEx);
+            }
+            finally
+            {
+                transacao?.Dispose();
             }
         }
 
