@@ -167,6 +167,19 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void ApuracaoNaoCumulativaDescontaOsCreditosDoPeriodoDaContribuicao()
+        {
+            // PIS of 33.00 on a sale of 2,000 at 1.65%, less the credit of 16.50 on a purchase.
+            var venda = new MV_Movimento { Registro = "C170", TipoPisCofins = TipoPISCOFINS.PIS, CodigoContribuicao = "01", CST = 1, BaseCalculo = 2000m, Aliquota = 1.65m, Valor = 33m };
+            var apuracao = ApurarCreditos(venda, Credito(TipoPISCOFINS.PIS, 50, 1.65m));
+
+            Assert.Equal(16.5m, apuracao.M200.VL_TOT_CRED_DESC);
+            Assert.Equal(16.5m, apuracao.M200.VL_CONT_NC_REC);
+            Assert.Equal(16.5m, apuracao.M200.VL_TOT_CONT_REC);
+            Assert.Equal(16.5m, apuracao.M200.M205.VL_DEBITO);
+        }
+
+        [Fact]
         public void ApuracaoIcmsQueFalhaAoGravarMantemOMesJaApurado()
         {
             using (var db = Abrir())

@@ -269,9 +269,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             var totalReducaoNaoCumulativo = ConversorHelper.Decimal(registroApuracaoContribuicao.GetProperty("VL_RET_NC").GetValue(contribuicao));
             var totalReducaoCumulativo = ConversorHelper.Decimal(registroApuracaoContribuicao.GetProperty("VL_RET_CUM").GetValue(contribuicao));
             
-            // Only the mixed regime reads the non-cumulative totals. Every other regime reads the
-            // cumulative ones.
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo)
+            // The mixed and the non-cumulative regimes read the non-cumulative totals, as
+            // GeraM205M605 does. The cumulative regime reads the cumulative ones.
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo ||
+                _regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo)
             {
                 contribuicaoApurada = totalContribuicaoNaoCumulativo;
                 retencaoApurada = totalReducaoNaoCumulativo;
@@ -296,9 +297,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             decimal valorContribuicaoApurada = contribuicaoApurada - totalApurado;
 
             PropertyInfo campoPropriedade = registroApuracaoContribuicao.GetProperty("VL_TOT_CRED_DESC");
-            // The credit total is only stored under the mixed regime and is stored as zero
-            // otherwise. It is still subtracted from the contribution in both cases.
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo)
+            // The credit total is only stored under the mixed and the non-cumulative regimes and is
+            // stored as zero otherwise. It is still subtracted from the contribution in both cases.
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo ||
+                _regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo)
             {
                 campoPropriedade.SetValue(contribuicao, Convert.ChangeType(totalApurado, campoPropriedade.PropertyType));                
             }
@@ -321,7 +323,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                 valorContribuicaoApurada = valorContribuicaoApurada - totalCreditoAnterior;
 
             //Ajusta registro de ajustes a deduzir
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo)
+            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo ||
+                _regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo)
             {
                 campoPropriedade = registroApuracaoContribuicao.GetProperty("VL_TOT_CONT_NC_DEV");
                 campoPropriedade.SetValue(contribuicao, Convert.ChangeType(valorContribuicaoApurada, campoPropriedade.PropertyType));
