@@ -180,6 +180,27 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void RecalculoDoMesZeraOValorUsadoSoDosSaldosDaEmpresaApurada()
+        {
+            using (var db = Abrir())
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_EFDContribuicoesSaldosCreditos (CodEmpresasMatriz, AnoMes, Tipo, CodigoCredito, ValorCredito, ValorCreditoUsado, ValorUsado, GeradoPelaApuracao, DataAlteracao, CodUsuariosAlteracao) VALUES " +
+                    "(21, 202402, 1, 101, 50, 20, 20, 0, '2024-03-01', 1), (22, 202402, 1, 101, 50, 30, 30, 0, '2024-03-01', 1)");
+
+            var apuracao = new MV_Apuracao();
+            using (var db = Abrir())
+                new GeraRegistroApuracao(db).GeraApuracao(ref apuracao, new List<MV_Movimento>(), new Filtros
+                {
+                    MesAno = "032024", CodEmpresasMatriz = 21, NaturezaPessoaJuridica = "00", GerarApuracao = true, AtualizarSaldos = true, RegimeApuracaoContribuicao = Jalritor.Util.RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo
+                });
+
+            using (var db = Abrir())
+            {
+                Assert.Equal(0m, db.TAB_EFDContribuicoesSaldosCreditos.Single(s => s.CodEmpresasMatriz == 21).ValorUsado);
+                Assert.Equal(30m, db.TAB_EFDContribuicoesSaldosCreditos.Single(s => s.CodEmpresasMatriz == 22).ValorUsado);
+            }
+        }
+
+        [Fact]
         public void ApuracaoIcmsQueFalhaAoGravarMantemOMesJaApurado()
         {
             using (var db = Abrir())

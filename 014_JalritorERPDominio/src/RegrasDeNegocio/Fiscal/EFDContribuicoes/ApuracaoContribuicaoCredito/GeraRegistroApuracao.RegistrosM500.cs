@@ -202,9 +202,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             {
                 try
                 {
-                    //zera todos os creditos utilizados
-                    var sql = string.Format("UPDATE TAB_EFDContribuicoesSaldosCreditos Set ValorUsado = {0};", 0);
-                    _db.Database.ExecuteSqlCommand(sql);
+                    //zera os creditos utilizados da empresa ate o mes apurado
+                    var sql = string.Format("UPDATE TAB_EFDContribuicoesSaldosCreditos Set ValorUsado = {0} WHERE CodEmpresasMatriz = @p0 AND AnoMes <= @p1;", 0);
+                    _db.Database.ExecuteSqlCommand(sql, _codEmpresasMatriz, _anoMes);
                     _db.SaveChanges();
 
                     if (saldoCreditos != null && saldoCreditos.Count > 0)
