@@ -1,4 +1,5 @@
 using System;
+using Jalritor.ERP.Dominio.ApiControllers.Calterio.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.SaldosCreditos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.Impostos.Entidades;
 using Jalritor.ERP.Dominio.Repositorio.ModelERP;
@@ -9,8 +10,8 @@ using Xunit;
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
-    /// A PIS/COFINS credit balance carried from one period to the next, and a sale item's value as
-    /// the tax calculation takes it.
+    /// A PIS/COFINS credit balance carried from one period to the next, a sale item's value as
+    /// the tax calculation takes it, and the denomination a fiscal printer's document is sent with.
     /// </summary>
     public class FiscalTests
     {
@@ -46,6 +47,15 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Equal(1.12345679m, item.ValorUnitario);
             Assert.Equal(3.37037037m, item.ValorTotal);
             Assert.Equal(3.37m, item.ValorTotalOriginal);
+        }
+
+        [Fact]
+        public void DocumentoDoEcfEnviadoComADenominacaoDoSeuTipo()
+        {
+            Assert.Equal("RG", new RegistroR06 { CodECFTipoDocumento = 9 }.Denominacao);
+            Assert.Equal("LX", new RegistroR06 { CodECFTipoDocumento = 10 }.Denominacao);
+            Assert.Equal("RZ", new RegistroR06 { CodECFTipoDocumento = 11 }.Denominacao);
+            Assert.Equal("MF", new RegistroR06 { CodECFTipoDocumento = 12 }.Denominacao);
         }
     }
 }

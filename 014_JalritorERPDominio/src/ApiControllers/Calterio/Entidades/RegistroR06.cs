@@ -62,7 +62,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Calterio.Entidades
         public string Denominacao { 
             // Changing a case here changes the code sent for every existing type value.
             get {
-                // Only the codes 1 to 6 and 9 to 11 are mapped.
+                // Only the codes 1 to 6 and 9 to 12 are mapped.
                 switch (CodECFTipoDocumento)
                 {
                     // CF - Cupom Fiscal
@@ -83,16 +83,19 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Calterio.Entidades
                     // NFI - Nota Fiscal
                     case 6: 
                         return "RG";
-                    // LX1 - Leitura X
+                    // RGI - Relatório Gerencial
                     case 9:
+                        return "RG";
+                    // LX1 - Leitura X
+                    case 10:
                         return "LX";
                     // RZF - Redução Z
-                    case 10:
-                        return "RZ";
-                    // Code 11 maps to "MF". No other code produces that value.
                     case 11:
+                        return "RZ";
+                    // MFD - Memória Fiscal
+                    case 12:
                         return "MF";
-                    // Any unmapped code, such as 12 or 17, sends an empty denomination rather than
+                    // Any unmapped code, such as 7 or 17, sends an empty denomination rather than
                     // failing.
                     default:
                         return "";
