@@ -543,6 +543,28 @@ namespace Jalritor.ERP.Dominio.Tests
             }
         }
 
+        [Fact]
+        public void FiltroDeOpcaoEmConsultaComTralhaFiltraPeloValorEscolhido()
+        {
+            var rotina = new TAB_RotinasAutomaticasEnvioRelatorios { Cod = 71, TAB_GeradorRelatoriosArquivos = new TAB_GeradorRelatoriosArquivos() };
+            using (var db = Abrir())
+            {
+                var configuracao = new GravarConfiguracoes(db).Gravar(NovaConfiguracao("Vendas por Safra", StatusVersaoGeradorRelatorios.Producao), true);
+                var versao = configuracao.TAB_GeradorRelatoriosVersoes.Single();
+                versao.TAB_GeradorRelatoriosSQLs.Add(new TAB_GeradorRelatoriosSQLs { Nome = "Dados", SQLConsulta = "SELECT Titulo FROM TAB_GeradorRelatorios WHERE Titulo = #titulo()" });
+                var filtro = new TAB_FiltrosParametrosPersonalizados { Nome = "#titulo()", Descricao = "Título", Ordem = 1, Componente = ComponenteFiltrosParametros.RadioButton, TipoRegistro = TipoRegistroFiltrosParametros.Filtro };
+                versao.TAB_FiltrosParametrosPersonalizados.Add(filtro);
+                db.SaveChanges();
+                db.TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros.Add(new TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros { CodRotinasAutomaticasEnvioRelatorios = 71, CodFiltrosParametrosPersonalizados = filtro.Cod, Valor = "Vendas por Safra" });
+                db.SaveChanges();
+                rotina.TAB_GeradorRelatoriosArquivos.CodGeradorRelatoriosVersoes = versao.Cod;
+                rotina.TAB_GeradorRelatoriosArquivos.TAB_GeradorRelatoriosVersoes = new TAB_GeradorRelatoriosVersoes { CodGeradorRelatorios = configuracao.Cod };
+            }
+
+            using (var db = Abrir())
+                Assert.Contains("Vendas por Safra", System.Text.Encoding.UTF8.GetString(new GeradorRelatorios(db).GerarBytes(rotina, ModoImpressao.TXT)));
+        }
+
         private static void CriarTabela(DataBaseEntities db, Type entidade)
         {
             var metadados = ((IObjectContextAdapter)db).ObjectContext.MetadataWorkspace;

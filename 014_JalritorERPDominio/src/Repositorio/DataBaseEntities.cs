@@ -120,9 +120,9 @@ namespace Jalritor.ERP.Dominio.Repositorio
 
         /// <summary>
         /// Runs a query given as text on this context's connection (inside its transaction, if
-        /// one is open) and returns its rows in a DataTable named nomeTabela.
+        /// one is open), with the given parameters, and returns its rows in a DataTable named nomeTabela.
         /// </summary>
-        public System.Data.DataTable GerarTabela(string sql, string nomeTabela)
+        public System.Data.DataTable GerarTabela(string sql, string nomeTabela, params System.Data.Common.DbParameter[] parametros)
         {
             var tabela = new System.Data.DataTable(nomeTabela);
             var conexao = Database.Connection;
@@ -134,6 +134,7 @@ namespace Jalritor.ERP.Dominio.Repositorio
                 using (var comando = conexao.CreateCommand())
                 {
                     comando.CommandText = sql;
+                    comando.Parameters.AddRange(parametros);
                     if (Database.CurrentTransaction != null)
                         comando.Transaction = Database.CurrentTransaction.UnderlyingTransaction;
                     using (var leitor = comando.ExecuteReader())

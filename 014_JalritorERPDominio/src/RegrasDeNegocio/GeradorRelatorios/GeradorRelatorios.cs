@@ -46,6 +46,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
 
         List<MV_Filtros> _filtros = new List<MV_Filtros>();
 
+        List<System.Data.SqlClient.SqlParameter> _parametrosSQL = new List<System.Data.SqlClient.SqlParameter>();
+
         public GeradorRelatorios(DataBaseEntities db = null, System.Web.UI.UpdatePanel upp = null)
         {
             if (db != null)
@@ -373,9 +375,10 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
 
             foreach (TAB_GeradorRelatoriosSQLs definicaoSQL in tab_definicoesSQLs)
             {
+                _parametrosSQL.Clear();
                 string select = RetornaConsultaGeradorRelatorios(definicaoSQL.SQLConsulta, filtrosRelatorios, relatorioPersonalizado);
 
-                DataTable dt = _db.GerarTabela(select, "tab");
+                DataTable dt = _db.GerarTabela(select, "tab", _parametrosSQL.ToArray());
 
                 if (dt != null)
                 {
@@ -465,6 +468,8 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
 
                     case ComponenteFiltrosParametros.RadioButton:
                         valor = parametro.Valor;
+                        if (parametroTipoConsultaSql && !string.IsNullOrWhiteSpace(valor))
+                            valor = ParametroSQL(valor);
                         break;
 
                     case ComponenteFiltrosParametros.Texto:
@@ -507,12 +512,16 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
 
                         if (!parametro.Opcional && string.IsNullOrWhiteSpace(valor))
                             throw new RegraDeNegocioException("Produto não informado.", new AttributeValidation("", null, 0) { Name = "Produto" });
+                        if (parametroTipoConsultaSql && !string.IsNullOrWhiteSpace(valor))
+                            valor = string.Join(",", valor.Split(',').Select(ParametroSQL));
                         break;
 
                     default:
                         valor = parametro.Valor;
                         if (!parametro.Opcional && string.IsNullOrWhiteSpace(valor))
                             throw new RegraDeNegocioException("Valor não informado.", new AttributeValidation("", null, 0) { Name = nomeFiltro });
+                        if (parametroTipoConsultaSql && !string.IsNullOrWhiteSpace(valor))
+                            valor = string.Join(",", valor.Split(',').Select(ParametroSQL));
 
                         break;
                 }
@@ -523,6 +532,14 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.GeradorRelatorios
             }
 
             return valor;
+        }
+
+        // Each value of a # filter goes to the query as a parameter, one per item of a list
+        private string ParametroSQL(string valor)
+        {
+            string nome = "@ValorFiltro" + _parametrosSQL.Count;
+            _parametrosSQL.Add(new System.Data.SqlClient.SqlParameter(nome, valor));
+            return nome;
         }
 
         private string RetornaConsultaGeradorRelatorios(string sqlConsulta, List<MV_ValoresComponentes> listaParametros, MV_RelatorioPersonalizado relatorioPersonalizado)
