@@ -36,7 +36,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Hangfire
                 SqlServerStorageOptions options = new SqlServerStorageOptions { QueuePollInterval = TimeSpan.FromMilliseconds(5000)};
                 // Storage is set globally before the server is created, because
                 // BackgroundJobServer uses the global storage.
-                GlobalConfiguration.Configuration.UseSqlServerStorage($"Server={servidorSQL};Database={bancoDados};User Id=Hangfire;Password=YOUR_PASSWORD_HERE;", options);
+                GlobalConfiguration.Configuration.UseSqlServerStorage($"Server={servidorSQL};Database={bancoDados};User Id=Hangfire;Password=<HANGFIRE_PASSWORD>;", options);
 
 
                 _backgroundJobServer = new BackgroundJobServer();
