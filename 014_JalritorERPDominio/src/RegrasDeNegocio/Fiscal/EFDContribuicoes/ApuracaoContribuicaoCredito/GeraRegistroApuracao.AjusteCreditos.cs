@@ -271,8 +271,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             
             // The mixed and the non-cumulative regimes read the non-cumulative totals, as
             // GeraM205M605 does. The cumulative regime reads the cumulative ones.
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo ||
-                _regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo)
+            bool regimeNaoCumulativo = _regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo ||
+                _regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo;
+            if (regimeNaoCumulativo)
             {
                 contribuicaoApurada = totalContribuicaoNaoCumulativo;
                 retencaoApurada = totalReducaoNaoCumulativo;
@@ -299,8 +300,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
             PropertyInfo campoPropriedade = registroApuracaoContribuicao.GetProperty("VL_TOT_CRED_DESC");
             // The credit total is only stored under the mixed and the non-cumulative regimes and is
             // stored as zero otherwise. It is still subtracted from the contribution in both cases.
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo ||
-                _regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo)
+            if (regimeNaoCumulativo)
             {
                 campoPropriedade.SetValue(contribuicao, Convert.ChangeType(totalApurado, campoPropriedade.PropertyType));                
             }
@@ -323,8 +323,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.EFDContribuicoes.ApuracaoC
                 valorContribuicaoApurada = valorContribuicaoApurada - totalCreditoAnterior;
 
             //Ajusta registro de ajustes a deduzir
-            if (_regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoRegimesNaoCumulativoCumulativo ||
-                _regimeApuracaoContribuicao == RegimeApuracaoContribuicoes.EscrituracaoExclusivamenteNaoCumulativo)
+            if (regimeNaoCumulativo)
             {
                 campoPropriedade = registroApuracaoContribuicao.GetProperty("VL_TOT_CONT_NC_DEV");
                 campoPropriedade.SetValue(contribuicao, Convert.ChangeType(valorContribuicaoApurada, campoPropriedade.PropertyType));
