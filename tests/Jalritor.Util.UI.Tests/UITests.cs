@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.Threading.Tasks;
@@ -120,45 +121,10 @@ namespace Jalritor.Util.UI.Tests
             Assert.Equal(TreeListSortOrder.Ascending, arvore.OrderByDirection);
         }
 
-        [Fact]
-        public void EnviarEmail_SendsToAListEndingWithASeparatorAndASpace()
+        // An SMTP server of one session on the listener: it offers AUTH and keeps every command the client sends.
+        private static Task ServidorSmtp(TcpListener servidor, List<string> comandos)
         {
-            var servidor = new TcpListener(IPAddress.Loopback, 0);
-            servidor.Start();
-            var destinatarios = new List<string>();
-            var sessao = Task.Run(() =>
-            {
-                using (var cliente = servidor.AcceptTcpClient())
-                using (var leitor = new StreamReader(cliente.GetStream()))
-                using (var escritor = new StreamWriter(cliente.GetStream()) { AutoFlush = true, NewLine = "\r\n" })
-                {
-                    escritor.WriteLine("220 local");
-                    string linha;
-                    while ((linha = leitor.ReadLine()) != null)
-                    {
-                        if (linha.StartsWith("RCPT")) destinatarios.Add(linha);
-                        if (linha == "DATA") { escritor.WriteLine("354 envie"); while (leitor.ReadLine() != ".") { } }
-                        escritor.WriteLine(linha == "QUIT" ? "221 fim" : "250 ok");
-                        if (linha == "QUIT") break;
-                    }
-                }
-            });
-            var email = new Email.Email("erp@exemplo.com", "erp", "senha", "127.0.0.1", ((IPEndPoint)servidor.LocalEndpoint).Port, false, null, null);
-
-            email.EnviarEmail("Pedido", new List<DestinatarioEmail> { new DestinatarioEmail("cliente@exemplo.com; ") }, "Cliente", "Seu pedido saiu.", "");
-            sessao.Wait(5000);
-            servidor.Stop();
-
-            Assert.Equal(new[] { "RCPT TO:<cliente@exemplo.com>" }, destinatarios);
-        }
-
-        [Fact]
-        public void EnviarEmail_WithoutAuthenticationSendsNoCredentials()
-        {
-            var servidor = new TcpListener(IPAddress.Loopback, 0);
-            servidor.Start();
-            var comandos = new List<string>();
-            var sessao = Task.Run(() =>
+            return Task.Run(() =>
             {
                 using (var cliente = servidor.AcceptTcpClient())
                 using (var leitor = new StreamReader(cliente.GetStream()))
@@ -177,6 +143,31 @@ namespace Jalritor.Util.UI.Tests
                     }
                 }
             });
+        }
+
+        [Fact]
+        public void EnviarEmail_SendsToAListEndingWithASeparatorAndASpace()
+        {
+            var servidor = new TcpListener(IPAddress.Loopback, 0);
+            servidor.Start();
+            var comandos = new List<string>();
+            var sessao = ServidorSmtp(servidor, comandos);
+            var email = new Email.Email("erp@exemplo.com", "erp", "senha", "127.0.0.1", ((IPEndPoint)servidor.LocalEndpoint).Port, false, null, null);
+
+            email.EnviarEmail("Pedido", new List<DestinatarioEmail> { new DestinatarioEmail("cliente@exemplo.com; ") }, "Cliente", "Seu pedido saiu.", "");
+            sessao.Wait(5000);
+            servidor.Stop();
+
+            Assert.Equal(new[] { "RCPT TO:<cliente@exemplo.com>" }, comandos.Where(c => c.StartsWith("RCPT")));
+        }
+
+        [Fact]
+        public void EnviarEmail_WithoutAuthenticationSendsNoCredentials()
+        {
+            var servidor = new TcpListener(IPAddress.Loopback, 0);
+            servidor.Start();
+            var comandos = new List<string>();
+            var sessao = ServidorSmtp(servidor, comandos);
             var email = new Email.Email("erp@exemplo.com", "erp", "senha", "127.0.0.1", ((IPEndPoint)servidor.LocalEndpoint).Port, false, null, null);
 
             email.EnviarEmail("Pedido", new List<DestinatarioEmail> { new DestinatarioEmail("cliente@exemplo.com") }, "Cliente", "Seu pedido saiu.", "");
