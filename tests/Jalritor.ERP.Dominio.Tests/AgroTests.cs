@@ -324,6 +324,10 @@ namespace Jalritor.ERP.Dominio.Tests
                     Assert.Equal((byte)Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Status.ConfirmadoRegistro, item.StatusBaixaCreditosRoyaltiesRalsarex);
                     Assert.Equal(12000, item.QuantidadeBaixaCreditosRoyaltiesRalsarex);
                 }
+                // The write-off stands registered, so the check of its cancellation fails.
+                using (var db = Abrir())
+                    Assert.Equal("Status da baixa diferente de cancelado.", Assert.Throws<Exception>(() => new Jalritor.ERP.Dominio.RegrasDeNegocio.Graos.BaixaCreditosRoyaltiesRalsarex(db)
+                        .VerificarStatusAutorizacaoFaturamentoItem(codItem, new Jalritor.Integracoes.BaixaCreditosRoyaltiesRalsarex.Entidades.StatusBaixa(), true)).Message);
             }
         }
 

@@ -85,10 +85,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Graos
                 // Blocks the calling thread for 3 seconds before checking once more.
                 Thread.Sleep(3000);
                 verificaStatus.Verificar(codAutorizacaoFaturamentoItem, statusBaixa);
-                // The Cancelado check runs only on this retry path.
-                if (cancelarItem && statusBaixa.Status != Status.Cancelado)
-                    throw new Exception("Status da baixa diferente de cancelado.");
             }
+
+            // A cancellation must end in Cancelado, whether or not the status was checked again.
+            if (cancelarItem && statusBaixa.Status != Status.Cancelado)
+                throw new Exception("Status da baixa diferente de cancelado.");
         }
 
         public void VerificarStatusRomaneio(int codRomaneio,StatusBaixa statusBaixa)
