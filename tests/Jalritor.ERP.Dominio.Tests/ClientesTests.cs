@@ -30,7 +30,8 @@ namespace Jalritor.ERP.Dominio.Tests
     /// <summary>
     /// The customer rules on the context over the SQL Server stand-in: a customer saved with its
     /// phone, e-mail and PAF evidence, the rules that refuse a save, an edit that writes only the
-    /// changed fields, the importer's own codes and a customer written from an e-commerce order.
+    /// changed fields, the importer's own codes and a customer written from an e-commerce order;
+    /// and the importer's stock sheet.
     /// </summary>
     public class ClientesTests : IClassFixture<SqlServerStub>
     {
@@ -454,6 +455,52 @@ namespace Jalritor.ERP.Dominio.Tests
 
                     Assert.True(db.TAB_Clientes.Any(c => c.CPF == "64912058351"));
                 }
+            }
+            finally
+            {
+                restaurar();
+            }
+        }
+
+        /// <summary>
+        /// The stock and cost sheet with an empty line between its rows: the empty line is passed
+        /// over and the row after it is still read (its unknown company logged).
+        /// </summary>
+        [Fact]
+        public void PlanilhaDeEstoquesComLinhaVazia()
+        {
+            using (var db = Abrir())
+            {
+                CriarTabelas(db, "TAB_Usuarios", "TAB_Empresas");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
+            }
+
+            Action restaurar = ContextoDoImportador();
+            try
+            {
+                using (var db = Abrir())
+                {
+                    var usuario = new TAB_Usuarios();
+                    db.Set<TAB_Usuarios>().Add(usuario);
+                    db.SaveChanges();
+                    HttpContext.Current.Items[DataBaseEntities.ChaveUsuarioApi] = usuario.Cod;
+
+                    string pasta = HttpContext.Current.Server.MapPath("~/Arquivos/Temp/");
+                    Directory.CreateDirectory(pasta);
+                    File.WriteAllLines(Path.Combine(pasta, "Planilha_EstoquesECustos_" + usuario.Cod + ".csv"), new[]
+                    {
+                        "Código da Empresa;Tipo de Estoque;Código do Produto;Quantidade de Estoque *",
+                        "",
+                        "9999;1;5;10"
+                    }, Encoding.UTF8);
+                }
+
+                string guid = "importacao_estoques";
+                new RegrasDeNegocio.ImportadorDados.EstoquesECustos().ImportarArquivo(guid, Acao.Importar, HttpContext.Current, Encoding.UTF8);
+
+                var status = ProgressBar.RetornaStatusProgresso(guid, HttpContext.Current);
+                Assert.Equal("Estoques/Custos importados com sucesso!", status.Mensagem);
+                Assert.Contains("Empresa 9999 | Tipo de Estoque 1 | Produto 5 [Empresa não encontrada.]", status.Log.ToString());
             }
             finally
             {

@@ -83,11 +83,12 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                             linhaAtual = linhaAtual.Replace("\\t", " ");
                             linhaAtual = linhaAtual.Replace("&nbsp", " ");
 
-                            // Every line, header included, needs at least three fields. The checks
+                            // A line without separators, such as an empty one, is skipped. Any
+                            // other line, header included, needs at least three fields. The checks
                             // below index fields 1 and 2, and a shorter line ends the whole import
                             // through the outer handler.
                             var linha_ = linhaAtual.Split(';');
-                            if (linha_.Length == 0) { continue; }
+                            if (linha_.Length < 2) { continue; }
 
                             //Pula linha que não tem o tipo de estoque e o produto
                             if (String.IsNullOrEmpty(linha_[1]) && String.IsNullOrEmpty(linha_[2])) { continue; }

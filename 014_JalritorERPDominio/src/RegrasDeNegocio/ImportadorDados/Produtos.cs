@@ -124,7 +124,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.ImportadorDados
                                 string[] vetLinha = conteudoTXT.Split(';');
 
                                 //-- Evita carregar o cabeçalho ou linhas vazias
-                                if (vetLinha.Count() == 0 || string.IsNullOrEmpty(vetLinha[1].Trim()) || (vetLinha[1].ToString().ToLower().Contains("descrição") && vetLinha[3].ToString().ToLower().Contains("grupo") && vetLinha[4].ToString().ToLower().Contains("sub-grupo") && vetLinha[5].ToString().ToLower().Contains("divisão")))
+                                if (vetLinha.Count() < 2 || string.IsNullOrEmpty(vetLinha[1].Trim()) || (vetLinha[1].ToString().ToLower().Contains("descrição") && vetLinha[3].ToString().ToLower().Contains("grupo") && vetLinha[4].ToString().ToLower().Contains("sub-grupo") && vetLinha[5].ToString().ToLower().Contains("divisão")))
                                     continue;
                                 // Only data lines are counted. This total is the divisor for the
                                 // progress percentage and marks the last row for the final batch.
