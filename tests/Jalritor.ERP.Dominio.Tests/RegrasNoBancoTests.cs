@@ -8,6 +8,8 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos.Empresas.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasEnvioDocumentos.NaturezasOperacao.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasICMS.NCMCEST;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasICMS.NCMCEST.Entidades;
 using Jalritor.ERP.Dominio.Repositorio;
 using Jalritor.ERP.Dominio.Repositorio.ModelCRM;
 using Jalritor.Util.UI.Mensagens.Exception;
@@ -17,9 +19,10 @@ using Xunit;
 namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
-    /// Rules of the note, CRM and document-sending areas on the context over the SQL Server
+    /// Rules of the note, CRM, document-sending and ICMS areas on the context over the SQL Server
     /// stand-in: the next note number of a series, a project's delivery forecast moved with the
-    /// change recorded, and a document-sending rule whose refused edit keeps its links.
+    /// change recorded, a document-sending rule whose refused edit keeps its links, and an NCM
+    /// linked twice to an ICMS rule.
     /// </summary>
     public class RegrasNoBancoTests : IClassFixture<SqlServerStub>
     {
@@ -47,6 +50,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RegrasEnvioDocumentosClientes') IS NULL CREATE TABLE TAB_RegrasEnvioDocumentosClientes (Cod int IDENTITY(1,1) PRIMARY KEY, CodClientes int NULL, CodRegrasEnvioDocumentos int NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RegrasEnvioDocumentosProdutos') IS NULL CREATE TABLE TAB_RegrasEnvioDocumentosProdutos (Cod int IDENTITY(1,1) PRIMARY KEY, CodProdutos int NULL, CodRegrasEnvioDocumentos int NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RegrasEnvioDocumentosProdutosGrupos') IS NULL CREATE TABLE TAB_RegrasEnvioDocumentosProdutosGrupos (Cod int IDENTITY(1,1) PRIMARY KEY, CodProdutosGrupos int NULL, CodRegrasEnvioDocumentos int NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RegrasICMSNCM') IS NULL CREATE TABLE TAB_RegrasICMSNCM (Cod int IDENTITY(1,1) PRIMARY KEY, NCM nvarchar(max) NULL, CEST nvarchar(max) NULL, CodRegrasICMS int NULL)");
             }
         }
 
@@ -138,6 +142,19 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 Assert.Equal(7, db.TAB_RegrasEnvioDocumentosEmpresas.Single(e => e.CodRegrasEnvioDocumentos == codRegra).CodEmpresas);
                 Assert.Equal(10, db.TAB_RegrasEnvioDocumentosNaturezas.Single(n => n.CodRegrasEnvioDocumentos == codRegra).CodNaturezaOperacao);
+            }
+        }
+
+        [Fact]
+        public void NCMJaVinculadoARegraDeICMSERecusado()
+        {
+            using (var db = Abrir())
+            {
+                new GravarRegrasICMSNCMCEST(db).Gravar(new MV_NCMCESTRegrasICMS { CodRegrasICMS = 7, NCM = "31052000" }, true);
+
+                var erro = Assert.Throws<RegraDeNegocioException>(() => new GravarRegrasICMSNCMCEST(db).Gravar(new MV_NCMCESTRegrasICMS { CodRegrasICMS = 7, NCM = "31052000" }, true));
+                Assert.Contains("NCM já foi vinculado com esta regra de ICMS.", erro.Message);
+                Assert.Equal(1, db.TAB_RegrasICMSNCM.Count(n => n.CodRegrasICMS == 7));
             }
         }
     }

@@ -25,7 +25,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RegrasICMS.NCMCEST
             {
                 var registro = new TAB_RegrasICMSNCM();
 
-                var tipoDeValidacao = TipoDeValidacao.NotValidating; 
+                var tipoDeValidacao = TipoDeValidacao.INCLUIR;
 
                 // Attaching through the navigation lets a rule not yet saved in this context
                 // supply its key on the same SaveChanges. Otherwise the plain key is stored.
