@@ -376,6 +376,50 @@ namespace Jalritor.ERP.Dominio.Tests
                 ouvinte.Close();
             }
         }
+
+        [Fact]
+        public void TokenQueFalhaComThreadAnuladaFicaVazioSemNovoPedido()
+        {
+            var porta = PortaLivre();
+            var ouvinte = new HttpListener();
+            ouvinte.Prefixes.Add($"http://127.0.0.1:{porta}/");
+            ouvinte.Start();
+            try
+            {
+                // The first request fails with the aborted-thread message, any later one gets new tokens
+                var pedidos = new List<string>();
+                Task.Run(() =>
+                {
+                    while (true)
+                    {
+                        var contexto = ouvinte.GetContext();
+                        pedidos.Add(contexto.Request.HttpMethod + " " + contexto.Request.Url.PathAndQuery);
+                        contexto.Response.StatusCode = pedidos.Count == 1 ? 500 : 200;
+                        var bytes = Encoding.UTF8.GetBytes(pedidos.Count == 1 ? "O thread estava sendo anulado." : "{\"access_token\":\"at-3\",\"refresh_token\":\"rt-3\"}");
+                        contexto.Response.OutputStream.Write(bytes, 0, bytes.Length);
+                        contexto.Response.Close();
+                    }
+                });
+                int cod;
+                using (var db = Abrir())
+                {
+                    cod = Loja(db, $"http://127.0.0.1:{porta}", "at-velho", "rt-1");
+                    new RenovacaoToken(db).GeraTokenEcommerce(cod, "", null);
+                }
+
+                Assert.Equal(new[] { "GET /auth?refresh_token=rt-1" }, pedidos);
+                using (var db = Abrir())
+                {
+                    var loja = db.TAB_ECommerce.Find(cod);
+                    Assert.Equal("", loja.AccessTokenTrayCommerce);
+                    Assert.Equal("", loja.RefreshTokenTrayCommerce);
+                }
+            }
+            finally
+            {
+                ouvinte.Close();
+            }
+        }
     }
 
     /// <summary>

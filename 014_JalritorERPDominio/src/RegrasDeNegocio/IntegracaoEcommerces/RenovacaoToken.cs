@@ -46,13 +46,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces
                 {
                     case Integracoes.ECommercesDelivery.Entidades.TipoECommerce.TrayCommerce:
                         // For TrayCommerce, a message containing this text, compared in lowercase,
-                        // clears both access and refresh tokens instead of rethrowing.
-                        // RemoveTokenExpirado then comes back here through its default branch.
+                        // clears both access and refresh tokens instead of rethrowing, and the
+                        // cleared row is left as saved.
                         if (!string.IsNullOrWhiteSpace(ex.Message) && ex.Message.ToLower().Contains("o thread estava sendo anulado"))
                             this.RemoveTokenExpirado(codECommerce, string.Empty, true); //Removido o token após o erro para evitar que erros recorrentes no janelão.
                         else
                             throw new Exception(ex.Message, ex);
-                        break;
+                        return;
                     case Integracoes.ECommercesDelivery.Entidades.TipoECommerce.MercadoLivre:
                         throw new Exception(ex.Message, ex);
                 }
@@ -139,7 +139,13 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoEcommerces
                         }
                     }
                     break;
-                // Every other type, TrayCommerce included, regenerates tokens at once.
+                case Repositorio.ModelERP.TipoECommerce.TrayCommerce:
+                    // Like Mercado Livre, TrayCommerce stops with both tokens empty when
+                    // removeRefreshToken is true.
+                    if (!removeRefreshToken)
+                        this.GeraTokenEcommerce(codECommerce, codigoAutorizacao, eCommerce);
+                    break;
+                // Every other type regenerates tokens at once.
                 default:
                     this.GeraTokenEcommerce(codECommerce, codigoAutorizacao, eCommerce);
                     break;
