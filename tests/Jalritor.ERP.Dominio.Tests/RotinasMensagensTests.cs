@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data.SqlClient;
 using System.IO;
 using System.Linq;
@@ -12,8 +13,10 @@ using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.MensagensDocumentos;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.MensagensDocumentos.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.EnvioMensagem.Provedores.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.FiltrosParametros.Entidades;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.EnvioMensagens.DeParaEnvioMensagem;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.EnvioMensagens.Entidades;
+using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.EnvioRelatorios.EnvioRelatoriosFiltrosParametros;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.Logs;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.RotinasSQL;
 using Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.RotinasSQL.Entidades;
@@ -53,6 +56,7 @@ namespace Jalritor.ERP.Dominio.Tests
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_Auditoria') IS NULL CREATE TABLE TAB_Auditoria (Cod int IDENTITY(1,1) PRIMARY KEY, Acao varchar(15) NULL, Texto varchar(2000) NULL, Objeto varchar(100) NULL, Chave varchar(30) NULL, Pagina varchar(100) NULL, CodUsuarios int NOT NULL, CodigoUsuarioPortal int NULL, Data datetime NOT NULL, IP varchar(20) NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RotinasAutomaticasEnvioMensagensDePara') IS NULL CREATE TABLE TAB_RotinasAutomaticasEnvioMensagensDePara (Cod int IDENTITY(1,1) PRIMARY KEY, ValorTag varchar(100) NULL, NomeComponente varchar(100) NULL, CodRotinasAutomaticasEnvioMensagens int NOT NULL, CodTemplatesMensagensComponentes int NOT NULL)");
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_ConfiguradorGeralNCMFundoReformaRS') IS NULL CREATE TABLE TAB_ConfiguradorGeralNCMFundoReformaRS (Cod int IDENTITY(1,1) PRIMARY KEY, NCM varchar(10) NULL, CST varchar(3) NULL)");
+                db.Database.ExecuteSqlCommand("IF OBJECT_ID('TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros') IS NULL CREATE TABLE TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros (Cod int IDENTITY(1,1) PRIMARY KEY, CodRotinasAutomaticasEnvioRelatorios int NOT NULL, CodFiltrosParametrosPersonalizados int NOT NULL, Valor nvarchar(max) NULL)");
             }
         }
 
@@ -144,6 +148,26 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Throws<RegraDeNegocioException>(() => new GravarDePara(db).Gravar(new MV_RotinasAutomaticasEnvioMensagensDePara { CodRotinasAutomaticasEnvioMensagens = 5, ValorTag = "{NomeCliente}", NomeComponenteTemplate = "nome", CodTemplatesComponentes = 2 }));
                 Assert.Equal(1, db.TAB_RotinasAutomaticasEnvioMensagensDePara.Count(d => d.CodRotinasAutomaticasEnvioMensagens == 5));
             }
+        }
+
+        [Fact]
+        public void FiltrosDaRotinaDeRelatoriosSoSaoTrocadosQuandoARotinaEGravada()
+        {
+            var rotina = new TAB_RotinasAutomaticasEnvioRelatorios { Cod = 3 };
+            var filtros = new List<MV_FiltrosParametrosPersonalizados> { new MV_FiltrosParametrosPersonalizados { CodFiltrosParametrosPersonalizados = 1, Valor = "02/2024" } };
+            using (var db = Abrir())
+                db.Database.ExecuteSqlCommand("INSERT INTO TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros (CodRotinasAutomaticasEnvioRelatorios, CodFiltrosParametrosPersonalizados, Valor) VALUES (3, 1, '01/2024')");
+
+            // The routine's writer hands the filters over unsaved: a save that never comes leaves the old ones
+            using (var db = Abrir())
+                new GravarEnvioRelatoriosFiltrosParametros(db).Gravar(filtros, rotina, false);
+            using (var db = Abrir())
+                Assert.Equal("01/2024", db.TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros.Single(f => f.CodRotinasAutomaticasEnvioRelatorios == 3).Valor);
+
+            using (var db = Abrir())
+                new GravarEnvioRelatoriosFiltrosParametros(db).Gravar(filtros, rotina);
+            using (var db = Abrir())
+                Assert.Equal("02/2024", db.TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros.Single(f => f.CodRotinasAutomaticasEnvioRelatorios == 3).Valor);
         }
 
         [Fact]

@@ -28,9 +28,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.RotinasAutomaticas.EnvioRelatorio
 		/// </summary>
 		public void Gravar(List<MV_FiltrosParametrosPersonalizados> mvEnvioRelatoriosCampos, TAB_RotinasAutomaticasEnvioRelatorios tabRotinasAutomaticasEnvioRelatorios, bool persisteEntidade = true)
 		{
-			// This runs on its own context with saving on, so the old values are deleted right
-			// away, whatever persisteEntidade says.
-			new ExcluirEnvioRelatoriosFiltrosParametros().Excluir(tabRotinasAutomaticasEnvioRelatorios.Cod);
+			// The old values are removed on this context without saving, so they go with the
+			// same SaveChanges as the new ones.
+			new ExcluirEnvioRelatoriosFiltrosParametros(_db).Excluir(tabRotinasAutomaticasEnvioRelatorios.Cod, false);
 
 			List<TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros> tabEnvioRelatoriosCampos = new List<TAB_RotinasAutomaticasEnvioRelatoriosFiltrosParametros>();
 			TipoDeValidacao tipoDeEvento = TipoDeValidacao.Create;
