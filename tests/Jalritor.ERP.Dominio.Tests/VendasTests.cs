@@ -49,7 +49,7 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_RegrasPisCofins", "TAB_RegrasPisCofinsEmpresas", "TAB_RegrasPisCofinsNaturezaOperacao", "TAB_RegrasPisCofinsProdutosCategoriaFiscal", "TAB_RegrasPisCofinsNCM",
                     "TAB_RegrasPisCofinsRetencao", "TAB_ProdutosMarcas", "TAB_Funcionarios", "TAB_UsuariosPermissoes",
                     "TAB_ProdutosGrupos", "TAB_PreVendaItens", "TAB_PreVendaInteracoes", "TAB_PedidosItens", "TAB_OrdensServicosNewProdutos", "TAB_RegrasPromocoes", "TAB_RegrasPromocoesEmpresas",
-                    "TAB_ClientesLocaisAplicacao", "TAB_PedidosItensLote", "TAB_Telefones", "TAB_Notas", "TAB_NotasItens");
+                    "TAB_ClientesLocaisAplicacao", "TAB_PedidosItensLote", "TAB_Telefones", "TAB_Notas", "TAB_NotasItens", "TAB_ClientesAtividades");
                 // The sales view of the database, with the columns the sales panel reads.
                 db.Database.ExecuteSqlCommand("IF OBJECT_ID('V_Notas') IS NULL CREATE TABLE V_Notas (CodNotasItens int IDENTITY(1,1) PRIMARY KEY, CodEmpresas int NOT NULL, Empresa varchar(60) NULL, CodClientes int NOT NULL, Cliente varchar(60) NULL, CodProdutos int NOT NULL, CodCidades int NOT NULL, CodVendedor int NULL, CodVendedorAuxiliar int NULL, CodCulturas int NULL, CodProdutosKitPai int NULL, Produto varchar(60) NULL, DataEmissao datetime NOT NULL, Tipo bit NOT NULL, VendaMercadorias bit NOT NULL, PrestacaoServicos bit NOT NULL, DevolucaoNotaOrigem bit NOT NULL, QuantidadeLiquida decimal(19,4) NOT NULL, PesoBrutoProduto decimal(19,4) NOT NULL, PesoLiquidoProduto decimal(19,4) NOT NULL, Valor decimal(19,2) NOT NULL, ValorDevolucao decimal(19,2) NOT NULL, ValorTotalDescontoFinanceiro decimal(19,2) NULL, CustoMedio decimal(19,2) NOT NULL, CustoMedioDevolucao decimal(19,2) NOT NULL, ValorMedioComercial decimal(19,2) NOT NULL, ValorMedioComercialDevolucao decimal(19,2) NOT NULL)");
                 if (!db.Set<TAB_UsuariosPermissoes>().Any(p => p.CodUsuarios == 1))
@@ -301,6 +301,47 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Contains(string.Format("GRANJA SAO PEDRO |  | 01/01/1900 | Fev/24 | {0:N2} | 100% | {1:N1}%", 400m, 77.8m), relatorio);
             Assert.Contains(string.Format("AGRICOLA OESTE |  | 01/01/1900 | Fev/24 | {0:N2} | 100% | {1:N1}%", 200m, 22.2m), relatorio);
             Assert.DoesNotContain("Mar/24", relatorio);
+        }
+
+        /// <summary>
+        /// A customer who bought in January and not in February: the city and activity panels over
+        /// both months give the margin and markup of the whole line, not of its last month.
+        /// </summary>
+        [Fact]
+        public void PainelDeVendasPorCidadeEAtividadeTiramMargemEMarkupDeTodosOsMeses()
+        {
+            int codCliente;
+            using (var db = Abrir())
+            {
+                db.Database.ExecuteSqlCommand("DELETE FROM V_Notas");
+                var cidade = new TAB_Cidades { Descricao = "SANTO ANGELO", Estado = "RS" };
+                db.Set<TAB_Cidades>().Add(cidade);
+                db.SaveChanges();
+                var cliente = new TAB_Clientes { Descricao = "SITIO DAS PEDRAS", TipoPessoa = false, CodCidades = cidade.Cod };
+                db.Set<TAB_Clientes>().Add(cliente);
+                var produto = new TAB_Produtos { Descricao = "UREIA" };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                codCliente = cliente.Cod;
+                Venda(db, 71, "MATRIZ", cliente.Cod, produto.Cod, cidade.Cod, "10/01/2024", 1000m);
+                db.Database.ExecuteSqlCommand("UPDATE V_Notas SET CustoMedio = 600, Cliente = 'SITIO DAS PEDRAS', Produto = 'UREIA'");
+            }
+
+            var filtros = new MV_FiltrosConsultas { Agrupamento = Enumerados.Agrupamento.Mensal, AnaliseProdutos = Enumerados.AnaliseProdutos.Valor, TipoCusto = Enumerados.TipoCusto.CustoMedioNota,
+                DataInicial = "01/01/2024", DataFinal = "29/02/2024", CodEmpresas = "71", ConsiderarDevolucoes = true };
+            var linhas = new List<MV_DadosPainel>();
+            using (var db = Abrir())
+            {
+                filtros.PainelTela = Enumerados.PainelTela.Cidades;
+                filtros.NivelGrid = (int)Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Cidades.Enumerados.NivelGrid.Clientes;
+                linhas.Add(Assert.Single(new Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Cidades.Cidades(db).CarregaDados(filtros).DadosPainel));
+                filtros.PainelTela = Enumerados.PainelTela.Atividades;
+                filtros.NivelGrid = (int)Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Atividades.Enumerados.NivelGrid.Produtos;
+                filtros.CodigoAgrupamento = codCliente.ToString();
+                linhas.Add(Assert.Single(new Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Atividades.Atividades(db).CarregaDados(filtros).DadosPainel));
+            }
+            // January's 1,000 sold at a cost of 600.
+            Assert.All(linhas, l => Assert.Equal((40m, 66.67m), (l.Margem, l.MRK)));
         }
 
         [Fact]

@@ -87,6 +87,12 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Atividades
             {
                 TotalPeriodo = 0;
                 ValorPeriodo = 0;
+                Faturamento = 0;
+                Devolucao = 0;
+                CustoMedio = 0;
+                CustoMedioDevolucao = 0;
+                CustoMedioLiquido = 0;
+                TotalImpostos = 0;
 
                 //Ajustado para gerar a identação da tabela fixa (primeira coluna)
                 switch ((Enumerados.NivelGrid)((decimal)filtros.NivelGrid).Int())
@@ -105,13 +111,6 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Atividades
                 // follow the order of Periodos.
                 for (int i = 0; i < Periodos.Count; i++)
                 {
-                    Faturamento = 0;
-                    Devolucao = 0;
-                    CustoMedio = 0;
-                    CustoMedioDevolucao = 0;
-                    CustoMedioLiquido = 0;
-                    TotalImpostos = 0;
-
                     switch (filtros.Agrupamento)
                     {
                         case Agrupamento.Anual:

@@ -77,9 +77,15 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Cidades
 
             foreach (var item in dados.DadosPainel)
             {
-                // Total is reset for each row. The period totals below are reset for each period.
+                // Every total is reset for each row, so margin and markup cover all its periods.
                 Total = 0;
                 TotalLinha = 0;
+                TotalLiquido = 0;
+                TotalDevolucao = 0;
+                TotalCusto = 0;
+                TotalCustoLiquido = 0;
+                TotalCustoDevolucao = 0;
+                TotalImpostos = 0;
 
                 // HTML indent of two spaces per level, so at the product level the text starts
                 // eight spaces in. States get no indent.
@@ -94,13 +100,6 @@ namespace Jalritor.ERP.Dominio.Relatorios.Gerencial.Vendas.Cidades
 
                 for (int i = 0; i < periodos.Count; i++) // Preenche os valores para cada período
                 {
-                    TotalLiquido = 0;
-                    TotalDevolucao = 0;
-                    TotalCusto = 0;
-                    TotalCustoLiquido = 0;
-                    TotalCustoDevolucao = 0;
-                    TotalImpostos = 0;
-
                     switch (filtros.Agrupamento)
                     {
                         // For annual grouping the period value is the year itself.
