@@ -26,7 +26,8 @@ namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
     /// Reports whose plain layouts (Rec_*.resx) were added, built from their filters on rows of the
-    /// context over the SQL Server stand-in, read from the PDF they give.
+    /// context over the SQL Server stand-in, read from the PDF they give; and the data a contract
+    /// template is filled with.
     /// </summary>
     public class LayoutsRelatoriosTests : IClassFixture<SqlServerStub>
     {
@@ -53,7 +54,7 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_SubCentrosCusto", "TAB_Condicoes", "TAB_Motivos", "TAB_NotasCentrosCusto", "TAB_ProdutosAplicacoes", "TAB_ProdutosFornecedores", "TAB_ProdutosGrade",
                     "TAB_ProdutosPrecosTipos", "VIEW_NotasItensPesos", "TAB_UsuariosCondicoes", "TAB_UsuariosBancos", "TAB_UsuariosProdutosPrecosTipos",
                     "TAB_FinanceiroBancosCaixa", "TAB_FinanceiroBancosCaixaExtratos", "TAB_FinanceiroBancosCaixaExtratosConciliacao", "TAB_FinanceiroTitulosCobranca",
-                    "TAB_ContabilidadePlanoContas", "TAB_NotasItensRessarcimentoICMSST" })
+                    "TAB_ContabilidadePlanoContas", "TAB_NotasItensRessarcimentoICMSST", "TAB_Contratos", "TAB_ContratosItensAtendidos", "TAB_ClientesCategoria", "TAB_ClientesEmail" })
                 {
                     var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                     Assert.True(criar.Success, tabela);
@@ -450,6 +451,42 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Contains("1102 |  | 3000 | 3000 | 600 | 0 | 0 | Entrada", linhas);
             Assert.Contains("RS020001 | CREDITO PRESUMIDO | 15 | OutrosCreditos", linhas);
             Assert.Contains("CNPJ: 11.222.333/0001-81", linhas);
+        }
+
+        /// <summary>
+        /// A contract's template data: its attended items are stored with their line totals (2 for
+        /// 20.00 and 3 for 60.00), so their average unit value is 80.00 over 5.
+        /// </summary>
+        [Fact]
+        public void ContratoTiraOValorUnitarioMedioDosTotaisDosItensAtendidos()
+        {
+            int codContrato;
+            using (var db = Abrir())
+            {
+                // The columns the contract's queries read besides the model's.
+                db.Database.ExecuteSqlCommand("ALTER TABLE TAB_Contratos ADD DataInicio datetime NULL, DataFim datetime NULL, DataEmissao datetime NULL, Texto nvarchar(max) NULL");
+                db.Database.ExecuteSqlCommand("ALTER TABLE TAB_ContratosItensAtendidos ADD NumeroSerie nvarchar(max) NULL, NumeroNota nvarchar(max) NULL, DataNota datetime NULL, Observacoes nvarchar(max) NULL");
+                db.Database.ExecuteSqlCommand("ALTER TABLE TAB_Clientes ADD Profissao nvarchar(max) NULL, Nacionalidade nvarchar(max) NULL");
+                db.Database.ExecuteSqlCommand("CREATE TABLE TAB_ContratosModelos (Cod int NOT NULL PRIMARY KEY, Texto nvarchar(max) NULL, Formato nvarchar(max) NULL, FormatoImpressao int NULL, Arquivo nvarchar(max) NULL)");
+                var nota = Nota(db, 9701, "CONDOMINIO RURAL");
+                var produto = new TAB_Produtos { Descricao = "MANUTENCAO PIVO" };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                var contrato = new TAB_Contratos { CodEmpresas = nota.CodEmpresas, CodClientes = nota.CodClientes, CodProdutos = produto.Cod, ValorContrato = 1000m };
+                db.Set<TAB_Contratos>().Add(contrato);
+                db.SaveChanges();
+                codContrato = contrato.Cod;
+                db.Set<TAB_ContratosItensAtendidos>().Add(new TAB_ContratosItensAtendidos { CodContratos = contrato.Cod, CodProdutos = produto.Cod, Quantidade = 2m, Valor = 20m });
+                db.Set<TAB_ContratosItensAtendidos>().Add(new TAB_ContratosItensAtendidos { CodContratos = contrato.Cod, CodProdutos = produto.Cod, Quantidade = 3m, Valor = 60m });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                var modelos = new Jalritor.ERP.Dominio.Relatorios.ContratosModelos.ContratosModelos(1, db);
+                var dados = (System.Data.DataSet)modelos.GetType().GetMethod("RetornaDadosContrato", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(modelos, new object[] { codContrato });
+                Assert.Equal(new object[] { 5m, 16m }, new[] { dados.Tables["dsContrato"].Rows[0]["Quantidade"], dados.Tables["dsContrato"].Rows[0]["ValorUnitario"] });
+            }
         }
     }
 }

@@ -351,16 +351,16 @@ namespace Jalritor.ERP.Dominio.Relatorios.ContratosModelos
             DataTable dtContratos = _db.GerarTabela(sql, "dsContrato");
 
             // Groups all attended items of the contract into one result: the total quantity and
-            // the quantity-weighted average of Valor. Items (2, 10.00) and (3, 20.00) give 5 and
-            // (2·10 + 3·20) / 5 = 16.00. A total quantity of 0 yields an average of 0 instead of a
-            // division.
+            // the average unit value, the sum of the items' line totals (Valor) over that quantity.
+            // Items (2, 20.00) and (3, 60.00) give 5 and (20 + 60) / 5 = 16.00. A total quantity
+            // of 0 yields an average of 0 instead of a division.
             var queryitensAtendidos = from itens in _db.TAB_ContratosItensAtendidos
                                       where itens.CodContratos == codContrato
                                       group itens by itens.CodContratos into itensAgrupados
                                       select new MV_ContratoItensAtendidos
                                       {
                                           Quantidade = itensAgrupados.Sum(x => x.Quantidade),
-                                          ValorMedio = (itensAgrupados.Sum(x => x.Quantidade) == 0 ? 0 : itensAgrupados.Sum(x => x.Quantidade * x.Valor) / itensAgrupados.Sum(x => x.Quantidade))
+                                          ValorMedio = (itensAgrupados.Sum(x => x.Quantidade) == 0 ? 0 : itensAgrupados.Sum(x => x.Valor) / itensAgrupados.Sum(x => x.Quantidade))
                                       };
 
             // The grouped query runs on the database here. It returns null when the contract has
