@@ -54,7 +54,7 @@ namespace Jalritor.ERP.Dominio.Tests
                     "TAB_SubCentrosCusto", "TAB_Condicoes", "TAB_Motivos", "TAB_NotasCentrosCusto", "TAB_ProdutosAplicacoes", "TAB_ProdutosFornecedores", "TAB_ProdutosGrade",
                     "TAB_ProdutosPrecosTipos", "VIEW_NotasItensPesos", "TAB_UsuariosCondicoes", "TAB_UsuariosBancos", "TAB_UsuariosProdutosPrecosTipos",
                     "TAB_FinanceiroBancosCaixa", "TAB_FinanceiroBancosCaixaExtratos", "TAB_FinanceiroBancosCaixaExtratosConciliacao", "TAB_FinanceiroTitulosCobranca",
-                    "TAB_ContabilidadePlanoContas", "TAB_NotasItensRessarcimentoICMSST", "TAB_Contratos", "TAB_ContratosItensAtendidos", "TAB_ClientesCategoria", "TAB_ClientesEmail" })
+                    "TAB_ContabilidadePlanoContas", "TAB_NotasItensRessarcimentoICMSST", "TAB_Contratos", "TAB_ContratosItensAtendidos", "TAB_ClientesCategoria", "TAB_ClientesEmail", "TAB_ClientesFuncionarios" })
                 {
                     var criar = Regex.Match(script, @"create table \[dbo\]\.\[" + tabela + @"\] \([\s\S]*?\);", RegexOptions.IgnoreCase);
                     Assert.True(criar.Success, tabela);
@@ -305,6 +305,46 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Contains(linhas, l => l.Contains("| 9201 |") && l.Contains(string.Format("| SEMENTE MILHO | SC |  |  |  | False | False | {0} | {1} | {2} |", 4.0000m, 300m, 1200.0000m)));
             Assert.Contains(linhas, l => l.Contains("| 9202 |") && l.Contains(string.Format("| SEMENTE SOJA | SC |  |  |  | False | False | {0} | {1} | {2} |", 6.0000m, 250m, 1500.0000m)));
             Assert.DoesNotContain(linhas, l => l.Contains("| 9203 |"));
+        }
+
+        /// <summary>
+        /// The summary of customers without sales, filtered by an auxiliary salesperson who sold in
+        /// the period: it keeps the customer linked to that salesperson besides its own, not the one
+        /// whose own salesperson that is.
+        /// </summary>
+        [Fact]
+        public void MovimentacoesResumoClientesSemVendaFiltraPeloVendedorAuxiliarDoCliente()
+        {
+            int codEmpresa, codAuxiliar;
+            using (var db = Abrir())
+            {
+                var nota = Nota(db, 9251, "SITIO BELA VISTA");
+                codEmpresa = nota.CodEmpresas;
+                var titular = new TAB_Funcionarios { Descricao = "ANA TITULAR" };
+                var auxiliar = new TAB_Funcionarios { Descricao = "BETO AUXILIAR" };
+                db.Set<TAB_Funcionarios>().AddRange(new[] { titular, auxiliar });
+                var produto = new TAB_Produtos { Descricao = "ADUBO FOLIAR", UnidadeVenda = "LT" };
+                db.Set<TAB_Produtos>().Add(produto);
+                db.SaveChanges();
+                codAuxiliar = auxiliar.Cod;
+                nota.CodVendedorAuxiliar = auxiliar.Cod;
+                db.Set<TAB_NotasItens>().Add(new TAB_NotasItens { CodNotas = nota.Cod, CodProdutos = produto.Cod, QuantidadeLiquida = 1, ValorUnitario = 90m, ValorTotal = 90m });
+                var atendido = new TAB_Clientes { Descricao = "FAZENDA ATENDIDA", Ativo = true, Cliente = true, CodVendedores = titular.Cod, CodCidades = db.TAB_Clientes.Find(nota.CodClientes).CodCidades };
+                var doAuxiliar = new TAB_Clientes { Descricao = "FAZENDA DO BETO", Ativo = true, Cliente = true, CodVendedores = auxiliar.Cod, CodCidades = atendido.CodCidades };
+                db.Set<TAB_Clientes>().AddRange(new[] { atendido, doAuxiliar });
+                db.SaveChanges();
+                db.Set<TAB_ClientesFuncionarios>().Add(new TAB_ClientesFuncionarios { CodClientes = atendido.Cod, CodFuncionarios = auxiliar.Cod });
+                db.SaveChanges();
+            }
+
+            var linhas = NaSessao((painel, db) => new Movimentacoes(painel, db).Gerar(new FiltrosMovimentacoes
+            {
+                CodEmpresas = new List<int> { codEmpresa }, Empresas = new List<string> { "MATRIZ" }, DataInicial = new DateTime(2026, 3, 1), DataFinal = new DateTime(2026, 3, 31),
+                Analise = "N", TipoAnalise = TipoAnalise.Analitica, Ordem = "0", ResumoClientesSemVenda = true, CodFuncionariosAuxiliar = new List<int> { codAuxiliar }
+            }), Abrir);
+
+            Assert.Contains(linhas, l => l.Contains("| FAZENDA ATENDIDA |") && l.Contains("| " + codAuxiliar + " | False"));
+            Assert.DoesNotContain(linhas, l => l.Contains("FAZENDA DO BETO"));
         }
 
         [Fact]

@@ -34,7 +34,8 @@ namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes
 
             // The inner join with TAB_Cidades drops customers whose CodCidades has no matching
             // city. Null codes become 0 so they can be compared with the int filter lists.
-            // Telefone is null when the customer has no phone row.
+            // Telefone is null when the customer has no phone row. The auxiliary salesperson is one
+            // the customer is linked to besides its own (TAB_ClientesFuncionarios).
             var consulta = _db.TAB_Clientes
                 .Join(_db.TAB_Cidades, cli => cli.CodCidades, cid => cid.Cod, (cli, cid) => new { cli, cid })
                 .Where(x => x.cli.Ativo == true && x.cli.Cliente == true && !codClientes.Contains(x.cli.Cod))
@@ -48,7 +49,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes
                     CodTipologia = x.cli.CodTipologia ?? 0,
                     CodClientesAtividades = x.cli.CodAtividades ?? 0,
                     CodFuncionarios = x.cli.CodVendedores ?? 0,
-                    CodFuncionariosAuxiliar = x.cli.CodVendedores ?? 0,
+                    CodFuncionariosAuxiliar = _db.TAB_ClientesFuncionarios.Where(f => f.CodClientes == (int?)x.cli.Cod).Select(f => f.CodFuncionarios).FirstOrDefault() ?? 0,
                     Associado = x.cli.Associado ?? false,
                     Telefone = (_db.TAB_Telefones.Where(t => t.CodCadastro == (int?)x.cli.Cod && t.Tabela == "TAB_Clientes").Select(t => t.Descricao).FirstOrDefault())
                 });
@@ -73,7 +74,7 @@ namespace Jalritor.ERP.Dominio.Relatorios.Estoques.Movimentacoes
             if (filtros.CodFuncionarios != null && filtros.CodFuncionarios.Count > 0) clausula = clausula.And(x => filtros.CodFuncionarios.Contains(x.CodFuncionarios));
             if (filtros.CodGerentes != null && filtros.CodGerentes.Count > 0)
                 clausula = clausula.And(x => _db.TAB_Funcionarios.Where(y => filtros.CodGerentes.Contains(y.CodFuncionarios ?? 0) && x.CodFuncionarios == y.Cod).Any());
-            if (filtros.CodFuncionariosAuxiliar != null && filtros.CodFuncionariosAuxiliar.Count > 0) clausula = clausula.And(x => filtros.CodFuncionariosAuxiliar.Contains(x.CodFuncionariosAuxiliar)); 
+            if (filtros.CodFuncionariosAuxiliar != null && filtros.CodFuncionariosAuxiliar.Count > 0) clausula = clausula.And(x => _db.TAB_ClientesFuncionarios.Any(f => f.CodClientes == (int?)x.CodClientes && filtros.CodFuncionariosAuxiliar.Contains(f.CodFuncionarios ?? 0)));
 
             // ListaEstados must not be null here, unlike the other filter lists.
             if (filtros.ListaEstados.Any())
