@@ -79,5 +79,29 @@ namespace Jalritor.ERP.Dominio.Tests
 
             Assert.Equal(23.40m, total);
         }
+
+        [Fact]
+        public void ItemDoPedidoCarregaARegraDaPromocaoEADoItemSemSaldo()
+        {
+            DateTime hoje = DateTime.Now.Date;
+            int promocao, semSaldo, codItem;
+            using (var db = Abrir())
+            {
+                TabelasDoModelo.Criar(db, typeof(TAB_PedidosItens));
+                promocao = Regra(db, true, 30, hoje, hoje);
+                semSaldo = Regra(db, true, 31, hoje, hoje);
+                var item = new TAB_PedidosItens { Item = 1, CodProdutos = 30, Quantidade = 1m, CodRegrasPromocoes = promocao, CodRegrasPromocoesItemSemSaldo = semSaldo };
+                db.Set<TAB_PedidosItens>().Add(item);
+                db.SaveChanges();
+                codItem = item.Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                var item = db.Set<TAB_PedidosItens>().Find(codItem);
+                Assert.Equal(promocao, item.TAB_RegrasPromocoes.Cod);
+                Assert.Equal(semSaldo, item.TAB_RegrasPromocoes_ItemSemSaldo.Cod);
+            }
+        }
     }
 }

@@ -123,11 +123,11 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 // deletes no item rows, and items may carry a null CodRegrasPromocoes.
                 HasMany(e => e.TAB_NotasItens).WithOptional(e => e.TAB_RegrasPromocoes).HasForeignKey(e => e.CodRegrasPromocoes).WillCascadeOnDelete(false);
                 HasMany(e => e.TAB_OrdensServicosNewProdutos).WithOptional(e => e.TAB_RegrasPromocoes).HasForeignKey(e => e.CodRegrasPromocoes).WillCascadeOnDelete(false);
-                HasMany(e => e.TAB_OrdensServicosNewProdutos_ItemSemSaldo).WithOptional(e => e.TAB_RegrasPromocoes_ItemSemSaldo).HasForeignKey(e => e.CodRegrasPromocoes).WillCascadeOnDelete(false);
+                HasMany(e => e.TAB_OrdensServicosNewProdutos_ItemSemSaldo).WithOptional(e => e.TAB_RegrasPromocoes_ItemSemSaldo).HasForeignKey(e => e.CodRegrasPromocoesItemSemSaldo).WillCascadeOnDelete(false);
                 HasMany(e => e.TAB_PedidosItens).WithOptional(e => e.TAB_RegrasPromocoes).HasForeignKey(e => e.CodRegrasPromocoes).WillCascadeOnDelete(false);
-                HasMany(e => e.TAB_PedidosItens_ItemSemSaldo).WithOptional(e => e.TAB_RegrasPromocoes_ItemSemSaldo).HasForeignKey(e => e.CodRegrasPromocoes).WillCascadeOnDelete(false);
+                HasMany(e => e.TAB_PedidosItens_ItemSemSaldo).WithOptional(e => e.TAB_RegrasPromocoes_ItemSemSaldo).HasForeignKey(e => e.CodRegrasPromocoesItemSemSaldo).WillCascadeOnDelete(false);
                 HasMany(e => e.TAB_PreVendaItens).WithOptional(e => e.TAB_RegrasPromocoes).HasForeignKey(e => e.CodRegrasPromocoes).WillCascadeOnDelete(false);
-                HasMany(e => e.TAB_PreVendaItens_ItemSemSaldo).WithOptional(e => e.TAB_RegrasPromocoes_ItemSemSaldo).HasForeignKey(e => e.CodRegrasPromocoes).WillCascadeOnDelete(false);
+                HasMany(e => e.TAB_PreVendaItens_ItemSemSaldo).WithOptional(e => e.TAB_RegrasPromocoes_ItemSemSaldo).HasForeignKey(e => e.CodRegrasPromocoesItemSemSaldo).WillCascadeOnDelete(false);
                 // Store rows are also kept when their rule is deleted; CodRegrasPromocoes on them
                 // is nullable to match WithOptional.
                 HasMany(e => e.TAB_RegrasPromocoesEmpresas).WithOptional(e => e.TAB_RegrasPromocoes).HasForeignKey(e => e.CodRegrasPromocoes).WillCascadeOnDelete(false);
