@@ -259,6 +259,30 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void GrupoEconomicoCarregadoPeloClienteEPeloClienteDoGrupo()
+        {
+            int codMembro, codGrupo;
+            using (var db = Abrir())
+            {
+                CriarTabelas(db, "TAB_ClientesGrupoEconomico");
+                var membro = new TAB_Clientes { Descricao = "FAZENDA BOA VISTA" };
+                var grupo = new TAB_Clientes { Descricao = "GRUPO BOA VISTA" };
+                db.TAB_Clientes.AddRange(new[] { membro, grupo });
+                db.SaveChanges();
+                db.TAB_ClientesGrupoEconomico.Add(new TAB_ClientesGrupoEconomico { CodClientes = membro.Cod, CodClientesGrupoEconomico = grupo.Cod, ValorLimiteCredito = 5000m });
+                db.SaveChanges();
+                codMembro = membro.Cod; codGrupo = grupo.Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                Assert.Equal(new[] { codGrupo }, db.TAB_Clientes.Find(codMembro).TAB_ClientesGrupoEconomico.Select(g => g.CodClientesGrupoEconomico));
+                Assert.Empty(db.TAB_Clientes.Find(codGrupo).TAB_ClientesGrupoEconomico);
+                Assert.Equal(codMembro, db.TAB_Clientes.Find(codGrupo).TAB_ClientesGrupoEconomico_Grupo.Single().TAB_Clientes.Cod);
+            }
+        }
+
+        [Fact]
         public void ImportadorDistribuiCodigosComDigitoEmSequencia()
         {
             using (var db = Abrir())

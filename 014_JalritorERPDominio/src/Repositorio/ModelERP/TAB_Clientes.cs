@@ -16,6 +16,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 			this.TAB_ClientesEmail = new HashSet<TAB_ClientesEmail>();
 			this.TAB_ClientesFuncionarios = new HashSet<TAB_ClientesFuncionarios>();
 			this.TAB_ClientesGrupoEconomico = new HashSet<TAB_ClientesGrupoEconomico>();
+			this.TAB_ClientesGrupoEconomico_Grupo = new HashSet<TAB_ClientesGrupoEconomico>();
 			this.TAB_ClientesInscricoes = new HashSet<TAB_ClientesInscricoes>();
 			this.TAB_ClientesLimiteCreditoHistorico = new HashSet<TAB_ClientesLimiteCreditoHistorico>();
 			this.TAB_ClientesLocaisAplicacao = new HashSet<TAB_ClientesLocaisAplicacao>();
@@ -109,6 +110,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public virtual ICollection<TAB_ClientesEmail> TAB_ClientesEmail { get; set; }
 		public virtual ICollection<TAB_ClientesFuncionarios> TAB_ClientesFuncionarios { get; set; }
 		public virtual ICollection<TAB_ClientesGrupoEconomico> TAB_ClientesGrupoEconomico { get; set; }
+		public virtual ICollection<TAB_ClientesGrupoEconomico> TAB_ClientesGrupoEconomico_Grupo { get; set; }
 		public virtual ICollection<TAB_ClientesInscricoes> TAB_ClientesInscricoes { get; set; }
 		public virtual ICollection<TAB_ClientesLimiteCreditoHistorico> TAB_ClientesLimiteCreditoHistorico { get; set; }
 		public virtual ICollection<TAB_ClientesLocaisAplicacao> TAB_ClientesLocaisAplicacao { get; set; }

@@ -11,5 +11,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public int CodClientesGrupoEconomico { get; set; }
 
 		public virtual TAB_Clientes TAB_Clientes { get; set; }
+		public virtual TAB_Clientes TAB_Clientes_Grupo { get; set; }
 	}
 }

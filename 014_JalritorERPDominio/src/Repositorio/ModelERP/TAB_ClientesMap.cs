@@ -52,7 +52,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             HasMany(e => e.TAB_ClientesDadosBancarios).WithOptional(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientes).WillCascadeOnDelete(false);
             HasMany(e => e.TAB_ClientesEmail).WithRequired(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientes).WillCascadeOnDelete(false);
             HasMany(e => e.TAB_ClientesGrupoEconomico).WithRequired(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientes).WillCascadeOnDelete(false);
-            HasMany(e => e.TAB_ClientesGrupoEconomico).WithRequired(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientesGrupoEconomico).WillCascadeOnDelete(false);
+            HasMany(e => e.TAB_ClientesGrupoEconomico_Grupo).WithRequired(e => e.TAB_Clientes_Grupo).HasForeignKey(e => e.CodClientesGrupoEconomico).WillCascadeOnDelete(false);
             HasMany(e => e.TAB_ClientesFuncionarios).WithOptional(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientes).WillCascadeOnDelete(false);
             HasMany(e => e.TAB_ClientesInscricoes).WithOptional(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientes).WillCascadeOnDelete(false);
             HasMany(e => e.TAB_ClientesLimiteCreditoHistorico).WithRequired(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientes).WillCascadeOnDelete(false);
