@@ -283,6 +283,32 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void NotaCarregaOEnderecoDeEntregaEODeRetirada()
+        {
+            int codNota, codEntrega, codRetirada;
+            using (var db = Abrir())
+            {
+                CriarTabelas(db, "TAB_ClientesEnderecos", "TAB_Notas");
+                var entrega = new TAB_ClientesEnderecos();
+                var retirada = new TAB_ClientesEnderecos();
+                db.TAB_ClientesEnderecos.AddRange(new[] { entrega, retirada });
+                db.SaveChanges();
+                var nota = new TAB_Notas { CodEmpresas = 1, CodClientes = 1, NumeroNota = 3001, DataEmissao = DateTime.Today, Situacao = "N", CodClientesEnderecos = entrega.Cod, CodClientesEnderecosRetirada = retirada.Cod };
+                db.TAB_Notas.Add(nota);
+                db.SaveChanges();
+                codNota = nota.Cod; codEntrega = entrega.Cod; codRetirada = retirada.Cod;
+            }
+
+            using (var db = Abrir())
+            {
+                var nota = db.TAB_Notas.Find(codNota);
+                Assert.Equal(codEntrega, nota.TAB_ClientesEnderecos.Cod);
+                Assert.Equal(codRetirada, nota.TAB_ClientesEnderecos_Retirada.Cod);
+                Assert.Empty(db.TAB_ClientesEnderecos.Find(codRetirada).TAB_Notas);
+            }
+        }
+
+        [Fact]
         public void ImportadorDistribuiCodigosComDigitoEmSequencia()
         {
             using (var db = Abrir())

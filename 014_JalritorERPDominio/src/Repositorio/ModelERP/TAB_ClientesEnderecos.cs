@@ -9,6 +9,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public TAB_ClientesEnderecos()
 		{
 			this.TAB_Notas = new HashSet<TAB_Notas>();
+			this.TAB_Notas_Retirada = new HashSet<TAB_Notas>();
 		}
 
 		public int Cod { get; set; }
@@ -16,5 +17,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public decimal? Longitude { get; set; }
 
 		public virtual ICollection<TAB_Notas> TAB_Notas { get; set; }
+		public virtual ICollection<TAB_Notas> TAB_Notas_Retirada { get; set; }
 	}
 }

@@ -23,10 +23,10 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
                 .WithOptional(t => t.TAB_ClientesEnderecos)
                 .HasForeignKey(t => t.CodClientesEnderecos)
                 .WillCascadeOnDelete(false);
-            // This relation uses the pickup address column, CodClientesEnderecosRetirada, and goes
-            // through the same navigation pair as the delivery address.
-            this.HasMany(t => t.TAB_Notas)
-                .WithOptional(t => t.TAB_ClientesEnderecos)
+            // This relation uses the pickup address column, CodClientesEnderecosRetirada, through
+            // its own navigation pair, apart from the delivery address above.
+            this.HasMany(t => t.TAB_Notas_Retirada)
+                .WithOptional(t => t.TAB_ClientesEnderecos_Retirada)
                 .HasForeignKey(t => t.CodClientesEnderecosRetirada)
                 .WillCascadeOnDelete(false);
         }

@@ -76,6 +76,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
 		public virtual TAB_Clientes TAB_Clientes { get; set; }
 		public virtual TAB_ClientesEnderecos TAB_ClientesEnderecos { get; set; }
+		public virtual TAB_ClientesEnderecos TAB_ClientesEnderecos_Retirada { get; set; }
 		public virtual TAB_Clientes TAB_Clientes_Transportador { get; set; }
 		public virtual TAB_ComexProcessos TAB_ComexProcessos { get; set; }
 		public virtual TAB_Contratos TAB_Contratos { get; set; }
