@@ -49,7 +49,8 @@ namespace Jalritor.ERP.Dominio.Tests
 
     /// <summary>
     /// An activity's text history on the context over the SQL Server stand-in: the first entry of
-    /// an activity is written, and a save that changes nothing adds no row.
+    /// an activity is written, and a save that changes nothing adds no row; an activity's links,
+    /// from it and to it.
     /// </summary>
     public class AtividadesHistoricoTests : IClassFixture<SqlServerStub>
     {
@@ -82,6 +83,26 @@ namespace Jalritor.ERP.Dominio.Tests
                 Assert.Null(new RegrasDeNegocio.CRM.Atividades.GravarAtividadesHistorico(db).Gravar(historico, false));
                 db.SaveChanges();
                 Assert.Equal(1, db.crm_TAB_AtividadesHistorico.Count(h => h.CodAtividades == 70));
+            }
+        }
+
+        [Fact]
+        public void AtividadeCarregaOsVinculosQueSaemDelaEOsQueChegamNela()
+        {
+            using (var db = Abrir())
+            {
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelCRM.crm_TAB_Atividades));
+                TabelasDoModelo.Criar(db, typeof(Repositorio.ModelCRM.crm_TAB_AtividadesVinculos));
+                db.Database.ExecuteSqlCommand("SET IDENTITY_INSERT [crm].[TAB_Atividades] ON; INSERT INTO [crm].[TAB_Atividades] (Cod, CodAtividadesGrupos) VALUES (81, 1), (82, 1); SET IDENTITY_INSERT [crm].[TAB_Atividades] OFF");
+                db.crm_TAB_AtividadesVinculos.Add(new Repositorio.ModelCRM.crm_TAB_AtividadesVinculos { CodAtividadesAntecessor = 81, CodAtividadesSucessor = 82 });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                Assert.Equal(new[] { 82 }, db.crm_TAB_Atividades.Find(81).crm_TAB_AtividadesVinculos.Select(v => v.CodAtividadesSucessor));
+                Assert.Empty(db.crm_TAB_Atividades.Find(82).crm_TAB_AtividadesVinculos);
+                Assert.Equal(81, db.crm_TAB_Atividades.Find(82).crm_TAB_AtividadesVinculos_Sucessor.Single().crm_TAB_Atividades.Cod);
             }
         }
     }

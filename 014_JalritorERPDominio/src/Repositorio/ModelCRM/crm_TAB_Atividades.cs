@@ -24,6 +24,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 			this.crm_TAB_AtividadesParticipantes = new HashSet<crm_TAB_AtividadesParticipantes>();
 			this.crm_TAB_AtividadesProdutos = new HashSet<crm_TAB_AtividadesProdutos>();
 			this.crm_TAB_AtividadesVinculos = new HashSet<crm_TAB_AtividadesVinculos>();
+			this.crm_TAB_AtividadesVinculos_Sucessor = new HashSet<crm_TAB_AtividadesVinculos>();
 		}
 
 		public int Cod { get; set; }
@@ -68,6 +69,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		public virtual ICollection<crm_TAB_AtividadesParticipantes> crm_TAB_AtividadesParticipantes { get; set; }
 		public virtual ICollection<crm_TAB_AtividadesProdutos> crm_TAB_AtividadesProdutos { get; set; }
 		public virtual ICollection<crm_TAB_AtividadesVinculos> crm_TAB_AtividadesVinculos { get; set; }
+		public virtual ICollection<crm_TAB_AtividadesVinculos> crm_TAB_AtividadesVinculos_Sucessor { get; set; }
 
 		/// <summary>
 		/// Runs the activity's validation for the operation before the caller saves it; origem tells

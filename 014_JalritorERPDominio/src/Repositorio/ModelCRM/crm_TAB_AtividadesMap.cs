@@ -80,15 +80,15 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
                 .HasForeignKey(e => e.CodAtividades)
                 .WillCascadeOnDelete(false);
 
-            // Vinculos is configured twice on the same navigation pair, first with
-            // CodAtividadesAntecessor and then with CodAtividadesSucessor as the foreign key.
+            // A link joins two activities: the activity's own links go through
+            // CodAtividadesAntecessor, the links that lead to it through CodAtividadesSucessor.
             this.HasMany(e => e.crm_TAB_AtividadesVinculos)
                 .WithRequired(e => e.crm_TAB_Atividades)
                 .HasForeignKey(e => e.CodAtividadesAntecessor)
                 .WillCascadeOnDelete(false);
 
-            this.HasMany(e => e.crm_TAB_AtividadesVinculos)
-                .WithRequired(e => e.crm_TAB_Atividades)
+            this.HasMany(e => e.crm_TAB_AtividadesVinculos_Sucessor)
+                .WithRequired(e => e.crm_TAB_Atividades_Sucessor)
                 .HasForeignKey(e => e.CodAtividadesSucessor)
                 .WillCascadeOnDelete(false);
 

@@ -10,5 +10,6 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelCRM
 		public int CodAtividadesSucessor { get; set; }
 
 		public virtual crm_TAB_Atividades crm_TAB_Atividades { get; set; }
+		public virtual crm_TAB_Atividades crm_TAB_Atividades_Sucessor { get; set; }
 	}
 }
