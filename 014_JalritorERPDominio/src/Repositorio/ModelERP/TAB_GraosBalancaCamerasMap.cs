@@ -3,7 +3,7 @@ using System.Data.Entity.ModelConfiguration;
 namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 {
     /// <summary>
-    /// Maps scale cameras; images point to a camera through CodRomaneio, not a camera-named key.
+    /// Maps scale cameras; images point to their camera through CodGraosBalancaCameras.
     /// </summary>
     internal class TAB_GraosBalancaCamerasMap : EntityTypeConfiguration<TAB_GraosBalancaCameras>
     {
