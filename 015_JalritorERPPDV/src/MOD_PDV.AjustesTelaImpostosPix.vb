@@ -15,9 +15,10 @@ Partial Public Class MOD_PDV
 
     Public Sub AjustaAlturaComboBox(ByVal cmbCombo As ComboBox)
         If cmbCombo.Items.Count < 10 Then
-            ' Under 10 items each row gets 5 extra pixels: ItemHeight 15 and 4 items give 80. From
-            ' 10 items on, the height is fixed at 10 plain rows, e.g. 150.
-            cmbCombo.DropDownHeight = (cmbCombo.ItemHeight + 5) * cmbCombo.Items.Count
+            ' Under 10 items each row gets 5 extra pixels: ItemHeight 15 and 4 items give 80; no
+            ' items give 1, the least the control takes. From 10 items on, the height is fixed at
+            ' 10 plain rows, e.g. 150.
+            cmbCombo.DropDownHeight = Math.Max(1, (cmbCombo.ItemHeight + 5) * cmbCombo.Items.Count)
         Else
             cmbCombo.DropDownHeight = cmbCombo.ItemHeight * 10
         End If

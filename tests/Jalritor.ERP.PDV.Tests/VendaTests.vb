@@ -195,6 +195,18 @@ Public Class VendaTests
     End Sub
 
     ''' <summary>
+    ''' The lot list of a product with no stock loads empty, without an error.
+    ''' </summary>
+    <Fact>
+    Public Sub ProdutoSemEstoque_ListaDeLotesVazia()
+        Banco.Entra()
+        Using Lista As New ComboBox
+            Assert.Equal("", New MOD_PDV().CarregaComboProdutosLote(Lista, 1, 13))
+            Assert.Empty(Lista.Items)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The list of price tables shows the active ones of the terminal's company that the user is not kept from; an
     ''' item added with the second chosen carries it.
     ''' </summary>
