@@ -154,7 +154,7 @@ namespace Jalritor.Integracoes.GuiaRecolhimento.DARE
             // This assignment replaces the one above, so the slip's own due date is what is sent.
             dare.dataVencimento = guiaRecolhimento.DataVencimento;
             dare.valor = guiaRecolhimento.ValorTotal;
-            dare.cnpj = guiaRecolhimento.CnpjDestinatario;
+            dare.cnpj = guiaRecolhimento.CnpjEmitente;
             dare.razaoSocial = guiaRecolhimento.RazaoSocialEmitenteConvenio;
             dare.endereco = guiaRecolhimento.EnderecoEmitente;
             dare.cidade = guiaRecolhimento.MunicipioEmitenteDescricao;

@@ -67,9 +67,6 @@ namespace Jalritor.Integracoes.GuiaRecolhimento.Entidades
         public string TipoIdentificacaoDestinatario { get; set; }
         public string IdContribuinteDestinatario { get; set; }
         public string InscricaoEstadualDestinatario { get; set; }
-        /// <summary>
-        /// Sent as the payer CNPJ on the DARE.
-        /// </summary>
         public string CnpjDestinatario { get; set; }
         public string CpfDestinatario { get; set; }
         public string RazaoSocialDestinatario { get; set; }
@@ -83,6 +80,9 @@ namespace Jalritor.Integracoes.GuiaRecolhimento.Entidades
         public string IdentificadorGuia { get; set; }
         public string ContribuinteEmitente { get; set; }
         public TipoICMS TipoGNRE { get; set; }
+        /// <summary>
+        /// Sent as the payer CNPJ on the DARE.
+        /// </summary>
         public string CnpjEmitente { get; set; }
         /// <summary>
         /// On rejection, the gateway messages joined with a trailing space each; otherwise left
