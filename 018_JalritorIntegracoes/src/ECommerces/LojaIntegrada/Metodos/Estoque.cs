@@ -34,10 +34,10 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
 
         /// <summary>
         /// Does nothing when stock sending is turned off. A TokenException is rethrown so the
-        /// caller can stop on bad credentials; any other failure is dropped, so one product's stock
-        /// error does not halt the run.
+        /// caller can stop on bad credentials; any other failure is returned as its message for the
+        /// caller to record, so one product's stock error does not halt the run. Null means sent.
         /// </summary>
-        public void Integrar(int codigoProdutoIntegracao, int quantidadeEstoque, int tempoReposicao)
+        public string Integrar(int codigoProdutoIntegracao, int quantidadeEstoque, int tempoReposicao)
         {
             if (enviaEstoqueProduto)
             {
@@ -49,10 +49,12 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
                 {
                     throw new TokenException(ex.Message, ex);
                 }
-                catch (Exception)
+                catch (Exception ex)
                 {
+                    return ex.Message;
                 }
             }
+            return null;
         }
 
         private void Put(int codigoProdutoIntegracao, int quantidadeEstoque, int tempoReposicao)

@@ -33,10 +33,10 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
         }
 
         /// <summary>
-        /// Does nothing when price sending is off. Only token errors reach the caller; all other
-        /// failures are dropped.
+        /// Does nothing when price sending is off. Only token errors are thrown; any other failure
+        /// is returned as its message for the caller to record. Null means sent.
         /// </summary>
-        public void Integrar(int codigoProdutoIntegracao, decimal preco, decimal precoPromocao)
+        public string Integrar(int codigoProdutoIntegracao, decimal preco, decimal precoPromocao)
         {
             if (enviaPrecoProduto)
             {
@@ -48,10 +48,12 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
                 {
                     throw new TokenException(ex.Message, ex);
                 }
-                catch (Exception)
+                catch (Exception ex)
                 {
+                    return ex.Message;
                 }
             }
+            return null;
         }
 
         private void Put(int codigoProdutoIntegracao, decimal preco, decimal precoPromocao)

@@ -77,14 +77,15 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
                     produtoFilho.MensagemErro = ex.Message;
                 }
                 // Stock and price are keyed by the variant's own store id, while the replenishment
-                // time comes from the parent product.
+                // time comes from the parent product. Their failures are recorded on the parent, so
+                // the variant's store id is still saved.
                 if (ConversorHelper.Int(produtoFilho.CodigoVarianteIntegracao) > 0)
                 {
                     var clEstoque = new Estoque(urlComunicacao, chaveApi, chaveAplicacao, eCommerceConfiguracao.EnviarEstoqueProduto);
-                    clEstoque.Integrar(ConversorHelper.Int(produtoFilho.CodigoVarianteIntegracao), ConversorHelper.Int(produtoFilho.QuantidadeEstoque), produto.TempoReposicao);
+                    produto.MensagemErro = clEstoque.Integrar(ConversorHelper.Int(produtoFilho.CodigoVarianteIntegracao), ConversorHelper.Int(produtoFilho.QuantidadeEstoque), produto.TempoReposicao) ?? produto.MensagemErro;
 
                     var clPreco = new Preco(urlComunicacao, chaveApi, chaveAplicacao, eCommerceConfiguracao.EnviarPrecoProduto);
-                    clPreco.Integrar(ConversorHelper.Int(produtoFilho.CodigoVarianteIntegracao), produtoFilho.Preco, produtoFilho.PrecoPromocao);
+                    produto.MensagemErro = clPreco.Integrar(ConversorHelper.Int(produtoFilho.CodigoVarianteIntegracao), produtoFilho.Preco, produtoFilho.PrecoPromocao) ?? produto.MensagemErro;
                 }
             }
             return produto;

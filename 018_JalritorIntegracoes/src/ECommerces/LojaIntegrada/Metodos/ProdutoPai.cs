@@ -68,10 +68,10 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
             if (ConversorHelper.Int(produto.CodigoProdutoIntegracao) > 0)
             {                            
                 var clEstoque = new Estoque(urlComunicacao, chaveApi, chaveAplicacao, eCommerceConfiguracao.EnviarEstoqueProduto);
-                clEstoque.Integrar(ConversorHelper.Int(produto.CodigoProdutoIntegracao), ConversorHelper.Int(produto.QuantidadeEstoque), produto.TempoReposicao);
+                produto.MensagemErro = clEstoque.Integrar(ConversorHelper.Int(produto.CodigoProdutoIntegracao), ConversorHelper.Int(produto.QuantidadeEstoque), produto.TempoReposicao) ?? produto.MensagemErro;
 
                 var clPreco = new Preco(urlComunicacao, chaveApi, chaveAplicacao, eCommerceConfiguracao.EnviarPrecoProduto);
-                clPreco.Integrar(ConversorHelper.Int(produto.CodigoProdutoIntegracao), produto.Preco, produto.PrecoPromocao);
+                produto.MensagemErro = clPreco.Integrar(ConversorHelper.Int(produto.CodigoProdutoIntegracao), produto.Preco, produto.PrecoPromocao) ?? produto.MensagemErro;
             }
                         
             return produto;
