@@ -159,25 +159,23 @@ namespace Jalritor.Integracoes.Sofit
                     else
                         retornoOk = true;
 
-                    // Only the first entry of errors is inspected; a 400 or 500 there becomes an
-                    // exception naming the record, while other codes are swallowed and the send
-                    // counts as finished.
-                    if (responseRetorno2.errors != null)
+                    // Any error reply other than an expired token becomes an exception naming the
+                    // record, with the message of the first entry of errors, or the reply's own
+                    // message when it has no errors.
+                    if (retornoOk)
                     {
-                        if (responseRetorno2.errors[0].statusCode == 400 || responseRetorno2.errors[0].statusCode == 500)
-                        {
-                            string exception = string.Empty;
+                        string mensagem = responseRetorno2.errors?.FirstOrDefault()?.message ?? responseRetorno2.message;
+                        string exception = string.Empty;
 
-                            // Revenues and expenses carry trip_id, so their message names the trip
-                            // too; Find returns null when a field is missing, and reading value
-                            // then throws.
-                            if (itemTipo == ItemTipo.Despesa || itemTipo == ItemTipo.Receita)
-                                exception = string.Format("{0} Viagem:{1} Cod:{2}", responseRetorno2.errors[0].message, item.values.Find(x => x.field == "trip_id").value, item.values.Find(x => x.field == "external_id").value);
-                            else
-                                exception = string.Format("{0} Cod:{1}", responseRetorno2.errors[0].message, item.values.Find(x => x.field == "external_id").value);
+                        // Revenues and expenses carry trip_id, so their message names the trip
+                        // too; Find returns null when a field is missing, and reading value
+                        // then throws.
+                        if (itemTipo == ItemTipo.Despesa || itemTipo == ItemTipo.Receita)
+                            exception = string.Format("{0} Viagem:{1} Cod:{2}", mensagem, item.values.Find(x => x.field == "trip_id").value, item.values.Find(x => x.field == "external_id").value);
+                        else
+                            exception = string.Format("{0} Cod:{1}", mensagem, item.values.Find(x => x.field == "external_id").value);
 
-                            throw new Exception(exception);
-                        }
+                        throw new Exception(exception);
                     }
 
                     #endregion
