@@ -53,6 +53,21 @@ namespace Jalritor.Integracoes.Tests
         }
 
         [Fact]
+        public void RetornaPedido_TheOrderCodeIsSentAsTyped()
+        {
+            var falha = "<SOAP-ENV:Fault><faultcode>100</faultcode><faultstring>Requested order not exists.</faultstring></SOAP-ENV:Fault>";
+            int chamadas = 0;
+            using (var servidor = new ServidorLocal((metodo, caminho) => Tuple.Create(200, string.Format(Envelope, chamadas++ == 0 ? Login : falha))))
+            {
+                var loja = new ECommerces.ECommerces(new ECommerceConfiguracao { Tipo = TipoECommerce.Magento_2_0, WebService = servidor.Url, LoginMagento = "api", SenhaMagento = "chave" });
+
+                Assert.Throws<Exception>(() => loja.RetornaPedido(new PedidoFiltros { CodigoPedido = "000000045-1" }, ""));
+
+                Assert.Contains(">000000045-1</orderIncrementId>", servidor.Requisicoes[1].Corpo);
+            }
+        }
+
+        [Fact]
         public void RetornaPedidos_AListOfAThousandOrdersIsRead()
         {
             var pedido = "<item xsi:type=\"ns1:salesOrderListEntity\"><increment_id xsi:type=\"xsd:string\">100000001</increment_id><created_at xsi:type=\"xsd:string\">2025-06-14 10:00:00</created_at>" +

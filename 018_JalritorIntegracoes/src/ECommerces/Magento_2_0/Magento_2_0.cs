@@ -260,9 +260,8 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0
             var salesOrderinfoResponse = new SalesOrderInfoResponse.Envelope();
 
             salesOrderinfo.sessionId = sessionID;
-            // The order code is converted to an integer, so a code with non-numeric parts converts
-            // through ConversorHelper rather than being sent as typed.
-            salesOrderinfo.orderIncrementId = ConversorHelper.Int(filtros.CodigoPedido);
+            // The order code is sent as typed, keeping its leading zeros and any suffix.
+            salesOrderinfo.orderIncrementId = filtros.CodigoPedido;
 
             try
             {

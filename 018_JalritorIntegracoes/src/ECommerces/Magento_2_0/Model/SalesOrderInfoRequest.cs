@@ -15,7 +15,7 @@ namespace Jalritor.Integracoes.ECommerces.Magento_2_0.Model
             public string sessionId { get; set; }
 
             [XmlElement(Namespace = "")]
-            public int orderIncrementId { get; set; }
+            public string orderIncrementId { get; set; }
         }
     }
 }
