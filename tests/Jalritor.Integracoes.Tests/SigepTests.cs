@@ -56,6 +56,21 @@ namespace Jalritor.Integracoes.Tests
         }
 
         [Fact]
+        public void MontaXMLPLP_ACylinderSendsItsDiameter()
+        {
+            var lista = Lista(0);
+            var objeto = lista.listObjetoPreListagemPostagem[0];
+            objeto.TipoObjeto = "3";
+            objeto.AlturaObjeto = objeto.LarguraObjeto = 0;
+            objeto.DiametroObjeto = 8;
+            var xml = new XmlDocument();
+            xml.LoadXml(new Sigep.PreListagemPostagem().MontaXMLPLP(lista, new List<ServicoXServicosAdicionais>()));
+
+            Assert.Equal("20", xml.SelectSingleNode("/correioslog/objeto_postal/dimensao_objeto/dimensao_comprimento").InnerText);
+            Assert.Equal("8", xml.SelectSingleNode("/correioslog/objeto_postal/dimensao_objeto/dimensao_diametro").InnerText);
+        }
+
+        [Fact]
         public void MontaXMLPLP_NamesKeepTheirAmpersand()
         {
             var lista = Lista(0);

@@ -179,7 +179,7 @@ namespace Jalritor.Integracoes.Sigep
                         dimensao_altura = obj.AlturaObjeto.ToString(),
                         dimensao_largura = obj.LarguraObjeto.ToString(),
                         dimensao_comprimento = obj.ComprimentoObjeto.ToString(),
-                        dimensao_diametro = obj.ComprimentoObjeto.ToString()
+                        dimensao_diametro = obj.DiametroObjeto.ToString()
                     };
     
                     listObjetoPostal.Add(_objetoPostal);
