@@ -11,10 +11,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.Entidades
 
         public string Descricao { get; set; }
 
-        /// <summary>
-        /// An int caps the value at 2,147,483,647, below the range of 13-digit EAN codes.
-        /// </summary>
-        public int CodigoEan { get; set; }
+        public string CodigoEan { get; set; }
 
         public int CodUnidadeMedida { get; set; }
 

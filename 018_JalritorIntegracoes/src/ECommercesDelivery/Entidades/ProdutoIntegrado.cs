@@ -14,7 +14,7 @@ namespace Jalritor.Integracoes.ECommercesDelivery.Entidades
         public string CodigoProdutoIntegracao { get; set; }
         public string Nome { get; set; }
         public string Descricao { get; set; }
-        public int CodigoEan { get; set; }
+        public string CodigoEan { get; set; }
         public int CodUnidadeMedida { get; set; }
         public decimal PrecoUnitario { get; set; }
         public decimal Desconto { get; set; }
