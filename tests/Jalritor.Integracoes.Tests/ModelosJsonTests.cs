@@ -1,4 +1,5 @@
 using Evvavex.Serialization.Json;
+using Jalritor.Integracoes.ECommerces.MercadoLivre.Model;
 using Jalritor.Integracoes.ECommercesDelivery.Entidades;
 using Xunit;
 
@@ -17,6 +18,15 @@ namespace Jalritor.Integracoes.Tests
 
             Assert.Equal("7891234567895", dados.CodigoEan);
             Assert.Equal("0012345678905", produto.CodigoEan);
+        }
+
+        [Fact]
+        public void MercadoLivreAmounts_KeepEveryCent()
+        {
+            var valores = JsonHelper.DeserializeObject<Amounts>("{\"original\":1234567.89,\"refunded\":10.50}");
+
+            Assert.Equal(1234567.89m, valores.original);
+            Assert.Equal(10.50m, valores.refunded);
         }
     }
 }

@@ -63,13 +63,9 @@ namespace Jalritor.Integracoes.ECommerces.MercadoLivre.Model
         public string to { get; set; }
     }
 
-    /// <summary>
-    /// A float original amount can lose precision on money values, unlike the decimal used
-    /// elsewhere.
-    /// </summary>
     public class Amounts
     {
-        public float original { get; set; }
-        public int refunded { get; set; }
+        public decimal original { get; set; }
+        public decimal refunded { get; set; }
     }
 }
