@@ -106,6 +106,22 @@ namespace Jalritor.NFS_e.Tests
         }
 
         [Fact]
+        public void CancelamentoDeNotaAcimaDe65535LevaONumeroInteiro()
+        {
+            var nfse = NotaTeste.Nota();
+            nfse.NumeroNFSe = "2026000123";
+            nfse.NumeroProtocolo = "TEC-5";
+            using (var servico = new ServicoMunicipalLocal(Provedor.Tecnos_1_0, Resposta))
+            {
+                new CancelarNFSe().Cancelar(nfse, CertificadoTeste.Certificado());
+
+                var inf = Remessa(servico.Pedidos.Single()).GetElementsByTagName("InfPedidoCancelamento", Abrasf)[0];
+                Assert.Equal("2026000123", inf["IdentificacaoNfse", Abrasf]["Numero", Abrasf].InnerText);
+                Assert.Equal(TipoSituacaoNFSe.Cancelado, nfse.Situacao);
+            }
+        }
+
+        [Fact]
         public void CabecalhoVaiComoXmlBemFormado()
         {
             var nfse = NotaTeste.Nota();

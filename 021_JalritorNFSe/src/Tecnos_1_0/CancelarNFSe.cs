@@ -155,8 +155,8 @@ namespace Jalritor.NFS_e.Tecnos_1_0
             ulong im = 0;
             // A missing or non-numeric municipal registration is sent as 0.
             identificacaoNfse.InscricaoMunicipal = (ulong)(ulong.TryParse(nfse.Emi_Inscricao_Municipal, out im) ? im : 0);
-            // Convert.ToUInt16 throws for note numbers above 65535 or below 0.
-            identificacaoNfse.Numero = Convert.ToUInt16(nfse.NumeroNFSe);
+            // Convert.ToUInt64 throws for a note number that is negative or not numeric.
+            identificacaoNfse.Numero = Convert.ToUInt64(nfse.NumeroNFSe);
 
             return cancelarNfse;
         }

@@ -35,7 +35,7 @@ namespace Jalritor.NFS_e.Tecnos_1_0.Serializacao.CancelarNfseEnvio
     [XmlType(AnonymousType = true, Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class CancelarNfseEnvioPedidoInfPedidoCancelamentoIdentificacaoNfse
     {
-        public ushort Numero { get; set; }
+        public ulong Numero { get; set; }
         public CancelarNfseEnvioPedidoInfPedidoCancelamentoIdentificacaoNfseCpfCnpj CpfCnpj { get; set; }
         public ulong InscricaoMunicipal { get; set; }
         public uint CodigoMunicipio { get; set; }
