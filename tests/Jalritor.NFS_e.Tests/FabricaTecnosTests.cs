@@ -122,6 +122,27 @@ namespace Jalritor.NFS_e.Tests
         }
 
         [Fact]
+        public void RpsAcimaDe65535VaiNoLoteENaConsultaComONumeroInteiro()
+        {
+            var nfse = NotaTeste.Nota();
+            nfse.NumeroNota = nfse.NumeroRPS = "70000";
+            using (var servico = new ServicoMunicipalLocal(Provedor.Tecnos_1_0, Resposta))
+            {
+                new EnvioNFSe().Transmitir(nfse, CertificadoTeste.Certificado());
+
+                var lote = Remessa(servico.Pedidos[0]);
+                var ns = new XmlNamespaceManager(lote.NameTable);
+                ns.AddNamespace("a", Abrasf);
+                Assert.Equal("L70000", lote.SelectSingleNode("/a:EnviarLoteRpsSincronoEnvio/a:LoteRps/@Id", ns).Value);
+                Assert.Equal("70000", lote.SelectSingleNode("//a:LoteRps/a:NumeroLote", ns).InnerText);
+                Assert.Equal("70000", lote.SelectSingleNode("//a:Rps/a:IdentificacaoRps/a:Numero", ns).InnerText);
+                var consulta = Remessa(servico.Pedidos[2]);
+                Assert.Equal("70000", consulta.GetElementsByTagName("IdentificacaoRps", Abrasf)[0]["Numero", Abrasf].InnerText);
+                Assert.Equal("6006", nfse.NumeroNFSe);
+            }
+        }
+
+        [Fact]
         public void CabecalhoVaiComoXmlBemFormado()
         {
             var nfse = NotaTeste.Nota();

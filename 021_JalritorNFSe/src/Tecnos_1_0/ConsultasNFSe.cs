@@ -313,9 +313,8 @@ namespace Jalritor.NFS_e.Tecnos_1_0
 
             long numeroRPS = 0;
             numeroRPS = long.TryParse(nfse.NumeroRPS, out numeroRPS) ? numeroRPS : 0;
-            // An unparsable RPS number becomes 0; Convert.ToUInt16 throws OverflowException above
-            // 65535 or below 0.
-            identificacaoRPS.Numero = Convert.ToUInt16(numeroRPS);
+            // An unparsable RPS number becomes 0; Convert.ToUInt64 throws OverflowException below 0.
+            identificacaoRPS.Numero = Convert.ToUInt64(numeroRPS);
             identificacaoRPS.Serie = nfse.SerieRPS;
             // TipoRPS must fit a byte or Convert.ToByte throws.
             identificacaoRPS.Tipo = Convert.ToByte(nfse.TipoRPS); //RPS

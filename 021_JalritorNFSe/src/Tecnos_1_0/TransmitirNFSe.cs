@@ -183,9 +183,9 @@ namespace Jalritor.NFS_e.Tecnos_1_0
             enviarLoteRps.LoteRps = new EnviarLoteRpsSincronoEnvioLoteRps();
 
             string NumeroNota = nfse.NumeroNota;
-            // Convert.ToUInt16 throws for a note number that is not numeric or above 65535, so the
-            // lot id and NumeroLote only hold notes 0 to 65535. For note 123 the Id is "L123".
-            ushort id = Convert.ToUInt16(NumeroNota);
+            // Convert.ToUInt64 throws for a note number that is not numeric or negative. For note
+            // 123 the Id is "L123".
+            ulong id = Convert.ToUInt64(NumeroNota);
 
             enviarLoteRps.LoteRps.Id = string.Format("L{0}", id);
             // new decimal(2001, 0, 0, false, 2) is 2001 scaled by 10^2, so versao is 20.01.
@@ -230,7 +230,7 @@ namespace Jalritor.NFS_e.Tecnos_1_0
             int tiporps = 1; tiporps = int.TryParse(nfse.TipoRPS.ToString(), out tiporps) ? tiporps : 1;
             
             LoteRpsIn.IdentificacaoRps = new EnviarLoteRpsSincronoEnvioLoteRpsListaRpsRpsTcDeclaracaoPrestacaoServicoInfDeclaracaoPrestacaoServicoRpsIdentificacaoRps 
-                                                 {Numero = Convert.ToUInt16(NumeroRPS), 
+                                                 {Numero = Convert.ToUInt64(NumeroRPS),
                                                    Serie = SerieRPS, 
                                                    Tipo = Evvavex.Util.ConversorHelper.Byte(tiporps)};
             

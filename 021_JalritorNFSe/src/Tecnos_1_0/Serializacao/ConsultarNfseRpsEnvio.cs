@@ -18,7 +18,7 @@ namespace Jalritor.NFS_e.Tecnos_1_0.Serializacao.ConsultarNfseRpsEnvio
     [XmlType(AnonymousType = true, Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class ConsultarNfseRpsEnvioIdentificacaoRps
     {
-        public ushort Numero { get; set; }
+        public ulong Numero { get; set; }
         public string Serie { get; set; }
         public byte Tipo { get; set; }
     }

@@ -95,7 +95,7 @@ namespace Jalritor.NFS_e.Tecnos_1_0.Serializacao.EnviarLoteRpsSincronoEnvio
     [XmlType(AnonymousType = true, Namespace = "http://www.abrasf.org.br/nfse.xsd")]
     public partial class EnviarLoteRpsSincronoEnvioLoteRpsListaRpsRpsTcDeclaracaoPrestacaoServicoInfDeclaracaoPrestacaoServicoRpsIdentificacaoRps
     {
-        public ushort Numero { get; set; }
+        public ulong Numero { get; set; }
         public string Serie { get; set; }
         public byte Tipo { get; set; }
     }
