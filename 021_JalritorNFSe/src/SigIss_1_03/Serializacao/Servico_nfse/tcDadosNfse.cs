@@ -42,7 +42,7 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         
         /// <summary>
         /// Value-type fields with no matching Specified flag are always serialized. A missing
-        /// element on read leaves the default (0 for int, 0.0 for float, false for bool) and cannot
+        /// element on read leaves the default (0 for int and decimal, false for bool) and cannot
         /// be told apart from a real zero.
         /// </summary>
         private int prestadorCodigoMunicipioField;
@@ -54,17 +54,16 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         private string discriminacaoField;
         
         /// <summary>
-        /// Amounts and rates are stored as float, which holds about seven significant digits. For
-        /// example, 1234567.89 is stored near 1234568, so large amounts can lose cents on the way
-        /// in and out.
+        /// Amounts and rates are stored as decimal, so they keep every digit of the reply, cents
+        /// included, on the way in and out.
         /// </summary>
-        private float aliquotaField;
+        private decimal aliquotaField;
         
         private string situacaoField;
         
-        private float valorServicosField;
+        private decimal valorServicosField;
         
-        private float valorDeducoesField;
+        private decimal valorDeducoesField;
         
         /// <summary>
         /// The Specified flags follow the XmlSerializer naming convention. When a flag is false,
@@ -73,35 +72,35 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         /// </summary>
         private bool valorDeducoesFieldSpecified;
         
-        private float baseCalculoField;
+        private decimal baseCalculoField;
         
-        private float valorIssField;
+        private decimal valorIssField;
         
         private bool valorIssFieldSpecified;
         
-        private float valorIrField;
+        private decimal valorIrField;
         
         private bool valorIrFieldSpecified;
         
-        private float valorPisField;
+        private decimal valorPisField;
         
         private bool valorPisFieldSpecified;
         
-        private float valorCofinsField;
+        private decimal valorCofinsField;
         
         private bool valorCofinsFieldSpecified;
         
-        private float valorCsllField;
+        private decimal valorCsllField;
         
         private bool valorCsllFieldSpecified;
         
-        private float valorInssField;
+        private decimal valorInssField;
         
         private bool valorInssFieldSpecified;
         
         private bool issRetidoField;
         
-        private float valorLiquidoNfseField;
+        private decimal valorLiquidoNfseField;
         
         private int codigoMunicipioField;
         
@@ -320,11 +319,11 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         }
         
         /// <summary>
-        /// This is written with the serializer's invariant float formatting, with a dot as the
+        /// This is written with the serializer's invariant decimal formatting, with a dot as the
         /// decimal separator, whatever the current culture.
         /// </summary>
         [System.Xml.Serialization.XmlElementAttribute(ElementName="Aliquota")]
-        public float Aliquota {
+        public decimal Aliquota {
             get {
                 return this.aliquotaField;
             }
@@ -344,7 +343,7 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         }
         
         [System.Xml.Serialization.XmlElementAttribute(ElementName="ValorServicos")]
-        public float ValorServicos {
+        public decimal ValorServicos {
             get {
                 return this.valorServicosField;
             }
@@ -354,7 +353,7 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         }
         
         [System.Xml.Serialization.XmlElementAttribute(ElementName="ValorDeducoes")]
-        public float ValorDeducoes {
+        public decimal ValorDeducoes {
             get {
                 return this.valorDeducoesField;
             }
@@ -382,7 +381,7 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         /// always emitted, as 0 if never set.
         /// </summary>
         [System.Xml.Serialization.XmlElementAttribute(ElementName="BaseCalculo")]
-        public float BaseCalculo {
+        public decimal BaseCalculo {
             get {
                 return this.baseCalculoField;
             }
@@ -392,7 +391,7 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         }
         
         [System.Xml.Serialization.XmlElementAttribute(ElementName="ValorIss")]
-        public float ValorIss {
+        public decimal ValorIss {
             get {
                 return this.valorIssField;
             }
@@ -416,7 +415,7 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         }
         
         [System.Xml.Serialization.XmlElementAttribute(ElementName="ValorIr")]
-        public float ValorIr {
+        public decimal ValorIr {
             get {
                 return this.valorIrField;
             }
@@ -436,7 +435,7 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         }
         
         [System.Xml.Serialization.XmlElementAttribute(ElementName="ValorPis")]
-        public float ValorPis {
+        public decimal ValorPis {
             get {
                 return this.valorPisField;
             }
@@ -456,7 +455,7 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         }
         
         [System.Xml.Serialization.XmlElementAttribute(ElementName="ValorCofins")]
-        public float ValorCofins {
+        public decimal ValorCofins {
             get {
                 return this.valorCofinsField;
             }
@@ -476,7 +475,7 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         }
         
         [System.Xml.Serialization.XmlElementAttribute(ElementName="ValorCsll")]
-        public float ValorCsll {
+        public decimal ValorCsll {
             get {
                 return this.valorCsllField;
             }
@@ -496,7 +495,7 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         }
         
         [System.Xml.Serialization.XmlElementAttribute(ElementName="ValorInss")]
-        public float ValorInss {
+        public decimal ValorInss {
             get {
                 return this.valorInssField;
             }
@@ -531,10 +530,10 @@ namespace Jalritor.NFS_e.SigIss_1_03.Serializacao.Servico_nfse
         
         /// <summary>
         /// Nothing here derives this from the other amounts. Whatever the caller assigns is sent as
-        /// is, with float rounding.
+        /// is.
         /// </summary>
         [System.Xml.Serialization.XmlElementAttribute(ElementName="ValorLiquidoNfse")]
-        public float ValorLiquidoNfse {
+        public decimal ValorLiquidoNfse {
             get {
                 return this.valorLiquidoNfseField;
             }
