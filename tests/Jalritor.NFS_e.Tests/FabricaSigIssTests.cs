@@ -6,8 +6,8 @@ using Xunit;
 namespace Jalritor.NFS_e.Tests
 {
     /// <summary>
-    /// SigIss 1.03 through the factory: the note that the query gives back comes back into the
-    /// invoice.
+    /// SigIss 1.03 through the factory: the note that the query gives back (its print link and
+    /// amounts) comes back into the invoice.
     /// </summary>
     [Collection("Fabrica")]
     public class FabricaSigIssTests
@@ -31,6 +31,16 @@ namespace Jalritor.NFS_e.Tests
             using (new ServicoMunicipalLocal(Provedor.SigIss_1_03, Resposta(dados)))
                 new ConsultaNFSe().Consultar(nfse, CertificadoTeste.Certificado(), TipoServicoNFSe.Servico_consultar_nfse_rps);
             return nfse;
+        }
+
+        [Fact]
+        public void NotaSemObservacoesGuardaOLinkDeImpressao()
+        {
+            var nfse = Consultar("<ValorServicos>1000.00</ValorServicos>");
+
+            Assert.Equal(TipoSituacaoNFSe.Processado_Com_Sucesso, nfse.Situacao);
+            Assert.Equal("SIG-CV", nfse.Codigo_Verificacao);
+            Assert.Equal("https://nfse.exemplo/imprimir?n=70001", nfse.LinkNfse);
         }
 
         [Fact]

@@ -87,16 +87,14 @@ namespace Jalritor.NFS_e.SigIss_1_03
                 {
                     Nfse.Codigo_Verificacao = tcReturnNfse.IdentificacaoNfse.CodigoVerificacao;
                 }
-                // The print link is read only inside this branch, so a note without observations
-                // keeps its previous link.
                 if (!string.IsNullOrWhiteSpace(infoNfse.Observacoes))
                 {
                     string strMensagemRetorno = infoNfse.Observacoes;
                     // The observation is appended once, so repeated queries do not duplicate it.
                     if (!Nfse.MensagemAdicional.Contains(strMensagemRetorno)) Nfse.MensagemAdicional += " " + strMensagemRetorno;
                     Nfse.OutrasInformacoes = strMensagemRetorno;
-                    Nfse.LinkNfse = tcReturnNfse.IdentificacaoNfse.LinkImpressao;
                 }
+                Nfse.LinkNfse = tcReturnNfse.IdentificacaoNfse.LinkImpressao;
                 // The file name uses NumeroNFSe after the possible update above, so it matches the
                 // number the service returned.
                 var strArquivoDistribuicao = Path.Combine(PathArquivos.NFSe_Distribuicao, string.Format("NFSe_{0}_{1}.xml", Nfse.NumeroNFSe, Nfse.CodEmpresas));
