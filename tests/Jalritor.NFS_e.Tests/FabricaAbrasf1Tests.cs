@@ -10,7 +10,7 @@ namespace Jalritor.NFS_e.Tests
     /// <summary>
     /// The ABRASF 1.0 family (SpeedGov) through the factory: the batch goes out signed, the
     /// answers (protocol, batch processed, the invoice of the RPS) come back into the invoice, and
-    /// a cancellation request is built and signed.
+    /// a cancellation request is built and signed; Publica numbers its batch by date and time.
     /// </summary>
     [Collection("Fabrica")]
     public class FabricaAbrasf1Tests
@@ -96,6 +96,31 @@ namespace Jalritor.NFS_e.Tests
                 Assert.Equal(TipoSituacaoNFSe.Processado_Com_Sucesso, nfse.Situacao);
                 Assert.Equal("9001", nfse.NumeroNFSe);
                 Assert.Equal("AB12CD", nfse.Codigo_Verificacao);
+            }
+        }
+
+        [Fact]
+        public void LoteDaPublicaLevaDataEHoraCompletasNoNumero()
+        {
+            var nfse = NotaTeste.Nota();
+            const string recusa = "<EnviarLoteRpsResposta xmlns=\"http://www.publica.inf.br\"><ListaMensagemRetorno><MensagemRetorno>" +
+                                  "<Codigo>E45</Codigo><Mensagem>Recusado</Mensagem></MensagemRetorno></ListaMensagemRetorno></EnviarLoteRpsResposta>";
+            System.Func<string, string> resposta = corpo => ServicoMunicipalLocal.Envelope(
+                "<RecepcionarLoteRpsResponse xmlns=\"http://service.nfse.integracao.ws.publica/\"><RecepcionarLoteRpsResult>" +
+                ServicoMunicipalLocal.Escapar(recusa) + "</RecepcionarLoteRpsResult></RecepcionarLoteRpsResponse>");
+            using (var servico = new ServicoMunicipalLocal(Provedor.Publica_1_0, resposta))
+            {
+                long antes = long.Parse(DateTime.Now.ToString("yyyyMMddHHmmss"));
+                new EnvioNFSe().Transmitir(nfse, CertificadoTeste.Certificado());
+                long depois = long.Parse(DateTime.Now.ToString("yyyyMMddHHmmss"));
+
+                var soap = new XmlDocument();
+                soap.LoadXml(servico.Pedidos.Single());
+                var lote = new XmlDocument();
+                lote.LoadXml(soap.GetElementsByTagName("XML")[0].InnerText);
+                var numero = lote.GetElementsByTagName("NumeroLote", "http://www.publica.inf.br")[0].InnerText;
+                Assert.Equal(nfse.NumeroLote, numero);
+                Assert.InRange(long.Parse(numero), antes, depois);
             }
         }
 

@@ -210,7 +210,7 @@ namespace Jalritor.NFS_e.Publica_1_0
 
             // The value is both the lot number sent and the one stored on nfse, so a later status
             // query uses the same number.
-            string Lote = DateTime.Now.ToString("yyyyddmmss");
+            string Lote = DateTime.Now.ToString("yyyyMMddHHmmss");
             nfse.NumeroLote = Lote.ToString();
             enviarLoteRps.LoteRps.NumeroLote = Lote.ToString();
 
