@@ -279,6 +279,23 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal("5" + "14072025" + "000000000000010", l[2].Substring(141, 24));
         }
 
+        [Theory]
+        [InlineData(0)]
+        [InlineData(10)]
+        public void RemessaCobrancaCnab240DoSofisaTem240ColunasComQualquerBancoVinculado(int bancoVinculado)
+        {
+            var b = NovoBoleto(637);
+            b.Carteira = "1"; b.BancoVinculado = bancoVinculado;
+
+            var l = Remessa(Layout.CNAB_240, b);
+            Assert.Equal(6, l.Length);
+            Assert.All(l, x => Assert.Equal(240, x.Length));
+            // Segment P: the document number at 63-77, then the due date.
+            Assert.Equal("NF123          " + "14072025", l[2].Substring(62, 23));
+            // Segment Q: the slip's number at 213-232.
+            Assert.Equal("12345678901234567   ", l[3].Substring(212, 20));
+        }
+
         [Fact]
         public void RemessaCobrancaCnab400DoBancoDoBrasilIdentificaOEmitenteESuaConta()
         {

@@ -193,8 +193,8 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Sofisa.Layouts
             detalhe.Append(FuncoesHelper.FormataCampo(boleto.Agencia.SomenteNumeros(), 6, "0", AlinhametoValor.Direita));
             detalhe.Append(FuncoesHelper.FormataCampo(boleto.Conta.SomenteNumeros(), 14, "0", AlinhametoValor.Direita));
 
-            // When BancoVinculado is 10, extra fixed fields are inserted before and after the
-            // portfolio, which lengthens this record compared with other banks.
+            // The 20-column title identification: fixed fields when BancoVinculado is 10, the
+            // slip's number otherwise.
             if (boleto.BancoVinculado == 10)
             {
                 detalhe.Append("4");
@@ -203,18 +203,17 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Sofisa.Layouts
                 detalhe.Append("000");
                 detalhe.Append(FuncoesHelper.FormataCampo("0", 11, "0", AlinhametoValor.Esquerda));
             }
+            else
+                detalhe.Append(FuncoesHelper.FormataCampo(boleto.NossoNumero, 20, " ", AlinhametoValor.Esquerda));
 
             // Carteira is appended as is, with no padding, so its length affects every column that
             // follows.
             detalhe.Append(boleto.Carteira);
 
-            if (boleto.BancoVinculado == 10)
-            {
-                detalhe.Append("1");
-                detalhe.Append("1");
-                detalhe.Append("2");
-                detalhe.Append("2");
-            }
+            detalhe.Append("1");
+            detalhe.Append("1");
+            detalhe.Append("2");
+            detalhe.Append("2");
 
             detalhe.Append(FuncoesHelper.FormataCampo(boleto.NumeroDocumento, 15, " ", AlinhametoValor.Esquerda));
             detalhe.AppendFormat("{0:ddMMyyyy}", boleto.DataVencimento);
@@ -356,10 +355,11 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Sofisa.Layouts
                 detalhe.Append(FuncoesHelper.FormataCampo(" ", 40, " ", AlinhametoValor.Esquerda));
             }
 
-            // These three extra columns are written only for BancoVinculado 10, so the record
-            // length differs by bank.
+            // The correspondent bank's code: 033 for BancoVinculado 10, zeros otherwise.
             if (boleto.BancoVinculado == 10)
                 detalhe.Append("033");
+            else
+                detalhe.Append("000");
             
             detalhe.Append(FuncoesHelper.FormataCampo(boleto.NossoNumero, 20, " ", AlinhametoValor.Esquerda));
             detalhe.Append(FuncoesHelper.FormataCampo(" ", 8, " ", AlinhametoValor.Esquerda));
