@@ -297,6 +297,19 @@ namespace Jalritor.Boleto.Tests
         }
 
         [Fact]
+        public void RemessaCobrancaCnab240DoBradescoEscreveOsJurosDoCodigo1EmValorPorDia()
+        {
+            // Interest code 1 (value per day): 2% of 150.75 is 3.02 a day, as the slip prints it.
+            var b = NovoBoleto(237);
+            b.CodigoJurosMora = 1; b.JurosMora = 2m;
+
+            var p = Remessa(Layout.CNAB_240, b)[2];
+            Assert.Equal(240, p.Length);
+            Assert.Equal("1" + "00000000" + "000000000000302", p.Substring(117, 24));
+            Assert.Equal(2m, b.JurosMora);
+        }
+
+        [Fact]
         public void RemessaCobrancaCnab400DoBancoDoBrasilIdentificaOEmitenteESuaConta()
         {
             // A company issuing to a person (CPF), with a six-digit account.

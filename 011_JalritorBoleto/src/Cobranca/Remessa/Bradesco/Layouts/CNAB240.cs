@@ -400,12 +400,17 @@ namespace Jalritor.Boleto.Cobranca.Remessa.Bradesco.Layouts
 
             if (boleto.JurosMora > 0)
             {
-                // The interest date is sent as zeros. The amount is JurosMora in cents.
+                // The interest date is sent as zeros. Code 1 turns the percentage into the daily
+                // amount the slip prints (150.75 at 2 gives 3.02, written as 302); other codes
+                // write JurosMora in cents.
                 detalhe.Append(FuncoesHelper.FormataCampo(boleto.CodigoJurosMora.ToString(), 1, "0", AlinhametoValor.Direita));
 
                 detalhe.Append("00000000");
 
-                detalhe.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100);
+                if (boleto.CodigoJurosMora == 1)
+                    detalhe.AppendFormat("{0:000000000000000}", (boleto.Valor * boleto.JurosMora / 100).Round(2) * 100);
+                else
+                    detalhe.AppendFormat("{0:000000000000000}", boleto.JurosMora * 100);
             }
             else
             {
