@@ -25,13 +25,9 @@ namespace Jalritor.Impostos {
         Venda_a_Orgaos_Publicos = 8,
         [Description("Outros")]
         Outros = 9,
-        /// <summary>
-        /// DeficienteCondutor and Deficiente_não_Condutor both equal 10. A stored 10 cannot tell
-        /// them apart, and ToString or a description lookup by value yields only one of them.
-        /// </summary>
         [Description("Deficiente Condutor")]
         DeficienteCondutor = 10,
         [Description("Deficiente Não Condutor")]
-        Deficiente_não_Condutor = 10,
+        Deficiente_não_Condutor = 11,
     }
 }

@@ -62,6 +62,17 @@ namespace Jalritor.Impostos.Tests
             Assert.Equal(132m, r.ValorICMSST);
         }
 
+        [Fact]
+        public void DesoneracaoDeficienteNaoCondutorLevaOCodigoOficial11()
+        {
+            // An exempt item relieved for a disabled non-driver carries reason 11 (10 is the driver's).
+            var r = new CalculoImposto(NovaVenda("SP", new RegraICMS { CST = "40", AliquotaICMS = 18, PercentualBaseCalculoICMS = 100, CodigoMotivoDesoneracaoICMS = CodigoMotivoDesoneracaoICMS.Deficiente_não_Condutor })).Calcular()[0];
+
+            Assert.Equal(180m, r.ValorICMSDesonerado);
+            Assert.Equal(11, (int)r.CodigoMotivoDesoneracaoICMS);
+            Assert.Equal("Deficiente_não_Condutor", r.CodigoMotivoDesoneracaoICMS.ToString());
+        }
+
         private static Venda VendaConsumidorFinalMG(TipoCalculoDIFAL tipo)
         {
             var venda = NovaVenda("MG", new RegraICMS { CST = "00", AliquotaICMS = 12, PercentualBaseCalculoICMS = 100, AliquotaInternaUFDestino = 18, TipoCalculoDIFAL = tipo, TipoBaseCalculoDIFAL = Jalritor.Util.BaseCalculoDIFAL.BaseICMS });
