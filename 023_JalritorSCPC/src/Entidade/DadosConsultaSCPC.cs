@@ -7,16 +7,16 @@ namespace Jalritor.SCPC.Entidades
         public int CodigoFilial { get; set; }
         public string Senha { get; set; }
         public Ocorrencia Ocorrencia { get; set; }
-        public long CPFCNPJ { get; set; }
+        public string CPFCNPJ { get; set; }
         public TipoAmbiente TipoAmbiente { get; set; }
         public OperacaoManutencao Operacao { get; set; }
         public OcorrenciaManutencao OcorrenciaManutencao { get; set; }
 
         /// <summary>
-        /// Decided by digit count of the number as a long, so leading zeros are lost: more than 11
+        /// Decided by digit count of CPFCNPJ, given as its digits with leading zeros: more than 11
         /// digits gives 2, otherwise 1.
         /// </summary>
-        internal int TipoPessoa => CPFCNPJ.ToString().Length > 11 ? 2 : 1;
+        internal int TipoPessoa => CPFCNPJ.Length > 11 ? 2 : 1;
     }
 
 }
