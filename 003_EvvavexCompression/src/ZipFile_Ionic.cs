@@ -63,8 +63,10 @@ namespace Evvavex.Compression
                     zip.CodecBufferSize = 128 * 1024; // 128KB
 
                     // Adicionar diretórios e subdiretórios (recursivo) com walk de directories para não limitar a profundidade
+                    // One folder goes to the archive root; several go each under its own name, so
+                    // equal relative names in different folders do not clash.
                     foreach (var pasta in pastaOrigem)
-                        zip.AddDirectory(pasta);
+                        zip.AddDirectory(pasta, pastaOrigem.Count > 1 ? new DirectoryInfo(pasta).Name : null);
 
                     // Adicionar evento para monitorar o progresso
                     zip.SaveProgress += (sender, e) =>
@@ -197,8 +199,9 @@ namespace Evvavex.Compression
                 zip.CompressionLevel = Ionic.Zlib.CompressionLevel.Level3;//alterado para melhor desempenho e velocidade
                 zip.ParallelDeflateThreshold = -1;//isso faz com que os dados não possam ser compactados paralelamente, evitando o erro de "no room in the buffer"
                 // An empty directory name places the file at the archive root without its source
-                // folders.
-                zip.AddFile(arquivoOrigem, "");
+                // folders. An existing destination is read first, and an entry of the same name in it
+                // is replaced.
+                zip.UpdateFile(arquivoOrigem, "");
                 zip.UseZip64WhenSaving = Ionic.Zip.Zip64Option.AsNecessary;
                 // Aumentar buffers para melhor performance
                 zip.BufferSize = 758 * 1024;      // 758KB

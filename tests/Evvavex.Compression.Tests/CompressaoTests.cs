@@ -53,6 +53,22 @@ namespace Evvavex.Compression.Tests
         }
 
         [Fact]
+        public void CompactaVariasPastasComONomeDeCadaUma()
+        {
+            Directory.CreateDirectory(Path.Combine(_pasta, "outra", "sub"));
+            File.WriteAllText(Path.Combine(_pasta, "outra", "sub", "nota.xml"), "<outra/>");
+            string zip = Path.Combine(_pasta, "backup.zip");
+            string destino = Path.Combine(_pasta, "destino");
+
+            string erro = new ZipFile_Ionic().CompressDirectory(new System.Collections.Generic.List<string> { Path.Combine(_pasta, "origem"), Path.Combine(_pasta, "outra") }, zip, "");
+            Assert.Equal(string.Empty, erro);
+            new ZipFile_Ionic().DecompressFile(zip, destino);
+
+            Assert.Equal("<nota/>", File.ReadAllText(Path.Combine(destino, "origem", "sub", "nota.xml")));
+            Assert.Equal("<outra/>", File.ReadAllText(Path.Combine(destino, "outra", "sub", "nota.xml")));
+        }
+
+        [Fact]
         public void CompactaArquivoEDescompacta()
         {
             string zip = Path.Combine(_pasta, "nota.zip");
@@ -60,6 +76,19 @@ namespace Evvavex.Compression.Tests
             new ZipFile_Ionic().DecompressFile(zip, Path.Combine(_pasta, "saida"));
 
             Assert.Equal("<nota/>", File.ReadAllText(Path.Combine(_pasta, "saida", "nota.xml")));
+        }
+
+        [Fact]
+        public void CompactaArquivoDeNovoNoMesmoZipTrocaAEntrada()
+        {
+            string zip = Path.Combine(_pasta, "nota.zip");
+            string arquivo = Path.Combine(_pasta, "origem", "sub", "nota.xml");
+            new ZipFile_Ionic().CompressFile(arquivo, zip);
+            File.WriteAllText(arquivo, "<nova/>");
+            new ZipFile_Ionic().CompressFile(arquivo, zip);
+            new ZipFile_Ionic().DecompressFile(zip, Path.Combine(_pasta, "saida"));
+
+            Assert.Equal("<nova/>", File.ReadAllText(Path.Combine(_pasta, "saida", "nota.xml")));
         }
 
         [Fact]
