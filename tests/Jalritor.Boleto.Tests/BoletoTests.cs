@@ -498,6 +498,41 @@ namespace Jalritor.Boleto.Tests
         }
 
         [Fact]
+        public void RetornoCnab240DoBanrisulDaAoTituloLiquidadoOSeuTipoDeRetorno()
+        {
+            string Linha(params (int pos, string valor)[] campos)
+            {
+                var sb = new StringBuilder(new string(' ', 240));
+                foreach (var c in campos) { sb.Remove(c.pos - 1, c.valor.Length); sb.Insert(c.pos - 1, c.valor); }
+                return sb.ToString();
+            }
+            string T(string codigo, string nossoNumero) =>
+                Linha((1, "04100013"), (14, "T"), (16, codigo), (38, nossoNumero), (74, "14072025"), (82, "000000000015075"));
+            string U(string codigo) =>
+                Linha((1, "04100013"), (14, "U"), (16, codigo), (78, "000000000015075"), (138, "15072025"), (146, "16072025"));
+            string caminho = Path.GetTempFileName();
+            // Slip 1 settled and followed by its code-28 fee line; slip 2 settled and followed by
+            // slip 3, whose entry is confirmed (02).
+            File.WriteAllLines(caminho, new[]
+            {
+                Linha((1, "04100000")),
+                T("06", "111"), U("06"), T("28", "111"),
+                T("06", "222"), U("06"),
+                T("02", "333"), U("02"),
+                Linha((1, "04199999"))
+            });
+
+            var lista = new Cobranca.Retorno.Retorno().CarregarRetorno(new Cobranca.Retorno.Entidades.MV_FiltrosParametros
+            {
+                TipoRetorno = Cobranca.Retorno.TipoRetorno.Arquivo, NumeroBanco = 41, DiretorioArquivo = caminho
+            });
+            File.Delete(caminho);
+
+            Assert.Equal("Liquidacao", lista.Single(t => t.NossoNumero == "111" && !t.Tarifa).TipoRetorno);
+            Assert.Equal("Liquidacao", lista.Single(t => t.NossoNumero == "222" && !t.Tarifa).TipoRetorno);
+        }
+
+        [Fact]
         public void RetornoCnab400DoDaycovalCreditaNaDataDeCreditoDoArquivo()
         {
             string caminho = Path.GetTempFileName();

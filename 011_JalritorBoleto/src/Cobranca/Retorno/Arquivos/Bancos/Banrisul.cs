@@ -135,6 +135,7 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                                 // A zeroed credit date means the bank gave none, so today's date
                                 // is used instead.
                                 if (_dtCredito == "00/00/0000") _dtCredito = DateTime.Now.ToString("dd/MM/yyyy");
+                                _Titulos.TipoRetorno = RetornaTipoRetorno(TextoHelper.Substring(_linha, 15, 2));
                             }
 
                             // Reads ahead for a code-28 fee line of the same slip. At end of file
@@ -160,9 +161,6 @@ namespace Jalritor.Boleto.Cobranca.Retorno.Arquivos.Bancos
                                 _processarLinha = true;
                             }
 
-                            // The return type comes from the look-ahead line's code. For example,
-                            // a matching 28 line leaves it empty, because 28 is not mapped.
-                            _Titulos.TipoRetorno = RetornaTipoRetorno(TextoHelper.Substring(_linha, 15, 2));
                             _Titulos.ValorTarifa = _tarifaTitulo;
                             _Titulos.DataCredito = _dtCredito.Date();
                             _Titulos.DataPagamentoBoleto = _dtPagamentoBoleto.Date();
