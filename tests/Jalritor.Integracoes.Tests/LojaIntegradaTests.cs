@@ -22,5 +22,22 @@ namespace Jalritor.Integracoes.Tests
                 Assert.Equal("55", produto.CodigoProdutoIntegracao);
             }
         }
+
+        [Fact]
+        public void IntegrarProduto_RemovalWithoutStoredId_RemovesTheProductFoundBySku()
+        {
+            using (var servidor = new ServidorLocal((metodo, caminho) => metodo == "GET"
+                ? Tuple.Create(200, "{\"meta\":{\"limit\":10,\"offset\":0,\"total_count\":1},\"objects\":[{\"id\":88,\"sku\":\"7\",\"nome\":\"Caneca\"}]}")
+                : Tuple.Create(200, "{\"id\":88}")))
+            {
+                var loja = new ECommerces.ECommerces(new ECommerceConfiguracao { Tipo = TipoECommerce.LojaIntegrada, WebService = servidor.Url, ChaveAPILojaIntegrada = "chave", ChaveAplicacaoLojaIntegrada = "app" });
+
+                var produto = loja.IntegrarProduto(new Produto { Cod = 7, CodigoProdutoIntegracao = "", Nome = "Caneca", Excluir = true });
+
+                Assert.Equal("PUT", servidor.Requisicoes[1].Metodo);
+                Assert.StartsWith("/produto/88?", servidor.Requisicoes[1].Caminho);
+                Assert.Equal("EXCLUIR", produto.MensagemErro);
+            }
+        }
     }
 }

@@ -146,7 +146,7 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
         }
 
         /// <summary>
-        /// Removal is a PUT that sets removido on the stored id, not an HTTP DELETE.
+        /// Removal is a PUT that sets removido on the id found by SKU, not an HTTP DELETE.
         /// </summary>
         private void Delete(Entidades.Produto produto)
         {
@@ -181,8 +181,8 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
                 try
                 {
                     var json = JsonHelper.SerializeObject(ppr);
-                    // The PUT targets the id held locally, not the id the SKU search returned.
-                    var retorno = new Comunicacao(urlComunicacao, "/produto/" + produto.CodigoProdutoIntegracao.ToString()).PutJsonAsync(json, dictionary);
+                    // The PUT targets the id the SKU search returned, not the id held locally.
+                    var retorno = new Comunicacao(urlComunicacao, "/produto/" + listaProdutos.ListaProdutosIntegrados[0].CodigoProdutoIntegracao).PutJsonAsync(json, dictionary);
                     System.Threading.Thread.Sleep(1000); //Tratando rate limit
 
                     pr = JsonHelper.DeserializeObject<ProdutoResponse>(retorno);

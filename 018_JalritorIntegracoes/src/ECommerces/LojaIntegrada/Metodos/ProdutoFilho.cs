@@ -189,9 +189,9 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
                 try
                 {
                     var json = JsonHelper.SerializeObject(ppr);
-                    // The PUT uses the variant's locally stored id, not the one found by the SKU
-                    // search.
-                    var retorno = new Comunicacao(urlComunicacao, "/produto/" + produtoFilho.CodigoVarianteIntegracao.ToString()).PutJsonAsync(json, dictionary);
+                    // The PUT uses the id found by the SKU search, not the variant's locally
+                    // stored one.
+                    var retorno = new Comunicacao(urlComunicacao, "/produto/" + listaProdutos.ListaProdutosIntegrados[0].CodigoProdutoIntegracao).PutJsonAsync(json, dictionary);
                     System.Threading.Thread.Sleep(1000); //Tratando rate limit
 
                     pr = JsonHelper.DeserializeObject<ProdutoResponse>(retorno);

@@ -138,7 +138,7 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
         }
 
         /// <summary>
-        /// Removal is a PUT with removido set on the stored id, done only if the SKU search finds
+        /// Removal is a PUT with removido set on the id the SKU search finds, done only if it finds
         /// the product.
         /// </summary>
         private void Delete(Entidades.Produto produto)
@@ -174,7 +174,7 @@ namespace Jalritor.Integracoes.ECommerces.LojaIntegrada.Metodos
                 try
                 {
                     var json = JsonHelper.SerializeObject(ppr);
-                    var retorno = new Comunicacao(urlComunicacao, "/produto/" + produto.CodigoProdutoIntegracao.ToString()).PutJsonAsync(json, dictionary);
+                    var retorno = new Comunicacao(urlComunicacao, "/produto/" + listaProdutos.ListaProdutosIntegrados[0].CodigoProdutoIntegracao).PutJsonAsync(json, dictionary);
                     System.Threading.Thread.Sleep(1000); //Tratando rate limit
 
                     pr = JsonHelper.DeserializeObject<ProdutoResponse>(retorno);
