@@ -5,6 +5,7 @@ using Jalritor.Integracoes.Mensagens.Whatsapp.Entidades;
 using Jalritor.Integracoes.Mensagens.Whatsapp.Funcionalidades;
 using Jalritor.Util;
 using Jalritor.Util.API;
+using Jalritor.Util.API.Entidades;
 using System;
 using System.Collections.Generic;
 using WhatsappBusiness.CloudApi;
@@ -140,14 +141,15 @@ namespace Jalritor.Integracoes.Mensagens.Whatsapp
         public string SalvarMidia(byte[] arquivo, string mediaType, string idSessaoUpload)
         {
             string retorno = string.Empty;
-            Dictionary<string, object> cabecalho = new Dictionary<string, object>();
-            cabecalho.Add("file_offset", 0);
+            List<ParameterHeader> cabecalho = new List<ParameterHeader>();
+            cabecalho.Add(new ParameterHeader { Name = "file_offset", Value = "0" });
 
             try
             {
                 retorno = new Comunicacao(_baseUrl, idSessaoUpload)
                     .asAuthenticationHeaderOAuth(this._config.AccessToken)
-                    .asMediaType("multipart/form-data")
+                    .asParameterHeader(cabecalho)
+                    .asMediaType(mediaType)
                     .PostJsonAsync(arquivo);
             }
             catch (Exception er)
