@@ -2959,6 +2959,9 @@ namespace Jalritor.Impostos
 							regrasPisCofinsRetencao.RemoveAll(x => !x.NCM.Equals(ncmProduto));
 					}
 				}
+
+				if (regrasPisCofinsRetencao.Count > 0)
+					regraPisCofinsRetencao = regrasPisCofinsRetencao.First();
 			}
 
 			return regraPisCofinsRetencao;
@@ -2981,7 +2984,7 @@ namespace Jalritor.Impostos
 
 			if (regraPisCofinsRetencao != null)
 			{
-				temp_PISCOFINS_aliquotaRetencao_pis = regraPisCofinsRetencao.AliquotaRetencaoCofins;
+				temp_PISCOFINS_aliquotaRetencao_pis = regraPisCofinsRetencao.AliquotaRetencaoPis;
 				temp_PISCOFINS_aliquotaRetencao_cofins = regraPisCofinsRetencao.AliquotaRetencaoCofins;
 				mensagem = regraPisCofinsRetencao.Mensagem;
 			}

@@ -177,5 +177,17 @@ namespace Jalritor.Impostos.Tests
             Assert.Equal(13.53m, r.ValorPis);
             Assert.Equal(62.32m, r.ValorCofins);
         }
+
+        [Fact]
+        public void RetencaoPisCofinsPelaRegraDoItem()
+        {
+            // The rule retains 0.65% of PIS and 3% of COFINS on the item of 1000.
+            var venda = VendaTributada();
+            venda.RegrasPisCofinsRetencao.Add(new RegraPisCofinsRetencao { CodEmpresa = 1, NCM = "", AliquotaRetencaoPis = 0.65m, AliquotaRetencaoCofins = 3, Mensagem = "" });
+            var r = new CalculoImposto(venda).Calcular()[0];
+
+            Assert.Equal(6.50m, r.ValorPisRetencao);
+            Assert.Equal(30m, r.ValorCofinsRetencao);
+        }
     }
 }
