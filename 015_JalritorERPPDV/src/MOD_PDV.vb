@@ -320,7 +320,7 @@ Falha:  ' Se ocorrer algum erro
     ''' Stock available to sell. The remote branch returns the service figure minus the items
     ''' already in the current sale, read from the local sale file. The local branch subtracts those
     ''' items and also emitted, non-integrated pre-sales for this company. With a lot, the sale
-    ''' total counts the product's item quantities plus the quantities of that lot.
+    ''' total counts the quantities of the product's items of that grade plus those of that lot.
     ''' </summary>
     Public Function RetornaEstoque(CodEmpresas As Integer, CodProdutos As Integer, Optional Lote As String = "") As Decimal
         Dim itens As New List(Of Entidades.ItemVenda)
@@ -330,7 +330,7 @@ Falha:  ' Se ocorrer algum erro
         If Lote = "" Then
             QtdeItems = (From it In itens Where it.CodProdutos = CodProdutos Select it.Quantidade).Sum
         Else
-            QtdeItems = (From it In itens Where it.CodProdutos = CodProdutos Select it.Quantidade).Sum
+            QtdeItems = (From it In itens Where it.CodProdutos = CodProdutos AndAlso CStr(it.CodProdutosGradeTipo) = Lote Select it.Quantidade).Sum
 
             QtdeItems += (From it In itens Where it.CodProdutos = CodProdutos).
                           SelectMany(Function(x) x.Lotes).

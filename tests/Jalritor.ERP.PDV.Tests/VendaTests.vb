@@ -207,6 +207,23 @@ Public Class VendaTests
     End Sub
 
     ''' <summary>
+    ''' The stock of a lot (or grade) less only what the sale in progress takes from that lot.
+    ''' </summary>
+    <Fact>
+    Public Sub EstoqueDoLote_DescontaSoOLoteDaVenda()
+        Assert.Equal("", Banco.Db().ExecutaSQLDBLocal("Insert Into TAB_ProdutosEstoque (CodEmpresas, CodProdutos, EstoqueAtual, Lote) Values (1, 14, 10, 'A'), (1, 14, 10, 'B')"))
+        Banco.Entra()
+        Dim ComLotes As New Entidades.ItemVenda With {.Item = 1, .CodProdutos = 14, .Quantidade = 3}
+        ComLotes.Lotes.Add(New Entidades.ItemVendaLotes With {.Lote = "A", .Quantidade = 1})
+        ComLotes.Lotes.Add(New Entidades.ItemVendaLotes With {.Lote = "B", .Quantidade = 2})
+        Dim ComGrade As New Entidades.ItemVenda With {.Item = 2, .CodProdutos = 12, .Quantidade = 2, .CodProdutosGradeTipo = 1}
+        Entidades.Serializacao(Of Entidades.ItemVenda).Serialize(New List(Of Entidades.ItemVenda) From {ComLotes, ComGrade}, Entidades.Enumerados.pathArquivo.ItemVenda)
+
+        Assert.Equal(8D, New MOD_PDV().RetornaEstoque(1, 14, "B"))
+        Assert.Equal(3D, New MOD_PDV().RetornaEstoque(1, 12, "1"))
+    End Sub
+
+    ''' <summary>
     ''' The list of price tables shows the active ones of the terminal's company that the user is not kept from; an
     ''' item added with the second chosen carries it.
     ''' </summary>
