@@ -276,20 +276,20 @@ Public Class MOD_TEFAccipiens
         Dim Arquivo = New System.IO.StreamReader(CaminhoArquivo)
         Do Until Arquivo.Peek() < 0
             Retorno = Arquivo.ReadLine
-            ' The matches are substring tests over the whole line. A "132" line replaces the brand
+            ' Each line is matched on the field name it starts with. A "132" line replaces the brand
             ' from "107" unless the brand is PIX. NSUHOST and 131 keep their first match, and M01
             ' keeps its last.
-            If Retorno.ToUpper.Contains("107") And String.IsNullOrEmpty(Bandeira) Then
+            If Retorno.ToUpper.StartsWith("107") And String.IsNullOrEmpty(Bandeira) Then
                 ' IndexOf is zero-based and Mid is one-based, so +2 starts right after "=". For
                 ' "107=VISA", IndexOf gives 3 and Mid(..., 5) returns "VISA".
                 Bandeira = Mid(Retorno, Retorno.ToUpper.IndexOf("=") + 2).Trim
-            ElseIf Retorno.ToUpper.Contains("132") And Not Bandeira = "PIX" Then
+            ElseIf Retorno.ToUpper.StartsWith("132") And Not Bandeira = "PIX" Then
                 Bandeira = Mid(Retorno, Retorno.ToUpper.IndexOf("=") + 2).Trim
-            ElseIf Retorno.ToUpper.Contains("NSUHOST") And String.IsNullOrEmpty(NumeroDocumento) Then
+            ElseIf Retorno.ToUpper.StartsWith("NSUHOST") And String.IsNullOrEmpty(NumeroDocumento) Then
                 NumeroDocumento = Mid(Retorno, Retorno.ToUpper.IndexOf("=") + 2).Trim
-            ElseIf Retorno.ToUpper.Contains("131") And String.IsNullOrEmpty(RedeAdquirinte) Then
+            ElseIf Retorno.ToUpper.StartsWith("131") And String.IsNullOrEmpty(RedeAdquirinte) Then
                 RedeAdquirinte = EnumHelper.RetornaDescricaoDoEnumerado(EnumHelper.RetornaEnum(Of RedeAdquirinte)(ConversorHelper.Int(Mid(Retorno, Retorno.ToUpper.IndexOf("=") + 2).Trim)), True)
-            ElseIf Retorno.ToUpper.Contains("M01") Then
+            ElseIf Retorno.ToUpper.StartsWith("M01") Then
                 CodigoRetorno = Mid(Retorno, Retorno.ToUpper.IndexOf("=") + 2).Trim
             End If
         Loop

@@ -82,8 +82,8 @@ static void comprovante(const char *cupom, const char *texto)
     }
 }
 
-/* A host NSU for the sale, from its date, time and coupon, avoiding the digit runs the PDV takes
- * for other fields when it scans the lines (107, 131, 132). */
+/* A host NSU for the sale, from its date, time and coupon, without the digit runs that name other
+ * fields of the file (107, 131, 132). */
 static void nsu(char *saida, size_t n, const char *data, const char *hora, const char *cupom)
 {
     unsigned long h = 5381;

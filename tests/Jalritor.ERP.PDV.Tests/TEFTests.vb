@@ -115,4 +115,27 @@ Public Class TEFTests
         Assert.Contains("VENDA CONFIRMADA", Texto)
     End Sub
 
+    ''' <summary>
+    ''' Accipiens: a host NSU holding the digits of other fields (107, 132) is recorded as the NSU,
+    ''' and the card parcel keeps the brand of field 107.
+    ''' </summary>
+    <Fact>
+    Public Sub Accipiens_NSUComDigitosDeOutrosCampos()
+        Banco.Entra()
+        Assert.Equal("", Banco.Db().ExecutaSQLDBLocal("Insert Into TAB_BandeirasCartao (Cod, Descricao, IdentificacaoTef, UtilizaTEF) Values (5, 'Master', '|MASTERCARD|', 1)"))
+        Directory.CreateDirectory("C:/ATEF")
+        File.WriteAllText("C:/ATEF/CT000077.txt", "107=MASTERCARD" & vbCrLf & "131=125" & vbCrLf & "NSUHOST=010713200" & vbCrLf & "M01=01" & vbCrLf)
+        File.WriteAllText("C:/ATEF/MODAL000077.txt", "CREDITO" & vbCrLf & "[11;12]" & vbCrLf & "1" & vbCrLf)
+        File.WriteAllText("C:/ATEF/result.txt", "0" & vbCrLf)
+        Dim TEF As New MOD_TEFAccipiens
+        Try
+            Assert.Equal("", CStr(TEF.GetType().GetMethod("ProcessaRetorno", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(TEF, {"77", Today, "10:00:00", 51D})))
+        Finally
+            TEF.ApagaArquivosAtef()
+        End Try
+        Dim Parcelas As New List(Of Entidades.ParcelasVenda)
+        Entidades.Serializacao(Of Entidades.ParcelasVenda).Deserialize(Parcelas, Entidades.Enumerados.pathArquivo.ParcelasVenda)
+        Assert.Equal((5, "010713200"), (Parcelas.Single().CodBandeirasCartao, Parcelas.Single().NSUCartao))
+    End Sub
+
 End Class
