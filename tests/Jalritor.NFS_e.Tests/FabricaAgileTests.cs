@@ -68,6 +68,24 @@ namespace Jalritor.NFS_e.Tests
         }
 
         [Fact]
+        public void TomadorVaiComSuaPropriaInscricaoEstadual()
+        {
+            var nfse = NotaTeste.Nota();
+            nfse.Emi_RegimeEspecialTributacao = "3";
+            nfse.Emi_Inscricao_Estadual = "9012345678";
+            nfse.Cli_Inscricao_Estadual = "1122334455";
+            using (var servico = new ServicoMunicipalLocal(Provedor.Agile_1_0, Resposta))
+            {
+                new EnvioNFSe().Transmitir(nfse, CertificadoTeste.Certificado());
+
+                var envio = new XmlDocument();
+                envio.LoadXml(servico.Pedidos[0]);
+                var tomador = Elemento(Elemento(envio.DocumentElement, "DeclaracaoPrestacaoServico"), "DadosTomador");
+                Assert.Equal("1122334455", Elemento(tomador, "InscricaoEstadual").InnerText);
+            }
+        }
+
+        [Fact]
         public void TributacaoMunicipalSemRegimeEspecialNadaEnvia()
         {
             var nfse = NotaTeste.Nota();

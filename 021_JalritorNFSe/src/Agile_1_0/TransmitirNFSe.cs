@@ -360,8 +360,7 @@ namespace Jalritor.NFS_e.Agile_1_0
             }
 
             tomador.RazaoSocial = nfse.Cli_RazaoSocial;
-            // This field is filled from the issuer's state registration, not the customer's.
-            tomador.InscricaoEstadual = nfse.Emi_Inscricao_Estadual;            
+            tomador.InscricaoEstadual = nfse.Cli_Inscricao_Estadual;
             tomador.LocalEndereco = 1;
             var endereco = new tcEndereco();
             endereco.Logradouro = nfse.Cli_Logradouro;
