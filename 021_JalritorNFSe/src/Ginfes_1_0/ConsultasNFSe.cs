@@ -276,9 +276,9 @@ namespace Jalritor.NFS_e.Ginfes_1_0
                             throw new NFSeCustomException(
                                 "Número de RPS: " + Nfse.NumeroNota + ", Série: " + Nfse.SerieRPS +
                                 " já utilizado. Verifique a configuração de numeração da nota!");
-
-                    if (!string.IsNullOrEmpty(inf.Numero)) Nfse.NumeroNFSe = inf.Numero;
                 }
+
+                if (!string.IsNullOrEmpty(inf.Numero)) Nfse.NumeroNFSe = inf.Numero;
 
                 Nfse.Situacao = TipoSituacaoNFSe.Processado_Com_Sucesso;
                 Nfse.SituacaoInfo = "4 - Processado com Sucesso;";
