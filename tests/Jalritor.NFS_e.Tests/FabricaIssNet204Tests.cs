@@ -9,7 +9,7 @@ namespace Jalritor.NFS_e.Tests
     /// <summary>
     /// ISS.net 2.04 (ABRASF 2.04 documents as bare XML in nfseDadosMsg) through the factory: the
     /// signed cancellation inside the SOAP envelope and the service's answer, XML in the
-    /// envelope, read back.
+    /// envelope, read back; a query by RPS answered with E10 (substituted note) ends processed.
     /// </summary>
     [Collection("Fabrica")]
     public class FabricaIssNet204Tests
@@ -40,6 +40,21 @@ namespace Jalritor.NFS_e.Tests
 
                 Assert.Equal(TipoSituacaoNFSe.Cancelado, nfse.Situacao);
                 Assert.Equal(new System.DateTime(2026, 12, 11, 10, 0, 0), nfse.DataCancelamento);
+            }
+        }
+
+        [Fact]
+        public void ConsultaPorRpsComNotaSubstituidaE10FicaProcessadaComSucesso()
+        {
+            var nfse = NotaTeste.Nota();
+            using (var servico = new ServicoMunicipalLocal(Provedor.IssNet_2_04, corpo => ServicoMunicipalLocal.Envelope(
+                "<ConsultarNfsePorRpsResponse xmlns=\"http://nfse.abrasf.org.br\"><outputXML><ConsultarNfseRpsResposta><ListaMensagemRetorno>" +
+                "<MensagemRetorno><Codigo>E10</Codigo><Mensagem>RPS substituido</Mensagem></MensagemRetorno></ListaMensagemRetorno></ConsultarNfseRpsResposta></outputXML></ConsultarNfsePorRpsResponse>")))
+            {
+                new ConsultaNFSe().Consultar(nfse, CertificadoTeste.Certificado(), UtilNfse.TipoServicoNFSe.Servico_consultar_nfse_rps);
+
+                Assert.Equal("4 – Processado com Sucesso;", nfse.SituacaoInfo);
+                Assert.Equal(TipoSituacaoNFSe.Processado_Com_Sucesso, nfse.Situacao);
             }
         }
     }

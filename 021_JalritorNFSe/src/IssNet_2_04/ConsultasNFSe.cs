@@ -395,6 +395,7 @@ namespace Jalritor.NFS_e.IssNet_2_04
                 if (codigoErro.Equals("E10") || codigoErro.Equals("E010"))//NF Substituida
                 {
                     nfse.SituacaoInfo = "4 – Processado com Sucesso;";
+                    nfse.Situacao = TipoSituacaoNFSe.Processado_Com_Sucesso;
                 }
             }
             else
