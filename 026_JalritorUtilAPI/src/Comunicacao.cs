@@ -805,7 +805,7 @@ namespace Jalritor.Util.API
         }
 
         /// <summary>
-        /// Keys and values are not URL-encoded. Example: {a=1, b="x y"} gives "?a=1&amp;b=x y".
+        /// Keys and values are URL-encoded. Example: {a=1, b="x y"} gives "?a=1&amp;b=x%20y".
         /// Null or empty input gives "".
         /// </summary>
         private string MontaParametros(Dictionary<string, object> parameters)
@@ -816,7 +816,7 @@ namespace Jalritor.Util.API
                 foreach (var param in parameters)
                 {
                     if (!string.IsNullOrEmpty(parameter)) parameter += "&";
-                    parameter += string.Format("{0}={1}", param.Key, param.Value);
+                    parameter += string.Format("{0}={1}", Uri.EscapeDataString(param.Key), Uri.EscapeDataString(Convert.ToString(param.Value)));
                 }
             }
 

@@ -29,7 +29,7 @@ namespace Jalritor.Util.AppPortal
 
             var parametros = new Dictionary<string, object>
             {
-                { "address", Uri.EscapeDataString(string.Format("{0} - {1}, Brasil", cidade, estado)) },
+                { "address", string.Format("{0} - {1}, Brasil", cidade, estado) },
                 { "key", RetornaChaveMap() }
             };
             var retorno = JObject.Parse(new Comunicacao(url, "maps/api/geocode/json").GetAsync(parametros));

@@ -23,6 +23,18 @@ namespace Jalritor.Util.API.Tests
         }
 
         [Fact]
+        public void GetAsync_EscapesQueryValuesWithSpaceAmpersandHashAndPlus()
+        {
+            using (var servidor = new ServidorLocal(200, "[]"))
+            {
+                new Comunicacao(servidor.Url, "api/clientes")
+                    .GetAsync(new Dictionary<string, object> { { "nome", "Silva & Filhos #2" }, { "fone", "+55 44" } });
+
+                Assert.Equal("/api/clientes?nome=Silva%20%26%20Filhos%20%232&fone=%2B55%2044", servidor.Path);
+            }
+        }
+
+        [Fact]
         public void PostJsonAsync_ErrorStatus_ThrowsRequestExceptionWithBodyAndStatus()
         {
             using (var servidor = new ServidorLocal(400, "{\"erro\":\"campo invalido\"}"))

@@ -122,7 +122,7 @@ namespace Jalritor.Util.API
                 {
                     if (!string.IsNullOrEmpty(param))
                         param += "&";
-                    param += string.Format("{0}={1}", item.Key, item.Value);
+                    param += string.Format("{0}={1}", Uri.EscapeDataString(item.Key), Uri.EscapeDataString(Convert.ToString(item.Value)));
                 }
             }
             if (!string.IsNullOrEmpty(param))
@@ -226,7 +226,7 @@ namespace Jalritor.Util.API
                 {
                     if (!string.IsNullOrEmpty(param))
                         param += "&";
-                    param += string.Format("{0}={1}", item.Key, item.Value);
+                    param += string.Format("{0}={1}", Uri.EscapeDataString(item.Key), Uri.EscapeDataString(Convert.ToString(item.Value)));
                 }
             }
             if (!string.IsNullOrEmpty(param))
@@ -344,7 +344,7 @@ namespace Jalritor.Util.API
                 {
                     if (!string.IsNullOrEmpty(param))
                         param += "&";
-                    param += string.Format("{0}={1}", item.Key, item.Value);
+                    param += string.Format("{0}={1}", Uri.EscapeDataString(item.Key), Uri.EscapeDataString(Convert.ToString(item.Value)));
                 }
             }
             if (!string.IsNullOrEmpty(param))
@@ -465,7 +465,7 @@ namespace Jalritor.Util.API
                 {
                     if (!string.IsNullOrEmpty(param))
                         param += "&";
-                    param += string.Format("{0}={1}", item.Key, item.Value);
+                    param += string.Format("{0}={1}", Uri.EscapeDataString(item.Key), Uri.EscapeDataString(Convert.ToString(item.Value)));
                 }
             }
             if (!string.IsNullOrEmpty(param))
