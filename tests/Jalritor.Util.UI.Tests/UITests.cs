@@ -12,6 +12,7 @@ using System.Web.UI.WebControls;
 using Jalritor.Util.AppPortal;
 using Jalritor.Util.UI.Email;
 using Jalritor.Util.UI.Mensagens.Exception;
+using Jalritor.Util.UI.Mensagens.Notification;
 using Jalritor.Util.UI.Usuario;
 using Telerik.Web.UI;
 using Xunit;
@@ -33,6 +34,40 @@ namespace Jalritor.Util.UI.Tests
                 Assert.Equal("Estoque insuficiente", ex.Message);
                 Assert.Equal(TypeNotificator.Warning, ex.type);
             }
+        }
+
+        private class PaginaComConfirmacao : System.Web.UI.Page
+        {
+            protected override void OnInit(EventArgs e)
+            {
+                var formulario = new System.Web.UI.HtmlControls.HtmlForm { ID = "form1" };
+                Controls.Add(formulario);
+                formulario.Controls.Add(new System.Web.UI.ScriptManager { ID = "gerenciador" });
+                formulario.Controls.Add(new System.Web.UI.UpdatePanel { ID = "painel" });
+                base.OnInit(e);
+            }
+
+            protected override void OnLoad(EventArgs e)
+            {
+                base.OnLoad(e);
+                new Modal().asModalConfirmacao("Gravar", "Desistir", "btn-primary", "btn-light").mensagem("Pedido", "Gravar o pedido?", (System.Web.UI.UpdatePanel)FindControl("painel"));
+            }
+        }
+
+        [Fact]
+        public void ModalConfirmacao_ShowsTheButtonsItWasGiven()
+        {
+            AppDomain.CurrentDomain.SetData(".appPath", Path.GetTempPath());
+            AppDomain.CurrentDomain.SetData(".appVPath", "/");
+            var html = new StringWriter();
+            var contexto = new HttpContext(new SimpleWorkerRequest("default.aspx", "", html));
+            HttpContext.Current = contexto;
+            new PaginaComConfirmacao().ProcessRequest(contexto);
+            contexto.Response.Flush();
+            HttpContext.Current = null;
+
+            Assert.Contains("label: 'Gravar',          className: 'btn-primary'", html.ToString());
+            Assert.Contains("label: 'Desistir',          className: 'btn-light'", html.ToString());
         }
 
         [Fact]

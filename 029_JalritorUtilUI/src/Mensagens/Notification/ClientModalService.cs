@@ -47,9 +47,9 @@ namespace Jalritor.Util.UI.Mensagens.Notification
             return this;
         }
 
-        internal ClientModalService showConfirmacao(string title, string message, string valueReturn)
+        internal ClientModalService showConfirmacao(string title, string message, string valueReturn, Botoes botoes = null)
         {
-            this.showRegister(title, message, valueReturn, updatePanel, TipoDeMensagem.Confirmacao, attributesValidation);
+            this.showRegister(title, message, valueReturn, updatePanel, TipoDeMensagem.Confirmacao, attributesValidation, 0, 0, "Motivo", botoes);
             return this;
         }
 

@@ -149,7 +149,7 @@ namespace Jalritor.Util.UI.Mensagens.Notification
                     service.showSucesso(title, message, valueReturn);
                     break;
                 case TipoDeMensagem.Confirmacao:
-                    service.showConfirmacao(title, message, valueReturn);
+                    service.showConfirmacao(title, message, valueReturn, botoes);
                     break;
                 case TipoDeMensagem.ConfirmacaoPromptBox:
                     service.showConfirmacaoPromptBox(title, message, valueReturn, numeroMinimoCaracteresMotivo, numeroMaximoCaracteresMotivo, nomeCampoMotivo);
