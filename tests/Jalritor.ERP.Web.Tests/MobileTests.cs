@@ -99,6 +99,43 @@ namespace Jalritor.ERP.Web.Tests
             }
         }
 
+        /// <summary>
+        /// The v1 titles since a sync two days ago: one paid yesterday with no payment row, and one
+        /// with two payments made yesterday; each comes once.
+        /// </summary>
+        [Fact]
+        public void TitlesV1_SinceTheLastSync_EachChangedTitleOnce()
+        {
+            int[] codigos;
+            using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+            {
+                int codFazenda = db.TAB_Clientes.Single(c => c.Descricao == "Fazenda Boa Vista").Cod;
+                var semPagamentos = db.TAB_FinanceiroTitulos.Add(new TAB_FinanceiroTitulos { Tipo = "R", Numero = "9101", Sequencia = 1, CodEmpresas = BancoERP.CodEmpresa, CodVendedores = 1, CodClientes = codFazenda, Valor = 30m, ValorPago = 30m, DataPagamento = DateTime.Today.AddDays(-1) });
+                var doisPagamentos = db.TAB_FinanceiroTitulos.Add(new TAB_FinanceiroTitulos { Tipo = "R", Numero = "9102", Sequencia = 1, CodEmpresas = BancoERP.CodEmpresa, CodVendedores = 1, CodClientes = codFazenda, Valor = 40m, ValorPago = 20m });
+                db.SaveChanges();
+                codigos = new[] { semPagamentos.Cod, doisPagamentos.Cod };
+                db.TAB_FinanceiroTitulosPagamentos.Add(new TAB_FinanceiroTitulosPagamentos { CodFinanceiroTitulos = doisPagamentos.Cod, Valor = 5m, DataCriacao = DateTime.Today.AddDays(-1) });
+                db.TAB_FinanceiroTitulosPagamentos.Add(new TAB_FinanceiroTitulosPagamentos { CodFinanceiroTitulos = doisPagamentos.Cod, Valor = 15m, DataCriacao = DateTime.Today.AddDays(-1) });
+                db.SaveChanges();
+            }
+            try
+            {
+                var r = Get("api/FinanceiroTitulosMobile?dataUltimaSincronizacao=" + DateTime.Today.AddDays(-2).ToString("yyyy-MM-dd"));
+
+                Assert.True(r.StatusCode == HttpStatusCode.OK, Corpo(r));
+                Assert.Equal(new[] { "9101", "9102" }, JArray.Parse(Corpo(r)).Select(t => (string)t["Numero"]).Where(n => n.StartsWith("91")).OrderBy(n => n));
+            }
+            finally
+            {
+                using (var db = new DataBaseEntities(BancoERP.ConexaoERP))
+                {
+                    db.TAB_FinanceiroTitulosPagamentos.RemoveRange(db.TAB_FinanceiroTitulosPagamentos.Where(p => codigos.Contains(p.CodFinanceiroTitulos ?? 0)));
+                    db.TAB_FinanceiroTitulos.RemoveRange(db.TAB_FinanceiroTitulos.Where(t => codigos.Contains(t.Cod)));
+                    db.SaveChanges();
+                }
+            }
+        }
+
         [Fact]
         public void InvoicesV3_OfTheWindow_NeedTheInstallationsCustomerCodeForTheirFiles()
         {

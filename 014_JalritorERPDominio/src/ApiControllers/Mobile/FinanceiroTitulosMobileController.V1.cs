@@ -65,11 +65,11 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
                     // previous sync are sent again. Clients may get the same title on more than
                     // one sync.
                     ultimaSincronizacao = ultimaSincronizacao.Value.AddDays(-1);
-                    // The inner join yields one row per payment record. A title with several
-                    // payments can come back more than once, and a title with no payment record is
-                    // left out after a prior sync.
+                    // The left join yields one row per payment record, or one for a title with
+                    // none; Distinct below sends each title once.
                     consulta = from t in consulta
-                               join tp in db.TAB_FinanceiroTitulosPagamentos on t.Cod equals tp.CodFinanceiroTitulos
+                               join tp in db.TAB_FinanceiroTitulosPagamentos on t.Cod equals tp.CodFinanceiroTitulos into pagamentos
+                               from tp in pagamentos.DefaultIfEmpty()
                                where (t.DataPagamento.HasValue && t.DataPagamento > ultimaSincronizacao)
                                      || (tp.DataCriacao.HasValue && tp.DataCriacao.Value > ultimaSincronizacao)
                                      || (t.Saldo > 0 && db.TAB_FinanceiroTitulosPagamentos.Where(p => p.CodFinanceiroTitulos == t.Cod && p.DataCriacao > ultimaSincronizacao).Select(p => p.Cod).Any())
@@ -113,7 +113,7 @@ namespace Jalritor.ERP.Dominio.ApiControllers.Mobile
 
                 // The query runs here, so database errors are raised here and reach the catch
                 // blocks.
-                RetornoAPI = Ok(consulta.AsNoTracking().ToList());
+                RetornoAPI = Ok(consulta.AsNoTracking().Distinct().ToList());
 
             }
             catch (RegraDeNegocioException erro)
