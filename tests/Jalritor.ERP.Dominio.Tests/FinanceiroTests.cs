@@ -29,8 +29,9 @@ namespace Jalritor.ERP.Dominio.Tests
 {
     /// <summary>
     /// The financial jobs on the context over the SQL Server stand-in: a bill paid as the bank's
-    /// payment return file reports it, a title saved and removed with its cost-centre split, and the
-    /// bank's collection settings a remittance is written with.
+    /// payment return file reports it, a title saved and removed with its cost-centre split, a
+    /// payment slip's payable in the parameters' cost centre, and the bank's collection settings a
+    /// remittance is written with.
     /// </summary>
     public class FinanceiroTests : IClassFixture<SqlServerStub>
     {
@@ -138,6 +139,31 @@ namespace Jalritor.ERP.Dominio.Tests
             {
                 Assert.False(db.TAB_FinanceiroTitulos.Any(t => t.Cod == codTitulo));
                 Assert.False(db.TAB_FinanceiroTitulosCentrosCusto.Any(cc => cc.CodFinanceiroTitulos == codTitulo));
+            }
+        }
+
+        /// <summary>
+        /// The payable of a payment slip whose invoice has no cost-centre split (another invoice
+        /// has one): its one cost-centre row is the parameters' centre and sub-centre with the
+        /// slip's whole value.
+        /// </summary>
+        [Fact]
+        public void TituloDaGuiaSemRateioFicaNoCentroDeCustoDosParametros()
+        {
+            var guia = new Jalritor.Integracoes.GuiaRecolhimento.Entidades.GuiaRecolhimento { CodNotas = 11, NumeroNota = 4321, ValorTotal = 110m, ValorPrincipal = 100m, DataVencimento = new DateTime(2024, 4, 10) };
+            var parametros = new Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento.Entidades.ParametrosGerarGuiaRecolhimento { CodCentrosCusto = 7, CodSubCentrosCusto = 3 };
+            parametros.NotasCentrosCusto.Add(new Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento.Entidades.NotasCentrosCusto { CodNotas = 12, CodCentrosCusto = 9, Valor = 50m });
+            int codTitulo;
+            using (var db = Abrir())
+                codTitulo = (int)typeof(Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento.Gerar).GetMethod("GerarFinanceiro", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                    .Invoke(new Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento.Gerar(db), new object[] { guia, parametros, true });
+
+            using (var db = Abrir())
+            {
+                var centro = db.TAB_FinanceiroTitulosCentrosCusto.Single(cc => cc.CodFinanceiroTitulos == codTitulo);
+                Assert.Equal(7, centro.CodCentrosCusto);
+                Assert.Equal(3, centro.CodSubCentrosCusto);
+                Assert.Equal(110m, centro.Valor);
             }
         }
 

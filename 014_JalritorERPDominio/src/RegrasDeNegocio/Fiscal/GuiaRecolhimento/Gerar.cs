@@ -233,12 +233,16 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento
             titulo.Sequencia = 1;
             titulo.CodUsuarios = _db.SessionUser.Cod;
             
-            // With no cost-centre split given, the title gets a single empty cost-centre row.
+            // With no cost-centre split given for the slip's invoice, the title gets a single
+            // cost-centre row: the parameters' centre and sub-centre with the slip's whole value.
             titulo.TitulosCentrosCusto = new List<MV_TitulosCentrosCusto>();
             var ccs = new MV_TitulosCentrosCusto();
+            ccs.CodCentrosCusto = parametrosGerarGNRE.CodCentrosCusto;
+            ccs.CodSubCentrosCusto = parametrosGerarGNRE.CodSubCentrosCusto;
+            ccs.Valor = guia.ValorTotal;
             titulo.TitulosCentrosCusto.Add(ccs);
 
-            if (parametrosGerarGNRE.NotasCentrosCusto.Count > 0)
+            if (parametrosGerarGNRE.NotasCentrosCusto.Any(x => x.CodNotas == guia.CodNotas))
             {
                 titulo.TitulosCentrosCusto.Clear();
                 // Interest, fines and updates are spread across centres in proportion to each
@@ -246,8 +250,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Fiscal.GuiaRecolhimento
                 // and 40 give 66 and 44. A principal of zero makes the division throw.
                 decimal valorJuroEMulta = guia.ValorTotal - guia.ValorPrincipal;
                 decimal valorTotalDocumento = guia.ValorPrincipal;
-                // Only rows for this slip's invoice count. If none match, the title ends with no
-                // cost-centre rows.
+                // Only rows for this slip's invoice count.
                 foreach (var ncc in parametrosGerarGNRE.NotasCentrosCusto.Where(x => x.CodNotas == guia.CodNotas))
                 {
                     decimal valorTituloCentro = ConversorHelper.Decimal(ncc.Valor) / valorTotalDocumento * valorJuroEMulta;
