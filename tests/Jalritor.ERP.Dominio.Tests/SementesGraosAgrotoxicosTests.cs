@@ -52,7 +52,7 @@ namespace Jalritor.ERP.Dominio.Tests
                     "agrotoxico.TAB_ReceitaDiagnosticos", "agrotoxico.TAB_Diagnosticos", "agrotoxico.TAB_Receita", "agrotoxico.TAB_DiagnosticosIntegracoes", "TAB_CulturasIntegracoes",
                     "agrotoxico.TAB_UnidadesMedidasIntegracoes", "agrotoxico.TAB_TiposAplicacaoAgrotoxicosIntegracoes", "agrotoxico.TAB_ReceitaAgronomicaIntegracoes",
                     "TAB_ContratosGraos", "TAB_FinanceiroTitulos", "TAB_FinanceiroTitulosPagamentos",
-                    "TAB_SementesTermoAditivoLotes", "TAB_SementesTratamentos");
+                    "TAB_SementesTermoAditivoLotes", "TAB_SementesTratamentos", "TAB_ProdutosAgrotoxicos");
         }
 
         private DataBaseEntities Abrir() => new DataBaseEntities(_servidor.ConnectionString("ERP"));
@@ -447,6 +447,54 @@ namespace Jalritor.ERP.Dominio.Tests
                 System.Web.HttpContext.Current = null;
                 configuracao();
             }
+        }
+
+        /// <summary>
+        /// The portal import's pesticide step on a product that holds an emergency sheet, the
+        /// portal sending none: nothing is saved yet (a later step may fail), so the stored sheet's
+        /// file is still there.
+        /// </summary>
+        [Fact]
+        public void FichaDeEmergenciaGuardadaNaoSaiAntesDeAImportacaoDoPortalSerGravada()
+        {
+            var configuracao = RequisicaoWeb.GuardaConfiguracao();
+            RequisicaoWeb.Abrir("agrotoxicos", "Produtos.aspx", new System.IO.StringWriter());
+            System.Web.HttpContext.Current = new System.Web.HttpContext(new PaginaEmPasta());
+            try
+            {
+                using (var db = Abrir())
+                {
+                    db.SessionUser = new SessionUser { Cod = 1, CodigoCliente = 42 };
+                    var produto = new TAB_Produtos { Descricao = "FUNGICIDA COM FICHA" };
+                    db.Set<TAB_Produtos>().Add(produto);
+                    db.SaveChanges();
+                    db.Set<TAB_ProdutosAgrotoxicos>().Add(new TAB_ProdutosAgrotoxicos { Cod = produto.Cod, ArquivoFichaEmergencia = "ficha.pdf" });
+                    db.SaveChanges();
+                    string arquivo = System.Web.HttpContext.Current.Request.MapPath(new Jalritor.Util.UI.PathCliente(42).ProdutoAgrotoxicoFichaEmergenciaFolder(produto.Cod)) + "ficha.pdf";
+                    System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(arquivo));
+                    System.IO.File.WriteAllText(arquivo, "ficha");
+
+                    typeof(RegrasDeNegocio.IntegracaoAgrotoxicosPortal.Receitas).GetMethod("AtualizaProdutoAgrotoxico", BindingFlags.Instance | BindingFlags.NonPublic)
+                        .Invoke(new RegrasDeNegocio.IntegracaoAgrotoxicosPortal.Receitas(db), new object[] { produto.Cod, new Jalritor.Util.AppPortal.Agrotoxico.Entidades.Produto() });
+
+                    Assert.True(System.IO.File.Exists(arquivo));
+                }
+            }
+            finally
+            {
+                System.Web.HttpContext.Current = null;
+                configuracao();
+            }
+        }
+
+        /// <summary>
+        /// A page in a folder of the site, whose "../" paths stay inside it (Mono's
+        /// SimpleWorkerRequest takes what follows a page's first '/' for path info).
+        /// </summary>
+        private class PaginaEmPasta : System.Web.Hosting.SimpleWorkerRequest
+        {
+            public PaginaEmPasta() : base("Produtos.aspx", "", new System.IO.StringWriter()) { }
+            public override string GetFilePath() => "/Cadastros/Produtos.aspx";
         }
     }
 }

@@ -16,6 +16,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal
     {
         private DataBaseEntities _db;
         private bool _fichaEmergenciaGravada;
+        private string _fichaEmergenciaAnterior;
 
         /// <summary>
         /// Pass a context to join the caller's unit of work. Without one, the class opens its own
@@ -33,6 +34,7 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal
         {
             Util.AppPortal.Agrotoxico.Entidades.Produto produtoPortal = null;
             _fichaEmergenciaGravada = false;
+            _fichaEmergenciaAnterior = null;
 
             try
             {
@@ -61,12 +63,18 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal
                 // This is the only save, so a business-rule failure in any step leaves none of
                 // this import's changes committed.
                 _db.SaveChanges();
+
+                // The sheet stored before is deleted only once the import is saved, and not when
+                // the new sheet took its name.
+                if (!String.IsNullOrEmpty(_fichaEmergenciaAnterior) && _fichaEmergenciaAnterior != _db.TAB_ProdutosAgrotoxicos.Find(codProduto).ArquivoFichaEmergencia)
+                    new RegrasDeNegocio.Produto.Agrotoxicos.ExcluirProdutoAgrotoxico(_db).ExcluirArquivoFichaEmergencia(codProduto, _fichaEmergenciaAnterior);
             }
             catch (RegraDeNegocioException ex)
             {
                 // Removes the portal's emergency sheet, by its file name, once this import has
-                // started writing it. The rethrow keeps the original message.
-                if (_fichaEmergenciaGravada)
+                // started writing it, unless that is the stored sheet's name, which the product
+                // keeps. The rethrow keeps the original message.
+                if (_fichaEmergenciaGravada && produtoPortal.FichaEmergencia.NomeArquivo != _fichaEmergenciaAnterior)
                 {
                     RegrasDeNegocio.Produto.Agrotoxicos.ExcluirProdutoAgrotoxico excluirProdutoAgrotoxico = new RegrasDeNegocio.Produto.Agrotoxicos.ExcluirProdutoAgrotoxico(_db);
                     excluirProdutoAgrotoxico.ExcluirArquivoFichaEmergencia(codProduto, produtoPortal.FichaEmergencia.NomeArquivo);
@@ -161,11 +169,11 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.IntegracaoAgrotoxicosPortal
                 QuantidadeEmbalagensLimitada = produtoPortal.QuantidadeEmbalagensLimitada
             }, false);
 
-            // Any sheet already stored is deleted and its fields cleared first. If the portal
-            // sends no sheet, the product ends up with none.
+            // Any sheet already stored has its fields cleared first, its file being deleted once
+            // the import is saved. If the portal sends no sheet, the product ends up with none.
             if (!String.IsNullOrEmpty(produtoAgrotoxico.ArquivoFichaEmergencia))
             {
-                new RegrasDeNegocio.Produto.Agrotoxicos.ExcluirProdutoAgrotoxico(_db).ExcluirArquivoFichaEmergencia(codProduto, produtoAgrotoxico.ArquivoFichaEmergencia);
+                _fichaEmergenciaAnterior = produtoAgrotoxico.ArquivoFichaEmergencia;
 
                 produtoAgrotoxico.ArquivoFichaEmergencia = string.Empty;
                 produtoAgrotoxico.DataArquivoFichaEmergencia = null;
