@@ -382,6 +382,25 @@ namespace Jalritor.ERP.Dominio.Tests
             Assert.Equal(new[] { codBruno }, Painel(72, codBruno).Select(x => x.CodVendedores));
             Assert.Equal(new[] { codAna }, Painel(71, 0, codGerente).Select(x => x.CodVendedores));
         }
+
+        /// <summary>
+        /// A field permission asked for without a user code is the logged-in user's.
+        /// </summary>
+        [Fact]
+        public void PermissaoDoCampoSemUsuarioEDoUsuarioLogado()
+        {
+            using (var db = Abrir())
+            {
+                db.Set<TAB_UsuariosPermissoes>().Add(new TAB_UsuariosPermissoes { CodUsuarios = 73, BloquearAlteracaoTitulos = true });
+                db.SaveChanges();
+            }
+
+            using (var db = Abrir())
+            {
+                db.SessionUser = new SessionUser { Cod = 73, CodEmpresa = 1 };
+                Assert.Equal(true, new Permissao(db).CarregaPermissaoCampo("BloquearAlteracaoTitulos", "B"));
+            }
+        }
     
         /// <summary>
         /// A goal's grouping value selector: a salesperson grouping shows the plain selector with

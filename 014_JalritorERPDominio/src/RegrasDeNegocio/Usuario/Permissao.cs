@@ -80,6 +80,9 @@ namespace Jalritor.ERP.Dominio.RegrasDeNegocio.Usuario
         /// <param name="campo">Nome do campo será utilizado para retornar o valor</param>
         public object CarregaPermissaoCampo(string campo, string tipoCampo = "", int CodUsuarios = 0)
         {
+            // Zero stands for the logged-in user.
+            if (CodUsuarios == 0) CodUsuarios = _db.SessionUser.Cod;
+
             TAB_UsuariosPermissoes permissao = CarregaPermissao(CodUsuarios);
 
             if (permissao == null)
