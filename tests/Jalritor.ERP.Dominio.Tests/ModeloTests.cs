@@ -91,6 +91,19 @@ namespace Jalritor.ERP.Dominio.Tests
         }
 
         [Fact]
+        public void SeguroDaCargaLigaAoClienteOResponsavelEASeguradora()
+        {
+            var colunas = ModeloDoBanco().Descendants().Where(e => e.Name.LocalName == "ReferentialConstraint")
+                .Where(r => (string)r.Elements().Single(e => e.Name.LocalName == "Principal").Attribute("Role") == "TAB_Clientes")
+                .Select(r => r.Elements().Single(e => e.Name.LocalName == "Dependent"))
+                .Where(d => (string)d.Attribute("Role") == "TAB_MDFeSeguroCarga")
+                .Select(d => (string)d.Elements().Single().Attribute("Name"))
+                .OrderBy(c => c);
+
+            Assert.Equal(new[] { "CodClientesResponsavelSeguro", "CodClientesSeguradora" }, colunas);
+        }
+
+        [Fact]
         public void FuncoesDoBancoViramChamadasNoSql()
         {
             using (var db = ContextoSemServidor.Abrir())

@@ -41,6 +41,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 			this.TAB_FinanceiroTitulos = new HashSet<TAB_FinanceiroTitulos>();
 			this.TAB_Kardex = new HashSet<TAB_Kardex>();
 			this.TAB_MDFeSeguroCarga = new HashSet<TAB_MDFeSeguroCarga>();
+			this.TAB_MDFeSeguroCarga_ResponsavelSeguro = new HashSet<TAB_MDFeSeguroCarga>();
 			this.TAB_Notas = new HashSet<TAB_Notas>();
 			this.TAB_Notas_CodTransportador = new HashSet<TAB_Notas>();
 			this.TAB_Objetos = new HashSet<TAB_Objetos>();
@@ -135,6 +136,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 		public virtual ICollection<TAB_FinanceiroTitulos> TAB_FinanceiroTitulos { get; set; }
 		public virtual ICollection<TAB_Kardex> TAB_Kardex { get; set; }
 		public virtual ICollection<TAB_MDFeSeguroCarga> TAB_MDFeSeguroCarga { get; set; }
+		public virtual ICollection<TAB_MDFeSeguroCarga> TAB_MDFeSeguroCarga_ResponsavelSeguro { get; set; }
 		public virtual ICollection<TAB_Notas> TAB_Notas { get; set; }
 		public virtual ICollection<TAB_Notas> TAB_Notas_CodTransportador { get; set; }
 		public virtual ICollection<TAB_Objetos> TAB_Objetos { get; set; }

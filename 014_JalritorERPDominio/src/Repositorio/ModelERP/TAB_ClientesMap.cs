@@ -85,7 +85,7 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
             // and both point at this table.
             HasMany(e => e.TAB_Notas).WithRequired(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientes).WillCascadeOnDelete(false);
             HasMany(e => e.TAB_Notas_CodTransportador).WithOptional(e => e.TAB_Clientes_Transportador).HasForeignKey(e => e.CodTransportadores).WillCascadeOnDelete(false);
-            HasMany(e => e.TAB_MDFeSeguroCarga).WithOptional(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientesResponsavelSeguro).WillCascadeOnDelete(false);
+            HasMany(e => e.TAB_MDFeSeguroCarga_ResponsavelSeguro).WithOptional(e => e.TAB_Clientes_ResponsavelSeguro).HasForeignKey(e => e.CodClientesResponsavelSeguro).WillCascadeOnDelete(false);
             HasMany(e => e.TAB_MDFeSeguroCarga).WithRequired(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientesSeguradora).WillCascadeOnDelete(false);
             HasMany(e => e.TAB_ProvedoresContatos).WithOptional(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientes).WillCascadeOnDelete(false);
             HasMany(e => e.TAB_OrdemCompraAcessoExterno).WithRequired(e => e.TAB_Clientes).HasForeignKey(e => e.CodClientes).WillCascadeOnDelete(false);

@@ -114,6 +114,8 @@ namespace Jalritor.ERP.Dominio.Repositorio.ModelERP
 
         public virtual TAB_Clientes TAB_Clientes { get; set; }
 
+        public virtual TAB_Clientes TAB_Clientes_ResponsavelSeguro { get; set; }
+
         public virtual TAB_Usuarios TAB_Usuarios { get; set; }
 
         #endregion
