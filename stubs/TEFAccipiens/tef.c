@@ -82,18 +82,14 @@ static void comprovante(const char *cupom, const char *texto)
     }
 }
 
-/* A host NSU for the sale, from its date, time and coupon, without the digit runs that name other
- * fields of the file (107, 131, 132). */
+/* A host NSU for the sale, from its date, time and coupon. */
 static void nsu(char *saida, size_t n, const char *data, const char *hora, const char *cupom)
 {
     unsigned long h = 5381;
     for (const char *s = data; *s; s++) h = h * 33 + (unsigned char)*s;
     for (const char *s = hora; *s; s++) h = h * 33 + (unsigned char)*s;
     for (const char *s = cupom; *s; s++) h = h * 33 + (unsigned char)*s;
-    do {
-        snprintf(saida, n, "%09lu", h % 1000000000UL);
-        h = h * 33 + 7;
-    } while (strstr(saida, "107") || strstr(saida, "131") || strstr(saida, "132"));
+    snprintf(saida, n, "%09lu", h % 1000000000UL);
 }
 
 void ProcessaTransacao(const char *comandos)
