@@ -91,19 +91,13 @@ namespace Jalritor.Boleto.Tests
         [Fact]
         public void RetornoCnab240DoSicoobLeLiquidacaoDosSegmentosTeU()
         {
-            string Linha(params (int pos, string valor)[] campos)
-            {
-                var sb = new StringBuilder(new string(' ', 240));
-                foreach (var c in campos) { sb.Remove(c.pos - 1, c.valor.Length); sb.Insert(c.pos - 1, c.valor); }
-                return sb.ToString();
-            }
             var arquivo = string.Join("\r\n",
-                Linha((1, "75600000")),
-                Linha((1, "7560001300001"), (14, "T"), (16, "06"), (38, "0000123456"), (59, "NF123"),
+                Linha240((1, "75600000")),
+                Linha240((1, "7560001300001"), (14, "T"), (16, "06"), (38, "0000123456"), (59, "NF123"),
                       (74, "14072025"), (82, "000000000015075"), (199, "000000000000250")),
-                Linha((1, "7560001300002"), (14, "U"), (16, "06"), (18, "000000000000100"), (33, "000000000000000"),
+                Linha240((1, "7560001300002"), (14, "U"), (16, "06"), (18, "000000000000100"), (33, "000000000000000"),
                       (78, "000000000015175"), (138, "15072025"), (146, "16072025")),
-                Linha((1, "75699999")));
+                Linha240((1, "75699999")));
 
             var lista = new RetornoBoleto().CarregaRetorno(new MemoryStream(Encoding.ASCII.GetBytes(arquivo)), 756);
 
@@ -384,6 +378,13 @@ namespace Jalritor.Boleto.Tests
             Assert.Equal(2m, b.JurosMora);
         }
 
+        static string Linha240(params (int pos, string valor)[] campos)
+        {
+            var sb = new StringBuilder(new string(' ', 240));
+            foreach (var c in campos) { sb.Remove(c.pos - 1, c.valor.Length); sb.Insert(c.pos - 1, c.valor); }
+            return sb.ToString();
+        }
+
         static string Linha400(params (int pos, string valor)[] campos)
         {
             var sb = new StringBuilder(new string('0', 400));
@@ -469,22 +470,16 @@ namespace Jalritor.Boleto.Tests
         [InlineData(748)]
         public void RetornoCnab240LeJurosEDescontoDoSegmentoUComDuasDecimais(int banco)
         {
-            string Linha(params (int pos, string valor)[] campos)
-            {
-                var sb = new StringBuilder(new string(' ', 240));
-                foreach (var c in campos) { sb.Remove(c.pos - 1, c.valor.Length); sb.Insert(c.pos - 1, c.valor); }
-                return sb.ToString();
-            }
             string caminho = Path.GetTempFileName();
             // Segment U: interest 1.50 (18-32) and discount 0.75 (33-47).
             File.WriteAllLines(caminho, new[]
             {
-                Linha((1, banco + "00000")),
-                Linha((1, banco + "0001300001"), (14, "T"), (16, "06"), (38, "0000123456"), (59, "NF123"),
+                Linha240((1, banco + "00000")),
+                Linha240((1, banco + "0001300001"), (14, "T"), (16, "06"), (38, "0000123456"), (59, "NF123"),
                       (74, "14072025"), (82, "000000000015075")),
-                Linha((1, banco + "0001300002"), (14, "U"), (16, "06"), (18, "000000000000150"), (33, "000000000000075"),
+                Linha240((1, banco + "0001300002"), (14, "U"), (16, "06"), (18, "000000000000150"), (33, "000000000000075"),
                       (78, "000000000015150"), (138, "15072025"), (146, "16072025")),
-                Linha((1, banco + "99999"))
+                Linha240((1, banco + "99999"))
             });
 
             var lista = new Cobranca.Retorno.Retorno().CarregarRetorno(new Cobranca.Retorno.Entidades.MV_FiltrosParametros
@@ -500,26 +495,20 @@ namespace Jalritor.Boleto.Tests
         [Fact]
         public void RetornoCnab240DoBanrisulDaAoTituloLiquidadoOSeuTipoDeRetorno()
         {
-            string Linha(params (int pos, string valor)[] campos)
-            {
-                var sb = new StringBuilder(new string(' ', 240));
-                foreach (var c in campos) { sb.Remove(c.pos - 1, c.valor.Length); sb.Insert(c.pos - 1, c.valor); }
-                return sb.ToString();
-            }
             string T(string codigo, string nossoNumero) =>
-                Linha((1, "04100013"), (14, "T"), (16, codigo), (38, nossoNumero), (74, "14072025"), (82, "000000000015075"));
+                Linha240((1, "04100013"), (14, "T"), (16, codigo), (38, nossoNumero), (74, "14072025"), (82, "000000000015075"));
             string U(string codigo) =>
-                Linha((1, "04100013"), (14, "U"), (16, codigo), (78, "000000000015075"), (138, "15072025"), (146, "16072025"));
+                Linha240((1, "04100013"), (14, "U"), (16, codigo), (78, "000000000015075"), (138, "15072025"), (146, "16072025"));
             string caminho = Path.GetTempFileName();
             // Slip 1 settled and followed by its code-28 fee line; slip 2 settled and followed by
             // slip 3, whose entry is confirmed (02).
             File.WriteAllLines(caminho, new[]
             {
-                Linha((1, "04100000")),
+                Linha240((1, "04100000")),
                 T("06", "111"), U("06"), T("28", "111"),
                 T("06", "222"), U("06"),
                 T("02", "333"), U("02"),
-                Linha((1, "04199999"))
+                Linha240((1, "04199999"))
             });
 
             var lista = new Cobranca.Retorno.Retorno().CarregarRetorno(new Cobranca.Retorno.Entidades.MV_FiltrosParametros
